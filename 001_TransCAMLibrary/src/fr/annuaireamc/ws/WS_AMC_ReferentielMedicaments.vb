@@ -1,0 +1,2 @@
+Namespace fr.annuaireamc.ws
+End Namespace

@@ -1,0 +1,35 @@
+Imports System.Runtime.InteropServices
+Imports Fisigrille
+Imports LordeRia
+Imports System.Security.Cryptography
+Imports System.Windows
+
+Partial Module vbcartevitale
+    Public CVcompteur As Integer
+    Public CVetatpresence As Integer
+    Public CVetattension As Integer
+    Public cetaitunecmu As Boolean
+    Public cetaitcmusortant As Boolean
+    Public datefinmaterniteancienne As String
+    Public lecturemanuellevitale As Boolean
+    Public oldnum As String
+    Public oldnompre As String
+    ' Vitale 2 Group IO
+    Public assurecomp131 As structures_publiques_fse.SSVBloc
+    Public identvit As String
+    Public tbv As String
+    Public indbvit As Short
+    Public timerlongvit As Integer
+    Public timercourtvit As Integer
+    Public datelecturevitale As DateTime
+    ''' <summary>
+    ''' Declare without Ansi or Unicode passes the reader name as an ANSI string; the three ByRef
+    ''' integers receive the card counter, presence and tension states.
+    ''' </summary>
+    Public Declare Function LireCompteurCarte Lib "lcc.DLL" (ByVal NomRessourceLecteur As String, ByVal NumCoupleur As Short, _
+                        ByRef pValueCompteur As Integer, ByRef pEtatPresence As Integer, _
+                        ByRef pEtatTension As Integer) As Integer
+    ' Anomalies CDC : Récupération du libellé CDC
+    Public listeIdentifiantsLibelleVitale As List(Of Short) = New List(Of Short)()
+
+End Module

@@ -1,0 +1,20 @@
+using DMPLibrary.DAL;
+using DMPLibrary.Object;
+using DMPLibrary.Tools;
+using DMPLibrary.XmlFile;
+using DMPLibrary.XmlFile.XDSbServices;
+using ImageConvertion;
+using System.Net.Http;
+using System.Xml.Schema;
+
+namespace DMPLibrary.ServicesDMP
+{
+    /// <summary>
+    /// No members of its own; all behaviour comes from XDSDocumentBaseService.
+    /// </summary>
+    public class UpdateMetadonneesDocument : XDSDocumentBaseService
+    {
+        
+
+    }
+}

@@ -1,0 +1,58 @@
+using System.Diagnostics.CodeAnalysis;
+using System.ServiceModel;
+using System.Threading.Tasks;
+using System.Xml.Serialization;
+using DMPLibrary.SoapService;
+
+
+namespace DMPLibrary.SoapService {
+    /// <summary>
+    /// Synchronous wrappers over the async channel. Each one packs the payload into its *_Request
+    /// type, blocks until the call completes, and unpacks ResponseData.
+    /// </summary>
+    public class GDP_ServiceClient : AdvancedSoapHttpClientProtocol2<IGDP_Service>, IGDP_Service {
+        public GDP_ServiceClient(System.ServiceModel.Channels.Binding binding, System.ServiceModel.EndpointAddress remoteAddress) : 
+                base(binding, remoteAddress) {
+        }
+        
+        public System.Threading.Tasks.Task<PRPA_IN201314UV02_ResponseType_Response> PatientReviseAsync(PRPA_IN201314UV02_Request request) {
+            return base.Channel.PatientReviseAsync(request);
+        }
+        
+        public System.Threading.Tasks.Task<PRPA_IN201311UV02_ResponseType_Response> PatientAddAsync(PRPA_IN201311UV02_Request request) {
+            return base.Channel.PatientAddAsync(request);
+        }
+        
+        public System.Threading.Tasks.Task<PRPA_IN201308UV02_Response> PatientGetDemographicsAsync(PRPA_IN201307UV02_Request request) {
+            return base.Channel.PatientGetDemographicsAsync(request);
+        }
+        
+        public PRPA_IN201314UV02_ResponseType PatientRevise(PRPA_IN201314UV02 request) { 
+            PRPA_IN201314UV02_Request inValue = new PRPA_IN201314UV02_Request();
+            inValue.CustomData = request;
+            System.Threading.Tasks.Task<PRPA_IN201314UV02_ResponseType_Response> retVal = base.Channel.PatientReviseAsync(inValue);
+            // Wait blocks the calling thread. A service fault surfaces as an AggregateException
+            // here, rather than as the FaultException itself.
+            retVal.Wait();
+            return retVal.Result.ResponseData;
+        }
+        
+        public PRPA_IN201311UV02_ResponseType PatientAdd(PRPA_IN201311UV02 request) { 
+            PRPA_IN201311UV02_Request inValue = new PRPA_IN201311UV02_Request();
+            inValue.CustomData = request;
+            System.Threading.Tasks.Task<PRPA_IN201311UV02_ResponseType_Response> retVal = base.Channel.PatientAddAsync(inValue);
+            retVal.Wait();
+            return retVal.Result.ResponseData;
+        }
+        
+        public PRPA_IN201308UV02 PatientGetDemographics(PRPA_IN201307UV02 request) { 
+            PRPA_IN201307UV02_Request inValue = new PRPA_IN201307UV02_Request();
+            inValue.CustomData = request;
+            System.Threading.Tasks.Task<PRPA_IN201308UV02_Response> retVal = base.Channel.PatientGetDemographicsAsync(inValue);
+            // Result is read only after Wait, so any failure has already been thrown at that
+            // point.
+            retVal.Wait();
+            return retVal.Result.ResponseData;
+        }
+    }
+}

@@ -1,0 +1,63 @@
+Partial Class Formcreateacte
+    Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+    Public WithEvents Text13 As System.Windows.Forms.TextBox
+    Public WithEvents Text12 As System.Windows.Forms.TextBox
+    Public WithEvents Text11 As System.Windows.Forms.TextBox
+    Public WithEvents Label14 As System.Windows.Forms.Label
+    Public WithEvents Label13 As System.Windows.Forms.Label
+    Public WithEvents Label12 As System.Windows.Forms.Label
+    Public WithEvents Label11 As System.Windows.Forms.Label
+    Public WithEvents Frame6 As System.Windows.Forms.GroupBox
+    Public WithEvents _SSTab1_TabPage1 As System.Windows.Forms.TabPage
+    Public WithEvents Text15 As System.Windows.Forms.TextBox
+    Public WithEvents Check20 As System.Windows.Forms.CheckBox
+    Public WithEvents Text9 As System.Windows.Forms.TextBox
+    Public WithEvents Text10 As System.Windows.Forms.TextBox
+    Public WithEvents Label15 As System.Windows.Forms.Label
+    Public WithEvents Label7 As System.Windows.Forms.Label
+    Public WithEvents Label10 As System.Windows.Forms.Label
+    Public WithEvents _SSTab1_TabPage2 As System.Windows.Forms.TabPage
+    Public WithEvents Label9 As System.Windows.Forms.Label
+    Public WithEvents Label8 As System.Windows.Forms.Label
+    Public WithEvents Text8 As System.Windows.Forms.TextBox
+    Public WithEvents Text7 As System.Windows.Forms.TextBox
+    Public WithEvents Check5 As System.Windows.Forms.CheckBox
+    Public WithEvents Option1 As System.Windows.Forms.RadioButton
+    Public WithEvents Option2 As System.Windows.Forms.RadioButton
+    Public WithEvents Frame2 As System.Windows.Forms.GroupBox
+    Public WithEvents Option6 As System.Windows.Forms.RadioButton
+    Public WithEvents Option5 As System.Windows.Forms.RadioButton
+    Public WithEvents Option4 As System.Windows.Forms.RadioButton
+    Public WithEvents Option3 As System.Windows.Forms.RadioButton
+    Public WithEvents Frame8 As System.Windows.Forms.GroupBox
+    Public WithEvents Check28 As System.Windows.Forms.CheckBox
+    Public WithEvents Combogfd As System.Windows.Forms.ComboBox
+    Public WithEvents Combogfg As System.Windows.Forms.ComboBox
+    Public WithEvents Combonomenc As System.Windows.Forms.ComboBox
+    Public WithEvents Label17 As System.Windows.Forms.Label
+    Public WithEvents Label16 As System.Windows.Forms.Label
+    Public WithEvents Framecategorie As System.Windows.Forms.GroupBox
+    Public WithEvents _SSTab1_TabPage3 As System.Windows.Forms.TabPage
+    Public WithEvents Check22 As System.Windows.Forms.CheckBox
+    Public WithEvents Check21 As System.Windows.Forms.CheckBox
+    Public WithEvents Frame7 As System.Windows.Forms.GroupBox
+    Public WithEvents Check23 As System.Windows.Forms.CheckBox
+    Public WithEvents Check24 As System.Windows.Forms.CheckBox
+    Public WithEvents Check25 As System.Windows.Forms.CheckBox
+    Public WithEvents Check26 As System.Windows.Forms.CheckBox
+    Public WithEvents Frame5 As System.Windows.Forms.GroupBox
+    Public WithEvents _SSTab1_TabPage4 As System.Windows.Forms.TabPage
+    Public WithEvents Check27 As System.Windows.Forms.CheckBox
+    Public WithEvents Checksmg As System.Windows.Forms.CheckBox
+    Public WithEvents _SSTab1_TabPage5 As System.Windows.Forms.TabPage
+    Public WithEvents SSTab1 As System.Windows.Forms.TabControl
+    Public WithEvents Text3 As System.Windows.Forms.TextBox
+    Public WithEvents Text6 As System.Windows.Forms.TextBox
+    Public WithEvents Text2 As System.Windows.Forms.TextBox
+    Public WithEvents Text1 As System.Windows.Forms.TextBox
+    Public WithEvents Command1 As System.Windows.Forms.Button
+    Public WithEvents Command2 As System.Windows.Forms.Button
+    Public WithEvents Label6 As System.Windows.Forms.Label
+#End Region
+End Class

@@ -1,0 +1,65 @@
+Partial Friend Class Formsoin
+	Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+	Public WithEvents _Label9_13 As System.Windows.Forms.Label
+	Public WithEvents _Label9_12 As System.Windows.Forms.Label
+	Public WithEvents _Label9_33 As System.Windows.Forms.Label
+	Public WithEvents _Label9_23 As System.Windows.Forms.Label
+	Public WithEvents _Label9_8 As System.Windows.Forms.Label
+	Public WithEvents _Label9_9 As System.Windows.Forms.Label
+	Public WithEvents _Label9_10 As System.Windows.Forms.Label
+	Public WithEvents _Label9_11 As System.Windows.Forms.Label
+	Public WithEvents _Label9_32 As System.Windows.Forms.Label
+	Public WithEvents _Label9_18 As System.Windows.Forms.Label
+	Public WithEvents _Label9_17 As System.Windows.Forms.Label
+	Public WithEvents _Label9_65 As System.Windows.Forms.Label
+	Public WithEvents _Label9_31 As System.Windows.Forms.Label
+	Public WithEvents _Label9_16 As System.Windows.Forms.Label
+	Public WithEvents _Label9_64 As System.Windows.Forms.Label
+	Public WithEvents SSPanel113 As System.Windows.Forms.GroupBox
+	Public WithEvents S14 As System.Windows.Forms.CheckBox
+	Public WithEvents S15 As System.Windows.Forms.CheckBox
+	Public WithEvents _Label9_14 As System.Windows.Forms.Label
+	Public WithEvents _Label9_15 As System.Windows.Forms.Label
+	Public WithEvents SSPanel114 As System.Windows.Forms.Panel
+	Public WithEvents _Label8_0 As System.Windows.Forms.Label
+	Public WithEvents _Label8_1 As System.Windows.Forms.Label
+	Public WithEvents _Label8_2 As System.Windows.Forms.Label
+	Public WithEvents SSPanelrecto As System.Windows.Forms.Panel
+	Public WithEvents Command2 As System.Windows.Forms.Button
+	Public WithEvents Command1 As System.Windows.Forms.Button
+	Public WithEvents enregreg As System.Windows.Forms.Button
+	Public WithEvents regpar As System.Windows.Forms.Button
+	Public WithEvents BtnSTS As System.Windows.Forms.Button
+	Public WithEvents Command5 As System.Windows.Forms.Button
+	Public WithEvents sspanelBT As System.Windows.Forms.Panel
+	Public WithEvents Timercurseur As System.Windows.Forms.Timer
+	Public WithEvents rtf1 As System.Windows.Forms.RichTextBox
+	Public WithEvents List1 As System.Windows.Forms.ListBox
+	Public WithEvents btverso As System.Windows.Forms.Button
+	Public WithEvents btrecto As System.Windows.Forms.Button
+	Public WithEvents Label30 As System.Windows.Forms.Label
+	Public WithEvents SMGMT As System.Windows.Forms.TextBox
+	Public WithEvents CheckSMG As System.Windows.Forms.CheckBox
+	Public WithEvents carnetmed As System.Windows.Forms.CheckBox
+	Public WithEvents decavf As System.Windows.Forms.CheckBox
+	Public WithEvents Check2 As System.Windows.Forms.CheckBox
+	Public WithEvents Command3 As System.Windows.Forms.Button
+	Public WithEvents Check4 As System.Windows.Forms.CheckBox
+	Public WithEvents cleacc As System.Windows.Forms.TextBox
+	Public WithEvents noacc As System.Windows.Forms.TextBox
+	Public WithEvents dateacc As System.Windows.Forms.TextBox
+	Public WithEvents caisseacc As System.Windows.Forms.TextBox
+	Public WithEvents regacc As System.Windows.Forms.TextBox
+	Public WithEvents centacc As System.Windows.Forms.TextBox
+	Public WithEvents prems As System.Windows.Forms.CheckBox
+	Public WithEvents _Check1_1 As System.Windows.Forms.CheckBox
+	Public WithEvents _Check1_0 As System.Windows.Forms.CheckBox
+	Public WithEvents Labcleacc As System.Windows.Forms.Label
+	Public WithEvents Labnoacc As System.Windows.Forms.Label
+	Public WithEvents Labdacc As System.Windows.Forms.Label
+	Public WithEvents Label27 As System.Windows.Forms.Label
+	Public WithEvents Frame1 As System.Windows.Forms.GroupBox
+	Public WithEvents mater As System.Windows.Forms.CheckBox
+#End Region 
+End Class

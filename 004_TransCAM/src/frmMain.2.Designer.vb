@@ -1,0 +1,56 @@
+Partial Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Public WithEvents mnuparregroup As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuCCAM As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuWindowBar2 As System.Windows.Forms.ToolStripSeparator
+    Public WithEvents meffse As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents testTLB As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents apprad As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents partabspe As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents organis As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents organisf As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents importorgadest As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents importtts As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majtypd As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents importtypd As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents typd0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents organis0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents modregl As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents banqmed As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majbp As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents correspAgc As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents partables As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnuConvDisplay As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majconv As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majmut As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents impmut As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents impcompgie As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents convconvmut As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majtrmutM As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majtrmuti As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents impregroupgie As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majtrmut As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majtcmutM As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majtcmuti As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents impcorrespgie As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majtcmut As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majtcsm As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majtcsi As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents impcsgie As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majtcs As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majmutx As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents parcoudimtau As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents parcprestaexcl As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents parcspeexcl As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents parcsituexcl As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents parcnatsoinexcl As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents parcouads As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents parcouurg As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents mnucompmajocoor As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents parc0 As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majcp As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majrefcp As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents majcomp As System.Windows.Forms.ToolStripMenuItem
+    Public WithEvents impcompcp As System.Windows.Forms.ToolStripMenuItem
+End Class

@@ -1,0 +1,435 @@
+Option Compare Text
+Option Strict Off
+Option Explicit On
+Imports TransCAM.structures_publiques_cartevitale
+Imports Teleservices
+Imports TransCAM_Library
+Partial Friend Class frmpatient
+    Inherits System.Windows.Forms.Form
+
+    Public Sub clicklist()
+        Dim variable As Short
+        ' Only boxes 0 to 27 are cleared here. Boxes 28 to 31 are always assigned further down.
+        For variable = 0 To 27
+            Text_Renamed(variable).Text = ""
+        Next
+        If lispat.SelectedIndex > -1 Then
+            gmanuelle.modpatient = -1
+            gmanuelle.suppatient = 0
+            gmanuelle.noupatient = 0
+            Dim sql As String
+            sql = "select * from patient where identifiant=" & patient_base.listeIdentifiantsPatients(lispat.SelectedIndex) & ""
+
+            patient_base.db_dyna_patient(sql)
+            With Vitale_declaration.dyna_patient
+                ' EOF and BOF both true means the query returned no row.
+                If .EOF And .BOF Then
+                    MsgBox("Probleme")
+                Else
+                    ' The file number is shown when present. Otherwise the database identifiant is
+                    ' shown.
+                    If fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("numdossier")) <> "" Then
+                        Text_Renamed(0).Text = CStr(Vitale_declaration.dyna_patient.Fields("numdossier").Value)
+                    Else
+                        Text_Renamed(0).Text = CStr(Vitale_declaration.dyna_patient.Fields("identifiant").Value)
+                    End If
+                    ' DateValue parses the trimmed text with the current culture before it is
+                    ' reformatted as dd/MM/yyyy.
+                    If Not (Vitale_declaration.dyna_patient.Fields("datecre").Value Is System.DBNull.Value) Then Text_Renamed(1).Text = DateValue(Trim(CStr(Vitale_declaration.dyna_patient.Fields("datecre").Value))).ToString("dd/MM/yyyy")
+
+                    ' When a maiden name is stored, box 2 shows nomjf and box 3 shows nom.
+                    ' Otherwise box 2 shows nom and box 3 is cleared.
+                    If fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("nomjf")).Length > 0 Then
+                        Text_Renamed(3).Text = CStr(Vitale_declaration.dyna_patient.Fields("nom").Value)
+                        Text_Renamed(2).Text = CStr(Vitale_declaration.dyna_patient.Fields("nomjf").Value)
+                    Else
+                        Text_Renamed(2).Text = CStr(Vitale_declaration.dyna_patient.Fields("nom").Value)
+                        Text_Renamed(3).Text = ""
+                    End If
+
+                    If Not (Vitale_declaration.dyna_patient.Fields("prenom").Value Is System.DBNull.Value) Then Text_Renamed(4).Text = CStr(Vitale_declaration.dyna_patient.Fields("prenom").Value)
+                    If Not (Vitale_declaration.dyna_patient.Fields("adresse").Value Is System.DBNull.Value) Then Text_Renamed(5).Text = CStr(Vitale_declaration.dyna_patient.Fields("adresse").Value)
+                    If Not (Vitale_declaration.dyna_patient.Fields("cp").Value Is System.DBNull.Value) Then Text_Renamed(6).Text = CStr(Vitale_declaration.dyna_patient.Fields("cp").Value)
+                    If Not (Vitale_declaration.dyna_patient.Fields("ville").Value Is System.DBNull.Value) Then Text_Renamed(7).Text = CStr(Vitale_declaration.dyna_patient.Fields("ville").Value)
+                    ' A stored datelunaire takes precedence over dnaiss, even when dnaiss is
+                    ' filled. If it is not exactly 8 characters long, the box stays empty.
+                    If Vitale_declaration.dyna_patient.Fields("datelunaire").Value Is System.DBNull.Value Then
+                        If Not (IsDBNull(Vitale_declaration.dyna_patient.Fields("dnaiss").Value)) Then Text_Renamed(8).Text = DateValue(Trim(CStr(Vitale_declaration.dyna_patient.Fields("dnaiss").Value))).ToString("dd/MM/yyyy") Else Text_Renamed(8).Text = ""
+                    Else
+                        If Len(Vitale_declaration.dyna_patient.Fields("datelunaire").Value) = 8 Then
+                            ' Characters 1-4 are the year, 5-6 the month and 7-8 the day, so
+                            ' YYYYMMDD is shown as DD/MM/YYYY.
+                            Text_Renamed(8).Text = Mid(CStr(Vitale_declaration.dyna_patient.Fields("datelunaire").Value), 7, 2) & "/" & Mid(CStr(Vitale_declaration.dyna_patient.Fields("datelunaire").Value), 5, 2) & "/" & Strings.Left(CStr(Vitale_declaration.dyna_patient.Fields("datelunaire").Value), 4)
+                        Else
+                            Text_Renamed(8).Text = ""
+                        End If
+                    End If
+
+                    ' Captured after formatting, so it holds the text shown in the box, not the
+                    ' raw field value.
+                    dateNaissanceOriginalPatient = Text_Renamed(8).Text
+
+                    If Not (Vitale_declaration.dyna_patient.Fields("datefindroits").Value Is System.DBNull.Value) Then Text_Renamed(21).Text = fonctionsCommunes.videsinulldate(Vitale_declaration.dyna_patient.Fields("datefindroits")).ToString("dd/MM/yyyy") Else Text_Renamed(21).Text = ""
+                    If Not (Vitale_declaration.dyna_patient.Fields("datefincentpcent").Value Is System.DBNull.Value) Then Text_Renamed(22).Text = fonctionsCommunes.videsinulldate(Vitale_declaration.dyna_patient.Fields("datefincentpcent")).ToString("dd/MM/yyyy") Else Text_Renamed(22).Text = ""
+                    If Not (Vitale_declaration.dyna_patient.Fields("datefinmutuelle").Value Is System.DBNull.Value) Then Text_Renamed(28).Text = fonctionsCommunes.videsinulldate(Vitale_declaration.dyna_patient.Fields("datefinmutuelle")).ToString("dd/MM/yyyy") Else Text_Renamed(28).Text = ""
+                    If Not (Vitale_declaration.dyna_patient.Fields("nomassu").Value Is System.DBNull.Value) Then Text_Renamed(9).Text = CStr(Vitale_declaration.dyna_patient.Fields("nomassu").Value)
+                    If Not (Vitale_declaration.dyna_patient.Fields("prenomassu").Value Is System.DBNull.Value) Then Text_Renamed(10).Text = CStr(Vitale_declaration.dyna_patient.Fields("prenomassu").Value)
+                    Text_Renamed(11).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("adresseassu"))
+
+                    Text_Renamed(12).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("cpassu"))
+
+                    Text_Renamed(13).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("villeassu"))
+                    _Text_15.Text = TransCAM_Library.gmanuelle.EnleveBlancs(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("secuassu")))
+                    nirOriginalPatient = _Text_15.Text
+                    _Text_16.Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("clesecuassu"))
+                    cleNirOriginalPatient = _Text_16.Text
+                    ' Numeric codes are left-padded to a fixed width: regime to 2, caisse to 3,
+                    ' centre to 4 digits. For example, regime "1" becomes "01" and centre "12"
+                    ' becomes "0012". Non-numeric values are kept as they are.
+                    If IsNumeric(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("regime"))) Then Text_Renamed(17).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("regime")).PadLeft(2, "0"c) Else Text_Renamed(17).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("regime"))
+                    If IsNumeric(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("caissegest"))) Then Text_Renamed(18).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("caissegest")).PadLeft(3, "0"c) Else Text_Renamed(18).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("caissegest"))
+                    caisseOriginalPatient = Text_Renamed(18).Text
+                    If IsNumeric(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("centregest"))) Then Text_Renamed(19).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("centregest")).PadLeft(4, "0"c) Else Text_Renamed(19).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("centregest"))
+                    Text_Renamed(20).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("codegestion"))
+                    Text_Renamed(23).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("identmutuelle"))
+                    Text_Renamed(24).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("garantiesmutuelle"))
+                    Text_Renamed(25).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("noadhermut"))
+                    Text_Renamed(26).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("typeimmat"))
+                    Text10.Text = fonctionsCommunes.zerosinull(Vitale_declaration.dyna_patient.Fields("ranggem"))
+
+                    ' The box is checked only when the stored convention equals field 2 of
+                    ' bloc1cps and medecinreferent is set.
+                    If fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("conventionreferent")) = structures_publiques_cps.bloc1cps.Fields(2) And Declarat.medecinreferent Then
+                        Check2.CheckState = System.Windows.Forms.CheckState.Checked
+                    Else
+                        Check2.CheckState = System.Windows.Forms.CheckState.Unchecked
+                    End If
+
+                    ' Only the exact value "1" checks the box.
+                    If fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("droitsmutuelle")) = "1" Then
+                        Check1.CheckState = System.Windows.Forms.CheckState.Checked
+                    Else
+                        Check1.CheckState = System.Windows.Forms.CheckState.Unchecked
+                    End If
+
+                    Text5.Text = Trim(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("traitementAMC")))
+                    Text6.Text = Trim(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("hotegestionnaireAMC")))
+                    Text4.Text = Trim(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("domaineAMC")))
+                    Text3.Text = Trim(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("routagefluxAMC")))
+                    aiguillageSTS.Text = Trim(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("aiguillageSTS")))
+                    Text_Renamed(30).Text = Trim(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("noamc")))
+                    Text_Renamed(31).Text = Trim(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("noassureAMC")))
+                    If Not (Vitale_declaration.dyna_patient.Fields("datedebutcomp").Value Is System.DBNull.Value) Then Text_Renamed(29).Text = fonctionsCommunes.videsinulldate(Vitale_declaration.dyna_patient.Fields("datedebutcomp")).ToString("dd/MM/yyyy") Else Text_Renamed(29).Text = ""
+                    Text_Renamed(27).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("qualite"))
+
+                    ' An empty combo is left untouched.
+                    If Combo1.Items.Count > 0 Then
+                        Dim numcom As Integer
+                        numcom = fonctionsCommunes.zerosinull(Vitale_declaration.dyna_patient.Fields("libellecartevitale"))
+                        ' An out-of-range stored index falls back to entry 0, because assigning it
+                        ' to SelectedIndex would throw.
+                        If numcom < 0 Or numcom >= Combo1.Items.Count Then numcom = 0
+                        Combo1.SelectedIndex = numcom
+                    End If
+                End If
+            End With
+        End If
+    End Sub
+
+    Private Sub modifier_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+        ' When typrpat is not zero the save is skipped, but the jump still lands on the line that
+        ' disables the modify button.
+        If gmanuelle.typrpat <> 0 Then GoTo EventExitSub
+
+        ' A failed check leaves before that label, so the modify button stays enabled for another
+        ' attempt.
+        If controle_patient() < 0 Then Exit Sub
+
+
+        Dim num_ident As Integer
+        ' If no patient is selected in the list, -1 is passed to val_patient.
+        num_ident = -1
+        If lispat.SelectedIndex > -1 Then
+            num_ident = patient_base.listeIdentifiantsPatients(lispat.SelectedIndex)
+        End If
+        patient_base.val_patient(num_ident)
+
+        gmanuelle.modpatient = 0
+        gmanuelle.suppatient = 0
+        gmanuelle.noupatient = 0
+
+        supprimer.Enabled = True
+        nouveau.Enabled = True
+EventExitSub:
+        modifier.Enabled = False
+
+    End Sub
+
+    Private Sub mettreAJourInformationsPatientsAvecAdr()
+
+        ' The insured person and the patient both take their names from nomFamille and prenom.
+        _Text_9.Text = ADR_infos.nomFamille
+        _Text_10.Text = ADR_infos.prenom
+
+
+        _Text_2.Text = ADR_infos.nomFamille
+        _Text_3.Text = ADR_infos.nomUsuel
+        _Text_4.Text = ADR_infos.prenom
+        _Text_5.Text = ADR_infos.rue
+        _Text_6.Text = ADR_infos.codePostal
+        _Text_7.Text = ADR_infos.ville
+
+        _Text_11.Text = ADR_infos.rue
+        _Text_12.Text = ADR_infos.codePostal
+        _Text_13.Text = ADR_infos.ville
+
+        _Text_17.Text = ADR_infos.regime
+        _Text_18.Text = ADR_infos.caisse
+        _Text_19.Text = ADR_infos.centre
+
+        If ADR_infosComplementaires.Num_OrganismeComplementaire.Length > 0 Then
+            Check1.Checked = True
+            setMutuelleVisible(True)
+            _Text_29.Text = ADR_infosComplementaires.Debut
+            _Text_28.Text = ADR_infosComplementaires.Fin
+            ' This one organism number is replaced by the other before it is shown. Every other
+            ' number is copied as it is.
+            If ADR_infosComplementaires.Num_OrganismeComplementaire = "75500025" Then
+                _Text_23.Text = "75500017"
+            Else
+                _Text_23.Text = ADR_infosComplementaires.Num_OrganismeComplementaire
+            End If
+
+
+            ' The guarantees box is cleared in both branches.
+            _Text_24.Text = ""
+            _Text_30.Text = ADR_infosComplementaires.ServiceSTS
+            Text5.Text = ADR_infosComplementaires.IndicateurDeTraitement
+            aiguillageSTS.Text = ADR_infosComplementaires.AiguillageSTS
+        Else
+            Check1.Checked = False
+            setMutuelleVisible(False)
+            _Text_29.Text = ""
+            _Text_28.Text = ""
+
+            ' Only codes 12, 13 and 14 change the label. Any other code leaves its previous text
+            ' and visibility as they were.
+            If ADR_infos.codeSituationParticuliere = "12" Then
+                ServiceADRLbl.Text = "Contrat ACS A"
+                ServiceADRLbl.Visible = True
+
+
+            ElseIf ADR_infos.codeSituationParticuliere = "13" Then
+                ServiceADRLbl.Text = "Contrat ACS B"
+                ServiceADRLbl.Visible = True
+
+            ElseIf ADR_infos.codeSituationParticuliere = "14" Then
+                ServiceADRLbl.Text = "Contrat ACS C"
+                ServiceADRLbl.Visible = True
+            End If
+
+
+            _Text_23.Text = ""
+            _Text_24.Text = ""
+            _Text_30.Text = ""
+            Text5.Text = ""
+            aiguillageSTS.Text = ""
+        End If
+        ' The Vitale label combo is reloaded only when a regime was returned.
+        If Len(ADR_infos.regime) > 0 Then
+            chargercombolibellesvitale(Me, ADR_infos.regime)
+        End If
+
+
+        _Text_26.Text = "A"
+
+        _Text_27.Text = ADR_infos.qualite
+
+    End Sub
+    Private Sub Nouveau_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+        IMTservice.frmSync = Formsoin.FormSoin_Instance
+
+        Dim variable As Object
+
+        ' Only boxes 0 to 24 are cleared. Higher boxes keep the previous patient's content unless
+        ' they are set below.
+        For variable = 0 To 24
+            Text_Renamed(variable).Text = ""
+        Next
+
+        gmanuelle.modpatient = 0
+        gmanuelle.suppatient = 0
+        ' Only the new-patient flag is set, so the save path treats this as a creation.
+        gmanuelle.noupatient = -1
+
+        modifier.Enabled = False
+        supprimer.Enabled = False
+        nouveau.Enabled = False
+        cok.Enabled = True
+
+
+        Label_ADR.Visible = False
+        differencesAdrFrm.Hide()
+
+        Dim FrmNouveauPatientAdr As New FrmNouveauPatientAdr
+        FrmNouveauPatientAdr.ParentRect = Me.Bounds
+        FrmNouveauPatientAdr.ShowDialog()
+        ' Every difference category is enabled whenever ADR was chosen and the status is not
+        ' EnDefaut.
+        If Not (statutAdr = StatutAdrType.EnDefaut) And FrmNouveauPatientAdr.useAdr Then
+
+            differencesAdrFrm.useToutesDifferences = True
+            differencesAdrFrm.useDifferencesGenerales = True
+            differencesAdrFrm.useDifferencesAssuranceMaladie = True
+            differencesAdrFrm.useDifferencesMutuelle = True
+            useDifferencesAt = True
+
+            differencesAdrFrm.useDifferencesCouverture = True
+        End If
+
+        Dim parametresDifferencesADR As New parametresDifferencesADRStructure
+
+
+        parametresDifferencesADR.regime = FrmNouveauPatientAdr.RegimeTextBox.Text
+        parametresDifferencesADR.caisse = FrmNouveauPatientAdr.CodeCaisseTextBox.Text
+
+        parametresDifferencesADR.forcerComparaisonOk = True
+
+        gererLeRetourAdr(parametresDifferencesADR)
+
+        ' These run after gererLeRetourAdr, so these boxes end up holding what was typed in the
+        ' dialog.
+        _Text_15.Text = FrmNouveauPatientAdr.NumAssureTextBox.Text
+        nirOriginalPatient = FrmNouveauPatientAdr.NumAssureTextBox.Text
+
+        _Text_8.Text = FrmNouveauPatientAdr.DateNaissanceTextBox.Text
+        dateNaissanceOriginalPatient = FrmNouveauPatientAdr.DateNaissanceTextBox.Text
+
+        Text10.Text = FrmNouveauPatientAdr.rangGemTextBox.Text
+
+        _Text_16.Text = FrmNouveauPatientAdr.cleTextBox.Text
+        cleNirOriginalPatient = FrmNouveauPatientAdr.cleTextBox.Text
+
+        _Text_17.Text = FrmNouveauPatientAdr.RegimeTextBox.Text
+        _Text_18.Text = FrmNouveauPatientAdr.CodeCaisseTextBox.Text
+        _Text_19.Text = FrmNouveauPatientAdr.CodeCentreTextBox.Text
+
+        caisseOriginalPatient = FrmNouveauPatientAdr.CodeCaisseTextBox.Text
+        ' ADR values are applied only when the status is Connecte or carteVitale and the user
+        ' chose ADR in the dialog.
+        If FrmNouveauPatientAdr.useAdr And (statutAdr = StatutAdrType.Connecte Or statutAdr = StatutAdrType.carteVitale) Then
+            differencesAdrFrm.useDifferencesAssuranceMaladie = True
+            useDifferencesAt = True
+            differencesAdrFrm.useDifferencesCouverture = True
+            differencesAdrFrm.useDifferencesGenerales = True
+            differencesAdrFrm.useDifferencesMutuelle = True
+            ' This comes after the dialog values above, so when it runs the regime, caisse and
+            ' centre boxes hold the values returned by ADR instead of the typed ones.
+            mettreAJourInformationsPatientsAvecAdr()
+        Else
+            If FrmNouveauPatientAdr.useAdr And statutAdr = StatutAdrType.EnDefaut Then
+
+                If erreurAdr = adrErreurType.InconnuADR Then
+                    Label_ADR.Text = "Valeur Inconnue retournée par ADR"
+                Else
+                    Label_ADR.Text = "Erreur ADR"
+                End If
+                adrErreurToolTip.SetToolTip(Label_ADR, texteErreurADR)
+                Label_ADR.ForeColor = Color.Red
+                Label_ADR.Visible = True
+                ' The image is replaced only if the file exists, since Image.FromFile throws on a
+                ' missing file.
+                If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\Images\adri - ombrelle_small_Erreur_adr2.png") Then
+                    Button_ADR.Image = System.Drawing.Image.FromFile(My.Application.Info.DirectoryPath & "\Images\adri - ombrelle_small_Erreur_adr2.png")
+                End If
+
+            End If
+            ' Both branches end with registration type "A", which
+            ' mettreAJourInformationsPatientsAvecAdr also sets.
+            _Text_26.Text = "A"
+        End If
+
+    End Sub
+
+    Private Sub supprimer_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+
+        ' The confirmation is asked only when supprimerPatient returns True.
+        If patient_base.supprimerPatient(patient_base.listeIdentifiantsPatients(lispat.SelectedIndex), lispat.GetItemText(lispat.SelectedItem)) Then
+            Dim reponse As Short
+            reponse = MsgBox("Confirmez-vous la suppression du patient " & lispat.GetItemText(lispat.SelectedItem), MsgBoxStyle.YesNo)
+            ' 6 is the value MsgBox returns for Yes.
+            If reponse = 6 Then
+                Dim sql As String
+                sql = "delete from patient where identifiant=" & patient_base.listeIdentifiantsPatients(lispat.SelectedIndex) & ";"
+
+                patient_base.base_patient.Execute(sql)
+                Command1_Click(Command1, New System.EventArgs())
+
+            End If
+        End If
+
+    End Sub
+
+
+    Private Sub Text_Renamed_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+        Dim Index As Short = Text_Renamed.GetIndex(eventSender)
+        If Index = 27 Then
+        End If
+
+
+        If Index = 8 Or Index = 21 Or Index = 22 Or Index = 28 Or Index = 29 Then
+            ' Setting Text inside TextChanged raises the event again unless the text is unchanged,
+            ' so trtdatechange must return an already formatted date as it is, or this handler
+            ' calls itself again.
+            Dim texteOpt As String = trtdatechange(Text_Renamed(Index))
+            Text_Renamed(Index).Text = texteOpt
+            If Not IsDate(Text_Renamed(Index).Text) Then
+                ' OLE colour &HFF is red and marks text that is not a date. &H80000008 is the
+                ' system window-text colour.
+                Text_Renamed(Index).ForeColor = System.Drawing.ColorTranslator.FromOle(&HFF)
+            Else
+                Text_Renamed(Index).ForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
+
+            End If
+        End If
+    End Sub
+    Private Sub Text_Renamed_DoubleClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+        Dim libel As String
+        Dim Index As Short = Text_Renamed.GetIndex(eventSender)
+        If lispat.SelectedIndex > -1 Then
+
+            ' The label is built from the stored record, not from the text currently in the box,
+            ' so unsaved edits are not reflected.
+            If Index = 17 Or Index = 18 Or Index = 19 Or Index = 20 Then
+
+                With Vitale_declaration.dyna_patient
+                    ' Nothing is shown when the record set is empty.
+                    If .EOF And .BOF Then
+                        Exit Sub
+                    End If
+
+                    libel = Interface_entree_librairie.get_libelle_regime(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("regime")), fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("caissegest")), .Fields("centregest").Value, True)
+                    MsgBox(libel)
+                End With
+            End If
+
+        End If
+    End Sub
+    Private Sub Text_Renamed_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs)
+        Dim keyCode As Short = eventArgs.KeyCode
+        ' Dividing by &H10000 keeps only the modifier bits: 1 for Shift, 2 for Control and 4 for
+        ' Alt, added together.
+        Dim Shift As Short = eventArgs.KeyData \ &H10000
+        Dim Index As Short = Text_Renamed.GetIndex(eventSender)
+        If Index = 8 Or Index = 21 Or Index = 22 Or Index = 28 Or Index = 29 Then
+            ' Only the keypad minus key sets the flag. Any other key pressed in a date box clears
+            ' it, and keys pressed in other boxes leave it unchanged.
+            If keyCode = System.Windows.Forms.Keys.Subtract Then
+                moinsnumerique = True
+            Else
+                moinsnumerique = False
+            End If
+        End If
+
+    End Sub
+End Class
