@@ -97,8 +97,8 @@ Public Class Fisigrille
         Dim colonnes As List(Of DataGridViewColumn) = colonnesVisibles()
         Dim total As Integer = colonnes.Sum(Function(c) c.Width)
         Dim largeursPage As List(Of Single) = colonnes.Select(Function(c) CSng(zone.Width * c.Width / Math.Max(total, 1))).ToList()
-        ' The lines asked for, as many as the page holds.
-        Dim lignesPage As Integer = If(e.PageSettings.Landscape, impLignesParPagepaysage, impLignesParPage)
+        ' The lines asked for (landscape when the page is wider than high), as many as the page holds.
+        Dim lignesPage As Integer = If(e.PageBounds.Width > e.PageBounds.Height, impLignesParPagepaysage, impLignesParPage)
         lignesPage = Math.Min(lignesPage, CInt(Math.Floor(zone.Height / hauteur)))
         Dim lignesEntete As Integer = If(impTitre Is Nothing, 0, impTitre.Length) + If(ColumnHeadersVisible, 1, 0)
         Dim lignesDonnees As Integer = Math.Max(1, lignesPage - lignesEntete)
@@ -130,20 +130,18 @@ Public Class Fisigrille
         e.HasMorePages = impSuivante < impLignes.Count
     End Sub
 
-    ' Draws one line, each text cut to its column and aligned as the cell is on screen.
+    ' Draws one line, each text cut to its column and aligned as the cell (or, for the headers, the column) is on screen.
     Private Sub dessinerLigne(ByVal g As Graphics, ByVal colonnes As List(Of DataGridViewColumn), ByVal largeursPage As List(Of Single),
                               ByVal x As Single, ByVal y As Single, ByVal hauteur As Single, ByVal textes As List(Of String), ByVal rang As DataGridViewRow)
         For i As Integer = 0 To colonnes.Count - 1
             Using format As New StringFormat(StringFormatFlags.NoWrap)
                 format.Trimming = StringTrimming.EllipsisCharacter
-                If rang IsNot Nothing Then
-                    Select Case rang.Cells(colonnes(i).Index).InheritedStyle.Alignment
-                        Case DataGridViewContentAlignment.TopRight, DataGridViewContentAlignment.MiddleRight, DataGridViewContentAlignment.BottomRight
-                            format.Alignment = StringAlignment.Far
-                        Case DataGridViewContentAlignment.TopCenter, DataGridViewContentAlignment.MiddleCenter, DataGridViewContentAlignment.BottomCenter
-                            format.Alignment = StringAlignment.Center
-                    End Select
-                End If
+                Select Case If(rang Is Nothing, colonnes(i).InheritedStyle, rang.Cells(colonnes(i).Index).InheritedStyle).Alignment
+                    Case DataGridViewContentAlignment.TopRight, DataGridViewContentAlignment.MiddleRight, DataGridViewContentAlignment.BottomRight
+                        format.Alignment = StringAlignment.Far
+                    Case DataGridViewContentAlignment.TopCenter, DataGridViewContentAlignment.MiddleCenter, DataGridViewContentAlignment.BottomCenter
+                        format.Alignment = StringAlignment.Center
+                End Select
                 g.DrawString(textes(i), impFont, Brushes.Black, New RectangleF(x, y, largeursPage(i), hauteur), format)
             End Using
             x += largeursPage(i)
