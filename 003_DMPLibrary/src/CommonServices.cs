@@ -7,7 +7,6 @@ using System.Net.Http.Headers;
 using System.Runtime.CompilerServices;
 using System.Security.Cryptography.X509Certificates;
 using System.Windows.Forms;
-using ZXing;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 

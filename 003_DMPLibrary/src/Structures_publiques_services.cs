@@ -198,6 +198,38 @@ public static class Structures_publiques_services
         }
     }
 
+    // Types of the DMP host contract (Teleservice_interface_acces_dmp).
+    public enum teleservice
+    {
+    }
+
+    public enum DMP_PATIENT_ETAT
+    {
+    }
+
+    public enum TypeInsTrouver
+    {
+    }
+
+    public class USER_DMP_PUBLIC
+    {
+    }
+
+    public class HDS
+    {
+    }
+
+    public class ClasseDocument
+    {
+    }
+
+    public class GET_DOC
+    {
+    }
+
+    public class response
+    {
+    }
 
     #endregion
     //** Statut MT ***************************************
@@ -250,6 +282,7 @@ public static class Structures_publiques_services
         EnChoixUtilisateur,
         RefuséParUtilisateur,
         Succès,
+        PAS_D_ASSERTION_DISPONIBLE
     }
 
 

@@ -28,7 +28,8 @@ namespace SignAPI
         /// <summary>
         /// 254 is a separate code, not the OR of the other types (1|2|3|4 would be 7).
         /// </summary>
-        EventType_ALL = 254
+        EventType_ALL = 254,
+        PACKET_DATA = EventType_Pen
     }
 
     public enum PenStatus
@@ -38,6 +39,8 @@ namespace SignAPI
         PenStatus_Move = 2,
         PenStatus_Up = 3,
         PenStatus_Leave = 4,
+        PACKET_PENDOWN = PenStatus_Down,
+        PACKET_PENUP = PenStatus_Up,
     }
 
     public enum KeyStatus
@@ -137,4 +140,45 @@ namespace SignAPI
 
     [return: MarshalAs(UnmanagedType.I4)]
     public delegate Int32 DATAPACKETPRCO([MarshalAs(UnmanagedType.Struct)] DATAPACKET pktObj);
+
+    /// <summary>One pen event sent by the pad: kind, pen state, button, position and pressure.</summary>
+    [StructLayout(LayoutKind.Sequential)]
+    public struct DATAPACKET
+    {
+        public EventType eventtype;
+        public PenStatus penstatus;
+        public UInt16 button;
+        public UInt16 x;
+        public UInt16 y;
+        public UInt16 pressure;
+    }
+
+    /// <summary>
+    /// The signature pad's driver library. Every function returns 0 on success.
+    /// </summary>
+    public static class Win32SignAPI
+    {
+        private const string DLL = "SignAPI.dll";
+
+        [DllImport(DLL)]
+        public static extern Int32 signOpenDevice();
+
+        [DllImport(DLL)]
+        public static extern Int32 signCloseDevice();
+
+        [DllImport(DLL)]
+        public static extern Int32 signGetDeviceInfo(ref TABLET_DEVICEINFO info);
+
+        [DllImport(DLL)]
+        public static extern Int32 signRegisterDataCallBack(DATAPACKETPRCO callback);
+
+        [DllImport(DLL)]
+        public static extern Int32 signUnregisterDataCallBack(Int32 handle);
+
+        [DllImport(DLL)]
+        public static extern Int32 signClean();
+
+        [DllImport(DLL)]
+        public static extern Int32 signMouseControl([MarshalAs(UnmanagedType.Bool)] bool control);
+    }
 }
