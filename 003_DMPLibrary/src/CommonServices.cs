@@ -27,4 +27,21 @@ public static class CommonServices
     public static string oAuthHeader = "";
     public static X509Certificate2 certificatACElementaire = null;
     public static X509Certificate2 certificatACElementaireOrganisation = null;
+
+    /// <summary>The TLSi assertion factory (CPS and Vitale cards), made by the host at start.</summary>
+    public static TLSi_AssertionLibrary.AssertionFactory factory = null;
+    /// <summary>The thread loading the CPS certificates, while it runs.</summary>
+    public static System.Threading.Thread chargementCertificatsThread = null;
+
+    /// <summary>Appends a dated line to the services' log (DMP.log in the instance folder).</summary>
+    public static void Log(string message)
+    {
+        try
+        {
+            System.IO.File.AppendAllText(cheminInstanceApplication + "/DMP.log", System.DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss") + " : " + message + System.Environment.NewLine);
+        }
+        catch (System.Exception)
+        {
+        }
+    }
 }

@@ -79,7 +79,7 @@ namespace DMPLibrary
                 {
                     structures_publiques_generales.MELDEREN_librairie.AfficherPopUp(ex.Message, PopupErreurType.Erreur, "");
                 }
-                ServiceCommon.Log(ex.Message);
+                CommonServices.Log(ex.Message);
                return false;
             }
             return true;
@@ -178,8 +178,8 @@ namespace DMPLibrary
                 }
             }
 
-            ServiceCommon.Log("certif : nom_Patronymique_medecin : " + nom_Patronymique_medecin);
-            ServiceCommon.Log("certif : prenom_Usuel_medecin : " + prenom_Usuel_medecin);
+            CommonServices.Log("certif : nom_Patronymique_medecin : " + nom_Patronymique_medecin);
+            CommonServices.Log("certif : prenom_Usuel_medecin : " + prenom_Usuel_medecin);
 
             type_Id_National = cn.Substring(0, 1);
             estMedecin = false;
@@ -198,7 +198,7 @@ namespace DMPLibrary
 
         public void loadPkcs11Certificates()
         {
-            ServiceCommon.Log("loadPkcs11Certificates");
+            CommonServices.Log("loadPkcs11Certificates");
             bool hasClientAuthentication = false;
             bool hasSmartCardLogon = false;
             String cpsIssuer = null;
@@ -280,21 +280,21 @@ namespace DMPLibrary
 
                 if (authCertificate == null)
                 {
-                    ServiceCommon.Log("Certificat d'Authentification CPS");
-                    authCertificate = ServiceCommon.factory.getCertificate("Certificat d'Authentification CPS");
+                    CommonServices.Log("Certificat d'Authentification CPS");
+                    authCertificate = CommonServices.factory.getCertificate("Certificat d'Authentification CPS");
                     cpsIssuer = authCertificate.Issuer;
                 }
 
                 if (signatureCertificate == null)
                 {
-                    ServiceCommon.Log("Certificat de Signature CPS");
-                    signatureCertificate = ServiceCommon.factory.getCertificate("Certificat de Signature CPS");
+                    CommonServices.Log("Certificat de Signature CPS");
+                    signatureCertificate = CommonServices.factory.getCertificate("Certificat de Signature CPS");
                 }
 
 
                 if (authCertificate == null || signatureCertificate == null)
                 {
-                    ServiceCommon.Log("authCertificate||sign null");
+                    CommonServices.Log("authCertificate||sign null");
                     string erreur = "Impossible de charger les certificats de la carte CPS, Votre Carte CPS est-elle bien insérée dans le lecteur ?";
                     if (authCertificate == null)
                     {
@@ -305,14 +305,14 @@ namespace DMPLibrary
                     {
                         erreur += ",signatureCertificate null";
                     }
-                    ServiceCommon.Log("authCertificate||sign null : " + erreur);
+                    CommonServices.Log("authCertificate||sign null : " + erreur);
                     throw new Exception(erreur);
                 }
             }
 
 
-            ServiceCommon.Log("authCertificate : " + authCertificate.Subject);
-            ServiceCommon.Log("signatureCertificate : " + signatureCertificate.Subject);
+            CommonServices.Log("authCertificate : " + authCertificate.Subject);
+            CommonServices.Log("signatureCertificate : " + signatureCertificate.Subject);
             if (authCertificate.NotAfter < DateTime.Now)
             {
                 throw new Exception("Votre carte CPS est expirée depuis le " + authCertificate.NotAfter.ToString("dd/MM/yyyy"));

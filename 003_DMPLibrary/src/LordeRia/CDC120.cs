@@ -6,6 +6,7 @@ using System.Runtime.ExceptionServices;
 using System.Runtime.InteropServices;
 using System.Text;
 using LordeRia;
+using TraitementSydetiaCA;
 
 namespace LordeRia
 {

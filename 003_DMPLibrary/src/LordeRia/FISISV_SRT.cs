@@ -2,6 +2,7 @@ using Microsoft.VisualBasic;
 using System;
 using System.Linq;
 using System.Text;
+using TraitementSydetiaCA;
 
 namespace LordeRia
 {

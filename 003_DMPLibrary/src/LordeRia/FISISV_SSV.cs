@@ -1,4 +1,5 @@
 using System;
+using TraitementSydetiaCA;
 
 namespace LordeRia
 {

@@ -1,6 +1,7 @@
 using Microsoft.VisualBasic;
 using System;
 using System.Linq;
+using TraitementSydetiaCA;
 
 namespace LordeRia
 {

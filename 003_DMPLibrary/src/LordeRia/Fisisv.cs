@@ -2,6 +2,7 @@ using Microsoft.VisualBasic;
 using System;
 using System.Collections.Generic;
 using System.Windows;
+using TraitementSydetiaCA;
 
 namespace LordeRia
 {

@@ -12,6 +12,7 @@ using System.Security.Principal;
 using System.Text;
 using System.Threading;
 using System.Timers;
+using TraitementSydetiaCA;
 
 namespace LordeRia
 {
@@ -926,7 +927,7 @@ namespace LordeRia
             catch (Exception e)
             {
                 // on reset le lecteur car bug
-                ServiceCommon.Log(e.Message);
+                CommonServices.Log(e.Message);
                 port = null;
                 infosLecteurQrCode = null;
                 if (rafraichirLecteursSeries != null)
@@ -1030,7 +1031,7 @@ namespace LordeRia
             }
             catch (Exception ex)
             {
-                ServiceCommon.Log(ex.Message + Environment.NewLine + ex.StackTrace);
+                CommonServices.Log(ex.Message + Environment.NewLine + ex.StackTrace);
             }
         }
 
@@ -1048,7 +1049,7 @@ namespace LordeRia
 
         public void ErrorPort(object sender, SerialErrorReceivedEventArgs err)
         {
-            ServiceCommon.Log("Erreur port série : " + err.EventType.ToString());
+            CommonServices.Log("Erreur port série : " + err.EventType.ToString());
         }
 
         public static bool EstLecteurQrCode(ManagementBaseObject usb)
@@ -1178,7 +1179,7 @@ namespace LordeRia
 
                 bool estQrCode = EstLecteurQrCode(deviceId, caption, out portCom);
 
-                ServiceCommon.Log("Device : " + caption + " ,deviceId = " + deviceId);
+                CommonServices.Log("Device : " + caption + " ,deviceId = " + deviceId);
 
                 if (estQrCode)
                 {
@@ -1191,7 +1192,7 @@ namespace LordeRia
             }
             catch (Exception ex)
             {
-                ServiceCommon.Log(ex.Message);
+                CommonServices.Log(ex.Message);
             }
 
             return false;;
@@ -1487,7 +1488,7 @@ namespace LordeRia
             }
             catch (Exception ex)
             {
-                ServiceCommon.Log(ex.Message);
+                CommonServices.Log(ex.Message);
             }
             return false;
         }
@@ -1552,7 +1553,7 @@ namespace LordeRia
             }
             catch (Exception e)
             {
-                ServiceCommon.Log(e.Message);
+                CommonServices.Log(e.Message);
             }
         }
     }

@@ -1,4 +1,4 @@
-using structures_publiques_generales;
+using static structures_publiques_generales;
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -15,7 +15,7 @@ namespace LordeRia
 {
     /// <summary>
     /// WCF endpoint behaviour that registers itself as a client message inspector. Before each
-    /// request it rebuilds the WS-Security header with assertions from ServiceCommon.factory and
+    /// request it rebuilds the WS-Security header with assertions from CommonServices.factory and
     /// saves a copy of the request. After each reply it saves a copy of the reply.
     /// </summary>
     public class MessageInspector : IEndpointBehavior, IClientMessageInspector
@@ -101,7 +101,7 @@ namespace LordeRia
                 {
                     // Reading AssertionPS can raise AssertionException. The handler below logs it,
                     // aborts the channel and returns.
-                    header.Add(ServiceCommon.factory.AssertionPS.Root);
+                    header.Add(CommonServices.factory.AssertionPS.Root);
                 }
             }
             catch (TLSi_AssertionLibrary.AssertionException ex)
@@ -118,11 +118,11 @@ namespace LordeRia
             // Append order is professional, then patient-card, then app-card assertion.
             if (useVitale)
             {
-                header.Add(ServiceCommon.factory.AssertionVitale.Root);
+                header.Add(CommonServices.factory.AssertionVitale.Root);
             }
             if (useAPCV)
             {
-                header.Add(ServiceCommon.factory.AssertionAPCV.Root);
+                header.Add(CommonServices.factory.AssertionAPCV.Root);
             }
             // The edited XDocument cannot be written back into the existing Message. It is
             // serialized without formatting into a stream and read back to build a new Message.

@@ -3,6 +3,7 @@ using System.Linq;
 using System.Runtime.InteropServices;
 using System.Security.Cryptography;
 using System.Windows.Interop;
+using TraitementSydetiaCA;
 
 namespace LordeRia
 {

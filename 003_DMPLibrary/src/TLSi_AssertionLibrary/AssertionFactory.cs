@@ -8,8 +8,7 @@ using System.Security.Cryptography.X509Certificates;
 using System.Xml.Linq;
 using LordeRia;
 using LordeRia.cps;
-using LordeRia.ihmQualif;
-using structures_publiques_generales;
+using static structures_publiques_generales;
 
 namespace TLSi_AssertionLibrary
 {

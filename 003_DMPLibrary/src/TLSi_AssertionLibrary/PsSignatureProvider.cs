@@ -1,5 +1,5 @@
 using cryptoki;
-using structures_publiques_generales;
+using static structures_publiques_generales;
 using System;
 using System.Security.Cryptography.X509Certificates;
 using System.Text;
@@ -36,7 +36,7 @@ namespace TLSi_AssertionLibrary
             }
             catch (Exception ex)
             {
-                ServiceCommon.Log("Erreur getCpsSlot : " + ex.Message);
+                CommonServices.Log("Erreur getCpsSlot : " + ex.Message);
             }
             // Errors from getCpsSlot are only logged, so this check is what rejects a missing
             // card.
@@ -155,7 +155,7 @@ namespace TLSi_AssertionLibrary
                     certificatSignature = null;
                 }
             }
-            ServiceCommon.Log("getCertificate");
+            CommonServices.Log("getCertificate");
             certificatSignature = CpsUtil.getCertificate(session, "Certificat de Signature CPS");
             // A different holder's certificate after a subject was recorded means the card was
             // swapped, so the session is logged out and the stored subject cleared before failing.
@@ -169,10 +169,10 @@ namespace TLSi_AssertionLibrary
                 throw new AssertionException("Session CPS invalide");
             }
             oldSubject = certificatSignature.SubjectName.Name;
-            ServiceCommon.Log("getCryptoObjectFromAttribute");
+            CommonServices.Log("getCryptoObjectFromAttribute");
             CryptokiObject obj = CpsUtil.getCryptoObjectFromAttribute(session, CryptokiClass.PrivateKey, "CPS_PRIV_SIG");
-            ServiceCommon.Log("obj.GetAttribute");
-            ServiceCommon.Log("handle = " + obj.Handle);
+            CommonServices.Log("obj.GetAttribute");
+            CommonServices.Log("handle = " + obj.Handle);
             CryptokiKey pk = new CryptokiKey(obj.Handle);
             Mechanism mk = new Mechanism(MechanismType.SHA256_RSA_PKCS);
             CryptokiSign cs = new CryptokiSign(session, mk, pk);

@@ -8,12 +8,10 @@ using System.Security.Cryptography.X509Certificates;
 using System.Security.Cryptography.Pkcs;
 using Microsoft.Xades;
 using System.Security.Cryptography.Xml;
-using DMPLibrary.DocumentRegistry_Service1.DMPLibrary.SoapService;
 using DMPLibrary.SoapService;
 using System.IO;
 using System.Xml.Serialization;
 using DMPLibrary.VIHF;
-using DMPLibrary.LPS_Service;
 using DMPLibrary.DocumentRegistry_Service2.DMPLibrary.SoapService;
 
 namespace DMPLibrary.ServicesDMP

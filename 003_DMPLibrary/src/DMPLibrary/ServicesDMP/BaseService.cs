@@ -6,12 +6,9 @@ using System.ServiceModel.Channels;
 using System.Text;
 using System.Xml;
 using System.Xml.Serialization;
-using DMPLibrary.DAL;
-using DMPLibrary.SignatureXML;
 using DMPLibrary.Tools;
 using DMPLibrary.VIHF;
-using DMPLibrary.XDS;
-using structures_publiques_generales;
+using static structures_publiques_generales;
 
 namespace DMPLibrary.ServicesDMP
 {
@@ -248,8 +245,8 @@ namespace DMPLibrary.ServicesDMP
             if ((AuthentificationUtil.AuthentificationUtil_instance.signatureCertificate == null) && (!structures_publiques_cps.annuleCPS))
             {
                 MELDEREN_librairie.LireCPS_DossierPatient();
-                if (ServiceCommon.chargementCertificatsThread != null)
-                    ServiceCommon.chargementCertificatsThread.Join();
+                if (CommonServices.chargementCertificatsThread != null)
+                    CommonServices.chargementCertificatsThread.Join();
             }
 			
 			
@@ -319,7 +316,7 @@ namespace DMPLibrary.ServicesDMP
                 Role roleSec = creerRoleDeTableEtCode("JDV_J65-SubjectRole-DMP.xml", "SECRETARIAT_MEDICAL");
                 if (roleSec == null)
                 {
-                    ServiceCommon.Log("Impossible de creer le Role : SECRETARIAT_MEDICAL");
+                    CommonServices.Log("Impossible de creer le Role : SECRETARIAT_MEDICAL");
                     return null;
                 }
                 else
@@ -330,7 +327,7 @@ namespace DMPLibrary.ServicesDMP
                 Role role1 = creerRoleDeTableEtCode("JDV_J65-SubjectRole-DMP.xml", AuthentificationUtil.AuthentificationUtil_instance.profession);
                 if (role1 == null)
                 {
-                    ServiceCommon.Log("Impossible de creer le Role : " + AuthentificationUtil.AuthentificationUtil_instance.profession);
+                    CommonServices.Log("Impossible de creer le Role : " + AuthentificationUtil.AuthentificationUtil_instance.profession);
                     return null;
                 }
                 else
@@ -342,7 +339,7 @@ namespace DMPLibrary.ServicesDMP
                     Role role2 = creerRoleDeTableEtCode("JDV_J65-SubjectRole-DMP.xml", AuthentificationUtil.AuthentificationUtil_instance.savoirFaireRPPS);
                     if (role2 == null)
                     {
-                        ServiceCommon.Log("Impossible de creer le Role : " + AuthentificationUtil.AuthentificationUtil_instance.savoirFaireRPPS);
+                        CommonServices.Log("Impossible de creer le Role : " + AuthentificationUtil.AuthentificationUtil_instance.savoirFaireRPPS);
                         return null;
                     }
                     else

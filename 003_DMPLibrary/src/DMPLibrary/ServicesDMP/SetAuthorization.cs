@@ -1,12 +1,7 @@
-using DMPLibrary.Access;
-using DMPLibrary.DAL;
 using DMPLibrary.HabilitationService;
-using DMPLibrary.MasquagePS.SchemaCDA.PatientSummaryAssertion;
-using DMPLibrary.Object;
 using DMPLibrary.SoapService;
 using DMPLibrary.Tools;
-using DMPLibrary.XmlFile;
-using structures_publiques_generales;
+using static structures_publiques_generales;
 using System;
 using System.Windows.Forms;
 

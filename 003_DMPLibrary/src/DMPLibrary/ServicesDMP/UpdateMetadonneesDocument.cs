@@ -1,9 +1,4 @@
-using DMPLibrary.DAL;
-using DMPLibrary.Object;
 using DMPLibrary.Tools;
-using DMPLibrary.XmlFile;
-using DMPLibrary.XmlFile.XDSbServices;
-using ImageConvertion;
 using System.Net.Http;
 using System.Xml.Schema;
 

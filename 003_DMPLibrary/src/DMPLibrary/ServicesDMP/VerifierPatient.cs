@@ -1,10 +1,7 @@
-using DMPLibrary.DAL;
-using DMPLibrary.Object;
 using DMPLibrary.PatientCertifService;
 using DMPLibrary.SoapService;
 using DMPLibrary.Tools;
-using DMPLibrary.XmlFile.XDSbServices;
-using structures_publiques_generales;
+using static structures_publiques_generales;
 using System;
 using System.IO;
 using System.Net.Http.Headers;

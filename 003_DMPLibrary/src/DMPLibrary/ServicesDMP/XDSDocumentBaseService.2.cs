@@ -1,5 +1,5 @@
 using DMPLibrary.Tools;
-using DMPLibrary.Tools.CDAReader;
+using static DMPLibrary.Tools.CDAReader;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -8,9 +8,7 @@ using System.ServiceModel;
 using DMPLibrary.VIHF;
 using DMPLibrary.Tools.ihe.exchangeServices;
 using System.Xml;
-using DMPLibrary.ClasseBase;
 using System.Security.Cryptography.Xml;
-using DMPLibrary.AuthentificationUtil;
 using System.Security.Cryptography;
 
 namespace DMPLibrary.ServicesDMP

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Xml;
 using DMPLibrary.VIHF;
-using DMPLibrary.Tools.CDAReader;
+using static DMPLibrary.Tools.CDAReader;
 
 namespace DMPLibrary.ServicesDMP
 {

@@ -4,7 +4,7 @@ using System.Linq;
 using System.Windows.Forms;
 using System.Xml;
 using DMPLibrary.Tools;
-using DMPLibrary.Tools.CDAReader;
+using static DMPLibrary.Tools.CDAReader;
 namespace DMPLibrary.ServicesDMP
 {
     /// <summary>

@@ -7,7 +7,6 @@ using System.Security.Cryptography;
 
 using DMPLibrary.Tools;
 using static DMPLibrary.Tools.CDAReader;
-using DMPLibrary.WCFServiceSignatureDMP;
 using System.ServiceModel;
 
 namespace DMPLibrary.ServicesDMP

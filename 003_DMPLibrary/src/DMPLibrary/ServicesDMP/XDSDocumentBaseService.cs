@@ -1,7 +1,3 @@
-using asipDmpClientProject;
-using AuthentificationUtil;
-using DMPLibrary.ArchivageDocument;
-using DMPLibrary.Biologie;
 using DMPLibrary.VIHF;
 using System;
 using System.Collections.Generic;
@@ -10,7 +6,6 @@ using System.Linq;
 using System.Text;
 using System.Xml;
 using LordeRia;
-using WindowsFormsLibrary;
 
 namespace DMPLibrary.ServicesDMP
 {

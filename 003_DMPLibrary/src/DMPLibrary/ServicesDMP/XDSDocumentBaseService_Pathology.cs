@@ -1,4 +1,4 @@
-using DMPLibrary.Tools.CDAReader;
+using static DMPLibrary.Tools.CDAReader;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -7,7 +7,6 @@ using System.Security.Cryptography.X509Certificates;
 using System.Timers;
 using System.IO;
 using System.Collections.Generic;
-using DataSaver;
 using System.Runtime.Serialization.Formatters.Binary;
 using System.Linq;
 
