@@ -2,6 +2,7 @@ using System;
 using System.Diagnostics;
 using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
+using TraitementSydetiaCA;
 
 [StandardModule]
 public static class structures_publiques_cps
@@ -246,7 +247,7 @@ public static class structures_publiques_cps
         // The buffer is pre-filled to 64000 characters because the native reader writes into it in
         // place and is told that same capacity as its last argument.
         string ssvBuffer = new string(' ', 64000);
-        retour = Fisisv32.FISISV_RecupStruct(0, ref ssvBuffer, 64000);
+        retour = LordeRia.CDC120.FISISV_RecupStruct(0, ref ssvBuffer, 64000);
         // Header block 0 counts as read only when the call returns 1; any other return leaves
         // bloc1cps cleared and carte_de_test unchanged.
         if (retour == 1)
@@ -269,7 +270,7 @@ public static class structures_publiques_cps
             ssvBuffer = new string(' ', 64000);
             // The buffer is refilled on every pass so that no data from the previous situation can
             // remain in it.
-            retour = Fisisv32.FISISV_RecupStruct(numSituation + 1, ref ssvBuffer, 64000);
+            retour = LordeRia.CDC120.FISISV_RecupStruct(numSituation + 1, ref ssvBuffer, 64000);
             // Only a return of 2 stores a situation. A positive return other than 2 skips that
             // slot and the loop goes on to the next one.
             if (retour == 2)
