@@ -1,6 +1,7 @@
 using DMPLibrary.Tools;
 using static DMPLibrary.Tools.CDAReader;
 using System;
+using DMPLibrary.DocumentRegistry_Service2;
 using System.Collections.Generic;
 using System.Linq;
 using System.Text;

@@ -1,5 +1,6 @@
 using DMPLibrary.VIHF;
 using System;
+using DMPLibrary.DocumentRegistry_Service2;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
@@ -20,6 +21,7 @@ namespace DMPLibrary.ServicesDMP
         public string temps_cda;//Pour calcul des durées de création du fichier CDA, lors des tests
         public int indexReferenceText;
         public enum butCDA { butNONE, butCreerDocumentMedical, butModifierCreerDocumentMedical, butReAsseoirDocumentMedical, butEffacerDocumentMedical, butUnMasquerPSDocumentMedical, butMasquerPSDocumentMedical, butUnMasquerPatientDocumentMedical, butMasquerPatientDocumentMedical, butMasquerAUtilisateurDocumentMedical, butAutoriserUtilisateurDocumentMedical, butObsolederDocumentMedical, butRecupererDocumentMedical, butRechercherDocumentMedical, butVoirMetadonneesDocumentMedical };
+        public enum eChangeAttribut { Change_Rien, Change_Archiver, Change_Desarchiver, Change_Supprimer, Change_Obsolete };
         public butCDA _butCDA = butCDA.butNONE;
 
         public string _typeDoc = "Document médical";
