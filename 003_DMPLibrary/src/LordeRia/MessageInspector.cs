@@ -1,5 +1,6 @@
 using static structures_publiques_generales;
 using System;
+using DMPLibrary.Tools;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
