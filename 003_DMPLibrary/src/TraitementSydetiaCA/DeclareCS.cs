@@ -64,7 +64,7 @@ namespace TraitementSydetiaCA
 
 		// fonction de récupération de chaine depuis un INI
 
-		[DllImport("kernel32", CharSet = CharSet.Auto)]
+		[DllImport("kernel32", CharSet = CharSet.Unicode)]
 
 		public static extern int GetPrivateProfileString(string lpApplicationName, string lpKeyName, string lpDefault, string lpReturnedString, int nSize, string lpFileName);
 		// fonction de récupération d'entier depuis un INI
