@@ -41,7 +41,8 @@ static void lire_ini(const char *chemin, Ini *f)
     fclose(fp);
     if (!strstr(tout, "\r\n") && strchr(tout, '\n'))
         f->fin = "\n";
-    for (p = tout; *p; p = q) {
+    p = strncmp(tout, "\xEF\xBB\xBF", 3) == 0 ? tout + 3 : tout;
+    for (; *p; p = q) {
         q = strchr(p, '\n');
         size_t lg = q ? (size_t)(q - p) : strlen(p);
         q = q ? q + 1 : p + lg;

@@ -42,8 +42,10 @@ int ShellExecuteA(int fenetre, const char *operation, const char *fichier, const
     (void)fenetre, (void)affichage;
     if (!fichier || (operation && *operation && strcasecmp(operation, "open") != 0))
         return SE_ERR_NOASSOC;
-    if (est_adresse(fichier))
-        cible = strdup(fichier);
+    if (est_adresse(fichier)) {
+        cible = malloc(strlen(fichier) + 8);
+        sprintf(cible, "%s%s", strncasecmp(fichier, "www.", 4) == 0 ? "http://" : "", fichier);
+    }
     else {
         cible = chemin_unix(fichier);
         if (stat(cible, &st) != 0) {
@@ -100,7 +102,7 @@ int FindExecutableA(const char *fichier, const char *dossier, char *resultat)
 
 int SHGetSpecialFolderPathA(int fenetre, char *chemin, int dossier, int creer)
 {
-    const char *home = getenv("HOME"), *xdg;
+    const char *home = getenv("HOME") ? getenv("HOME") : "/tmp", *xdg;
     char d[4096];
     (void)fenetre;
     if (dossier == CSIDL_LOCAL_APPDATA)

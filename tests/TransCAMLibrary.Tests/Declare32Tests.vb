@@ -4,9 +4,9 @@ Imports Xunit
 ' The settings are read and written through declare32's kernel32 functions (the stand-in in
 ' stubs/native); a file named without a folder, or under c:\windows, is in the folder that
 ' TRANSCAM_WINDOWS names.
-Public Class ParametresIniTests
+Public Class Declare32Tests
     <Fact>
-    Public Sub LesParametresSontEcritsPuisRelus()
+    Public Sub SettingsAreWrittenAndReadBack()
         Dim dossier = IO.Path.Combine(IO.Path.GetTempPath(), "transcam-windows-" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(dossier)
         IO.File.WriteAllText(IO.Path.Combine(dossier, "TCSOIN.INI"), "[General]" & vbCrLf & "rescps = ""CPS2""" & vbCrLf & "; paslect=1" & vbCrLf)

@@ -4,7 +4,7 @@ Imports Xunit
 
 ' The reader stand-in (stubs/native) reads its cards from the folder named by TRANSCAM_CARTES;
 ' these tests write their own cards there.
-Public Class LecteurTests
+Public Class Fisisv32Tests
     Implements IDisposable
 
     Private ReadOnly cartes As String = IO.Path.Combine(IO.Path.GetTempPath(), "transcam-cartes-" & Guid.NewGuid().ToString("N"))
@@ -25,7 +25,7 @@ Public Class LecteurTests
     End Sub
 
     <Fact>
-    Public Sub LaCarteVitaleEstLueDansSonFichier()
+    Public Sub VitaleCardIsReadFromItsDataFile()
         Dim tbv As String = New String(" "c, 64000)
         Assert.Equal(0, Fisisv32.FISISV_LireDroitsVitale("CPS", "Log_SV", "4321", "20260110"))
         Assert.Equal(101, Fisisv32.FISISV_RecupStruct(0, tbv, 64000))
@@ -51,7 +51,7 @@ Public Class LecteurTests
     ' What Mmain.charger_donnees_initiales and VerificationSysteme ask at the start, on the shipped
     ' reader configuration (stubs/native/cartes) and settings (004_TransCAM/src/setup).
     <Fact>
-    Public Sub LeDemarrageFranchitSesAppelsAuxDll()
+    Public Sub StartGetsPastItsDllCalls()
         Environment.SetEnvironmentVariable("TRANSCAM_CARTES", Nothing)
         Dim chaine As String = Space(255)
         Dim lon = declare32.GetPrivateProfileString("Options", "repdll", "", chaine, 255, "c:\windows\fisisv32.ini")
