@@ -29,26 +29,28 @@ namespace Microsoft.VisualBasic.Compatibility.VB6
             if (style.Length == 0) return Conversions.ToString(expression);
             if (Array.Exists(NamedFormats, n => string.Equals(n, style, StringComparison.OrdinalIgnoreCase)))
                 return Strings.Format(expression, style);
-            if (expression is DateTime d) return FormatDate(d, style, dayOfWeek, weekOfYear);
+            Scan(style, out bool dateLetters, out bool digits);
+            if (expression is DateTime d)
+                return digits && !dateLetters ? FormatNumber(d.ToOADate(), style) : FormatDate(d, style, dayOfWeek, weekOfYear);
             if (expression is bool b) expression = b ? -1 : 0;
             if (!(expression is IConvertible) || expression is char) return expression.ToString();
-            if (IsDateStyle(style)) return FormatDate(DateTime.FromOADate(Conversions.ToDouble(expression)), style, dayOfWeek, weekOfYear);
+            if (dateLetters && !digits) return FormatDate(DateTime.FromOADate(Conversions.ToDouble(expression)), style, dayOfWeek, weekOfYear);
             return FormatNumber(expression, style);
         }
 
-        // A style with date or time letters and no digit placeholder formats a number as a date serial.
-        static bool IsDateStyle(string style)
+        // Whether the style holds date or time letters, and digit placeholders: a number meets a style of letters
+        // only as a date serial, and a date meets a style of digits only as its serial number.
+        static void Scan(string style, out bool dateLetters, out bool digits)
         {
-            bool date = false;
+            dateLetters = digits = false;
             for (int i = 0; i < style.Length; i++)
             {
                 char c = char.ToLowerInvariant(style[i]);
                 if (c == '"') { i = style.IndexOf('"', i + 1); if (i < 0) break; }
                 else if (c == '\\') i++;
-                else if (c == '0' || c == '#') return false;
-                else if ("dmyhnswqc".IndexOf(c) >= 0) date = true;
+                else if (c == '0' || c == '#') digits = true;
+                else if ("dmyhnswqc".IndexOf(c) >= 0) dateLetters = true;
             }
-            return date;
         }
 
         // ---- dates ----
