@@ -22,7 +22,7 @@ namespace Microsoft.VisualBasic.Compatibility.VB6
             if (expression is string s)
             {
                 if (style.Length == 0) return s;
-                if (Information.IsNumeric(s)) expression = Conversions.ToDouble(s);
+                if (Information.IsNumeric(s)) expression = ToNumber(s);
                 else if (Information.IsDate(s)) expression = Conversions.ToDate(s);
                 else return s;
             }
@@ -36,6 +36,13 @@ namespace Microsoft.VisualBasic.Compatibility.VB6
             if (!(expression is IConvertible) || expression is char) return expression.ToString();
             if (dateLetters && !digits) return FormatDate(DateTime.FromOADate(Conversions.ToDouble(expression)), style, dayOfWeek, weekOfYear);
             return FormatNumber(expression, style);
+        }
+
+        // A numeric string as a Decimal, which keeps all its digits, or as a Double where it is out of Decimal's range.
+        static object ToNumber(string s)
+        {
+            try { return Conversions.ToDecimal(s); }
+            catch (OverflowException) { return Conversions.ToDouble(s); }
         }
 
         // Whether the style holds date or time letters, and digit placeholders: a number meets a style of letters
@@ -323,17 +330,15 @@ namespace Microsoft.VisualBasic.Compatibility.VB6
         }
 
         // The absolute value, rounded half away from zero to the given decimals, as integer digits (none for 0)
-        // and exactly that many decimal digits. Doubles go through Decimal, which keeps their 15 significant digits.
+        // and exactly that many decimal digits. Doubles go through Decimal, which keeps their 15 significant digits
+        // (Singles their 7), as VB6 did.
         static void RoundedDigits(object expression, double dv, bool percent, int scale, int decimals,
             out string intDigits, out string fracDigits)
         {
             string digits;
-            decimal m;
-            bool exact = expression is decimal || Math.Abs(dv) < 7.9e27;
-            if (exact)
+            if (Math.Abs(dv) < 7.9e27)
             {
-                m = expression is decimal dec ? dec : Convert.ToDecimal(dv);
-                m = Math.Abs(m);
+                decimal m = Math.Abs(Convert.ToDecimal(expression));
                 if (percent) m *= 100;
                 for (int k = 0; k < scale; k++) m /= 1000;
                 m = Math.Round(m, Math.Min(decimals, 28), MidpointRounding.AwayFromZero);
