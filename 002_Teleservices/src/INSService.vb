@@ -217,7 +217,7 @@ Public Module INSservice
                     Else
                         str = "exception dans appeler INS : " & ex.Message & " " & ex.InnerException.Message & " " & ex.StackTrace
                     End If
-                    ServiceCommon.Log(str)
+                    CommonServices.Log(str)
                 End Try
             End If
             'si pas de reponse enregistrée on lance le process normal
@@ -263,7 +263,7 @@ Public Module INSservice
                         ins_verif.INSFourni.IdIndividu.Cle = Cle_NIR_Assure
                         If ins_verif.INSFourni.IdIndividu.NumIdentifiant = "" And Not verificationSansBesoinINS Then
                             If Not verificationSeulementSansInterface Then teleservices_librairie.afficherPopUp("Aucun INS stocké pour le patient séléctionné")
-                            ServiceCommon.Log("Aucun INS stocké pour le patient séléctionné")
+                            CommonServices.Log("Aucun INS stocké pour le patient séléctionné")
                             Exit Sub
                         End If
                     End If

@@ -75,10 +75,10 @@ Public Module interface_entree_TLSI
     Public Function initialiser_librairie(interfaceParente As Teleservices_interface) As Boolean
         ' The factory is created only once. Later calls keep it and its APCV callback, but replace
         ' teleservices_librairie.
-        If ServiceCommon.factory Is Nothing Then
-            ServiceCommon.factory = New TLSi_AssertionLibrary.AssertionFactory
+        If CommonServices.factory Is Nothing Then
+            CommonServices.factory = New TLSi_AssertionLibrary.AssertionFactory
             ' Card-reader requests to read VITALE by APCV are sent to appelAUTH_APCV.
-            ServiceCommon.factory.cardReader.lireVitaleAPCV = Sub(dtb) accesAPCV.appelAUTH_APCV(dtb, Nothing, Nothing, False, False)
+            CommonServices.factory.cardReader.lireVitaleAPCV = Sub(dtb) accesAPCV.appelAUTH_APCV(dtb, Nothing, Nothing, False, False)
         End If
         teleservices_librairie = interfaceParente
         TLSI_librairie = New Interface_TLSI
