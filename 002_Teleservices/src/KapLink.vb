@@ -29,7 +29,10 @@ Public Module KapLink
         Try
 
 
-            KapLinkServerWebSocket = New WebSocketServer("192.168.1.125", 45002)
+            ' adresse et port du serveur de la tablette de signature : section [KapLink] de tcsoin.ini
+            Dim adresse As String = Space(255)
+            adresse = Left(adresse, GetPrivateProfileString("KapLink", "adresse", "127.0.0.1", adresse, 255, tcecini))
+            KapLinkServerWebSocket = New WebSocketServer(adresse, GetPrivateProfileInt("KapLink", "port", 45002, tcecini))
             KapLinkServerWebSocket.messageReceivedHandler = New Structures_publiques_services.StringCallbackMethode(AddressOf KapLink.messageReceived)
             KapLinkServerWebSocket.clientConnected = New WebSocketServer.OnClientConnectDelegate(AddressOf KapLink.clientConnected)
             KapLinkServerWebSocket.startServer()

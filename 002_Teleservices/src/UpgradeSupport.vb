@@ -1,4 +1,4 @@
-Module UpgradeSupport
+Public Module UpgradeSupport
     ''' <summary>
     ''' Builds a Jet Engine based on the installed version of Access
     ''' </summary>

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Imports VB = Microsoft.VisualBasic
-Module Vitale_declaration
+Public Module Vitale_declaration
 	
 	' Type de droit de facturation d'un professionnel de santé
 	Public Structure droitsprofsante

@@ -2,7 +2,7 @@ Option Compare Text
 Imports Fisisv32
 
 
-Module Vitale_function
+Public Module Vitale_function
 
     ''' <summary>
     ''' Reference date for the age limit in casspecialsansperiode.

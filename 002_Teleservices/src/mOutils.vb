@@ -215,7 +215,10 @@ Public Module mOutils
     ''' The response body is only written to the console.
     ''' </summary>
     Public Sub sendHL7Message(message As String)
-        Dim request As Net.HttpWebRequest = Net.WebRequest.Create("https://203.0.113.10:10011")
+        ' adresse du serveur HL7 : section [HL7] de tcsoin.ini
+        Dim adresse As String = Space(255)
+        adresse = Left(adresse, GetPrivateProfileString("HL7", "adresse", "https://127.0.0.1:10011", adresse, 255, tcecini))
+        Dim request As Net.HttpWebRequest = Net.WebRequest.Create(adresse)
         request.Method = "POST"
 
         ' Set the ContentType property of the WebRequest.
