@@ -116,8 +116,7 @@ Public Class Interface_pour_library_transCAM_entree
         Formsoin.FormSoin_Instance.AfficherErreursTransmission()
     End Sub
     Public Sub demandeCodePinTLA()
-        fcodepin2.ShowDialog()
-        fcodepin2 = Nothing
+        Call New Teleservices.fcodepin2().ShowDialog()
     End Sub
     Sub affiche_parametres_complementaires(Optional ByVal rechargerComplementaire As Boolean = False, _
                                            Optional ByVal contrat As String = "", _

@@ -612,10 +612,7 @@ Module Interface_pour_library_transCAM_sortie
         codepinlecteur = DeclareCS32.GetPrivateProfileInt("general", "codepinlecteur", 0, tcecini)
 
         If (Not (codepinlecteur = 1)) And (Not (pasdelecteur)) Then
-            My.Forms.fcodepin2.ShowDialog()
-            ' Assigning Nothing to a My.Forms entry disposes the default instance, so the next
-            ' call shows a fresh PIN form.
-            My.Forms.fcodepin2 = Nothing
+            Call New fcodepin2().ShowDialog()
         End If
 
         ncps = 0

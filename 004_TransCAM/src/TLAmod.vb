@@ -2581,8 +2581,7 @@ Bug:
             Case 0
                 Wait(tempsattentelongapreslecteur)
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-                fcodepin2.ShowDialog()
-                fcodepin2 = Nothing
+                Call New Teleservices.fcodepin2().ShowDialog()
                 If Not codepin2OK Then EchangeCPSok = ECHANGE_CPS_ANNULE Else EchangeCPSok = ECHANGE_CPS_OUI
 
             Case Else

@@ -1052,8 +1052,7 @@ fincoeur:
             ' The PIN dialog is skipped when codepinlecteur in tcecini is 1.
             codepinlecteur = GetPrivateProfileint("general", "codepinlecteur", 0, tcecini)
             If codepinlecteur <> 1 And Not Declarat.pasdelecteur Then
-                My.Forms.fcodepin2.ShowDialog()
-                My.Forms.fcodepin2 = Nothing
+                Call New Teleservices.fcodepin2().ShowDialog()
             End If
             Call lire_carte_ps2(fMainForm.Timercps2)
         End If
@@ -1136,7 +1135,7 @@ fincoeur2:
             nomcps2 = bloc1cps2.Fields(5)
             Call enregcps2(situec2)
         Else
-            My.Forms.choixsitucps2.ShowDialog()
+            Call New Teleservices.choixsitucps2().ShowDialog()
         End If
     End Sub
     ''' <summary>
