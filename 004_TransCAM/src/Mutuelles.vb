@@ -85,7 +85,7 @@ Module Mutuelles
     ''' default is "01". In mode 2, a used paper attestation gives "32" and an unused one gives the
     ''' typed value or "00". An empty result in mode 2 is reported to the user and returned as "".
     ''' </summary>
-    Function traiteindictrt(ByRef modegestion As Integer, ByRef presencevitale As Boolean, ByRef beneficiairevitale As Integer, ByRef presenceattestation As Integer, ByRef valeursaisie As String, ByRef usageattestation, ByRef tphtp) As String
+    Function traiteindictrt(ByRef modegestion As Integer, ByRef presencevitale As Boolean, ByRef beneficiairevitale As Integer, ByRef presenceattestation As Integer, ByRef valeursaisie As String, ByRef usageattestation As Object, ByRef tphtp As Object) As String
 
         Dim wtrtvitale As String
         traiteindictrt = ""
@@ -334,7 +334,7 @@ Module Mutuelles
     ''' attestation 1, also only when the agreement's attestationpapier is not "1". In every other
     ''' case the agreement's own field is used.
     ''' </summary>
-    Function traiteroutage(ByRef ws As DAO.Recordset, Routage, echote, ecdomaine As String, attestation As Integer) As String
+    Function traiteroutage(ByRef ws As DAO.Recordset, Routage As Object, echote As Object, ecdomaine As String, attestation As Integer) As String
         If videsinull(ws.Fields!typeconvention) = "RO" Then
             traiteroutage = "RO"
         Else
@@ -527,7 +527,7 @@ Module Mutuelles
     ''' reads the stmalpres/malpres pair. When nothing matches, the arguments keep their incoming
     ''' values, except that an empty result with tauxsecu 0 zeroes them.
     ''' </summary>
-    Function voirtauxmut(ByRef contp As contratmutuelle, ByRef tauxsecu, ByRef typresta, ByRef presta, ByRef stratmut, ByRef tauxmut, ByRef stratlim, ByRef tauxlim, ByRef lim1, ByRef lim2) As Integer
+    Function voirtauxmut(ByRef contp As contratmutuelle, ByRef tauxsecu As Object, ByRef typresta As Object, ByRef presta As Object, ByRef stratmut As Object, ByRef tauxmut As Object, ByRef stratlim As Object, ByRef tauxlim As Object, ByRef lim1 As Object, ByRef lim2 As Object) As Integer
         Dim dynsoc, dynsoc2 As DAO.Recordset
         Dim ls1, ls2 As String
         Select Case tauxsecu
@@ -613,7 +613,7 @@ Module Mutuelles
     ''' and 36 use prestation type "D" and all others use "M". tauxremb is passed as the rate, so a
     ''' rate of 0 selects the other set of strategies in voirtauxmut.
     ''' </summary>
-    Function rembcomp(ByRef contrat As contratmutuelle, ByRef montantfac, ByRef baseremb, ByRef tauxremb, ByRef prestacomp, ByRef coefcomp, ByRef qtecomp, ByRef assucomp) As Short
+    Function rembcomp(ByRef contrat As contratmutuelle, ByRef montantfac As Object, ByRef baseremb As Object, ByRef tauxremb As Object, ByRef prestacomp As Object, ByRef coefcomp As Object, ByRef qtecomp As Object, ByRef assucomp As Object) As Short
         Dim lim1, lim2, limiremb As Double
         Dim stratmut, stratlim As Short
         Dim tauxmut, tauxlim As Double

@@ -208,7 +208,7 @@ Module mimpgrid
     End Sub
 
 
-    Public Function imp_formatn(ByRef entree As Double, ByRef longueur) As String
+    Public Function imp_formatn(ByRef entree As Double, ByRef longueur As Object) As String
 
         Dim nom As String
         Dim traitlong As Boolean
@@ -230,7 +230,7 @@ Module mimpgrid
 
     End Function
 
-    Public Function imp_formats(ByRef entree As String, ByRef longueur) As String
+    Public Function imp_formats(ByRef entree As String, ByRef longueur As Object) As String
 
         Dim str As String
         Dim traitlong As Boolean
@@ -250,7 +250,7 @@ Module mimpgrid
 
     End Function
 
-    Public Function imp_formatsd(ByRef entree As String, ByRef longueur) As String
+    Public Function imp_formatsd(ByRef entree As String, ByRef longueur As Object) As String
         '' impression inversee
         'impression a droite
 
@@ -275,7 +275,7 @@ Module mimpgrid
 
     End Function
 
-    Public Sub impression_grille_simple(ByRef ngrille, ByRef entete As String, ByRef nomgrille As String, ByRef dateedition, ByRef fichierini, ByRef apercu)
+    Public Sub impression_grille_simple(ByRef ngrille As Object, ByRef entete As String, ByRef nomgrille As String, ByRef dateedition As Object, ByRef fichierini As Object, ByRef apercu As Object)
         'ngrille : la grille qui sera imprimee
         'entete : pourra etre remplace par un abjet exportable si necessaire
 
@@ -432,7 +432,7 @@ erreurimp:
         System.Windows.Forms.Cursor.Current = vbnormal
 
     End Sub
-    Public Sub impression_grille_selection(ByRef ngrille, ByRef entete As String, ByRef dateedition, ByRef fichierini, ByRef apercu, ByRef tableauselection)
+    Public Sub impression_grille_selection(ByRef ngrille As Object, ByRef entete As String, ByRef dateedition As Object, ByRef fichierini As Object, ByRef apercu As Object, ByRef tableauselection As Object)
         'ngrille : la grille qui sera imprimee
         'entete : pourra etre remplace par un abjet exportable si necessaire
 
@@ -630,7 +630,7 @@ erreurimp:
     End Sub
 
 
-    Public Sub entetedatepage(ByRef Texte As String, ByRef dateetat)
+    Public Sub entetedatepage(ByRef Texte As String, ByRef dateetat As Object)
         Dim compt As Short
         Dim entetetxt As String
         Dim iret As Integer
