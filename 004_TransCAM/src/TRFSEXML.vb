@@ -55,30 +55,6 @@ Partial Module trfsexml
     Public indmodccamxml() As Short 'mod
     Public indformulexml() As Short 'indicateur de formule forfaitaire ccam
 
-    Public Structure patientcartexml ' patient
-        Dim beneficiairecarte As String 'N° d'identification' 
-        Dim beneficiairenom As String  ' Nom du bénéficiaire, en majuscules' 
-        Dim beneficiaireprenom As String  ' Prénom du bénéficiaire'
-        Dim assuresecu As String  ' Numéro (de sécurité sociale) de l'assuré, de 13 caractères'
-        Dim assurecarte As String   ' Numéro de carte (délivrée par la CPAM), de 9 caractères' 
-        ''' <summary>
-        ''' Dates in this structure are kept as yyyymmdd strings.
-        ''' </summary>
-        Dim assuredatedebdroits As String  ' Date (format YYYYMMDD) de début d'ouverture des droits '
-        Dim assuredatefindroits As String  '  Date (format YYYYMMDD) de fin d'ouverture des droits '
-        Dim assureregime As String  ' Le n°de régime '
-        Dim assurecaisse As String  ' Le n°de caisse'
-        Dim assurecentre As String  ' Le n°de centre'
-        Dim assuregestion As String  ' Le n°de gestion'
-        Dim assuremutuelle As String ' Identifiant mutuelle 
-        Dim assureadherent As String   ' Le n° d'adhérent pour la mutuelle'
-        ''' <summary>
-        ''' 1 means opposition, 2 means vigilance.
-        ''' </summary>
-        Dim assureopposition As String  ' Indicateur d'opposition : 1 => opposition; 2 => vigilance'
-        Dim assurecouvcmu As String
-        Dim beneficiairecleassu As String
-    End Structure
     Public patientxml As patientcartexml
 
 
@@ -121,26 +97,6 @@ Partial Module trfsexml
        End Structure
     Public patientnvxml As patientcreationxml
 
-    Public Structure facturexml 'facture'
-        Dim identfactursse As String  ' n° fact sécu
-        Dim identfacturmut As String
-        Dim identfacturprec As String
-        Dim datefacture As String  ' Date (format YYYYMMDD) de la facture'
-        Dim datdernpc As String ' date de la dernière prise en charge de l'assuré'
-        Dim datedernpcclinique As String
-        Dim datepremierjour As String
-        Dim montantttc As String  ' Montant total facturé'
-        Dim accident As Boolean  ' O ou N'
-        Dim acctdate As String
-        Dim acctlieu As String  'ou Libellé LIBRE s'il n'at pas de donnée externe'
-        Dim acctase As String
-        Dim organisme As String  ' organisme emetteur
-        Dim adherent As String
-        'liste des variables créées'
-        '(source fichier xml. On conservera les infos de la fsexml dans le fichier et la struct fse)'
-        Dim prescripteur As String 'identifiant du prescripteur'
-        Dim ident As identification
-    End Structure
     Public facxml As facturexml
 
     Public saisiexml() As lignexml

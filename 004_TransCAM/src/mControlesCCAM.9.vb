@@ -2,7 +2,7 @@ Option Compare Text
 
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Module mControlesCCAM
+Partial Module mControlesCCAM
     Public Structure tForcages
         Dim Wligne As Integer
         Dim controle As Integer

@@ -3,7 +3,7 @@ Option Explicit On
 Option Strict Off
 
 Imports DAO
-Module mag2035
+Partial Module mag2035
 	Public reportmontant2035 As Boolean ' sert à savoir si le montant de la piese a ete modifie donc recalculer les analytiques
 	Public varag2035b, varag2035c, varag2035n As String
 	Public codbqe() As String

@@ -2,11 +2,7 @@ Option Compare Text
 
 Imports Microsoft.VisualBasic.Compatibility
 
-Module ssvfse
-    Structure questionentente
-        Dim acte As String
-        Dim coefficient As Single
-    End Structure
+Partial Module ssvfse
 
     Public niveaupav As Short
     Public montantPAV As Double

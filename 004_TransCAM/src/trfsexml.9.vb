@@ -123,33 +123,6 @@ Partial Module trfsexml
         Public situationssvitale As String 'vbcartecps.typesitssvitale
     End Structure
 
-    Public Structure patientcreationxml
-        Public assurenom As String
-        Public assureprenom As String
-        Public assureadresse As String
-        Public assurecp As String
-        Public assureville As String
-        Public assuresecu As String
-        Public assureclesecu As String
-        Public assureregime As String
-        Public assurecaisse As String
-        Public assurecentre As String
-        Public assuregestion As String
-        Public assuremutuelle As String
-        Public assureadherent As String
-        Public assurefindroits As String
-        Public beneficiairenom As String
-        Public beneficiaireprenom As String
-        Public beneficiaireadresse As String
-        Public beneficiairecp As String
-        Public beneficiaireville As String
-        Public beneficiairedatenaissance As String
-        Public beneficiairequalite As String
-        Public beneficiairetypeimmat As String
-        Public beneficiaireranggem As String
-        Public beneficiairelibellevitale As String
-    End Structure
-
     'Structure du parametre d'appel de la DLL (fse seulement)
     Public Structure lignexml
         Public datesaisie As String 'datsy,1,9)

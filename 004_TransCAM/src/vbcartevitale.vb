@@ -1,6 +1,6 @@
 Option Compare Text
 
-Module vbcartevitale
+Partial Module vbcartevitale
     ''' <summary>
     ''' Module fields exist once for the whole program and are shared by every form and thread, with
     ''' no locking here.
@@ -21,38 +21,6 @@ Module vbcartevitale
     Public oldnompre As String
 
     Public assurecomp131 As InterfaceSSV.SSVBloc
-    ''' <summary>
-    ''' Its String fields stay Nothing until assigned, so a field not filled by a read is Nothing,
-    ''' not an empty string.
-    ''' </summary>
-    Public Structure cartevitale
-        Public numero As String
-        Public nom As String
-        Public prenom As String
-        Public prenompat As String
-        Public ouverture As String
-        Public birthday As String
-        Public rang As String
-        Public region As String
-        Public numcaisse As String
-        Public numcentre As String
-        Public mutcentre As String
-        Public ald As String
-        Public qualitebenef As String
-        Public mutnom1 As String
-        Public mutnumero1 As String
-        Public mutnom2 As String
-        Public mutnumero2 As String
-        Public ucanom As String
-        Public compdate As String
-        Public complement As String
-        Public groupidentification As String
-        Public groupecategorie As String
-        Public derleg As String
-        Public deradhe As String
-        Public facture As String
-        Public situation As String
-    End Structure
     ''' <summary>
     ''' VITALE is a value-type structure, so assigning it to a local copies every field, and changes
     ''' to that copy never reach this shared instance.
