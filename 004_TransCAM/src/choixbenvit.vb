@@ -1,0 +1,38 @@
+Option Compare Text
+Option Strict Off
+Option Explicit On
+''' <summary>
+''' The choice of the beneficiary among those of the Vitale card just read (1 to indbvit - 1).
+''' OK loads the chosen one as the single-beneficiary read does: benec, the card data, the
+''' patient file. The lower panel shows the complementary contract (TPACS_AffichecontratCB) and
+''' the ADR answer (appel_adr).
+''' </summary>
+Friend Class choixbenvit
+	Inherits System.Windows.Forms.Form
+
+	Private Sub choixbenvit_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+		Listebenef.Items.Clear()
+		For i As Short = 1 To indbvit - 1
+			Listebenef.Items.Add(Trim(VITALE.benef(i).Fields(VITALE_NOM_PATRO)) & " " & Trim(VITALE.benef(i).Fields(VITALE_PRENOM)) & "  " & Mid(VITALE.benef(i).Fields(VITALE_DATE_NAISSANCE), 7, 2) & "/" & Mid(VITALE.benef(i).Fields(VITALE_DATE_NAISSANCE), 5, 2) & "/" & Mid(VITALE.benef(i).Fields(VITALE_DATE_NAISSANCE), 1, 4))
+		Next
+		If Listebenef.Items.Count > 0 Then Listebenef.SelectedIndex = 0
+	End Sub
+
+	Private Sub Listebenef_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Listebenef.SelectedIndexChanged
+		If Listebenef.SelectedIndex < 0 Then Exit Sub
+		TPACS_AffichecontratCB(Me, Listebenef.SelectedIndex + 1, "")
+	End Sub
+
+	Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click, Listebenef.DoubleClick
+		If Listebenef.SelectedIndex < 0 Then Exit Sub
+		vitpresente = True
+		benec = Listebenef.SelectedIndex + 1
+		charger_donnees_vitale(benec)
+		rechercher_patient_vitale(benec)
+		Me.Close()
+	End Sub
+
+	Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
+		Me.Close()
+	End Sub
+End Class

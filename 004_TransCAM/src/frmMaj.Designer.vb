@@ -1,0 +1,77 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> Partial Class frmMaj
+#Region "Windows Form Designer generated code "
+	<System.Diagnostics.DebuggerNonUserCode()> Public Sub New()
+		MyBase.New()
+		'This call is required by the Windows Form Designer.
+		InitializeComponent()
+	End Sub
+	'Form overrides dispose to clean up the component list.
+	<System.Diagnostics.DebuggerNonUserCode()> Protected Overloads Overrides Sub Dispose(ByVal Disposing As Boolean)
+		If Disposing Then
+			If Not components Is Nothing Then
+				components.Dispose()
+			End If
+		End If
+		MyBase.Dispose(Disposing)
+	End Sub
+	'Required by the Windows Form Designer
+	Private components As System.ComponentModel.IContainer
+	Public WithEvents Listemaj As System.Windows.Forms.ListBox
+	Public WithEvents btToutMettreAJour As System.Windows.Forms.Button
+	Public WithEvents cmdFermer As System.Windows.Forms.Button
+	'NOTE: The following procedure is required by the Windows Form Designer
+	'It can be modified using the Windows Form Designer.
+	'Do not modify it using the code editor.
+	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Me.Listemaj = New System.Windows.Forms.ListBox()
+        Me.btToutMettreAJour = New System.Windows.Forms.Button()
+        Me.cmdFermer = New System.Windows.Forms.Button()
+        Me.SuspendLayout()
+        '
+        'Listemaj
+        '
+        Me.Listemaj.Location = New System.Drawing.Point(12, 12)
+        Me.Listemaj.Name = "Listemaj"
+        Me.Listemaj.Size = New System.Drawing.Size(496, 240)
+        Me.Listemaj.TabIndex = 0
+        '
+        'btToutMettreAJour
+        '
+        Me.btToutMettreAJour.Location = New System.Drawing.Point(12, 263)
+        Me.btToutMettreAJour.Name = "btToutMettreAJour"
+        Me.btToutMettreAJour.Size = New System.Drawing.Size(150, 25)
+        Me.btToutMettreAJour.TabIndex = 1
+        Me.btToutMettreAJour.Text = "Tout mettre à jour"
+        Me.btToutMettreAJour.UseVisualStyleBackColor = True
+        '
+        'cmdFermer
+        '
+        Me.cmdFermer.Location = New System.Drawing.Point(433, 263)
+        Me.cmdFermer.Name = "cmdFermer"
+        Me.cmdFermer.Size = New System.Drawing.Size(75, 25)
+        Me.cmdFermer.TabIndex = 2
+        Me.cmdFermer.Text = "Fermer"
+        Me.cmdFermer.UseVisualStyleBackColor = True
+        '
+        'frmMaj
+        '
+        Me.CancelButton = Me.cmdFermer
+        Me.ClientSize = New System.Drawing.Size(520, 300)
+        Me.Controls.Add(Me.Listemaj)
+        Me.Controls.Add(Me.btToutMettreAJour)
+        Me.Controls.Add(Me.cmdFermer)
+        Me.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "frmMaj"
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Mises à jour"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+#End Region
+End Class

@@ -1,0 +1,13 @@
+Option Compare Text
+Option Strict Off
+Option Explicit On
+''' <summary>
+''' The invoicing history screen.
+''' </summary>
+Friend Class historiquefacturation
+	Inherits System.Windows.Forms.Form
+
+	Private Sub cmdFermer_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdFermer.Click
+		Me.Close()
+	End Sub
+End Class
