@@ -322,9 +322,9 @@ Module structures_variables_globales_interface
     Public changertarif As Boolean
 
     Public maxieligec As Short
-    Public choixConventionFrm As New TransCAM_Library.choixconvention
+    Public choixConventionFrm As New choixconvention
     Public casParticuliersFrm As New TransCAM_Library.CasParticuliers
-    Public differencesAdrFrm As New TransCAM_Library.frmDifferencesAdr
+    Public differencesAdrFrm As New frmDifferencesAdr
     Public patFrm As New frmpatient
     Public modifcomboprescripteur As Boolean
 End Module

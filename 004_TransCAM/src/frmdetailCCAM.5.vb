@@ -8,7 +8,6 @@ Imports TransCAM_Library_Shared
 Imports Teleservices
 Imports TeletranfertLibrary
 Imports LibrairieEC2
-Imports Interop
 Imports Fonctions
 
 Partial Friend Class frmdetailCCAM

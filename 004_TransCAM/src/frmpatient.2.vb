@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports Interop.DAO
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports Teleservices.VariablesGlobales
