@@ -28,7 +28,7 @@ Friend Class choixbenvit
 		vitpresente = True
 		benec = Listebenef.SelectedIndex + 1
 		charger_donnees_vitale(benec)
-		rechercher_patient_vitale(benec)
+		donnpatient.rechercher_patient_vitale(benec)
 		Me.Close()
 	End Sub
 
