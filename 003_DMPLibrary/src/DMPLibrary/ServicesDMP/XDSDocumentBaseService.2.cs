@@ -62,7 +62,7 @@ namespace DMPLibrary.ServicesDMP
         /// lookup.
         /// </summary>
         private static ClassificationType createClassification(string classificationScheme, string classifiedObject, string id,
-            string nodeRepresentation, SlotType1[] slots, string name)
+            string nodeRepresentation, SlotType1[] slots, string name = null)
         {
             ClassificationType classification = createClassificationScheme(classificationScheme, classifiedObject, id, nodeRepresentation);
             classification.Slot = slots;

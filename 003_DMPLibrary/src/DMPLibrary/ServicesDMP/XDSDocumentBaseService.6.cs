@@ -515,6 +515,86 @@ namespace DMPLibrary.ServicesDMP
         }
 
 
+        //! \brief creerInformationRecipient creer les destinataires dans le CDA
+        //    <informationRecipient typeCode="PRCP">
+        //      <intendedRecipient>
+        //        <id root="1.2.250.1.71.4.2.1" extension="IDENTIFICATION_NATIONALE_PP"/>
+        //        <telecom value="mailto:MAIL_MSSANTE"/>
+        //        <informationRecipient>
+        //          <name><given>PRENOM</given><family>NOM</family></name>
+        //        </informationRecipient>
+        //        <receivedOrganization>
+        //          <id root="1.2.250.1.71.4.2.2" extension="IDENTIFIANT_STRUCTURE"/>
+        //          <name>RAISON_SOCIALE</name>
+        //        </receivedOrganization>
+        //      </intendedRecipient>
+        //    </informationRecipient>
+        private void creerInformationRecipient(XmlDocument document, XmlElement eltDoc, System.Collections.Generic.List<Tools.CDAReader.annuaireSante> destinataires)
+        {
+            XmlElement elt;
+            XmlAttribute eltAttr;
+
+            foreach (Tools.CDAReader.annuaireSante destinataire in destinataires)
+            {
+                XmlElement eltInformationRecipient = document.CreateElement("informationRecipient", hl7Uri);
+                eltAttr = document.CreateAttribute("typeCode");
+                eltAttr.Value = "PRCP";
+                eltInformationRecipient.Attributes.Append(eltAttr);
+                XmlElement eltIntendedRecipient = document.CreateElement("intendedRecipient", hl7Uri);
+
+                if (destinataire.IdentificationNationalePP.Length > 0)
+                {
+                    elt = creerIdElement(document, oidGestionDePersonnes);
+                    eltAttr = document.CreateAttribute("extension");
+                    eltAttr.Value = destinataire.IdentificationNationalePP;
+                    elt.Attributes.Append(eltAttr);
+                    eltIntendedRecipient.AppendChild(elt);
+                }
+
+                if (destinataire.mailMsSante.Length > 0)
+                {
+                    elt = document.CreateElement("telecom", hl7Uri);
+                    eltAttr = document.CreateAttribute("value");
+                    eltAttr.Value = "mailto:" + destinataire.mailMsSante;
+                    elt.Attributes.Append(eltAttr);
+                    eltIntendedRecipient.AppendChild(elt);
+                }
+
+                XmlElement eltPersonne = document.CreateElement("informationRecipient", hl7Uri);
+                XmlElement eltName = document.CreateElement("name", hl7Uri);
+                elt = document.CreateElement("given", hl7Uri);
+                elt.InnerText = destinataire.prenom;
+                eltName.AppendChild(elt);
+                elt = document.CreateElement("family", hl7Uri);
+                elt.InnerText = destinataire.nom;
+                eltName.AppendChild(elt);
+                eltPersonne.AppendChild(eltName);
+                eltIntendedRecipient.AppendChild(eltPersonne);
+
+                // The organisation is written only when the directory entry names one.
+                if (destinataire.raisonSociale.Length > 0)
+                {
+                    XmlElement eltOrganisation = document.CreateElement("receivedOrganization", hl7Uri);
+                    if (destinataire.identifiantStructure.Length > 0)
+                    {
+                        elt = creerIdElement(document, oidOrganisation);
+                        eltAttr = document.CreateAttribute("extension");
+                        eltAttr.Value = destinataire.identifiantStructure;
+                        elt.Attributes.Append(eltAttr);
+                        eltOrganisation.AppendChild(elt);
+                    }
+                    elt = document.CreateElement("name", hl7Uri);
+                    elt.InnerText = destinataire.raisonSociale;
+                    eltOrganisation.AppendChild(elt);
+                    eltIntendedRecipient.AppendChild(eltOrganisation);
+                }
+
+                eltInformationRecipient.AppendChild(eltIntendedRecipient);
+                eltDoc.AppendChild(eltInformationRecipient);
+            }
+        }
+
+
         private void creerAssignedEntity(XmlDocument document, XmlElement eltDoc, string prefixAuteur, bool bCreerOrganisation, bool nomSimplifie)
         {
             bool estPerfomerDOC = false;

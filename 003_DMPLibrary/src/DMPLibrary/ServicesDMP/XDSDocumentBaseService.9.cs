@@ -672,5 +672,150 @@ namespace DMPLibrary.ServicesDMP
             xmlElement.AppendChild(bodyElt);
             eltDoc.AppendChild(xmlElement);
         }
+
+
+        /// <summary>
+        /// Builds the TROD body: one results section whose table lists every test, then one coded
+        /// observation per test (LOINC test code, coded result, test time) pointing back to its
+        /// result cell, with the test kit as device participant and the comment when there is one.
+        /// </summary>
+        private void ajoutDocumentTROD(XmlDocument document, XmlElement eltDoc, System.Collections.Generic.List<clTROD> trod)
+        {
+            XmlAttribute attr;
+            var xmlElement = document.CreateElement("component", hl7Uri);
+            var bodyElt = document.CreateElement("structuredBody", hl7Uri);
+            var componentElt = document.CreateElement("component", hl7Uri);
+            var sectionElt = document.CreateElement("section", hl7Uri);
+            sectionElt.AppendChild(creerTemplateIdElement(document, "1.3.6.1.4.1.19376.1.5.3.1.3.28"));
+            sectionElt.AppendChild(creerIdElement(document, Guid.NewGuid().ToString().ToUpper()));
+            creerCodeElement(document, sectionElt, "30954-2", "Résultats d'examens", "2.16.840.1.113883.6.1", "LOINC", "code");
+            createBasicSubElement(document, sectionElt, "title", "Tests rapides d'orientation diagnostique");
+
+            var textElt = document.CreateElement("text", hl7Uri);
+            var tableElt = document.CreateElement("table", hl7Uri);
+            var theadElt = document.CreateElement("thead", hl7Uri);
+            var trElt = document.CreateElement("tr", hl7Uri);
+            foreach (string entete in new string[] { "Test", "Résultat", "Date", "Dispositif", "Lot", "Péremption", "Commentaire" })
+                createBasicSubElement(document, trElt, "th", entete);
+            theadElt.AppendChild(trElt);
+            tableElt.AppendChild(theadElt);
+            var tbodyElt = document.CreateElement("tbody", hl7Uri);
+            tableElt.AppendChild(tbodyElt);
+            textElt.AppendChild(tableElt);
+            sectionElt.AppendChild(textElt);
+
+            foreach (clTROD test in trod)
+            {
+                string reference = "trod" + indexReferenceText.ToString().PadLeft(4, '0');
+                indexReferenceText++;
+
+                trElt = document.CreateElement("tr", hl7Uri);
+                createBasicSubElement(document, trElt, "td", test.libelleTROD);
+                creerContentIdTd(document, trElt, reference, test.libelleResultat);
+                createBasicSubElement(document, trElt, "td", test.dateTROD.ToString("dd/MM/yyyy HH:mm"));
+                createBasicSubElement(document, trElt, "td", (test.fabricant + " " + test.reference).Trim());
+                createBasicSubElement(document, trElt, "td", test.numLot);
+                createBasicSubElement(document, trElt, "td", test.datePeremption);
+                bool avecCommentaire = !string.IsNullOrEmpty(test.commentaire);
+                if (avecCommentaire)
+                    creerContentIdTd(document, trElt, reference + "c", test.commentaire);
+                else
+                    createBasicSubElement(document, trElt, "td", "");
+                tbodyElt.AppendChild(trElt);
+
+                var entryElt = document.CreateElement("entry", hl7Uri);
+                var observationElt = document.CreateElement("observation", hl7Uri);
+                attr = document.CreateAttribute("classCode");
+                attr.Value = "OBS";
+                observationElt.Attributes.Append(attr);
+                attr = document.CreateAttribute("moodCode");
+                attr.Value = "EVN";
+                observationElt.Attributes.Append(attr);
+                observationElt.AppendChild(creerTemplateIdElement(document, "1.3.6.1.4.1.19376.1.5.3.1.4.13"));
+                observationElt.AppendChild(creerIdElement(document, string.IsNullOrEmpty(test.id) ? Guid.NewGuid().ToString().ToUpper() : test.id));
+                creerCodeElement(document, observationElt, test.codeLoinc ?? "", test.libelleTROD ?? "", "2.16.840.1.113883.6.1", "LOINC", "code");
+
+                var textObsElt = document.CreateElement("text", hl7Uri);
+                var refElt = document.CreateElement("reference", hl7Uri);
+                attr = document.CreateAttribute("value");
+                attr.Value = "#" + reference;
+                refElt.Attributes.Append(attr);
+                textObsElt.AppendChild(refElt);
+                observationElt.AppendChild(textObsElt);
+
+                var statusElt = document.CreateElement("statusCode", hl7Uri);
+                attr = document.CreateAttribute("code");
+                attr.Value = "completed";
+                statusElt.Attributes.Append(attr);
+                observationElt.AppendChild(statusElt);
+
+                var effectiveTimeElt = document.CreateElement("effectiveTime", hl7Uri);
+                attr = document.CreateAttribute("value");
+                attr.Value = test.dateTROD.ToString("yyyyMMddHHmmss");
+                effectiveTimeElt.Attributes.Append(attr);
+                observationElt.AppendChild(effectiveTimeElt);
+
+                var valueElt = creerCodeElementRet(document, test.codeResultat ?? "", test.libelleResultat ?? "", "2.16.840.1.113883.6.96", "SNOMED CT", "value");
+                attr = document.CreateAttribute("xsi:type", "http://www.w3.org/2001/XMLSchema-instance");
+                attr.Value = "CD";
+                valueElt.Attributes.Append(attr);
+                observationElt.AppendChild(valueElt);
+
+                // The test kit: its UDI as id, its maker and reference as model name.
+                var participantElt = document.CreateElement("participant", hl7Uri);
+                attr = document.CreateAttribute("typeCode");
+                attr.Value = "DEV";
+                participantElt.Attributes.Append(attr);
+                var participantRoleElt = document.CreateElement("participantRole", hl7Uri);
+                attr = document.CreateAttribute("classCode");
+                attr.Value = "MANU";
+                participantRoleElt.Attributes.Append(attr);
+                if (!string.IsNullOrEmpty(test.codeUDI_TROD))
+                {
+                    var idElt = creerIdElement(document, "1.3.160");
+                    attr = document.CreateAttribute("extension");
+                    attr.Value = test.codeUDI_TROD;
+                    idElt.Attributes.Append(attr);
+                    participantRoleElt.AppendChild(idElt);
+                }
+                var deviceElt = document.CreateElement("playingDevice", hl7Uri);
+                createBasicSubElement(document, deviceElt, "manufacturerModelName", (test.fabricant + " " + test.reference).Trim());
+                participantRoleElt.AppendChild(deviceElt);
+                participantElt.AppendChild(participantRoleElt);
+                observationElt.AppendChild(participantElt);
+
+                if (avecCommentaire)
+                    creerCommentaireElement(document, observationElt, "", reference + "c");
+
+                entryElt.AppendChild(observationElt);
+                sectionElt.AppendChild(entryElt);
+            }
+
+            componentElt.AppendChild(sectionElt);
+            bodyElt.AppendChild(componentElt);
+            xmlElement.AppendChild(bodyElt);
+            eltDoc.AppendChild(xmlElement);
+        }
+
+        /// <summary>
+        /// Builds an unstructured body: the file at path, base64-encoded, with the MIME type its
+        /// extension gives (a .pdf is sent as application/pdf).
+        /// </summary>
+        private void ajoutDocumentNonStructure(XmlDocument document, XmlElement eltDoc, string path)
+        {
+            var xmlElement = document.CreateElement("component", hl7Uri);
+            var bodyElt = document.CreateElement("nonXMLBody", hl7Uri);
+            var textElt = document.CreateElement("text", hl7Uri);
+            XmlAttribute attr = document.CreateAttribute("mediaType");
+            attr.Value = getTypeFromExtension(System.IO.Path.GetExtension(path));
+            textElt.Attributes.Append(attr);
+            attr = document.CreateAttribute("representation");
+            attr.Value = "B64";
+            textElt.Attributes.Append(attr);
+            textElt.InnerText = Convert.ToBase64String(System.IO.File.ReadAllBytes(path));
+            bodyElt.AppendChild(textElt);
+            xmlElement.AppendChild(bodyElt);
+            eltDoc.AppendChild(xmlElement);
+        }
     }
 }

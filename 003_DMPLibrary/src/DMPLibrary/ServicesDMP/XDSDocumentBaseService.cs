@@ -20,11 +20,12 @@ namespace DMPLibrary.ServicesDMP
         public string source_OID;//Repris du OID de l'assertion
         public string temps_cda;//Pour calcul des durées de création du fichier CDA, lors des tests
         public int indexReferenceText;
-        public enum butCDA { butNONE, butCreerDocumentMedical, butModifierCreerDocumentMedical, butReAsseoirDocumentMedical, butEffacerDocumentMedical, butUnMasquerPSDocumentMedical, butMasquerPSDocumentMedical, butUnMasquerPatientDocumentMedical, butMasquerPatientDocumentMedical, butMasquerAUtilisateurDocumentMedical, butAutoriserUtilisateurDocumentMedical, butObsolederDocumentMedical, butRecupererDocumentMedical, butRechercherDocumentMedical, butVoirMetadonneesDocumentMedical };
+        public enum butCDA { butNONE, butCreerDocumentMedical, butModifierCreerDocumentMedical, butReAsseoirDocumentMedical, butEffacerDocumentMedical, butUnMasquerPSDocumentMedical, butMasquerPSDocumentMedical, butUnMasquerPatientDocumentMedical, butMasquerPatientDocumentMedical, butMasquerAUtilisateurDocumentMedical, butAutoriserUtilisateurDocumentMedical, butObsolederDocumentMedical, butRecupererDocumentMedical, butRechercherDocumentMedical, butVoirMetadonneesDocumentMedical, standard, pourSynthese, pourIPS, pourCSE, pourMDE, pourVaccin, pourTROD };
         public enum eChangeAttribut { Change_Rien, Change_Archiver, Change_Desarchiver, Change_Supprimer, Change_Obsolete };
         public butCDA _butCDA = butCDA.butNONE;
 
         public string _typeDoc = "Document médical";
+        public string xdsTypeDocumentForce = "";//Format XDS imposé (ex : urn:asip:ci-sis:vsm:2012), sinon déduit de l'extension du fichier
 
         public tDocumentInfos infosDocument = null;
         public List<tDocumentInfos> l_infosDocument = null;
@@ -514,6 +515,58 @@ namespace DMPLibrary.ServicesDMP
             return statut;
         }
 
+
+        /// <summary>
+        /// Les fichiers acceptés dans un document à corps non structuré : extension, type MIME et
+        /// format XDS (JDV_J60-FormatCode-DMP).
+        /// </summary>
+        private static readonly string[,] typesFichiers = {
+            { ".pdf", "application/pdf", "urn:ihe:iti:xds-sd:pdf:2008" },
+            { ".txt", "text/plain", "urn:ihe:iti:xds-sd:text:2008" },
+            { ".rtf", "text/rtf", "urn:ihe:iti:xds:2017:mimeTypeSufficient" },
+            { ".jpg", "image/jpeg", "urn:ihe:iti:xds:2017:mimeTypeSufficient" },
+            { ".jpeg", "image/jpeg", "urn:ihe:iti:xds:2017:mimeTypeSufficient" },
+            { ".tif", "image/tiff", "urn:ihe:iti:xds:2017:mimeTypeSufficient" },
+            { ".tiff", "image/tiff", "urn:ihe:iti:xds:2017:mimeTypeSufficient" }
+        };
+
+        /// <summary>
+        /// Cherche une valeur dans la colonne colonneCherchee de typesFichiers (sans tenir compte de
+        /// la casse) et rend celle de la colonne colonneRendue, ou "" pour un type non accepté.
+        /// </summary>
+        private static string chercherTypeFichier(int colonneCherchee, string valeur, int colonneRendue)
+        {
+            for (int i = 0; i < typesFichiers.GetLength(0); i++)
+            {
+                if (string.Equals(typesFichiers[i, colonneCherchee], valeur, StringComparison.OrdinalIgnoreCase))
+                    return typesFichiers[i, colonneRendue];
+            }
+            return "";
+        }
+
+        /// <summary>
+        /// Format XDS d'un fichier d'après son extension (".pdf" donne urn:ihe:iti:xds-sd:pdf:2008).
+        /// </summary>
+        public static string getXDSTypeFromExtension(string extension)
+        {
+            return chercherTypeFichier(0, extension, 2);
+        }
+
+        /// <summary>
+        /// Type MIME d'un fichier d'après son extension (".jpg" donne image/jpeg).
+        /// </summary>
+        public static string getTypeFromExtension(string extension)
+        {
+            return chercherTypeFichier(0, extension, 1);
+        }
+
+        /// <summary>
+        /// Extension de fichier d'un type MIME, point compris ("application/pdf" donne ".pdf").
+        /// </summary>
+        public static string getExtensionFromType(string type)
+        {
+            return chercherTypeFichier(1, type, 0);
+        }
 
         /// <summary>
         /// Builds one submission request in one of three shapes. With Change_Rien and no update, it

@@ -1,4 +1,6 @@
 using DMPLibrary.SoapService;
+using DMPLibrary.DocumentRegistry_Service2;
+using DMPLibrary.Tools.ihe.exchangeServices;
 using System.IO;
 using System.Security.Cryptography.X509Certificates;
 using System.ServiceModel;
