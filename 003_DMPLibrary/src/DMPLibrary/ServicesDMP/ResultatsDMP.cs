@@ -1,7 +1,7 @@
 using System;
 using System.Xml;
 
-namespace DMPLibrary.ServicesDMP
+namespace DMPLibrary
 {
     /// <summary>The error of a DMP call: its code and label; both empty when the call went well.</summary>
     public struct tErreursDMP
@@ -35,4 +35,39 @@ namespace DMPLibrary.ServicesDMP
         public DateTime dateCreation;
         public XmlNode nodeDocument;
     }
+
+    /// <summary>The state of a patient's record.</summary>
+    public enum tStatutDMP { NON_EXISTE, ACTIF, SUPPRIME }
+
+    /// <summary>The professional's authorization on a patient's record.</summary>
+    public enum tStatutAutorisation { NON_EXISTE, VALIDE, INTERDIT, EXPIRE }
+
+    /// <summary>When and why a patient's record was closed.</summary>
+    public class tFermeture
+    {
+        public string dateFermeture;
+        public string raisonFermeture;
+        public string detailRaisonFermeture;
+    }
+
+    /// <summary>What the record status query tells of a patient's record.</summary>
+    public class tInfosDMP
+    {
+        public tErreursDMP erreur;
+        public tStatutDMP statutDMP;
+        public tStatutAutorisation statutAutorisation;
+        public bool autorisationMedecinTraitant;
+        public tFermeture infosFermeture;
+    }
+
+    /// <summary>The registry links of a document: its previous and next versions and its lot.</summary>
+    public class tAssociations
+    {
+        public string uuidVersionPrecedente = "";
+        public string uuidVersionSuivante = "";
+        public string parent = "";
+    }
+
+    /// <summary>The registry stored query a document search runs.</summary>
+    public enum eTypeRequeteRechercheAttribut { GetDocuments, FindSubmissionSets, GetSubmissionSetAndContents, GetAssociations, GetDocumentsById }
 }
