@@ -13,6 +13,8 @@ using System.IO;
 using System.Xml.Serialization;
 using DMPLibrary.VIHF;
 using DMPLibrary.DocumentRegistry_Service2.DMPLibrary.SoapService;
+using DMPLibrary.DocumentRegistry_Service2;
+using DMPLibrary.Tools.ihe.exchangeServices;
 
 namespace DMPLibrary.ServicesDMP
 {
