@@ -5,6 +5,7 @@ using DMPLibrary.ServicesDMP;
 using DMPLibrary.Tools;
 using Xunit;
 
+[Collection("Dossier de l'application")]
 public class CDAReaderTests {
     const string Hl7 = "urn:hl7-org:v3";
 

@@ -1,0 +1,118 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Xml.Linq;
+using System.Xml.Serialization;
+using DMPLibrary;
+using DMPLibrary.DocumentRegistry_Service2;
+using DMPLibrary.ServicesDMP;
+using Xunit;
+
+// The XDS metadata (ebRIM) that goes with a document sent to the DMP or with a change of its status.
+[Collection("Dossier de l'application")]
+public class XdsMetadataTests {
+    const string FormatCode = "urn:uuid:a09d5840-386c-46f2-b5ad-9c3699a4309d";
+
+    // The JDV tables the metadata codes are looked up in, with the codes used here.
+    static void EcrireTable(string dossier, string table, params string[] codes) {
+        File.WriteAllText(Path.Combine(dossier, table), "<RetrieveValueSetResponse><ValueSet><ConceptList>" +
+            string.Concat(codes.Select(c => "<Concept code=\"" + c + "\" codeSystem=\"1.2.250.1.213.1.1.4.99\" displayName=\"" + c + "\"/>")) +
+            "</ConceptList></ValueSet></RetrieveValueSetResponse>");
+    }
+
+    static XDSDocumentBaseService Service() {
+        string dossier = Path.Combine(Path.GetTempPath(), "dmp-" + Guid.NewGuid().ToString("N"));
+        Directory.CreateDirectory(Path.Combine(dossier, "tables"));
+        string tables = Path.Combine(dossier, "tables");
+        EcrireTable(tables, "JDV_J56-AuthorSpecialty-DMP.xml", "G15_10/SM26");
+        EcrireTable(tables, "JDV_J57-ClassCode-DMP.xml", "11");
+        EcrireTable(tables, "JDV_J58-ConfidentialityCode-DMP.xml", "N", "MASQUE_PS", "INVISIBLE_PATIENT");
+        EcrireTable(tables, "JDV_J59-ContentTypeCode-DMP.xml");
+        EcrireTable(tables, "JDV_J60-FormatCode-DMP.xml", "urn:ihe:iti:xds-sd:pdf:2008");
+        EcrireTable(tables, "JDV_J61-HealthcareFacilityTypeCode-DMP.xml", "SA07");
+        EcrireTable(tables, "JDV_J62-PracticeSettingCode-DMP.xml");
+        EcrireTable(tables, "JDV_J66-TypeCode-DMP.xml", "11488-4");
+        CommonServices.cheminInstanceApplication = dossier;
+        BaseService.dico_roles.Clear();
+        BaseService.date_Naissance = "19650223";
+
+        AuthentificationUtil auth = AuthentificationUtil.AuthentificationUtil_instance;
+        auth.estMedecin = true;
+        auth.type_Id_National = "8";
+        auth.id_National = "10001234567";
+        auth.nom_Patronymique_medecin = "LEFORT";
+        auth.prenom_Usuel_medecin = "Paul";
+        auth.nomStructure = "Cabinet Lefort";
+
+        XDSDocumentBaseService service = new XDSDocumentBaseService {
+            patientIns = "165022312345678", nom_Famille = "DURAND", prenom_Beneficiaire = "Marie", sexePatient = "F",
+            instanceLogiciel = "1", titreDocument = "Compte rendu", commentaireDocument = "", classeDocument = "11",
+            codeTypeDocument = "11488-4", documentPath = Path.Combine(dossier, "cr.pdf"), visibiliteDocument = new string[0],
+        };
+        service.initialiserVariablesXDS(true);
+        return service;
+    }
+
+    [Fact]
+    public void ANewDocumentIsSentWithItsSignatureInOneLot() {
+        XDSDocumentBaseService service = Service();
+        SubmitObjectsRequest req = service.createXDSb("", XDSDocumentBaseService.eChangeAttribut.Change_Rien, false, new DateTime(2024, 3, 15, 10, 0, 0));
+
+        IdentifiableType[] objets = req.RegistryObjectList;
+        Assert.Equal(6, objets.Length);
+        string lot = Assert.IsType<RegistryPackageType>(objets[0]).id;
+        ExtrinsicObjectType document = Assert.IsType<ExtrinsicObjectType>(objets[1]);
+        Assert.Equal("Signature01", Assert.IsType<ExtrinsicObjectType>(objets[2]).id);
+        AssociationType1[] liens = objets.Skip(3).Cast<AssociationType1>().ToArray();
+        Assert.Equal(new[] { lot + ">Document01", lot + ">Signature01", "Signature01>" + lot }, liens.Select(a => a.sourceObject + ">" + a.targetObject));
+        Assert.EndsWith(":signs", liens[2].associationType);
+
+        // The format follows the file's extension; the ids follow the document and the patient.
+        ClassificationType format = document.Classification.Single(c => c != null && c.classificationScheme == FormatCode);
+        Assert.Equal("urn:ihe:iti:xds-sd:pdf:2008", format.nodeRepresentation);
+        Assert.Equal("1.2.250.1.213.1.1.4.99", format.Slot[0].ValueList.Value[0]);
+        Assert.Equal(service.documentCDA_OID, document.ExternalIdentifier.Single(e => e.Name.LocalizedString[0].value == "XDSDocumentEntry.uniqueId").value);
+        Assert.Equal(BaseService.lps_oid + "." + service.documentOid + "." + service.instanceDocumentId + ".1", service.documentCDA_OID);
+        Assert.Equal("165022312345678^^^&" + BaseService.oidNIR + "&ISO^NH", document.ExternalIdentifier[0].value);
+        Assert.Equal(new[] { "PID-5|DURAND^Marie^Marie^^^^L", "PID-7|19650223", "PID-8|F" }, document.Slot.Single(s => s.name == "sourcePatientInfo").ValueList.Value);
+
+        // The request goes on the wire as ebRIM.
+        StringWriter sw = new StringWriter();
+        new XmlSerializer(typeof(SubmitObjectsRequest)).Serialize(sw, req);
+        XNamespace rim = EbXmlNamespaces.Rim;
+        XElement xml = XElement.Parse(sw.ToString());
+        Assert.Equal(2, xml.Descendants(rim + "ExtrinsicObject").Count());
+        Assert.Equal(3, xml.Descendants(rim + "Association").Count());
+    }
+
+    [Fact]
+    public void AStatusChangeSendsOnlyTheLotAndTheStatusLink() {
+        XDSDocumentBaseService service = Service();
+        service.infosDocument = new tDocumentInfos { uuid = "urn:uuid:1", lid = "urn:uuid:0", status = XDSDocumentBaseService.getStatusAChercher(XDSDocumentBaseService.eChangeAttribut.Change_Archiver) };
+        SubmitObjectsRequest req = service.createXDSb("", XDSDocumentBaseService.eChangeAttribut.Change_Archiver, false, DateTime.Now);
+
+        Assert.Equal(2, req.RegistryObjectList.Length);
+        AssociationType1 lien = Assert.IsType<AssociationType1>(req.RegistryObjectList[1]);
+        Assert.Equal("urn:ihe:iti:2010:AssociationType:UpdateAvailabilityStatus", lien.associationType);
+        Assert.Equal("urn:uuid:0", lien.targetObject);
+        Assert.Equal("urn:oasis:names:tc:ebxml-regrep:StatusType:Approved", lien.Slot.Single(s => s.name == "OriginalStatus").ValueList.Value[0]);
+        Assert.Equal("urn:asip:ci-sis:2010:StatusType:Archived", lien.Slot.Single(s => s.name == "NewStatus").ValueList.Value[0]);
+    }
+
+    [Fact]
+    public void AnUnstructuredDocumentIsWrappedInACdaThatReadsBack() {
+        XDSDocumentBaseService service = Service();
+        byte[] pdf = System.Text.Encoding.ASCII.GetBytes("%PDF-1.4 compte rendu");
+        File.WriteAllBytes(service.documentPath, pdf);
+
+        System.Xml.XmlDocument cda = service.loadCDADocument(service.documentPath, new DateTime(2024, 3, 15, 10, 0, 0));
+
+        using (MemoryStream ms = new MemoryStream(System.Text.Encoding.UTF8.GetBytes(cda.OuterXml))) {
+            DMPLibrary.Tools.CDAReader.CDAFile lu = DMPLibrary.Tools.CDAReader.getBinaryFileFromCDA(ms);
+            Assert.Equal("application/pdf", lu.typeFichier);
+            Assert.Equal(pdf, lu.contenuFichier);
+            Assert.Equal("Compte rendu", lu.titre);
+            Assert.Equal(".pdf", XDSDocumentBaseService.getExtensionFromType(lu.typeFichier));
+        }
+    }
+}
