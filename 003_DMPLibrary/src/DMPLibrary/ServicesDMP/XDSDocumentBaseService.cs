@@ -555,7 +555,7 @@ namespace DMPLibrary.ServicesDMP
         /// <summary>
         /// Type MIME d'un fichier d'après son extension (".jpg" donne image/jpeg).
         /// </summary>
-        public static string getTypeFromExtension(string extension)
+        private static string getTypeFromExtension(string extension)
         {
             return chercherTypeFichier(0, extension, 1);
         }
