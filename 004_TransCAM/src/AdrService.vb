@@ -439,7 +439,7 @@ Module AdrService
             Dim b As Boolean
             ' If initialization fails, the method returns before any call, with no log entry and
             ' no error file.
-            b = ServiceCommon.common_service_initialization(serviceAdr.Endpoint, useVitale, identifiant_Type + cle_Identifiant_Type, code_specialite, type_Id_National + id_National, numserie.PadLeft(12, "0"c), compteur, Mmain.G_resCPS, Mmain.G_resVitale)
+            b = ServiceCommon.common_service_initialization(serviceAdr.Endpoint, useVitale, identifiant_Type + cle_Identifiant_Type, code_specialite, type_Id_National + id_National, numserie.PadLeft(12, "0"c), compteur, TransCAM_Library.Mmain.G_resCPS, TransCAM_Library.Mmain.G_resVitale)
 
             If Not b Then
                 Return

@@ -67,7 +67,7 @@ Partial Friend Class Formcreateacte
         ' Assigning Text here raises TextChanged again, so this handler re-enters until
         ' trtdatechange returns the text unchanged. Unlike the other fields, it never sets
         ' modifie.
-        Text6.Text = Mmain.trtdatechange(Text6)
+        Text6.Text = interface_entree_generale_librairie.trtdatechange(Text6)
         ' IsDate follows the current culture's date settings, so the same text can count as valid
         ' on one machine and turn red on another.
         If IsDate(Text6.Text) Then

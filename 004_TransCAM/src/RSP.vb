@@ -62,8 +62,8 @@ Module RSP
             rs.Fields("dernieredate").Value = VB6.Format(datefic, "dd/mm/yyyy")
         End If
         rs.Fields("fsecreation").Value = nofacture
-        rs.Fields("nompatient").Value = Trim(Mmain.PrepareForSQL(RSPnompatient))
-        rs.Fields("prenompatient").Value = Trim(Mmain.PrepareForSQL(RSPprenompatient))
+        rs.Fields("nompatient").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPnompatient))
+        rs.Fields("prenompatient").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPprenompatient))
         rs.Fields("facture").Value = Trim(NoLot)  'Facture en cours
         rs.Fields("remarques").Value = ""
         rs.Fields("identRSP").Value = Trim(Str(ident_rsp)) ' Num Rsp
@@ -81,7 +81,7 @@ Module RSP
         If IsDate(RSPdatecomptable) Then rs.Fields("datecomptable").Value = RSPdatecomptable
         rs.Fields("libellevir1").Value = RSPlibellevir1
         rs.Fields("libellevir2").Value = RSPlibellevir2
-        rs.Fields("payeur").Value = Mmain.videsinothing(RSPpayeur)
+        rs.Fields("payeur").Value = TransCAM_Library.Mmain.videsinothing(RSPpayeur)
         rs.Fields("typeretour").Value = RSPtyperetour
         rs.Fields("lieuexecution").Value = RSPlieuexecution
         rs.Fields("complementfacture").Value = RSPcomplementfacture
@@ -95,17 +95,17 @@ Module RSP
         rs.Fields("Natureass").Value = RSPNatureass
         rs.Fields("immatass").Value = RSPimmatass
         rs.Fields("cleimmatass").Value = RSPcleimmatass
-        rs.Fields("nomass").Value = Trim(Mmain.PrepareForSQL(RSPnomass))
-        rs.Fields("nomusageass").Value = Trim(Mmain.PrepareForSQL(RSPnomusageass))
-        rs.Fields("prenomass").Value = Trim(Mmain.PrepareForSQL(RSPprenomass))
+        rs.Fields("nomass").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPnomass))
+        rs.Fields("nomusageass").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPnomusageass))
+        rs.Fields("prenomass").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPprenomass))
         rs.Fields("NIRindiv").Value = RSPNIRindiv
         rs.Fields("cleNIRindiv").Value = RSPcleNIRindiv
         ' The six characters are reversed in pairs before formatting. For example, "123456"
         ' becomes "56/34/12".
         rs.Fields("bendnaiss").Value = VB6.Format(Microsoft.VisualBasic.Right(RSPbendnaiss, 2) & "/" & Mid(RSPbendnaiss, 3, 2) & "/" & Microsoft.VisualBasic.Left(RSPbendnaiss, 2), "dd/mm/yyyy")
         rs.Fields("benrnaiss").Value = RSPbenrnaiss
-        rs.Fields("bennom").Value = Trim(Mmain.PrepareForSQL(RSPbennom))
-        rs.Fields("benprenom").Value = Trim(Mmain.PrepareForSQL(RSPbenprenom))
+        rs.Fields("bennom").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPbennom))
+        rs.Fields("benprenom").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPbenprenom))
         rs.Fields("benunitegest").Value = RSPbenunitegest
     End Sub
 
@@ -360,8 +360,8 @@ L0:     datefic = Now
 
             'modif le 21/02/2010, oblig de rajuster la longueur du Nolot : incohérence
             rs.Fields("fsecreation").Value = nofacture
-            rs.Fields("nompatient").Value = Trim(Mmain.PrepareForSQL(RSPnompatient))
-            rs.Fields("prenompatient").Value = Trim(Mmain.PrepareForSQL(RSPprenompatient))
+            rs.Fields("nompatient").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPnompatient))
+            rs.Fields("prenompatient").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPprenompatient))
 
             rs.Fields("facture").Value = Trim(NoLot) 'Facture en cours
             rs.Fields("remarques").Value = ""
@@ -380,16 +380,16 @@ L0:     datefic = Now
             If IsDate(RSPdatecomptable) Then rs.Fields("datecomptable").Value = RSPdatecomptable
             rs.Fields("libellevir1").Value = RSPlibellevir1
             rs.Fields("libellevir2").Value = RSPlibellevir2
-            rs.Fields("payeur").Value = Mmain.videsinothing(RSPpayeur)
+            rs.Fields("payeur").Value = TransCAM_Library.Mmain.videsinothing(RSPpayeur)
             rs.Fields("typeretour").Value = RSPtyperetour
-            rs.Fields("lieuexecution").Value = Mmain.videsinothing(RSPlieuexecution)
+            rs.Fields("lieuexecution").Value = TransCAM_Library.Mmain.videsinothing(RSPlieuexecution)
             rs.Fields("complementfacture").Value = RSPcomplementfacture
             rs.Fields("lot").Value = RSPlot
             If RSPdatecreationlot <> "" Then rs.Fields("datecreationlot").Value = RSPdatecreationlot
             rs.Fields("typefacturePS").Value = RSPtypefacturePS
             If Trim(RSPdatefacturation) <> "" Then rs.Fields("datefacturation").Value = RSPdatefacturation
             If RSPtraitementAMC <> "" Then rs.Fields("traitementAMC").Value = RSPtraitementAMC
-            rs.Fields("Natureass").Value = Mmain.videsinothing(RSPNatureass)
+            rs.Fields("Natureass").Value = TransCAM_Library.Mmain.videsinothing(RSPNatureass)
 
             ' tpcomp comes from columns 99 to 101. mtcomp (columns 102 to 109) and basecomp
             ' (columns 110 to 117) are in cents and signed by column 61, like the main amount.
@@ -575,7 +575,7 @@ L0:     RSPTraiteRSP = 0
                     Case "576", "578", "580", "603", "613", "900"
                     Case Else
                         sig = "RSP " & Trim(Str(identRSP)) & " Norme : " & Mid(wstr, 62, 3)
-                        Mmain.Log(sig)
+                        interface_entree_generale_librairie.Log(sig)
                 End Select
 
             Case Is = "010"   'Blocs simples :  txt clé
@@ -943,11 +943,11 @@ L1:
         ' Both sides are compared as Single, which has about seven significant digits.
         If montantdetermine = CSng(montant) Then
             sig = "RSP : " & norsp & " montants unitaires et total identiques "
-            Mmain.Log(sig)
+            interface_entree_generale_librairie.Log(sig)
         Else
 
             sig = "RSP : " & norsp & " montants unitaires et total différents on corrige de " & Format((montantdetermine - CSng(montant)), "######0.00")
-            Mmain.Log(sig)
+            interface_entree_generale_librairie.Log(sig)
 
             rs = base_envoi.OpenRecordset("select * from retourpaiements where identrsp=" & norsp, DAO.RecordsetTypeEnum.dbOpenDynaset, DAO.RecordsetOptionEnum.dbAppendOnly)
             rs.AddNew()
@@ -1071,7 +1071,7 @@ L1:
         Else
             'sortie
             sig = "FSE " & Trim(Str(nofacture)) & " non trouvée en réception RSP"
-            Call Mmain.Log(sig)
+            Call interface_entree_generale_librairie.Log(sig)
         End If
         rs.Close()
         rs = Nothing

@@ -392,7 +392,7 @@ Module STS
 
                 ' Unlike the other parameters, PMSS is read with an empty default and replaced by
                 ' DEFAUT_PMSS afterwards, so an empty stored value also falls back.
-                tmp = Mmain.LireParametre(bdd, "PMSS", "")
+                tmp = interface_entree_generale_librairie.LireParametre(bdd, "PMSS", "")
                 If Len(tmp) = 0 Then tmp = DEFAUT_PMSS
                 gr.AjouterChamp(tmp)
                 cr = FISISV_STS_CompleterZoneEntree(gr.Buffer, gr.Taillebuffer)
@@ -401,37 +401,37 @@ Module STS
                 gr.SupprimerChamps()
                 gr.TypeDeGroupe = 3740
                 ' Format pads without truncating: "75" becomes "075" and "1750" stays "1750".
-                tmp = Mmain.LireParametre(bdd, "TAUX_DA", DEFAUT_DA)
+                tmp = interface_entree_generale_librairie.LireParametre(bdd, "TAUX_DA", DEFAUT_DA)
                 If tmp <> "" Then tmp = VB6.Format(tmp, "000")
                 gr.AjouterChamp(tmp)
-                tmp = Mmain.LireParametre(bdd, "TAUX_DM", DEFAUT_DM)
+                tmp = interface_entree_generale_librairie.LireParametre(bdd, "TAUX_DM", DEFAUT_DM)
                 If tmp <> "" Then tmp = VB6.Format(tmp, "000")
                 gr.AjouterChamp(tmp)
 
                 ' Fallback order is the stored parameter, then the standard tariff, then the
                 ' constant. "2300" is sent as "0002300". MCC has no standard-tariff step.
-                tmp = Mmain.LireParametre(bdd, "VAL_CS", Mmain.LireTarifStandard("CS", DEFAUT_CS))
+                tmp = interface_entree_generale_librairie.LireParametre(bdd, "VAL_CS", TransCAM_Library.Mmain.LireTarifStandard("CS", DEFAUT_CS))
                 If tmp <> "" Then tmp = VB6.Format(tmp, "0000000")
                 gr.AjouterChamp(tmp)
-                tmp = Mmain.LireParametre(bdd, "VAL_MPC", Mmain.LireTarifStandard("MPC", DEFAUT_MPC))
+                tmp = interface_entree_generale_librairie.LireParametre(bdd, "VAL_MPC", TransCAM_Library.Mmain.LireTarifStandard("MPC", DEFAUT_MPC))
                 If tmp <> "" Then tmp = VB6.Format(tmp, "0000000")
                 gr.AjouterChamp(tmp)
-                tmp = Mmain.LireParametre(bdd, "VAL_MCS", Mmain.LireTarifStandard("MCS", DEFAUT_MCS))
+                tmp = interface_entree_generale_librairie.LireParametre(bdd, "VAL_MCS", TransCAM_Library.Mmain.LireTarifStandard("MCS", DEFAUT_MCS))
                 If tmp <> "" Then tmp = VB6.Format(tmp, "0000000")
                 gr.AjouterChamp(tmp)
-                tmp = Mmain.LireParametre(bdd, "VAL_MCC", DEFAUT_MCC)
+                tmp = interface_entree_generale_librairie.LireParametre(bdd, "VAL_MCC", DEFAUT_MCC)
                 If tmp <> "" Then tmp = VB6.Format(tmp, "0000000")
                 gr.AjouterChamp(tmp)
 
                 ' The HM values are added even when empty, so group 3740 always carries nine
                 ' fields in fixed positions.
-                tmp = Mmain.LireParametre(bdd, "VAL_MPC_HM", "")
+                tmp = interface_entree_generale_librairie.LireParametre(bdd, "VAL_MPC_HM", "")
                 If tmp <> "" Then tmp = VB6.Format(tmp, "0000000")
                 gr.AjouterChamp(tmp)
-                tmp = Mmain.LireParametre(bdd, "VAL_MCS_HM", "")
+                tmp = interface_entree_generale_librairie.LireParametre(bdd, "VAL_MCS_HM", "")
                 If tmp <> "" Then tmp = VB6.Format(tmp, "0000000")
                 gr.AjouterChamp(tmp)
-                tmp = Mmain.LireParametre(bdd, "VAL_MCC_HM", "")
+                tmp = interface_entree_generale_librairie.LireParametre(bdd, "VAL_MCC_HM", "")
                 If tmp <> "" Then tmp = VB6.Format(tmp, "0000000")
                 gr.AjouterChamp(tmp)
                 cr = FISISV_STS_CompleterZoneEntree(gr.Buffer, gr.Taillebuffer)

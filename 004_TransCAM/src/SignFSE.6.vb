@@ -177,7 +177,7 @@ Partial Friend Class SignFSE
                 cle = "nombresel"
                 ' Default limit is 20000 rows.
                 If t.Fields("nomb").Value > declare32.GetPrivateProfileint(val, cle, 20000, donfds.tcecini) Then
-                    Mmain.Log("Nombre de selection max dépassée ... proposition de purge")
+                    interface_entree_generale_librairie.Log("Nombre de selection max dépassée ... proposition de purge")
                     res = declare32.WritePrivateProfileString("purge", "purgeafaire", "1", donfds.tcecini)
                 End If
             End If
@@ -186,7 +186,7 @@ Partial Friend Class SignFSE
             ' the flag is set once.
             If condition > declare32.GetPrivateProfileint("purge", "dureesel", 20, donfds.tcecini) Then
 
-                Mmain.Log("Durée de selection max dépassée ... proposition de purge")
+                interface_entree_generale_librairie.Log("Durée de selection max dépassée ... proposition de purge")
                 res = declare32.WritePrivateProfileString("purge", "purgeafaire", "1", donfds.tcecini)
             End If
             t.Close()

@@ -34,7 +34,7 @@ Partial Class SignFSE
                 ' 12.0 gives "SDES_CODE = 12".
                 rsfse.FindFirst("SDES_CODE = " & Format(Val(ListeFS.Rows(i).Cells(0).Value), "0"))
 
-                If Mmain.NullDonneZero(rsfse.Fields("SDES_ETAT_TLA")) = 0 Then
+                If interface_entree_generale_librairie.NullDonneZero(rsfse.Fields("SDES_ETAT_TLA")) = 0 Then
                     bTLA8.Enabled = True
                 Else
                     bTLA8.Enabled = False

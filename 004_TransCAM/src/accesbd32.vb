@@ -509,4 +509,12 @@ Module accesbd32
             Return sortie
         End If
     End Function
+    ''' <summary>
+    ''' Closes the program's own bases that are open, before the library is closed.
+    ''' </summary>
+    Public Sub fermerBasesTransCAM()
+        For Each base As Database In New Database() {base_patient, base_medic, base_tnbio, bdd, base_envoi, base_brouillon}
+            If base IsNot Nothing Then base.Close()
+        Next
+    End Sub
 End Module

@@ -270,8 +270,8 @@ Partial Class ftableausuivitierspayants
         If objetrs.EOF Then
             MsgBox("ERREUR : La DRE numéro " & Val(Laterre) & " n'a pas été trouvée.", MsgBoxStyle.Exclamation, "TransCAM")
         Else
-            If Mmain.NullDonneZero(objetrs.Fields("SDES_NO_FSE_ASSOCIEE")) <> 0 Then
-                nofse = Mmain.NullDonneZero(objetrs.Fields("SDES_NO_FSE_ASSOCIEE"))
+            If interface_entree_generale_librairie.NullDonneZero(objetrs.Fields("SDES_NO_FSE_ASSOCIEE")) <> 0 Then
+                nofse = interface_entree_generale_librairie.NullDonneZero(objetrs.Fields("SDES_NO_FSE_ASSOCIEE"))
             Else
                 ' With no associated FSE, the DRE number itself is used.
                 nofse = Laterre

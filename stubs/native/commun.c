@@ -80,10 +80,11 @@ char *chemin_unix(const char *chemin)
          * dossier Windows. */
         p = strrchr(s, '/');
         r = joindre(dossier_windows(), p ? p + 1 : s + 2);
-    } else if (s[0] == '/')
+    } else if (s[0] == '/' || strchr(s, '/'))
+        /* Un chemin qui nomme un dossier se lit depuis le dossier courant, comme sous Windows. */
         r = strdup(s);
     else
-        /* Un chemin sans racine se lit dans le dossier Windows, comme sous Windows. */
+        /* Un nom de fichier seul se lit dans le dossier Windows, comme sous Windows. */
         r = joindre(dossier_windows(), s);
     free(s);
     p = casse_windows(r);

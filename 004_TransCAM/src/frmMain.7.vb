@@ -6,7 +6,7 @@ Imports TransCAM
 Imports VB = Microsoft.VisualBasic
 Imports System.Math
 Imports DAO
-Imports TalroTia.Formsoin
+Imports TransCAM.Formsoin
 Imports System.Drawing.Printing
 Imports TalroTia_Library
 Imports System.IO.Directory
@@ -14,39 +14,8 @@ Imports System.Environment
 Imports Fisigrille
 Imports System.ServiceModel
 
-Namespace Global.TalroTia
 Partial Friend Class frmMain
     Inherits System.Windows.Forms.Form
-
-#Region "Initialisation"
-    Friend WithEvents ToolStrip1 As System.Windows.Forms.ToolStrip
-    Friend WithEvents SbStatusbar As System.Windows.Forms.StatusStrip
-    Friend WithEvents PrintDialog1 As System.Windows.Forms.PrintDialog
-    Friend WithEvents PrintDocument1 As System.Drawing.Printing.PrintDocument
-    Friend WithEvents HelpProvider1 As System.Windows.Forms.HelpProvider
-    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents TableauDeSuiviDesFacturationsEnTriersPayantsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents TableauDesVirementsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents TéléAssistanceToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MettreAJourTLAToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MiseÀJourDesActesAu1erJuin2018ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents AjoutActesTéléconsultationToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents AssistantDeMiseÀJourTalroTiaToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents mnuMaj As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents MajActesMayotteToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents ToolStripMenuItem2 As ToolStripMenuItem
-    Friend WithEvents mnuAssistance As ToolStripMenuItem
-    Friend WithEvents GestionDesPatientsClinadentToolStripMenuItem As ToolStripMenuItem
-    Public WithEvents entvitale_qr As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents RemettreLesSaisiesEnregistréesAuTarifDeRéférenceToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents RécupérerContexteAPCVToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents VisualiserLesARLSCORNonRapprochésToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents ToolStripQrCode As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents ChargementTablesToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents T4TerToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents T2SpécialitésActesToolStripMenuItem As ToolStripMenuItem
-    Friend WithEvents SimplifierPrixPrestEToolStripMenuItem As ToolStripMenuItem
-#End Region 'Initialisation
 
     Public Sub affreg_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles affreg.Click
         frmreg.Show()
@@ -76,18 +45,18 @@ Partial Friend Class frmMain
     Public Sub assinst_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles assinst.Click
         Dim reponse As Integer
         Dim Z As Integer
-        reponse = MsgBox("Attention vous allez quitter TalroTia pour lancer cette procédure" & vbLf & vbCr & "Etes-vous sur de vouloir poursuivre ?", MsgBoxStyle.YesNo)
+        reponse = MsgBox("Attention vous allez quitter TransCAM pour lancer cette procédure" & vbLf & vbCr & "Etes-vous sur de vouloir poursuivre ?", MsgBoxStyle.YesNo)
         ' Only an explicit Yes goes on; any other answer leaves the application running.
         If reponse = MsgBoxResult.Yes Then
             ' The first 13 characters of the install folder are compared with the server share
             ' prefix. Under Option Compare Text the match ignores case, so a run from that share
             ' starts the local installer instead of the copy beside the program.
-            If Left(My.Application.Info.DirectoryPath, 13) = "\\srv.example" Then
+            If Strings.Left(My.Application.Info.DirectoryPath, 13) = "\\srv.example" Then
                 ' Shell is called with Wait set to False, so it returns as soon as the installer
-                ' starts. The End statement below then closes TalroTia straight away, without
+                ' starts. The End statement below then closes TransCAM straight away, without
                 ' raising the forms' closing events, which frees the program's files for the
                 ' installer.
-                Z = Shell("C:\talrotia\tcinst.exe", AppWinStyle.NormalFocus, False)
+                Z = Shell("C:\transcam\tcinst.exe", AppWinStyle.NormalFocus, False)
             Else
                 Z = Shell(My.Application.Info.DirectoryPath & "\tcinst.exe", AppWinStyle.NormalFocus, False)
             End If
@@ -194,7 +163,7 @@ Partial Friend Class frmMain
         If situec = 0 Then
             MsgBox("Pas de praticien en cours ... Réessayez plus tard")
         Else
-            reponse = MsgBox("ATTENTION !!!!" & vbLf & vbCr & "Vous entrez dans une fonction de paramétrage de tables de référence du logiciel" & vbLf & vbCr & "La mise à jour de ces tables peut entrainer des incohérences, voire des dysfonctionnements du logiciel" & vbLf & vbCr & "ATTENTION !!!" & vbLf & vbCr & "Contactez le service technique TalroTia avant utilisation de ces fonctions", MsgBoxStyle.YesNo)
+            reponse = MsgBox("ATTENTION !!!!" & vbLf & vbCr & "Vous entrez dans une fonction de paramétrage de tables de référence du logiciel" & vbLf & vbCr & "La mise à jour de ces tables peut entrainer des incohérences, voire des dysfonctionnements du logiciel" & vbLf & vbCr & "ATTENTION !!!" & vbLf & vbCr & "Contactez le service technique TransCAM avant utilisation de ces fonctions", MsgBoxStyle.YesNo)
             ' The user must answer Yes to two warnings in a row; a No at either one leaves without
             ' changing anything.
             If reponse = MsgBoxResult.No Then
@@ -214,7 +183,7 @@ Partial Friend Class frmMain
         End If
     End Sub
     Public Sub createacteccam_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles createacteccam.Click
-        Dim creec As New FormCreateActeCCAM
+        Dim creec As New TransCAM_Library.FormCreateActeCCAM
         ' The flag is set before ShowDialog so that the form opens with it already in place.
         creec.creationALaVolee = False
         creec.ShowDialog()
@@ -233,4 +202,3 @@ Partial Friend Class frmMain
         End If
     End Sub
 End Class
-End Namespace

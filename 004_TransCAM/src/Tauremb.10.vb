@@ -1,12 +1,7 @@
 Option Compare Text
 
 Imports TransCAM
-Namespace Global.TalroTia
 Partial Module Tauremb
-    Public snapspec As DAO.Recordset
-    Public res As Short
-    Public wregimpat As Short
-    Public wcodcouv As String
 
     ''' <summary>
     ''' Returns 1 once taux and codjustif are set, or a negative code: -4 bad regime, -2 bad
@@ -236,4 +231,3 @@ Partial Module Tauremb
 
 
 End Module
-End Namespace
