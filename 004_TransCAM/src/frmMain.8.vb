@@ -181,6 +181,16 @@ Partial Friend Class frmMain
         ftableaudesvirements.ShowDialog()
     End Sub
 
+    ''' <summary>
+    ''' The item "octItem" that the library's gereAffichageMenuOct adds to Gestion for an OCT
+    ''' practitioner: the window of exchanges with the OCT.
+    ''' </summary>
+    Public Sub octItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Dim f As New TransCAM_Library.frmEchangesOCT
+        f.ShowDialog()
+        f = Nothing
+    End Sub
+
     Private Sub VisualiserLesARLSCORNonRapprochésToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VisualiserLesARLSCORNonRapprochésToolStripMenuItem.Click
         Dim f As New TransCAM_Library.ARLNonRapproche
         f.ShowDialog()
