@@ -201,6 +201,7 @@ Namespace DAO
 
         Public Function OpenDatabase(Name As String, Optional Options As Object = Nothing, Optional [ReadOnly] As Object = Nothing, Optional Connect As Object = Nothing) As Database
             Dim c = If(Connect Is Nothing, "", CStr(Connect)).Trim()
+            If c.StartsWith("MS Access", StringComparison.OrdinalIgnoreCase) Then c = c.Substring(9)
             If c <> "" AndAlso Not c.StartsWith(";") Then Throw New DAOException(3170, "Pilote ISAM introuvable (" & c & ").")
             Return Attach(JetFile.Open(Name, True), Name)
         End Function

@@ -27,6 +27,7 @@ Namespace DAO
     Friend Class RowSet
         Public Cols As New List(Of Column)
         Public Rows As New List(Of Row)
+        Public Deleted As Integer
         Public Tables As New List(Of String())
     End Class
 
@@ -157,7 +158,7 @@ Namespace DAO
 
         Private ReadOnly Property Empty As Boolean
             Get
-                Return Not Data.Rows.Exists(Function(r) Not r.Deleted)
+                Return Data.Deleted = Data.Rows.Count
             End Get
         End Property
 
@@ -174,14 +175,14 @@ Namespace DAO
         Public ReadOnly Property EOF As Boolean
             Get
                 CheckOpen()
-                Return Pos = EofPos OrElse Empty
+                Return Pos = EofPos OrElse (Pos = BofPos AndAlso Empty)
             End Get
         End Property
 
         Public ReadOnly Property BOF As Boolean
             Get
                 CheckOpen()
-                Return Pos = BofPos OrElse Empty
+                Return Pos = BofPos OrElse (Pos = EofPos AndAlso Empty)
             End Get
         End Property
 
@@ -418,6 +419,7 @@ Namespace DAO
             Dim ti = Array.FindIndex(row.Rowids, Function(x) Not TypeOf x Is DBNull)
             If ti >= 0 Then Db.File.Exec("DELETE FROM [" & Data.Tables(ti)(0) & "] WHERE rowid = @p0", {row.Rowids(ti)})
             row.Deleted = True
+            Data.Deleted += 1
             Buffer = Nothing
             _EditMode = EditModeEnum.dbEditNone
         End Sub

@@ -1,0 +1,8 @@
+-- detail.mdb: the biology nomenclature TNB ([general] basedetail).
+-- Plain SQL (SQLite). Jet types by name: LONG, SHORT, BYTE, DOUBLE, CURRENCY, DATETIME, BIT, TEXT, MEMO;
+-- an INTEGER PRIMARY KEY AUTOINCREMENT is a Jet counter.
+
+CREATE TABLE tnb (
+  code LONG,
+  coefficientb DOUBLE
+);
