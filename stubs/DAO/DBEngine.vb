@@ -125,7 +125,7 @@ Namespace DAO
 
         Public ReadOnly Property Workspaces As Workspaces
             Get
-                If AllWorkspaces.Count = 0 Then AllWorkspaces.Add(New Workspace("#Default Workspace#", DefaultUser))
+                If AllWorkspaces.Count = 0 Then AllWorkspaces.Add(New Workspace)
                 Return AllWorkspaces
             End Get
         End Property
@@ -138,17 +138,13 @@ Namespace DAO
         End Property
 
         Public Function CreateWorkspace(Name As String, UserName As String, Password As String, Optional UseType As Object = Nothing) As Workspace
-            Dim ws As New Workspace(Name, UserName)
+            Dim ws As New Workspace
             Workspaces.Add(ws)
             Return ws
         End Function
 
         Public Function OpenDatabase(Name As String, Optional Options As Object = Nothing, Optional [ReadOnly] As Object = Nothing, Optional Connect As Object = Nothing) As Database
             Return Workspaces(0).OpenDatabase(Name, Options, [ReadOnly], Connect)
-        End Function
-
-        Public Function CreateDatabase(Name As String, Optional Locale As String = Nothing, Optional Options As Object = Nothing) As Database
-            Return Workspaces(0).CreateDatabase(Name, Locale, Options)
         End Function
 
         Public Sub BeginTrans()
@@ -189,33 +185,18 @@ Namespace DAO
     End Class
 
     Public Class Workspace
-        Public ReadOnly Property Name As String
-        Public ReadOnly Property UserName As String
         Public ReadOnly Property Databases As New Databases
         Private Level As Integer
-
-        Friend Sub New(name As String, user As String)
-            Me.Name = name
-            UserName = user
-        End Sub
 
         Public Function OpenDatabase(Name As String, Optional Options As Object = Nothing, Optional [ReadOnly] As Object = Nothing, Optional Connect As Object = Nothing) As Database
             Dim c = If(Connect Is Nothing, "", CStr(Connect)).Trim()
             If c.StartsWith("MS Access", StringComparison.OrdinalIgnoreCase) Then c = c.Substring(9)
             If c <> "" AndAlso Not c.StartsWith(";") Then Throw New DAOException(3170, "Pilote ISAM introuvable (" & c & ").")
-            Return Attach(JetFile.Open(Name, True), Name)
-        End Function
-
-        Public Function CreateDatabase(Name As String, Optional Locale As String = Nothing, Optional Options As Object = Nothing) As Database
-            If File.Exists(JetFile.LocalPath(Name)) Then Throw New DAOException(3204, "Base de données existante.")
-            Return Attach(JetFile.Open(Name, False), Name)
-        End Function
-
-        Private Function Attach(f As JetFile, name As String) As Database
+            Dim f = JetFile.Open(Name, True)
             While f.TransLevel < Level
                 f.BeginTrans()
             End While
-            Dim db As New Database(Me, f, name)
+            Dim db As New Database(Me, f, Name)
             Databases.Add(db)
             Return db
         End Function

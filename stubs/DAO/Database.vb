@@ -11,7 +11,6 @@ Namespace DAO
         Public ReadOnly Property Name As String
         Public ReadOnly Property Recordsets As New List(Of Recordset)
         Public Property QueryTimeout As Short = 60
-        Public Property RecordsAffected As Integer
 
         Friend Sub New(ws As Workspace, f As JetFile, name As String)
             Workspace = ws
@@ -39,13 +38,12 @@ Namespace DAO
 
         Public Sub Execute(Query As String, Optional Options As Object = Nothing)
             CheckOpen()
-            Dim plan = JetSql.Translate(Query, False)
-            RecordsAffected = File.Exec(plan.Sql)
+            File.Exec(JetSql.Translate(Query, False).Sql)
         End Sub
 
         Public Function CreateQueryDef(Optional Name As String = "", Optional SQLText As String = "") As QueryDef
             CheckOpen()
-            Return New QueryDef(Me, Name, SQLText)
+            Return New QueryDef(Me, SQLText)
         End Function
 
         Public ReadOnly Property TableDefs As TableDefs
@@ -71,13 +69,11 @@ Namespace DAO
 
     Public Class QueryDef
         Private ReadOnly Db As Database
-        Public Property Name As String
-        Public Property SQL As String
+        Private ReadOnly SQL As String
         Public ReadOnly Property Parameters As New Parameters
 
-        Friend Sub New(db As Database, name As String, sqlText As String)
+        Friend Sub New(db As Database, sqlText As String)
             Me.Db = db
-            Me.Name = name
             SQL = sqlText
             For Each p In JetSql.Translate(sqlText, False).ParamNames
                 Parameters.Add(New Parameter With {.Name = p})
@@ -95,7 +91,7 @@ Namespace DAO
         End Function
 
         Public Sub Execute(Optional Options As Object = Nothing)
-            Db.RecordsAffected = Db.File.Exec(JetSql.Translate(SQL, False).Sql, Values())
+            Db.File.Exec(JetSql.Translate(SQL, False).Sql, Values())
         End Sub
 
         Public Sub Close()
@@ -168,10 +164,6 @@ Namespace DAO
             For Each i In [Object].Indexes
                 [Object].Indexes.CreateIndex(i)
             Next
-        End Sub
-
-        Public Sub Delete(Name As String)
-            Db.File.Exec("DROP TABLE [" & Name & "]")
         End Sub
 
         Public Sub Refresh()

@@ -7,41 +7,20 @@ Namespace DAO
         dbOpenDynaset = 2
         dbOpenSnapshot = 4
         dbOpenForwardOnly = 8
-        dbOpenDynamic = 16
     End Enum
 
     Public Enum RecordsetOptionEnum
-        dbDenyWrite = 1
-        dbDenyRead = 2
         dbReadOnly = 4
         dbAppendOnly = 8
-        dbInconsistent = 16
-        dbConsistent = 32
-        dbSQLPassThrough = 64
-        dbFailOnError = 128
-        dbForwardOnly = 256
         dbSeeChanges = 512
-        dbRunAsync = 1024
-        dbExecDirect = 2048
     End Enum
 
     Public Enum LockTypeEnum
-        dbOptimisticValue = 1
-        dbPessimistic = 2
         dbOptimistic = 3
-        dbOptimisticBatch = 5
     End Enum
 
     Public Enum UpdateTypeEnum
         dbUpdateRegular = 1
-        dbUpdateCurrentRecord = 2
-        dbUpdateBatch = 4
-    End Enum
-
-    Public Enum EditModeEnum
-        dbEditNone = 0
-        dbEditInProgress = 1
-        dbEditAdd = 2
     End Enum
 
     Public Enum DataTypeEnum
@@ -53,18 +32,13 @@ Namespace DAO
         dbSingle = 6
         dbDouble = 7
         dbDate = 8
-        dbBinary = 9
         dbText = 10
         dbLongBinary = 11
         dbMemo = 12
-        dbGUID = 15
     End Enum
 
     Public Enum FieldAttributeEnum
-        dbFixedField = 1
-        dbVariableField = 2
         dbAutoIncrField = 16
-        dbUpdatableField = 32
     End Enum
 
     Public Enum SetOptionEnum
@@ -86,12 +60,7 @@ Namespace DAO
     End Enum
 
     Public Enum WorkspaceTypeEnum
-        dbUseODBC = 1
         dbUseJet = 2
-    End Enum
-
-    Public Enum CommitTransOptionsEnum
-        dbForceOSFlush = 1
     End Enum
 
 End Namespace
@@ -101,6 +70,5 @@ End Namespace
 ''' </summary>
 Public Module RecordsetConst
     Public Const dbOpenDynaset As DAO.RecordsetTypeEnum = DAO.RecordsetTypeEnum.dbOpenDynaset
-    Public Const dbOpenSnapshot As DAO.RecordsetTypeEnum = DAO.RecordsetTypeEnum.dbOpenSnapshot
     Public Const dbOpenForwardOnly As DAO.RecordsetTypeEnum = DAO.RecordsetTypeEnum.dbOpenForwardOnly
 End Module

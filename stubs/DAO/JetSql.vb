@@ -265,7 +265,9 @@ Namespace DAO
                 If depth = 0 AndAlso t(k).IsWord("FROM") AndAlso from < 0 Then from = k
             Next
             If from < 0 Then Return
-            Dim prev As Tok = t(from)
+            ' a table follows FROM, JOIN, a comma of the table list, or an opening parenthesis in those places
+            Dim expectTable = True
+            Dim inOn = False
             Dim k2 = NextSig(t, from)
             depth = 0
             While k2 < t.Count
@@ -282,7 +284,7 @@ Namespace DAO
                 ElseIf tk.Kind = TokKind.Op AndAlso tk.Text = ";" Then
                     Exit While
                 End If
-                If tk.IsName AndAlso (prev.IsWord("FROM") OrElse prev.IsWord("JOIN") OrElse (prev.Kind = TokKind.Op AndAlso (prev.Text = "," OrElse prev.Text = "("))) Then
+                If tk.IsName AndAlso expectTable Then
                     Dim name = tk.Name
                     Dim aliasName = name
                     Dim n = NextSig(t, k2)
@@ -292,8 +294,12 @@ Namespace DAO
                         k2 = n
                     End If
                     plan.Tables.Add({name, aliasName})
+                    expectTable = False
+                ElseIf tk.Kind <> TokKind.Space Then
+                    If tk.IsWord("ON") Then inOn = True
+                    If tk.IsWord("JOIN") Then inOn = False
+                    expectTable = tk.IsWord("JOIN") OrElse (tk.Kind = TokKind.Op AndAlso ((tk.Text = "," AndAlso Not inOn) OrElse (tk.Text = "(" AndAlso expectTable)))
                 End If
-                If tk.Kind <> TokKind.Space Then prev = t(k2)
                 k2 += 1
             End While
             If plan.Tables.Count = 0 Then Return
@@ -361,7 +367,7 @@ Namespace DAO
                 Case DataTypeEnum.dbSingle : Return "SINGLE"
                 Case DataTypeEnum.dbDouble : Return "DOUBLE"
                 Case DataTypeEnum.dbDate : Return "DATETIME"
-                Case DataTypeEnum.dbLongBinary, DataTypeEnum.dbBinary : Return "LONGBINARY"
+                Case DataTypeEnum.dbLongBinary : Return "LONGBINARY"
                 Case DataTypeEnum.dbMemo : Return "MEMO"
                 Case Else : Return "TEXT(" & If(size > 0, size, 255) & ")"
             End Select

@@ -45,10 +45,14 @@ Namespace DAO
         Private Closed As Boolean
         Private Const BofPos As Integer = -1
         Private Const EofPos As Integer = -2
+        Private Const EditNone As Integer = 0
+        Private Const EditInProgress As Integer = 1
+        Private Const EditAdd As Integer = 2
 
         Public ReadOnly Property Type As RecordsetTypeEnum
         Public ReadOnly Property Fields As Fields
-        Public ReadOnly Property EditMode As EditModeEnum
+        ''' <summary>0: none, 1: Edit, 2: AddNew.</summary>
+        Private EditMode As Integer
         Public Property NoMatch As Boolean
         Public Property LockEdits As Boolean = True
 
@@ -143,7 +147,7 @@ Namespace DAO
             Pos = i
             If i > MaxReached Then MaxReached = i
             Buffer = Nothing
-            _EditMode = EditModeEnum.dbEditNone
+            EditMode = EditNone
         End Sub
 
         ''' <summary>The next row not deleted from i in direction d, or -1.</summary>
@@ -205,19 +209,11 @@ Namespace DAO
             End Get
         End Property
 
-        Public Property AbsolutePosition As Integer
+        Public ReadOnly Property AbsolutePosition As Integer
             Get
                 If Pos < 0 Then Return -1
                 Return Data.Rows.Take(Pos).Count(Function(r) Not r.Deleted)
             End Get
-            Set(value As Integer)
-                Dim k = -1
-                For n = 0 To value
-                    k = NextVisible(k, 1)
-                    If k < 0 Then Throw New DAOException(3001, "Argument incorrect.")
-                Next
-                Goto_(k)
-            End Set
         End Property
 
         Public Sub MoveFirst()
@@ -284,14 +280,14 @@ Namespace DAO
 
         ''' <summary>The value of field i in the current row, or in the row being edited or added.</summary>
         Friend Function GetValue(i As Integer) As Object
-            If _EditMode <> EditModeEnum.dbEditNone Then Return Buffer(i)
+            If EditMode <> EditNone Then Return Buffer(i)
             CheckCurrent()
             Return Data.Rows(Pos).Values(i)
         End Function
 
         Friend Sub SetValue(i As Integer, v As Object)
             CheckOpen()
-            If _EditMode = EditModeEnum.dbEditNone Then Throw New DAOException(3020, "Update ou CancelUpdate sans AddNew ou Edit.")
+            If EditMode = EditNone Then Throw New DAOException(3020, "Update ou CancelUpdate sans AddNew ou Edit.")
             If Data.Cols(i).Table < 0 Then Throw New DAOException(3164, "Impossible de mettre à jour le champ '" & Data.Cols(i).Name & "'.")
             Buffer(i) = JetSql.ToJet(v, Data.Cols(i).Type)
             Changed(i) = True
@@ -317,7 +313,7 @@ Namespace DAO
             CheckCurrent()
             Buffer = CType(Data.Rows(Pos).Values.Clone(), Object())
             Changed = New Boolean(Data.Cols.Count - 1) {}
-            _EditMode = EditModeEnum.dbEditInProgress
+            EditMode = EditInProgress
         End Sub
 
         ''' <summary>Starts a new row. As with Jet, its counter is numbered at once, so it can be read before Update.</summary>
@@ -337,7 +333,7 @@ Namespace DAO
                     Changed(k) = True
                 End If
             Next
-            _EditMode = EditModeEnum.dbEditAdd
+            EditMode = EditAdd
         End Sub
 
         Private Function TableExists(name As String) As Boolean
@@ -348,8 +344,8 @@ Namespace DAO
 
         Public Sub Update(Optional UpdateType As Integer = UpdateTypeEnum.dbUpdateRegular, Optional Force As Boolean = False)
             CheckOpen()
-            If _EditMode = EditModeEnum.dbEditNone Then Throw New DAOException(3020, "Update ou CancelUpdate sans AddNew ou Edit.")
-            If _EditMode = EditModeEnum.dbEditInProgress Then
+            If EditMode = EditNone Then Throw New DAOException(3020, "Update ou CancelUpdate sans AddNew ou Edit.")
+            If EditMode = EditInProgress Then
                 Dim row = Data.Rows(Pos)
                 For ti = 0 To Data.Tables.Count - 1
                     Dim sets As New List(Of String)
@@ -403,12 +399,7 @@ Namespace DAO
                 Data.Rows.Add(row)
             End If
             Buffer = Nothing
-            _EditMode = EditModeEnum.dbEditNone
-        End Sub
-
-        Public Sub CancelUpdate(Optional UpdateType As Integer = UpdateTypeEnum.dbUpdateRegular)
-            Buffer = Nothing
-            _EditMode = EditModeEnum.dbEditNone
+            EditMode = EditNone
         End Sub
 
         ''' <summary>Deletes the current row from its table; it stays current, as a deleted row, until the next move.</summary>
@@ -421,7 +412,7 @@ Namespace DAO
             row.Deleted = True
             Data.Deleted += 1
             Buffer = Nothing
-            _EditMode = EditModeEnum.dbEditNone
+            EditMode = EditNone
         End Sub
 
         Public Sub Requery(Optional NewQueryDef As Object = Nothing)
@@ -597,9 +588,6 @@ Namespace DAO
                 Table.File.Exec("ALTER TABLE [" & Table.Name & "] DROP COLUMN [" & Items(k).Name & "]")
             End If
             Items.RemoveAt(k)
-        End Sub
-
-        Public Sub Refresh()
         End Sub
 
         Public Function GetEnumerator() As IEnumerator(Of Field) Implements IEnumerable(Of Field).GetEnumerator
