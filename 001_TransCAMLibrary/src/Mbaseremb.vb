@@ -12,8 +12,8 @@ Module Mbaseremb
     ''' professional type. Other negative codes come from the lookups. The base comes back in base1
     ''' and the surcharge in majorfin.
     ''' </summary>
-    Public Function baseremb(ByRef dateact1, ByRef datderpreta1, ByRef datbas1, ByRef datinstal1, ByRef typrof1, ByRef speciaps1, ByRef codconvent1, ByRef codpresta1, ByRef coefK1, ByRef cprestacompl1, ByRef clasapar1, zonetarif1, ByRef zonimplant1, _
- ByRef numexam1, ByRef prixuni1 As Double, ByRef qte1, ByRef monthono1, ByRef natmajo1, ByRef majorfin, ByRef base1, ByRef denombrement1) As Short
+    Public Function baseremb(ByRef dateact1 As Object, ByRef datderpreta1 As Object, ByRef datbas1 As Object, ByRef datinstal1 As Object, ByRef typrof1 As Object, ByRef speciaps1 As Object, ByRef codconvent1 As Object, ByRef codpresta1 As Object, ByRef coefK1 As Object, ByRef cprestacompl1 As Object, ByRef clasapar1 As Object, zonetarif1 As Object, ByRef zonimplant1 As Object, _
+ ByRef numexam1 As Object, ByRef prixuni1 As Double, ByRef qte1 As Object, ByRef monthono1 As Object, ByRef natmajo1 As Object, ByRef majorfin As Object, ByRef base1 As Object, ByRef denombrement1 As Object) As Short
         Dim Majo7, Majo8, Majo9, Majo10, Majo11, Majo12 As Single
 
         ' A count of 0 is read as 1, so the "A" path, which multiplies the quantity by it, does
@@ -86,7 +86,7 @@ Module Mbaseremb
     ''' Success is any non-negative result: 1 on the ATD/ATL and LPP paths, 0 after the tariff
     ''' computation.
     ''' </summary>
-    Public Function baserembaux(ByRef datactaux, ByRef datebaseaux, ByRef speciaux, ByRef conventaux, ByRef prestaux, ByRef coefaux, ByRef prestacomplaux, ByRef zontarifaux, ByRef prixuaux As Double, ByRef qteaux, ByRef monthonoaux, ByRef natmajaux, ByRef Majo8, ByRef Majo11, ByRef Majofin, ByRef baseaux) As Object
+    Public Function baserembaux(ByRef datactaux As Object, ByRef datebaseaux As Object, ByRef speciaux As Object, ByRef conventaux As Object, ByRef prestaux As Object, ByRef coefaux As Object, ByRef prestacomplaux As Object, ByRef zontarifaux As Object, ByRef prixuaux As Double, ByRef qteaux As Object, ByRef monthonoaux As Object, ByRef natmajaux As Object, ByRef Majo8 As Object, ByRef Majo11 As Object, ByRef Majofin As Object, ByRef baseaux As Object) As Object
 
 
         baserembaux = 0
@@ -161,8 +161,8 @@ suite_R_chgt_cont:
 
     End Function
 
-    Function baserembpres(ByRef dateact, ByRef datderpresta, ByRef datbas, ByRef datinstal, ByRef profsant, ByRef speciaps, ByRef codconvent, ByRef codpresta, ByRef coefK, ByRef cprestacompl, ByRef clasapar, ByRef zonetarif, ByRef zonimplant, _
-    ByRef numexam, ByRef prixuni As Double, ByRef qte, ByRef monthono, ByRef natmajo, ByRef Majop7, ByRef Majop8, ByRef Majop9, ByRef Majop10, ByRef Majop11, ByRef Majop12, ByRef Majopfin, ByRef basepres) As Short
+    Function baserembpres(ByRef dateact As Object, ByRef datderpresta As Object, ByRef datbas As Object, ByRef datinstal As Object, ByRef profsant As Object, ByRef speciaps As Object, ByRef codconvent As Object, ByRef codpresta As Object, ByRef coefK As Object, ByRef cprestacompl As Object, ByRef clasapar As Object, ByRef zonetarif As Object, ByRef zonimplant As Object, _
+    ByRef numexam As Object, ByRef prixuni As Double, ByRef qte As Object, ByRef monthono As Object, ByRef natmajo As Object, ByRef Majop7 As Object, ByRef Majop8 As Object, ByRef Majop9 As Object, ByRef Majop10 As Object, ByRef Majop11 As Object, ByRef Majop12 As Object, ByRef Majopfin As Object, ByRef basepres As Object) As Short
 
         ' For dental specialties 18, 19 and 36, when soinsdentaires is set, some services are
         ' priced at the date of the last service instead of the act date.
@@ -238,7 +238,7 @@ suite_R_chgt_cont:
     ''' Sets Majofin only for "N" (night) or "F" (holiday); for an empty complement Majofin keeps
     ''' its value.
     ''' </summary>
-    Public Function majoration(ByRef mdatebase, ByRef mspecia, ByRef mconvent, ByRef mpresta, ByRef mcoef, ByRef mprestacompl, ByRef mzontarif, ByRef prixumaj As Double, ByRef natmaj, ByRef majob7, ByRef majob8, ByRef MajoB9, ByRef MajoB10, ByRef MajoB11, ByRef MajoB12, ByRef Majofin) As Object
+    Public Function majoration(ByRef mdatebase As Object, ByRef mspecia As Object, ByRef mconvent As Object, ByRef mpresta As Object, ByRef mcoef As Object, ByRef mprestacompl As Object, ByRef mzontarif As Object, ByRef prixumaj As Double, ByRef natmaj As Object, ByRef majob7 As Object, ByRef majob8 As Object, ByRef MajoB9 As Object, ByRef MajoB10 As Object, ByRef MajoB11 As Object, ByRef MajoB12 As Object, ByRef Majofin As Object) As Object
 
         majoration = 0
         resul = traitB6(mspecia, mpresta, mcoef, mprestacompl, natmaj)
@@ -417,7 +417,7 @@ suite_R_chgt_cont:
     ''' <summary>
     ''' Only the holiday surcharge is kept; the literals fill the price and night outputs.
     ''' </summary>
-    Function traitB11(ByRef datebase11 As Date, ByRef speciaB11, ByRef conventB11, ByRef prestaB11, ByRef zontarifB11, ByRef MajoB11) As Short
+    Function traitB11(ByRef datebase11 As Date, ByRef speciaB11 As Object, ByRef conventB11 As Object, ByRef prestaB11 As Object, ByRef zontarifB11 As Object, ByRef MajoB11 As Object) As Short
 
         traitB11 = liretarifss(datebase11, speciaB11, conventB11, zontarifB11, prestaB11, 0, MajoB11, 0)
     End Function
@@ -460,7 +460,7 @@ suite_R_chgt_cont:
     ''' Base = quantity × coefficient × unit price + surcharge, capped at the fee charged unless
     ''' that fee is 0. Example: 2 × 1.5 × 10 + 5 = 35; a fee of 30 gives 30, a fee of 0 gives 35.
     ''' </summary>
-    Function traitB13(ByRef coef13, ByRef prixuB2 As Double, ByRef qte13, ByRef honorB13, ByRef Majofin, ByRef base13) As Short
+    Function traitB13(ByRef coef13 As Object, ByRef prixuB2 As Double, ByRef qte13 As Object, ByRef honorB13 As Object, ByRef Majofin As Object, ByRef base13 As Object) As Short
         Dim baseaux As Double
         baseaux = qte13 * coef13 * prixuB2 + Majofin
         If honorB13 < baseaux And honorB13 <> 0 Then
@@ -479,7 +479,7 @@ suite_R_chgt_cont:
     ''' Tariff price plus surcharge, capped at the fee charged; unlike traitB13, a fee of 0 gives a
     ''' base of 0.
     ''' </summary>
-    Function traitB14(ByRef datebase14, ByRef speciaB14, ByRef conventB14, ByRef prestaB14, ByRef zontarifB14, ByRef prixuB14 As Double, ByRef honorB14, ByRef Majofin, ByRef baseB14) As Short
+    Function traitB14(ByRef datebase14 As Object, ByRef speciaB14 As Object, ByRef conventB14 As Object, ByRef prestaB14 As Object, ByRef zontarifB14 As Object, ByRef prixuB14 As Double, ByRef honorB14 As Object, ByRef Majofin As Object, ByRef baseB14 As Object) As Short
         Dim prix As Single
         traitB14 = liretarifss(datebase14, speciaB14, conventB14, zontarifB14, prestaB14, prix, 0, 0)
         prix = prix + Majofin

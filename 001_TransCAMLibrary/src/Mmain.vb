@@ -1,7 +1,7 @@
 Imports System.IO
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Module Mmain
+Public Module Mmain
     Public G_resCPS As String
     Public G_resVitale As String
     Public G_resCPS2 As String

@@ -54,7 +54,7 @@ Module Mutuelles
     ''' management an empty result triggers a message and returns "".
     ''' </summary>
     Public Function traiteindictrt(ByRef modegestion As Integer, ByRef presencevitale As Boolean, ByRef beneficiairevitale As Integer, ByRef presenceAttestationB As Boolean, ByVal tagDonneesFiches As Boolean, _
-          ByRef valeursaisie As String, ByRef usageattestation, ByRef tphtp) As String
+          ByRef valeursaisie As String, ByRef usageattestation As Object, ByRef tphtp As Object) As String
 
         ' modegestion=1 si gestion assuré, 2 si gestion conv
         ' presenceattestation=true si attestation papier
@@ -173,7 +173,7 @@ Module Mutuelles
     ''' other than 1 to 4 returns 0 with retour empty.
     ''' </summary>
     Public Function traiteaiguillagests(ByVal traitement As Short, ByVal presenceenvitale As Boolean, ByVal presenceattestation As Boolean, ByVal presenceconvention As Short, ByVal valeurvitale As String, _
-        ByVal valeursaisie As String, ByVal valeurconvention As String, ByVal usageatt As Integer, ByRef retour As String, ByRef wrsmut) As Short
+        ByVal valeursaisie As String, ByVal valeurconvention As String, ByVal usageatt As Integer, ByRef retour As String, ByRef wrsmut As Object) As Short
 
         ' presenceenvitale=true si carte vitale
         ' presenceattestation=true si attestation papier
@@ -363,7 +363,7 @@ Module Mutuelles
     ''' is returned trimmed. traitehote and traitedomaine apply the same rule, so the three values
     ''' come from the same source. Keep their conditions aligned.
     ''' </summary>
-    Public Function traiteroutage(ByRef ws As DAO.Recordset, ByVal Routage, ByVal echote, ByVal ecdomaine As String, ByVal attestation As Integer) As String
+    Public Function traiteroutage(ByRef ws As DAO.Recordset, ByVal Routage As Object, ByVal echote As Object, ByVal ecdomaine As String, ByVal attestation As Integer) As String
         ' attestation=1 si attestation papier
         If videsinull(ws!typeconvention) = "RO" Then
             traiteroutage = "RO"
@@ -582,7 +582,7 @@ Module Mutuelles
     ''' contract types above 89 when set to 1, and types below 90 otherwise, so the two families are
     ''' never mixed.
     ''' </summary>
-    Function voirtauxmut(ByRef contp As contratmutuelle, ByRef tauxsecu, ByRef typresta, ByRef presta, ByRef stratmut, ByRef tauxmut, ByRef stratlim, ByRef tauxlim, ByRef lim1, ByRef lim2) As Integer
+    Function voirtauxmut(ByRef contp As contratmutuelle, ByRef tauxsecu As Object, ByRef typresta As Object, ByRef presta As Object, ByRef stratmut As Object, ByRef tauxmut As Object, ByRef stratlim As Object, ByRef tauxlim As Object, ByRef lim1 As Object, ByRef lim2 As Object) As Integer
         'tauxsecu indique si on a le taux secu, s'il vaut 0 on ne l'a pas
 
         Dim requete As String
@@ -689,7 +689,7 @@ suite:
     ''' example, with a rate of 100, billed 50, base 30 and a compulsory rate of 70, strategy 1
     ''' gives 50 - 21 = 29 and strategy 3 gives 30 - 21 = 9.
     ''' </summary>
-    Function rembcomp(ByRef contrat As contratmutuelle, ByRef montantfac, ByRef baseremb, ByRef tauxremb, ByRef prestacomp, ByRef coefcomp, ByRef qtecomp, ByRef assucomp) As Short
+    Function rembcomp(ByRef contrat As contratmutuelle, ByRef montantfac As Object, ByRef baseremb As Object, ByRef tauxremb As Object, ByRef prestacomp As Object, ByRef coefcomp As Object, ByRef qtecomp As Object, ByRef assucomp As Object) As Short
         Dim r As Double
         Dim typepresta As String
         Dim typecompl As Short
@@ -940,7 +940,7 @@ suite:
     ''' direct CMU or ACS matches set both ident and widentct. The routing searches set only ident,
     ''' while voircompmutuelle140 tests widentct.
     ''' </summary>
-    Function recherche_OC(ByVal benef As Integer, ByVal dateref, ByVal contrat As String, ByVal regime As String, ByVal caisse As String, ByVal centre As String, ByRef Routage As String, ByRef servicemutuelle As String, _
+    Function recherche_OC(ByVal benef As Integer, ByVal dateref As Object, ByVal contrat As String, ByVal regime As String, ByVal caisse As String, ByVal centre As String, ByRef Routage As String, ByRef servicemutuelle As String, _
                ByRef complementaireEDI As String, ByRef numOC As String, ByRef ident As Integer, ByRef modegestion As Short) As Boolean
         ' ident identifiant de la table de la mutuelle trouvée STS ou non. le code card/papier est traité en interne
 
@@ -1022,7 +1022,7 @@ suite:
     ''' specialty from situcps(situec).Fields(13).
     ''' </summary>
     Function recherche_OC_unique(ByRef contrat As String, ByRef regime As String, ByRef caisse As String, ByRef centre As String, ByRef Routage As String, ByRef servicemutuelle As String, _
-              ByRef complementaireEDI As String, ByRef numOC As String, ByRef ident, ByRef modegestion, ByRef wservicesstscomp) As Boolean
+              ByRef complementaireEDI As String, ByRef numOC As String, ByRef ident As Object, ByRef modegestion As Object, ByRef wservicesstscomp As Object) As Boolean
 
         Dim ctconv As String
         Dim newrs As Recordset
@@ -1236,7 +1236,7 @@ suite:
     End Function
 
     Public Function recherche_OC_separee(ByRef contrat As String, ByRef regime As String, ByRef caisse As String, ByRef centre As String, ByRef Routage As String, ByRef servicemutuelle As String, _
-           ByRef complementaireEDI As String, ByRef numOC As String, ByRef ident As Integer, ByRef modegestion) As Boolean
+           ByRef complementaireEDI As String, ByRef numOC As String, ByRef ident As Integer, ByRef modegestion As Object) As Boolean
 
         Dim ctconv As String = ""
         Dim ctrats As String = ""
@@ -1433,7 +1433,7 @@ suite:
     ''' the same length as the caller's value. A pattern that is empty always matches; a Null field
     ''' never matches.
     ''' </summary>
-    Public Function okcorreg(ByVal reg As String, ByVal cai As String, ByVal cen As String, ByVal regcaicenbrut) As Boolean
+    Public Function okcorreg(ByVal reg As String, ByVal cai As String, ByVal cen As String, ByVal regcaicenbrut As Object) As Boolean
         Dim wcaitab As String = cai
 
         okcorreg = False

@@ -1,6 +1,6 @@
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Module Rembkilo
+Public Module Rembkilo
     Public Resultat As Short
     Public snapdepla As DAO.Recordset
     Public snapikm As DAO.Recordset

@@ -3,7 +3,7 @@ Option Explicit On
 Imports DAO
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Module Strfse
+Public Module Strfse
 	
 	''' <summary>
 	''' Set by VisualiserActes to nofact as text. Trim drops the leading space that Str puts before

@@ -229,7 +229,7 @@ Partial Module Tauremb
 
     End Function
     '====================================================================================================================================
-    Public Function tauxassurance(ByRef preregimepat As Short, ByRef pretypeprofs, ByRef precc, ByRef preALD, ByRef preacc, ByRef predate, ByRef predatnai, ByRef pretrentej, ByRef prepresta, ByRef precoeffk, ByRef prebudget, ByRef preactexo, ByRef pretraitexo, ByRef tauxassurp, ByRef tauxprestap, ByRef tauxbasep, ByRef justassurp, ByRef justprestap, ByRef justbasep) As Short
+    Public Function tauxassurance(ByRef preregimepat As Short, ByRef pretypeprofs As Object, ByRef precc As Object, ByRef preALD As Object, ByRef preacc As Object, ByRef predate As Object, ByRef predatnai As Object, ByRef pretrentej As Object, ByRef prepresta As Object, ByRef precoeffk As Object, ByRef prebudget As Object, ByRef preactexo As Object, ByRef pretraitexo As Object, ByRef tauxassurp As Object, ByRef tauxprestap As Object, ByRef tauxbasep As Object, ByRef justassurp As Object, ByRef justprestap As Object, ByRef justbasep As Object) As Short
         '====================================================================================================================================
         Dim retcod As Short
 
@@ -264,7 +264,7 @@ Partial Module Tauremb
         End If
     End Function
 
-    Public Function tauxauxphar(ByRef codregim As Short, ByRef txpps, ByRef txpcc, ByRef txpacc, ByRef txpdater, ByRef txpdatnais, ByRef txppresta, ByRef txpbudget, ByRef txpactexo, ByRef txptraitexo, ByRef txptrentej, ByRef tauxassurx, ByRef tauxprestax, ByRef tauxtheorx, ByRef justassurx, ByRef justprestax, ByRef justtheorx) As Short
+    Public Function tauxauxphar(ByRef codregim As Short, ByRef txpps As Object, ByRef txpcc As Object, ByRef txpacc As Object, ByRef txpdater As Object, ByRef txpdatnais As Object, ByRef txppresta As Object, ByRef txpbudget As Object, ByRef txpactexo As Object, ByRef txptraitexo As Object, ByRef txptrentej As Object, ByRef tauxassurx As Object, ByRef tauxprestax As Object, ByRef tauxtheorx As Object, ByRef justassurx As Object, ByRef justprestax As Object, ByRef justtheorx As Object) As Short
         Dim retcod As Short
 
         ' All outputs are zeroed first, so every early exit returns zeros rather than the caller's

@@ -308,7 +308,7 @@ ERROR_PrepareForSQL:
     ''' clause is DBNull, so callers must end with that call. Example: "" + "a=1" gives " (a=1",
     ''' then OR "b=2" gives " (a=1 OR b=2", then DBNull gives " (a=1 OR b=2)".
     ''' </summary>
-    Public Function AddWhereClause(ByRef pWhereClause As String, ByRef pOperator, ByRef pWhereClauseToAdd) As String
+    Public Function AddWhereClause(ByRef pWhereClause As String, ByRef pOperator As Object, ByRef pWhereClauseToAdd As Object) As String
         ' Adds a where clause to an existing SQL
         Dim WhereClause As String
         Dim tmp As String

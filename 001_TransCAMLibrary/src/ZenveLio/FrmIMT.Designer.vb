@@ -1,5 +1,4 @@
 Imports TransCAM_Library
-Namespace Global.ZenveLio
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class FrmIMT
     Inherits System.Windows.Forms.Form
@@ -61,4 +60,3 @@ Partial Class FrmIMT
 
     Friend WithEvents tbInfos As TableLayoutPanel
 End Class
-End Namespace

@@ -3,7 +3,6 @@ Option Compare Text
 Imports TransCAM_Library
 Imports Teleservices
 
-Namespace Global.ZenveLio
 ''' <summary>
 ''' Formulaire informatif sur le professionnel et l'adresse de la facturation
 ''' ou de l'exécutant des actes
@@ -191,4 +190,3 @@ Public Class FrmIMT
 
     End Sub
 End Class
-End Namespace

@@ -2,7 +2,6 @@ Imports TransCAM_Library
 Imports System.IO
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Namespace Global.ZenveLio
 Public Module interface_entree_vitale
 
   Private ab As String
@@ -1701,4 +1700,3 @@ E0:
     End Function
 
 End Module
-End Namespace

@@ -3,7 +3,6 @@ Imports Fisigrille.FisUti
 Imports Microsoft.VisualBasic.Compatibility
 
 
-Namespace Global.ZenveLio
 Module mJoursFeries
     Public Sub genererJoursFeries()
         
@@ -112,4 +111,3 @@ Module mJoursFeries
         End If
     End Sub
 End Module
-End Namespace

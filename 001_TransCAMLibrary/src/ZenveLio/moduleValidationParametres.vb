@@ -1,8 +1,7 @@
 Imports TransCAM_Library
-Imports ZenveLio.structures_publiques_cartevitale
+Imports TransCAM_Library.structures_publiques_cartevitale
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Namespace Global.ZenveLio
 ''' <summary>
 ''' Checks the patient, contract and accident/ALD answers before an electronic care claim, with or
 ''' without a card. The results go into the shared Strfse and VITALE structures.
@@ -1131,4 +1130,3 @@ Module moduleValidationParametres
     End Function
 
 End Module
-End Namespace
