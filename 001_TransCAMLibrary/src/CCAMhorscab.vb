@@ -62,7 +62,7 @@ Friend Class CCAMhorscab
                     If InStr(1, UCase(Mid(ligne, 21, 50)), libellea) <> 0 Then
 
                         ' Codes already in the catalogue as of today are not listed.
-                        If CCAM_ActeExiste(Now, Mid(ligne, 8, 7)) = False Then
+                        If CCAMmod.CCAM_ActeExiste(Now, Mid(ligne, 8, 7)) = False Then
                             Good = True
                             idx = idx + 1
                             litem = ListView1.Items.Add("")

@@ -599,7 +599,7 @@ erreur1:
         If rs.EOF Then
             Return ""
         Else
-            Return VidesinNULL(rs.Fields("Libelle"))
+            Return videsinull(rs.Fields("Libelle"))
         End If
     End Function
 
@@ -609,7 +609,7 @@ erreur1:
         If rs.EOF Then
             Return ""
         Else
-            Return VidesinNULL(rs.Fields("CodeRegroupement"))
+            Return videsinull(rs.Fields("CodeRegroupement"))
         End If
     End Function
 
@@ -1323,17 +1323,17 @@ erreur1:
             Return False
         End If
         ip.IdPS = identtableprat
-        ip.NomPrenom = VidesinNULL(rs.Fields("nomps")) & " " & VidesinNULL(rs.Fields("prenomps"))
+        ip.NomPrenom = videsinull(rs.Fields("nomps")) & " " & videsinull(rs.Fields("prenomps"))
         ip.specialite = specialite
-        ip.codeconvention = VidesinNULL(rs.Fields("codconventionnel"))
+        ip.codeconvention = videsinull(rs.Fields("codconventionnel"))
         ip.IdentificationPS = Left(rs.Fields("noidentnat").Value, 8)
-        ip.CleIdentificationPS = VidesinNULL(rs.Fields("cleidentnat"))
+        ip.CleIdentificationPS = videsinull(rs.Fields("cleidentnat"))
         ip.CaisseExecutant = vbcartecps.CaisseExecutant
-        ip.OptionParDefaut = ZerosinNULL(rs.Fields("detailOptionRechCCAM"))
-        ip.CadreRecherche = ZerosinNULL(rs.Fields("detailCadreRechCCAM"))
-        ip.NombreMinimumLettres = ZerosinNULL(rs.Fields("detailMinLettresRechCCAM"))
-        ip.DefautActivite = VidesinNULL(rs.Fields("defautCodeActivite"))
-        ip.DefautPhase = VidesinNULL(rs.Fields("defautCodePhase"))
+        ip.OptionParDefaut = zerosinull(rs.Fields("detailOptionRechCCAM"))
+        ip.CadreRecherche = zerosinull(rs.Fields("detailCadreRechCCAM"))
+        ip.NombreMinimumLettres = zerosinull(rs.Fields("detailMinLettresRechCCAM"))
+        ip.DefautActivite = videsinull(rs.Fields("defautCodeActivite"))
+        ip.DefautPhase = videsinull(rs.Fields("defautCodePhase"))
         Return True
     End Function
 

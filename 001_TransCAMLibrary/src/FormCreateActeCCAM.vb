@@ -141,7 +141,7 @@ Partial Public Class FormCreateActeCCAM
             End If
 
             ' Codes found in the reference list are refused; they must be edited there.
-            If CCAM_ActeExiste(Now, cbCodeActe.Text) Then
+            If CCAMmod.CCAM_ActeExiste(Now, cbCodeActe.Text) Then
                 MsgBox("Cet acte existe dans le référentiel CCAM. Vous devez utiliser le référentiel pour le modifier." & vbCrLf & "(Menu 'Paramètres' / Choix de menu 'Référentiel CCAM' / Choix de l'acte à modifier / Bouton 'Détail de l'acte')", MsgBoxStyle.Exclamation, "TransCAM")
                 cbCodeActe.Text = ""
                 cbCodeActe.Focus()
@@ -200,7 +200,7 @@ Partial Public Class FormCreateActeCCAM
         ' while loading. The list therefore only ever shows custom codes.
         Dim RS As DAO.Recordset = bdd.OpenRecordset("select * from ActesCCAM order by CodeActeCCAM")
         While Not RS.EOF
-            If Not CCAM_ActeExiste(Now, RS.Fields("CodeActeCCAM").Value) Then
+            If Not CCAMmod.CCAM_ActeExiste(Now, RS.Fields("CodeActeCCAM").Value) Then
                 cbCodeActe.Items.Add(RS.Fields("CodeActeCCAM").Value)
             Else
                 RS.Delete()

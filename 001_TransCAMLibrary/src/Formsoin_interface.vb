@@ -124,4 +124,24 @@ Public Interface Formsoin_interface
     Sub apresModificationConventionContratComplementaire()
 
     Sub fermerApplication()
+
+    Sub gereAffichageMenuOct()
+    Sub gererFSETLA(ByVal identFse As Integer)
+    Sub retourIMT()
+    Function getSerialNumber() As String
+    Function jeSuisMedecinTraitant() As Boolean
+    Function fseValidePourTransmission(ByVal numFse As Integer) As Boolean
+    Sub miseAJourInformationsStockageFSE(ByRef sto_fse As Stockage.descsto)
+    Function getOptionsPraticienAg2035() As structures_publiques_librairie.optionsAg2035
+    Function getInfosPatientBaseTb(ByRef tbPatientLoc As DAO.Recordset) As structures_publiques_cartevitale.donnpatass
+    Function getInfosPatientCourant() As structures_publiques_cartevitale.infosGeneralesPatient
+    Sub lireVitale_callback()
+    Function getRecordsetPatientCourant() As DAO.Recordset
+    Function getMessageRecu(ByVal numMess As Integer) As structures_publiques_generales.messageRecuCommun
+    Sub printDMTCerfa(ByVal declaration As Structures_publiques_services.DeclarationMT)
+    Sub ajouteLogApplication(ByVal message As String)
+    Function getInfosPatientBaseIdent(ByVal identPatient As Integer) As structures_publiques_cartevitale.donnpatass
+    Sub afficherPopUp(ByVal message As String, Optional ByVal type As PopupErreurType = 3, Optional ByVal titre As String = "")
+    Function getImageSignaturePatient() As Bitmap
+    Sub setLibelleLigne(ByVal ligne As Integer, ByVal libelle As String)
 End Interface

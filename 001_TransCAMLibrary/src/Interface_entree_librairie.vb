@@ -114,9 +114,9 @@ horsdate:
         ' DumpAll takes precedence over DumpLast; both are read from fisisv32.ini. The dump
         ' runs before initnoufds.
         If GetPrivateProfileint("Options", "DumpAll", 0, "fisisv32.ini") <> 0 Then
-            DumpFacture(False, True)
+            NotesTLB.DumpFacture(False, True)
         ElseIf GetPrivateProfileint("Options", "DumpLast", 0, "fisisv32.ini") <> 0 Then
-            DumpFacture(False, False)
+            NotesTLB.DumpFacture(False, False)
         End If
         initnoufds()
     End Sub
@@ -600,8 +600,8 @@ erreur1:
                     Groupe.Buffer = tDateJour
                     Dim inforegroupement As New infosRegroupement
                     ' Item 0 of the bloc is the value and item 1 its label.
-                    inforegroupement.valeur = Groupe.Item(0)
-                    inforegroupement.libelle = Groupe.Item(1)
+                    inforegroupement.valeur = Groupe.Champ(0)
+                    inforegroupement.libelle = Groupe.Champ(1)
                     lignes.Add(inforegroupement)
                 End If
                 i = i + 1
@@ -913,7 +913,7 @@ fin_activerlogiciel:
         ' An executant with no identification skips every check and is accepted.
         If Trim(infosExecutant.numident & infosExecutant.cleident) <> "" Then
 
-            If controlecle(infosExecutant.numident & infosExecutant.cleident) < 0 Then
+            If donnps.controlecle(infosExecutant.numident & infosExecutant.cleident) < 0 Then
                 ' Failures show a message box and return -1; success returns 1, which
                 ' validerDetail tests for.
                 MsgBox("Identification exécutant ou clé invalide")
@@ -1454,7 +1454,7 @@ fin_activerlogiciel:
                         SfseBloc = New GroupeSV With {
                             .Buffer = rssfse.Fields("sfse_ssvbloc").Value
                         }
-                        If Mid(SfseBloc.Item(4), 4, 1) = "2" Then Return True
+                        If Mid(SfseBloc.Champ(4), 4, 1) = "2" Then Return True
                     End If
 
                     ' A '001410' bloc ends the scan of this DRE's blocs only; the search goes

@@ -664,7 +664,7 @@ erreur_chargement_fisisv32_dll:
             End If
         End If
 
-        chargerconstcommelirevitale()
+        vbcartevitale.chargerconstcommelirevitale()
 
         i1 = GetPrivateProfileString("general", "rescps", "CPS", chaine, 250, tcecini)
         If i1 = 0 Then
@@ -1458,6 +1458,7 @@ ERREUR_PROGRAMME:
     End Function
 
     Public Sub Lancement_FISImaj()
+        Dim i1 As Integer
         On Error Resume Next
         ' All arguments are written to FISImaj.ini before the updater starts. Errors are ignored,
         ' so a failed write or launch never stops startup.
@@ -1763,6 +1764,7 @@ ERREUR_PROGRAMME:
     End Sub
 
     Public Sub trtccammultiples()
+        Dim i1 As Integer
 
         ' The SRT library is terminated first and reinitialised only when a current situation
         ' exists (situec > 0), so callers must have one selected.

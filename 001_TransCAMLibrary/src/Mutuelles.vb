@@ -77,9 +77,9 @@ Module Mutuelles
             If modegestion = 2 Then
                 ' windcomp is set here for both management modes, each using its own reference
                 ' date.
-                windcomp = inddroitscomp140(beneficiairevitale, date_de_reference_AMC)
+                windcomp = vbcartevitale.inddroitscomp140(beneficiairevitale, date_de_reference_AMC)
             Else
-                windcomp = inddroitscomp140(beneficiairevitale, date_de_reference_AMO)
+                windcomp = vbcartevitale.inddroitscomp140(beneficiairevitale, date_de_reference_AMO)
             End If
 
             If windcomp > 0 Then
@@ -788,7 +788,7 @@ suite:
 
                 ' Rights "O" and "S" are both accepted for the complementary. Without compulsory
                 ' third-party payment, the complementary is refused.
-                If (voirdroitscomp(benec, date_de_reference_AMC, facfse.ident.en_AME, Date.MinValue) <> "O" And voirdroitscomp(benec, date_de_reference_AMC, facfse.ident.en_AME, Date.MinValue) <> "S") Or Not facfse.ident.tpAmo_b Then
+                If (vbcartevitale.voirdroitscomp(benec, date_de_reference_AMC, facfse.ident.en_AME, Date.MinValue) <> "O" And vbcartevitale.voirdroitscomp(benec, date_de_reference_AMC, facfse.ident.en_AME, Date.MinValue) <> "S") Or Not facfse.ident.tpAmo_b Then
                     ' anomalie d'exclusion : pas de droits à la complémentaire
                     facfse.ident.tpAmc_b = False : facfse.ident.tpcomp = "N"
                     voircompmutuelle140 = False : Exit Function
@@ -858,7 +858,7 @@ suite:
             ' The user is asked for a contract only when rights are missing or no convention was
             ' found (widentct 0). This is skipped for a coordinated ACS contract, CMU, an already
             ' forced mutuelle, or piecejustif "2".
-            If (voirdroitscomp(benec, wdat2, facfse.ident.en_AME, Date.MinValue) <> "O" Or widentct = 0) And Not (TPACS.estcontratcompACS(benec, facfse.ident.en_AME) <> "" And facfse.ident.tpcoordonne) _
+            If (vbcartevitale.voirdroitscomp(benec, wdat2, facfse.ident.en_AME, Date.MinValue) <> "O" Or widentct = 0) And Not (TPACS.estcontratcompACS(benec, facfse.ident.en_AME) <> "" And facfse.ident.tpcoordonne) _
                 And Not facfse.ident.topcmu And Not facfse.ident.mutuelleforcee And facfse.ident.cc.piecejustif <> "2" Then
 
                 ' A contract coming from the XML input takes precedence over the dialog. It is
@@ -961,7 +961,7 @@ suite:
                 recherche_OC = True
             End If
         Else
-            If contratCMU140(CType(benef, Int16), 0, modegestion, "", "", CDate(dateref), contrat) Then
+            If vbcartevitale.contratCMU140(CType(benef, Int16), 0, modegestion, "", "", CDate(dateref), contrat) Then
                 sqlstr = "select * from mutuelles4 where numcontrat='" & sqlchaine(contrat) & "' and presta is null"
                 rssoc = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
                 If rssoc.EOF And rssoc.BOF Then

@@ -1002,7 +1002,7 @@ err_ppositionbouton:
             Timer1.Enabled = False
             result = MsgBox("Voulez-vous commencer maintenant la télétransmission des feuilles de soins et la récupération des accusés de réception ?", MsgBoxStyle.DefaultButton2 + MsgBoxStyle.YesNo + MsgBoxStyle.Question, "TransCAM")
             If result = MsgBoxResult.Yes Then
-                RASconnexion(Timerconnexion)
+                Transmit.RASconnexion(Timerconnexion)
                 ' With logfenetre 1 the form is hidden during transmission. With 0 a waiting
                 ' message is shown. Any other value shows neither.
                 If GetPrivateProfileint("options", "logfenetre", 0, tcecini) = 1 Then

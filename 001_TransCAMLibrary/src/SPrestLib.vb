@@ -459,7 +459,7 @@ L0:
                 ' Codes missing from Prestations are tried as CCAM codes only when they are 7
                 ' characters long and gestionCCAM is set. Every CCAM outcome returns 1, so a
                 ' coefficient typed after a CCAM code is marked, and the price stays 0.
-                If CCAM_ActeExiste(Strfse.facfse.ident.datfse, pActe) Then
+                If CCAMmod.CCAM_ActeExiste(Strfse.facfse.ident.datfse, pActe) Then
                     If CC8(Strfse.facfse.ident.datfse, pActe) Then
                         pActeEquivR = ""
                         pComplementPrestR = " "
@@ -479,7 +479,7 @@ L0:
                         Return 1
                     End If
 
-                ElseIf CCAM_ActeExisteHorsReferentiel(pActe) Then
+                ElseIf CCAMmod.CCAM_ActeExisteHorsReferentiel(pActe) Then
                     pActeEquivR = ""
                     pComplementPrestR = " "
                     pQualifDepenseR = " "
@@ -620,7 +620,7 @@ L0:
         If Strfse.facfse.ident.date_fse_ok Then
             ' A CCAM match needs a valid claim date and skips the coefficient check made on the
             ' Prestations table.
-            If CCAM_ActeExiste(Strfse.facfse.ident.datfse, pActe) Then
+            If CCAMmod.CCAM_ActeExiste(Strfse.facfse.ident.datfse, pActe) Then
                 RechercheLettreCle = -1
                 Exit Function
             End If

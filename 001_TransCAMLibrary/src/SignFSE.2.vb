@@ -63,7 +63,7 @@ erreur:
         ' supprimerFSE sets transact by reference. The grid is reloaded only when the deletion
         ' succeeds.
         transact = False
-        If supprimerFSE(num, transact) Then
+        If mGestionFse.supprimerFSE(num, transact) Then
             If transact Then
                 LoadFS()
                 Call PositionnerBoutons(True)
@@ -101,7 +101,7 @@ erreur:
             interface_entree_generale_librairie.Log(lcListe_7)
         End If
 
-        If CPSCS_EstOK() Then
+        If TLAmod.CPSCS_EstOK() Then
             Dim arg_lcListe_26 As String = "options"
             Dim lcListe_27 As String = "debuglog"
             If GetPrivateProfileint(arg_lcListe_26, lcListe_27, 0, tcecini) = 1 Then
@@ -145,7 +145,7 @@ pas_de_facture:
     Private Sub bSigner_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles bSigner.Click
         Me.Cursor = Cursors.WaitCursor
         ' SignerFSEUnique is given the claim number of the first selected row.
-        If SignerFSEUnique(Val(ListeFS.Rows(ListeFS.SelectedRows(0).Index).Cells(0).Value), True) = True Then
+        If mGestionFse.SignerFSEUnique(Val(ListeFS.Rows(ListeFS.SelectedRows(0).Index).Cells(0).Value), True) = True Then
             bSelectChange = -1
         End If
         Me.Cursor = Cursors.Default
@@ -181,7 +181,7 @@ pas_de_facture:
         ' 1.
         If comboPrat.SelectedIndex > 0 Then
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-            If retour_de_visite(comboPrat.SelectedIndex - 1, Microsoft.VisualBasic.Compatibility.VB6.GetItemString(comboPrat, comboPrat.SelectedIndex), regimePatient, caissePatient, centrePatient) Then
+            If TLAmod.retour_de_visite(comboPrat.SelectedIndex - 1, Microsoft.VisualBasic.Compatibility.VB6.GetItemString(comboPrat, comboPrat.SelectedIndex), regimePatient, caissePatient, centrePatient) Then
                 bSelectChange = False
                 Call LoadFS()
                 ListeFS.ClearSelection()
@@ -210,7 +210,7 @@ pas_de_facture:
                 End If
 
             Next
-            chargerLesFacturesTLA(rsfse, getIdentPraticien(comboPrat.SelectedIndex - 1), LignesCochees)
+            TLAmod.chargerLesFacturesTLA(rsfse, getIdentPraticien(comboPrat.SelectedIndex - 1), LignesCochees)
             bSelectChange = True
         End If 'Sélection vide
     End Sub
@@ -222,7 +222,7 @@ pas_de_facture:
         bTLA5.Enabled = False
         bTLA7.Enabled = False
         If comboPrat.SelectedIndex > 0 Then
-            If decharger_beneficiaires(comboPrat.SelectedIndex - 1) Then
+            If TLAmod.decharger_beneficiaires(comboPrat.SelectedIndex - 1) Then
                 bSelectChange = False
                 Call LoadFS()
                 ListeFS.ClearSelection()
@@ -254,7 +254,7 @@ pas_de_facture:
                         End If
 
                     Next
-                    chargerDansSimulateurTLA(rsfse, LignesCochees)
+                    TLAmod.chargerDansSimulateurTLA(rsfse, LignesCochees)
                     bSelectChange = True
                 End If 'Sélection vide
 
@@ -269,7 +269,7 @@ pas_de_facture:
 
     Private Sub bTLA7_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles bTLA7.Click
         Dim TLAinfo As String
-        TLAinfo = TLA_AfficherInfo()
+        TLAinfo = TLAmod.TLA_AfficherInfo()
         ' An empty string means there is no information to show, and no dialog opens.
         If TLAinfo.Length > 0 Then
             Dim f = New frmInfo()
@@ -338,7 +338,7 @@ pas_de_facture:
             ' Sets a 600-second query timeout on the database for the batch queries that follow.
             bdd.QueryTimeout = 600
             lcerreur = "Envoyerfseselection : AVANT UPDATE TRANS EN COURS, apres set querytimeout"
-            miseAJourTransEnCours()
+            mGestionFse.miseAJourTransEnCours()
             lcerreur = "AVANT CODE PIN 2"
             Dim fc As New fcodepinFSE
             fc.ShowDialog()
@@ -415,7 +415,7 @@ pas_de_facture:
                     System.Windows.Forms.Application.DoEvents()
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
                 End If
-                RASconnexion(Timerconnexion)
+                Transmit.RASconnexion(Timerconnexion)
                 lcListe_39 = "options"
                 arg_lcListe_46 = "logfenetre"
                 ' The form is hidden during Transmission when the log window or the news page is
@@ -426,7 +426,7 @@ pas_de_facture:
                     Me.Hide()
 
                     r = -1
-                    Transmission(r)
+                    Transmit.Transmission(r)
                     Me.Show()
                 Else
 
@@ -439,7 +439,7 @@ pas_de_facture:
                     End If
                     Dim r As Short
                     r = -1
-                    Transmission(r)
+                    Transmit.Transmission(r)
                 End If
             Else
 

@@ -160,7 +160,7 @@ Partial Public Class SignFSE
             If comboPrat.SelectedIndex > 0 Then
                 ' Any other return value keeps the buttons as set above. bTLA6 is never changed
                 ' here.
-                Select Case TLA_FonctionsAutorisees(comboPrat.SelectedIndex - 1, False, False)
+                Select Case TLAmod.TLA_FonctionsAutorisees(comboPrat.SelectedIndex - 1, False, False)
                 Case 2 ' Rien
                 Case 0 'All
                     Me.bTLA3.Enabled = False

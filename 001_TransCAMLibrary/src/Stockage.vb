@@ -1,7 +1,7 @@
 Imports DAO
 Imports Microsoft.VisualBasic.Compatibility.VB6
 
-Module Stockage
+Public Module Stockage
     Structure descsto
         Dim datfse As Date
         Dim nopatient As Integer
@@ -48,6 +48,8 @@ Module Stockage
         Dim nb_charg_tla As Short
         <VBFixedString(3), System.Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.ByValArray, SizeConst:=3)> Public TRIBORDEREAU As String
         <VBFixedString(10), System.Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.ByValArray, SizeConst:=10)> Public NAISSBENEF As String
+        Dim idOrdonnancier As String
+        Dim numOrdonnancier As String
 
         'mise à jour du 12/07/2013 Ajout gestion des bénéficiaires non identifiés
     End Structure

@@ -724,6 +724,15 @@ Public Module Strfse
 		End Sub
 	End Structure
 	
+	''' <summary>
+	''' Index of a forced value in donneeforcee: 0 the justification code, 1 the amount paid, 2 the
+	''' base, 3 the unit price, 4 the AMO amount.
+	''' </summary>
+	Public Enum typedonneeForcee
+		IndicateurTarifaireCAM = 0
+		MontantCCAM = 4
+	End Enum
+	
 	Public Structure prestation_facturee
 		
 		Dim num_prestation As Integer
@@ -1031,6 +1040,18 @@ Public Module Strfse
 		Dim avecOct As Boolean
 		Dim codeCouvertureRenseigne As Boolean
 		Dim dateDeReferencePartComplementaire As typeDateReferenceComplementaire
+		Dim immatriculation_assure As String
+		Dim cle_immatriculation_assure As String
+		Dim date_naissance_beneficiaire As String
+		Dim rang_naissance_beneficiaire As String
+		Dim orgadest As String
+		Dim centreInfo As String
+		Dim montant_global As Double
+		Dim montant_RO_demande As Double
+		Dim montant_RC_demande As Double
+		Dim montant_part_assure As Double
+		Dim idOrdonnancier As String
+		Dim numOrdonnancier As String
 		
 		''' <summary>
 		''' standard is 0, so a new identfse starts with dateDeReferencePartComplementaire set to

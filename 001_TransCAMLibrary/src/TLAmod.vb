@@ -775,7 +775,7 @@ erreur:
         Cursor.Current = Cursors.WaitCursor
         ' Beneficiary parsing fills the global VITALE, so it is cleared before and after the run.
         enleve_vitale() : benec = 0
-        chargerconstcommedroitsvitaleunquarante()
+        vbcartevitale.chargerconstcommedroitsvitaleunquarante()
         Call Log("Démarrage de la procédure de retour visite TLA, PS =" + nofact + ", NoSérie=" + noserietla)
         TLA_DechargerDonneesBeneficiaires(nofact, bAvecSuppression)
 
@@ -834,7 +834,7 @@ erreur:
 
         Cursor.Current = Cursors.WaitCursor
         enleve_vitale() : benec = 0
-        chargerconstcommedroitsvitaleunquarante()
+        vbcartevitale.chargerconstcommedroitsvitaleunquarante()
         Call Log("Démarrage de la procédure de déchargement des bénéficiaires, PS =" + nofact + ", NoSérie=" + noserietla)
         TLA_DechargerDonneesBeneficiaires(nofact, bAvecSuppression)
 
@@ -898,7 +898,7 @@ erreur:
                 If retour_tla = 40 Then
                     chargerconstcommedroitsvitale()
                 Else
-                    chargerconstcommedroitsvitaleunquarante()
+                    vbcartevitale.chargerconstcommedroitsvitaleunquarante()
                 End If
             End If
 
@@ -1657,12 +1657,12 @@ errPdT:
                 ' savfse2035 and the optional settlement step run only after both the commit and
                 ' the erase succeed.
                 For i As Integer = 0 To fseTLA.Count - 1
-                    savfse2035(fseTLA(i).noStockage, 2, regime, caisse, centre)
+                    mag2035.savfse2035(fseTLA(i).noStockage, 2, regime, caisse, centre)
                 Next
 
                 If GetPrivateProfileint("general", "enregregfsetla", 0, tcecini) <> 0 Then
                     For i As Integer = 0 To fseTLA.Count - 1
-                        enregregfsetla(fseTLA(i).noStockage)    ' Affectation du REGLEMENT pour FSE-TLA
+                        mreglement.enregregfsetla(fseTLA(i).noStockage)    ' Affectation du REGLEMENT pour FSE-TLA
                     Next
                 End If
             End If

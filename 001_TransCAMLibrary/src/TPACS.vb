@@ -27,7 +27,7 @@ Module TPACS
 
     Public Function estcontratcompACS(ByVal indbenef As Short, ByVal en_AME As Boolean) As String
         Dim code_service_AMO As String = VITALE.benef(indbenef).Fields(VITALE_SERVICE_AMO)
-        Dim no_contrat_complementaire As String = nocontratcomp(indbenef, date_de_reference_AMO, en_AME)
+        Dim no_contrat_complementaire As String = vbcartevitale.nocontratcomp(indbenef, date_de_reference_AMO, en_AME)
         estcontratcompACS = estcontratcompACS_general(code_service_AMO, no_contrat_complementaire)
     End Function
 
@@ -57,7 +57,7 @@ Module TPACS
         Else
             ' The complementary contract number is read only when the service code names no ACS
             ' level.
-            Dim no_contrat As String = nocontratcomp(indbenef, date_de_reference_AMO, en_AME)
+            Dim no_contrat As String = vbcartevitale.nocontratcomp(indbenef, date_de_reference_AMO, en_AME)
             If no_contrat = NO_CONTRAT_ACS_A Then
                 facfse.ident.ACS = True
                 facfse.ident.ACScontratTPI = "A"

@@ -236,7 +236,7 @@ traite_erreur:
             'si ce n'est pas un jour férié, ni un week end
             jourSemaine = VB6.Format(cd, "w")
             ' The combined value is 0 only when the day is neither a holiday nor a weekend day.
-            If (isferie(cd) Or (jourSemaine = 1) Or (jourSemaine = 7)) = 0 Then
+            If (ssvfse.isferie(cd) Or (jourSemaine = 1) Or (jourSemaine = 7)) = 0 Then
                 jo = jo + 1
             End If
         Loop

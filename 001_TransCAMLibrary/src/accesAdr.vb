@@ -290,7 +290,7 @@ Public Module accesAdr
         ADR_rufcomp = Nothing
 
         'chargerconst réinitialise les infos CV de structures_publiques_cartevitale et vbCartevitale
-        chargerconstcommedroitsvitaleunquarante()
+        vbcartevitale.chargerconstcommedroitsvitaleunquarante()
 
 
         ' New String(18) allocates indexes 0 to 18, while FieldsCount says 18. Only indexes 0 to

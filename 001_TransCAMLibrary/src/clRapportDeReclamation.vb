@@ -1081,11 +1081,11 @@ Public Class clRapportDeReclamation
         While Not rs.EOF
 
             groupe.Buffer = rs.Fields("SFSE_SSVBLOC").value
-            If (groupe.TypeDeGroupe = 1321) AndAlso (groupe.Item(7) = "RO") Then
+            If (groupe.TypeDeGroupe = 1321) AndAlso (groupe.Champ(7) = "RO") Then
                 Return True
             End If
 
-            If (groupe.TypeDeGroupe = 1410) AndAlso (groupe.Item(0) = 3 Or groupe.Item(0) = 4) Then
+            If (groupe.TypeDeGroupe = 1410) AndAlso (groupe.Champ(0) = 3 Or groupe.Champ(0) = 4) Then
                 Return True
             End If
 

@@ -1328,7 +1328,7 @@ Module donfds
                 End If
                 'FIN Correction 628967
 
-                If Not CCAM_RecupRemboursementExceptionnel(facfse.prest(ijc1).presta_Renamed, facfse.prest(ijc1).activiteCCAM, facfse.prest(ijc1).phasetraitementCCAM, facfse.ident.datfse, p_TarifActeCCAM) Then
+                If Not CCAMmod.CCAM_RecupRemboursementExceptionnel(facfse.prest(ijc1).presta_Renamed, facfse.prest(ijc1).activiteCCAM, facfse.prest(ijc1).phasetraitementCCAM, facfse.ident.datfse, p_TarifActeCCAM) Then
                     facfse.prest(ijc1).remboursementexceptionnelCCAM = " "
                 Else
                     facfse.prest(ijc1).remboursementexceptionnelCCAM = "O"
@@ -1336,7 +1336,7 @@ Module donfds
 
                 ' The charge supplement is flagged only when a supplement amount exists and
                 ' lieuexec is 0.
-                If CCAM_RecupSupplementCharge(facfse.prest(ijc1).presta_Renamed, facfse.prest(ijc1).activiteCCAM, facfse.prest(ijc1).phasetraitementCCAM, facfse.ident.datfse) > 0 And saisiefse(indligj).lieuexec = 0 Then
+                If CCAMmod.CCAM_RecupSupplementCharge(facfse.prest(ijc1).presta_Renamed, facfse.prest(ijc1).activiteCCAM, facfse.prest(ijc1).phasetraitementCCAM, facfse.ident.datfse) > 0 And saisiefse(indligj).lieuexec = 0 Then
                     facfse.prest(ijc1).supplementchargeCCAM = "C"
                 Else
                     facfse.prest(ijc1).supplementchargeCCAM = ""

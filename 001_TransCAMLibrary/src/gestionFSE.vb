@@ -313,7 +313,7 @@ Public Class gestionFSE
 			' Resizes seliris to RowCount + 1 flags, indices 0 to RowCount, keeping the values
 			' just set. With 3 rows the array holds indices 0 to 3.
 			ReDim Preserve seliris(Listefs.RowCount)
-			imprimerbordereauiris(Listefs, PrintDialogfisigrille, Nothing, 60, 60, "Arial", 10, seliris)
+			mimpgrid.imprimerbordereauiris(Listefs, PrintDialogfisigrille, Nothing, 60, 60, "Arial", 10, seliris)
 			System.Windows.Forms.Cursor.Current = declare32.vbnormal
 		End If
 	End Sub
@@ -324,13 +324,13 @@ Public Class gestionFSE
 		' relies on an earlier FindFirst, such as the one a cell click does, having moved rsfse to
 		' the selected row.
 		If (GetPrivateProfileint("general", "enregregfsetla", 0, tcecini) <> 0) Then
-			enregregfsetla(rsfse("SDES_CODE").Value)
+			mreglement.enregregfsetla(rsfse("SDES_CODE").Value)
 		Else
 			If MsgBox("Voulez-vous exporter la facture " & Listefs.Rows(Listefs.SelectedRows(0).Index()).Cells(0).Value & " vers Ag2035 ?", MsgBoxStyle.YesNo Or MsgBoxStyle.DefaultButton2) = MsgBoxResult.Yes Then
 				' Positions rsfse on the selected claim before its patient fields are read.
 				rsfse.FindFirst("SDES_CODE = " & Format(Val(Listefs.Rows(Listefs.SelectedRows(0).Index()).Cells(0).Value), "0"))
 				Dim patInfo As tPatientInfos = interface_librairie.recupereInfosPatientImpression(rsfse("SDES_NOPATIENT").Value, rsfse("sdes_nompatient").Value, rsfse("sdes_prenompatient").Value)
-				If savfse2035(rsfse("SDES_CODE").Value, 2, patInfo.regime, patInfo.caisse, patInfo.centre) <> True Then
+				If mag2035.savfse2035(rsfse("SDES_CODE").Value, 2, patInfo.regime, patInfo.caisse, patInfo.centre) <> True Then
 					MsgBox("Erreur : la facture n'a pas été exportée")
 				Else
 					MsgBox("Exportation réussie")
@@ -360,7 +360,7 @@ Public Class gestionFSE
 						' Ticked rows go to the same stream in grid order. On the first failure
 						' the file is closed with the rows already written, and the loop stops
 						' without the final count.
-						If exportFSE_CSV(rsfse("SDES_CODE").Value, pFile) <> True Then
+						If mGestionFse.exportFSE_CSV(rsfse("SDES_CODE").Value, pFile) <> True Then
 							Me.Cursor = System.Windows.Forms.Cursors.Default
 							MsgBox("Erreur : la facture " & rsfse("SDES_CODE").Value & " n'a pas été exportée ABANDON")
 							pFile.Close()
@@ -399,7 +399,7 @@ Public Class gestionFSE
 						rsfse.FindFirst("SDES_CODE = " & Format(Val(Listefs.Rows(i).Cells(0).Value), "0"))
 						Dim patInfo As tPatientInfos = interface_librairie.recupereInfosPatientImpression(rsfse("SDES_NOPATIENT").Value, rsfse("sdes_nompatient").Value, rsfse("sdes_prenompatient").Value)
 						' A failure stops the loop; sheets already exported stay exported.
-						If savfse2035(rsfse.Fields("SDES_CODE").Value, 2, patInfo.regime, patInfo.caisse, patInfo.centre) <> True Then
+						If mag2035.savfse2035(rsfse.Fields("SDES_CODE").Value, 2, patInfo.regime, patInfo.caisse, patInfo.centre) <> True Then
 							Me.Cursor = System.Windows.Forms.Cursors.Default
 							MsgBox("Erreur : la facture " & rsfse.Fields("SDES_CODE").Value & " n'a pas été exportée ABANDON")
 							Exit Sub

@@ -65,8 +65,8 @@ Public Module interface_entree_CCAM
                     If (res > 0) Then
                         Groupe.Buffer = chaine_buffer
                         Dim info As New infosAssociation
-                        info.code = Groupe.Champs(0)
-                        info.libelle = Groupe.Champs(1)
+                        info.code = Groupe.Champ(0)
+                        info.libelle = Groupe.Champ(1)
                         liste.Add(info)
                     End If
                     NoGroupe += 1
@@ -499,15 +499,15 @@ Public Module interface_entree_CCAM
                             info.datemodif = datemodif
                             liste.Add(info)
                         End If
-                        codeRegroupement = Groupe.Champs(0)
-                        libelle = Groupe.Champs(1)
+                        codeRegroupement = Groupe.Champ(0)
+                        libelle = Groupe.Champ(1)
                         modif = False
                         datemodif = ""
                     Case SSVTypTB_Modifications
                         modif = True
                         ' Turns the yyyymmdd value of the first field into dd/mm/yyyy by taking
                         ' characters 7-8, 5-6 and 1-4.
-                        datemodif = Mid(Groupe.Champs(0), 7, 2) & "/" & Mid(Groupe.Champs(0), 5, 2) & "/" & Left(Groupe.Champs(0), 4)
+                        datemodif = Mid(Groupe.Champ(0), 7, 2) & "/" & Mid(Groupe.Champ(0), 5, 2) & "/" & Left(Groupe.Champ(0), 4)
                 End Select
             End If
             NoGroupe += 1
@@ -560,8 +560,8 @@ Public Module interface_entree_CCAM
                     If (res > 0) Then
                         Groupe.Buffer = chaine_buffer
                         Dim info As New infosAssociation
-                        info.code = Groupe.Champs(0)
-                        info.libelle = Groupe.Champs(1)
+                        info.code = Groupe.Champ(0)
+                        info.libelle = Groupe.Champ(1)
                         liste.Add(info)
                     End If
                     NoGroupe += 1
@@ -590,8 +590,8 @@ Public Module interface_entree_CCAM
         With Groupe
             .TypeDeGroupe = SSVTypTB_CodeRegroupementActeCCAM
             .NombreDeChamps = 2
-            .Champs(0) = codeRegroupement
-            .Champs(1) = libelle
+            .Champ(0) = codeRegroupement
+            .Champ(1) = libelle
         End With
 
         ' Préparation de la zone d'entree SSV avec les champ de contexte
@@ -1027,7 +1027,7 @@ Public Module interface_entree_CCAM
                 Groupe.Buffer = ReponseSSV
                 Dim liste As List(Of String) = New List(Of String)
                 For i As Integer = 1 To Groupe.NombreDeChamps - 1
-                    liste.Add(Groupe.Champs(i))
+                    liste.Add(Groupe.Champ(i))
                 Next
                 Return liste
             End If

@@ -687,7 +687,7 @@ Public Module Interface_entree_cps
                     Else
                         cheminAg2035 = options.cheminRecettes
                     End If
-                    majlienag2035(options.cheminLienBanques, "TRANSCAM", cheminAg2035)
+                    mag2035.majlienag2035(options.cheminLienBanques, "TRANSCAM", cheminAg2035)
                 End If
                 rs.Update()
             End If
@@ -1448,31 +1448,31 @@ Public Module Interface_entree_cps
 
         'critères : état, ARL positif ou négatif, praticien, numéro de lot
         If etatsASelectionner.Contains(structures_publiques_fse.EtatLot.ETATLOT_AENVOYER) Then
-            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & eEtatLot.ETATLOT_AENVOYER & ")")
+            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & structures_publiques_fse.EtatLot.ETATLOT_AENVOYER & ")")
         End If
         If etatsASelectionner.Contains(structures_publiques_fse.EtatLot.ETATLOT_DIFFERE) Then
-            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & eEtatLot.ETATLOT_DIFFERE & ")")
+            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & structures_publiques_fse.EtatLot.ETATLOT_DIFFERE & ")")
         End If
         If etatsASelectionner.Contains(structures_publiques_fse.EtatLot.ETATLOT_ENVOYE) Then
-            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & eEtatLot.ETATLOT_ENVOYE & ")")
+            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & structures_publiques_fse.EtatLot.ETATLOT_ENVOYE & ")")
         End If
         If etatsASelectionner.Contains(structures_publiques_fse.EtatLot.ETATLOT_ENVOIEC) Then
-            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & eEtatLot.ETATLOT_ENVOIEC & ")")
+            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & structures_publiques_fse.EtatLot.ETATLOT_ENVOIEC & ")")
         End If
         If etatsASelectionner.Contains(structures_publiques_fse.EtatLot.ETATLOT_TRAITEMANUELLEMENT) Then
-            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & eEtatLot.ETATLOT_TRAITEMANUELLEMENT & ")")
+            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & structures_publiques_fse.EtatLot.ETATLOT_TRAITEMANUELLEMENT & ")")
         End If
         If etatsASelectionner.Contains(structures_publiques_fse.EtatLot.ETATLOT_ATRAITERMANUELLEMENT) Then
             ' Lots to handle manually are listed only while not accepted.
-            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & eEtatLot.ETATLOT_ATRAITERMANUELLEMENT & " AND ENVOI_LOT.ENV_ACCEPTE = False)")
+            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & structures_publiques_fse.EtatLot.ETATLOT_ATRAITERMANUELLEMENT & " AND ENVOI_LOT.ENV_ACCEPTE = False)")
         End If
 
         ' Processed lots are split by ENV_ACCEPTE into positive and negative ARL.
         If arlPositif Then
-            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & eEtatLot.ETATLOT_TRAITE & " AND ENVOI_LOT.ENV_ACCEPTE = True)")
+            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & structures_publiques_fse.EtatLot.ETATLOT_TRAITE & " AND ENVOI_LOT.ENV_ACCEPTE = True)")
         End If
         If arlNegatif Then
-            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & eEtatLot.ETATLOT_TRAITE & " AND ENVOI_LOT.ENV_ACCEPTE = False)")
+            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & structures_publiques_fse.EtatLot.ETATLOT_TRAITE & " AND ENVOI_LOT.ENV_ACCEPTE = False)")
         End If
         requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, DBNull.Value, DBNull.Value)
 

@@ -36,8 +36,8 @@ Public Module interface_entree_tarifs
                 ' When the stored amount equals the default CCAM amount for the service date, a
                 ' row with the previous amount is added back after the edit, with acteperso set
                 ' and frequence reset to 0.
-                If CCAM_ActeExiste(Today, sRec.Fields("code_acte").Value) Then
-                    If (CCAM_RecupMontant(sRec.Fields("code_acte").Value, _
+                If CCAMmod.CCAM_ActeExiste(Today, sRec.Fields("code_acte").Value) Then
+                    If (CCAMmod.CCAM_RecupMontant(sRec.Fields("code_acte").Value, _
                                           Defaut_Activite, _
                                           Defaut_Phase, _
                                           datePrestation, _
@@ -60,8 +60,8 @@ Public Module interface_entree_tarifs
                     sRec.Fields("code_acte").Value = act
                     sRec.Fields("activite").Value = Defaut_Activite
                     sRec.Fields("phase").Value = Defaut_Phase
-                    sRec.Fields("libelle").Value = CCAM_RecupLibelle(False, act)
-                    sRec.Fields("libelle_long").Value = CCAM_RecupLibelle(True, act)
+                    sRec.Fields("libelle").Value = CCAMmod.CCAM_RecupLibelle(False, act)
+                    sRec.Fields("libelle_long").Value = CCAMmod.CCAM_RecupLibelle(True, act)
                     ' montant is the value the edit just overwrote, since the row was selected on
                     ' it.
                     sRec.Fields("montant").Value = montant

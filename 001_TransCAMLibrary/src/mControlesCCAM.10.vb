@@ -99,7 +99,7 @@ Partial Module mControlesCCAM
             ' For Fields(13) "27", an LPP prestation other than "PA" needs exactly 7 digits in the
             ' detail field.
             If situcps(situec).Fields(13) = "27" Then
-                If typenomenclature(facfse.prest(facfse.wprest(ia).wnoprestfac).presta) = "LPP" And facfse.prest(facfse.wprest(ia).wnoprestfac).presta <> "PA" Then
+                If typenomenclature(facfse.prest(facfse.wprest(ia).wnoprestfac).presta_Renamed) = "LPP" And facfse.prest(facfse.wprest(ia).wnoprestfac).presta_Renamed <> "PA" Then
                     zonectlok = Trim(facfse.wprest(ia).wdetaildent)
                     If Len(zonectlok) <> 7 Or Not IsNumeric(zonectlok) Then
                         MsgBox("Code LPP invalide")
@@ -161,13 +161,13 @@ Partial Module mControlesCCAM
                 End If
             End If
 
-            If facfse.prest(facfse.wprest(ia).wnoprestfac).presta <> "" Then
+            If facfse.prest(facfse.wprest(ia).wnoprestfac).presta_Renamed <> "" Then
                 ' etablissement is reused for the two-digit form of Fields(13), for example "1"
                 ' becomes "01".
                 etablissement = VB6.Format(situcps(situec).Fields(13), "00")
                 ' A False result from CC6 means this code must be billed in CCAM, and the whole
                 ' check stops.
-                If Not CC6(date_prestation, etablissement, facfse.prest(facfse.wprest(ia).wnoprestfac).presta) Then MsgBox("Le code prestation '" & facfse.prest(facfse.wprest(ia).wnoprestfac).presta & "' doit obligatoirement être codé en CCAM", MsgBoxStyle.Information) : controle_detailNGAP = -1 : Exit Function
+                If Not CC6(date_prestation, etablissement, facfse.prest(facfse.wprest(ia).wnoprestfac).presta_Renamed) Then MsgBox("Le code prestation '" & facfse.prest(facfse.wprest(ia).wnoprestfac).presta_Renamed & "' doit obligatoirement être codé en CCAM", MsgBoxStyle.Information) : controle_detailNGAP = -1 : Exit Function
             End If
         Next
 
@@ -207,138 +207,138 @@ Partial Module mControlesCCAM
         ' Texte(0) marks that the table is set up, so the rules, texts and flags below are written
         ' once per work line. Force is outside this block and survives a later call unless
         ' faireToutReforcer is set.
-        If facfse.wprestCCAM(ligneWork).tControles(0).Texte = "" Then
+        If facfse.wprestCCAM(ligneWork).tControles_Renamed(0).Texte = "" Then
 
             'Le réglement associé à l'erreur
-            facfse.wprestCCAM(ligneWork).tControles(0).Regle = "CC8"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(0).Regle = "CC8"
             ' Indices 0 and 1 share rule CC8, and 29 and 39 share CC7. Indices 10, 11, 23 and 28
             ' get no rule or text, so only the default loops below set them.
-            facfse.wprestCCAM(ligneWork).tControles(1).Regle = "CC8"
-            facfse.wprestCCAM(ligneWork).tControles(2).Regle = "RC1"
-            facfse.wprestCCAM(ligneWork).tControles(3).Regle = "RC2"
-            facfse.wprestCCAM(ligneWork).tControles(4).Regle = "CC9"
-            facfse.wprestCCAM(ligneWork).tControles(5).Regle = "CC9B"
-            facfse.wprestCCAM(ligneWork).tControles(7).Regle = "TC2"
-            facfse.wprestCCAM(ligneWork).tControles(8).Regle = "TC3"
-            facfse.wprestCCAM(ligneWork).tControles(6).Regle = "CC1"
-            facfse.wprestCCAM(ligneWork).tControles(9).Regle = "TC1"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(1).Regle = "CC8"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(2).Regle = "RC1"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(3).Regle = "RC2"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(4).Regle = "CC9"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(5).Regle = "CC9B"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(7).Regle = "TC2"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(8).Regle = "TC3"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(6).Regle = "CC1"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(9).Regle = "TC1"
 
-            facfse.wprestCCAM(ligneWork).tControles(12).Regle = "RC3"
-            facfse.wprestCCAM(ligneWork).tControles(13).Regle = "RC4"
-            facfse.wprestCCAM(ligneWork).tControles(14).Regle = "RC5"
-            facfse.wprestCCAM(ligneWork).tControles(15).Regle = "RC6"
-            facfse.wprestCCAM(ligneWork).tControles(16).Regle = "RC7"
-            facfse.wprestCCAM(ligneWork).tControles(17).Regle = "RC8"
-            facfse.wprestCCAM(ligneWork).tControles(18).Regle = "RC9"
-            facfse.wprestCCAM(ligneWork).tControles(19).Regle = "RC11"
-            facfse.wprestCCAM(ligneWork).tControles(20).Regle = "RC12"
-            facfse.wprestCCAM(ligneWork).tControles(21).Regle = "RC13"
-            facfse.wprestCCAM(ligneWork).tControles(22).Regle = "RC14"
-            facfse.wprestCCAM(ligneWork).tControles(36).Regle = "RC15"
-            facfse.wprestCCAM(ligneWork).tControles(37).Regle = "RC17"
-            facfse.wprestCCAM(ligneWork).tControles(24).Regle = "RC16"
-            facfse.wprestCCAM(ligneWork).tControles(25).Regle = "RC18"
-            facfse.wprestCCAM(ligneWork).tControles(26).Regle = "CC3"
-            facfse.wprestCCAM(ligneWork).tControles(27).Regle = "CC5"
-            facfse.wprestCCAM(ligneWork).tControles(29).Regle = "CC7"
-            facfse.wprestCCAM(ligneWork).tControles(30).Regle = "CC11"
-            facfse.wprestCCAM(ligneWork).tControles(31).Regle = "CC12"
-            facfse.wprestCCAM(ligneWork).tControles(32).Regle = "CC13"
-            facfse.wprestCCAM(ligneWork).tControles(33).Regle = "CC14"
-            facfse.wprestCCAM(ligneWork).tControles(34).Regle = "CC15"
-            facfse.wprestCCAM(ligneWork).tControles(35).Regle = "CC16"
-            facfse.wprestCCAM(ligneWork).tControles(38).Regle = "X1"
-            facfse.wprestCCAM(ligneWork).tControles(39).Regle = "CC7"
-            facfse.wprestCCAM(ligneWork).tControles(40).Regle = "CX3"
-            facfse.wprestCCAM(ligneWork).tControles(41).Regle = "CX4"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(12).Regle = "RC3"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(13).Regle = "RC4"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(14).Regle = "RC5"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(15).Regle = "RC6"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(16).Regle = "RC7"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(17).Regle = "RC8"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(18).Regle = "RC9"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(19).Regle = "RC11"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(20).Regle = "RC12"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(21).Regle = "RC13"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(22).Regle = "RC14"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(36).Regle = "RC15"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(37).Regle = "RC17"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(24).Regle = "RC16"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(25).Regle = "RC18"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(26).Regle = "CC3"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(27).Regle = "CC5"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(29).Regle = "CC7"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(30).Regle = "CC11"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(31).Regle = "CC12"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(32).Regle = "CC13"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(33).Regle = "CC14"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(34).Regle = "CC15"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(35).Regle = "CC16"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(38).Regle = "X1"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(39).Regle = "CC7"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(40).Regle = "CX3"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(41).Regle = "CX4"
 
             'Les libellés
-            facfse.wprestCCAM(ligneWork).tControles(0).Texte = "Cet acte n'existe pas dans le référentiel : "
-            facfse.wprestCCAM(ligneWork).tControles(1).Texte = "Acte non valide à la date des soins : "
-            facfse.wprestCCAM(ligneWork).tControles(2).Texte = "Code activité spécifié incompatible avec l'acte : "
-            facfse.wprestCCAM(ligneWork).tControles(3).Texte = "Acte incompatible avec la phase de traitement spécifiée : "
-            facfse.wprestCCAM(ligneWork).tControles(12).Texte = "Acte incompatible avec le code modificateur"
-            facfse.wprestCCAM(ligneWork).tControles(13).Texte = "Code modificateur incompatible avec l'age du bénéficiaire : "
-            facfse.wprestCCAM(ligneWork).tControles(14).Texte = "Acte incompatible avec la spécialité de l'exécutant : "
-            facfse.wprestCCAM(ligneWork).tControles(15).Texte = "Frais de déplacement incompatibles avec l'acte CCAM : "
-            facfse.wprestCCAM(ligneWork).tControles(16).Texte = "Acte nécessitant une entente préalable : "
-            facfse.wprestCCAM(ligneWork).tControles(17).Texte = "Compatibilité CCAM / Nature d'assurance"
-            facfse.wprestCCAM(ligneWork).tControles(18).Texte = "Incompatibilité entre un acte et l'agrément radio de l'éxécutant : "
-            facfse.wprestCCAM(ligneWork).tControles(19).Texte = "Date d'exécution incompatible avec le modificateur Férie : "
-            facfse.wprestCCAM(ligneWork).tControles(20).Texte = "Controle de compatibilité entre deux modificateurs"
-            facfse.wprestCCAM(ligneWork).tControles(21).Texte = "Acte incompatible avec l'age du bénéficiaire : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(0).Texte = "Cet acte n'existe pas dans le référentiel : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(1).Texte = "Acte non valide à la date des soins : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(2).Texte = "Code activité spécifié incompatible avec l'acte : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(3).Texte = "Acte incompatible avec la phase de traitement spécifiée : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(12).Texte = "Acte incompatible avec le code modificateur"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(13).Texte = "Code modificateur incompatible avec l'age du bénéficiaire : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(14).Texte = "Acte incompatible avec la spécialité de l'exécutant : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(15).Texte = "Frais de déplacement incompatibles avec l'acte CCAM : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(16).Texte = "Acte nécessitant une entente préalable : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(17).Texte = "Compatibilité CCAM / Nature d'assurance"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(18).Texte = "Incompatibilité entre un acte et l'agrément radio de l'éxécutant : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(19).Texte = "Date d'exécution incompatible avec le modificateur Férie : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(20).Texte = "Controle de compatibilité entre deux modificateurs"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(21).Texte = "Acte incompatible avec l'age du bénéficiaire : "
             ' For 22, 36, 37, 24 and 6 the text is a placeholder, and the message has to come
             ' through pMessage when the override is stored.
-            facfse.wprestCCAM(ligneWork).tControles(22).Texte = "Les libellés sont renvoyés par la fonction"
-            facfse.wprestCCAM(ligneWork).tControles(36).Texte = "Les libellés sont renvoyés par la fonction"
-            facfse.wprestCCAM(ligneWork).tControles(37).Texte = "Les libellés sont renvoyés par la fonction"
-            facfse.wprestCCAM(ligneWork).tControles(24).Texte = "Les libellés sont renvoyés par la fonction"
-            facfse.wprestCCAM(ligneWork).tControles(25).Texte = "Ce code modificateur ne peut pas être indiqué plus d'une fois sur l'ensemble de la facture : "
-            facfse.wprestCCAM(ligneWork).tControles(6).Texte = "Les libellés sont renvoyés par la fonction"
-            facfse.wprestCCAM(ligneWork).tControles(26).Texte = "Acte complémentaire ne pouvant être facturé seul : "
-            facfse.wprestCCAM(ligneWork).tControles(27).Texte = ""
-            facfse.wprestCCAM(ligneWork).tControles(29).Texte = "Code regroupement incorrect pour l'acte : "
-            facfse.wprestCCAM(ligneWork).tControles(4).Texte = "Modificateur inconnu : "
-            facfse.wprestCCAM(ligneWork).tControles(30).Texte = "Demande de remboursement exceptiionnel"
-            facfse.wprestCCAM(ligneWork).tControles(31).Texte = ""
-            facfse.wprestCCAM(ligneWork).tControles(32).Texte = "Renseignement des modificateurs pour les AMC impossible"
-            facfse.wprestCCAM(ligneWork).tControles(33).Texte = "Acte avec supplément de charge en cabinet. Vous devez indiquer C dans la colonne SC"
-            facfse.wprestCCAM(ligneWork).tControles(34).Texte = ""
-            facfse.wprestCCAM(ligneWork).tControles(35).Texte = "La date de naissance du bénéficiaire est postérieure à la date des soins"
-            facfse.wprestCCAM(ligneWork).tControles(5).Texte = "Modificateur inconnu : "
-            facfse.wprestCCAM(ligneWork).tControles(9).Texte = "Justificatif d'exonération saisi différent du justificatif d'exonération calculé : "
-            facfse.wprestCCAM(ligneWork).tControles(7).Texte = "Justificatif d'exonération saisi différent du justificatif d'exonération calculé : "
-            facfse.wprestCCAM(ligneWork).tControles(8).Texte = "Justificatif d'exonération saisi différent du justificatif d'exonération calculé : "
-            facfse.wprestCCAM(ligneWork).tControles(38).Texte = "Saisie des numéros de dents traitées invalide"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(22).Texte = "Les libellés sont renvoyés par la fonction"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(36).Texte = "Les libellés sont renvoyés par la fonction"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(37).Texte = "Les libellés sont renvoyés par la fonction"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(24).Texte = "Les libellés sont renvoyés par la fonction"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(25).Texte = "Ce code modificateur ne peut pas être indiqué plus d'une fois sur l'ensemble de la facture : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(6).Texte = "Les libellés sont renvoyés par la fonction"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(26).Texte = "Acte complémentaire ne pouvant être facturé seul : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(27).Texte = ""
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(29).Texte = "Code regroupement incorrect pour l'acte : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(4).Texte = "Modificateur inconnu : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(30).Texte = "Demande de remboursement exceptiionnel"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(31).Texte = ""
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(32).Texte = "Renseignement des modificateurs pour les AMC impossible"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(33).Texte = "Acte avec supplément de charge en cabinet. Vous devez indiquer C dans la colonne SC"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(34).Texte = ""
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(35).Texte = "La date de naissance du bénéficiaire est postérieure à la date des soins"
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(5).Texte = "Modificateur inconnu : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(9).Texte = "Justificatif d'exonération saisi différent du justificatif d'exonération calculé : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(7).Texte = "Justificatif d'exonération saisi différent du justificatif d'exonération calculé : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(8).Texte = "Justificatif d'exonération saisi différent du justificatif d'exonération calculé : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(38).Texte = "Saisie des numéros de dents traitées invalide"
 
-            facfse.wprestCCAM(ligneWork).tControles(39).Texte = "Code regroupement obligatoire pour la prestation : "
-            facfse.wprestCCAM(ligneWork).tControles(40).Texte = "Code justificatif d'exonération obligatoire pour la prestation : "
-            facfse.wprestCCAM(ligneWork).tControles(41).Texte = "Date d'entente préalable ou date de demande d'entente préalable invalide pour la prestation : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(39).Texte = "Code regroupement obligatoire pour la prestation : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(40).Texte = "Code justificatif d'exonération obligatoire pour la prestation : "
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(41).Texte = "Date d'entente préalable ou date de demande d'entente préalable invalide pour la prestation : "
 
             'A partir d'ici ce sont les valeurs par défaut
             'Les controles sont par défaut non forcables
             For i = 0 To 41
-                facfse.wprestCCAM(ligneWork).tControles(i).Forcable = False
+                facfse.wprestCCAM(ligneWork).tControles_Renamed(i).Forcable = False
             Next
 
             '... On antériorise le réglement avec "NiveauActe"
             For i = 0 To 41
-                facfse.wprestCCAM(ligneWork).tControles(i).NiveauActe = True
+                facfse.wprestCCAM(ligneWork).tControles_Renamed(i).NiveauActe = True
             Next
-            facfse.wprestCCAM(ligneWork).tControles(36).NiveauActe = False
-            facfse.wprestCCAM(ligneWork).tControles(37).NiveauActe = False
-            facfse.wprestCCAM(ligneWork).tControles(24).NiveauActe = False
-            facfse.wprestCCAM(ligneWork).tControles(6).NiveauActe = False
-            facfse.wprestCCAM(ligneWork).tControles(35).NiveauActe = False
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(36).NiveauActe = False
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(37).NiveauActe = False
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(24).NiveauActe = False
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(6).NiveauActe = False
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(35).NiveauActe = False
 
             'Les controles forcables
-            facfse.wprestCCAM(ligneWork).tControles(14).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(9).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(1).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(2).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(3).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(4).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(5).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(7).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(8).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(13).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(17).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(20).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(25).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(12).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(6).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(30).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(29).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(27).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(33).Forcable = True
-            facfse.wprestCCAM(ligneWork).tControles(22).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(14).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(9).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(1).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(2).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(3).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(4).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(5).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(7).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(8).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(13).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(17).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(20).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(25).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(12).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(6).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(30).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(29).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(27).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(33).Forcable = True
+            facfse.wprestCCAM(ligneWork).tControles_Renamed(22).Forcable = True
 
         End If
 
         'sequence de forcage Tout reforcer / forcer 1 par 1
         If faireToutReforcer Then
             For i = 0 To 41
-                facfse.wprestCCAM(ligneWork).tControles(i).Force = False
+                facfse.wprestCCAM(ligneWork).tControles_Renamed(i).Force = False
             Next
         End If
 
@@ -358,7 +358,7 @@ Partial Module mControlesCCAM
         ' Entries whose Texte is only a placeholder need pMessage, because otherwise the
         ' placeholder is stored as the label.
         If Len(pMessage) = 0 Then
-            tForcages(nForcages).libelle = facfse.wprestCCAM(z).tControles(nControle).Texte & pDonnee
+            tForcages(nForcages).libelle = facfse.wprestCCAM(z).tControles_Renamed(nControle).Texte & pDonnee
         Else
             tForcages(nForcages).libelle = pMessage
         End If
@@ -375,8 +375,8 @@ Partial Module mControlesCCAM
 
             ' An entry passes only if its check is both forcable and forced. The first entry that
             ' is not stops the scan with False, and an empty list gives True.
-            If facfse.wprestCCAM(tForcages(i).Wligne).tControles(tForcages(i).controle).Forcable Then
-                If facfse.wprestCCAM(tForcages(i).Wligne).tControles(tForcages(i).controle).Force Then
+            If facfse.wprestCCAM(tForcages(i).Wligne).tControles_Renamed(tForcages(i).controle).Forcable Then
+                If facfse.wprestCCAM(tForcages(i).Wligne).tControles_Renamed(tForcages(i).controle).Force Then
                 Else
                     forcageOK = False
                     Exit For

@@ -183,7 +183,7 @@ Partial Module mControlesCCAM
             ' group type or answer skips it.
             If mdetailCCAM.gsvmotcle.TypeDeGroupe = 3116 Then
                 'Si réponse à oui, alors contrôle potentiel portant sur la règle de radiologie.
-                If mdetailCCAM.gsvmotcle.Item(0) = "O" Then
+                If mdetailCCAM.gsvmotcle.Champ(0) = "O" Then
                     curseur = True
                 Else
                     curseur = False

@@ -70,10 +70,10 @@ Partial Module mControlesCCAM
             mdetailCCAM.gsvmotcle.Buffer = ibuf.Value
             Select Case mdetailCCAM.gsvmotcle.TypeDeGroupe
                 Case 3431
-                    If mdetailCCAM.gsvmotcle.Donnee(1) <> "" Then
+                    If mdetailCCAM.gsvmotcle.Champ(1) <> "" Then
                         ' A non-numeric rate makes the Short conversion throw.
-                        otaux = CType(mdetailCCAM.gsvmotcle.Donnee(1), Short)
-                        ojust = mdetailCCAM.gsvmotcle.Donnee(2)
+                        otaux = CType(mdetailCCAM.gsvmotcle.Champ(1), Short)
+                        ojust = mdetailCCAM.gsvmotcle.Champ(2)
                         TC2TC3 = True
                     End If
             End Select
@@ -82,11 +82,11 @@ Partial Module mControlesCCAM
             mdetailCCAM.gsvmotcle.Buffer = ibuf.Value
             Select Case mdetailCCAM.gsvmotcle.TypeDeGroupe
                 Case 3441 'on met l'exoneration pour le patient au niveau de la ligne facturee
-                    If mdetailCCAM.gsvmotcle.Donnee(1) = "O" Then
+                    If mdetailCCAM.gsvmotcle.Champ(1) = "O" Then
                     End If
                     ' The returned flag is stored as is; TC4TC5 later sends it back in group 3441,
                     ' where an empty flag becomes "N".
-                    Strfse.facfse.prest(ligneacte).topexofacture = mdetailCCAM.gsvmotcle.Donnee(1)
+                    Strfse.facfse.prest(ligneacte).topexofacture = mdetailCCAM.gsvmotcle.Champ(1)
             End Select
             'exo facture donc doit deja etre dans le tableau de liste des tables des prestations facturees
         End If
@@ -216,17 +216,17 @@ Partial Module mControlesCCAM
                         Case 3431
                             ' Lines whose donneeforcee(0) is True keep their entered rate and
                             ' justification code, and the engine values are ignored for them.
-                            If facfse.prest(Val(mdetailCCAM.gsvmotcle.Donnee(0))).donneeforcee(0) = False Then
-                                facfse.prest(Val(mdetailCCAM.gsvmotcle.Donnee(0))).codjustifCCAM = mdetailCCAM.gsvmotcle.Donnee(2)
+                            If facfse.prest(Val(mdetailCCAM.gsvmotcle.Champ(0))).donneeforcee(0) = False Then
+                                facfse.prest(Val(mdetailCCAM.gsvmotcle.Champ(0))).codjustifCCAM = mdetailCCAM.gsvmotcle.Champ(2)
                                 ' Donnee(1) holds the rate and Donnee(2) the justification code,
                                 ' as in TC2TC3.
-                                facfse.prest(Val(mdetailCCAM.gsvmotcle.Donnee(0))).tauxremb = mdetailCCAM.gsvmotcle.Donnee(1)
+                                facfse.prest(Val(mdetailCCAM.gsvmotcle.Champ(0))).tauxremb = mdetailCCAM.gsvmotcle.Champ(1)
                                 If Val(VITALE.assure.Fields(VITALE_CODE_REGIME)) = 10 Then
-                                    facfse.prest(Val(mdetailCCAM.gsvmotcle.Donnee(0))).tauxremb = ajoutetauxCRPCEN(facfse.prest(Val(mdetailCCAM.gsvmotcle.Donnee(0))).tauxremb, Trim(facfse.prest(Val(mdetailCCAM.gsvmotcle.Donnee(0))).regroupementCCAM))
+                                    facfse.prest(Val(mdetailCCAM.gsvmotcle.Champ(0))).tauxremb = ajoutetauxCRPCEN(facfse.prest(Val(mdetailCCAM.gsvmotcle.Champ(0))).tauxremb, Trim(facfse.prest(Val(mdetailCCAM.gsvmotcle.Champ(0))).regroupementCCAM))
                                 End If
                             End If
                         Case 3461
-                            Select Case mdetailCCAM.gsvmotcle.Donnee(0)
+                            Select Case mdetailCCAM.gsvmotcle.Champ(0)
                                 Case "1", "2", "3", "4"
                             End Select
                         Case 3531

@@ -552,10 +552,10 @@ Partial Module mControlesCCAM
             ' Result items 1 to 16 are matched by index to gsvmotcle, which must still hold the
             ' tooth group built above for the message to name the right tooth.
             For i = 1 To 16
-                If gsvinter2.Item(i) = "N" Then
+                If gsvinter2.Champ(i) = "N" Then
                     ' Each rejected tooth is logged as override code 22, but the function still
                     ' returns True; only a failed rule call returns False.
-                    AjouterForcage("", ligneWork, 22, "Le numéro de dent " & gsvmotcle.Item(i) & " n'est pas compatible avec l'acte " & facfse.wprestCCAM(ligneWork).wacteCCAM)
+                    AjouterForcage("", ligneWork, 22, "Le numéro de dent " & gsvmotcle.Champ(i) & " n'est pas compatible avec l'acte " & facfse.wprestCCAM(ligneWork).wacteCCAM)
                 End If
             Next i
             RC14 = True
@@ -638,14 +638,14 @@ Partial Module mControlesCCAM
                 If erreur <> -4 Then 'Recup des controles avec erreurs
                     gsvmotcle.Buffer = buffer.Value
                     'CASSIS recup champs
-                    y = gsvmotcle.Item(2)
+                    y = gsvmotcle.Champ(2)
                     If y <> "1" AndAlso y <> "2" Then
                         If y = "3" Then
                             ' Item 0 is the line number. Val gives 0 for non-numeric text.
-                            AjouterForcage("", CInt(Val(gsvmotcle.Item(0))), 36, gsvmotcle.Item(3))
+                            AjouterForcage("", CInt(Val(gsvmotcle.Champ(0))), 36, gsvmotcle.Champ(3))
                             RC15RC17 = False
                         ElseIf y = "4" Then
-                            AjouterForcage("", CInt(Val(gsvmotcle.Item(0))), 37, gsvmotcle.Item(3))
+                            AjouterForcage("", CInt(Val(gsvmotcle.Champ(0))), 37, gsvmotcle.Champ(3))
                             RC15RC17 = False
                         End If
                     End If

@@ -44,7 +44,7 @@ Partial Module mControlesCCAM
         If gsvmotcle.TypeDeGroupe = 3116 Then
             ' res is never assigned, so it stays 0 and the first field is read. If the group is
             ' not 3116, RC18 returns its default, False.
-            If gsvmotcle.Item(res) = "O" Then
+            If gsvmotcle.Champ(res) = "O" Then
                 RC18 = True
             Else
                 RC18 = False
@@ -91,7 +91,7 @@ Partial Module mControlesCCAM
         If gsvmotcle.TypeDeGroupe = 3118 Then
             ' False only when the first field is "2" and wmaxLignCCAM is 1. Any other value or
             ' group type passes the rule.
-            If (gsvmotcle.Item(0) = "2") And (wmaxLignCCAM = 1) Then
+            If (gsvmotcle.Champ(0) = "2") And (wmaxLignCCAM = 1) Then
                 CC3 = False
             Else
                 CC3 = True
@@ -148,7 +148,7 @@ Partial Module mControlesCCAM
             i = FISISV_RecupStruct(0, resultbuffer.Value, 10000)
             gsvmotcle.Buffer = resultbuffer.Value
             If gsvmotcle.TypeDeGroupe = 3116 Then
-                If gsvmotcle.Item(res1) = "O" Then
+                If gsvmotcle.Champ(res1) = "O" Then
                     i = FISISV_RecupStruct(1, resultbuffer.Value, 10000)
                     gsvmotcle.Buffer = resultbuffer.Value
                     ' If the second group is not 3111, CC5 stays False and nombredentmini keeps
@@ -156,7 +156,7 @@ Partial Module mControlesCCAM
                     If gsvmotcle.TypeDeGroupe = 3111 Then
                         ' The field text is converted to Integer implicitly, so it must be
                         ' numeric.
-                        nombredentmini = gsvmotcle.Item(res1)
+                        nombredentmini = gsvmotcle.Champ(res1)
                         CC5 = True
                     End If
                 Else
@@ -258,7 +258,7 @@ Partial Module mControlesCCAM
             If gsvmotcle.TypeDeGroupe = 3118 Then
                 ' regroupement is set even when the second group is not 3130 and CC7 then returns
                 ' False.
-                regroupement = Trim(gsvmotcle.Item(0))
+                regroupement = Trim(gsvmotcle.Champ(0))
 
 
                 i = FISISV_RecupStruct(1, retour.Value, 10000)
@@ -268,7 +268,7 @@ Partial Module mControlesCCAM
                 If gsvmotcle.TypeDeGroupe = 3130 Then
                     ' The field is read as yyyymmdd. Characters 7-8 give the day, 5-6 the month
                     ' and 1-4 the year, which makes dd/mm/yyyy text.
-                    datemodification = Mid(gsvmotcle.Item(0), 7, 2) & "/" & Mid(gsvmotcle.Item(0), 5, 2) & "/" & Mid(gsvmotcle.Item(0), 1, 4)
+                    datemodification = Mid(gsvmotcle.Champ(0), 7, 2) & "/" & Mid(gsvmotcle.Champ(0), 5, 2) & "/" & Mid(gsvmotcle.Champ(0), 1, 4)
                     CC7 = True
                     Exit Function
                 End If
@@ -327,7 +327,7 @@ Partial Module mControlesCCAM
 
             ' An empty start date skips this test. The act is refused only when DateReference is
             ' earlier than its start date.
-            If gsvmotcle.TypeDeGroupe = 3113 AndAlso Len(gsvmotcle.Item(res1)) > 0 AndAlso ((gsvmotcle.Item(res1) = "") Or (DateReference < CDate(cvdatejjmmaaaa(gsvmotcle.Item(res1))))) Then 'Type de groupe valeur
+            If gsvmotcle.TypeDeGroupe = 3113 AndAlso Len(gsvmotcle.Champ(res1)) > 0 AndAlso ((gsvmotcle.Champ(res1) = "") Or (DateReference < CDate(cvdatejjmmaaaa(gsvmotcle.Champ(res1))))) Then 'Type de groupe valeur
                 CC8 = False
             Else
                 ' The end-of-validity lookup uses today's date, not DateReference. Only the
@@ -343,7 +343,7 @@ Partial Module mControlesCCAM
 
                 ' An empty end date means no end. The act is refused only when DateReference is
                 ' later than that end date.
-                If gsvmotcle.TypeDeGroupe = 3113 AndAlso Len(gsvmotcle.Item(res1)) <> 0 AndAlso DateReference > CDate(cvdatejjmmaaaa(gsvmotcle.Item(res1))) Then 'Type de groupe valeur
+                If gsvmotcle.TypeDeGroupe = 3113 AndAlso Len(gsvmotcle.Champ(res1)) <> 0 AndAlso DateReference > CDate(cvdatejjmmaaaa(gsvmotcle.Champ(res1))) Then 'Type de groupe valeur
                     CC8 = False
                 Else
                     CC8 = True
@@ -400,7 +400,7 @@ Partial Module mControlesCCAM
             If i > 0 Then
                 indice = indice + 1
                 gsvmotcle.Buffer = resultbuffer.Value
-                If gsvmotcle.Item(0) = modif Then
+                If gsvmotcle.Champ(0) = modif Then
                     CC9 = True
                     Exit Function
                 End If
@@ -452,7 +452,7 @@ Partial Module mControlesCCAM
             If gsvmotcle.TypeDeGroupe = 3118 Then
                 ' Val reads leading digits, so "2 " gives 2 and non-numeric text gives 0. A result
                 ' of -1 means the act or the group was not found.
-                CC11 = Val(gsvmotcle.Item(res1))
+                CC11 = Val(gsvmotcle.Champ(res1))
             Else
                 CC11 = -1
             End If
@@ -491,7 +491,7 @@ Partial Module mControlesCCAM
             resultbuffer = New String(" "c, 10000)
             i = FISISV_RecupStruct(0, resultbuffer, 10000)
             GSV.Buffer = resultbuffer
-            ModificateurAMO2AMC = GSV.Item(0)
+            ModificateurAMO2AMC = GSV.Champ(0)
         Else
             ' An empty string tells the caller that no AMC modifier matches at that date.
             ModificateurAMO2AMC = ""
@@ -536,7 +536,7 @@ Partial Module mControlesCCAM
                 If (i = 0) Then
                     i = FISISV_RecupStruct(0, resultbuffer.Value, 10000)
                     gsvmotcle.Buffer = resultbuffer.Value
-                    tableaudemodificateurs.modAMC(z) = gsvmotcle.Item(0)
+                    tableaudemodificateurs.modAMC(z) = gsvmotcle.Champ(0)
                 Else
                     ' The first failed lookup ends the loop, so the modifiers after it are left
                     ' untranslated.
@@ -586,7 +586,7 @@ Partial Module mControlesCCAM
             If gsvmotcle.TypeDeGroupe = 3117 Then
                 ' A 0 in the first field means no clinical sign is required. Any other value
                 ' requires SC = "C". Non-numeric text reads as 0 through Val.
-                If Val(gsvmotcle.Item(0)) = 0 Then
+                If Val(gsvmotcle.Champ(0)) = 0 Then
                     CC14 = True
                 Else
                     If SC = "C" Then

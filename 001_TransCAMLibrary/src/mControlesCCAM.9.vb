@@ -69,7 +69,7 @@ Partial Module mControlesCCAM
                     Select Case j
                         Case 0, 1
                             If j = 0 Then
-                                result = CCAM_ActeExiste(date_prestation, Strfse.facfse.wprestCCAM(i).wacteCCAM)
+                                result = CCAMmod.CCAM_ActeExiste(date_prestation, Strfse.facfse.wprestCCAM(i).wacteCCAM)
                             Else
                                 result = CC8(date_prestation, Strfse.facfse.wprestCCAM(i).wacteCCAM)
                             End If
@@ -510,7 +510,7 @@ Partial Module mControlesCCAM
                         Case 36
                         Case 37
                         Case 38
-                            Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = CCAM_DentOK(Strfse.facfse.wprestCCAM(i).wdetaildent)
+                            Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = CCAMmod.CCAM_DentOK(Strfse.facfse.wprestCCAM(i).wdetaildent)
                             If Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = False Then
                                 AjouterForcage("", i, j, "")
                             End If

@@ -255,7 +255,7 @@ Partial Module mControlesCCAM
                         ' A 0 in prestfac ends the list, so prestation 0 is never priced.
                         If saisiefse(j_Renamed).prestfac(k) = 0 Then Exit For
                         If facfse.prest(saisiefse(j_Renamed).prestfac(k)).prestaCCAM Then
-                            If Not CCAM_ActeExiste(CDate(saisiefse(j_Renamed).datesaisie), facfse.prest(saisiefse(j_Renamed).prestfac(k)).presta_Renamed) Then
+                            If Not CCAMmod.CCAM_ActeExiste(CDate(saisiefse(j_Renamed).datesaisie), facfse.prest(saisiefse(j_Renamed).prestfac(k)).presta_Renamed) Then
                                 ' Flags any CCAM act that does not exist in the reference at
                                 ' its entry date.
                                 e = True

@@ -178,7 +178,7 @@ Module mInfos
 		temp = Left(nomdll.Value, res)
 		mListe.Add("[BD] Base détail : " & temp)
 
-		vTemp = TransRecupererIdentFacturation()
+		vTemp = Transmit.TransRecupererIdentFacturation()
 		mListe.Add("")
 		mListe.Add("[BAL] Identification de facturation : " & vTemp)
 		mListe.Add("[BAL] Boites aux lettres : " & TransRecupererCheminBAL(vTemp, Transmit.eBAL.racine_))

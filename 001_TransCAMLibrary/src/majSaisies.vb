@@ -189,7 +189,7 @@ Public Class majSaisies
                 While rs2.EOF = False
                     Dim acte As String = rs2!acte
                     Dim sac As New interface_entree_CCAM.infoActeCCAM
-                    sac.codeRegroupement = CCAM_RecupCodeRegroupement(acte, videsinull(rs2!activite), Strfse.facfse.ident.datfse)
+                    sac.codeRegroupement = CCAMmod.CCAM_RecupCodeRegroupement(acte, videsinull(rs2!activite), Strfse.facfse.ident.datfse)
                     ' datfse was set to Now by the caller, so current tariffs are used.
                     sac.prixUnitaire = interface_entree_CCAM.CCAM_RecupMontant(acte, videsinull(rs2!activite), videsinull(rs2!phasetraitement), facfse.ident.datfse, montantTrouve)
                     rs2.Edit()

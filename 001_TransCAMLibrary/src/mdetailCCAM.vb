@@ -874,7 +874,7 @@ Module mdetailCCAM
 
         g3122.TypeDeGroupe = 3122
         g3122.NombreDeChamps = 1
-        g3122.Champ(0) = CCAM_RenvoyerCodeCombo(codeAssociation)
+        g3122.Champ(0) = CCAMmod.CCAM_RenvoyerCodeCombo(codeAssociation)
 
     End Sub
 
@@ -1388,7 +1388,7 @@ Module mdetailCCAM
 
         ' The exceptional-refund flag is "O" when one exists for this act, activity, phase and
         ' date, and a single space otherwise.
-        If CCAM_RecupRemboursementExceptionnel(pActe, activite, phase, CDate(datePrestation), montantRemboursementExceptionnel) = False Then
+        If CCAMmod.CCAM_RecupRemboursementExceptionnel(pActe, activite, phase, CDate(datePrestation), montantRemboursementExceptionnel) = False Then
             facfse.wprestCCAM(wmaxLignCCAM).wremboursementexceptionnelCCAM = " "
         Else
             facfse.wprestCCAM(wmaxLignCCAM).wremboursementexceptionnelCCAM = "O"
@@ -1396,7 +1396,7 @@ Module mdetailCCAM
 
         ' The charge supplement flag is set only for acts done at the practice that have a
         ' supplement above zero.
-        If CCAM_RecupSupplementCharge(pActe, activite, phase, CDate(datePrestation)) > 0 And auCabinet Then
+        If CCAMmod.CCAM_RecupSupplementCharge(pActe, activite, phase, CDate(datePrestation)) > 0 And auCabinet Then
             facfse.wprestCCAM(wmaxLignCCAM).wsupplementchargeCCAM = "C"
         Else
             facfse.wprestCCAM(wmaxLignCCAM).wsupplementchargeCCAM = ""
@@ -1431,10 +1431,10 @@ Module mdetailCCAM
         If acteInconnu Then
             facfse.wprestCCAM(wmaxLignCCAM).wregroupementCCAM = CCAM_RecupCodeRegroupementHR(pActe)
         Else
-            facfse.wprestCCAM(wmaxLignCCAM).wregroupementCCAM = CCAM_RecupCodeRegroupement(pActe, activite, CDate(datePrestation))
+            facfse.wprestCCAM(wmaxLignCCAM).wregroupementCCAM = CCAMmod.CCAM_RecupCodeRegroupement(pActe, activite, CDate(datePrestation))
 
         End If
-        tbtemp = getModificateursCompatibles(Now, facfse.wprestCCAM(wmaxLignCCAM).wacteCCAM, facfse.wprestCCAM(wmaxLignCCAM).wactiviteCCAM)
+        tbtemp = mControlesCCAM.getModificateursCompatibles(Now, facfse.wprestCCAM(wmaxLignCCAM).wacteCCAM, facfse.wprestCCAM(wmaxLignCCAM).wactiviteCCAM)
 
 
         ' Y is checked after Z and writes the same slot, so with both options on and both allowed,
@@ -1451,7 +1451,7 @@ Module mdetailCCAM
         End If
 
         If Not acteInconnu Then
-            prixreference = CCAM_RecupMontant(pActe, activite, phase, CDate(datePrestation), False)
+            prixreference = CCAMmod.CCAM_RecupMontant(pActe, activite, phase, CDate(datePrestation), False)
             ' An amount equal to the reference price is not forced, so it keeps following the
             ' base. Any other amount is kept as entered.
             If prixreference = montant Then
@@ -1471,7 +1471,7 @@ Module mdetailCCAM
             facfse.wprestCCAM(wmaxLignCCAM).wmontantpaye = montant
         End If
 
-        InitTableauControlesDansWork(wmaxLignCCAM, False)
+        mControlesCCAM.InitTableauControlesDansWork(wmaxLignCCAM, False)
         facfse.wprestCCAM(wmaxLignCCAM).wdonneeforcee(0) = False
 
         If Not acteInconnu Then

@@ -835,7 +835,7 @@ Module mparcoursdesoins
 
                     If (Not groupCatmed Is Nothing) Then
                         ' Acts whose medical category is AD, ID or PD are never under the pathway.
-                        If (groupCatmed.TypeDeGroupe = 3118 AndAlso (groupCatmed.Item(0) = "AD" Or groupCatmed.Item(0) = "ID" Or groupCatmed.Item(0) = "PD")) Then
+                        If (groupCatmed.TypeDeGroupe = 3118 AndAlso (groupCatmed.Champ(0) = "AD" Or groupCatmed.Champ(0) = "ID" Or groupCatmed.Champ(0) = "PD")) Then
                             prestaconcernee = False
                             Exit Function
                         End If

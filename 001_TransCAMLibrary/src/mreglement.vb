@@ -106,29 +106,29 @@ Module mreglement
                 gr.Buffer = rssv.Fields("SFSE_SSVBLOC").Value
                 Select Case gr.TypeDeGroupe
                     Case 1410
-                        typexo = gr.Entete(0)
+                        typexo = gr.Champ(0)
                     Case 1610
-                        If temppse(CInt(Val(gr.Entete(0)))) = "" Then
+                        If temppse(CInt(Val(gr.Champ(0)))) = "" Then
                             ' Only acts accepted by estforfaitdentaireCMU add to the discount. The
                             ' discount is taken off the total and the patient share, never off the
                             ' AMO or COMP amounts.
-                            If donfds.estforfaitdentaireCMU(gr.Entete(3)) Then
-                                montantRemisesConventionnelles = montantRemisesConventionnelles + MontantSSV2Double(gr.Entete(5))
+                            If donfds.estforfaitdentaireCMU(gr.Champ(3)) Then
+                                montantRemisesConventionnelles = montantRemisesConventionnelles + MontantSSV2Double(gr.Champ(5))
                             End If
                         End If
                     Case 1910
                         ' The TOTAL shown is net of the conventional discount, like the
                         ' montanttotal written on every row.
-                        chamber = chamber + vbCrLf + "TOTAL : " + VB6.Format(MontantSSV2Double(gr.Entete(1)) - montantRemisesConventionnelles, "#0.00") + "€ "
+                        chamber = chamber + vbCrLf + "TOTAL : " + VB6.Format(MontantSSV2Double(gr.Champ(1)) - montantRemisesConventionnelles, "#0.00") + "€ "
                         ' When typexo is "1", the claim has no third-party payment. Only the total
                         ' is shown, and only the patient row is written.
                         If typexo <> "1" Then
-                            chamber = chamber + "  AMO : " + VB6.Format(MontantSSV2Double(gr.Entete(2)), "#0.00") + "€ "
-                            If MontantSSV2Double(gr.Entete(5)) > 0 Then
-                                chamber = chamber + "  COMP : " + VB6.Format(MontantSSV2Double(gr.Entete(5)), "#0.00") + "€ "
-                                chamber = chamber + "  ASSURE : " + VB6.Format(MontantSSV2Double(gr.Entete(3)) - MontantSSV2Double(gr.Entete(5)) - montantRemisesConventionnelles, "#0.00") + "€ "
+                            chamber = chamber + "  AMO : " + VB6.Format(MontantSSV2Double(gr.Champ(2)), "#0.00") + "€ "
+                            If MontantSSV2Double(gr.Champ(5)) > 0 Then
+                                chamber = chamber + "  COMP : " + VB6.Format(MontantSSV2Double(gr.Champ(5)), "#0.00") + "€ "
+                                chamber = chamber + "  ASSURE : " + VB6.Format(MontantSSV2Double(gr.Champ(3)) - MontantSSV2Double(gr.Champ(5)) - montantRemisesConventionnelles, "#0.00") + "€ "
                             Else
-                                chamber = chamber + "  ASSURE : " + VB6.Format(MontantSSV2Double(gr.Entete(3)) - montantRemisesConventionnelles, "#0.00") + "€ "
+                                chamber = chamber + "  ASSURE : " + VB6.Format(MontantSSV2Double(gr.Champ(3)) - montantRemisesConventionnelles, "#0.00") + "€ "
                             End If
                         Else
                             chamber = chamber + " -  PAS DE TIERS PAYANT"
@@ -166,9 +166,9 @@ Module mreglement
                             identmaxpai = identmaxpai + 1
                             rs.AddNew()
                             rs.Fields("nofse").Value = nofact
-                            rs.Fields("montantpaye").Value = MontantSSV2Double(gr.Entete(1)) - montantRemisesConventionnelles
-                            rs.Fields("montantdu").Value = MontantSSV2Double(gr.Entete(1)) - montantRemisesConventionnelles
-                            rs.Fields("montanttotal").Value = MontantSSV2Double(gr.Entete(1)) - montantRemisesConventionnelles
+                            rs.Fields("montantpaye").Value = MontantSSV2Double(gr.Champ(1)) - montantRemisesConventionnelles
+                            rs.Fields("montantdu").Value = MontantSSV2Double(gr.Champ(1)) - montantRemisesConventionnelles
+                            rs.Fields("montanttotal").Value = MontantSSV2Double(gr.Champ(1)) - montantRemisesConventionnelles
                             rs.Fields("novisite").Value = nofact
                             rs.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) + " " + Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
                             rs.Fields("hp").Value = "1"
@@ -194,17 +194,17 @@ Module mreglement
                             ' optional patient row, a CPAM row and a COMP row. For example, with
                             ' total 50, AMO 20, Entete(3) 30, COMP 12 and no discount, the rows
                             ' are patient paid 18, CPAM due 20 and COMP due 12.
-                            If MontantSSV2Double(gr.Entete(5)) > 0 Then
+                            If MontantSSV2Double(gr.Champ(5)) > 0 Then
                                 ' The patient row is written only when something is left to the
                                 ' patient after the complementary share and the discount. A zero
                                 ' or negative share adds no row.
-                                If MontantSSV2Double(gr.Entete(3)) - MontantSSV2Double(gr.Entete(5)) - montantRemisesConventionnelles > 0 Then
+                                If MontantSSV2Double(gr.Champ(3)) - MontantSSV2Double(gr.Champ(5)) - montantRemisesConventionnelles > 0 Then
                                     identmaxpai = identmaxpai + 1
                                     rs.AddNew()
                                     rs.Fields("nofse").Value = nofact
-                                    rs.Fields("montantpaye").Value = MontantSSV2Double(gr.Entete(3)) - MontantSSV2Double(gr.Entete(5)) - montantRemisesConventionnelles
+                                    rs.Fields("montantpaye").Value = MontantSSV2Double(gr.Champ(3)) - MontantSSV2Double(gr.Champ(5)) - montantRemisesConventionnelles
                                     rs.Fields("montantdu").Value = 0
-                                    rs.Fields("montanttotal").Value = MontantSSV2Double(gr.Entete(1)) - montantRemisesConventionnelles
+                                    rs.Fields("montanttotal").Value = MontantSSV2Double(gr.Champ(1)) - montantRemisesConventionnelles
                                     rs.Fields("novisite").Value = nofact
                                     rs.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) + " " + Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
                                     rs.Fields("hp").Value = "1"
@@ -226,8 +226,8 @@ Module mreglement
                                 rs.AddNew()
                                 rs.Fields("nofse").Value = nofact
                                 rs.Fields("montantpaye").Value = 0
-                                rs.Fields("montantdu").Value = MontantSSV2Double(gr.Entete(2))
-                                rs.Fields("montanttotal").Value = MontantSSV2Double(gr.Entete(1)) - montantRemisesConventionnelles
+                                rs.Fields("montantdu").Value = MontantSSV2Double(gr.Champ(2))
+                                rs.Fields("montanttotal").Value = MontantSSV2Double(gr.Champ(1)) - montantRemisesConventionnelles
                                 rs.Fields("novisite").Value = nofact
                                 rs.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) + " " + Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
                                 rs.Fields("hp").Value = "1"
@@ -248,8 +248,8 @@ Module mreglement
                                 rs.AddNew()
                                 rs.Fields("nofse").Value = nofact
                                 rs.Fields("montantpaye").Value = 0
-                                rs.Fields("montantdu").Value = MontantSSV2Double(gr.Entete(5))
-                                rs.Fields("montanttotal").Value = MontantSSV2Double(gr.Entete(1)) - montantRemisesConventionnelles
+                                rs.Fields("montantdu").Value = MontantSSV2Double(gr.Champ(5))
+                                rs.Fields("montanttotal").Value = MontantSSV2Double(gr.Champ(1)) - montantRemisesConventionnelles
                                 rs.Fields("novisite").Value = nofact
                                 rs.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) + " " + Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
                                 rs.Fields("hp").Value = "1"
@@ -270,13 +270,13 @@ Module mreglement
                                 ' Without a complementary insurer, the patient row is written only
                                 ' when the patient share net of the discount is positive. A CPAM
                                 ' row for the AMO amount is always written.
-                                If MontantSSV2Double(gr.Entete(3)) - montantRemisesConventionnelles > 0 Then
+                                If MontantSSV2Double(gr.Champ(3)) - montantRemisesConventionnelles > 0 Then
                                     identmaxpai = identmaxpai + 1
                                     rs.AddNew()
                                     rs.Fields("nofse").Value = nofact
-                                    rs.Fields("montantpaye").Value = MontantSSV2Double(gr.Entete(3)) - montantRemisesConventionnelles
+                                    rs.Fields("montantpaye").Value = MontantSSV2Double(gr.Champ(3)) - montantRemisesConventionnelles
                                     rs.Fields("montantdu").Value = 0
-                                    rs.Fields("montanttotal").Value = MontantSSV2Double(gr.Entete(1)) - montantRemisesConventionnelles
+                                    rs.Fields("montanttotal").Value = MontantSSV2Double(gr.Champ(1)) - montantRemisesConventionnelles
                                     rs.Fields("novisite").Value = nofact
                                     rs.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) + " " + Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
                                     rs.Fields("hp").Value = "1"
@@ -298,8 +298,8 @@ Module mreglement
                                 rs.AddNew()
                                 rs.Fields("nofse").Value = nofact
                                 rs.Fields("montantpaye").Value = 0
-                                rs.Fields("montantdu").Value = MontantSSV2Double(gr.Entete(2))
-                                rs.Fields("montanttotal").Value = MontantSSV2Double(gr.Entete(1)) - montantRemisesConventionnelles
+                                rs.Fields("montantdu").Value = MontantSSV2Double(gr.Champ(2))
+                                rs.Fields("montanttotal").Value = MontantSSV2Double(gr.Champ(1)) - montantRemisesConventionnelles
                                 rs.Fields("novisite").Value = nofact
                                 rs.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) + " " + Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
                                 rs.Fields("hp").Value = "1"
@@ -382,7 +382,7 @@ Module mreglement
         facfse.ident.montanttotalregle = facfse.ident.montanttotalregle + conversiondevisetarif(CDbl(montantRegle))
         ' The returned montantRegle becomes the balance still due. For example, with 50 to pay and
         ' 20 then 10 already recorded, the result is 20.00, after the currency conversions.
-        montantRegle = VB6.Format(conversiondevisepaiement(CDbl(montantAPayer) - facfse.ident.montanttotalregle), "#######0.00")
+        montantRegle = VB6.Format(mpaiements.conversiondevisepaiement(CDbl(montantAPayer) - facfse.ident.montanttotalregle), "#######0.00")
         reglementpartiel = 0
         qtepai2035 = ereglement.nbpai
 

@@ -52,7 +52,7 @@ Module mtesttarifs
         Texte = Texte + VB6.Format(facfse.prest(saisiefse(0).prestfac(indtesttt)).prixunitaire, "#####0.00") + vbTab
         Texte = Texte + VB6.Format(facfse.prest(saisiefse(0).prestfac(indtesttt)).baseremb, "#####0.00") + vbTab
         Texte = Texte + saisiefse(0).ald + vbTab
-        Texte = Texte + voirald(benec, date_de_reference_AMO, date_de_reference_AMO) + vbTab
+        Texte = Texte + interface_entree_vitale.voirald(benec, date_de_reference_AMO, date_de_reference_AMO) + vbTab
         Texte = Texte + getCodeSituationActuelle() + vbTab
         Texte = Texte + CStr(facfse.prest(saisiefse(0).prestfac(indtesttt)).codjustif) + vbTab
         Texte = Texte + VB6.Format(facfse.prest(saisiefse(0).prestfac(indtesttt)).tauxremb, "##0.00") + vbTab

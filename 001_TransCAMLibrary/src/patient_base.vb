@@ -356,7 +356,7 @@ Public Module patient_base
             ' card fields. The adherent number is overwritten only when a contract is present and
             ' the rights check returns "O"; otherwise the stored number stays.
             If Strfse.facfse.ident.cc.contrat <> "" And
-                voirdroitscomp(indpati, date_de_reference_AMC, Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
+                vbcartevitale.voirdroitscomp(indpati, date_de_reference_AMC, Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
                 Teleservices.Vitale_declaration.dyna_patient.Fields("noadhermut").Value = Strfse.facfse.ident.cc.noadherent
             End If
             Teleservices.Vitale_declaration.dyna_patient.Fields("identmutuelle").Value = Microsoft.VisualBasic.RTrim(Strfse.facfse.ident.cc.contrat)
@@ -372,11 +372,11 @@ Public Module patient_base
             ' the adherent number follows the same "O" rule, but tests the adherent number instead
             ' of the contract.
             Teleservices.Vitale_declaration.dyna_patient.Fields("identmutuelle").Value = VITALE.benef(indpati).Fields(VITALE_COMPL_MUTUELLE)
-            Teleservices.Vitale_declaration.dyna_patient.Fields("droitsmutuelle").Value = voirdroitscomp(indpati, date_de_reference_AMC, Strfse.facfse.ident.en_AME, Date.MinValue)
+            Teleservices.Vitale_declaration.dyna_patient.Fields("droitsmutuelle").Value = vbcartevitale.voirdroitscomp(indpati, date_de_reference_AMC, Strfse.facfse.ident.en_AME, Date.MinValue)
             Teleservices.Vitale_declaration.dyna_patient.Fields("garantiesmutuelle").Value = VITALE.benef(indpati).Fields(VITALE_COMPL_GARANTIES)
             If Not VITALE_MODE_TLA Then
                 If Strfse.facfse.ident.cc.noadherent <> "" And
-                    voirdroitscomp(indpati, date_de_reference_AMC, Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
+                    vbcartevitale.voirdroitscomp(indpati, date_de_reference_AMC, Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
 
                     Teleservices.Vitale_declaration.dyna_patient.Fields("noadhermut").Value = Strfse.facfse.ident.cc.noadherent
                 End If

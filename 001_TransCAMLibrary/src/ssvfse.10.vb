@@ -166,13 +166,13 @@ Partial Public Module ssvfse
         End If
         'FIN MODIF DU 07/04/2000
         '------------------------------
-        fsessv(indfsessv).Fields(1) = UCase(nocontratcomp(benec, date_de_reference_AMC, facfse.ident.en_AME))
+        fsessv(indfsessv).Fields(1) = UCase(vbcartevitale.nocontratcomp(benec, date_de_reference_AMC, facfse.ident.en_AME))
         'Modif mis le 16/02/2011
         If (facfse.ident.topcmu And facfse.ident.cc.modegestion <> 2) Or (facfse.ident.cc.modegestion <> 2 And facfse.ident.patientmedecinreferent) Or facfse.ident.tpcoordonne Then
             ' This fixed value replaces the contract number computed just above.
             fsessv(indfsessv).Fields(1) = "         M"
         End If
-        If nocontratcomp(benec, date_de_reference_AMC, facfse.ident.en_AME) = NO_CONTRAT_AME And Not facfse.ident.en_AME And facfse.ident.cc.modegestion = 1 Then
+        If vbcartevitale.nocontratcomp(benec, date_de_reference_AMC, facfse.ident.en_AME) = NO_CONTRAT_AME And Not facfse.ident.en_AME And facfse.ident.cc.modegestion = 1 Then
         End If
 
         ' Only sets the contract type for CMU. The check below runs afterwards and has the final

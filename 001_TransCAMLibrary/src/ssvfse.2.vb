@@ -146,7 +146,7 @@ Partial Public Module ssvfse
         ' The rights dates are checked only for third-party AMO outside SMG.
         If facfse.ident.tpAmo_b And facfse.ident.SMGfse <> "O" Then
             dateLecture = getDateLectureVitale(messageLecture)
-            If referencehorsdroitsAMO(dateLecture, vitale_presente, -1) Then
+            If vbcartevitale.referencehorsdroitsAMO(dateLecture, vitale_presente, -1) Then
                 If facfse.ident.autreSituationDeMigrant Or facfse.ident.avecAdr Then
                     ' The question is asked again only when it was never answered or the last
                     ' answer dropped third-party AMO; after a Yes it is not repeated.

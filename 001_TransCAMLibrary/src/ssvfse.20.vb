@@ -270,8 +270,8 @@ coeffaux:
 
         ' Both values are taken before any card reread, so the check near the end can tell whether
         ' the reread changed the complementary rights or contract.
-        droitscomps = voirdroitscomp(benec, date_de_reference_AMC, facfse.ident.en_AME, Date.MinValue)
-        nocontratcompc = nocontratcomp(benec, date_de_reference_AMC, facfse.ident.en_AME)
+        droitscomps = vbcartevitale.voirdroitscomp(benec, date_de_reference_AMC, facfse.ident.en_AME, Date.MinValue)
+        nocontratcompc = vbcartevitale.nocontratcomp(benec, date_de_reference_AMC, facfse.ident.en_AME)
 
         Dim maj_amo As String
         Dim maj_amc As String
@@ -311,7 +311,7 @@ coeffaux:
             End If
 
             If (facfse.ident.en_CMU Or facfse.ident.mutuelleforcee) Then
-                maj_amc = nocontratcomp(benec, date_de_reference_AMC, facfse.ident.en_AME)
+                maj_amc = vbcartevitale.nocontratcomp(benec, date_de_reference_AMC, facfse.ident.en_AME)
                 If VITALE_TYPE_LECTURE = 0 Then
                     lire_carte_vitale(timer_vitale, dateFeuilleDeSoins, facfse.ident.mode_desynchro)
                 End If
@@ -359,7 +359,7 @@ coeffaux:
             End If
             'controle CMU sigle F+ sauf si soins proposes par les HOPITAUX btw cbv prend le dessus ...
             If (facfse.ident.topcmu = True) And (facfse.ident.en_CMU = False) And (cbvforcagecmu = False) Then
-                If contratCMU140(benec, contcbv, facfse.ident.cc.modegestion, grilletps, grilletpc, dateforclos, "") = False Then
+                If vbcartevitale.contratCMU140(benec, contcbv, facfse.ident.cc.modegestion, grilletps, grilletpc, dateforclos, "") = False Then
                     Cursor.Current = Cursors.Default
                     MsgBox("La carte VITALE a été relue et les droits CMU ont changé. Vérifiez les éléments et confirmez l'enregistrement")
                     widentct = False
@@ -380,7 +380,7 @@ coeffaux:
                 End If
             End If
             If (facfse.ident.topcmu = False) And Not (siforcageAMO("N") And facfse.ident.cc.modegestion = 1) And cbvcontratmodifie = False Then
-                If contratCMU140(benec, contcbv, facfse.ident.cc.modegestion, grilletps, grilletpc, dateforclos, "") Then
+                If vbcartevitale.contratCMU140(benec, contcbv, facfse.ident.cc.modegestion, grilletps, grilletpc, dateforclos, "") Then
                     ' The card reread and still yields a contract, so only codes 10, 11 and 30 are
                     ' accepted here, plus 31 unless repcomplementaireseparee is 6. Any other code
                     ' blocks the sheet.
@@ -394,10 +394,10 @@ coeffaux:
                 End If
             End If
             ' 06/04/2017 SEFI Modif erreur 116
-            If (droitscomps <> voirdroitscomp(benec, date_de_reference_AMC, facfse.ident.en_AME, Date.MinValue) Or nocontratcompc <> nocontratcomp(benec, date_de_reference_AMC, facfse.ident.en_AME)) And facfse.ident.top_m_b = False And facfse.ident.mutuelleforcee = False Then
+            If (droitscomps <> vbcartevitale.voirdroitscomp(benec, date_de_reference_AMC, facfse.ident.en_AME, Date.MinValue) Or nocontratcompc <> vbcartevitale.nocontratcomp(benec, date_de_reference_AMC, facfse.ident.en_AME)) And facfse.ident.top_m_b = False And facfse.ident.mutuelleforcee = False Then
                 Cursor.Current = Cursors.Default
                 MsgBox("La carte VITALE a été relue et les droits ont changé. Vérifiez les éléments et confirmez l'enregistrement")
-                If voirdroitscomp(benec, date_de_reference_AMC, facfse.ident.en_AME, Date.MinValue) = "N" Then
+                If vbcartevitale.voirdroitscomp(benec, date_de_reference_AMC, facfse.ident.en_AME, Date.MinValue) = "N" Then
                     facfse.ident.tpAmc_b = False
                     facfse.ident.tpcomp = "N"
                 End If

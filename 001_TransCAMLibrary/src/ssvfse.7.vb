@@ -90,7 +90,7 @@ Partial Public Module ssvfse
                                     motcle = RechercherValeurCCAMLocal(sCCAM9, sTypeDActe, trace, Ligne)
 
                                     If Not motcle Is Nothing Then
-                                        If motcle.TypeDeGroupe = 3118 AndAlso motcle.Item(0) = "2" Then
+                                        If motcle.TypeDeGroupe = 3118 AndAlso motcle.Champ(0) = "2" Then
                                             vrai = True
                                         End If
                                     End If

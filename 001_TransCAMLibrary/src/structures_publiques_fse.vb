@@ -157,6 +157,7 @@ Public Module structures_publiques_fse
         ETATLOT_ENVOIEC
         ETATLOT_ATRAITERMANUELLEMENT
         ETATLOT_TRAITEMANUELLEMENT
+        ETATLOT_ARECONSTITUER
         ETATLOT_INCONNU = 99
     End Enum
 

@@ -121,9 +121,9 @@ Partial Module Transmit
                         ' Even with exact per-insurer matches, a deferred or rejected invoice is
                         ' left untouched here.
                         If Not differe And Not diffrejptcm Then
-                            selectionRetourPaiement(retLot!fsecreation, "", True)
-                            setRetourCourantTraite("P", False)
-                            fermerRetourPaiement()
+                            mGestionRetour.selectionRetourPaiement(retLot!fsecreation, "", True)
+                            mGestionRetour.setRetourCourantTraite("P", False)
+                            mGestionRetour.fermerRetourPaiement()
                         End If
                     ElseIf arrondi1(mtacf + mtcpn) = arrondi1(mtact + mtcomp) Then
                         'différence mais tout rapproché
@@ -132,21 +132,21 @@ Partial Module Transmit
                         ' Only the combined totals must match after arrondi1. For example, 70 paid
                         ' by basic and 30 by top-up against 60 and 40 due fails the exact test
                         ' above but passes here, so the invoice is marked "P".
-                        selectionRetourPaiement(retLot!fsecreation, "", True)
-                        setRetourCourantTraite("P", False)
-                        fermerRetourPaiement()
+                        mGestionRetour.selectionRetourPaiement(retLot!fsecreation, "", True)
+                        mGestionRetour.setRetourCourantTraite("P", False)
+                        mGestionRetour.fermerRetourPaiement()
                     ElseIf arrondi1(mtacf + mtcpn + mtfra) = arrondi1(mtact + mtcomp) Then
                         'différence mais tout rapproché
                         Log("Traitement de rapprochement du RSP : " & norsp & " différence+regul mais tout est rapproché pour ce RSP")
                         ' The supplementary amount covers the gap, so both the invoice's return
                         ' and the selection made by batch number are marked "P".
-                        selectionRetourPaiement(retLot!fsecreation, "", True)
-                        setRetourCourantTraite("P", False)
-                        fermerRetourPaiement()
+                        mGestionRetour.selectionRetourPaiement(retLot!fsecreation, "", True)
+                        mGestionRetour.setRetourCourantTraite("P", False)
+                        mGestionRetour.fermerRetourPaiement()
 
-                        selectionRetourPaiement("", norsp, True)
-                        setRetourCourantTraite("P", False)
-                        fermerRetourPaiement()
+                        mGestionRetour.selectionRetourPaiement("", norsp, True)
+                        mGestionRetour.setRetourCourantTraite("P", False)
+                        mGestionRetour.fermerRetourPaiement()
                     ElseIf differe Then
                         ' This is tested before the cancellation case, so a deferred invoice is
                         ' never queued for cancellation.
@@ -168,10 +168,10 @@ Partial Module Transmit
                     Else
                         Log("Traitement de rapprochement du RSP : " & norsp & " non rapproché pour ce RSP")
 
-                        selectionRetourPaiement(retLot!fsecreation, "", True)
+                        mGestionRetour.selectionRetourPaiement(retLot!fsecreation, "", True)
                         ' No rule matched, so the return is marked "N" (not reconciled).
-                        setRetourCourantTraite("N", False)
-                        fermerRetourPaiement()
+                        mGestionRetour.setRetourCourantTraite("N", False)
+                        mGestionRetour.fermerRetourPaiement()
                     End If
                 End If
                 retLot.MoveNext()

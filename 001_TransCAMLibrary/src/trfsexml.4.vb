@@ -60,7 +60,7 @@ Partial Module trfsexml
                 VITALE.cbenef(indicebenef).nbmutuelle = 0
             End If
             ' à priori, si on est en mode TL
-            i = inddroitscomp140(indicebenef, date_de_reference_AMC)
+            i = vbcartevitale.inddroitscomp140(indicebenef, date_de_reference_AMC)
             ' With no entry valid at the reference date but entries present, the first entry is
             ' overwritten.
             If i = 0 And VITALE.cbenef(indicebenef).nbdonneescomp > 0 Then i = 1

@@ -353,7 +353,7 @@ Partial Module trfsexml
             retour = interface_librairie.exportXmlPatient(patientxml, patientnvxml.assurenom, patientnvxml.beneficiairenom)
             If retour.chargementPatientOk Then
                 benec = 1
-                chargerconstcommelirevitale()
+                vbcartevitale.chargerconstcommelirevitale()
                 interface_librairie.charger_vitale_manuel(parametresExportXML.enSMG)
                 VITALE.assure.FieldsCount = 9
                 conversion4_101()

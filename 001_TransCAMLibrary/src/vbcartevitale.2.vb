@@ -61,7 +61,7 @@ Partial Module vbcartevitale
             If estcontratcompACS(parametresComplementaire.index_beneficiaire, Strfse.facfse.ident.en_AME) <> "" Then
                 ' The TP flags are determined before the contract is positioned for ACS. Only then
                 ' is the complementary contract of the insured forced as ACS looked up.
-                determineTPACS(Strfse.facfse.ident.tpAmo_b, Strfse.facfse.ident.tpAmc_b)
+                TPACS.determineTPACS(Strfse.facfse.ident.tpAmo_b, Strfse.facfse.ident.tpAmc_b)
                 TPACS_positionnecontratCB(parametresComplementaire.contrat, parametresComplementaire.routage, wsnapmut, parametresComplementaire.forcageTopM)
                 determinecontratACS(parametresComplementaire.index_beneficiaire, Strfse.facfse.ident.en_AME, False) 'on recherche le complémentaire de l'assuré qui a été forcé comme ACS
             End If
@@ -138,7 +138,7 @@ Partial Module vbcartevitale
                 ' fseEnrichie is set only on this path. When the convention is found, it keeps
                 ' whatever value it already held, and that value still drives the STS and non-CCAM
                 ' tests below.
-                fseEnrichie = utiliserFseEnrichie()
+                fseEnrichie = ssvfse.utiliserFseEnrichie()
 
                 Dim bnc As Boolean
 

@@ -21,11 +21,11 @@ Module moduleValidationParametres
         Dim wrep As Integer
 
         Dim no_contrat_AMO As String
-        no_contrat_AMO = nocontratcomp(paramsTiersPayant.index_beneficiaire, paramsTiersPayant.wdref, Strfse.facfse.ident.en_AME)
+        no_contrat_AMO = vbcartevitale.nocontratcomp(paramsTiersPayant.index_beneficiaire, paramsTiersPayant.wdref, Strfse.facfse.ident.en_AME)
 
         ' VB And and Or evaluate both sides, so voirdroitscomp and getTypeCMU are both called on
         ' every pass, even when the rights are not "O".
-        If ((voirdroitscomp(paramsTiersPayant.index_beneficiaire, paramsTiersPayant.wdref, Strfse.facfse.ident.en_AME, Date.MinValue) = "O") And (no_contrat_AMO = NO_CONTRAT_CMU Or no_contrat_AMO = NO_CONTRAT_CMU_BIS Or no_contrat_AMO = "       R" Or (cmuabandon = False And getTypeCMU() = typeComplementaireEnum.CMU_Complementaire_TiersPayantCoordonne))) Then
+        If ((vbcartevitale.voirdroitscomp(paramsTiersPayant.index_beneficiaire, paramsTiersPayant.wdref, Strfse.facfse.ident.en_AME, Date.MinValue) = "O") And (no_contrat_AMO = NO_CONTRAT_CMU Or no_contrat_AMO = NO_CONTRAT_CMU_BIS Or no_contrat_AMO = "       R" Or (cmuabandon = False And getTypeCMU() = typeComplementaireEnum.CMU_Complementaire_TiersPayantCoordonne))) Then
             tpAMO = True
             ' topcmu and the majongpat refresh happen only when tpAMC was still off. A caller that
             ' already asked for supplementary direct payment keeps its topcmu unchanged.
@@ -45,7 +45,7 @@ Module moduleValidationParametres
             Dim wprisechargemut As String = ""
             ' Or does not short-circuit, so contratCMU140 runs even when cbvforcagecmu is True.
             ' wrep starts at 0 and holds whatever the call leaves in it.
-            If contratCMU140(paramsTiersPayant.index_beneficiaire, wrep, Strfse.facfse.ident.cc.modegestion, wprisechargemut, wnumlienumaro, paramsTiersPayant.wdref, "") Or cbvforcagecmu Then
+            If vbcartevitale.contratCMU140(paramsTiersPayant.index_beneficiaire, wrep, Strfse.facfse.ident.cc.modegestion, wprisechargemut, wnumlienumaro, paramsTiersPayant.wdref, "") Or cbvforcagecmu Then
                 If wrep = 10 Or wrep = 11 Then
                     tpAMO = True
                 End If
@@ -130,7 +130,7 @@ Module moduleValidationParametres
             If paramsTiersPayant.avecVitale = True And avec_tpmut = True Then
                 If Strfse.facfse.ident.autreSituationDeMigrant Then
                     'Cohérence avec le contrôle FSE
-                    If referencehorsdroitsAMO(paramsTiersPayant.wdref, True, -1) = False Then tpAMO = True
+                    If vbcartevitale.referencehorsdroitsAMO(paramsTiersPayant.wdref, True, -1) = False Then tpAMO = True
                 Else
                     tpAMO = True
                 End If
@@ -780,7 +780,7 @@ Module moduleValidationParametres
         ' The rights are checked against the AMC reference date, not the AMO date used for
         ' positioning below. tpmut defaults to 0, so supplementary direct payment is off unless
         ' that ini option is set.
-        If voirdroitscomp(benec, date_de_reference_AMC, parametresVitale.AME, Date.MinValue) = "O" And parametresVitale.tpAmo = True Then
+        If vbcartevitale.voirdroitscomp(benec, date_de_reference_AMC, parametresVitale.AME, Date.MinValue) = "O" And parametresVitale.tpAmo = True Then
             parametresVitale.tpAmc = CBool(GetPrivateProfileint("options", "tpmut", 0, tcecini))
             Strfse.facfse.ident.tpAmo_b = parametresVitale.tpAmo
             Strfse.facfse.ident.tpamo = IIf(Strfse.facfse.ident.tpAmo_b = True, "O", "N")
@@ -791,7 +791,7 @@ Module moduleValidationParametres
 
             'En calculant les bases mutuelles sans passer par le principal, le passage en DRE s'effectue trop tot
             'Refonte des bases mutuelles en remontant à l'intégration de la Sesam-Vitale 2
-            voircompmutuelle140()
+            Mutuelles.voircompmutuelle140()
             ' The value left in tpAmc_b after voircompmutuelle140 is read back into
             ' parametresVitale.
             parametresVitale.tpAmc = Strfse.facfse.ident.tpAmc_b

@@ -5,7 +5,7 @@ Imports VB = Microsoft.VisualBasic
 Imports Microsoft.VisualBasic.Compatibility
 
 Imports DAO
-Friend Class choixconvention
+Public Class choixconvention
     Inherits System.Windows.Forms.Form
 
     Dim itemclick As Integer
@@ -25,7 +25,7 @@ Friend Class choixconvention
             ' Or does not short-circuit, so okcorreg runs even when rcs is empty. A non-empty rcs
             ' is split as 2, 3 and 4 characters, e.g. "AABBBCCCC" gives "AA", "BBB", "CCCC". Rows
             ' with no identsignataire are always skipped.
-            If (rcs = "" Or okcorreg(Microsoft.VisualBasic.Left(rcs, 2), Microsoft.VisualBasic.Mid(rcs, 3, 3), Microsoft.VisualBasic.Right(rcs, 4), rsa.Fields("criteresecondaire"))) And videsinull(rsa.Fields("identsignataire")) <> "" Then
+            If (rcs = "" Or Mutuelles.okcorreg(Microsoft.VisualBasic.Left(rcs, 2), Microsoft.VisualBasic.Mid(rcs, 3, 3), Microsoft.VisualBasic.Right(rcs, 4), rsa.Fields("criteresecondaire"))) And videsinull(rsa.Fields("identsignataire")) <> "" Then
                 remplirlistecomp = remplirlistecomp + 1
                 ' Slot 0 stays unused, so list row i maps to tableaumemo(i + 1). Command1_Click
                 ' depends on this, so rows must not be added to or reordered in the list outside
