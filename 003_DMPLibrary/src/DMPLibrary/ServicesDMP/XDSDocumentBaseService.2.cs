@@ -1,6 +1,7 @@
 using DMPLibrary.Tools;
-using DMPLibrary.Tools.CDAReader;
+using static DMPLibrary.Tools.CDAReader;
 using System;
+using DMPLibrary.DocumentRegistry_Service2;
 using System.Collections.Generic;
 using System.Linq;
 using System.Text;
@@ -8,9 +9,7 @@ using System.ServiceModel;
 using DMPLibrary.VIHF;
 using DMPLibrary.Tools.ihe.exchangeServices;
 using System.Xml;
-using DMPLibrary.ClasseBase;
 using System.Security.Cryptography.Xml;
-using DMPLibrary.AuthentificationUtil;
 using System.Security.Cryptography;
 
 namespace DMPLibrary.ServicesDMP
