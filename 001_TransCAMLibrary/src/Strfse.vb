@@ -1408,7 +1408,7 @@ Public Module Strfse
 	End Structure
 	
 	''' <summary>
-	''' Members take 0 to 4 in declaration order; inserting one shifts the numbers of all those
+	''' Members take 0 to 7 in declaration order; inserting one shifts the numbers of all those
 	''' after it.
 	''' </summary>
 	Public Enum typeprestaagenererenum As Short
@@ -1417,5 +1417,8 @@ Public Module Strfse
 		dht
 		ddt
 		dlt
+		forfait_at
+		allocations_familiales
+		indemnite_journaliere
 	End Enum
 End Module

@@ -1,7 +1,6 @@
 Option Explicit On
 Imports System.Data.OleDb
 Imports System.ServiceModel
-Imports System.String
 Imports System.Math
 
 Partial Module Tauremb

@@ -1066,7 +1066,7 @@ Public Module Interface_entree_cps
     Public Function verifierTLAValide() As Boolean
         typeTLA = TLAmod.TLA_ConfigTLA(TLA_IdentifierCourant())
 
-        If typeTLA = TLAmod.eConfigTLA.eConfigTLA_NonConfiguree Then
+        If typeTLA = TLAmod.eConfigTLA.eConfigTLA_NADA Then
             Return False
         Else
             Return True
@@ -1469,10 +1469,10 @@ Public Module Interface_entree_cps
 
         ' Processed lots are split by ENV_ACCEPTE into positive and negative ARL.
         If arlPositif Then
-            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & structures_publiques_fse.EtatLot.ETATLOT_TRAITE & " AND ENVOI_LOT.ENV_ACCEPTE = True)")
+            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & structures_publiques_fse.EtatLot.ETATLOT_ARLRECU & " AND ENVOI_LOT.ENV_ACCEPTE = True)")
         End If
         If arlNegatif Then
-            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & structures_publiques_fse.EtatLot.ETATLOT_TRAITE & " AND ENVOI_LOT.ENV_ACCEPTE = False)")
+            requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, "OR", "(ENVOI_LOT.ENV_ETAT = " & structures_publiques_fse.EtatLot.ETATLOT_ARLRECU & " AND ENVOI_LOT.ENV_ACCEPTE = False)")
         End If
         requete_select_sous_chaine = interface_entree_generale_librairie.AddWhereClause(requete_select_sous_chaine, DBNull.Value, DBNull.Value)
 

@@ -11,7 +11,8 @@ Partial Module majbaseref
     ''' and 21 look rows up by key and merge instead. No transaction wraps the emptying and the
     ''' reload, so an error part way through leaves the local table partly filled.
     ''' </summary>
-    Sub majbasereference(ByRef baseref As String, ByRef baseencours As String, ByRef captionaremplir As Control, ByRef typemaj As Object)
+    Sub majbasereference(ByRef baseref As String, ByRef baseencours As String, ByRef captionaremplir As Control, ByRef typemaj As Object, ByVal specialite As Short)
+        specialitepspourmajbaseref = specialite
 
         ' bdempruntref is the reference database and bdencours the local one. Every recordset
         ' opened on bdempruntref is only read; all writes go to bdencours.

@@ -112,7 +112,7 @@ coeffaux:
         If facfse.ident.fseTLA Then
             Dim config As TLAmod.eConfigTLA
             config = TLAmod.TLA_Config()
-            If config = TLAmod.eConfigTLA.eConfigTLA_None Then
+            If config = TLAmod.eConfigTLA.eConfigTLA_NADA Then
                 Cursor.Current = Cursors.Default
                 MsgBox("Aucun TLA n'est configuré sur ce poste, " & vbNewLine &
                        "il n'est pas possible de signer une facture en mode TLA.",
