@@ -8,7 +8,6 @@ Imports Microsoft.VisualBasic.Strings
 Imports System.Web
 Imports OpenPop.Pop3
 Imports OpenPop.Mime
-Imports Outlook = Microsoft.Office.Interop.Outlook
 Imports System.Drawing.Imaging
 
 ''' <summary>

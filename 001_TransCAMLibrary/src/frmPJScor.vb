@@ -263,11 +263,11 @@ Public Class frmPJScor
     ''' <summary>
     ''' Linear search. Returns Nothing when the device has no such property.
     ''' </summary>
-    Public Shared Function FindProperty(ByRef properties As Properties, ByVal propertyId As Integer) As [Property]
+    Public Shared Function FindProperty(ByRef properties As WIA.Properties, ByVal propertyId As Integer) As WIA.Property
 
         Dim log As String = ""
 
-        For Each p As [Property] In properties
+        For Each p As WIA.Property In properties
             log &= p.PropertyID & vbCrLf
             If p.PropertyID = propertyId Then
                 Return p
@@ -277,13 +277,21 @@ Public Class frmPJScor
         Return Nothing
     End Function
     Public Function GetDeviceProperty(ByRef properties As IProperties, ByVal propertyId As Integer) As Object
-        Dim p As [Property] = FindProperty(properties, propertyId)
+        Dim p As WIA.Property = FindProperty(properties, propertyId)
         If p Is Nothing Then
             Return Nothing
         Else
             Return p.Value
         End If
     End Function
+    ''' <summary>
+    ''' Sets the value of a device or item property; a property the device does not have is left
+    ''' alone.
+    ''' </summary>
+    Public Sub SetDeviceProperty(ByRef properties As IProperties, ByVal propertyId As Integer, ByVal value As Object)
+        Dim p As WIA.Property = FindProperty(properties, propertyId)
+        If p IsNot Nothing Then p.Value = value
+    End Sub
     ''' <summary>
     ''' Acts only if the device reports at least one of the requested handling bits. For the feeder,
     ''' the page count is set to 1 before the selection.
@@ -305,9 +313,9 @@ Public Class frmPJScor
     ''' </summary>
     Private Function ScannerPossedeDocumentsEnAttente(ByRef properties As IProperties) As Boolean
 
-        Dim pselect As [Property] = Nothing
-        Dim pstatus As [Property] = Nothing
-        For Each p As [Property] In properties
+        Dim pselect As WIA.Property = Nothing
+        Dim pstatus As WIA.Property = Nothing
+        For Each p As WIA.Property In properties
             If p.PropertyID = DEVICE_PROPERTY_DOCUMENT_HANDLING_SELECT_ID Then
                 pselect = p
             End If

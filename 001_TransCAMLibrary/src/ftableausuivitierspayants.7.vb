@@ -1,5 +1,3 @@
-Imports Microsoft.Office.Interop
-Imports Microsoft.Office.Interop.Excel
 Imports TransCAM_Library.RapportDeReclamation
 Partial Public Class ftableausuivitierspayants
     Inherits System.Windows.Forms.Form

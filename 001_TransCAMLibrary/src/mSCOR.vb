@@ -1102,7 +1102,7 @@ Module mSCOR
         ' If saving the ZIP fails, the row is left as it was and no further part is built.
         Try
 
-            Dim zip As ZipFile = New ZipFile()
+            Dim zip As Ionic.Zip.ZipFile = New Ionic.Zip.ZipFile()
 
             zip.AddDirectory(dirZipScor)
 
