@@ -33,7 +33,7 @@ Module RSP
     ''' </summary>
     Public Sub majrsbd(ByRef rs As Recordset, ByVal nofacture As Integer, ByVal ident_rsp As Integer)
         rs.Fields("devise").Value = rsp_courant.RSPdevise
-        If DateDiff(DateInterval.Day, VB6.Format(datefic, "dd/mm/yyyy"), "01/01/2000") < 0 Then
+        If DateDiff(DateInterval.Day, CDate(VB6.Format(datefic, "dd/mm/yyyy")), CDate("01/01/2000")) < 0 Then
             rs.Fields("datecreation").Value = VB6.Format(datefic, "dd/mm/yyyy")
             rs.Fields("dernieredate").Value = VB6.Format(datefic, "dd/mm/yyyy")
         Else

@@ -230,7 +230,7 @@ Module mparcoursdesoins
         ' With no pathway code, MCC is allowed only for a patient under 16 on the AMO reference
         ' date, and MCG or MCS are always allowed.
         If parcours = " " Or parcours = "" Then
-            If Trim(presta) = "MCC" AndAlso IsDate(cvdatejjmmaaaa(vitale.benef(benec).Fields(VITALE_DATE_NAISSANCE))) AndAlso IsDate(facfse.ident.datfse) AndAlso DateAndTime.DateAdd(DateInterval.Year, 16, cvdatejjmmaaaa(vitale.benef(benec).Fields(VITALE_DATE_NAISSANCE))) > date_de_reference_AMO Then
+            If Trim(presta) = "MCC" AndAlso IsDate(cvdatejjmmaaaa(vitale.benef(benec).Fields(VITALE_DATE_NAISSANCE))) AndAlso IsDate(facfse.ident.datfse) AndAlso DateAndTime.DateAdd(DateInterval.Year, 16, CDate(cvdatejjmmaaaa(vitale.benef(benec).Fields(VITALE_DATE_NAISSANCE)))) > date_de_reference_AMO Then
 
                 rs.Close()
                 rs = Nothing
@@ -460,7 +460,7 @@ Module mparcoursdesoins
                 If IsDate(facfse.ident.datfse) Then
                     ' DateDiff in years counts year boundaries crossed, not full years. A child
                     ' born late in one year counts as 1 on the first day of the next.
-                    age = DateAndTime.DateDiff(DateInterval.Year, cvdatejjmmaaaa(vitale.benef(benec).Fields(VITALE_DATE_NAISSANCE)), facfse.ident.datfse)
+                    age = DateAndTime.DateDiff(DateInterval.Year, CDate(cvdatejjmmaaaa(vitale.benef(benec).Fields(VITALE_DATE_NAISSANCE))), facfse.ident.datfse)
 
                     ' A missing minimum counts as 0 and a missing maximum as 999.
                     If (age >= zerosinull(rs.Fields("adsagemin"))) And (age <= neufsinull(rs.Fields("adsagemax"))) Then
@@ -487,7 +487,7 @@ Module mparcoursdesoins
                     If IsDate(cvdatejjmmaaaa(dTmp)) Then
 
                         If IsDate(facfse.ident.datfse) Then
-                            age = DateAndTime.DateDiff(DateInterval.Year, cvdatejjmmaaaa(dTmp), facfse.ident.datfse)
+                            age = DateAndTime.DateDiff(DateInterval.Year, CDate(cvdatejjmmaaaa(dTmp)), facfse.ident.datfse)
 
                             If (age >= zerosinull(rs.Fields("adsagemin"))) And (age <= neufsinull(rs.Fields("adsagemax"))) Then
                                 condaccesdirect = 1

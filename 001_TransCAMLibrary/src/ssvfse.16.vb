@@ -4,7 +4,7 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports Microsoft.VisualBasic.Compatibility
 
-Public Module ssvfse
+Partial Public Module ssvfse
 	Public indfsessv As Short
     Public indfse1, indfse2, noprest As Short
 

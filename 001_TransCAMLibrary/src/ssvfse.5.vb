@@ -62,19 +62,19 @@ Partial Public Module ssvfse
         r = 0
         ' And binds tighter than Or, so this runs when indfse2 is 0 and the first act is not a
         ' travel indicator, or when indfse2 is 1 and it is.
-        If indfse2 = 0 And Not indicateurdeparcours(facfse.prest(saisiefse(indfse1).prestfac(0)).presta) Or
-            (indfse2 = 1 And indicateurdeparcours(facfse.prest(saisiefse(indfse1).prestfac(0)).presta)) Then
+        If indfse2 = 0 And Not indicateurdeparcours(facfse.prest(saisiefse(indfse1).prestfac(0)).presta_Renamed) Or
+            (indfse2 = 1 And indicateurdeparcours(facfse.prest(saisiefse(indfse1).prestfac(0)).presta_Renamed)) Then
             ' The scan starts at 1, past the act at index 0 used in the test above.
             deplafse2 = 1
-            Do While facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta <> ""
-                If facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta = "ID" Or
-                    facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta = "IF" Or
-                    facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta = "IFA" Or
-                    facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta = "IFN" Or
-                    facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta = "IFO" Or
-                    facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta = "IFP" Or
-                    facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta = "IFR" Or
-                    facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta = "IFS" Then
+            Do While facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed <> ""
+                If facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed = "ID" Or
+                    facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed = "IF" Or
+                    facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed = "IFA" Or
+                    facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed = "IFN" Or
+                    facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed = "IFO" Or
+                    facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed = "IFP" Or
+                    facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed = "IFR" Or
+                    facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed = "IFS" Then
 
                     ' Each act gets the next prestation number, and corr_prest maps that number
                     ' back to its entry and act index.
@@ -107,8 +107,8 @@ Partial Public Module ssvfse
             ' The second pass restarts at 1, so all IK lines are numbered after every travel-fee
             ' line.
             deplafse2 = 1
-            Do While facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta <> ""
-                If Left$(facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta, 2) = "IK" Then
+            Do While facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed <> ""
+                If Left$(facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed, 2) = "IK" Then
                     qq = facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).quantite
                     Dim limiteIKunSeulLigneFSE As Integer = 100000
                     ' A quantity of 100000 or more shows a message and ends the IK pass, and r

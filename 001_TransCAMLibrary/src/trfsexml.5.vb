@@ -450,4 +450,25 @@ Partial Module trfsexml
 
     End Sub
 
+	Sub ajoutenuitxml(ByRef indice1)
+		Dim aff As Short
+		Dim c As String
+		aff = 0
+		For aff = 0 To 201
+			If saisiefse(indice1).prestfac(aff) <> 0 Then
+				c = saisiefse(indice1).prestasaisie
+				' The night supplement goes only on the first line or on lines with divisor 1.
+				If facfse.prest(saisiefse(indice1).prestfac(aff)).diviseur = 1 Or aff = 0 Then
+					If autorisenuitferie(facfse.prest(saisiefse(indice1).prestfac(aff)).presta_Renamed) Then
+						' A blank complementp marks lines without a supplement, so a second call
+						' adds nothing more.
+						If facfse.prest(saisiefse(indice1).prestfac(aff)).complementp = " " Then
+							facfse.prest(saisiefse(indice1).prestfac(aff)).complementp = "N"
+							facfse.prest(saisiefse(indice1).prestfac(aff)).montantpaye = facfse.prest(saisiefse(indice1).prestfac(aff)).montantpaye + complementprestationnuit
+						End If
+					End If
+				End If
+			End If
+		Next aff
+	End Sub
 End Module
