@@ -138,7 +138,7 @@ err_bretrans_click:
         ' The helper returns True only when it changed the batch, and only then is the grid
         ' reloaded.
         li = Listelot.SelectedRows(0).Index
-        If supprimerLot(Val(Listelot.Rows(li).Cells(0).Value), rsListeLot) Then
+        If mGestionLot.supprimerLot(Val(Listelot.Rows(li).Cells(0).Value), rsListeLot) Then
             bSelectChange = -1
             LoadLot()
             PositionnerBoutons(0)
@@ -148,7 +148,7 @@ err_bretrans_click:
     Private Sub BtnAccepter_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BtnAccepter.Click
         Dim li As Short
         li = Listelot.SelectedRows(0).Index
-        If accepter_manuellementLot(Val(Listelot.Rows(li).Cells(0).Value), rsListeLot) Then
+        If mGestionLot.accepter_manuellementLot(Val(Listelot.Rows(li).Cells(0).Value), rsListeLot) Then
             bSelectChange = -1
             LoadLot()
             PositionnerBoutons(0)
@@ -158,7 +158,7 @@ err_bretrans_click:
     Private Sub btnRefuser_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnRefuser.Click
         Dim li As Short
         li = Listelot.SelectedRows(0).Index
-        If refuser_manuellementLot(Val(Listelot.Rows(li).Cells(0).Value), rsListeLot) Then
+        If mGestionLot.refuser_manuellementLot(Val(Listelot.Rows(li).Cells(0).Value), rsListeLot) Then
             bSelectChange = -1
             LoadLot()
             PositionnerBoutons(0)
@@ -168,7 +168,7 @@ err_bretrans_click:
     Private Sub BtnTraite_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BtnTraite.Click
         Dim li As Short
         li = Listelot.SelectedRows(0).Index
-        If traitementManuelLot(Val(Listelot.Rows(li).Cells(0).Value), rsListeLot) Then
+        If mGestionLot.traitementManuelLot(Val(Listelot.Rows(li).Cells(0).Value), rsListeLot) Then
             bSelectChange = -1
             LoadLot()
             PositionnerBoutons(0)
