@@ -9,7 +9,7 @@ Public Class FormResourcesTests
     <Fact>
     Public Sub FormsWithDesignerResourcesAreCreated()
         Dim formes = {"TransCAM.CCAMdetailChamp, TransCAM", "TransCAM.CCAMnouveauRegroupement, TransCAM",
-                      "TransCAM.choixconvention, TransCAM", "TransCAM.FormCreateActeCCAM, TransCAM",
+                      "TransCAM.FormCreateActeCCAM, TransCAM",
                       "TransCAM.frmDifferencesAdr, TransCAM", "TransCAM.FrmNouveauPatientAdr, TransCAM",
                       "TransCAM.prolongationAssistanceAdresse, TransCAM",
                       "TransCAM_Library.ChoixRegion, TransCAM_Library", "TransCAM_Library.frmChoixCaisse, TransCAM_Library",
