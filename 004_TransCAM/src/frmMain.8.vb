@@ -158,6 +158,12 @@ Partial Friend Class frmMain
 
 #Region "Gestion"
 
+    ''' <summary>
+    ''' This field stays Nothing until it is assigned, so code in the form must check it before use.
+    ''' It is not WithEvents, so events of gestionFSE can only be handled through AddHandler.
+    ''' </summary>
+    Private ecranGestionFSE As TransCAM_Library.gestionFSE
+
     Public Sub gesfds_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles gesfds.Click
         ecranGestionFSE = New TransCAM_Library.gestionFSE
         ecranGestionFSE.ShowDialog()

@@ -57,12 +57,6 @@ Partial Friend Class frmMain
     Public hautmdi As Integer
     Public largmdi As Integer
 
-    ''' <summary>
-    ''' This field stays Nothing until it is assigned, so code in the form must check it before use.
-    ''' It is not WithEvents, so events of gestionFSE can only be handled through AddHandler.
-    ''' </summary>
-    Private ecranGestionFSE As TransCAM_Library.gestionFSE
-
     Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents TableauDeSuiviDesFacturationsEnTriersPayantsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents TableauDesVirementsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
