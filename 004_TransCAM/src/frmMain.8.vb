@@ -154,6 +154,25 @@ Partial Friend Class frmMain
         retour = WritePrivateProfileString("general", "hauteurrfsoin", CStr(hauteurrfsoin), tcecini)
     End Sub
 
+    ''' <summary>
+    ''' Puts the windows back where they first open: the positions that each window keeps in its
+    ''' section of the ini (top and left, or topn and leftn) are removed, so a window that was left
+    ''' off the screen opens at its default place again. Sizes stay.
+    ''' </summary>
+    Private Sub ReinitialiserFenetres()
+        Dim retour As Integer
+        If Not System.IO.File.Exists(tcecini) Then Exit Sub
+        For Each ligne As String In System.IO.File.ReadAllLines(tcecini, System.Text.Encoding.Default)
+            ligne = Trim(ligne)
+            If ligne.StartsWith("[") And ligne.EndsWith("]") Then
+                For Each cle As String In New String() {"top", "left", "topn", "leftn"}
+                    ' No value removes the key.
+                    retour = WritePrivateProfileString(Mid(ligne, 2, Len(ligne) - 2), cle, vbNullString, tcecini)
+                Next
+            End If
+        Next
+    End Sub
+
 #End Region
 
 #Region "Gestion"
@@ -347,6 +366,12 @@ Partial Friend Class frmMain
     Public Sub impcorrespgie_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles impcorrespgie.Click
         Dim fichier As String = choisirFichierGIE("Table des correspondances mutuelles du GIE")
         If fichier <> "" Then Interface_entree_librairie.chargerFichierCorrespondances(fichier)
+    End Sub
+
+    Public Sub importtts_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles importtts.Click
+        ' The next transmission opens the download of the recipients' table
+        ' (transvoirfichiersamettreajour), then clears the flag.
+        Dim retour As Integer = WritePrivateProfileString("telechargement", "orgadest", "1", tcecini)
     End Sub
 
     Public Sub impconff_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles impconff.Click
