@@ -289,7 +289,7 @@ Partial Class frmMain
             chgdetfds_interface((pfds.oligec))
             ' forcagelecture stays True only while the detail dialog is open and is reset right
             ' after it closes.
-            declarat.forcagelecture = True
+            TransCAM_Library.Declarat.forcagelecture = True
             set_parametres_calcul_base_taux_remb()
             recalcul_fse()
             FormSoin_Instance.miseAJourTotal_Fse()
@@ -300,7 +300,7 @@ Partial Class frmMain
             frmdetailCCAM = Nothing
             Dim x As Integer = GetPrivateProfileInt("options", "curseurclignotant", 0, tcecini)
             If x = 1 Then FormSoin_Instance.Timercurseur.Enabled = True
-            declarat.forcagelecture = False
+            TransCAM_Library.Declarat.forcagelecture = False
         Else
             MsgBox("L'écran de détail ne peut être appelé que sur une saisie correcte" + vbCr + vbLf + "ou sur une saisie dont seule la fin est incorrecte...", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "TransCAM")
         End If

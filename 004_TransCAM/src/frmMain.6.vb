@@ -77,7 +77,7 @@ Partial Friend Class frmMain
         End If
         ' Card polling is skipped while XML import mode is active, so the two sources do not both
         ' fill the care form.
-        If oklirevitale And Not gestionxml Then
+        If Vitale_declaration.oklirevitale And Not gestionxml Then
             etatretour = 0
             ' The local is written back to timervitale so that, if lectureCarteVitale replaces the
             ' timer reference, the WithEvents field follows it.
@@ -402,14 +402,14 @@ erreur:
     End Sub
 
     Private Sub MiseÀJourDesActesAu1erJuin2018ToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles MiseÀJourDesActesAu1erJuin2018ToolStripMenuItem.Click
-        Call majbaseref.majbase_maj20170501()
-        Call majbaseref.majbase_maj20170701()
-        Call majbaseref.majbase_maj20171001()
-        Call majbaseref.majbase_maj20171101()
-        Call majbaseref.majbase_maj20180101()
-        Call majbaseref.majbase_majCompatibilitePrestations_1_40_11(False)
-        Call majbaseref.majbase_maj20180401(False)
-        Call majbaseref.majbase_maj20180601()
+        Call interface_entree_tarifs.majbase_maj20170501()
+        Call interface_entree_tarifs.majbase_maj20170701()
+        Call interface_entree_tarifs.majbase_maj20171001()
+        Call interface_entree_tarifs.majbase_maj20171101()
+        Call interface_entree_tarifs.majbase_maj20180101()
+        Call interface_entree_tarifs.majbase_majCompatibilitePrestations_1_40_11()
+        Call interface_entree_tarifs.majbase_maj20180401()
+        Call interface_entree_tarifs.majbase_maj20180601()
 
     End Sub
 
