@@ -41,7 +41,7 @@ Public Module accesIMT
         Dim appelIMT As Integer
         Dim msg = "Appeler IMT"
         Call Log(msg)
-        initOK = False
+        IMTservice.initOK = False
 
         ' At least one NIR is required. When the beneficiary NIR is present, it takes
         ' precedence over the insured NIR as the key for the new result.
@@ -76,7 +76,7 @@ Public Module accesIMT
             End If
 
         End If
-        statutIMT_exec = statutIMTType.ENCOURS_EXECUTION
+        statutIMT_exec = statutIMTType.EnCoursDExecution
 
         ' Major version plus the minor version on two digits. For example, 3.5 gives "3.05".
         verVitale = My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor.ToString("00")
@@ -98,15 +98,15 @@ Public Module accesIMT
             IMTservice.useVitale = parametresIMT.useVitale
             compteur = CVcompteur
             versiontc = verVitale
-            directCall = True
+            IMTservice.directCall = True
             Numerodinstancelps = getInstanceTransCAM(tcecini)
             IMTservice.forcerAppelDuService = parametresIMT.forcerAppelDuService
 
             IMTservice.frmSync = parametresIMT.synchronizingObject
             IMTservice.datereference = getDateText_DD_MM_YYYY_FromXMLDate(datereference)
-            type_Carte = bloc1cps.Fields(0)
-            nom_Patronymique = bloc1cps.Fields(5)
-            prenom_Usuel = bloc1cps.Fields(6)
+            IMTservice.type_Carte = bloc1cps.Fields(0)
+            IMTservice.nom_Patronymique = bloc1cps.Fields(5)
+            IMTservice.prenom_Usuel = bloc1cps.Fields(6)
 
             InitialiserServiceDeStructure(parametresIMT)
 
@@ -236,7 +236,7 @@ Public Module accesIMT
         End If
         parametresIMT.forcerAppelDuService = False
         If AppelerIMT(parametresIMT, retour_imt) = False Then
-            If statutIMT_exec <> statutIMTType.ERREUR_INCONNUE Then statutIMT_exec = statutIMTType.NON_DISPONIBLE
+            If statutIMT_exec <> statutIMTType.ERREUR_INCONNUE Then statutIMT_exec = statutIMTType.EnErreur
             Return False
         End If
         Return True

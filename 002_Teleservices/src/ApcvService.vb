@@ -496,7 +496,7 @@ Public Module ApcvService
 
 #Region "test algo APCV"
     Private Sub gereErreur(methode As Structures_publiques_services.BasicCallbackMethode)
-        statutIMT_exec = statutIMTType._exception_lancee
+        statutIMT_exec = statutIMTType.EnErreur
         IMTservice.medecinIMT.temps = Date.Now
         IMTservice.lanceCallBack(methode)
     End Sub
@@ -554,9 +554,9 @@ Public Module ApcvService
         req_sign.ResumeFacture.Beneficiaire.NIRCertifie.Value = NIR_Beneficiaire
         req_sign.ResumeFacture.Beneficiaire.NIRCertifie.cle = Cle_NIR_Beneficiaire
         ' An empty birth name is sent as no value instead of an empty string.
-        req_sign.ResumeFacture.Beneficiaire.NomFamille = IIf(nom_patronymique.Length = 0, Nothing, nom_patronymique)
-        req_sign.ResumeFacture.Beneficiaire.NomUsage = nom_usuel
-        req_sign.ResumeFacture.Beneficiaire.Prenom = prenom_beneficiaire
+        req_sign.ResumeFacture.Beneficiaire.NomFamille = IIf(ServiceCommon.nom_patronymique.Length = 0, Nothing, ServiceCommon.nom_patronymique)
+        req_sign.ResumeFacture.Beneficiaire.NomUsage = ServiceCommon.nom_usuel
+        req_sign.ResumeFacture.Beneficiaire.Prenom = ServiceCommon.prenom_beneficiaire
         ' With Option Compare Text a Nothing number also equals "", so no AMC organisation is sent
         ' in that case either.
         If facture.numeroAMC <> "" Then

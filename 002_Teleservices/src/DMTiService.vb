@@ -499,7 +499,7 @@ Public Module DMTiService
         End If
 
         declarationMT.dateNaissance = ServiceCommon.GetDateText_YYYY_MM_DD_FromXMLDate(ServiceCommon.Date_Naissance)
-        declarationMT.typeDeclaration = Structures_publiques_services.DeclarationType.teledeclaree
+        declarationMT.typeDeclaration = Structures_publiques_services.DeclarationType.TELESERVICE
 
         Return enregistreDeclarationMT(declarationMT)
 

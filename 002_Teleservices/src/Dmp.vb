@@ -114,7 +114,7 @@ Public MustInherit Class Teleservice_interface_acces_dmp
                 etatIdentiteINS = ins_infos.ins_histo(0).statut
                 ' If the latest stored status is already qualified and the identity is unchanged,
                 ' there is nothing to record. The existing verification is kept.
-                If ins_infos.Equals(INSservice.ins_assure) And etatIdentiteINS = Structures_publiques_services.statutIdentite.Qualifie Then Exit Sub
+                If ins_infos.Equals(INSservice.ins_assure) And etatIdentiteINS = Structures_publiques_services.statutIdentite.Qualifiee Then Exit Sub
                 ' This runs before the new row is written, so the previous verification is removed
                 ' even if a later step fails.
                 retirerVerifINS(idPatient)
@@ -152,7 +152,7 @@ Public MustInherit Class Teleservice_interface_acces_dmp
             ' is missing from the ini file, GetPrivateProfileInt returns the default 1, so
             ' auto-validation is on.
             If (Form_INS_CHOIX.getNiveauDocStr(fonctionsCommunes.videsinothing(INSservice.ins_assure.TypeValidation)) >= 3 And GetPrivateProfileInt("general", "INSAutoValid", 1, tcecini) <> 0) Or etatIdentiteINS = 3 Then
-                newEtat = Structures_publiques_services.statutIdentite.Qualifie
+                newEtat = Structures_publiques_services.statutIdentite.Qualifiee
             Else
                 newEtat = Structures_publiques_services.statutIdentite.Recuperee
             End If
@@ -161,7 +161,7 @@ Public MustInherit Class Teleservice_interface_acces_dmp
             mydyna1.Close()
             ' Received documents are validated only on a move from status -4 to recovered or
             ' qualified.
-            If etatIdentiteINS = -4 And (newEtat = Structures_publiques_services.statutIdentite.Recuperee Or newEtat = Structures_publiques_services.statutIdentite.Qualifie) Then
+            If etatIdentiteINS = -4 And (newEtat = Structures_publiques_services.statutIdentite.Recuperee Or newEtat = Structures_publiques_services.statutIdentite.Qualifiee) Then
                 teleservices_dossier_patient.validerDocumentsRecusPatient(idPatient)
             End If
             Dim newIns As Structures_publiques_services.INDIVIDU_INS = rafraichirIndividusINS(idPatient)
@@ -208,7 +208,7 @@ Public MustInherit Class Teleservice_interface_acces_dmp
             Else
                 ' A latest row that is still unsolicited is overwritten in place rather than
                 ' stacked.
-                If lsDb.Fields("StatutIns").Value = Structures_publiques_services.statutIdentite.nonSollicite Then
+                If lsDb.Fields("StatutIns").Value = Structures_publiques_services.statutIdentite.Provisoire Then
                     lsDb.Edit()
                 Else
 
@@ -222,7 +222,7 @@ Public MustInherit Class Teleservice_interface_acces_dmp
                 End If
             End If
             lsDb.Fields("idpatient").Value = idPatient
-            lsDb.Fields("statutins").Value = Structures_publiques_services.statutIdentite.nonSollicite
+            lsDb.Fields("statutins").Value = Structures_publiques_services.statutIdentite.Provisoire
             lsDb.Fields("Nirindividu").Value = insInfos.NirIndividu
             lsDb.Fields("Nom").Value = insInfos.nom_naissance
             lsDb.Fields("Prenoms").Value = insInfos.prenoms

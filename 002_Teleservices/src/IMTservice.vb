@@ -274,7 +274,7 @@ Public Module IMTservice
     ''' An error marks the run as ERR and stamps the current time before the callback.
     ''' </summary>
     Public Sub gereErreur(ByVal methode As Structures_publiques_services.BasicCallbackMethode)
-        statutIMT_exec = statutIMTType.ERR
+        statutIMT_exec = statutIMTType.EnErreur
         medecinIMT.temps = Date.Now
         lanceCallBack(methode)
 
@@ -402,14 +402,14 @@ Public Module IMTservice
         Dim statutI As String = medecinIMT.code
         Select Case statutI
             Case "00"
-                statutIMT_result = statutIMTResult.OK
-                statutIMT_exec = statutIMTType.OK
+                statutIMT_result = statutIMTResult.MédecinTrouvé
+                statutIMT_exec = statutIMTType.MédecinTrouvé
             Case "10"
-                statutIMT_result = statutIMTResult.PAS_DE_DROIT_OUVERT
-                statutIMT_exec = statutIMTType.ABS
+                statutIMT_result = statutIMTResult.MédecinNonTrouvé
+                statutIMT_exec = statutIMTType.MédecinNonTrouvé
             Case Else
-                statutIMT_result = statutIMTResult.ECHEC_TECHNIQUE
-                statutIMT_exec = statutIMTType.ERR
+                statutIMT_result = statutIMTResult.EnErreur
+                statutIMT_exec = statutIMTType.EnErreur
         End Select
         lanceCallBack(methode)
     End Sub

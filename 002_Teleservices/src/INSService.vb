@@ -205,7 +205,7 @@ Public Module INSservice
                                 ' the patient's stored status is left as it is.
                                 doc.Save(String.Concat(System.Windows.Forms.Application.StartupPath, "/TLSI/INSResponse.xml"))
                                 If withprogress Then bar.Value = 100
-                                statutIMT_exec = statutIMTType.EXEC_OK
+                                statutIMT_exec = statutIMTType.MédecinTrouvé
                                 Exit Sub
                             End If
                         End If
@@ -552,10 +552,10 @@ Public Module INSservice
                     If useVitale Then
                         If Not verificationSeulementSansInterface Then typeDocumentIdentite = ""
                         ' Without a birth name, the usual name of card beneficiary 1 is used.
-                        If nom_patronymique = "" Then
-                            nom_patronymique = vitale.benef(1).Fields(VITALE_NOM_USUEL)
+                        If ServiceCommon.nom_patronymique = "" Then
+                            ServiceCommon.nom_patronymique = vitale.benef(1).Fields(VITALE_NOM_USUEL)
                         End If
-                        Dim beneficiaire = Create_beneficiaireINS(nom_patronymique)
+                        Dim beneficiaire = Create_beneficiaireINS(ServiceCommon.nom_patronymique)
 
                         Dim rech As rechercherInsAvecCarteVitale = New rechercherInsAvecCarteVitale(assertions, lps, ServiceCommon.CreateMessageID(), bam, beneficiaire)
 
@@ -582,7 +582,7 @@ Public Module INSservice
                         ' Second attempt with the usual name, made only when the first answer is
                         ' not "00" and a usual name exists that differs from the birth name. The
                         ' request is rebuilt with a fresh LPS context and message ID.
-                        If ins_assure.code <> "00" And ServiceCommon.nom_usuel <> "" And ServiceCommon.nom_usuel <> nom_patronymique Then
+                        If ins_assure.code <> "00" And ServiceCommon.nom_usuel <> "" And ServiceCommon.nom_usuel <> ServiceCommon.nom_patronymique Then
                             lps = createCustomContexteLPS()
                             bam = Create_Bam(type_Id_National & id_National, False)
                             bam = customBamINS(bam)
@@ -891,10 +891,10 @@ Public Module INSservice
             Else
                 teleservices_librairie.afficherPopUp(ins_assure.libelle & " (code: " & ins_assure.code & ")")
             End If
-            ' After a failure, a FICTIVE_PERMANENTE status is reset to the previous history
+            ' After a failure, a Fictive status is reset to the previous history
             ' entry's status, or to -1 when there is none.
             Dim old_statut = teleservices_lib_dmp.getStatutIdentite(numPatientBase)
-            If old_statut.Item1 = statutIdentite.FICTIVE_PERMANENTE Then
+            If old_statut.Item1 = statutIdentite.Fictive Then
                 Dim new_statut = teleservices_lib_dmp.rafraichirIndividusINS(numPatientBase)
                 If new_statut.ins_histo.Count > 1 Then
                     teleservices_lib_dmp.setStatutIdentite(new_statut.ins_histo(1).statut, numPatientBase, insBENEC.NomNaissance)
@@ -1436,34 +1436,34 @@ Public Module INSservice
         Dim IndividuActifS As INDIVIDU_INS = teleservices_lib_dmp.getIndividusINS(num_patient)
         Dim creer As Boolean = True
         Dim Statut As statutIdentite
-        ' No row yet: a new one is added. It becomes VALIDE for a trusted sender, and
-        ' FICTIVE_PERMANENTE otherwise.
+        ' No row yet: a new one is added. It becomes Validee for a trusted sender, and
+        ' Fictive otherwise.
         If rectestNirRef.EOF Then
             rectestNirRef.AddNew()
             If trouve Then
-                Statut = statutIdentite.VALIDE
+                Statut = statutIdentite.Validee
             Else
-                Statut = statutIdentite.FICTIVE_PERMANENTE    ' reconstitution
+                Statut = statutIdentite.Fictive    ' reconstitution
             End If
         Else
             Dim nirSauvegarde As String = videsinull(rectestNirRef.Fields("NirIndividu"))
             Dim statutNirSauvegarde As Integer = rectestNirRef.Fields("StatutIns").Value
 
-            ' A VALIDE row is never overwritten. The function still returns True.
-            If rectestNirRef.Fields("StatutIns").Value = statutIdentite.VALIDE Then
+            ' A Validee row is never overwritten. The function still returns True.
+            If rectestNirRef.Fields("StatutIns").Value = statutIdentite.Validee Then
 
                 creer = False
             Else ' mise à jour du statut que l'on soit fictif permanent ou temporaire
                 ' insertionpossible is always True at this point, so an existing row that is not
-                ' VALIDE is edited in place. No new row is added.
+                ' Validee is edited in place. No new row is added.
                 If trouve Or insertionpossible Then
                     rectestNirRef.Edit()
                 End If
 
                 If trouve Then
-                    Statut = statutIdentite.VALIDE
+                    Statut = statutIdentite.Validee
                 Else
-                    Statut = statutIdentite.FICTIVE_PERMANENTE    ' reconstruction d'un individu.
+                    Statut = statutIdentite.Fictive    ' reconstruction d'un individu.
                 End If
 
             End If

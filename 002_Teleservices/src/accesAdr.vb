@@ -138,16 +138,16 @@ Public Module accesAdr
                 Structures_publiques_services.statutAdr = statutAdrType.PAS_D_ASSERTION_DISPONIBLE
 
             Else
-                Structures_publiques_services.statutAdr = statutAdrType.ERREUR_FONCTIONNELLE
-                Structures_publiques_services.erreurAdr = adrErreurType.aucune
+                Structures_publiques_services.statutAdr = statutAdrType.EnErreur
+                Structures_publiques_services.erreurAdr = adrErreurType.ErreurDeCommunication
                 Structures_publiques_services.texteErreurADR = messageErreur
             End If
             Exit Sub
         End If
 
         ' No error element either: the answer is treated as unreadable.
-        Structures_publiques_services.statutAdr = statutAdrType.ERREUR_FONCTIONNELLE
-        Structures_publiques_services.erreurAdr = adrErreurType.aucune
+        Structures_publiques_services.statutAdr = statutAdrType.EnErreur
+        Structures_publiques_services.erreurAdr = adrErreurType.ErreurDeCommunication
         Structures_publiques_services.texteErreurADR = "message de retour du service illisible"
 
     End Sub
@@ -317,8 +317,8 @@ Public Module accesAdr
             ' A missing file (no answer written) or malformed XML both land in this Catch.
             doc.Load(cheminInstanceApplication + "\TLSI\ADRResponse.xml")
         Catch ex As Exception
-            Structures_publiques_services.statutAdr = statutAdrType.ERREUR_FONCTIONNELLE
-            Structures_publiques_services.erreurAdr = adrErreurType.aucune
+            Structures_publiques_services.statutAdr = statutAdrType.EnErreur
+            Structures_publiques_services.erreurAdr = adrErreurType.ErreurDeCommunication
             Structures_publiques_services.texteErreurADR = "message de retour du service illisible"
             Exit Sub
         End Try
@@ -630,8 +630,8 @@ Public Module accesAdr
                         ' An absent CODEALD is not numeric, so a coverage period without one
                         ' aborts the whole parse.
                         If codeAldValide(codeAld) = False Then
-                            Structures_publiques_services.statutAdr = statutAdrType.ERREUR_FONCTIONNELLE
-                            Structures_publiques_services.erreurAdr = adrErreurType.donneeInvalide
+                            Structures_publiques_services.statutAdr = statutAdrType.EnErreur
+                            Structures_publiques_services.erreurAdr = adrErreurType.ValeurInconnueRetournée
                             Structures_publiques_services.texteErreurADR = "code ALD inconnu"
                             Exit Sub
                         End If
@@ -897,8 +897,8 @@ Public Module accesAdr
                             End If
 
                         Else
-                            Structures_publiques_services.statutAdr = statutAdrType.ERREUR_FONCTIONNELLE
-                            Structures_publiques_services.erreurAdr = adrErreurType.donneeInvalide
+                            Structures_publiques_services.statutAdr = statutAdrType.EnErreur
+                            Structures_publiques_services.erreurAdr = adrErreurType.ValeurInconnueRetournée
                             Structures_publiques_services.texteErreurADR = "Mode de gestion complementaire non géré"
                             Exit Sub
                         End If
@@ -932,8 +932,8 @@ Public Module accesAdr
         End If
 
         If Not (situationParticuliereValide(ADR_infos.codeSituationParticuliere)) Then
-            Structures_publiques_services.statutAdr = statutAdrType.ERREUR_FONCTIONNELLE
-            Structures_publiques_services.erreurAdr = adrErreurType.donneeInvalide
+            Structures_publiques_services.statutAdr = statutAdrType.EnErreur
+            Structures_publiques_services.erreurAdr = adrErreurType.ValeurInconnueRetournée
             Structures_publiques_services.texteErreurADR = "situation particulière invalide"
             Exit Sub
         End If
@@ -945,7 +945,7 @@ Public Module accesAdr
             ADR_infosComplementaires.PieceJustificative = "5"
         End If
 
-        Structures_publiques_services.statutAdr = statutAdrType.REPONSE_DISPONIBLE
+        Structures_publiques_services.statutAdr = statutAdrType.Succès
     End Sub
     ''' <summary>
     ''' Calls back without parsing, so the caller sees the error already written to the status
@@ -987,8 +987,8 @@ Public Module accesAdr
                 ' parsed and no callback runs.
                 synchronizingObject.Invoke(adr_thread_exited_on_form_thread_callback)
             Catch ex As Exception
-                Structures_publiques_services.statutAdr = statutAdrType.ERREUR_FONCTIONNELLE
-                Structures_publiques_services.erreurAdr = adrErreurType.aucune
+                Structures_publiques_services.statutAdr = statutAdrType.EnErreur
+                Structures_publiques_services.erreurAdr = adrErreurType.ErreurDeCommunication
                 Structures_publiques_services.texteErreurADR = "Erreur lors de la synchronisation du thread : " + ex.Message
             End Try
         End If
@@ -1014,8 +1014,8 @@ Public Module accesAdr
         If killingProcess = True Then Exit Sub
         Console.WriteLine("Exit time:    {0}" & vbCrLf & "Exit code:    {1}" & vbCrLf & "Elapsed time: {2}", adrProcess.ExitTime, adrProcess.ExitCode, 0)
         If adrProcess.ExitCode <> 0 Then
-            Structures_publiques_services.statutAdr = statutAdrType.ERREUR_FONCTIONNELLE
-            Structures_publiques_services.erreurAdr = adrErreurType.aucune
+            Structures_publiques_services.statutAdr = statutAdrType.EnErreur
+            Structures_publiques_services.erreurAdr = adrErreurType.ErreurDeCommunication
             Structures_publiques_services.texteErreurADR = "le processus ADR a retourné le code erreur : " & adrProcess.ExitCode
             Exit Sub
         End If
@@ -1064,8 +1064,8 @@ Public Module accesAdr
     Public Sub adrTimerEventProcessor(ByVal myObject As Object, ByVal myEventArgs As EventArgs) Handles adrTimeOutTimer.Tick
         adrTimeOutTimer.Stop()
         killAdrProcess()
-        Structures_publiques_services.statutAdr = statutAdrType.ERREUR_FONCTIONNELLE
-        Structures_publiques_services.erreurAdr = adrErreurType.aucune
+        Structures_publiques_services.statutAdr = statutAdrType.EnErreur
+        Structures_publiques_services.erreurAdr = adrErreurType.ErreurDeCommunication
         Structures_publiques_services.texteErreurADR = "le processus ADR n'a pas retourné d'information dans le temps imparti"
     End Sub
 
@@ -1129,7 +1129,7 @@ Public Module accesAdr
                 End Try
             End If
         End If
-        statutAdr = statutAdrType.EN_COURS_D_INTERROGATION
+        statutAdr = statutAdrType.EnCoursDExecution
 
         Dim versiontc As String
         ' Major.Minor with two-digit minor, for example version 3.5 becomes "3.05".
@@ -1181,8 +1181,8 @@ Public Module accesAdr
             ' notified without parsing. Invoke from the form's own thread runs the callback
             ' directly.
             If Trim(NIR_Assure) = "" Then
-                statutAdr = statutAdrType.ERREUR_FONCTIONNELLE
-                Structures_publiques_services.erreurAdr = adrErreurType.aucune
+                statutAdr = statutAdrType.EnErreur
+                Structures_publiques_services.erreurAdr = adrErreurType.ErreurDeCommunication
                 Structures_publiques_services.texteErreurADR = "Impossible d'appeler le service ADR : Nir assure non renseigné"
                 Log("Impossible d'appeler le service ADR : Nir assure non renseigné")
                 If synchronizingObject Is Nothing Then

@@ -153,7 +153,7 @@ Public Class destinataireMsSante
             Else
                 If identite_patient.ins_histo.Count > 0 Then
                     ' Only the first history entry is checked, and it must be QUALIFIEE.
-                    If identite_patient.ins_histo(0).statut <> Structures_publiques_services.statutIdentite.QUALIFIEE Then
+                    If identite_patient.ins_histo(0).statut <> Structures_publiques_services.statutIdentite.Qualifiee Then
                         forceSansIns = gereSansINSQualifie()
                         Exit Sub
                     Else

@@ -75,7 +75,7 @@ Public Class frmLectQrCode
     ''' </summary>
     Public Sub LireQrCode()
         Dim codeBarre As String = ""
-        If LectQrCode.lectQrCode_Instance.type = LectQrCode.typeLecture.codeBarre Then
+        If LectQrCode.lectQrCode_Instance.type = LectQrCode.typeLecture.AMC Then
             ' Barcode: at least 4 characters, then until the raw or translated text contains "/".
             While (tbQrCode.Text.Length < 4)
                 Threading.Thread.Sleep(100)
@@ -89,7 +89,7 @@ Public Class frmLectQrCode
             End While
         End If
 
-        If LectQrCode.lectQrCode_Instance.type = LectQrCode.typeLecture.idPresc Or LectQrCode.lectQrCode_Instance.type = LectQrCode.typeLecture.apcv Then
+        If LectQrCode.lectQrCode_Instance.type = LectQrCode.typeLecture.ePrescription Or LectQrCode.lectQrCode_Instance.type = LectQrCode.typeLecture.apcv Then
             ' Waits for at least 6 characters, then until the text ends with "=" or "==" plus
             ' CRLF, or stops growing during one 100 ms pause.
             While (tbQrCode.Text.Length < 6)
@@ -123,7 +123,7 @@ Public Class frmLectQrCode
             End While
         End If
 
-        If LectQrCode.lectQrCode_Instance.type = LectQrCode.typeLecture.carteVitale Then
+        If LectQrCode.lectQrCode_Instance.type = LectQrCode.typeLecture.INS Then
             ' Waits for at least 32 characters.
             While (tbQrCode.Text.Length < 32)
                 Threading.Thread.Sleep(100)

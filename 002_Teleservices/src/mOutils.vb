@@ -272,7 +272,7 @@ Public Module mOutils
                 Dim txtLog As String = "ANCIEN STATUT : " + old_statut.ins_histo(0).statut.ToString + " -  NOUVEAU STATUT : " + new_statut.ins_histo(0).statut.ToString
                 ' Moving from a qualified status to an unqualified one logs the invalidation and
                 ' passes Nothing instead of the new status.
-                If (old_statut.ins_histo(0).statut = statutIdentite.Qualifié Or old_statut.ins_histo(0).statut = statutIdentite.Récupéré_Qualifié) And Not (new_statut.ins_histo(0).statut = statutIdentite.Récupéré_Qualifié Or new_statut.ins_histo(0).statut = statutIdentite.Qualifié) Then
+                If old_statut.ins_histo(0).statut = statutIdentite.Qualifiee And Not new_statut.ins_histo(0).statut = statutIdentite.Qualifiee Then
                     ' Infirmer Matricule INS & NUMID 1
                     INSservice.logMessageSimpleFISI_INS_HISTO(patientInfos, txtLog + ", Matricule INS & OID invalidés", Nothing)
                 Else
@@ -288,7 +288,7 @@ Public Module mOutils
 
     ''' <summary>
     ''' Gives the identifier for entry indexIns. An index past the end returns "", which the caller
-    ''' treats as having no old identifier. Only Récupéré_Qualifié yields num_identifiant, cle,
+    ''' treats as having no old identifier. Only Qualifiee yields num_identifiant, cle,
     ''' "^^ISO^", OID, "^NH^^" and the check date as yyyyMMdd. Every other status yields seven empty
     ''' components.
     ''' </summary>
@@ -298,7 +298,7 @@ Public Module mOutils
         Else
             Dim newIns As INS = ins_histo.Item(indexIns)
             Dim patientId As String = ""
-            If newIns.statut = statutIdentite.Récupéré_Qualifié Then
+            If newIns.statut = statutIdentite.Qualifiee Then
                 patientId = newIns.num_identifiant + newIns.cle + "^^ISO^" + newIns.OID + "^NH^^"
                 patientId += newIns.dateVerif.ToString("yyyyMMdd")
             Else
@@ -370,12 +370,12 @@ Public Module mOutils
                 identitePatient += "~" + patientInfos.nom + "^" + patientInfos.prenomUtilise + "^^^^^D"
             End If
             Dim adresseAutre As String = ""
-            ' Non_Identifié maps to INVA, Récupéré_Qualifié to VALI, and every other status to
+            ' Douteuse maps to INVA, Qualifiee to VALI, and every other status to
             ' VIDE.
             Dim statutQualification = "VIDE"
-            If new_ins.ins_histo(0).statut = statutIdentite.Non_Identifié Then
+            If new_ins.ins_histo(0).statut = statutIdentite.Douteuse Then
                 statutQualification = "INVA"
-            ElseIf new_ins.ins_histo(0).statut = statutIdentite.Récupéré_Qualifié Then
+            ElseIf new_ins.ins_histo(0).statut = statutIdentite.Qualifiee Then
                 statutQualification = "VALI"
             End If
 

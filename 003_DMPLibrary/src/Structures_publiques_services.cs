@@ -157,7 +157,9 @@ public static class Structures_publiques_services
         Douteuse = -1,
         Fictive = -2,
         Homonyme = -3,
-        RecupereeNonVerifiee = -4
+        RecupereeNonVerifiee = -4,
+        FICTIVE_A_CONFIRMER = -5,
+        TRAIT_DONNEES_HORS_RPPS = -6
     }
     public class INDIVIDU_INS
     {
@@ -255,13 +257,15 @@ public static class Structures_publiques_services
         EnErreur,
         EnCoursDExecution,
         MédecinTrouvé,
-        MédecinNonTrouvé
+        MédecinNonTrouvé,
+        ERREUR_INCONNUE
     }
 
     public enum imtErreurType
     {
         ErreurDeCommunication,
-        ValeurInconnueRetournée
+        ValeurInconnueRetournée,
+        Inconnue
     }
 
     public enum adrErreurType
