@@ -30,7 +30,7 @@ Public Module accesAPCV
         Dim appel_apcv As Integer = GetPrivateProfileInt("general", "appel_APCV", 1, tcecini)
         If System.IO.Directory.Exists(My.Application.Info.DirectoryPath & "\TLSI") = False Then System.IO.Directory.CreateDirectory(My.Application.Info.DirectoryPath & "\TLSI")
         If appel_apcv = 0 Then
-            afficherPopUp("APCV non Activé, veuillez activer l'APCV avec le support technique avant de l'utiliser", PopupErreurType.information)
+            teleservices_librairie.afficherPopUp("APCV non Activé, veuillez activer l'APCV avec le support technique avant de l'utiliser", PopupErreurType.information)
             Exit Sub
         End If
         _tokenVitale = tokenVitale

@@ -224,12 +224,12 @@ Public Module accesIMT
         parametresIMT = InitialiserStructureTeleservice(benec, useVitale)
         parametresIMT.dateReference = dateReference
         parametresIMT.synchronizingObject = parentForm
-        If Teleservices.nomApplication = "TELTAREX" Then
+        If nomApplication = "TELTAREX" Then
             parametresIMT.callbackSpecifique = retour_imt
         Else
             parametresIMT.callbackSpecifique = Nothing
         End If
-        If Teleservices.nomApplication = "FISIWEB" Then
+        If nomApplication = "FISIWEB" Then
             parametresIMT.synchrone = True
         Else
             parametresIMT.synchrone = False

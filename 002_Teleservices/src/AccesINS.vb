@@ -42,7 +42,7 @@ Public Module accesINS
             ' IXRANIX without a card builds the request from the stored NIRs and returns
             ' silently when there is no insured NIR. Every other case uses the standard
             ' beneficiary structure.
-            If teleservices.nomApplication = "IXRANIX" Then
+            If nomApplication = "IXRANIX" Then
                 If vitale_presente Then
 
                     parametresINS = InitialiserStructureTeleservice(benec, True)
@@ -254,6 +254,24 @@ Public Module accesINS
 
     End Function
 
+
+    ''' <summary>
+    ''' L'image en RTF : une image PNG (\pngblip) de sa taille en pixels (15 twips le pixel), agrandie
+    ''' des échelles données en pour cent.
+    ''' </summary>
+    Function InsertWmfImage(image As Image, scaleX As Single, scaleY As Single) As String
+        Dim png As New IO.MemoryStream
+        image.Save(png, Drawing.Imaging.ImageFormat.Png)
+        Dim rtf As New System.Text.StringBuilder("{\pict\pngblip")
+        rtf.Append("\picw" & image.Width & "\pich" & image.Height)
+        rtf.Append("\picwgoal" & image.Width * 15 & "\pichgoal" & image.Height * 15)
+        rtf.Append("\picscalex" & CInt(scaleX) & "\picscaley" & CInt(scaleY) & " ")
+        For Each b As Byte In png.ToArray()
+            rtf.Append(b.ToString("x2"))
+        Next
+        rtf.Append("}")
+        Return rtf.ToString()
+    End Function
 
     Function getRTFImageDataMatrix(texteorigine As String) As String
 

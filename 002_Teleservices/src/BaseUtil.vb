@@ -83,6 +83,18 @@ Partial Public Module BaseUtil
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' Ajoute le champ à la table (taille prise pour un texte seulement).
+    ''' </summary>
+    Public Sub CreerChampBase(ByRef database As DAO.Database, ByVal table As String, ByVal champ As String, ByVal typeChamp As DAO.DataTypeEnum, ByVal taille As Integer)
+        Dim tdf As DAO.TableDef = database.TableDefs(table)
+        If typeChamp = DAO.DataTypeEnum.dbText Then
+            tdf.Fields.Append(tdf.CreateField(champ, typeChamp, taille))
+        Else
+            tdf.Fields.Append(tdf.CreateField(champ, typeChamp))
+        End If
+    End Sub
+
     Public Enum checkChampEnum
         exist
         differentType
@@ -1087,6 +1099,34 @@ L2: ''''''''''''''''''''''''''''''''''''''
         MssgErreur(StrLog, True, True, True)
 
     End Sub
+    Public Function zzzUpdateEnr(ByRef tb As DAO.Recordset) As Integer
+
+        'But: Mise à jour de l'enregistrement en cours d'ajout ou de modification
+        ' retour : 0 une fois l'enregistrement écrit
+        Dim StrLog As String
+
+        On Error GoTo L1
+        StrLog = vbNullString
+        StrLog = StrLog & "zzzUpdateEnr: " & vbCrLf
+        StrLog = StrLog & "   - Table: = " & tb.Name & vbCrLf
+        StrLog = StrLog & vbCrLf
+        On Error GoTo L0
+
+        CptErrDao = 0
+        tb.Update()
+        Return 0
+L0: '''''''''''''''''''''''''''''''''''''
+        If ErrDaoNew(StrLog) Then
+            Resume
+        Else
+            GoTo L2
+        End If
+L1: ''''''''''''''''''''''''''''''''''''''
+        StrLog = StrLog & LibelleErr()
+L2: ''''''''''''''''''''''''''''''''''''''
+        MssgErreur(StrLog, True, True, True)
+        Return -1
+    End Function
     Public Function UpdateEnr(ByRef tb As DAO.Recordset, Optional ByRef FlgNonUtilise As Boolean = False) As Integer
         ' FlgNonUtilise is ignored.
         Return zzzUpdateEnr(tb)

@@ -6,6 +6,53 @@ Imports Microsoft.Win32
 
 Module Fisisv32
 
+    ' fonctions de l'API SESAM-Vitale (FISISV32.DLL) que la lecture des cartes appelle
+    Declare Function FISISV_VersionNumber Lib "FISISV32.DLL" Alias "FISISV_VersionNumber" () As Integer
+    Declare Function FISISV_STS_InitLIB Lib "FISISV32.DLL" Alias "FISISV_STS_InitLIB" () As Integer
+    Declare Function FISISV_TermLIB Lib "FISISV32.DLL" Alias "FISISV_TermLIB" () As Integer
+    Declare Function FISISV_LireConfiguration Lib "FISISV32.DLL" Alias "FISISV_LireConfiguration" () As Integer
+    Declare Function FISISV_RecupStruct Lib "FISISV32.DLL" Alias "FISISV_RecupStruct" (ByVal iIndex As Integer, ByVal pbuf As String, ByVal lbuf As Integer) As Integer
+
+    ' nombre de périodes de droits AMO d'un bénéficiaire
+    Public Const NB_MAX_PERIODES_DROITS_AMO As Short = 12
+
+    ' le lecteur n'a pas rendu de ressource pour la carte (GetDefaultCards)
+    Public cpsNonTrouvee As Boolean = False
+    Public vitaleNonTrouvee As Boolean = False
+
+    Public Sub TrapError(ByRef l As Integer)
+        If l < 0 And l <> -4 Then
+            MsgBox("La fonction a renvoyé la valeur " & l)
+        End If
+    End Sub
+
+    Sub LibererResourcesAvantFermeture()
+        Dim r As Integer
+        r = GetPrivateProfileInt("general", "libererResources", 0, tcecini)
+        If r = 1 Then FISISV_TermLIB()
+    End Sub
+
+    ''' <summary>
+    ''' Ressources par défaut des deux fentes du lecteur ("CPS" et "Log_SV") quand sa configuration se
+    ''' lit et que son numéro de série (bloc 61, champ 2) est celui demandé, ou qu'aucun n'est
+    ''' demandé. Sinon la ressource reste vide et la carte est marquée non trouvée.
+    ''' </summary>
+    Public Sub GetDefaultCards(ByRef resCPS As String, ByRef resVitale As String, ByVal serialCPS As String, ByVal serialVitale As String)
+        Dim serieLecteur As String = Nothing
+        If FISISV_LireConfiguration() = 0 Then
+            For index As Integer = 0 To 300
+                Dim tampon As String = New String(Chr(0), 64000)
+                Dim ret As Integer = FISISV_RecupStruct(index, tampon, 64000)
+                If ret < 0 Then Exit For
+                If ret = 61 Then serieLecteur = SSVBuffer2Bloc(tampon).Fields(2)
+            Next
+        End If
+        cpsNonTrouvee = serieLecteur Is Nothing OrElse (serialCPS <> "" AndAlso serialCPS <> serieLecteur)
+        vitaleNonTrouvee = serieLecteur Is Nothing OrElse (serialVitale <> "" AndAlso serialVitale <> serieLecteur)
+        resCPS = If(cpsNonTrouvee, "", "CPS")
+        resVitale = If(vitaleNonTrouvee, "", "Log_SV")
+    End Sub
+
 
     ''' <summary>
     ''' Returns a full path when the file exists or was copied from the Windows folder. If the copy

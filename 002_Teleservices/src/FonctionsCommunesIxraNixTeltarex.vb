@@ -29,9 +29,9 @@ Public Module FonctionsCommunesIxraNixTeltarex
 
         ' Option Compare Text makes this test ignore case, so "YES" also selects W.
         If chaine = "yes" Then
-            StringUtil.vformatel = W
+            StringUtil.vformatel = True
         Else
-            StringUtil.vformatel = L
+            StringUtil.vformatel = False
         End If
 
 

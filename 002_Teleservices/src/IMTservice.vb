@@ -194,7 +194,7 @@ Public Module IMTservice
                     ' service.
                     SerializeToFile(path_response_stored, retour, "https://qualiflps.services-ps.ameli.fr/lps")
                 Else
-                    structures_publiques_generalesVB.teleservices_librairie.afficherPopUp("Injecter le fichier et appuyer sur ok", DMTCPS_api.PopupErreurType.OK, "")
+                    structures_publiques_generalesVB.teleservices_librairie.afficherPopUp("Injecter le fichier et appuyer sur ok", PopupErreurType.OK, "")
                 End If
                 ' With no path, handle_IMT_response reads the IMTResponse.xml written just above.
                 handle_IMT_response(methode)

@@ -1412,7 +1412,7 @@ Public Module INSservice
         ' GetPrivateProfileString fills the 255-character buffer and returns the length written.
         ' Left keeps only that part.
         Dim valeurs As String = Space(255)
-        Dim l As Integer = gereBaseSqlDALNERIAModule.GetPrivateProfileString("general", "emetteursDeConfiance", "", valeurs, 255, IniFilename)
+        Dim l As Integer = gereBaseSqlFISIModule.GetPrivateProfileString("general", "emetteursDeConfiance", "", valeurs, 255, IniFilename)
         valeurs = Left(valeurs, l)
         ' The trusted senders are a comma-separated list. Entries are not trimmed, so a space
         ' after a comma prevents a match. Option Compare Text makes the comparison

@@ -112,6 +112,13 @@ Public Module OutilsCommunication
     Public mode_hprimnet As MODE_HPMn
 
     Public Const PROCESS_QUERY_INFORMATION As Short = &H400
+    Private Declare Function OpenProcess Lib "kernel32.dll" (ByVal dwDesiredAccess As Integer, ByVal blnheritHandle As Integer, ByVal dwAppProcessId As Integer) As Integer
+    Public Declare Function FindExecutable Lib "shell32.dll" Alias "FindExecutableA" (ByVal lpFile As String, ByVal lpDirectory As String, ByVal lpResult As String) As Integer
+
+    ' bases et ini du dossier patient (IxraNix, Teltarex), ouvertes par le logiciel hôte
+    Public db_pat As Database
+    Public db_docu As Database
+    Public ixranixini As String = "ixranix.ini"
 
     ''' <summary>
     ''' Reads the field from the first row of the table. Any error shows a message and returns "".
@@ -1227,7 +1234,7 @@ L0:
             Log("     Intégration dans IxraNix du fichier : " & rshis.Fields("fichier").Value)
 
             Dim mednum As String = Space(255)
-            Dim len1 = GetPrivateProfileString("MsSante", "nationalId", "", mednum, 255, hprimIni)
+            Dim len1 = GetPrivateProfileString("MsSante", "nationalId", "", mednum, 255, Filenameini)
             mednum = Left(mednum, len1)
             If mednum.Length > 0 Then
                 Log("          Par Médecin num : " & mednum)
@@ -1845,4 +1852,16 @@ L0:
         End If
     End Function
 
+    ''' <summary>
+    ''' Le contenu (les métadonnées du message reçu) gardé dans la ligne d'historique de ce numéro ;
+    ''' "" quand la ligne n'en a pas.
+    ''' </summary>
+    Public Function getStrDetailsMessage(ByVal numero As String) As String
+        Dim qd As QueryDef = KermedDb.CreateQueryDef("", "PARAMETERS pnumero Long; SELECT contenu FROM historique WHERE numero = pnumero")
+        qd.Parameters("pnumero").Value = CLng(numero)
+        Dim rs As Recordset = qd.OpenRecordset(RecordsetTypeEnum.dbOpenSnapshot)
+        getStrDetailsMessage = ""
+        If Not rs.EOF Then getStrDetailsMessage = videsinull(rs.Fields("contenu"))
+        rs.Close()
+    End Function
 End Module

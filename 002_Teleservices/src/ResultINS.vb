@@ -6,6 +6,14 @@ Imports Teleservices.structures_publiques_generales
 Imports Teleservices.Structures_publiques_services
 
 Public Class ResultINS
+    ''' <summary>
+    ''' Nom de la commune d'un code INSEE. Aucun référentiel des communes n'est livré avec le
+    ''' programme : le lieu de naissance s'affiche par son seul code.
+    ''' </summary>
+    Private Function getVilleFromCode(codeInsee As String) As String
+        Return ""
+    End Function
+
     Public Sub New(patient As INDIVIDU_INS, oldINS As INDIVIDU_INS)
 
         ' Cet appel est requis par le concepteur.

@@ -475,4 +475,23 @@ Public Module ServiceCommon
         Return encodage.GetString(octets.ToArray())
     End Function
 
+    ''' <summary>
+    ''' L'assertion PS gardée dans TLSI/assertionPS.xml vaut encore pour cette carte (identifiant
+    ''' national, champs 1 et 2 de la CPS) : même NameID, et émise il y a moins que la validité d'une
+    ''' assertion PS (une heure tant que la factory ne l'a pas fixée).
+    ''' </summary>
+    Public Function IsAssertionPsValide(ByVal cps_id As String) As Boolean
+        Dim fichier As String = CommonServices.cheminInstanceApplication & "/TLSI/assertionPS.xml"
+        If Not File.Exists(fichier) Then Return False
+        Try
+            Dim assertion As XDocument = XDocument.Load(fichier)
+            Dim saml As XNamespace = "urn:oasis:names:tc:SAML:2.0:assertion"
+            If assertion.Descendants(saml + "NameID").First().Value <> cps_id Then Return False
+            Dim emission As Date = CDate(assertion.Root.Attribute("IssueInstant")).ToUniversalTime
+            Dim validite As Double = If(factory Is Nothing OrElse factory.ValiditeAssertionPS = 0, 3600, factory.ValiditeAssertionPS)
+            Return emission.AddSeconds(validite) > Date.UtcNow
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
 End Module

@@ -80,7 +80,7 @@ Public Class TLB_IxraNix
         Dim rh As DAO.Recordset = db.OpenRecordset("select * from " & tsel & " where " & tid & " = 0")
         rh.AddNew()
         ' The key is set here, before Update, so it can be returned before the row is saved.
-        rh.Fields(tid).Value = BaseUtil.RécupererIdentMax(db, tsel, tid) + 1
+        rh.Fields(tid).Value = BaseUtil.RécupererIdentMax(db, tsel, tid, True) + 1
         ' The name is cut to its first 250 characters.
         rh.Fields("nom").Value = Microsoft.VisualBasic.Left(nom, 250)
         rh.Fields("nomfichier").Value = nomfichier
@@ -381,7 +381,7 @@ Public Class TLB_IxraNix
         If Not identifiant = 0 Then
             rh.Fields("identconfrere").Value = identifiant
         Else
-            rh.Fields("identconfrere").Value = BaseUtil.RécupererIdentMax(db, "confrere", "identconfrere") + 1
+            rh.Fields("identconfrere").Value = BaseUtil.RécupererIdentMax(db, "confrere", "identconfrere", True) + 1
         End If
         rh.Fields("nom").Value = nom
         rh.Fields("prenom").Value = prenom

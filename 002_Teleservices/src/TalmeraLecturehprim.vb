@@ -307,7 +307,7 @@ CatchError:
 
 
         Dim posLigne As Double = 1
-        Dim pos As Double
+        Dim pos As Integer
         Dim ligne As String
         While posLigne <> premiereLigne
             ligne = OutilsCommunication.lireLigneD(contenuFichier)

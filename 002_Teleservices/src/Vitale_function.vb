@@ -203,7 +203,7 @@ Public Module Vitale_function
                         VITALE.cbenef(indbvit).nbdonneescomp = VITALE.cbenef(indbvit).nbdonneescomp + 1
                         ReDim Preserve VITALE.cbenef(indbvit).donneescomp(VITALE.cbenef(indbvit).nbdonneescomp)
                         VITALE.cbenef(indbvit).donneescomp(VITALE.cbenef(indbvit).nbdonneescomp) = SSVBuffer2Bloc(tbv)
-                        For i As Short = 0 To VITALE_COMPL_TEXTELIBRE_2
+                        For i As Short = 0 To VITALE_COMPL_SERVICESSTS
                             If VITALE.cbenef(indbvit).donneescomp(VITALE.cbenef(indbvit).nbdonneescomp).Fields(i) = "" Then
 
                             End If
@@ -647,7 +647,7 @@ Public Module Vitale_function
                 ' it up to globdatderprest.
                 If Format(VITALE.benef(indicebenef).Fields(VITALE_QUALITE), "00") = "06" Then
                     If IsDate(cvdatejjmmaaaa(VITALE.benef(indicebenef).Fields(VITALE_DATE_NAISSANCE))) Then
-                        If DateDiff(DateInterval.Day, cvdatejjmmaaaa(VITALE.benef(indicebenef).Fields(VITALE_DATE_NAISSANCE)), Now) > 5844 Then
+                        If DateDiff(DateInterval.Day, CDate(cvdatejjmmaaaa(VITALE.benef(indicebenef).Fields(VITALE_DATE_NAISSANCE))), Now) > 5844 Then
                             A_DROITS_MUTUELLE = False
                         End If
                     End If

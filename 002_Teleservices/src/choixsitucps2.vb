@@ -45,7 +45,7 @@ Public Class choixsitucps2
 		Me.Close()
 		ecccps = 0
 		numSituation = 0
-		situc = 0
+		situec = 0
 	End Sub
 	
 	Private Sub choixsitucps2_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load

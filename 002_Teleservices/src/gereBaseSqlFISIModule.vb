@@ -375,4 +375,12 @@ ALTER DATABASE [{3}] MODIFY FILE (NAME = [{4}_log], FILENAME = '{5}_log');",
         Return False
     End Function
 
+    ''' <summary>
+    ''' Les bases sont sur le serveur SQL quand verifierSQLServer en a trouvé un (serverFISI renseigné).
+    ''' </summary>
+    Public ReadOnly Property g_SQL As Boolean
+        Get
+            Return serverFISI.Length > 0
+        End Get
+    End Property
 End Module

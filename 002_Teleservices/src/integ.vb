@@ -36,7 +36,7 @@ Partial Public Class integ
 				' doubled for the SQL string literal.
 				If Cmemo.Checked = True And integ_nom.Length > 0 And integ_prenom.Length > 0 Then
 					req = "INSERT INTO patientCorresp (nom_pat_labo, num_pat_IxraNix) VALUES (""" & Replace(Trim(integ_nom) & " " & Trim(integ_prenom) & " " & integ_dnaiss, """", """""") & """, " & rspatient.Fields("identifiant").Value & ")"
-					JalnozoDb.Execute(req)
+					KermedDb.Execute(req)
 				End If
 			Catch ex As Exception
 			End Try

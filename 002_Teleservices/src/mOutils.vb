@@ -274,9 +274,9 @@ Public Module mOutils
                 ' passes Nothing instead of the new status.
                 If old_statut.ins_histo(0).statut = statutIdentite.Qualifiee And Not new_statut.ins_histo(0).statut = statutIdentite.Qualifiee Then
                     ' Infirmer Matricule INS & NUMID 1
-                    INSservice.logMessageSimpleFISI_INS_HISTO(patientInfos, txtLog + ", Matricule INS & OID invalidés", Nothing)
+                    INSservice.logMessageSimpleDALNERIA_INS_HISTO(patientInfos, txtLog + ", Matricule INS & OID invalidés", Nothing)
                 Else
-                    INSservice.logMessageSimpleFISI_INS_HISTO(patientInfos, txtLog, new_statut)
+                    INSservice.logMessageSimpleDALNERIA_INS_HISTO(patientInfos, txtLog, new_statut)
                 End If
 
             Catch ex As Exception

@@ -821,7 +821,7 @@ Public Module mVSM
 
         ' An email goes into telsup4, or into telsup6 if telsup4 is taken, and is dropped when
         ' both are full. Duplicates are skipped.
-        For Each str In testCDA.patient.tels
+        For Each str As String In testCDA.patient.tels
             If str.Contains("mailto:") Then
                 str = str.Replace("mailto:", "")
                 If Not contientContactIxranix(str, table_pat) Then
@@ -914,7 +914,7 @@ Public Module mVSM
             End If
         End If
 
-        For Each str In testCDA.patient.tels
+        For Each str As String In testCDA.patient.tels
             If str.Contains("mailto:") Then
                 str = str.Replace("mailto:", "")
                 ' The email is stored only when mail is empty, with no duplicate check.
@@ -1704,7 +1704,7 @@ Public Module mVSM
 
                     ' Every printed INS code is logged with the current recipient and document
                     ' type.
-                    logMessageSimpleFISI_INS_HISTO(infosTraceur, "Envoi Document, destinataire : " & destinataireDocument & ", type doc : " & typeDocument, Nothing)
+                    logMessageSimpleDALNERIA_INS_HISTO(infosTraceur, "Envoi Document, destinataire : " & destinataireDocument & ", type doc : " & typeDocument, Nothing)
 
                 End If
             End If

@@ -8,6 +8,8 @@ Public Module structures_publiques_generalesVB
     Public rsPraticien As DAO.Recordset
     Public NomCompletBaseLoinc As String
     Public controleorigine As Control
+    ' version de démonstration : la déclaration de médecin traitant n'est ouverte qu'aux praticiens de test
+    Public G_modedemonstration As Boolean
 
     Public teleservices_dossier_patient As Teleservices_interface_dossier_patient = Nothing
     Public teleservices_lib_dmp As Teleservice_interface_acces_dmp
