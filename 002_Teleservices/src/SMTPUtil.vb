@@ -98,6 +98,13 @@ Public Module SMTPUtil
         End If
     End Function
 
+    ' protocole d'envoi choisi dans les paramètres d'envoi (tcsoin.ini [ParamEnv] protocole, 1 par défaut)
+    Private ReadOnly Property iprotocole As Integer
+        Get
+            Return GetPrivateProfileInt("ParamEnv", "protocole", 1, tcecini)
+        End Get
+    End Property
+
     Public Sub retrieveConnectionIniInfos(ByRef pcode As String, ByRef iniFile As String, codeps As String, cleps As String)
         Dim juste As Integer
         Dim stringreadini As String
@@ -329,6 +336,9 @@ Public Module SMTPUtil
         Public certificatPEM_local As Boolean = False
         Public certificatSesamVitale As Boolean = False
         Public nomDuFichierCompresse As String = ""
+        ' en-têtes ajoutés au message (réponse, priorité) et demande d'accusé de lecture
+        Public enTetes As New Dictionary(Of String, String)
+        Public accuseDeReception As Boolean = False
     End Class
 
     Public Function addAttachment(ByRef message As MailMessage, ByRef attachment As accesMSSante.pieceJointe, ByRef parametresSmtp As appelSmtpStructure, compress As Boolean) As Boolean
@@ -414,6 +424,10 @@ Public Module SMTPUtil
             If parametresSmtp.typeFichier.Length > 0 Then
                 m.Headers.Add("Content-Description", parametresSmtp.typeFichier)
             End If
+            For Each enTete In parametresSmtp.enTetes
+                m.Headers.Add(enTete.Key, enTete.Value)
+            Next
+            If parametresSmtp.accuseDeReception Then m.Headers.Add("Disposition-Notification-To", adresseExpediteur)
 
 
             client.Send(m)

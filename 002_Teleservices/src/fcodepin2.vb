@@ -151,7 +151,7 @@ Public Class fcodepin2
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
         End If
-        Dim token As String = accesPSC._tokenPrincipalPSC
+        Dim token As String = accesPSC._tokenPrincipalPSC?.AccessTokenPSCBase64
 
     End Sub
 End Class

@@ -9,6 +9,14 @@ Imports Teleservices.Structures_publiques_services
 
 Public Module mVSM
 
+    ''' <summary>
+    ''' Code EDQM d'une unité de prise donnée par son libellé. Aucune table de correspondance des
+    ''' unités n'est livrée : l'unité est enregistrée inconnue (0), comme une unité vide.
+    ''' </summary>
+    Private Function correspEDQMLibelleCode(libelle As String) As String
+        Return "0"
+    End Function
+
 
     ''' <summary>
     ''' Looks up the local patient matching the CDA identity in widening stages. It tries active

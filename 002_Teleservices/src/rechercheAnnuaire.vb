@@ -12,6 +12,28 @@ Public Class rechercheAnnuaire
     Dim corresProfession
     Private lMedecins As List(Of accesMSSante.medecinRecherche)
 
+    ''' <summary>
+    ''' Les professionnels de l'annuaire qui répondent aux critères renseignés (début du nom, du prénom,
+    ''' de la messagerie ; partie de l'adresse, de la raison sociale ; spécialité, profession et RPPS
+    ''' exacts). "[' ]" dans un nom, une apostrophe ou un espace, y vaut n'importe quels caractères.
+    ''' </summary>
+    Private Function getInfosPS(nom As String, prenom As String, adresse As String, specialite As String, profession As String, raisonSociale As String, rpps As String, mssante As String) As List(Of DMPLibrary.Tools.CDAReader.annuaireSante)
+        Dim criteres As New List(Of String)
+        Dim ajoute = Sub(attribut As String, avant As String, valeur As String, apres As String)
+                         If valeur.Trim.Length > 0 Then criteres.Add("(" & attribut & "=" & avant & accesMSSante.echapperLDAP(valeur.Trim).Replace("[' ]", "*") & apres & ")")
+                     End Sub
+        ajoute("sn", "", nom, "*")
+        ajoute("givenName", "", prenom, "*")
+        ajoute("street", "*", adresse, "*")
+        ajoute("title", "", specialite, "")
+        ajoute("businessCategory", "", profession, "")
+        ajoute("o", "*", raisonSociale, "*")
+        ajoute("uid", "", rpps, "")
+        ajoute("mail", "", mssante, "*")
+        If criteres.Count = 0 Then Return New List(Of DMPLibrary.Tools.CDAReader.annuaireSante)
+        Return accesMSSante.rechercherAnnuaire("(&" & String.Join("", criteres) & ")")
+    End Function
+
     Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
 
         ' Items.Clear keeps the columns set up in Load.

@@ -52,7 +52,7 @@ public static class structures_publiques_generales
     {
     }
 
-    private static DMPLibrary.VIHF.Role[] professions;
+    public static DMPLibrary.VIHF.Role[] typesProfessions;
 
     /// <summary>
     /// The role (code, code system, label) of a profession or know-how code, from the subject-role
@@ -60,11 +60,11 @@ public static class structures_publiques_generales
     /// </summary>
     public static DMPLibrary.VIHF.Role getProfessionFromCode(string code)
     {
-        if (professions == null)
-            professions = DMPLibrary.Tools.Tables.chargerTable("JDV_J65-SubjectRole-DMP.xml");
-        if (professions == null || code == null)
+        if (typesProfessions == null)
+            typesProfessions = DMPLibrary.Tools.Tables.chargerTable("JDV_J65-SubjectRole-DMP.xml");
+        if (typesProfessions == null || code == null)
             return null;
-        foreach (DMPLibrary.VIHF.Role r in professions)
+        foreach (DMPLibrary.VIHF.Role r in typesProfessions)
         {
             if (r != null && r.code == code)
                 return r;

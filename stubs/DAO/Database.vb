@@ -227,7 +227,7 @@ Namespace DAO
                 Using cmd = db.File.Command("PRAGMA index_info([" & idx.Name & "])")
                     Using r = cmd.ExecuteReader()
                         While r.Read()
-                            idx.Fields.Add(New Field(CStr(r("name")), 0, 0))
+                            idx.Champs.Add(New Field(CStr(r("name")), 0, 0))
                         End While
                     End Using
                 End Using
@@ -255,6 +255,10 @@ Namespace DAO
 
     ''' <summary>A field: a column of a recordset's current row, or of a table definition.</summary>
     Partial Public Class Field
+        ''' <summary>A field of a table definition, described by its properties before it is appended.</summary>
+        Public Sub New()
+        End Sub
+
         Public Property Name As String
         Public Property Type As DataTypeEnum
         Public Property Size As Integer
@@ -298,7 +302,7 @@ Namespace DAO
         ''' A primary index on an autoincrement field is the table's key already (SQLite declares it with the column).
         ''' </summary>
         Friend Sub CreateIndex(i As Index)
-            Dim cols = i.Fields.Select(Function(f) f.Name).ToList()
+            Dim cols = i.Champs.Select(Function(f) f.Name).ToList()
             If i.Primary AndAlso cols.Count = 1 Then
                 Dim key = Table.Fields.Items.Find(Function(f) String.Equals(f.Name, cols(0), StringComparison.OrdinalIgnoreCase))
                 If key IsNot Nothing AndAlso (key.Attributes And FieldAttributeEnum.dbAutoIncrField) <> 0 Then Return
@@ -327,7 +331,20 @@ Namespace DAO
         Public Property Name As String
         Public Property Primary As Boolean
         Public Property Unique As Boolean
-        Public ReadOnly Property Fields As New IndexFields
+        Friend ReadOnly Champs As New IndexFields
+
+        ''' <summary>The index's fields; set from a text, "a;b" names them, as DAO allows.</summary>
+        Public Property Fields As Object
+            Get
+                Return Champs
+            End Get
+            Set(value As Object)
+                Champs.Clear()
+                For Each nom In CStr(value).Split(";"c)
+                    If nom.Trim.Length > 0 Then Champs.Add(New Field(nom.Trim.TrimStart("+"c, "-"c), 0, 0))
+                Next
+            End Set
+        End Property
 
         Public Function CreateField(Optional Name As String = "", Optional Type As Object = Nothing, Optional Size As Object = Nothing) As Field
             Return New Field(Name, If(Type Is Nothing, 0, CType(CInt(Type), DataTypeEnum)), If(Size Is Nothing, 0, CInt(Size)))

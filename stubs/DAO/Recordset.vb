@@ -451,7 +451,7 @@ Namespace DAO
                     Dim idx = New TableDef(Db, TableName, True).Indexes.Items.Find(
                         Function(x) String.Equals(x.Name, value, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(x.Name, TableName & "_" & value, StringComparison.OrdinalIgnoreCase))
                     If idx Is Nothing Then Throw New DAOException(3800, "'" & value & "' n'est pas un index de cette table.")
-                    cols.AddRange(idx.Fields.Select(Function(f) f.Name))
+                    cols.AddRange(idx.Champs.Select(Function(f) f.Name))
                 End If
                 _Index = value
                 IndexCols = cols.Select(Function(n) Fields.Ordinal(n)).ToArray()
