@@ -132,7 +132,7 @@ Public Module ImprimanteUtil
     Private Sub PrintPageHandler(ByVal sender As Object, ByVal ev As System.Drawing.Printing.PrintPageEventArgs)
 
 
-        Dim graphs As Graphics = ev.Graphics
+        Dim graphs As System.Drawing.Graphics = ev.Graphics
         Dim imprimante As TypeImprimante = getDefaultImprimante(ev)
         Dim clImpr As New clImpressionStandard()
         clImpr.ev = ev
