@@ -8,6 +8,8 @@ Public Module interface_entree_Transmission
     '*************************************************************************************
 
     Private rsretour As DAO.Recordset
+    ''' <summary>The lot builder that EnvoyerFSE initialises and sends the chosen FSEs through.</summary>
+    Private creationLot As New clCreationLot
 
     '*************************************************************************************
     '*** TLA

@@ -27,7 +27,7 @@ Public Module Interface_entree_xml
             chargeententexml(indexLigne)
             If .nuit Then ajoutenuitxml(indexLigne)
             'si mode ferie auto, on transforme l'ajout des données en ajout de données fériées 
-            If .ferie = True Then ajoutenuitferie(indexLigne, 0)
+            If .ferie = True Then donfds.ajoutenuitferie(indexLigne, 0)
             ' Details load for lines placed in the add list, and also for holiday lines that are
             ' not.
             If dans_ecran Or .ferie Then

@@ -1852,11 +1852,11 @@ erreur:
         Dim oldCursor As Cursor = Cursor.Current
         Cursor.Current = Cursors.WaitCursor
         ' The cursor is restored on every path, including the PIN prompt.
-        Dim etat As AssertionFactory.CPS_Status = ServiceCommon.getCPS_Status()
+        Dim etat As AssertionFactory.CPS_Status = Teleservices.ServiceCommon.getCPS_Status()
         Select Case etat
-            Case AssertionFactory.CPS_Status.CPS_STATUS_VALIDE
+            Case AssertionFactory.CPS_Status.CPS_ACTIVE
                 codepin2 = codepin : EchangeCPSok = 0
-            Case AssertionFactory.CPS_Status.CPS_STATUS_NON_VALIDE, AssertionFactory.CPS_Status.CPS_STATUS_LECTEUR_NON_PRESENT
+            Case AssertionFactory.CPS_Status.CPS_CHANGED, AssertionFactory.CPS_Status.CPS_NON_PRESENTE
                 EchangeCPSok = -1
             Case Else
                 Wait(tempsattentelongapreslecteur)

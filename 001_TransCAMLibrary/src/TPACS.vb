@@ -5,6 +5,15 @@ Imports System.DirectoryServices.Protocols
 Module TPACS
     Public optionTPACS As Short '0 = message CONTRAT ACS uniquement / 1 (faire tp même hors parcours de soins)
     ''' <summary>
+    ''' The values of optionTPACS as trtpremierchoixACS stores them: 0 for the payment coordinated
+    ''' by the AMO (the ACS contract replaces the complementary one), 1 for the standard procedure
+    ''' (the complementary part is paid by its own body).
+    ''' </summary>
+    Public Enum OptionTPCoodonne
+        DELIMITEA30E = 0
+        REMBAVECACS = 1
+    End Enum
+    ''' <summary>
     ''' Service codes 12, 13 and 14 take precedence over the contract number: service "13" with
     ''' NO_CONTRAT_ACS_A gives "B". Returns "" when neither matches.
     ''' </summary>

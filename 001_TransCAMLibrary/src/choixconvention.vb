@@ -13,6 +13,12 @@ Public Class choixconvention
 
     Dim tableaumemo() As Integer, selindex As Integer
     ''' <summary>
+    ''' The result that the callers read back once the dialog closes: the chosen agreement's index
+    ''' and contract number, 0 and "" when none was chosen.
+    ''' </summary>
+    Public windicechoixcomp As Integer
+    Public wcontchoixcomp As String
+    ''' <summary>
     ''' Returns the number of rows added. Existing items in versqui are not cleared.
     ''' </summary>
     Public Function remplirlistecomp(ByRef rsa As DAO.Recordset, ByRef frm As Object, ByRef versqui As System.Windows.Forms.ListView, ByRef rcs As String) As Integer

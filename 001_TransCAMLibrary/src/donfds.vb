@@ -466,6 +466,34 @@ Module donfds
         Next index
 
     End Sub
+    ''' <summary>
+    ''' Adds the Sunday/holiday supplement (complementp "F") to the acts of row indice1, as
+    ''' ajoutenuitxml adds the night one: on the first act or an act of divisor 1 whose code allows
+    ''' it, where no supplement is set yet. The supplement rests on row indice1 alone; indice2, the
+    ''' row it was copied from (0 for an imported row), is not read.
+    ''' </summary>
+    Sub ajoutenuitferie(ByVal indice1 As Object, ByVal indice2 As Object)
+        Dim index As Short
+
+        For index = 0 To 201
+            If saisiefse(indice1).prestfac(index) = 0 Then
+                Exit For
+            End If
+            If facfse.prest(saisiefse(indice1).prestfac(index)).diviseur = 1 Or index = 0 Then
+                If autorisenuitferie(facfse.prest(saisiefse(indice1).prestfac(index)).presta_Renamed) Then
+                    If Trim(facfse.prest(saisiefse(indice1).prestfac(index)).complementp) = "" Then
+                        facfse.prest(saisiefse(indice1).prestfac(index)).complementp = "F"
+                        If facfse.prest(saisiefse(indice1).prestfac(index)).presta_Renamed = "SFI" Then
+                            facfse.prest(saisiefse(indice1).prestfac(index)).montantpaye = facfse.prest(saisiefse(indice1).prestfac(index)).montantpaye + complementprestationferiesfi
+                        Else
+                            facfse.prest(saisiefse(indice1).prestfac(index)).montantpaye = facfse.prest(saisiefse(indice1).prestfac(index)).montantpaye + complementprestationferie
+                        End If
+                    End If
+                End If
+            End If
+        Next index
+
+    End Sub
 
     Private Sub Command1_Click()
     End Sub

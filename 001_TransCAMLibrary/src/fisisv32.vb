@@ -78,7 +78,7 @@ Partial Module Fisisv32
     ''' Declared as a Sub, so no status code comes back. The only way to know the compression worked
     ''' is to check outFile after the call.
     ''' </summary>
-    Declare Sub FISISV_ZLIB_Compresser_GZIP Lib "FISISV32.DLL" Alias "FISISV_ZLIB_Compresser_GZIP" (ByVal pFile As String, ByVal outFile As String)
+    Declare Function FISISV_ZLIB_Compresser_GZIP Lib "FISISV32.DLL" Alias "FISISV_ZLIB_Compresser_GZIP" (ByVal pFile As String, ByVal outFile As String) As Integer
 
     ''' <summary>
     ''' Declared As Long, which is 64 bits in VB.NET, while every other entry in this module returns

@@ -92,6 +92,20 @@ Module insc
 	End Function
 
 	''' <summary>
+	''' The SHA-256 digest of the message's characters (upper-case letters and digits, one byte each), as 64 lowercase hex digits,
+	''' which calculer_insc reads with hextoint.
+	''' </summary>
+	Public Function SHA256(ByVal message As String) As String
+		Dim octets() As Byte = System.Text.Encoding.ASCII.GetBytes(message)
+		Dim empreinte() As Byte = System.Security.Cryptography.SHA256.Create().ComputeHash(octets)
+		Dim resultat As New System.Text.StringBuilder
+		For Each b As Byte In empreinte
+			resultat.Append(b.ToString("x2"))
+		Next
+		Return resultat.ToString()
+	End Function
+
+	''' <summary>
 	''' Accents must be mapped before the A-Z/0-9 filter, because the filter drops every other
 	''' character. A name with nothing left after filtering returns "".
 	''' </summary>

@@ -1,7 +1,6 @@
 Option Compare Text
 Imports DAO
 Imports Microsoft.VisualBasic.DateAndTime
-Imports System.Windows.Forms
 Imports Teleservices
 Public Module patient_base
     Public base_patient As Database
@@ -171,7 +170,7 @@ Public Module patient_base
 
         cleassu = Val(videsinull(Teleservices.Vitale_declaration.dyna_patient.Fields("clesecuassu")))
         ' A negative result from controlecleassure means the key does not fit the number.
-        If Teleservices.fonctionsCommunes.controlecleassure(videsinull(Teleservices.Vitale_declaration.dyna_patient.Fields("secuassu")), cleassu) < 0 Then
+        If controlecleassure(videsinull(Teleservices.Vitale_declaration.dyna_patient.Fields("secuassu")), cleassu) < 0 Then
             Return (-1)
         End If
 
@@ -1212,14 +1211,14 @@ Public Module patient_base
     End Function
 
     Public Function existenceMedecinTraitant() As Boolean
-        ' With the declaration flag set and statutAdr at STA_AUCUN_SERVICE, the answer is True at
+        ' With the declaration flag set and statutAdr at Succès (ADR answered), the answer is True at
         ' once. With that status and no declaration it is False; any other status lets the patient
         ' base decide.
-        If ADR_existenceDeclarationMedecinTraitant And statutAdr = Structures_publiques_services.statutAdrType.STA_AUCUN_SERVICE Then
+        If ADR_existenceDeclarationMedecinTraitant And statutAdr = structures_publiques_librairie.statutAdrType.Succès Then
             Return True
         Else
 
-            If statutAdr <> Structures_publiques_services.statutAdrType.STA_AUCUN_SERVICE Then
+            If statutAdr <> structures_publiques_librairie.statutAdrType.Succès Then
                 If jesuismedecintraitantdanslabase() Then
                     Return (True)
                 Else
@@ -1489,21 +1488,21 @@ Public Module patient_base
             ' Searches by datelunaire when the first eight card digits pass isdatelunaire, by
             ' dnaiss when they form a real date, otherwise by name and first name alone.
             ' dyna_patient is left on the result, which may hold several rows.
-            dbsqlstr = "select * from patient where nom like '" & trtaccentforlike(Replace(Vitale_function.normalizenomprenom(VITALE.benef(indvitale).Fields(VITALE_NOM_PATRO)), "'", "''")) & "' and " & _
-                       "prenom like '" & trtaccentforlike(Replace(Vitale_function.normalizenomprenom(VITALE.benef(indvitale).Fields(VITALE_PRENOM)), "'", "''")) & "' and " & _
+            dbsqlstr = "select * from patient where nom like '" & trtaccentforlike(Replace(normalizenomprenom(VITALE.benef(indvitale).Fields(VITALE_NOM_PATRO)), "'", "''")) & "' and " & _
+                       "prenom like '" & trtaccentforlike(Replace(normalizenomprenom(VITALE.benef(indvitale).Fields(VITALE_PRENOM)), "'", "''")) & "' and " & _
                        "datelunaire='" & Mid(VITALE.benef(indvitale).Fields(VITALE_DATE_NAISSANCE), 1, 8) & "'"
         Else
             If IsDate(Mid(VITALE.benef(indvitale).Fields(VITALE_DATE_NAISSANCE), 7, 2) & "/" & Mid(VITALE.benef(indvitale).Fields(VITALE_DATE_NAISSANCE), 5, 2) & "/" & Mid(VITALE.benef(indvitale).Fields(VITALE_DATE_NAISSANCE), 1, 4)) Then
                 ' dnaiss is given month first as a Jet literal, e.g. card "19820305" gives
                 ' #03/05/1982#.
-                dbsqlstr = "select * from patient where nom like '" & trtaccentforlike(Replace(Vitale_function.normalizenomprenom(VITALE.benef(indvitale).Fields(VITALE_NOM_PATRO)), "'", "''")) & "' and " & _
-                           "prenom like '" & trtaccentforlike(Replace(Vitale_function.normalizenomprenom(VITALE.benef(indvitale).Fields(VITALE_PRENOM)), "'", "''")) & "' and " & _
+                dbsqlstr = "select * from patient where nom like '" & trtaccentforlike(Replace(normalizenomprenom(VITALE.benef(indvitale).Fields(VITALE_NOM_PATRO)), "'", "''")) & "' and " & _
+                           "prenom like '" & trtaccentforlike(Replace(normalizenomprenom(VITALE.benef(indvitale).Fields(VITALE_PRENOM)), "'", "''")) & "' and " & _
                            "dnaiss=#" & Mid(VITALE.benef(indvitale).Fields(VITALE_DATE_NAISSANCE), 5, 2) & "/" & Mid(VITALE.benef(indvitale).Fields(VITALE_DATE_NAISSANCE), 7, 2) & "/" & Mid(VITALE.benef(indvitale).Fields(VITALE_DATE_NAISSANCE), 1, 4) & "#"
 
             Else
                 ' Test sur datelunaire non fait -=> correction rendu ambigu sur le nom-prenom patient
-                dbsqlstr = "select * from patient where nom like '" & trtaccentforlike(Replace(Vitale_function.normalizenomprenom(VITALE.benef(indvitale).Fields(VITALE_NOM_PATRO)), "'", "''")) & "' and " & _
-                           "prenom like '" & trtaccentforlike(Replace(Vitale_function.normalizenomprenom(VITALE.benef(indvitale).Fields(VITALE_PRENOM)), "'", "''")) & "'"
+                dbsqlstr = "select * from patient where nom like '" & trtaccentforlike(Replace(normalizenomprenom(VITALE.benef(indvitale).Fields(VITALE_NOM_PATRO)), "'", "''")) & "' and " & _
+                           "prenom like '" & trtaccentforlike(Replace(normalizenomprenom(VITALE.benef(indvitale).Fields(VITALE_PRENOM)), "'", "''")) & "'"
             End If
 
         End If
@@ -1940,7 +1939,7 @@ Public Module patient_base
         ' date when the stored end is not a date, or when the contract has validity dates and the
         ' stored end is earlier; otherwise it is the stored end. The format is yyyyMMdd followed
         ' by "0000".
-        If Not IsDate(Teleservices.fonctionsCommunes.videsinull(Teleservices.Vitale_declaration.dyna_patient.Fields("datefinmutuelle"))) Then
+        If Not IsDate(videsinull(Teleservices.Vitale_declaration.dyna_patient.Fields("datefinmutuelle"))) Then
             VITALE.cbenef(index_beneficiaire).perdmut(VITALE.cbenef(index_beneficiaire).nbpermutuelle).Fields(VITALE_MUT_FINDROITS) = Format(date_de_reference_AMC, "yyyyMMdd0000")
         ElseIf Not contrat_vitale_sans_date_de_validite And DateDiff(DateInterval.Day, date_de_reference_AMC, CDate(Teleservices.Vitale_declaration.dyna_patient.Fields("datefinmutuelle").Value)) < 0 Then
             VITALE.cbenef(index_beneficiaire).perdmut(VITALE.cbenef(index_beneficiaire).nbpermutuelle).Fields(VITALE_MUT_FINDROITS) = Format(date_de_reference_AMC, "yyyyMMdd0000")
@@ -1952,7 +1951,7 @@ Public Module patient_base
         ' the stored start, if that is a date. Failing both, the slot keeps its start.
         If contrat_vitale_sans_date_de_validite Then
             VITALE.cbenef(index_beneficiaire).perdmut(VITALE.cbenef(index_beneficiaire).nbpermutuelle).Fields(VITALE_MUT_DEBUTDROITS) = Format(date_de_reference_AMC, "yyyyMMdd0000")
-        ElseIf IsDate(Teleservices.fonctionsCommunes.videsinull(Teleservices.Vitale_declaration.dyna_patient.Fields("datedebutcomp"))) Then
+        ElseIf IsDate(videsinull(Teleservices.Vitale_declaration.dyna_patient.Fields("datedebutcomp"))) Then
             VITALE.cbenef(index_beneficiaire).perdmut(VITALE.cbenef(index_beneficiaire).nbpermutuelle).Fields(VITALE_MUT_DEBUTDROITS) = Format(Teleservices.Vitale_declaration.dyna_patient.Fields("datedebutcomp").Value, "yyyyMMdd0000")
         End If
 

@@ -1168,15 +1168,15 @@ finanormale:
     End Sub
 
     ''' <summary>
-    ''' Returns True without checking when passerTestCPS is 1 in the ini file. A locked Vitale card
-    ''' also returns True with no reread. Any other status asks for the PIN, rereads the card and
+    ''' Returns True without checking when passerTestCPS is 1 in the ini file. A CPS whose PIN
+    ''' session is active also returns True with no reread. Any other status asks for the PIN, rereads the card and
     ''' compares the holder name before and after.
     ''' </summary>
     Public Function verifierStatutCps() As Boolean
         If declare32.GetPrivateProfileint("general", "passerTestCPS", 0, tcecini) <> 1 Then
-            Select Case ServiceCommon.getCPS_Status()
-                Case TLSi_AssertionLibrary.AssertionFactory.CPS_Status.Vitale_Locked
-                Case TLSi_AssertionLibrary.AssertionFactory.CPS_Status.CPS_Absent, TLSi_AssertionLibrary.AssertionFactory.CPS_Status.CPS_Desynchronisee
+            Select Case Teleservices.ServiceCommon.getCPS_Status()
+                Case TLSi_AssertionLibrary.AssertionFactory.CPS_Status.CPS_ACTIVE
+                Case TLSi_AssertionLibrary.AssertionFactory.CPS_Status.CPS_NON_PRESENTE, TLSi_AssertionLibrary.AssertionFactory.CPS_Status.CPS_CHANGED
                     MsgBox("Erreur la carte CPS n'est pas présente dans le lecteur ou la communication avec le lecteur a été perdue")
                     MsgBox("ATTENTION !! Vous DEVEZ relire votre carte CPS : ou bien passez en mode désynchronisé !!")
                     Return False

@@ -130,6 +130,16 @@ Namespace DAO
             End Get
         End Property
 
+        ''' <summary>The engine's own properties, by name: its version and default user.</summary>
+        Public ReadOnly Property Properties As Properties
+            Get
+                Return New Properties(New [Property]() {
+                    New [Property] With {.Name = "Version", .Value = Version},
+                    New [Property] With {.Name = "DefaultUser", .Value = DefaultUser},
+                    New [Property] With {.Name = "SystemDB", .Value = SystemDB}})
+            End Get
+        End Property
+
         ''' <summary>The version of the engine underneath: SQLite's.</summary>
         Public ReadOnly Property Version As String
             Get

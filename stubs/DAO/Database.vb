@@ -361,8 +361,31 @@ Namespace DAO
             File = f
         End Sub
 
+        ''' <summary>Properties held by the object itself (the engine's), not in a table.</summary>
+        Private ReadOnly Own As IList(Of [Property])
+
+        Friend Sub New(own As IList(Of [Property]))
+            Me.Own = own
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                If Own IsNot Nothing Then Return Own.Count
+                EnsureTable()
+                Using cmd = File.Command("SELECT COUNT(*) FROM " & TableDefs.PropertyTable & " WHERE tablename = @p0", New Object() {Table})
+                    Return Convert.ToInt32(cmd.ExecuteScalar())
+                End Using
+            End Get
+        End Property
+
         Default Public ReadOnly Property Item(Name As String) As [Property]
             Get
+                If Own IsNot Nothing Then
+                    For Each p In Own
+                        If String.Equals(p.Name, Name, StringComparison.OrdinalIgnoreCase) Then Return p
+                    Next
+                    Throw New DAOException(3270, "Propriété '" & Name & "' introuvable.")
+                End If
                 EnsureTable()
                 Using cmd = File.Command("SELECT value FROM " & TableDefs.PropertyTable & " WHERE tablename = @p0 AND name = @p1", New Object() {Table, Name})
                     Using r = cmd.ExecuteReader()

@@ -1176,6 +1176,7 @@ Public Module interface_entree_vitale
     Dim recmut As DAO.Recordset
     Dim nocontratcompcmu As String
     Dim nocontratcompCaisseCmu As String
+    Dim windcodeaiguillagests As Short
 
     If rech_date_AMO(date_de_reference_AMO, Strfse.facfse.ident.datpres, Strfse.facfse.ident.datfse, typps, situcps(situec).Fields(13), False, date_de_reference_AMO, dateDeReference, VITALE.assure.Fields(VITALE_CODE_REGIME)) <> 1 Then
       dateDeReference = date_de_reference_AMO
