@@ -83,6 +83,25 @@ Public Class GroupeSV
             m_Fields(index_base0) = Value
         End Set
     End Property
+    ''' <summary>
+    ''' The versions of the rule bases read back as a group after FISISV_SRT_LireVersion (the BRM of
+    ''' the SRT, its first field) and after the STS version (the BRS, its first two fields).
+    ''' </summary>
+    Public ReadOnly Property InfoBRM1() As String
+        Get
+            Return Champ(0)
+        End Get
+    End Property
+    Public ReadOnly Property InfoBRS1() As String
+        Get
+            Return Champ(0)
+        End Get
+    End Property
+    Public ReadOnly Property InfoBRS2() As String
+        Get
+            Return Champ(1)
+        End Get
+    End Property
     Public Property Buffer() As String
         Get
             Dim i As Short

@@ -1141,7 +1141,7 @@ Public Module accesAdr
 
         If parametresAdr.useVitale = True Then
             Try
-                If Not (ServiceCommon.initialiser_carte_vitale(G_resVitale, CVcompteur)) Then
+                If Not (Teleservices.ServiceCommon.initialiser_carte_vitale(G_resVitale, CVcompteur)) Then
                     ' When the card cannot be initialised the call stops here, and statutAdr keeps
                     ' its previous value. An exception from the card reader is only kept in
                     ' catchError, and the call goes on.
@@ -1314,7 +1314,7 @@ Public Module accesAdr
         If code_porteur.Length <> 4 Or Not IsNumeric(code_porteur) Then Return
 
         Try
-            ServiceCommon.lireCartePS_Internal(g_cps, g_resVitale, code_porteur)
+            Teleservices.ServiceCommon.lireCartePS_Internal(g_cps, g_resVitale, code_porteur)
         Catch e As Exception
             If e.InnerException Is Nothing Then
                 Call TransCAM_Library.interface_entree_generale_librairie.Log("exception dans lireCartePS: " & e.Message & " " & e.StackTrace)

@@ -344,4 +344,24 @@ Partial Module Fisisv32
     Declare Function FISISV_WANADOOclose Lib "FISISV32.DLL" Alias "FISISV_WANADOOclose" () As Integer
 
     Declare Function FISISV_WANADOOreceive Lib "FISISV32.DLL" Alias "FISISV_WANADOOreceive" (ByVal pInPath As String, ByVal pErrPath As String, ByVal pSelectSujet As String) As Integer
+
+    '------------------------------------------------
+    ' Référentiel (SRT) : tables TB consultées par le CCAM
+    '------------------------------------------------
+    ''' <summary>
+    ''' Room given to FISISV_RecupStruct for one group of a table answer, as the CCAM search reads
+    ''' its result (64000 characters).
+    ''' </summary>
+    Public Const SSVTAILLEBUFFER As Integer = 64000
+    ''' <summary>The last slot of facfse.prest that a care line can take.</summary>
+    Public Const SSVMAXPRESTA As Integer = 202
+    ''' <summary>
+    ''' Group types of the table consultations (TB): the practitioner context sent with a request, and
+    ''' the regrouping codes, their modifications and the search result read back. The numbers are
+    ''' those the FISISV32 stand-in gives these groups; it does not serve the SRT tables yet.
+    ''' </summary>
+    Public Const SSVTypTB_Intervenant As Integer = 3901
+    Public Const SSVTypTB_CodeRegroupementActeCCAM As Integer = 3911
+    Public Const SSVTypTB_Modifications As Integer = 3912
+    Public Const SSVTypTB_Resultat_Recherche As Integer = 3920
 End Module

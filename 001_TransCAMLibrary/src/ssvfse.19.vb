@@ -237,4 +237,37 @@ Partial Public Module ssvfse
 			Strfse.facfse.prest(Strfse.facfse.wprest(indicework).wnoprestfac).tauxremb = 0
 		End If
 	End Sub
+	''' <summary>
+	''' The rate and AMO amount of CCAM work line indicework, as CalculBaseTauxRembW_140_NGAP gives them for
+	''' an NGAP line: the base is the one the line holds (BC1_LigneWork or CalculMontantPrestation set it
+	''' before), the rate comes from tauxremb with the beneficiary's coverage on dateActe, unless the
+	''' justification was forced (wdonneeforcee(0)). Qualifier "G" zeroes the rate, "N" base and rate.
+	''' </summary>
+	Public Sub CalculBaseTauxRembW_140_CCAM(ByRef indicework As Integer, ByVal dateActe As Date)
+		Dim wretour As Integer
+		Dim wtauxpart As Double
+		Dim wcodjustif As Short
+		Dim wamo, wremb, Wtwo, wfse1920 As String
+		If structures_publiques_cartevitale.benec > 0 And structures_publiques_cps.situec > 0 And Trim(Strfse.facfse.wprestCCAM(indicework).wacteCCAM) <> "" Then
+			If Not Strfse.facfse.wprestCCAM(indicework).wdonneeforcee(0) Then
+				wamo = IIf(Strfse.facfse.wprestCCAM(indicework).wcodjustifccam = "1", "O", "N")
+				Wtwo = IIf(Strfse.facfse.wprestCCAM(indicework).wcodjustifccam = "3" And Strfse.facfse.ident.actenouveaune = False, "O", "N")
+				wremb = IIf(Strfse.facfse.ident.actenouveaune, "O", "N")
+				wfse1920 = Not Strfse.facfse.ident.actes_en_serie
+				wcodjustif = Val(Strfse.facfse.wprestCCAM(indicework).wcodjustifccam)
+				wretour = Tauremb.tauxremb(Val(structures_publiques_cartevitale.VITALE.assure.Fields(structures_publiques_cartevitale.VITALE_CODE_REGIME)), vbcartecps.typps, Val(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(13)), interface_entree_vitale.voirald(structures_publiques_cartevitale.benec, structures_publiques_librairie.date_de_reference_AMO, dateActe) & VB6.Format(vbcartevitale.voirsitu(structures_publiques_cartevitale.benec, structures_publiques_cartevitale.VITALE.benef(structures_publiques_cartevitale.benec).Fields(structures_publiques_cartevitale.VITALE_SITUATION), structures_publiques_librairie.date_de_reference_AMO, dateActe), "0000"), Strfse.facfse.ident.aldfse, Strfse.facfse.ident.accfse, dateActe, Mid(structures_publiques_cartevitale.VITALE.benef(structures_publiques_cartevitale.benec).Fields(structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 7, 2) & "/" & Mid(structures_publiques_cartevitale.VITALE.benef(structures_publiques_cartevitale.benec).Fields(structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 5, 2) & "/" & Mid(structures_publiques_cartevitale.VITALE.benef(structures_publiques_cartevitale.benec).Fields(structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 1, 4), Strfse.facfse.ident.datpres, Strfse.facfse.ident.datfse, structures_publiques_librairie.date_de_reference_AMO, wfse1920, Strfse.facfse.wprestCCAM(indicework).wacteCCAM, 1, structures_publiques_cartevitale.VITALE.assure.Fields(structures_publiques_cartevitale.VITALE_CODE_GESTION), wamo, Wtwo, wremb, Strfse.facfse.wprestCCAM(indicework).wtauxremb, wtauxpart, wcodjustif)
+				If wretour >= 0 Then Strfse.facfse.wprestCCAM(indicework).wcodjustifccam = CStr(wcodjustif)
+			End If
+			If Strfse.facfse.wprestCCAM(indicework).wqualifdep = "G" Then
+				Strfse.facfse.wprestCCAM(indicework).wtauxremb = 0
+			End If
+			If Strfse.facfse.wprestCCAM(indicework).wqualifdep = "N" Then
+				Strfse.facfse.wprestCCAM(indicework).wbaseremb = 0
+				Strfse.facfse.wprestCCAM(indicework).wtauxremb = 0
+			End If
+		Else
+			Strfse.facfse.wprestCCAM(indicework).wbaseremb = 0
+			Strfse.facfse.wprestCCAM(indicework).wtauxremb = 0
+		End If
+	End Sub
 End Module

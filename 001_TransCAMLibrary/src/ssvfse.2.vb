@@ -213,6 +213,47 @@ Partial Public Module ssvfse
         End If
     End Function
 
+    ''' <summary>
+    ''' Checks the invoice before it is formatted: the cases of debutcontrolechampfse, then every act
+    ''' of every line against its rules as chargeprestadivqual loads them (beneficiary quality,
+    ''' insurance nature, coefficient bounds, age limits). Each finding goes through msgboxe; Cancel
+    ''' returns -1 at once. Otherwise the result is 1 when something was reported and 0 when not.
+    ''' </summary>
+    Function controlechampsfse() As Short
+        Dim annule As Boolean
+        Dim signale As Boolean
+        Dim message As String
+        Dim indsai, indprest As Short
+        Dim presta As String
+
+        signale = debutcontrolechampfse(annule)
+        If annule Then Return -1
+
+        For indsai = 1 To 201
+            For indprest = 0 To 201
+                If Strfse.saisiefse(indsai).prestfac(indprest) = 0 Then Exit For
+                presta = facfse.prest(Strfse.saisiefse(indsai).prestfac(indprest)).presta_Renamed
+                If presta = "" Then Continue For
+                Call chargeprestadivqual(indsai, indprest)
+                message = ""
+                If controlebenefprest(indsai, indprest) < 0 Then
+                    message = "Prestation " & presta & " non autorisée pour ce bénéficiaire"
+                ElseIf controlenatureassurance(indsai, indprest) < 0 Then
+                    message = "Prestation " & presta & " non remboursable dans cette nature d'assurance"
+                ElseIf prescont.presta_Renamed = presta And prescont.coefficient And Not controlecoefficient(presta, facfse.prest(Strfse.saisiefse(indsai).prestfac(indprest)).coefficient) Then
+                    message = "Coefficient " & facfse.prest(Strfse.saisiefse(indsai).prestfac(indprest)).coefficient & " hors des limites de la prestation " & presta
+                ElseIf IsDate(Strfse.saisiefse(indsai).datesaisie) AndAlso Not OKlimiteagepresta(presta, CDate(Strfse.saisiefse(indsai).datesaisie), Mid(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE), 7, 2) & "/" & Mid(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE), 5, 2) & "/" & Mid(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE), 1, 4), Mid(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE), 1, 8)) Then
+                    message = "Prestation " & presta & " hors des limites d'âge du patient"
+                End If
+                If message <> "" Then
+                    signale = True
+                    If msgboxe(message & " (ligne " & indsai & ")", vbOKCancel) = 2 Then Return -1
+                End If
+            Next indprest
+        Next indsai
+        Return IIf(signale, 1, 0)
+    End Function
+
 #End Region
 
     ''' <summary>
