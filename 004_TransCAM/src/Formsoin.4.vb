@@ -26,7 +26,7 @@ Partial Friend Class Formsoin
             Exit Sub
         End If
         ' oklirevitale is 0 while the sheet is reset and is set to -1 once it is ready.
-        oklirevitale = 0
+        Vitale_declaration.oklirevitale = 0
         ' A True result from saving the draft stops the new sheet from starting.
         If stockage_saisie_brouillon() Then
             Exit Sub
@@ -40,7 +40,7 @@ Partial Friend Class Formsoin
         ' Error trapping stays off for the rest of this method, so a failed Focus() is ignored.
         On Error Resume Next
         tableaucp(0).Focus()
-        oklirevitale = -1
+        Vitale_declaration.oklirevitale = -1
         System.Windows.Forms.Cursor.Current = Cursors.Default
         modifcomboprescripteur = False
     End Sub
@@ -243,7 +243,7 @@ Partial Friend Class Formsoin
         For i = 1 To 100
             System.Windows.Forms.Application.DoEvents()
         Next
-        oklirevitale = -1
+        Vitale_declaration.oklirevitale = -1
         Cursor.Current = Cursors.Default
 
         modifcomboprescripteur = False
@@ -261,7 +261,7 @@ Partial Friend Class Formsoin
         ' The keystroke is marked handled so the text box does not insert it. SP_KeyPress writes
         ' the text itself.
         e.Handled = True
-        oklirevitale = 0
+        Vitale_declaration.oklirevitale = 0
     End Sub
     Private Function validerAld_Ligne() As Boolean
         Dim bloquer As Boolean
@@ -376,7 +376,7 @@ Partial Friend Class Formsoin
         End If
 
         System.Windows.Forms.Cursor.Current = Cursors.Default
-        forclost = False
+        Vitale_declaration.forclost = False
         enLostFocus = False
     End Sub
     Private Sub cp_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs)
@@ -429,7 +429,7 @@ Partial Friend Class Formsoin
                 System.Windows.Forms.Application.DoEvents()
                 System.Threading.Thread.Sleep(10)
             End While
-            forclost = False
+            Vitale_declaration.forclost = False
 
             saisiePrestation.SP_Gotfocus(tableaucp(eventSender.tag), saisiefse(eventSender.tag).prestasaisie, eventSender.tag, False)
 
@@ -439,7 +439,7 @@ Partial Friend Class Formsoin
 
             ' attention si LostFoucus est lancé plusieurs fois
             ' (Voir conditions dans LostFoucus), la fds risque d'imploser
-            forclost = False
+            Vitale_declaration.forclost = False
             ' SP_LostFocus runs only when an act was actually picked.
             If saisiefse(eventSender.tag).prestasaisie <> "" Then
                 Interface_pour_library_transCAM_sortie.SP_LostFocus(tableaucp(eventSender.tag), saisiefse(eventSender.tag).prestasaisie, eventSender.tag)
@@ -471,7 +471,7 @@ Partial Friend Class Formsoin
             System.Windows.Forms.SendKeys.Send("{F8}")
         End If
         If (eventArgs.Button = System.Windows.Forms.MouseButtons.Left) Then
-            forclost = False
+            Vitale_declaration.forclost = False
 
             saisiePrestation.SP_Gotfocus(tableaucp(eventSender.tag), saisiefse(eventSender.tag).prestasaisie, eventSender.tag, False)
             For i = 1 To 200

@@ -426,7 +426,7 @@ Partial Friend Class Formsoin
 			' Complementary settings are refreshed only while tpcomp is unchecked.
 			If tpcomp.CheckState = System.Windows.Forms.CheckState.Unchecked Then
 				set_parametres_voircompmutuelle140()
-				Dim wrtimprcompmutuelle As Boolean = voircompmutuelle140(False, False)
+				Dim wrtimprcompmutuelle As Boolean = TransCAM_Library.Interface_entree_complementaire.voircompmutuelle140()
 				' tpcomp is set from tpAmc_b, which may have been updated by the call just before.
 				tpcomp.Checked = facfse.ident.tpAmc_b
 				' gerer_retour_voircompmutuelle140 runs only when voircompmutuelle140 returns

@@ -155,7 +155,7 @@ Partial Friend Class Formsoin
         ' combo.
         If listeReglement.Count > 0 Then
             For i = 0 To listeReglement.Count - 1
-                Comboreglement.Items.Add(New Compatibility.VB6.ListBoxItem(listeReglement(i)))
+                Comboreglement.Items.Add(New Compatibility.VB6.ListBoxItem(listeReglement(i), i))
             Next
             setDefaultReglement()
         End If
@@ -164,7 +164,7 @@ Partial Friend Class Formsoin
         Combotiers.Items.Clear()
         Dim listeTP As List(Of String) = TransCAM_Library.interface_entree_reglement.chargerListeTiersPayants()
         For i = 0 To listeTP.Count - 1
-            Combotiers.Items.Add(New Compatibility.VB6.ListBoxItem(listeTP(i)))
+            Combotiers.Items.Add(New Compatibility.VB6.ListBoxItem(listeTP(i), i))
         Next
     End Sub
     ''' <summary>
@@ -210,7 +210,7 @@ Partial Friend Class Formsoin
         buf = Space(255)
         ' n is the number of characters copied into the 255-space buffer, up to 250, so Left keeps
         ' only the value read.
-        n = GetPrivateProfileString("options", "defautreglement", "", buf, 250, tcecini)
+        n = declare32.GetPrivateProfileString("options", "defautreglement", "", buf, 250, tcecini)
         defaut = VB.Left(buf, n)
         If IsNumeric(defaut) Then
             If CDbl(defaut) <= Comboreglement.Items.Count - 1 Then
@@ -306,7 +306,7 @@ Partial Friend Class Formsoin
         Else
             TopM.Visible = False
         End If
-        If Declarat.gestionCMU Then
+        If TransCAM_Library.Declarat.gestionCMU Then
             CMU.Visible = True
         Else
             CMU.Visible = False
@@ -336,7 +336,7 @@ Partial Friend Class Formsoin
         Frame18.Left = frame11.Left
         frame11.Visible = False
 
-        If Declarat.modeTLA Then
+        If TransCAM_Library.Declarat.modeTLA Then
             mdfse(4).Visible = True
         Else
             mdfse(4).Visible = False

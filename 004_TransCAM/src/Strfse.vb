@@ -131,6 +131,8 @@ Module Strfse
 
         Dim preventioncommune As Boolean
         Dim cpreventionc As String
+        ' True while the line's PAV was added by the program rather than typed.
+        Dim pavGenere As Boolean
 
         Public Sub Initialize()
             ReDim prestfac(201)
@@ -223,6 +225,31 @@ Module Strfse
         Dim avecAdr As Boolean
         Dim avecAdrMutuelle As Boolean
         Dim naturePieceJointeAdr As Short
+        Dim tpAmc_b As Boolean ' Idem pour AMC
+        Dim en_dreSsFse As Boolean
+        ' medecin traitant declare par un autre medecin et qui ne veut pas etre cree par ce dernier
+        Dim autreMedecinTraitant As Boolean
+        ' le medecin trt du patient veut voir a travers CustomFse
+        Dim jeSuisMedecinTraitant As Boolean
+        Dim situationssvitaleXML As String
+        Dim victimeAttentat As Boolean
+        ' -1 for a sheet with the patient's own number, else the index of the fictitious number
+        ' chosen in frmpatient (cbNirFictif).
+        Dim fseAnonyme As Integer
+        Dim montanttotalregle As Double
+        Dim nomOriente As String
+        Dim prenomOriente As String
+        Dim dateDeReferencePartComplementaire As typeDateReferenceComplementaire
+
+        ''' <summary>
+        ''' The date the complementary part is computed at: standard, the latest act date (cTrim0)
+        ''' or the sheet date (cDFSE).
+        ''' </summary>
+        Public Enum typeDateReferenceComplementaire
+            standard
+            cTrim0
+            cDFSE
+        End Enum
 
         Public Sub Initialize()
             ReDim nofse(10)

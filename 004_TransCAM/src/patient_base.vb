@@ -13,16 +13,6 @@ Imports cps = Teleservices.structures_publiques_cps
 
 Public Module patient_base
     ''' <summary>
-    ''' Opened by open_base_patient; every query and update in this module goes through it.
-    ''' </summary>
-    Public base_patient As DAO.Database
-    ''' <summary>
-    ''' The current patient set. Most members read or write its current row and test EOF And BOF for
-    ''' an empty set. It is replaced through db_dyna_patient or the selection methods.
-    ''' </summary>
-    Public dyna_patient As DAO.Recordset
-
-    ''' <summary>
     ''' Parallel to the list returned by getListePatients: entry i is the identifiant of line i.
     ''' </summary>
     Public listeIdentifiantsPatients As New List(Of Integer)

@@ -115,7 +115,6 @@ Partial Module vbcartevitale
     Public VITALE_NOMBRE_PERIODES_DROITS_AMC As Short
     Public VITALE_NOMBRE_PERIODES_COUVERTURE As Short
 
-    Public repssvitale As Short
     ''' <summary>
     ''' Reads as the default Date until set.
     ''' </summary>
