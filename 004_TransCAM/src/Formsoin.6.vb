@@ -77,8 +77,8 @@ Partial Friend Class Formsoin
             End If
             ' A Clinadent patient is removed only after the sheet has been saved successfully.
             If GetPrivateProfileInt("General", "clinadent", 0, tcecini) = 1 Then
-                If patientClinadent Then
-                    supprimerPatient(infosPatientCourantClinadent.identifiant)
+                If GestionDesPatientsClinadent.patientClinadent Then
+                    GestionDesPatientsClinadent.supprimerPatient(GestionDesPatientsClinadent.infosPatientCourantClinadent.identifiant)
                 End If
             End If
             ' Reset for the next sheet. The verso is reset before the recto is reloaded, then the

@@ -8,6 +8,22 @@ Friend Class GestionDesPatientsClinadent
 	Inherits System.Windows.Forms.Form
 	Public Shared patientClinadent As Boolean
 
+	''' <summary>
+	''' The Clinadent patient the care sheet is made for.
+	''' </summary>
+	Public Structure infosPatientClinadent
+		Dim identifiant As Integer
+		Dim nom As String
+	End Structure
+	Public Shared infosPatientCourantClinadent As infosPatientClinadent
+
+	''' <summary>
+	''' Once its sheet is saved, the patient is no longer the one the care sheet is made for.
+	''' </summary>
+	Public Shared Sub supprimerPatient(ByVal identifiant As Integer)
+		If infosPatientCourantClinadent.identifiant = identifiant Then infosPatientCourantClinadent = New infosPatientClinadent
+	End Sub
+
 	Private Sub GestionDesPatientsClinadent_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		chkClinadent.Checked = patientClinadent
 	End Sub

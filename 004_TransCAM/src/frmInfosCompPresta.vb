@@ -179,11 +179,11 @@ Friend Class frmInfosCompPresta
 			End If
 		
 		Select Case m_TypePresta
-			Case TransCAM_Library.structures_publiques_librairie.eTypePresta.EPRESTAT_CCAM
+			Case TransCAM_Library.structures_publiques_librairie.eTypePresta.modeccam
 				Me.Text &= "CCAM : " & facfse.wprestCCAM(m_LigneWork).wacteCCAM
 				m_NoPresta = facfse.wprestCCAM(m_LigneWork).wnoprestfac
 				AffichageInfosCCAM()
-			Case TransCAM_Library.structures_publiques_librairie.eTypePresta.EPRESTAT_NGAP
+			Case TransCAM_Library.structures_publiques_librairie.eTypePresta.ModeNGAP
 				' m_NoPresta has to be set before prest is indexed for the caption.
 				m_NoPresta = facfse.wprest(m_LigneWork).wnoprestfac
 				Me.Text &= "NGAP : " & facfse.prest(m_NoPresta).presta_Renamed

@@ -101,34 +101,43 @@ Partial Friend Class frmdetailCCAM
         ' Only names ending in _0 are matched; any other control shows a message and no list.
         Select Case UCase(c.Name)
             Case "_RE_0"
-                types = typeChoixDetails.remboursementExceptionnel
+                types = typeChoixDetails.REMBOURSEMENT_EXCEPTIONNEL
                 largeurListe = _TwipsToPixelsX(1500)
             Case "_SC_0"
-                types = typeChoixDetails.supplementCharge
+                types = typeChoixDetails.SUPLEMENT_DE_CHARGE
                 largeurListe = _TwipsToPixelsX(3500)
             Case "_ACT_0"
-                types = typeChoixDetails.activite
+                types = typeChoixDetails.CODE_ACTIVITE
                 largeurListe = _TwipsToPixelsX(2500)
             Case "_PH_0"
-                types = typeChoixDetails.phaseTraitement
+                types = typeChoixDetails.CODE_PHASE
                 largeurListe = _TwipsToPixelsX(2500)
-            Case "_MOD1_0", "_MOD2_0", "_MOD3_0", "_MOD4_0"
-                types = typeChoixDetails.modificateur
+            Case "_MOD1_0"
+                types = typeChoixDetails.MODIFICATEUR1
+                largeurListe = _TwipsToPixelsX(6000)
+            Case "_MOD2_0"
+                types = typeChoixDetails.MODIFICATEUR2
+                largeurListe = _TwipsToPixelsX(6000)
+            Case "_MOD3_0"
+                types = typeChoixDetails.MODIFICATEUR3
+                largeurListe = _TwipsToPixelsX(6000)
+            Case "_MOD4_0"
+                types = typeChoixDetails.MODIFICATEUR4
                 largeurListe = _TwipsToPixelsX(6000)
             Case "_JUST1_0"
-                types = typeChoixDetails.justification
+                types = typeChoixDetails.JUSTIFICATIF_EXONERATION
                 largeurListe = _TwipsToPixelsX(5600)
             Case "_QDCCAM_0"
-                types = typeChoixDetails.qualificatifDepense
+                types = typeChoixDetails.QUALIFICATIF_DEPENSE
                 largeurListe = _TwipsToPixelsX(4500)
             Case "_EPCCAM_0"
-                types = typeChoixDetails.ententePrealable
+                types = typeChoixDetails.CODE_ENTENTE_PREALABLE
                 largeurListe = _TwipsToPixelsX(3000)
             Case "_CRCCAM_0"
-                types = typeChoixDetails.codeRegroupement
+                types = typeChoixDetails.CODE_REGROUPEMENT
                 largeurListe = _TwipsToPixelsX(3000)
             Case "_CACCAM_0"
-                types = typeChoixDetails.codeAssociation
+                types = typeChoixDetails.ASSOCIATION_NON_PREVUE
                 largeurListe = _TwipsToPixelsX(6000)
             Case Else
                 MsgBox(c.Name & " non trouvé")
@@ -238,37 +247,37 @@ Partial Friend Class frmdetailCCAM
         ControlSaisieEncours = True
 
         ' An emptied amount field drops forced flag 1 before the line is checked.
-        If Len(mtccam(indexEcran).Text) = 0 Then If wprestCCAM(indexW).wdonneeforcee(1) = True Then wprestCCAM(indexW).wdonneeforcee(1) = False
+        If Len(mtccam(indexEcran).Text) = 0 Then If TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wdonneeforcee(1) = True Then TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wdonneeforcee(1) = False
 
         ' The line is checked before its screen values are copied into wprestCCAM.
         DETCCAM_ControleLigneSaisie(indexEcran, False)
 
 
-        wprestCCAM(indexW).wremboursementexceptionnelCCAM = RE(indexEcran).Text
-        wprestCCAM(indexW).wsupplementchargeCCAM = SC(indexEcran).Text
-        wprestCCAM(indexW).wactiviteCCAM = act(indexEcran).Text
-        wprestCCAM(indexW).wphasetraitementCCAM = ph(indexEcran).Text
-        wprestCCAM(indexW).wdetaildent = dentccam(indexEcran).Text
-        wprestCCAM(indexW).wmodCCAM.modAMO(1) = mod1(indexEcran).Text
-        wprestCCAM(indexW).wmodCCAM.modAMO(2) = mod2(indexEcran).Text
-        wprestCCAM(indexW).wmodCCAM.modAMO(3) = mod3(indexEcran).Text
-        wprestCCAM(indexW).wmodCCAM.modAMO(4) = mod4(indexEcran).Text
-        wprestCCAM(indexW).wcodjustifccam = just1(indexEcran).Text
-        wprestCCAM(indexW).wqualifdep = qdccam(indexEcran).Text
-        wprestCCAM(indexW).wep = epccam(indexEcran).Text
-        wprestCCAM(indexW).wdatep = epdateccam(indexEcran).Text
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wremboursementexceptionnelCCAM = RE(indexEcran).Text
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wsupplementchargeCCAM = SC(indexEcran).Text
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wactiviteCCAM = act(indexEcran).Text
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wphasetraitementCCAM = ph(indexEcran).Text
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wdetaildent = dentccam(indexEcran).Text
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wmodCCAM.modAMO(1) = mod1(indexEcran).Text
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wmodCCAM.modAMO(2) = mod2(indexEcran).Text
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wmodCCAM.modAMO(3) = mod3(indexEcran).Text
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wmodCCAM.modAMO(4) = mod4(indexEcran).Text
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wcodjustifccam = just1(indexEcran).Text
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wqualifdep = qdccam(indexEcran).Text
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wep = epccam(indexEcran).Text
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wdatep = epdateccam(indexEcran).Text
         ' The typed unit price is kept only when it is numeric and flag 3 is set; otherwise flag 3
         ' is reset so the price is no longer treated as forced. The point-to-comma converted text
         ' is preferred when it is still numeric.
-        If IsNumeric(puccam(indexEcran).Text) And wprestCCAM(indexW).wdonneeforcee(3) = True Then If IsNumeric(MontantPoint2Virgule(puccam(indexEcran).Text)) Then wprestCCAM(indexW).wprixunitaire = MontantPoint2Virgule(puccam(indexEcran).Text) _
-            Else wprestCCAM(indexW).wprixunitaire = puccam(indexEcran).Text _
-        Else wprestCCAM(indexW).wdonneeforcee(3) = False
+        If IsNumeric(puccam(indexEcran).Text) And TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wdonneeforcee(3) = True Then If IsNumeric(MontantPoint2Virgule(puccam(indexEcran).Text)) Then TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wprixunitaire = MontantPoint2Virgule(puccam(indexEcran).Text) _
+            Else TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wprixunitaire = puccam(indexEcran).Text _
+        Else TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wdonneeforcee(3) = False
         ' An empty or non-numeric amount is stored as 0.
-        If IsNumeric(mtccam(indexEcran).Text) Then If IsNumeric(MontantPoint2Virgule(mtccam(indexEcran).Text)) Then wprestCCAM(indexW).wmontantpaye = MontantPoint2Virgule(mtccam(indexEcran).Text) _
-        Else wprestCCAM(indexW).wmontantpaye = mtccam(indexEcran).Text _
-        Else wprestCCAM(indexW).wmontantpaye = 0
-        wprestCCAM(indexW).wregroupementCCAM = crccam(indexEcran).Text
-        wprestCCAM(indexW).wassociationCCAM = caccam(indexEcran).Text
+        If IsNumeric(mtccam(indexEcran).Text) Then If IsNumeric(MontantPoint2Virgule(mtccam(indexEcran).Text)) Then TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wmontantpaye = MontantPoint2Virgule(mtccam(indexEcran).Text) _
+        Else TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wmontantpaye = mtccam(indexEcran).Text _
+        Else TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wmontantpaye = 0
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wregroupementCCAM = crccam(indexEcran).Text
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wassociationCCAM = caccam(indexEcran).Text
 
         If Not pasDeCalcul Then
             set_parametres_calcul_base_taux_remb()

@@ -145,14 +145,14 @@ Partial Friend Class frmdetailCCAM
         Dim Index As Short = ccam.GetIndex(eventSender)
         Dim indexW As Integer = indexWork + Index
         If indexW > wmaxLignCCAM Then Exit Sub
-        If Trim(ccam(Index).Text) = Trim(wprestCCAM(indexW).wacteCCAM) Then Exit Sub
+        If Trim(ccam(Index).Text) = Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wacteCCAM) Then Exit Sub
         ' A code that is not in the reference gets its message and the line keeps its act.
         If Trim(ccam(Index).Text) <> "" And Not interface_entree_CCAM.CCAM_ActeExiste(CDate(datprest(0).Text), Trim(ccam(Index).Text)) Then
             MsgBox("L'acte '" & Trim(ccam(Index).Text) & "' n'existe pas dans le référentiel CCAM.", MsgBoxStyle.Exclamation, "TransCAM")
-            ccam(Index).Text = wprestCCAM(indexW).wacteCCAM
+            ccam(Index).Text = TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wacteCCAM
             Exit Sub
         End If
-        wprestCCAM(indexW).wacteCCAM = UCase(Trim(ccam(Index).Text))
+        TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wacteCCAM = UCase(Trim(ccam(Index).Text))
         DETCCAM_MAJwork(Index, indexW, True, False)
     End Sub
 
@@ -187,7 +187,7 @@ Partial Friend Class frmdetailCCAM
         If MsgBox("Supprimer l'acte " & Trim(ccam(indexMenuCCAM).Text) & " de la facture ?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "TransCAM") <> MsgBoxResult.Yes Then Exit Sub
         ' The following work lines move up one place.
         For i As Integer = indexW To wmaxLignCCAM - 1
-            wprestCCAM(i) = wprestCCAM(i + 1)
+            TransCAM_Library.Strfse.facfse.wprestCCAM(i) = TransCAM_Library.Strfse.facfse.wprestCCAM(i + 1)
         Next i
         wmaxLignCCAM = wmaxLignCCAM - 1
         If indexWork > 1 And indexWork > wmaxLignCCAM Then indexWork = indexWork - 1

@@ -289,7 +289,7 @@ Partial Friend Class frmdetailCCAM
         Dim Index As Short = PlusCCAM.GetIndex(eventSender)
 
         Dim FormInfoscomppresta As New frmInfosCompPresta
-        FormInfoscomppresta.typepresta = TransCAM_Library.structures_publiques_librairie.eTypePresta.AMO
+        FormInfoscomppresta.typepresta = TransCAM_Library.structures_publiques_librairie.eTypePresta.modeccam
         FormInfoscomppresta.ligneWork = indexWork + Index
         FormInfoscomppresta.ShowDialog()
         FormInfoscomppresta = Nothing
@@ -318,7 +318,7 @@ Partial Friend Class frmdetailCCAM
         Dim Index As Short = PlusNGAP.GetIndex(eventSender)
 
         Dim FormInfoscomppresta As New frmInfosCompPresta
-        FormInfoscomppresta.typepresta = TransCAM_Library.structures_publiques_librairie.eTypePresta.NGAP
+        FormInfoscomppresta.typepresta = TransCAM_Library.structures_publiques_librairie.eTypePresta.ModeNGAP
         FormInfoscomppresta.ligneWork = indexWork + Index
         FormInfoscomppresta.ShowDialog(Me)
 

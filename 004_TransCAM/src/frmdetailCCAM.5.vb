@@ -142,7 +142,7 @@ Partial Friend Class frmdetailCCAM
     For i = 1 To Len(montant(Index).Text)
       If Mid(montant(Index).Text, i, 1) = "." Then
         If IsNumeric(Replace(montant(Index).Text, ".", ",")) = True Then
-          montnum = Left(montant(Index).Text, i - 1) & "," & Right(montant(Index).Text, Len(montant(Index).Text) - i)
+          montnum = Strings.Left(montant(Index).Text, i - 1) & "," & Strings.Right(montant(Index).Text, Len(montant(Index).Text) - i)
         Else
           'pas numerique dans les 2 cas
         End If
@@ -194,7 +194,7 @@ Partial Friend Class frmdetailCCAM
     If IsNumeric(interface_entree_generale_librairie.MontantPoint2Virgule(puccam(Index).Text)) = True Then
       puccam(Index).Text = CDbl(interface_entree_generale_librairie.MontantPoint2Virgule(puccam(Index).Text)).ToString("0.00")
     Else
-      puccam(Index).Text = CDbl(zerosivide(puccam(Index).Text)).ToString("0.00")
+      puccam(Index).Text = CDbl(interface_entree_generale_librairie.zerosivide(puccam(Index).Text)).ToString("0.00")
     End If
     DETCCAM_MAJwork(Index, indexWork + Index, False, False)
 
@@ -414,8 +414,8 @@ Partial Friend Class frmdetailCCAM
         tauxremb(Index).Text = Strfse.facfse.prest(Strfse.facfse.wprest(detpremlig + Index + 1).wnoprestfac).tauxremb.ToString("0.00")
       End If
 
-      ' 'F' checks Option1 for code 21 or an NGAP card.
-      If ((situcps(situec).Fields(13) = 21) Or (getTypeCpsActuelle = typeCps.NGAP)) Then
+      ' 'F' checks Option1 for code 21 or an auxiliary's card (NGAP).
+      If ((situcps(situec).Fields(13) = 21) Or (getTypeCpsActuelle = typeCps.Auxiliaire)) Then
         If UCase(qd(Index).Text) = "F" Then
           Option1.Checked = True
         End If
@@ -437,7 +437,7 @@ Partial Friend Class frmdetailCCAM
       List3.Visible = True
       List3.BringToFront()
       ' indjust records which row the chosen qualifier goes back to.
-      indjust = Index
+      Teleservices.Vitale_declaration.indjust = Index
       KeyAscii = 0
     End If
 
@@ -457,8 +457,8 @@ Partial Friend Class frmdetailCCAM
       .Items.Add("G - Acte gratuit")
       .Items.Add("N - Non remboursable")
 
-      ' Only a CCAM card gets the four overrun qualifiers A, M, B and C.
-      If getTypeCpsActuelle() = typeCps.CCAM Then
+      ' Only a prescriber's card (CCAM) gets the four overrun qualifiers A, M, B and C.
+      If getTypeCpsActuelle() = typeCps.Prescripteur Then
         .Items.Add("A - Dépassement autorisé")
         .Items.Add("M - Dépassement maîtrisé")
         .Items.Add("B - Dépassement autorisé et entente directe")
@@ -486,7 +486,7 @@ Partial Friend Class frmdetailCCAM
     List3.Visible = True
     List3.BringToFront()
     ' Clicking refills the list before showing it, so the items follow the current card type.
-    indjust = Index
+    Teleservices.Vitale_declaration.indjust = Index
   End Sub
 
   Private Sub RE_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles RE.TextChanged

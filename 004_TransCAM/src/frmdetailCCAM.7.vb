@@ -377,7 +377,7 @@ Partial Friend Class frmdetailCCAM
         '----------------------------------------------------------------
         '' Saisie des Nature Prescriptions
 
-        ListeLettresCles = TransCAM_Library.Interface_entree_librairie.getListeChoixNgap(TransCAM_Library.structures_publiques_fse.typeChoixDetailsNGAP.listetDetailNGAPnature)
+        ListeLettresCles = TransCAM_Library.Interface_entree_librairie.getListeChoixNgap(TransCAM_Library.structures_publiques_fse.typeChoixDetailsNGAP.JUSTIFICATIF_EXONERATION)
         List1.Items.Clear()
         Dim I As Integer
         For I = 0 To ListeLettresCles.Count - 1
@@ -385,7 +385,7 @@ Partial Friend Class frmdetailCCAM
             List1.Items.Add(New Compatibility.VB6.ListBoxItem(ListeLettresCles.Item(I).code & " - " & ListeLettresCles.Item(I).libelle, CInt(ListeLettresCles.Item(I).code)))
         Next
         '' Saisie des Nature Prestiations
-        ListeCouvertureCS = TransCAM_Library.Interface_entree_librairie.getListeChoixNgap(TransCAM_Library.structures_publiques_fse.typeChoixDetailsNGAP.listetDetailNGAPtype)
+        ListeCouvertureCS = TransCAM_Library.Interface_entree_librairie.getListeChoixNgap(TransCAM_Library.structures_publiques_fse.typeChoixDetailsNGAP.COMPLEMENT_PRESTATION)
         List2.Items.Clear()
         Dim J As Integer
         For J = 0 To ListeLettresCles.Count - 1

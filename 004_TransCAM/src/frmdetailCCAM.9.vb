@@ -286,7 +286,7 @@ Partial Friend Class frmdetailCCAM
 
     Public Sub DET_AffichageExecutant()
         'alim par manuel ou carte vitale *********************************************
-        Dim identificationTD As Strfse.executant = Interface_entree_librairie.getExecutantSaisie()
+        Dim identificationTD As TransCAM_Library.Strfse.executant = Interface_entree_librairie.getExecutantSaisie()
 
         'Si la feuille de soins a été initialisée via un flux manuel ou lecture de la carte vitale, on alimente le bloc
         If Not identificationTD.numident = "" Then
@@ -394,7 +394,7 @@ Partial Friend Class frmdetailCCAM
                 rmo(inddetail).Top = CInt(ImprimanteUtil._TwipsToPixelsY(ImprimanteUtil._PixelsToTwipsY(tauxremb(inddetail).Top) + 100))
 
                 ' 19=Forfait dentaire / 36=Forfait complexe / 18=Radio / 1=Semelles à la mesure / 45=actes gyneco
-                If situcps(situec).Fields(13).Value = 19 Or situcps(situec).Fields(13).Value = 36 Or situcps(situec).Fields(13).Value = 18 Or situcps(situec).Fields(13).Value = 1 Or situcps(situec).Fields(13).Value = 45 Then
+                If situcps(situec).Fields(13) = 19 Or situcps(situec).Fields(13) = 36 Or situcps(situec).Fields(13) = 18 Or situcps(situec).Fields(13) = 1 Or situcps(situec).Fields(13) = 45 Then
                     ' The same header label is set on every row. Field 13 of the current situcps
                     ' record is read again on each iteration but does not change within the loop.
                     _Label1_1.Text = "Dent"
@@ -402,14 +402,14 @@ Partial Friend Class frmdetailCCAM
                     nomenc(inddetail).Text = VB.Trim(Strfse.facfse.wprest(indaffdetail).wdetaildent)
                     nomenc(inddetail).ReadOnly = False
                     nomenc(inddetail).MaxLength = 2
-                ElseIf situcps(situec).Fields(13).Value = 37 Then
+                ElseIf situcps(situec).Fields(13) = 37 Then
                     _Label1_1.Text = "Détail"
                     nomenc(inddetail).Text = VB.Trim(Strfse.facfse.wprest(indaffdetail).wdetaildent)
                     nomenc(inddetail).ReadOnly = False
                     ' A MaxLength of 0 removes the custom limit, so "Détail" entries are bounded
                     ' only by the TextBox default.
                     nomenc(inddetail).MaxLength = 0
-                ElseIf situcps(situec).Fields(13).Value = 27 Then
+                ElseIf situcps(situec).Fields(13) = 27 Then
 
                     _Label1_1.Text = "Code LPP"
                     nomenc(inddetail).ReadOnly = False
