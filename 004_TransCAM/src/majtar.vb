@@ -77,18 +77,6 @@
 	Friend WithEvents Button1 As System.Windows.Forms.Button
 #End Region
 
-    ''' <summary>
-    ''' In VB.NET both names on this line are declared Short; the As clause applies to every name
-    ''' before it, unlike VB6 where the first would have been a Variant.
-    ''' </summary>
-    Public majtaction, cligno As Short
-    Public maspecia As Integer
-    ''' <summary>
-    ''' All three names here are DAO.Recordset for the same reason; none is opened until code sets
-    ''' it.
-    ''' </summary>
-    Public snapzones, dynatar, dynadep As DAO.Recordset
-
     ' ListBox itemdata is an int that we hijack in the code to carry other information.
     ' In VB6 arrays of strings were an option, but this is not possible in VB.net
     ' So the ViewModel concept from WPF and MVC models is adopted here (pardon the pun).
