@@ -10,6 +10,9 @@ Partial Friend Class Formsoin
 	' Set once tpamo has been ticked for a COX line, so that a user who unticks it is not
 	' overridden by the next line; a new sheet clears it.
 	Private tpAmoCOXapplique As Boolean
+	' True while initNouFds_formsoin empties the form, so the boxes it unticks do not send the
+	' sheet back to be computed.
+	Private enInitialisation As Boolean
 
 	' The lines of the sheet. Each line is a date (datact), an act field (tableaucp), the ordo,
 	' prescs and sigpres columns and its number button (BTA); all are indexed from 0 to the
@@ -49,6 +52,8 @@ Partial Friend Class Formsoin
 	''' </summary>
 	Public Sub initialisation_feuille_de_soins()
 		Dim L As Short
+		' The lines are made by Formsoin_Load; a resize before it has none to lay out.
+		If tableaucp Is Nothing Then Exit Sub
 		Dim hauteurligne As Integer = datact(0).Height
 		If pfds.titregeneral <> "" Then Label1.Text = pfds.titregeneral
 		For L = 0 To UBound(tableaucp)
@@ -166,15 +171,18 @@ Partial Friend Class Formsoin
 		pfds.oligec = 0
 		cpencours = -1
 		tpAmoCOXapplique = False
-		For L = 0 To UBound(tableaucp)
-			If tableaucp(L) Is Nothing Then Exit For
-			datact(L).Text = ""
-			tableaucp(L).Clear()
-			ordo(L).Text = ""
-			prescs(L).Text = ""
-			sigpres(L).Text = ""
-			BTA(L).Text = CInt(L + 1).ToString("00")
-		Next L
+		enInitialisation = True
+		If Not tableaucp Is Nothing Then
+			For L = 0 To UBound(tableaucp)
+				If tableaucp(L) Is Nothing Then Exit For
+				datact(L).Text = ""
+				tableaucp(L).Clear()
+				ordo(L).Text = ""
+				prescs(L).Text = ""
+				sigpres(L).Text = ""
+				BTA(L).Text = CInt(L + 1).ToString("00")
+			Next L
+		End If
 		t(4).Text = ""
 		t(5).Text = ""
 		_saiprescripteur_0.Text = ""
@@ -206,6 +214,7 @@ Partial Friend Class Formsoin
 		facfse.ident.fseAnonyme = -1
 		UtiliseAttentatText.Visible = False
 		reinitialiserMontant()
+		enInitialisation = False
 	End Sub
 
 	''' <summary>

@@ -11,6 +11,7 @@ Partial Friend Class Formsoin
 	' What changes the amounts of the sheet sends it back to the library to be computed again,
 	' then shows whether it may be saved.
 	Private Sub recalculFeuille()
+		If enInitialisation Then Exit Sub
 		set_parametres_calcul_base_taux_remb()
 		recalcul_fse()
 		voirenregpartiel()
@@ -19,6 +20,7 @@ Partial Friend Class Formsoin
 	' The complementary evaluated again with the boxes as they stand (as dressfse does); tpcomp
 	' then shows what the library kept, without running its own handler again.
 	Private Sub voircomplementaire()
+		If enInitialisation Then Exit Sub
 		set_parametres_voircompmutuelle140()
 		Dim garde As Boolean = TransCAM_Library.Interface_entree_complementaire.voircompmutuelle140()
 		bloqueTPComp = True

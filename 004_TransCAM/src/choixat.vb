@@ -110,8 +110,7 @@ Friend Class choixat
 		End If
         choixatencours = False
         ' These run only after every Formsoin field is set and the flag is back to False.
-        calculbasetauxremb()
-        calcultotfds()
+        recalcul_fse()
         voirenregpartiel()
         Me.Close()
     End Sub

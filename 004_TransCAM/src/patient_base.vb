@@ -22,18 +22,6 @@ Public Module patient_base
     Public listeIdentifiantsOriente As New List(Of Integer)
 
     ''' <summary>
-    ''' A failure only shows the message. base_patient keeps its previous value, which is Nothing on
-    ''' first use.
-    ''' </summary>
-    Public Sub open_base_patient()
-        Try
-            base_patient = DAODBEngine_definst.OpenDatabase(accesbd32.basepatient)
-        Catch ex As Exception
-            MsgBox(ex.Message)
-        End Try
-    End Sub
-
-    ''' <summary>
     ''' Charge les données patient depuis la carte vitale
     ''' sur une base de recherche strictement localisée
     ''' </summary>
@@ -792,14 +780,6 @@ Public Module patient_base
     ''' The previous recordset is closed before the new one is opened, so any other reference to it
     ''' can no longer be used.
     ''' </summary>
-    Public Sub db_dyna_patient(ByRef dbsqlstr As String)
-        If Not dyna_patient Is Nothing Then
-            dyna_patient.Close()
-            dyna_patient = Nothing
-        End If
-        dyna_patient = base_patient.OpenRecordset(dbsqlstr)
-    End Sub
-
     ''' <summary>
     ''' Returns display lines "date, four spaces, nom, padding, tab, prénom". It refills
     ''' listeIdentifiantsPatients in the same order, so the index of a line gives its identifiant.
