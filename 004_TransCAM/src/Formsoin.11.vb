@@ -260,7 +260,7 @@ Partial Friend Class Formsoin
 	End Sub
 
 	Private Sub listmt_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles listmt.SelectedIndexChanged
-		If encoursgp Then Exit Sub
+		If encoursgp Or mparcoursdesoins.encoursgp Then Exit Sub
 		geretopparcours()
 		recalculFeuille()
 	End Sub
@@ -270,11 +270,11 @@ Partial Friend Class Formsoin
 		ToolTip1.SetToolTip(listmt, listmt.Text)
 	End Sub
 
-	' The other treating doctor: typed (then "autre M.T." is ticked), or chosen among the
+	' The other treating doctor: typed by the user (then "autre M.T." is ticked), or chosen among the
 	' colleagues already known.
 	Private Sub nomoriente_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles nomoriente.TextChanged
 		facfse.ident.nomOriente = nomoriente.Text
-		If nomoriente.Text <> "" And Not Checkdeclmt.Checked And Not encoursmt Then Checkdeclmt.Checked = True
+		If nomoriente.Focused And nomoriente.Text <> "" And Not Checkdeclmt.Checked Then Checkdeclmt.Checked = True
 	End Sub
 
 	Private Sub nomoriente_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles nomoriente.SelectedIndexChanged
