@@ -43,6 +43,8 @@ Module Strfse
         Dim rembcomp As Double
         Dim rembcompforce As Boolean
         Dim denombrement As Short
+        ' Abatement of a travel allowance (IK), in percent: 0, 50 or 100 (frmInfosCompPresta).
+        Dim tauxabat As Integer
         Dim rmo As String
         <VBFixedString(1)> Dim ep As String
         <VBFixedString(10)> Dim datep As String
