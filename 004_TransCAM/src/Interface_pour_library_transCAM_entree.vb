@@ -225,7 +225,7 @@ Public Class Interface_pour_library_transCAM_entree
         ' The parameters must be set before voircompmutuelle140 reads them.
         set_parametres_voircompmutuelle140()
 
-        Dim bret As Boolean = TransCAM_Library.Interface_entree_complementaire.voircompmutuelle140(False, False)
+        Dim bret As Boolean = TransCAM_Library.Interface_entree_complementaire.voircompmutuelle140()
 
         ' The box mirrors tpAmc_b as it stands after the re-evaluation, whatever the result.
         Formsoin.FormSoin_Instance.tpcomp.Checked = TransCAM_Library.Strfse.facfse.ident.tpAmc_b
