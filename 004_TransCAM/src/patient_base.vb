@@ -13,16 +13,6 @@ Imports cps = Teleservices.structures_publiques_cps
 
 Public Module patient_base
     ''' <summary>
-    ''' Opened by open_base_patient; every query and update in this module goes through it.
-    ''' </summary>
-    Public base_patient As DAO.Database
-    ''' <summary>
-    ''' The current patient set. Most members read or write its current row and test EOF And BOF for
-    ''' an empty set. It is replaced through db_dyna_patient or the selection methods.
-    ''' </summary>
-    Public dyna_patient As DAO.Recordset
-
-    ''' <summary>
     ''' Parallel to the list returned by getListePatients: entry i is the identifiant of line i.
     ''' </summary>
     Public listeIdentifiantsPatients As New List(Of Integer)
@@ -30,18 +20,6 @@ Public Module patient_base
     ''' Parallel to the list returned by getListeOriente; getInfosOriente reads it by index.
     ''' </summary>
     Public listeIdentifiantsOriente As New List(Of Integer)
-
-    ''' <summary>
-    ''' A failure only shows the message. base_patient keeps its previous value, which is Nothing on
-    ''' first use.
-    ''' </summary>
-    Public Sub open_base_patient()
-        Try
-            base_patient = DAODBEngine_definst.OpenDatabase(accesbd32.basepatient)
-        Catch ex As Exception
-            MsgBox(ex.Message)
-        End Try
-    End Sub
 
     ''' <summary>
     ''' Charge les données patient depuis la carte vitale
@@ -802,14 +780,6 @@ Public Module patient_base
     ''' The previous recordset is closed before the new one is opened, so any other reference to it
     ''' can no longer be used.
     ''' </summary>
-    Public Sub db_dyna_patient(ByRef dbsqlstr As String)
-        If Not dyna_patient Is Nothing Then
-            dyna_patient.Close()
-            dyna_patient = Nothing
-        End If
-        dyna_patient = base_patient.OpenRecordset(dbsqlstr)
-    End Sub
-
     ''' <summary>
     ''' Returns display lines "date, four spaces, nom, padding, tab, prénom". It refills
     ''' listeIdentifiantsPatients in the same order, so the index of a line gives its identifiant.
