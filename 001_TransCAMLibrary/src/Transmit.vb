@@ -3,7 +3,7 @@ Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports Microsoft.VisualBasic.Compatibility
 
-Partial Module Transmit
+Partial Public Module Transmit
     ''' <summary>
     ''' Set to True for the duration of a run and back to False before the log window is shown at
     ''' the end.

@@ -5,7 +5,7 @@ Imports VB = Microsoft.VisualBasic
 Imports Microsoft.VisualBasic.Compatibility
 Imports DAO
 
-Module donfds
+Public Module donfds
     '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
     'ajout variables vision majoration
     Public wmajornuitferie As Double

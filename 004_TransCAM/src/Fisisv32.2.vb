@@ -15,4 +15,21 @@ Partial Module Fisisv32
         r = GetPrivateProfileint("general", "libererResources", 0, tcecini)
         If r = 1 Then FISISV_TermLIB()
     End Sub
+    ''' <summary>
+    ''' Passes a SESAM-Vitale return code through: 0 is OK, below 0 an error, above 0 a warning the
+    ''' caller tests. A code other than 0 is kept in SSV_LibelleDerniereErreur with the index
+    ''' (pointeur) and the context (chaine) the caller gives, written to the log, and shown when
+    ''' fisisv32.ini [Options] AffichageMessages is 1.
+    ''' </summary>
+    Function TrapSSVError(ByVal err As Integer, Optional ByVal pointeur As Object = -1, Optional ByVal chaine As Object = "") As Integer
+        If err = 0 Then Return 0
+        SSV_LibelleDerniereErreur = "Erreur SESAM-Vitale " & Hex(err) & " (" & err & ")"
+        If IsNumeric(pointeur) AndAlso CInt(pointeur) >= 0 Then SSV_LibelleDerniereErreur = SSV_LibelleDerniereErreur & " rang " & CInt(pointeur)
+        If Len(Trim(CStr(chaine))) > 0 Then SSV_LibelleDerniereErreur = SSV_LibelleDerniereErreur & " : " & Trim(CStr(chaine))
+        Log(SSV_LibelleDerniereErreur)
+        If GetPrivateProfileint("Options", "AffichageMessages", 0, "fisisv32.ini") = 1 Then
+            MsgBox(SSV_LibelleDerniereErreur, MsgBoxStyle.Exclamation)
+        End If
+        Return err
+    End Function
 End Module

@@ -14,6 +14,10 @@ Friend Class GestionDesPatientsClinadent
 	Public Structure infosPatientClinadent
 		Dim identifiant As Integer
 		Dim nom As String
+		' The patient's doctor in Clinadent: his practitioner row gives the sheet's practitioner
+		' and the Ag2035 options.
+		Dim nomMedecin As String
+		Dim prenomMedecin As String
 	End Structure
 	Public Shared infosPatientCourantClinadent As infosPatientClinadent
 

@@ -37,8 +37,8 @@ Public Class Interface_pour_library_transCAM_entree
     ''' once ShowDialog runs its message loop, so the import starts after the window is shown.
     ''' </summary>
     Sub fenetre_importation_fichier_complementaire(ByVal fichier As String, ByVal fichier_convention As Boolean) Implements TransCAM_Library.Formsoin_interface.fenetre_importation_fichier_complementaire
-        Dim f As TransCAM_Library.frmimptab
-        f = New TransCAM_Library.frmimptab
+        Dim f As frmimptab
+        f = New frmimptab
         If fichier_convention = True Then
             f.Tag = "1"
         Else
@@ -115,11 +115,10 @@ Public Class Interface_pour_library_transCAM_entree
     Sub AfficherErreursTransmission() Implements TransCAM_Library.Formsoin_interface.AfficherErreursTransmission
         Formsoin.FormSoin_Instance.AfficherErreursTransmission()
     End Sub
-    Public Sub demandeCodePinTLA()
+    Public Sub demandeCodePinTLA() Implements TransCAM_Library.Formsoin_interface.demandeCodePinTLA
         Call New Teleservices.fcodepin2().ShowDialog()
     End Sub
-    Sub affiche_parametres_complementaires(Optional ByVal rechargerComplementaire As Boolean = False, _
-                                           Optional ByVal contrat As String = "", _
+    Sub affiche_parametres_complementaires(Optional ByVal contrat As String = "", _
                                            Optional ByVal routage As String = "") Implements TransCAM_Library.Formsoin_interface.affiche_parametres_complementaires
         ' Empty arguments leave the text already in these fields.
         If contrat.Length > 0 Then
@@ -128,7 +127,6 @@ Public Class Interface_pour_library_transCAM_entree
         If routage.Length > 0 Then
             frmcompmanuel.Text3.Text = routage
         End If
-        frmcompmanuel.rechargerComplementaire = rechargerComplementaire
         frmcompmanuel.ShowDialog()
         frmcompmanuel = Nothing
     End Sub
@@ -162,8 +160,8 @@ Public Class Interface_pour_library_transCAM_entree
         Formsoin.FormSoin_Instance.charger_sup_assure()
     End Sub
     Sub affichemessage(ByRef message As Object, ByRef titre As Object, ByRef erreur As Object, ByVal mi_fichierini As String) Implements TransCAM_Library.Formsoin_interface.affichemessage
-        Dim f As TransCAM_Library.frmmessage
-        f = New TransCAM_Library.frmmessage
+        Dim f As frmmessage
+        f = New frmmessage
         f.Text = titre
         f.Text1.Text = message
         f.mi_fichierini = mi_fichierini
@@ -268,25 +266,18 @@ Public Class Interface_pour_library_transCAM_entree
         End If
     End Sub
     ''' <summary>
-    ''' Tag "1" opens the PIN window in its startup form. It returns True unless the user cancelled.
+    ''' Tag "1" opens the PIN window in its startup form.
     ''' </summary>
-    Function demanderCodePinDemarrage() As Boolean Implements TransCAM_Library.Formsoin_interface.demanderCodePinDemarrage
-        Dim cont As Boolean = True
-
+    Sub demanderCodePinDemarrage() Implements TransCAM_Library.Formsoin_interface.demanderCodePinDemarrage
+        Dim fcodepin As New Teleservices.fcodepin
         fcodepin.Tag = "1"
         fcodepin.ShowDialog()
-        cont = (fcodepin.annule = False)
         fcodepin = Nothing
 
-        Return cont
-
-    End Function
-    Function demanderCodePinSimple() As Boolean Implements TransCAM_Library.Formsoin_interface.demanderCodePinSimple
-        fcodepin.ShowDialog()
-        demanderCodePinSimple = (fcodepin.annule = False)
-
-        fcodepin = Nothing
-    End Function
+    End Sub
+    Sub demanderCodePinSimple() Implements TransCAM_Library.Formsoin_interface.demanderCodePinSimple
+        Call New Teleservices.fcodepin().ShowDialog()
+    End Sub
     Sub montrerLogTransmission(ByVal message As String, ByVal logfenoption As Boolean) Implements TransCAM_Library.Formsoin_interface.montrerLogTransmission
         fenetrelog.logfenetre("Transcam télétransmission", message, "TransCAMlog", logfenoption, False, tcecini)
     End Sub
@@ -371,18 +362,18 @@ Public Class Interface_pour_library_transCAM_entree
     ''' reload works on the front page.
     ''' </summary>
     Sub lire_carte_ps_interface() Implements TransCAM_Library.Formsoin_interface.lire_carte_ps_interface
-        If Teleservices.Vitale_declaration.pasdelecteur Then Exit Sub
+        If TransCAM_Library.Declarat.pasdelecteur Then Exit Sub
         If Formsoin.FormSoin_Instance.btverso.Visible Then Formsoin.FormSoin_Instance.btversoclick()
         Dim carte_inconnue_erreur As Boolean
         Dim carte_non_programmee As Boolean = False
 
         Dim code_retour_carte_ps_inconnue As Integer = 0
 
-        Dim ret As Boolean = Interface_entree_cps.lire_carte_ps(carte_inconnue_erreur, carte_non_programmee, code_retour_carte_ps_inconnue)
+        Dim ret As Boolean = Interface_entree_cps.lire_carte_ps(Mmain.fMainForm.timercps, carte_inconnue_erreur, carte_non_programmee, code_retour_carte_ps_inconnue)
 
         If ret Then
 
-            ServiceCommon.Log("miseajour_manuelle_autres_fichiers")
+            CommonServices.Log("miseajour_manuelle_autres_fichiers")
             TransCAM_Library.Mmain.miseajour_manuelle_autres_fichiers()
 
             ' A return code below 3 means the practitioner is handled directly. From 3 upwards,
@@ -412,7 +403,7 @@ Public Class Interface_pour_library_transCAM_entree
                 Formsoin.FormSoin_Instance.chdonfds()
             Else
                 'afficher la fenetre de choix du praticien
-                Dim rep As New choixsitucps
+                Dim rep As New TransCAM_Library.choixsitucps
                 rep.ShowDialog()
 
                 ' A critical error closes the library and ends the process at once, before any
@@ -424,7 +415,7 @@ Public Class Interface_pour_library_transCAM_entree
 
                 If rep.okChoixSituation Then
                     SPrest.SP_Init()
-                    If Strfse.facfse.ident.avecOct Then
+                    If TransCAM_Library.Strfse.facfse.ident.avecOct Then
                         gereAffichageMenuOct()
                     End If
                     ajoute_acte_saisie_et_prix_liste()
@@ -839,7 +830,7 @@ Public Class Interface_pour_library_transCAM_entree
             getContratMutuelleBasePatient = videsinull(Teleservices.Vitale_declaration.dyna_patient.Fields("identmutuelle"))
         End If
     End Function
-    Public Sub ajout_patient_xml(ByVal patientnvxml As structures_publiques_cartevitale.patientcreationxml) Implements TransCAM_Library.Formsoin_interface.ajout_patient_xml
+    Public Sub ajout_patient_xml(ByVal patientnvxml As TransCAM_Library.structures_publiques_cartevitale.patientcreationxml) Implements TransCAM_Library.Formsoin_interface.ajout_patient_xml
         TransCAM_Library.patient_base.ajout_patient_xml(patientnvxml)
     End Sub
     Public Sub charger_vitale_manuel(ByVal en_smg As Boolean) Implements TransCAM_Library.Formsoin_interface.charger_vitale_manuel
@@ -856,7 +847,7 @@ Public Class Interface_pour_library_transCAM_entree
         Return TransCAM_Library.patient_base.rechercher_patient_vitale(indvitale)
     End Function
 
-    Public Sub TLA_MAJ_DonneesComp(ByVal donneesCompTLA() As Structures_publiques_services.SSVBloc, _
+    Public Sub TLA_MAJ_DonneesComp(ByVal donneesCompTLA() As TransCAM_Library.structures_publiques_fse.SSVBloc, _
                                    ByVal nbdonneesCompTLA As Short) Implements TransCAM_Library.Formsoin_interface.TLA_MAJ_DonneesComp
         TransCAM_Library.patient_base.TLA_MAJ_DonneesComp(donneesCompTLA, nbdonneesCompTLA)
     End Sub
@@ -880,7 +871,7 @@ Public Class Interface_pour_library_transCAM_entree
     End Sub
     Public Function recupereInfosPatientImpression(ByVal identPatient As Integer, _
                                                    ByVal nomPatient As String, _
-                                                   ByVal prenomPatient As String) As TransCAM_Library.structures_publiques_librairie.tPatientInfos Implements TransCAM_Library.interface_entree_generale.recupereInfosPatientImpression
+                                                   ByVal prenomPatient As String) As TransCAM_Library.structures_publiques_librairie.tPatientInfos Implements TransCAM_Library.Formsoin_interface.recupereInfosPatientImpression
         Return TransCAM_Library.patient_base.recupereInfosPatientImpression(identPatient, nomPatient, prenomPatient)
     End Function
     Public Sub savprixixranix() Implements TransCAM_Library.Formsoin_interface.savprixixranix
@@ -901,10 +892,10 @@ Public Class Interface_pour_library_transCAM_entree
                                                 contrat_vitale_sans_date_de_validite As Boolean) Implements TransCAM_Library.Formsoin_interface.SetPeriodesMutuelleDeBasePatient
         TransCAM_Library.patient_base.SetPeriodesMutuelleDeBasePatient(index_beneficiaire, contrat_vitale_sans_date_de_validite)
     End Sub
-    Public Function getInfosPatientBase() As donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBase
+    Public Function getInfosPatientBase() As TransCAM_Library.structures_publiques_cartevitale.donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBase
         Return TransCAM_Library.patient_base.getInfosPatientBase(dyna_patient)
     End Function
-    Public Function getInfosPatientBaseSelection(ByVal numSecu As String, ByVal dateNaissance As String, ByVal rang As String) As donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBaseSelection
+    Public Function getInfosPatientBaseSelection(ByVal numSecu As String, ByVal dateNaissance As String, ByVal rang As String) As TransCAM_Library.structures_publiques_cartevitale.donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBaseSelection
         ' Each value has its quotes doubled so it stays inside one SQL literal.
         Dim dyna As DAO.Recordset = TransCAM_Library.patient_base.base_patient.OpenRecordset("select * from patient where secuassu = '" & Replace(numSecu, "'", "''") & "' and datelunaire = '" & Replace(dateNaissance, "'", "''") & "' and ranggem = '" & Replace(rang, "'", "''") & "'", _
                                                                                          DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
@@ -929,15 +920,18 @@ Public Class Interface_pour_library_transCAM_entree
         End If
         Return laCaisse
     End Function
+    ''' <summary>
+    ''' The invoice of a manual treatment is printed as its care sheet is reprinted.
+    ''' </summary>
+    Public Sub TransImpressionFacture(ByVal nofact As Integer) Implements Formsoin_interface.TransImpressionFacture
+        imprimerFeuilleDeSoins(nofact)
+    End Sub
     Public Sub receptionRSP(ByVal infosRspRecu As TransCAM_Library.structures_publiques_librairie.RSPInfos) _
            Implements TransCAM_Library.Formsoin_interface.receptionRSP
     End Sub
-    Public Sub imprimerFeuilleDeSoins(ByVal noFse As Integer, Optional ByVal cheminFichier As String = "") Implements Formsoin_interface.imprimerFeuilleDeSoins
+    Public Sub imprimerFeuilleDeSoins(ByVal noFse As Integer) Implements Formsoin_interface.imprimerFeuilleDeSoins
         'voir la procédure reimpfse
         'reimprime une fds
-        If cheminFichier.Length > 0 Then
-        Else
-        End If
 
         set_parametres_mise_en_forme_fse()
 
@@ -957,7 +951,7 @@ Public Class Interface_pour_library_transCAM_entree
         set_parametres_reimpression_fse()
         modifcomboprescripteur = False
 
-        TransCAM_Library.interface_entree_Transmission.imprimerFse(noFse, 0, True, cheminFichier)
+        TransCAM_Library.interface_entree_Transmission.imprimerFse(noFse, Nothing, 0, True)
     End Sub
     Public Function retourTransmission() As Boolean Implements Formsoin_interface.retourTransmission
         Dim fDateInfo As System.Globalization.DateTimeFormatInfo
@@ -1135,7 +1129,7 @@ Public Class Interface_pour_library_transCAM_entree
     ''' </summary>
     Public Sub miseAJourOct() Implements TransCAM_Library.Formsoin_interface.miseAJourOct
         'si l'utilisateur n'est pas OCT, ne pas afficher le menu OCT
-        If Strfse.facfse.ident.avecOct Then
+        If TransCAM_Library.Strfse.facfse.ident.avecOct Then
             If frmMain.mnuGestion.DropDownItems("octItem") Is Nothing Then
                 Dim toolStripMenuItem48 As New System.Windows.Forms.ToolStripMenuItem()
                 toolStripMenuItem48.Name = "octItem"
@@ -1146,7 +1140,7 @@ Public Class Interface_pour_library_transCAM_entree
 
             End If
         Else
-            If Strfse.facfse.ident.avecOct = False And Not frmMain.mnuGestion.DropDownItems("octItem") Is Nothing Then
+            If TransCAM_Library.Strfse.facfse.ident.avecOct = False And Not frmMain.mnuGestion.DropDownItems("octItem") Is Nothing Then
                 frmMain.mnuGestion.DropDownItems.Remove(frmMain.mnuGestion.DropDownItems("octItem"))
             End If
         End If
@@ -1238,7 +1232,7 @@ Public Class Interface_pour_library_transCAM_entree
 
                     Dim x509 As System.Security.Cryptography.X509Certificates.X509Certificate2
 
-                    x509 = ServiceCommon.factory.getSignatureCertificate
+                    x509 = CommonServices.factory.getSignatureCertificate
 
                     Dim classecps As String = LordeRia.cps.CpsUtil.getCardType(x509)
 
@@ -1246,7 +1240,13 @@ Public Class Interface_pour_library_transCAM_entree
                     ' through the billing identifier. For other cards they are read directly from
                     ' card fields 5 and 6.
                     If classecps = "CDE-CPE" Then
-                        Dim num As Integer = Interface_entree_cps.getIndexPraticien(pratinfos)
+                        ' The practitioner is looked up by billing identifier alone; empty names
+                        ' match any row.
+                        Dim recherche As New Interface_entree_cps.infoPraticien
+                        recherche.nomPs = ""
+                        recherche.prenomPs = ""
+                        recherche.identifiantPs = pratinfos.identifiantFacturationPs
+                        Dim num As Integer = Interface_entree_cps.getIndexPraticien(recherche)
 
                         pratinfos = Teleservices.structures_publiques_generalesVB.teleservices_librairie.getInfosPraticien(CStr(num))
                     Else
@@ -1264,6 +1264,11 @@ Public Class Interface_pour_library_transCAM_entree
             End If
         End If
     End Sub
+    ''' <summary>
+    ''' The licence library gives the serial number of the installed licence.
+    ''' </summary>
+    Private Declare Function Flic32c_GetSerialNumber Lib "Flic32c.DLL" (ByVal numero As String) As Integer
+    Private serialNumber As String = ""
     ''' <summary>
     ''' The serial number is read from the native call into a 50-space buffer, trimmed, and kept.
     ''' Only an empty cached value triggers a new read, so a blank result is retried on the next
@@ -1290,16 +1295,16 @@ Public Class Interface_pour_library_transCAM_entree
     ''' practitioner is matched on upper-case names with quotes doubled, and the first row is used.
     ''' If no row matches, sto_fse is left as it was.
     ''' </summary>
-    Public Sub miseAJourInformationsStockageFSE(ByRef sto_fse As Stockage.descsto) Implements Formsoin_interface.miseAJourInformationsStockageFSE
+    Public Sub miseAJourInformationsStockageFSE(ByRef sto_fse As TransCAM_Library.Stockage.descsto) Implements Formsoin_interface.miseAJourInformationsStockageFSE
         'faire passer le contexte ! si clinadent en cours
 
         If GetPrivateProfileInt("General", "clinadent", 0, structures_publiques_generales.tcecini) = 1 Then
-            If patientClinadent Then
+            If GestionDesPatientsClinadent.patientClinadent Then
                 'on va chercher les infos generales par défaut de clinadent
                 Dim reqPrat As String
                 reqPrat = "select * from praticien" & _
-                                  " where nomps='" & Replace(UCase(infosPatientCourantClinadent.nomMedecin), "'", "''") & "'" & _
-                                  " and prenomps='" & Replace(UCase(infosPatientCourantClinadent.prenomMedecin), "'", "''") & "'"
+                                  " where nomps='" & Replace(UCase(GestionDesPatientsClinadent.infosPatientCourantClinadent.nomMedecin), "'", "''") & "'" & _
+                                  " and prenomps='" & Replace(UCase(GestionDesPatientsClinadent.infosPatientCourantClinadent.prenomMedecin), "'", "''") & "'"
 
                 Dim rstInfosPrat As DAO.Recordset
 
@@ -1308,7 +1313,7 @@ Public Class Interface_pour_library_transCAM_entree
 
                 If Not rstInfosPrat.EOF Then
                     sto_fse.codepraticien = rstInfosPrat.Fields("idps").Value
-                    sto_fse.nomprat = UCase(infosPatientCourantClinadent.nomMedecin)
+                    sto_fse.nomprat = UCase(GestionDesPatientsClinadent.infosPatientCourantClinadent.nomMedecin)
                     sto_fse.nositu = rstInfosPrat.Fields("numerosituation").Value
                     sto_fse.identps = rstInfosPrat.Fields("noidentfac").Value
                     sto_fse.cleidentps = rstInfosPrat.Fields("cleidentfac").Value
@@ -1329,11 +1334,11 @@ Public Class Interface_pour_library_transCAM_entree
         If GetPrivateProfileInt("General", "clinadent", 0, structures_publiques_generales.tcecini) = 1 Then
             'si le dernier patient actif etait clinadent
 
-            If patientClinadent Then
+            If GestionDesPatientsClinadent.patientClinadent Then
                 'on va chercher les options par défaut de clinadent
                 Dim rq = "select * from praticien" & _
-                                  " where nomps='" & Replace(UCase(infosPatientCourantClinadent.nomMedecin), "'", "''") & "'" & _
-                                  " and prenomps='" & Replace(UCase(infosPatientCourantClinadent.prenomMedecin), "'", "''") & "'"
+                                  " where nomps='" & Replace(UCase(GestionDesPatientsClinadent.infosPatientCourantClinadent.nomMedecin), "'", "''") & "'" & _
+                                  " and prenomps='" & Replace(UCase(GestionDesPatientsClinadent.infosPatientCourantClinadent.prenomMedecin), "'", "''") & "'"
 
 
                 Dim dynapraticien As DAO.Recordset
@@ -1365,14 +1370,14 @@ Public Class Interface_pour_library_transCAM_entree
             End If
         End If
     End Function
-    Public Function getInfosPatientBaseTb(ByRef tbPatientLoc As DAO.Recordset) As donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBaseTb
+    Public Function getInfosPatientBaseTb(ByRef tbPatientLoc As DAO.Recordset) As TransCAM_Library.structures_publiques_cartevitale.donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBaseTb
 
     End Function
     ''' <summary>
     ''' With no patient recordset or no current row, both names come back empty rather than raising.
     ''' </summary>
-    Public Function getInfosPatientCourant() As structures_publiques_cartevitale.infosGeneralesPatient Implements Formsoin_interface.getInfosPatientCourant
-        Dim retourInfosPatient As New structures_publiques_cartevitale.infosGeneralesPatient
+    Public Function getInfosPatientCourant() As TransCAM_Library.structures_publiques_cartevitale.infosGeneralesPatient Implements Formsoin_interface.getInfosPatientCourant
+        Dim retourInfosPatient As New TransCAM_Library.structures_publiques_cartevitale.infosGeneralesPatient
 
         If dyna_patient Is Nothing Then
             retourInfosPatient.nomFamille = ""
@@ -1422,7 +1427,7 @@ Public Class Interface_pour_library_transCAM_entree
     Public Sub ajouteLogApplication(ByVal message As String) Implements Formsoin_interface.ajouteLogApplication
         Log(message)
     End Sub
-    Public Function getInfosPatientBaseIdent(identPatient As Integer) As structures_publiques_cartevitale.donnpatass Implements Formsoin_interface.getInfosPatientBaseIdent
+    Public Function getInfosPatientBaseIdent(identPatient As Integer) As TransCAM_Library.structures_publiques_cartevitale.donnpatass Implements Formsoin_interface.getInfosPatientBaseIdent
 
     End Function
     Public Overloads Sub afficherPopUp(ByVal message As String, _

@@ -284,7 +284,7 @@ Module Interface_pour_library_transCAM_sortie
         ' The list is cleared first so a repeat call replaces the entries instead of appending to
         ' them.
         Formsoin.FormSoin_Instance.List1.Items.Clear()
-        resultats = TransCAM_Library.Interface_entree_librairie.getListeActesSpecialite(situcps(situec).Fields(13), False)
+        resultats = TransCAM_Library.Interface_entree_librairie.getListeActesSpecialite(False)
         For i = 0 To resultats.Count - 1
             Formsoin.FormSoin_Instance.List1.Items.Add(resultats(i))
         Next
@@ -297,28 +297,28 @@ Module Interface_pour_library_transCAM_sortie
     ''' outside degraded mode; every other path returns True.
     ''' </summary>
     Public Function gererADR(pourDegrade As Boolean) As Boolean
-        If statutAdr = statutAdrType.ADR_PROCESS_EN_COURS Then
+        If statutAdr = statutAdrType.EnCoursDExecution Then
             Teleservices.accesAdr.killAdrProcess()
-            statutAdr = statutAdrType.ADR_PROCESS_NON_LANCE
+            statutAdr = statutAdrType.NonLancé
         End If
         If Not pourDegrade Then
-            If statutAdr = statutAdrType.ADR_LECTRANS_CARTE_EN_OPPOSITION Then
+            If statutAdr = statutAdrType.EnOpposition Then
                 MessageBox.Show("Carte Vitale en opposition!" & vbCrLf & "Veuillez réaliser la feuille de soin en mode dégradé")
                 gererADR = False
                 Exit Function
             End If
         End If
-        ' An in-progress FACAMO status is settled here: any difference the user chose to use makes
-        ' it FACAMO_DIFFERENCES, otherwise plain FACAMO, which clears the ADR flags below.
-        If statutAdr = statutAdrType.ADR_LECTRANS_FAIT_FACAMO_EN_COURS Then
+        ' A status awaiting the user's choice is settled here: any difference the user chose to use
+        ' makes it Succès, otherwise RefuséParUtilisateur, which clears the ADR flags below.
+        If statutAdr = statutAdrType.EnChoixUtilisateur Then
             If differencesAdrFrm.useDifferencesGenerales Or differencesAdrFrm.useDifferencesMutuelle Or differencesAdrFrm.useDifferencesCouverture Or useDifferencesAt Or differencesAdrFrm.useDifferencesAssuranceMaladie Then
-                statutAdr = statutAdrType.ADR_LECTRANS_FAIT_FACAMO_DIFFERENCES
+                statutAdr = statutAdrType.Succès
             Else
-                statutAdr = statutAdrType.ADR_LECTRANS_FAIT_FACAMO
+                statutAdr = statutAdrType.RefuséParUtilisateur
             End If
         End If
 
-        If statutAdr = statutAdrType.ADR_LECTRANS_ERREUR_ABES Or statutAdr = statutAdrType.ADR_PROCESS_NON_LANCE Or statutAdr = statutAdrType.ADR_LECTRANS_FAIT_FACAMO Then
+        If statutAdr = statutAdrType.EnErreur Or statutAdr = statutAdrType.NonLancé Or statutAdr = statutAdrType.RefuséParUtilisateur Then
             TransCAM_Library.Strfse.facfse.ident.avecAdr = False
             TransCAM_Library.Strfse.facfse.ident.avecAdrMutuelle = False
             Formsoin.FormSoin_Instance.UtiliseAdrText.Visible = False
@@ -328,7 +328,7 @@ Module Interface_pour_library_transCAM_sortie
         ' The differences branch runs only while nbforcageFACAMO is 0, or always in degraded mode.
         ' avecAdrMutuelle is not set here; it keeps whatever value it already had and only picks
         ' the banner wording.
-        If statutAdr = statutAdrType.ADR_LECTRANS_FAIT_FACAMO_DIFFERENCES And (TransCAM_Library.Strfse.facfse.ident.nbforcageFACAMO = 0 Or pourDegrade) Then
+        If statutAdr = statutAdrType.Succès And (TransCAM_Library.Strfse.facfse.ident.nbforcageFACAMO = 0 Or pourDegrade) Then
             If differencesAdrFrm.useDifferencesAssuranceMaladie Then
                 ' When a support code is present the proof-piece fields are locked so the user
                 ' cannot override the ADR value. The degraded branch below unlocks them again.
@@ -341,7 +341,7 @@ Module Interface_pour_library_transCAM_sortie
                 TransCAM_Library.Strfse.facfse.ident.avecAdr = True
                 Formsoin.FormSoin_Instance.UtiliseAdrText.Visible = True
                 Dim apcv_string As String = ""
-                If TransCAM_Library.Strfse.facfse.ident.avecAPCV Then
+                If Strfse.facfse.ident.avecAPCV Then
                     apcv_string = "APCV / "
                 End If
                 If TransCAM_Library.Strfse.facfse.ident.avecAdrMutuelle Then
@@ -423,7 +423,7 @@ Module Interface_pour_library_transCAM_sortie
     Public Function SP_LostFocus(ByRef SPField As System.Windows.Forms.RichTextBox, ByRef SP_Value As String, ByRef indicesaisie As Short) As Short
         set_parametres_recherche_acte()
         Dim reussi As Boolean = SP_LostFocus_librairie(SP_Value, indicesaisie)
-        If forclost = 0 Then
+        If Teleservices.Vitale_declaration.forclost = 0 Then
             SPField.BackColor = System.Drawing.ColorTranslator.FromOle(pfds.couleurpp)
             SPrest.AfficherChampSaisie(SP_Value, SPField, 0, pfds.couleurzs)
         End If
@@ -437,15 +437,15 @@ Module Interface_pour_library_transCAM_sortie
         Dim ind As Short
 
         Buffer = Space(255)
-        USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "couleurpg", "", Buffer, 250, fisisoinini)
+        USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "couleurpg", "", Buffer, 250, fisisoinini)
         pfds.couleurpg = Val(Trim(Left(Buffer, USize)))
 
         Buffer = Space(255)
-        USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "couleurpp", "", Buffer, 250, fisisoinini)
+        USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "couleurpp", "", Buffer, 250, fisisoinini)
         pfds.couleurpp = Val(Trim(Left(Buffer, USize)))
 
         Buffer = Space(255)
-        USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "couleurpl", "", Buffer, 250, fisisoinini)
+        USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "couleurpl", "", Buffer, 250, fisisoinini)
         ' A missing or zero couleurpl falls back to couleurpp, which therefore has to be read
         ' first.
         If Val(Trim(Left(Buffer, USize))) = 0 Then
@@ -456,15 +456,15 @@ Module Interface_pour_library_transCAM_sortie
 
         ' Buffer is not reset here, but only the first USize characters are kept, so leftovers
         ' from the previous read do not leak in. The default applies when the key is missing.
-        USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "couleurzs", "12648447", Buffer, 250, fisisoinini)
+        USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "couleurzs", "12648447", Buffer, 250, fisisoinini)
         pfds.couleurzs = Val(Trim(Left(Buffer, USize)))
 
         Buffer = Space(255)
-        USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "titregeneral", " ", Buffer, 250, fisisoinini)
+        USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "titregeneral", " ", Buffer, 250, fisisoinini)
         pfds.titregeneral = Trim(Left(Buffer, USize))
 
         Buffer = Space(255)
-        USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "nbligs1", "", Buffer, 250, fisisoinini)
+        USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "nbligs1", "", Buffer, 250, fisisoinini)
         pfds.nbligs1 = Val(Trim(Left(Buffer, USize)))
 
         ' nbligs1 is capped at 13 with a warning. A missing key gives 0 and is kept as is.
@@ -482,27 +482,27 @@ Module Interface_pour_library_transCAM_sortie
             Buffer = Space(255)
             ' Str leaves a leading space for positive numbers, e.g. Str(3) is " 3", so Trim is
             ' needed to build the key "pan3". A missing pan key reads as "0".
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "pan" & Trim(Str(ind)), "0", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "pan" & Trim(Str(ind)), "0", Buffer, 250, fisisoinini)
             pfds.pan(ind).prespan = Trim(Left(Buffer, USize))
 
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "tit" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "tit" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
             pfds.pan(ind).titpan = Trim(Left(Buffer, USize))
 
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "gau" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "gau" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
             pfds.pan(ind).gauche = Val(Trim(Left(Buffer, USize)))
 
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "hau" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "hau" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
             pfds.pan(ind).hauteur = Val(Trim(Left(Buffer, USize)))
 
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "lar" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "lar" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
             pfds.pan(ind).largeur = Val(Trim(Left(Buffer, USize)))
 
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "top" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "top" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
             pfds.pan(ind).haut = Val(Trim(Left(Buffer, USize)))
 
             ind = ind + 1
@@ -512,28 +512,28 @@ Module Interface_pour_library_transCAM_sortie
         ind = 11
         Do
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "pan" & Trim(Str(ind)), "0", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "pan" & Trim(Str(ind)), "0", Buffer, 250, fisisoinini)
             pfds.pan1(ind - 11).prespan = Trim(Left(Buffer, USize))
 
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "tit" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "tit" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
             pfds.pan1(ind - 11).titpan = Trim(Left(Buffer, USize))
 
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "gau" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "gau" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
             ' Values above 32767 make the Short conversion throw. A missing key gives Val("") = 0.
             pfds.pan1(ind - 11).gauche = CType(Val(Trim(Left(Buffer, USize))), Short)
 
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "hau" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "hau" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
             pfds.pan1(ind - 11).hauteur = CType(Val(Trim(Left(Buffer, USize))), Short)
 
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "lar" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "lar" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
             pfds.pan1(ind - 11).largeur = CType(Val(Trim(Left(Buffer, USize))), Short)
 
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "top" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "top" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
             pfds.pan1(ind - 11).haut = CType(Val(Trim(Left(Buffer, USize))), Short)
 
             ind = ind + 1
@@ -543,31 +543,31 @@ Module Interface_pour_library_transCAM_sortie
         ind = 51
         Do
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "pan" & Trim(Str(ind)), "0", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "pan" & Trim(Str(ind)), "0", Buffer, 250, fisisoinini)
             pfds.pan2(ind - 51).prespan = Trim(Left(Buffer, USize))
 
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "tit" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "tit" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
             pfds.pan2(ind - 51).titpan = Trim(Left(Buffer, USize))
 
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "gau" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "gau" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
             pfds.pan2(ind - 51).gauche = CType(Val(Trim(Left(Buffer, USize))), Short)
 
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "hau" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "hau" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
             pfds.pan2(ind - 51).hauteur = CType(Val(Trim(Left(Buffer, USize))), Short)
 
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "lar" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "lar" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
             pfds.pan2(ind - 51).largeur = CType(Val(Trim(Left(Buffer, USize))), Short)
 
             Buffer = Space(255)
-            USize = DeclareCS32.GetPrivateProfileString("specia" & wspecia, "top" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
+            USize = DeclareCS32.GetPrivateProfileString("specia" & TransCAM_Library.Declarat.wspecia, "top" & Trim(Str(ind)), "", Buffer, 250, fisisoinini)
             pfds.pan2(ind - 51).haut = CType(Val(Trim(Left(Buffer, USize))), Short)
 
             ' The same value is assigned on each pass; after the loop emissionps is always -1.
-            emissionps = -1
+            TransCAM_Library.Declarat.emissionps = -1
             ind = ind + 1
         Loop While (ind <= 55)
         Buffer = Space(255)
@@ -599,24 +599,25 @@ Module Interface_pour_library_transCAM_sortie
         Dim ncps As Short
         Dim emiss As Boolean
 
-        If pasdelecteur Then
+        If TransCAM_Library.Declarat.pasdelecteur Then
             MsgBox("Mais il n'y a pas de lecteur installé sur ce poste !")
             Exit Sub
         End If
 
         ' Re-entry guard: nothing is read while a Vitale or professional-card read is already in
         ' progress.
-        If enlecturevit Or enlecturecps Or pasdelecteur Or enlecturecps2 Then Exit Sub
+        If enlecturevit Or enlecturecps Or TransCAM_Library.Declarat.pasdelecteur Or enlecturecps2 Then Exit Sub
 
         ' A missing key reads as 0, so the PIN dialog is shown unless the setting is exactly 1.
         codepinlecteur = DeclareCS32.GetPrivateProfileInt("general", "codepinlecteur", 0, tcecini)
 
-        If (Not (codepinlecteur = 1)) And (Not (pasdelecteur)) Then
+        If (Not (codepinlecteur = 1)) And (Not (TransCAM_Library.Declarat.pasdelecteur)) Then
             Call New fcodepin2().ShowDialog()
         End If
 
-        ncps = 0
-        lire_carte_ps2(Mmain.fMainForm.Timercps2, emiss, ncps)
+        Interface_entree_cps.lire_carte_ps2(Mmain.fMainForm.Timercps2, emiss)
+        ' The library leaves indbcps one past the last situation it read from the card.
+        ncps = TransCAM_Library.structures_publiques_cps.indbcps - 1
         ' The choice dialog appears only when the read sets emiss and reports at least two; with a
         ' single one nothing is asked.
         If emiss And ncps >= 2 Then
@@ -631,14 +632,14 @@ Module Interface_pour_library_transCAM_sortie
         ' Without a treating doctor only the library pathway is reset; the three treating-doctor
         ' boxes are left as they are.
         If possedeUnMedecinTraitant Then
-            If jesuismedecintraitantdanslabase() Then
+            If mparcoursdesoins.jesuismedecintraitantdanslabase() Then
                 Formsoin.FormSoin_Instance.Checkjemt.CheckState = CheckState.Checked
             Else
                 noma = ""
                 prena = ""
                 ' The names are filled only when a doctor is found, but the declared-doctor box is
                 ' checked either way.
-                If autremedecintraitant(noma, prena) Then
+                If mparcoursdesoins.autremedecintraitant(noma, prena) Then
                     Formsoin.FormSoin_Instance.nomoriente.Text = noma
                     Formsoin.FormSoin_Instance.prenomoriente.Text = prena
                 End If

@@ -76,13 +76,13 @@ noaction:
 			' turned back on below on every path.
 			Timer1.Enabled = False
 			If MsgBox("Voulez-vous commencer maintenant la télétransmission des feuilles de soins et la récupération des accusés de réception ?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.DefaultButton2, "TransCAM") = MsgBoxResult.Yes Then
-				RASconnexion(Me)
+				Interface_entree_cps.RASconnexion(Timerconnexion)
 				' A logfenetre of 1 hides this form for the whole transmission. A value of 0 shows
 				' the waiting form and lets it paint with DoEvents before the blocking call. Any
 				' other value runs the transmission with neither.
 				If GetPrivateProfileint("options", "logfenetre", 0, tcecini) = 1 Then 
                     Me.Hide()
-                    Transmission(-1, Me)
+                    interface_entree_Transmission.Transmission(-1)
                     Me.Show()
                 Else
                     If GetPrivateProfileint("options", "logfenetre", 0, tcecini) = 0 Then
@@ -91,7 +91,7 @@ noaction:
                         System.Windows.Forms.Application.DoEvents()
                         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
                     End If
-                    Transmission(-1, Me)
+                    interface_entree_Transmission.Transmission(-1)
                 End If
 				bSelectChange = -1
 				LoadLot()

@@ -19,7 +19,7 @@ Module SPrest
         If SP_SaveCS = 0 Or CShort(situcps(situec).Fields(13)) <> SP_SaveCS Then
             ' On failure, nothing below runs: the levels and SP_SaveCS keep their old values, and
             ' the next call tries again.
-            If InitialiserListeSaisieActes(CInt(Val(situcps(situec).Fields(13)))) = False Then Exit Sub
+            If InitialiserListeSaisieActes() = False Then Exit Sub
         End If
         On Error GoTo 0 'Appel au niveau Materiel
         SP_VerifPendantSaisie = SP_VERIFPRESTA
@@ -144,11 +144,11 @@ Module SPrest
                 If Not rst.EOF Then
                     Dim idPrestationSaisie As Integer = rst.Fields("id").Value
                     rst.Close()
-                    miseAJourPrestationSaisiesLigne(idPrestationSaisie, pfds.ligec, Formsoin.FormSoin_Instance.CASAME.Checked, "")
+                    miseAJourPrestationSaisiesLigne(idPrestationSaisie, pfds.ligec, Formsoin.FormSoin_Instance.CASAME.Checked)
                 Else
                     rst.Close()
                     ' Trouver un accéléré possible  
-                    VerifSaisiePresta(i, CShort(Len(SP_Value)), i, CShort(Len(SP_Value)), SP_Value, 1, 0, indicesaisie)
+                    VerifSaisiePrestations(i, CShort(Len(SP_Value)), i, CShort(Len(SP_Value)), SP_Value, 1, 0, indicesaisie)
                     If SP_VerifPendantSaisie >= SP_VERIFSYNTAX Then VerifSaisieSyntax(SP_Value, i, CShort(Len(SP_Value)))
                 End If
             Else
@@ -303,6 +303,12 @@ Module structures_variables_globales_interface
         Dim haut As Short
     End Structure
 
+    ''' <summary>
+    ''' The colours of VB6 that the screens give as OLE colours: red, and the system colour of
+    ''' window text.
+    ''' </summary>
+    Public Const vbRed As Integer = &HFF
+    Public Const vbWindowText As Integer = &H80000008
     Public enCoursEcranLectureCarteVitale As Boolean
     Public Const RESULTAT_OK As Short = 1
     Public Const CCAM_TITRE As String = "FISI - Gestion de la CCAM"

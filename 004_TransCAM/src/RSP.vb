@@ -467,7 +467,7 @@ L0:     datefic = Now
         Dim longueur As Integer
 
         'Lecture du mandataire depuis le fichier de configuration
-        longueur = GetPrivateProfileString("RSP", vbcartecps.bloc1cps.Fields(2) & "mandataire01", "", buf.Value, 250, donfds.tcecini)
+        longueur = GetPrivateProfileString("RSP", vbcartecps.bloc1cps.Fields(2) & "mandataire01", "", buf.Value, 250, tcecini)
         ' GetPrivateProfileString returns the number of characters it copied, and Left keeps only
         ' those. When the key is missing, wmandataire is empty and every mandataire filter below
         ' lets all lines through.

@@ -147,8 +147,8 @@ Partial Class SignFSE
                 Else
                     If rsfse.Fields("SDES_FSE_SIGNEE").Value Then
                         ' A signed invoice whose ARL was received without acceptance, in a batch
-                        ' at ARLRECU_4, can only go to manual handling.
-                        If rsfse.Fields("SDES_ARL").Value And Not rsfse.Fields("SDES_ACCEPTEE").Value And RecupEtatLot(bdd, rsfse.Fields("sdes_no_lot").Value) = EtatLot.ARLRECU_4 Then
+                        ' at ETATLOT_ARLRECU, can only go to manual handling.
+                        If rsfse.Fields("SDES_ARL").Value And Not rsfse.Fields("SDES_ACCEPTEE").Value And RecupEtatLot(bdd, rsfse.Fields("sdes_no_lot").Value) = EtatLot.ETATLOT_ARLRECU Then
                             bDelete.Text = "Traitement manuel de la facture"
                             bDelete.Enabled = True
                         Else

@@ -226,6 +226,10 @@ Module Strfse
         Dim ACScontratTPI As String
         Dim avecAdr As Boolean
         Dim avecAdrMutuelle As Boolean
+        ' The sheet is made with the context of the Vitale application (APCV) retrieved from the
+        ' menu, and the teleservices then use that context.
+        Dim avecAPCV As Boolean
+        Dim avecAPCVTeleservice As Boolean
         Dim naturePieceJointeAdr As Short
         Dim tpAmc_b As Boolean ' Idem pour AMC
         Dim en_dreSsFse As Boolean
@@ -737,9 +741,9 @@ Module Strfse
             avertir = ret = MsgBoxResult.Cancel
             If avertir Then Return 0
         End If
-        btversoclick()
+        Formsoin.btversoclick()
         initnoufds()
-        loadrecto()
+        Formsoin.loadrecto()
         CasParticuliers.victimeAttentat = False
         CasParticuliers.OriginePrescription = ""
         Formsoin.Montantregle.Text = ""
@@ -752,7 +756,7 @@ Module Strfse
         For i = 1 To 100
             System.Windows.Forms.Application.DoEvents()
         Next i
-        oklirevitale = True
+        Teleservices.Vitale_declaration.oklirevitale = True
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         modifcomboprescripteur = False
         Return True

@@ -1053,7 +1053,7 @@ Bug:
                                 ' Beneficiary blocks with 10 fields or fewer are skipped. The same
                                 ' donneesCompTLA blocks are written for every beneficiary kept.
                                 If VITALE.benef(i_nfds).FieldsCount > 10 Then
-                                    rechercher_patient_vitale(i_nfds)
+                                    donnpatient.rechercher_patient_vitale(i_nfds)
                                     VITALE_MODE_TLA = True
                                     If dyna_patient.EOF Then
                                         Log("Déchargement bénéficiaire : " & VITALE.benef(i_nfds).Fields(VITALE_NOM_PATRO) & " " & VITALE.benef(i_nfds).Fields(VITALE_PRENOM) & " (Création)")

@@ -187,7 +187,7 @@ Module accesbd32
         dyna_patient.Fields("fcville").Value = &H80000008
         dyna_patient.Fields("fccp").Value = &H80000008
         dyna_patient.Fields("fcsecu").Value = &H80000008
-        mise_a_jour_champs_patient(indpati)
+        donnpatient.mise_a_jour_champs_patient(indpati)
         dyna_patient.Fields("datecre").Value = Now.ToString("dd/MM/yyyy")
         dyna_patient.Update(1)
         dyna_patient.MoveFirst()
@@ -227,7 +227,7 @@ Module accesbd32
     Public Sub db_dyna_upd_patient(ByRef indpati)
         dyna_patient.MoveFirst()
         dyna_patient.Edit()
-        mise_a_jour_champs_patient(indpati)
+        donnpatient.mise_a_jour_champs_patient(indpati)
         dyna_patient.Update(1)
 
     End Sub

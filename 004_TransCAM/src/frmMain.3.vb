@@ -352,7 +352,7 @@ Partial Friend Class frmMain
 		If nofactu = 0 Then
 			Exit Sub
 		End If
-		ExporterB2Facture(nofactu)
+		interface_entree_Transmission.ExporterB2Facture(nofactu)
 		
 	End Sub
 	
@@ -364,7 +364,7 @@ Partial Friend Class frmMain
 		If nofactu = 0 Then
 			Exit Sub
 		End If
-		ExporterBlocsFacture(nofactu)
+		interface_entree_Transmission.ExporterBlocsFacture(nofactu)
 		
 	End Sub
 	

@@ -5,6 +5,10 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Friend Class frmmessage
     Inherits System.Windows.Forms.Form
     ''' <summary>
+    ''' The ini file whose [impressions] section gives the printer the message is printed on.
+    ''' </summary>
+    Public mi_fichierini As String
+    ''' <summary>
     ''' Loads the current claim number and its treated flag into the error list before opening it
     ''' modally.
     ''' </summary>

@@ -182,7 +182,7 @@ Partial Module gmanuelle
                 ' The extra parentheses pass a copy of benec, so the call cannot reset it through
                 ' this argument. Only a direct assignment to benec inside the call can make the
                 ' test below true.
-                charger_vitale_manuel((benec))
+                gmanuelle.charger_vitale_manuel((benec))
                 If benec = 0 Then
                     Exit Sub
                 End If

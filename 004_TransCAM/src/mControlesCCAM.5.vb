@@ -43,7 +43,7 @@ Partial Module mControlesCCAM
 
 
 		If gsvmotcle.TypeDeGroupe = 3118 Then
-			Select Case gsvmotcle.Item(Incr)
+			Select Case gsvmotcle.Champ(Incr)
 				Case "N" : Return False
 				Case "A" : Return True
 				Case "B"
@@ -97,7 +97,7 @@ Partial Module mControlesCCAM
 		' True only when the reply is group 3116 and its first field is "O". Any other reply means
 		' False.
 		If gsvmotcle.TypeDeGroupe = 3116 Then
-			If gsvmotcle.Item(Incr) = "O" Then
+			If gsvmotcle.Champ(Incr) = "O" Then
 				Return True
 			Else
 			End If
@@ -179,7 +179,7 @@ Partial Module mControlesCCAM
 		gsvmotcle.Buffer = chaine.Value
 
 		If gsvmotcle.TypeDeGroupe = 3116 Then
-			If gsvmotcle.Item(Incr) = "O" Then
+			If gsvmotcle.Champ(Incr) = "O" Then
 				Return True
 			Else
 			End If
@@ -231,7 +231,7 @@ Partial Module mControlesCCAM
 		gsvmotcle.Buffer = chaine.Value
 
 		If gsvmotcle.TypeDeGroupe = 3116 Then
-			If gsvmotcle.Item(Incr) = "O" Then
+			If gsvmotcle.Champ(Incr) = "O" Then
 				Return True
 			Else
 			End If
@@ -329,8 +329,8 @@ Partial Module mControlesCCAM
 			CodeRetour2 = FISISV32.FISISV_RecupStruct(0, chaine.Value, 10000)
 			[Structure].Buffer = chaine.Value
 			For Icr = 1 To 16
-				If [Structure].Item(Icr) = "N" Then
-					AjouterForcage("", ligneWork, 22, "Le numéro de dent " & gsvmotcle.Item(Icr) & " n'est pas compatible avec l'acte " & facfse.wprestCCAM(ligneWork).wacteCCAM)
+				If [Structure].Champ(Icr) = "N" Then
+					AjouterForcage("", ligneWork, 22, "Le numéro de dent " & gsvmotcle.Champ(Icr) & " n'est pas compatible avec l'acte " & facfse.wprestCCAM(ligneWork).wacteCCAM)
 				End If
 			Next Icr
 			RC14 = True
@@ -403,7 +403,7 @@ Partial Module mControlesCCAM
 					' Field 2 gives the outcome for a line, and field 0 holds the line number.
 					' Outcomes 1 and 2 record nothing. Outcomes 3 and 4 record override 36 or 37
 					' with the message in field 3, and make the whole result False.
-					Select Case [Structure].Item(2)
+					Select Case [Structure].Champ(2)
 						Case 1
 
 						Case 2
@@ -459,7 +459,7 @@ suite_boucle:
 		gsvmotcle.Buffer = chaine.Value
 
 		If gsvmotcle.TypeDeGroupe = 3116 Then
-			If gsvmotcle.Item(Incr) = "O" Then
+			If gsvmotcle.Champ(Incr) = "O" Then
 				Return True
 			Else
 			End If

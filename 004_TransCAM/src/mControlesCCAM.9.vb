@@ -49,7 +49,7 @@ Partial Module mControlesCCAM
 
             ' Only a group 3116 reply whose first field is "O" triggers the approval check.
             If gsvmotcle.TypeDeGroupe = 3116 Then
-                If gsvmotcle.Item(0) = "O" Then
+                If gsvmotcle.Champ(0) = "O" Then
                     RC9 = True
                 Else
                     RC9 = False

@@ -257,27 +257,27 @@ Module mreglement
 				groupe.Buffer = rs.Fields("SFSE_SSVBLOC").Value
 				Select Case groupe.TypeDeGroupe
 					Case 1410
-						libtranche = groupe.item(0)
+						libtranche = groupe.Champ(0)
 					Case 1610
-						If montanttranche(Val(groupe.item(0))) <> "" Then
+						If montanttranche(Val(groupe.Champ(0))) <> "" Then
 						Else
 							' CMU dental flat-fee amounts are summed here and later subtracted
 							' from every total, patient share and patient payment written for the
 							' invoice.
-							If donfds.estforfaitdentaireCMU(groupe.item(3)) Then
-								montantcmu = montantcmu + interface_entree_generale_librairie.MontantSSV2Double(groupe.item(5))
+							If donfds.estforfaitdentaireCMU(groupe.Champ(3)) Then
+								montantcmu = montantcmu + interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5))
 							Else
 							End If
 						End If
 					Case 1910
-						ireglement = ireglement & vbCrLf & "TOTAL : " & VB6.Format(interface_entree_generale_librairie.MontantSSV2Double(groupe.item(1)) - montantcmu, "#0.00") & "€ "
+						ireglement = ireglement & vbCrLf & "TOTAL : " & VB6.Format(interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu, "#0.00") & "€ "
 						If libtranche <> "1" Then
-							ireglement = ireglement & "  AMO : " & VB6.Format(interface_entree_generale_librairie.MontantSSV2Double(groupe.item(2)), "#0.00") & "€ "
-							If interface_entree_generale_librairie.MontantSSV2Double(groupe.item(5)) > 0 Then
-								ireglement = ireglement & "  COMP : " & VB6.Format(interface_entree_generale_librairie.MontantSSV2Double(groupe.item(5)), "#0.00") & "€ "
-								ireglement = ireglement & "  ASSURE : " & VB6.Format(interface_entree_generale_librairie.MontantSSV2Double(groupe.item(3)) - interface_entree_generale_librairie.MontantSSV2Double(groupe.item(5)) - montantcmu, "#0.00") & "€ "
+							ireglement = ireglement & "  AMO : " & VB6.Format(interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(2)), "#0.00") & "€ "
+							If interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5)) > 0 Then
+								ireglement = ireglement & "  COMP : " & VB6.Format(interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5)), "#0.00") & "€ "
+								ireglement = ireglement & "  ASSURE : " & VB6.Format(interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(3)) - interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5)) - montantcmu, "#0.00") & "€ "
 							Else
-								ireglement = ireglement & "  ASSURE : " & VB6.Format(interface_entree_generale_librairie.MontantSSV2Double(groupe.item(3)) - montantcmu, "#0.00") & "€ "
+								ireglement = ireglement & "  ASSURE : " & VB6.Format(interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(3)) - montantcmu, "#0.00") & "€ "
 							End If
 						Else
 							ireglement = ireglement & " -  PAS DE TIERS PAYANT"
@@ -317,9 +317,9 @@ Module mreglement
 							identcounter = identcounter + 1
 							rs2.AddNew()
 							rs2.Fields("nofse").Value = nofact
-							rs2.Fields("montantpaye").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.item(1)) - montantcmu
-							rs2.Fields("montantdu").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.item(1)) - montantcmu
-							rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.item(1)) - montantcmu
+							rs2.Fields("montantpaye").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
+							rs2.Fields("montantdu").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
+							rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
 							rs2.Fields("novisite").Value = nofact
 							rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 							rs2.Fields("hp").Value = "1"
@@ -341,14 +341,14 @@ Module mreglement
 							' patient share minus that share and CMU is positive. For example,
 							' with total 100, AMO 70, patient share 30, complementary 20 and no
 							' CMU, the patient paid 10, CPAM owes 70 and COMP owes 20.
-							If interface_entree_generale_librairie.MontantSSV2Double(groupe.item(5)) > 0 Then
-								If interface_entree_generale_librairie.MontantSSV2Double(groupe.item(3)) - interface_entree_generale_librairie.MontantSSV2Double(groupe.item(5)) - montantcmu > 0 Then
+							If interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5)) > 0 Then
+								If interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(3)) - interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5)) - montantcmu > 0 Then
 									identcounter = identcounter + 1
 									rs2.AddNew()
 									rs2.Fields("nofse").Value = nofact
-									rs2.Fields("montantpaye").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.item(3)) - interface_entree_generale_librairie.MontantSSV2Double(groupe.item(5)) - montantcmu
+									rs2.Fields("montantpaye").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(3)) - interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5)) - montantcmu
 									rs2.Fields("montantdu").Value = 0
-									rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.item(1)) - montantcmu
+									rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
 									rs2.Fields("novisite").Value = nofact
 									rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 									rs2.Fields("hp").Value = "1"
@@ -372,8 +372,8 @@ Module mreglement
 								rs2.AddNew()
 								rs2.Fields("nofse").Value = nofact
 								rs2.Fields("montantpaye").Value = 0
-								rs2.Fields("montantdu").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.item(2))
-								rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.item(1)) - montantcmu
+								rs2.Fields("montantdu").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(2))
+								rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
 								rs2.Fields("novisite").Value = nofact
 								rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 								rs2.Fields("hp").Value = "1"
@@ -394,8 +394,8 @@ Module mreglement
 								rs2.AddNew()
 								rs2.Fields("nofse").Value = nofact
 								rs2.Fields("montantpaye").Value = 0
-								rs2.Fields("montantdu").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.item(5))
-								rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.item(1)) - montantcmu
+								rs2.Fields("montantdu").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5))
+								rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
 								rs2.Fields("novisite").Value = nofact
 								rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 								rs2.Fields("hp").Value = "1"
@@ -415,13 +415,13 @@ Module mreglement
 							Else
 								' Without a complementary share, the whole patient share less CMU
 								' counts as paid, followed by one row owed by CPAM.
-								If interface_entree_generale_librairie.MontantSSV2Double(groupe.item(3)) - montantcmu > 0 Then
+								If interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(3)) - montantcmu > 0 Then
 									identcounter = identcounter + 1
 									rs2.AddNew()
 									rs2.Fields("nofse").Value = nofact
-									rs2.Fields("montantpaye").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.item(3)) - montantcmu
+									rs2.Fields("montantpaye").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(3)) - montantcmu
 									rs2.Fields("montantdu").Value = 0
-									rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.item(1)) - montantcmu
+									rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
 									rs2.Fields("novisite").Value = nofact
 									rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 									rs2.Fields("hp").Value = "1"
@@ -443,8 +443,8 @@ Module mreglement
 								rs2.AddNew()
 								rs2.Fields("nofse").Value = nofact
 								rs2.Fields("montantpaye").Value = 0
-								rs2.Fields("montantdu").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.item(2))
-								rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.item(1)) - montantcmu
+								rs2.Fields("montantdu").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(2))
+								rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
 								rs2.Fields("novisite").Value = nofact
 								rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 								rs2.Fields("hp").Value = "1"

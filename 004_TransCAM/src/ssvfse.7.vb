@@ -151,7 +151,7 @@ Partial Module ssvfse
                                     GSVCriteres.TypeDeGroupe = 3100
                                     GSVCriteres.NombreDeChamps = 1
 
-                                    GSVCriteres.Champs(0) = Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed
+                                    GSVCriteres.Champ(0) = Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed
 
                                     ' An act counts as prestataireModuleComplementaire only when
                                     ' the lookup returns a 3118 group whose first field is "2". No
@@ -160,7 +160,7 @@ Partial Module ssvfse
 
                                     If Not gsv Is Nothing Then
                                         If gsv.TypeDeGroupe = 3118 Then
-                                            If gsv.Champs(0) = "2" Then
+                                            If gsv.Champ(0) = "2" Then
                                                 prestataireModuleComplementaire = True
                                             End If
                                         End If

@@ -307,15 +307,15 @@ Partial Module trfsexml
                         If Not facfse.prest(b).donneeforcee(2) Then
                             'traitement du group 2 -
                             'UPGRADE_WARNING: Val a ‚t‚ mis … niveau d'Utiliser Double.TryParse pour obtenir des comportements ‚quivalents. Cliquez ici pour plus d'informations : 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="042E129B-0C94-4938-BF7A-67516259BD73"'
-                            facfse.prest(b).baseremb = Val(mdetailCCAM.gsvmotcle.ChampParIndice(1)) / 100
-                            facfse.prest(b).baserembthAMO = Val(mdetailCCAM.gsvmotcle.ChampParIndice(3)) / 100
+                            facfse.prest(b).baseremb = Val(mdetailCCAM.gsvmotcle.Champ(1)) / 100
+                            facfse.prest(b).baserembthAMO = Val(mdetailCCAM.gsvmotcle.Champ(3)) / 100
                         Else
                             ' When donneeforcee(2) is set, the forced baseremb is kept and only
                             ' copied into the AMO theoretical base.
                             facfse.prest(b).baserembthAMO = facfse.prest(b).baseremb
                         End If
                         'UPGRADE_WARNING: Val a ‚t‚ mis … niveau d'Utiliser Double.TryParse pour obtenir des comportements ‚quivalents. Cliquez ici pour plus d'informations : 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="042E129B-0C94-4938-BF7A-67516259BD73"'
-                        facfse.prest(b).baserembhorsforfait = Val(mdetailCCAM.gsvmotcle.ChampParIndice(2)) / 100
+                        facfse.prest(b).baserembhorsforfait = Val(mdetailCCAM.gsvmotcle.Champ(2)) / 100
                     ' A cotation structure is only logged. The line's bases stay as they were and
                     ' the function still returns True.
                     Case 3531 'Cotation

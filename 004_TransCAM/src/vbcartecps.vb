@@ -27,6 +27,7 @@ Module vbcartecps
     Public STSassistanceAuto As Boolean
     Public STSaffichageInformation As Boolean
     Public PSutilisationSTS As Boolean
+    Public typeTLA As TLAmod.eConfigTLA
     ''' <summary>
     ''' cpspresente and enlecturecps are Short but are also assigned True, which stores -1. Test
     ''' them against 0, not against 1.
@@ -357,9 +358,9 @@ Module vbcartecps
         Dim rep As MsgBoxResult
         Dim Res
         Dim i As Integer
-        If Declarat.pasdelecteur Then Exit Sub
+        If TransCAM_Library.Declarat.pasdelecteur Then Exit Sub
         If My.Forms.Formsoin.btverso.Visible = True Then Call btversoclick()
-        If enlecturevit Or enlecturecps Or Declarat.pasdelecteur Then Exit Sub
+        If enlecturevit Or enlecturecps Or TransCAM_Library.Declarat.pasdelecteur Then Exit Sub
 100:
         ' Every jump back to label 100 counts as an attempt. After ten, the card is marked absent
         ' without any message.
@@ -375,9 +376,9 @@ Module vbcartecps
         moderemplacement = 0 'ne pas prendre en compte la curiosité ! (gestion des remplacements)
         tb = Space(64000)
         ' Redirection de la lecture vers la lecture carte depuis le SIS
-        retour = Fisisv32.FISISV_LireCartePS(G_resCPS, G_resVitale, Declarat.codepin)
+        retour = Fisisv32.FISISV_LireCartePS(G_resCPS, G_resVitale, TransCAM_Library.Declarat.codepin)
         If retour = 0 Then
-            lireCartePS(G_resCPS, G_resVitale, Declarat.codepin)
+            lireCartePS(G_resCPS, G_resVitale, TransCAM_Library.Declarat.codepin)
         End If
 
         ' A mute reader (1024) is logged and retried silently, and this also counts towards the
@@ -415,7 +416,7 @@ Module vbcartecps
                 GoTo 100
             Case 3
                 ' Clears the stored PIN so the next attempt does not send the same one again.
-                Declarat.codepin = Chr(0)
+                TransCAM_Library.Declarat.codepin = Chr(0)
                 GoTo 100
             Case 4
                 rep = MsgBox("Voulez-vous réessayer ?", vbYesNo)
@@ -919,7 +920,7 @@ fincoeur:
             snapidnat.Close()
             out = -1
             InsererCPS = 0
-            Dim pin As Object = Declarat.codepin
+            Dim pin As Object = TransCAM_Library.Declarat.codepin
             Do
                 ' faire un choix interactif insérer CPS numéro xxxx
                 resfunction = Fisisv32.FISISV_LireCartePS(G_resCPS, G_resVitale, CStr(pin))
@@ -983,7 +984,7 @@ fincoeur:
 
         out = -1
         InsererCPS_v2 = 0
-        Dim pin As Object = Declarat.codepin
+        Dim pin As Object = TransCAM_Library.Declarat.codepin
         Do
             ' faire un choix interactif insérer CPS numéro xxxx
             resfunction = Fisisv32.FISISV_LireCartePS(G_resCPS, G_resVitale, CStr(pin))
@@ -1045,13 +1046,13 @@ fincoeur:
         ' "####" makes the name comparison in lire_carte_ps2 differ, so the second card's
         ' situations are reloaded on every request.
         nomcps2 = "####"
-        If Declarat.pasdelecteur Then
+        If TransCAM_Library.Declarat.pasdelecteur Then
             MsgBox("Mais il n'y a pas de lecteur installé sur ce poste !")
-        ElseIf enlecturevit Or enlecturecps Or Declarat.pasdelecteur Or enlecturecps2 Then
+        ElseIf enlecturevit Or enlecturecps Or TransCAM_Library.Declarat.pasdelecteur Or enlecturecps2 Then
         Else
             ' The PIN dialog is skipped when codepinlecteur in tcecini is 1.
             codepinlecteur = GetPrivateProfileint("general", "codepinlecteur", 0, tcecini)
-            If codepinlecteur <> 1 And Not Declarat.pasdelecteur Then
+            If codepinlecteur <> 1 And Not TransCAM_Library.Declarat.pasdelecteur Then
                 Call New Teleservices.fcodepin2().ShowDialog()
             End If
             Call lire_carte_ps2(fMainForm.Timercps2)
@@ -1064,15 +1065,15 @@ fincoeur:
     Public Sub lire_carte_ps2(ByRef contrtim As Timer)
         Dim retour As Integer
         Dim Resultat
-        If Declarat.pasdelecteur Then Exit Sub
+        If TransCAM_Library.Declarat.pasdelecteur Then Exit Sub
 100:
         moderemplacement = 0 'ne pas prendre en compte la curiosité ! (gestion des remplacements)
         enlecturecps2 = True
         tb = Space(64000)
         ' Redirection de la lecture vers la lecture carte depuis le SIS
-        retour = Fisisv32.FISISV_LireCartePS(G_resCPS2, G_resVitale, CStr(Declarat.codepin2))
+        retour = Fisisv32.FISISV_LireCartePS(G_resCPS2, G_resVitale, CStr(TransCAM_Library.Declarat.codepin2))
         If retour = 0 Then
-            lireCartePS(G_resCPS, G_resVitale, CStr(Declarat.codepin2))
+            lireCartePS(G_resCPS, G_resVitale, CStr(TransCAM_Library.Declarat.codepin2))
         End If
 
         Call TrapError(retour)
@@ -1084,7 +1085,7 @@ fincoeur:
             Case 2
                 GoTo 100
             Case 3
-                Declarat.codepin2 = Chr(0)
+                TransCAM_Library.Declarat.codepin2 = Chr(0)
                 GoTo 100
             Case Else
         End Select

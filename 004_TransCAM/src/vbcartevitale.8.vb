@@ -251,7 +251,7 @@ Partial Module vbcartevitale
         ' cartest.ini. If it has a "fichier" entry, that file name goes into sesamini for the
         ' reads below. The two reset writes first ensure a card with no entry does not reuse the
         ' file set for the previous card.
-        If GetPrivateProfileint("options", "vitaleforceeentest", 0, donfds.tcecini) = 1 Then
+        If GetPrivateProfileint("options", "vitaleforceeentest", 0, tcecini) = 1 Then
             retabort = WritePrivateProfileString("testssv", "numerofichiervitale", "0", sesamini)
             retabort = WritePrivateProfileString("testssv", "nomfichiervitale1", "", sesamini)
 

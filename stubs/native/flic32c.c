@@ -7,3 +7,11 @@ int Flic32c_VerifLicence(int produit, int module, int demander, int premiere_exe
     (void)produit, (void)module, (void)demander, (void)premiere_execution_seulement;
     return -1;
 }
+
+/* Le numéro de série de la licence : il n'y en a pas. Le tampon reste tel que l'appelant l'a
+ * rempli (des espaces) et le résultat est négatif. */
+int Flic32c_GetSerialNumber(char *numero)
+{
+    (void)numero;
+    return -1;
+}
