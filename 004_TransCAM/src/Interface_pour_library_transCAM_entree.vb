@@ -28,7 +28,7 @@ Public Class Interface_pour_library_transCAM_entree
         TransCAM.frmalerte.Timeraffichage.Enabled = True
     End Sub
     Sub affiche_options_nouveau_praticien() Implements TransCAM_Library.Formsoin_interface.affiche_options_nouveau_praticien
-        Dim f As New TransCAM_Library.Formoptps1
+        Dim f As New Formoptps1
         f.ShowDialog()
         f = Nothing
     End Sub
@@ -68,7 +68,7 @@ Public Class Interface_pour_library_transCAM_entree
             ' afterwards. The order must stay hide, dialog, show.
             Formsoin.FormSoin_Instance.ParentForm.Hide()
 
-            Dim frm As New TransCAM_Library.fmajcomp
+            Dim frm As New fmajcomp
             frm.Text1.Text = contrat
             frm.Hide()
             frm.ShowDialog()
@@ -297,7 +297,7 @@ Public Class Interface_pour_library_transCAM_entree
         frm = Nothing
     End Sub
     Sub maj_donnees_patient() Implements TransCAM_Library.Formsoin_interface.maj_donnees_patient
-        patFrm.maj_donnees_patient()
+        gmanuelle.maj_donnees_patient()
     End Sub
     Public Sub reinitialiserMontant() Implements TransCAM_Library.Formsoin_interface.reinitialiserMontant
         Formsoin.FormSoin_Instance.reinitialiserMontant()

@@ -680,7 +680,7 @@ Module Mutuelles
             facfse.Ident.tpcomp = "N"
             initSTSfds()
             calculbasetauxremb()
-            calcultotfds()
+            calcultotfds(Formsoin.tpamo.Checked, Formsoin.tpcomp.Checked, Formsoin.regacc.Text = "08")
             Exit Sub
         End If
         If Not gestiontopm Then
@@ -818,7 +818,7 @@ Module Mutuelles
         If STS.STS_ErreurRencontree = True And vbcartecps.STSassistanceAuto = True And vbcartecps.utilisationSTS Then
             STS_Tarification(True, STS_DernierMotifAppel, STS_DernierNoPresta, True)
         End If
-        calcultotfds()
+        calcultotfds(Formsoin.tpamo.Checked, Formsoin.tpcomp.Checked, Formsoin.regacc.Text = "08")
         voirenregpartiel()
         chdonfds()
 

@@ -348,7 +348,7 @@ againe:
         Select Case controle_erreur_lecture_vitale(retlec)
             Case 1
                 enlecturevit = False
-                oklirevitale = 0
+                Teleservices.Vitale_declaration.oklirevitale = 0
                 enleve_vitale()
                 Exit Sub
             Case 2
@@ -376,7 +376,7 @@ againe:
                     ' -1.
                     If carte_en_opposition() Then
                         enlecturevit = False
-                        oklirevitale = -1
+                        Teleservices.Vitale_declaration.oklirevitale = -1
                         enleve_vitale()
                         fMainForm.timervitale.Enabled = False
                         i = MsgBox(Chr(32) & Chr(32) & Chr(32) & "ATTENTION ! " & Chr(10) & Chr(13) _
@@ -388,7 +388,7 @@ againe:
                     ' Otherwise only the selected beneficiary is refreshed.
                     If VITALE.assure.Fields(VITALE_NUMERO_IMMAT) <> identvit Or Not vitpresente Then
                         charger_carte_vitale_xml()
-                        oklirevitale = 0
+                        Teleservices.Vitale_declaration.oklirevitale = 0
                     ElseIf benec > 0 Then
 
                         tbv = New String(" "c, 64000)
@@ -406,10 +406,10 @@ againe:
                         ' Called even when the block could not be read, so data from the earlier
                         ' read is loaded.
                         charger_donnees_vitale(benec)
-                        oklirevitale = 0
+                        Teleservices.Vitale_declaration.oklirevitale = 0
                     Else
                         charger_carte_vitale()
-                        oklirevitale = 0
+                        Teleservices.Vitale_declaration.oklirevitale = 0
                     End If
                 Else
                     MsgBox("carte bizarre ")
@@ -422,7 +422,7 @@ againe:
             enleve_vitale()
             contrtim.Interval = timercourtvit
             ' -1 marks a failed read. Case 1 above also removes the card but leaves 0.
-            oklirevitale = -1
+            Teleservices.Vitale_declaration.oklirevitale = -1
         End If
         Cursor.Current = Cursors.Default
         enlecturevit = False

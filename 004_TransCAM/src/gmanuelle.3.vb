@@ -389,7 +389,7 @@ Partial Module gmanuelle
                             Case "TOTALAMC2"
                                 carrentcode = VB6.Format(montantc1910, "#######0.00")
                             Case "MTRECU"
-                                carrentcode = VB6.Format(donfds.montanttotalregle, "#######0.00")
+                                carrentcode = VB6.Format(facfse.ident.montanttotalregle, "#######0.00")
                             ' Unknown codes are written back with their "%" so the template text
                             ' survives. A lone "%" followed by a space gives "% ".
                             Case Else

@@ -126,7 +126,7 @@ Partial Module gmanuelle
 		If IsDBNull(dyna_patient.Fields("datelunaire").Value) Then
 			' The OLE Automation date becomes yyyymmdd followed by "0000", so 15 March 1980 gives
 			' "198003150000".
-			VITALE.benef(indch).Fields(VITALE_DATE_NAISSANCE) = VB6.Format(Year(Date.FromOADate(zerosinull(dyna_patient.Fields("dnaiss")))), "0000") & VB6.Format(Month(Date.FromOADate(zerosinull(dyna_patient.Fields("dnaiss")))), "00") & VB6.Format(Day(Date.FromOADate(zerosinull(dyna_patient.Fields("dnaiss")))), "00") & "0000" ' date de naissance
+			VITALE.benef(indch).Fields(VITALE_DATE_NAISSANCE) = VB6.Format(Year(Date.FromOADate(zerosinull(dyna_patient.Fields("dnaiss")))), "0000") & VB6.Format(Month(Date.FromOADate(zerosinull(dyna_patient.Fields("dnaiss")))), "00") & VB6.Format(DateAndTime.Day(Date.FromOADate(zerosinull(dyna_patient.Fields("dnaiss")))), "00") & "0000" ' date de naissance
 		Else
 			' The stored value is used as it is and only gets the "0000" suffix, so it must
 			' already be in yyyymmdd form.

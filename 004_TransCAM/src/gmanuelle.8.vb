@@ -190,7 +190,7 @@ Partial Module gmanuelle
                 If Formsoin.mdfse(4).Checked = True Then
                     charger_donnees_patient_tla()
                 End If
-                chdonfds()
+                Formsoin.FormSoin_Instance.chdonfds()
             End If
         End If
     End Sub

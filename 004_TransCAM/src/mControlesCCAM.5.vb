@@ -409,10 +409,10 @@ Partial Module mControlesCCAM
 						Case 2
 							GoTo suite_boucle
 						Case 3 'neutralise
-							AjouterForcage("", Val([Structure].Item(0)), 36, [Structure].Item(3))
+							AjouterForcage("", Val([Structure].Champ(0)), 36, [Structure].Champ(3))
 							Resultat = False
 						Case 4 ' forcage
-							AjouterForcage("", Val([Structure].Item(0)), 37, [Structure].Item(3))
+							AjouterForcage("", Val([Structure].Champ(0)), 37, [Structure].Champ(3))
 							Resultat = False
 					End Select
 suite_boucle:

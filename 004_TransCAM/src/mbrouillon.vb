@@ -189,7 +189,7 @@ Module mbrouillon
                         For zzz = 1 To 100 'bouclage pour reaffichage
                             Application.DoEvents()
                         Next
-                        SP_LostFocus(Formsoin.tableaucp(j - pfds.premlig), saisiefse(j).prestasaisie, DecSP1, NDecSP1, CShort(j))
+                        SP_LostFocus(Formsoin.tableaucp(j - pfds.premlig), saisiefse(j).prestasaisie, CShort(j))
                         chgdetfds(j)
                         For zzz = 1 To 100 'bouclage pour reaffichage
                             Application.DoEvents()

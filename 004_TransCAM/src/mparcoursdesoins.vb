@@ -203,7 +203,7 @@ sortie:
                         If IsDate(facfse.ident.datfse) Then
                             ' on part du principe que meme quand on est ALD / ACCT, ce n'est pas ALD enfant sinon on somettra la MCD
                             ' on est tjs dans CMU
-                            If date_de_reference_AMO < (DateAdd(DateInterval.Year, 16, cvdatejjmmaaaa(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE)))) Then
+                            If date_de_reference_AMO < (DateAdd(DateInterval.Year, 16, CDate(cvdatejjmmaaaa(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE))))) Then
                                 okmajorationcoord = True
                                 rs.Close()
                                 rs = Nothing
@@ -1413,7 +1413,7 @@ sortie:
 
                     ' DateDiff by year counts calendar-year changes, not birthdays. A birth in
                     ' December and a sheet in the next January give an age of 1.
-                    age = DateDiff(DateInterval.Year, cvdatejjmmaaaa(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE)), facfse.ident.datfse)
+                    age = DateDiff(DateInterval.Year, CDate(cvdatejjmmaaaa(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE))), facfse.ident.datfse)
                     ' A Null minimum reads as 0 and a Null maximum as 999. The first band is
                     ' tested before the second, so overlapping bands give 1.
                     If (age >= zerosinull(rs.Fields("adsagemin"))) And (age <= neufsinull(rs.Fields("adsagemax"))) Then
@@ -1437,7 +1437,7 @@ sortie:
                     dateaxaa = Left(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE), 4) & "01010000"
                     If IsDate(cvdatejjmmaaaa(dateaxaa)) Then
                         If IsDate(facfse.ident.datfse) Then
-                            age = DateDiff(DateInterval.Year, cvdatejjmmaaaa(dateaxaa), facfse.ident.datfse)
+                            age = DateDiff(DateInterval.Year, CDate(cvdatejjmmaaaa(dateaxaa)), facfse.ident.datfse)
                             If (age >= zerosinull(rs.Fields("adsagemin"))) And (age <= neufsinull(rs.Fields("adsagemax"))) Then
                                 condaccesdirect = 1
                             ElseIf (age >= zerosinull(rs.Fields("hadsagemin"))) And (age <= neufsinull(rs.Fields("hadsagemax"))) Then

@@ -142,8 +142,8 @@ Module mreglement
 		' The running total is kept in the tariff currency, and the field is refilled with what is
 		' still owed, shown in the payment currency. For example, with mtpaye 50 and 20 already
 		' settled, the field shows 30,00.
-		donfds.montanttotalregle = donfds.montanttotalregle + mpaiements.conversiondevisetarif(CDbl(Formsoin.Montantregle.Text))
-		Formsoin.Montantregle.Text = VB6.Format(mpaiements.conversiondevisepaiement(CDbl(Formsoin.mtpaye.Text) - donfds.montanttotalregle), "#######0.00")
+		facfse.ident.montanttotalregle = facfse.ident.montanttotalregle + mpaiements.conversiondevisetarif(CDbl(Formsoin.Montantregle.Text))
+		Formsoin.Montantregle.Text = VB6.Format(mpaiements.conversiondevisepaiement(CDbl(Formsoin.mtpaye.Text) - facfse.ident.montanttotalregle), "#######0.00")
 		reglementpartiel = 0
 		mag2035.qtepai2035 = ereglement.nbpai
 		' A payer type of 99 marks an amount below the deductible. It is kept in montantareporter

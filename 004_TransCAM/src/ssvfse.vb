@@ -422,16 +422,16 @@ Partial Module ssvfse
             If prescont.agemaxm > 0 Then
                 ' The service fails only after birth plus the limit, so a service exactly at the
                 ' limit still passes.
-                If datepresta > VB.DateAdd(VB.DateInterval.Month, prescont.agemaxm, Datenaissance) Then OKlimiteagepresta = False
+                If datepresta > VB.DateAdd(VB.DateInterval.Month, prescont.agemaxm, CDate(Datenaissance)) Then OKlimiteagepresta = False
             End If
             If prescont.agemaxa > 0 Then
-                If datepresta > VB.DateAdd(VB.DateInterval.Year, prescont.agemaxa, Datenaissance) Then OKlimiteagepresta = False
+                If datepresta > VB.DateAdd(VB.DateInterval.Year, prescont.agemaxa, CDate(Datenaissance)) Then OKlimiteagepresta = False
             End If
             If prescont.ageminm > 0 Then
-                If datepresta < VB.DateAdd(VB.DateInterval.Month, prescont.ageminm, Datenaissance) Then OKlimiteagepresta = False
+                If datepresta < VB.DateAdd(VB.DateInterval.Month, prescont.ageminm, CDate(Datenaissance)) Then OKlimiteagepresta = False
             End If
             If prescont.agemina > 0 Then
-                If datepresta < VB.DateAdd(VB.DateInterval.Year, prescont.agemina, Datenaissance) Then OKlimiteagepresta = False
+                If datepresta < VB.DateAdd(VB.DateInterval.Year, prescont.agemina, CDate(Datenaissance)) Then OKlimiteagepresta = False
             End If
         Else
             ' When the birth date is not a valid calendar date, the lunar birth text is compared

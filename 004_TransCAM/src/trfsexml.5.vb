@@ -10,10 +10,10 @@ Partial Module trfsexml
     Public Function chargerfsexml() As Integer
         chargerfsexml = -1
         If nblignesxml > 0 Then
-            btversoclick()
+            Formsoin.btversoclick()
             initnoufds()
-            chdonfds()
-            loadrecto()
+            Formsoin.chdonfds()
+            Formsoin.loadrecto()
             Formsoin.Montantregle.Text = ""
             Formsoin.mtpaye.Text = ""
             Formsoin.c(5).Text = VB6.Format(0, "0.00")
@@ -139,11 +139,11 @@ Partial Module trfsexml
         nompat = ""
         prenpat = ""
         ' The first SP_LostFocus runs on row 0. oligec - premlig gives the visible row index.
-        forclost = -1
+        Teleservices.Vitale_declaration.forclost = -1
         pfds.premlig = 0
         pfds.oligec = 0
         With Formsoin
-            SP_LostFocus(.tableaucp(pfds.oligec - pfds.premlig), strfse.saisiefse(pfds.oligec).prestasaisie, DecSP1, NDecSP1, pfds.oligec)
+            SP_LostFocus(.tableaucp(pfds.oligec - pfds.premlig), strfse.saisiefse(pfds.oligec).prestasaisie, pfds.oligec)
         End With
         For i As Short = 1 To 10
             System.Windows.Forms.Application.DoEvents()
@@ -160,7 +160,7 @@ Partial Module trfsexml
                 strfse.saisiefse(k).ald = facxml.ident.aldfse
             End If
             If (k >= pfds.premlig And k <= pfds.premlig + pfds.nbligs1 - 1) Then
-                forclost = CShort(0)
+                Teleservices.Vitale_declaration.forclost = CShort(0)
                 With Formsoin
                     SP_Gotfocus(.tableaucp(k - pfds.premlig), strfse.saisiefse(k).prestasaisie, k, True)
                 End With
@@ -170,7 +170,7 @@ Partial Module trfsexml
                     System.Windows.Forms.Application.DoEvents()
                 Next l
                 With Formsoin
-                    SP_LostFocus(.tableaucp(pfds.oligec - pfds.premlig), strfse.saisiefse(pfds.oligec).prestasaisie, DecSP1, NDecSP1, pfds.oligec)
+                    SP_LostFocus(.tableaucp(pfds.oligec - pfds.premlig), strfse.saisiefse(pfds.oligec).prestasaisie, pfds.oligec)
                 End With
                 chgdetfds(pfds.oligec)
                 For l As Short = 1 To 100
@@ -182,14 +182,14 @@ Partial Module trfsexml
                 chargeententexml(k)
                 If saisiexml(k + 1).nuit Then ajoutenuitxml(k)
                 If saisiexml(k + 1).ferie Then
-                    ajoutenuitferie(k, 0)
+                    Interface_entree_librairie.ajoutenuitferie(k, 0)
                 End If
                 ' attention ! passage de détail à priori interdit
                 chargedetailxml(k)
             Else
-                forclost = -1
+                Teleservices.Vitale_declaration.forclost = -1
                 With Formsoin
-                    SP_LostFocus(.tableaucp(k - pfds.premlig), strfse.saisiefse(k).prestasaisie, DecSP1, NDecSP1, k)
+                    SP_LostFocus(.tableaucp(k - pfds.premlig), strfse.saisiefse(k).prestasaisie, k)
                 End With
                 For l As Short = 1 To 100
                     System.Windows.Forms.Application.DoEvents()
@@ -200,7 +200,7 @@ Partial Module trfsexml
                     ajoutenuitxml(k)
                 End If
                 If saisiexml(k + 1).ferie Then
-                    ajoutenuitferie(k, 0)
+                    Interface_entree_librairie.ajoutenuitferie(k, 0)
                     chargedetailxml(k)
                 End If
             End If
@@ -210,16 +210,16 @@ Partial Module trfsexml
         ' loaded. It stops at the first row with no service code.
         For j = 0 To pfds.nbligs1 - 1
             If strfse.saisiefse(j).prestasaisie = "" Then Exit For
-            forclost = CShort(0)
+            Teleservices.Vitale_declaration.forclost = CShort(0)
             With Formsoin
                 SP_Gotfocus(.tableaucp(j), strfse.saisiefse(j).prestasaisie, j, True)
             End With
             For l As Short = 1 To 20
                 System.Windows.Forms.Application.DoEvents()
             Next l
-            forclost = CShort(0)
+            Teleservices.Vitale_declaration.forclost = CShort(0)
             With Formsoin
-                SP_LostFocus(.tableaucp(j), strfse.saisiefse(j).prestasaisie, DecSP1, NDecSP1, j)
+                SP_LostFocus(.tableaucp(j), strfse.saisiefse(j).prestasaisie, j)
             End With
             For l As Short = 1 To 20
                 System.Windows.Forms.Application.DoEvents()
@@ -321,7 +321,7 @@ Partial Module trfsexml
         End If
         ' Rates are recalculated before totals, after every line and cover option is loaded.
         calculbasetauxremb()
-        calcultotfds()
+        calcultotfds(Formsoin.tpamo.Checked, Formsoin.tpcomp.Checked, Formsoin.regacc.Text = "08")
         If facxml.ident.attcmu Then
             strfse.facfse.ident.topcmu = True
             Formsoin.CMU.CheckState = CheckState.Checked

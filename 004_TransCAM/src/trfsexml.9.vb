@@ -170,6 +170,13 @@ Partial Module trfsexml
         Public ident As identfsexml
     End Structure
 
+    ''' <summary>
+    ''' The input groups of the rules engine that BC99_XML fills: the main group (convention code
+    ''' and fund), a care line, and the line's unit price.
+    ''' </summary>
+    Const GSV_GRP_PRINCIPAL As Integer = 3400
+    Const GSV_GRP_SOUSGRP As Integer = 3420
+    Const GSV_GRP_LIENPRESTA As Integer = 3411
 
     ''' <summary>
     ''' Sends every care line of saisiefse(indice) to the rules engine, applies the "C-Base" rule

@@ -359,7 +359,7 @@ Module vbcartecps
         Dim Res
         Dim i As Integer
         If TransCAM_Library.Declarat.pasdelecteur Then Exit Sub
-        If My.Forms.Formsoin.btverso.Visible = True Then Call btversoclick()
+        If My.Forms.Formsoin.btverso.Visible = True Then Call My.Forms.Formsoin.btversoclick()
         If enlecturevit Or enlecturecps Or TransCAM_Library.Declarat.pasdelecteur Then Exit Sub
 100:
         ' Every jump back to label 100 counts as an attempt. After ten, the card is marked absent
@@ -536,7 +536,7 @@ fincoeur:
             ' praticien row selected by identtableprat. situec and identtableprat must therefore
             ' be set before these calls, and the calls keep this order.
             typps = dettypps(situcps(situec).Fields(CPS_CODE_SPECIALITE)) 'pour init sp_mod.bas
-            Call SPrest.SP_Init(bdd, Val(situcps(situec).Fields(CPS_CODE_SPECIALITE)), 3, 3)
+            Call SPrest.SP_Init()
             Call enregcps(situec)
             Call chargementprestanuitferie()
             Call chargementcaissepraticien()
@@ -547,8 +547,8 @@ fincoeur:
             ' checked.
             t = WritePrivateProfileString("general", "lastcps", bloc1cps.Fields(CPS_NOM), tcecini)
             Call donfds.initparfds()
-            donfds.initfds()
-            donfds.chdonfds()
+            donfds.initnoufds()
+            Formsoin.FormSoin_Instance.chdonfds()
         Else
             My.Forms.choixsitucps.ShowDialog()
         End If

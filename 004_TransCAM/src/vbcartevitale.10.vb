@@ -279,6 +279,20 @@ Partial Module vbcartevitale
     End Sub
 
     ''' <summary>
+    ''' The window whose beneficiary ADR is being asked about; retour_adr reports the answer there.
+    ''' </summary>
+    Private formulaireAdr As choixbenvit
+
+    ''' <summary>
+    ''' Called on the window's thread when the ADR call ends: the wait bar goes, and a call that
+    ''' did not succeed is shown on the window.
+    ''' </summary>
+    Sub retour_adr()
+        formulaireAdr.ProgressADR.Visible = False
+        If statutAdr <> statutAdrType.Succès Then afficherErreur(formulaireAdr)
+    End Sub
+
+    ''' <summary>
     ''' Appel ADR
     ''' </summary>
     ''' <param name="parentForm">la forme qui a lancé l'appel</param>
@@ -301,6 +315,7 @@ Partial Module vbcartevitale
         parentForm.ProgressADR.BringToFront()
 
         currentAdrBeneficiaire = benec
+        formulaireAdr = parentForm
 
         ' Snapshots the card values into the ADR_VITALE_* copies before the call, so
         ' mettreAJourAvecAdr(False) can restore the card data afterwards.

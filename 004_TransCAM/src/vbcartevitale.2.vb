@@ -28,7 +28,7 @@ Partial Module vbcartevitale
         ' outputs and is never read, and the code is fetched again below. If all three tests fail,
         ' the function returns True at once, after only the reset and the numeroAMC copy.
         resultat = voirdroitscomp(parametresComplementaire.index_beneficiaire, VITALE.benef(parametresComplementaire.index_beneficiaire).Fields(VITALE_COMPL_OUVERTURE_DROITS), parametresComplementaire.dateDeReference) = "O" Or estcontratcompACS(parametresComplementaire.index_beneficiaire) <> ""
-        resultat = resultat Or contratCMU140(parametresComplementaire.index_beneficiaire, nombre, nombre, contratTMP, cmucTMP, parametresComplementaire.dateDeReference)
+        resultat = resultat Or contratCMU140(parametresComplementaire.index_beneficiaire, nombre, nombre, contratTMP, cmucTMP, parametresComplementaire.dateDeReference, "")
         If Not resultat Then Return (True)
 
         STSCodeSTS = ""
@@ -42,7 +42,7 @@ Partial Module vbcartevitale
             determineTPACS()
             TPACS_positionnecontratCB(parametresComplementaire.contrat, parametresComplementaire.routage, wsnapmut, parametresComplementaire.forcageTopM)
         End If
-        resultat = contratCMU140(parametresComplementaire.index_beneficiaire, cmucode, nombre, contratTMP, cmucTMP, parametresComplementaire.dateDeReference)
+        resultat = contratCMU140(parametresComplementaire.index_beneficiaire, cmucode, nombre, contratTMP, cmucTMP, parametresComplementaire.dateDeReference, "")
         ' CMU handling runs only when the contract was not changed by hand (cbvcontratmodifie).
         If resultat And Not cbvcontratmodifie Then
             ' Codes 10, 11 and 30 set contract type "01". When avecAdr is set, the function stops
@@ -64,7 +64,7 @@ Partial Module vbcartevitale
         ' for example type "A" and critSec "12" give "1A12". Both parts must be filled.
         If cbvcontratmodifie And parametresComplementaire.routage <> "RO" And parametresComplementaire.type <> "" And parametresComplementaire.critSec <> "" Then oc = "1" & parametresComplementaire.type & parametresComplementaire.critSec
         ' recherche des tables en fonction du numéro de contratcomp
-        If Not recherche_OC(parametresComplementaire.index_beneficiaire, parametresComplementaire.dateDeReference, RTrim(parametresComplementaire.contrat), assure.Fields(VITALE_CODE_REGIME), assure.Fields(VITALE_CAISSE_GESTIONNAIRE), assure.Fields(VITALE_CENTRE_GESTIONNAIRE), parametresComplementaire.routage, cmuc, oc, parametresComplementaire.numeroAMC, Mutuelles.widentct, modeGestionCalcule) Then Mutuelles.widentct = -1 Else Strfse.facfse.ident.cc.numeroAMC = parametresComplementaire.numeroAMC
+        If Not recherche_OC(parametresComplementaire.index_beneficiaire, parametresComplementaire.dateDeReference, RTrim(parametresComplementaire.contrat), VITALE.assure.Fields(VITALE_CODE_REGIME), VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE), VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE), parametresComplementaire.routage, cmuc, oc, parametresComplementaire.numeroAMC, Mutuelles.widentct, modeGestionCalcule) Then Mutuelles.widentct = -1 Else Strfse.facfse.ident.cc.numeroAMC = parametresComplementaire.numeroAMC
         ' Str puts a leading space before positive numbers (Str(42) = " 42"), hence the Trim.
         ' After a failed lookup the query runs with widentct = -1.
         sqlstr = "select * from mutuelles4 where numero=" & Trim(Str(Mutuelles.widentct)) & ""
@@ -93,16 +93,16 @@ Partial Module vbcartevitale
             ' is 0, card values are not used for cmuc or oc.
             windcomp = inddroitscomp140(parametresComplementaire.index_beneficiaire, VITALE.benef(parametresComplementaire.index_beneficiaire).Fields(VITALE_COMPL_OUVERTURE_DROITS), date_de_reference_AMO)
             If windcomp > 0 Then
-                If cbenef(parametresComplementaire.index_beneficiaire).nbmutuelle > 0 Then
-                    If parametresComplementaire.contrat = Trim(cbenef(parametresComplementaire.index_beneficiaire).mutuelle(windcomp).Fields(VITALE_MUT_IDENT)) Then
-                        cmuc = cbenef(parametresComplementaire.index_beneficiaire).mutuelle(1).Fields(5)
+                If VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbmutuelle > 0 Then
+                    If parametresComplementaire.contrat = Trim(VITALE.cbenef(parametresComplementaire.index_beneficiaire).mutuelle(windcomp).Fields(VITALE_MUT_IDENT)) Then
+                        cmuc = VITALE.cbenef(parametresComplementaire.index_beneficiaire).mutuelle(1).Fields(5)
                     End If
                 End If
-                If cbenef(parametresComplementaire.index_beneficiaire).nbdonneescomp > 0 Then
+                If VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbdonneescomp > 0 Then
                     ' The card's EDI code is used only when the contract entered matches the card.
                     ' Otherwise the same type/critSec rule as above applies.
-                    If parametresComplementaire.contrat = Trim(cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_COMPB2)) Then
-                        oc = cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_COMPEDI)
+                    If parametresComplementaire.contrat = Trim(VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_COMPB2)) Then
+                        oc = VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_COMPEDI)
                     Else
                         If parametresComplementaire.routage <> "RO" And parametresComplementaire.type <> "" And parametresComplementaire.critSec <> "" Then oc = "1" & parametresComplementaire.type & parametresComplementaire.critSec
                     End If
@@ -111,7 +111,7 @@ Partial Module vbcartevitale
                 End If
             End If
             ' recherche des tables en fonction du numéro de contratcomp
-            If Not recherche_OC(parametresComplementaire.index_beneficiaire, parametresComplementaire.dateDeReference, RTrim(parametresComplementaire.contrat), assure.Fields(VITALE_CODE_REGIME), assure.Fields(VITALE_CAISSE_GESTIONNAIRE), assure.Fields(VITALE_CENTRE_GESTIONNAIRE), parametresComplementaire.routage, cmuc, oc, parametresComplementaire.numeroAMC, Mutuelles.widentct, modeGestionCalcule) Then
+            If Not recherche_OC(parametresComplementaire.index_beneficiaire, parametresComplementaire.dateDeReference, RTrim(parametresComplementaire.contrat), VITALE.assure.Fields(VITALE_CODE_REGIME), VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE), VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE), parametresComplementaire.routage, cmuc, oc, parametresComplementaire.numeroAMC, Mutuelles.widentct, modeGestionCalcule) Then
                 Mutuelles.widentct = 0
             Else
                 sqlstr = "select * from mutuelles4 where numero=" & Trim(Str(Mutuelles.widentct)) & ""
@@ -148,17 +148,17 @@ Partial Module vbcartevitale
                         ' When the card has no complementary data or windcomp is 0, the STS code
                         ' also goes to STSidentModule. Otherwise it is written back into the card
                         ' data at windcomp.
-                        If cbenef(parametresComplementaire.index_beneficiaire).nbdonneescomp = 0 Or windcomp = 0 Then
+                        If VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbdonneescomp = 0 Or windcomp = 0 Then
                             ' Seulement dans le cas ou les données complémentaires n'ont pas été saisies
                             vbcartecps.ret = traiteaiguillagests(3, Not cbvcontratmodifie, parametresComplementaire.attestationPresentee, Mutuelles.widentct, "", parametresComplementaire.codeSTS, videsinull(wsnapmut.Fields("aiguillageSTS")), zerosinull(wsnapmut.Fields("attestationpapier")), STSCodeSTS, wsnapmut)
                             parametresComplementaire.codeSTS = STSCodeSTS
                             Strfse.facfse.ident.cc.aiguillage = STSCodeSTS
                             Strfse.facfse.ident.STSidentModule = STSCodeSTS
                         Else
-                            vbcartecps.ret = traiteaiguillagests(3, Not cbvcontratmodifie, parametresComplementaire.attestationPresentee, Mutuelles.widentct, cbenef(parametresComplementaire.index_beneficiaire).donneescomp(1).Fields(VITALE_COMPL_AIGUILLAGESTS), parametresComplementaire.codeSTS, videsinull(wsnapmut.Fields("aiguillageSTS")), zerosinull(wsnapmut.Fields("attestationpapier")), STSCodeSTS, wsnapmut)
+                            vbcartecps.ret = traiteaiguillagests(3, Not cbvcontratmodifie, parametresComplementaire.attestationPresentee, Mutuelles.widentct, VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp(1).Fields(VITALE_COMPL_AIGUILLAGESTS), parametresComplementaire.codeSTS, videsinull(wsnapmut.Fields("aiguillageSTS")), zerosinull(wsnapmut.Fields("attestationpapier")), STSCodeSTS, wsnapmut)
                             parametresComplementaire.codeSTS = STSCodeSTS
                             Strfse.facfse.ident.cc.aiguillage = STSCodeSTS
-                            cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_AIGUILLAGESTS) = STSCodeSTS
+                            VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_AIGUILLAGESTS) = STSCodeSTS
                         End If
                         Strfse.facfse.ident.cc.domaine = traitedomaine(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, parametresComplementaire.attestationPresentee)
                         Strfse.facfse.ident.cc.hote = traitehote(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, parametresComplementaire.attestationPresentee)
@@ -177,25 +177,25 @@ Partial Module vbcartevitale
                 If VITALE_TYPE_LECTURE = 2 Then
                     ' New SSVBloc(0) {} holds one element at index 0, so the zero counts are what
                     ' mark the blocks empty. Keep counts and arrays in step.
-                    cbenef(parametresComplementaire.index_beneficiaire).nbmutuelle = 0 : cbenef(parametresComplementaire.index_beneficiaire).nbdonneescomp = 0 : cbenef(parametresComplementaire.index_beneficiaire).mutuelle = New InterfaceSSV.SSVBloc(0) {} : cbenef(parametresComplementaire.index_beneficiaire).donneescomp = New InterfaceSSV.SSVBloc(0) {}
-                    cbenef(parametresComplementaire.index_beneficiaire).nbpermutuelle = 0 : cbenef(parametresComplementaire.index_beneficiaire).perdmut = New InterfaceSSV.SSVBloc(0) {}
+                    VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbmutuelle = 0 : VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbdonneescomp = 0 : VITALE.cbenef(parametresComplementaire.index_beneficiaire).mutuelle = New InterfaceSSV.SSVBloc(0) {} : VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp = New InterfaceSSV.SSVBloc(0) {}
+                    VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbpermutuelle = 0 : VITALE.cbenef(parametresComplementaire.index_beneficiaire).perdmut = New InterfaceSSV.SSVBloc(0) {}
                 End If
             End If
         Else
             ' This branch is taken only when the contract entered differs from the card's contract
             ' at the reference date. The literal "         M" is kept out of it and out of the
             ' mutuelleforcee flag below.
-            If nocontratcomp(parametresComplementaire.index_beneficiaire, benef(parametresComplementaire.index_beneficiaire).Fields(VITALE_COMPL_MUTUELLE), parametresComplementaire.dateDeReference) <> RTrim(parametresComplementaire.contrat) And parametresComplementaire.contrat <> "         M" Then
+            If nocontratcomp(parametresComplementaire.index_beneficiaire, VITALE.benef(parametresComplementaire.index_beneficiaire).Fields(VITALE_COMPL_MUTUELLE), parametresComplementaire.dateDeReference) <> RTrim(parametresComplementaire.contrat) And parametresComplementaire.contrat <> "         M" Then
                 windcomp = inddroitscomp140(parametresComplementaire.index_beneficiaire, VITALE.benef(parametresComplementaire.index_beneficiaire).Fields(VITALE_COMPL_OUVERTURE_DROITS), parametresComplementaire.dateDeReference)
                 If windcomp > 0 Then
                     ' récupération des données à activer de la mutuelle
-                    If cbenef(parametresComplementaire.index_beneficiaire).nbmutuelle > 0 Then
+                    If VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbmutuelle > 0 Then
                         ' In mode 2 the contract is forced and flagged mutuelleAnnulee before the
                         ' table is searched again.
                         If Strfse.facfse.ident.cc.modegestion = 2 Then
                             forcecontratcomp(parametresComplementaire, date_de_reference_AMC, "")
                             parametresComplementaire.mutuelleAnnulee = True
-                            If Not recherche_OC(parametresComplementaire.index_beneficiaire, parametresComplementaire.dateDeReference, RTrim(parametresComplementaire.contrat), assure.Fields(VITALE_CODE_REGIME), assure.Fields(VITALE_CAISSE_GESTIONNAIRE), assure.Fields(VITALE_CENTRE_GESTIONNAIRE), parametresComplementaire.routage, cmuc, oc, parametresComplementaire.numeroAMC, Mutuelles.widentct, modeGestionCalcule) Then Mutuelles.widentct = -1
+                            If Not recherche_OC(parametresComplementaire.index_beneficiaire, parametresComplementaire.dateDeReference, RTrim(parametresComplementaire.contrat), VITALE.assure.Fields(VITALE_CODE_REGIME), VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE), VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE), parametresComplementaire.routage, cmuc, oc, parametresComplementaire.numeroAMC, Mutuelles.widentct, modeGestionCalcule) Then Mutuelles.widentct = -1
                         Else
                             ' The "N" AMO forcing is added unless the CMU choice matches what was
                             ' held before. That is cetaitunecmu for the caisse, other and
@@ -214,20 +214,20 @@ Partial Module vbcartevitale
                                 ajouteforcageAMO("N")
                             End If
                             forcecontratcomp(parametresComplementaire, date_de_reference_AMC, "")
-                            If Not recherche_OC(parametresComplementaire.index_beneficiaire, parametresComplementaire.dateDeReference, RTrim(parametresComplementaire.contrat), assure.Fields(VITALE_CODE_REGIME), assure.Fields(VITALE_CAISSE_GESTIONNAIRE), assure.Fields(VITALE_CENTRE_GESTIONNAIRE), parametresComplementaire.routage, cmuc, oc, parametresComplementaire.numeroAMC, Mutuelles.widentct, modeGestionCalcule) Then Mutuelles.widentct = -1
+                            If Not recherche_OC(parametresComplementaire.index_beneficiaire, parametresComplementaire.dateDeReference, RTrim(parametresComplementaire.contrat), VITALE.assure.Fields(VITALE_CODE_REGIME), VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE), VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE), parametresComplementaire.routage, cmuc, oc, parametresComplementaire.numeroAMC, Mutuelles.widentct, modeGestionCalcule) Then Mutuelles.widentct = -1
                         End If
                     Else
-                        If cbenef(parametresComplementaire.index_beneficiaire).nbdonneescomp > 0 Then
+                        If VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbdonneescomp > 0 Then
                             If Strfse.facfse.ident.cc.modegestion = 2 Then
                                 forcecontratcomp(parametresComplementaire, date_de_reference_AMC, "")
-                                If Not recherche_OC(parametresComplementaire.index_beneficiaire, parametresComplementaire.dateDeReference, RTrim(parametresComplementaire.contrat), assure.Fields(VITALE_CODE_REGIME), assure.Fields(VITALE_CAISSE_GESTIONNAIRE), assure.Fields(VITALE_CENTRE_GESTIONNAIRE), parametresComplementaire.routage, cmuc, oc, parametresComplementaire.numeroAMC, Mutuelles.widentct, modeGestionCalcule) Then
+                                If Not recherche_OC(parametresComplementaire.index_beneficiaire, parametresComplementaire.dateDeReference, RTrim(parametresComplementaire.contrat), VITALE.assure.Fields(VITALE_CODE_REGIME), VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE), VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE), parametresComplementaire.routage, cmuc, oc, parametresComplementaire.numeroAMC, Mutuelles.widentct, modeGestionCalcule) Then
                                     Mutuelles.widentct = -1
                                 Else
                                     ajouteforcageAMO("N")
                                 End If
                             Else
                                 forcecontratcomp(parametresComplementaire, date_de_reference_AMC, "")
-                                If Not recherche_OC(parametresComplementaire.index_beneficiaire, parametresComplementaire.dateDeReference, RTrim(parametresComplementaire.contrat), assure.Fields(VITALE_CODE_REGIME), assure.Fields(VITALE_CAISSE_GESTIONNAIRE), assure.Fields(VITALE_CENTRE_GESTIONNAIRE), parametresComplementaire.routage, cmuc, oc, parametresComplementaire.numeroAMC, Mutuelles.widentct, modeGestionCalcule) Then
+                                If Not recherche_OC(parametresComplementaire.index_beneficiaire, parametresComplementaire.dateDeReference, RTrim(parametresComplementaire.contrat), VITALE.assure.Fields(VITALE_CODE_REGIME), VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE), VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE), parametresComplementaire.routage, cmuc, oc, parametresComplementaire.numeroAMC, Mutuelles.widentct, modeGestionCalcule) Then
                                     Mutuelles.widentct = -1
                                 Else
                                     ajouteforcageAMO("N")
@@ -239,7 +239,7 @@ Partial Module vbcartevitale
                     ' When windcomp is 0, the contract is forced and looked up again without any
                     ' AMO forcing.
                     forcecontratcomp(parametresComplementaire, date_de_reference_AMC, "")
-                    If Not recherche_OC(parametresComplementaire.index_beneficiaire, parametresComplementaire.dateDeReference, RTrim(parametresComplementaire.contrat), assure.Fields(VITALE_CODE_REGIME), assure.Fields(VITALE_CAISSE_GESTIONNAIRE), assure.Fields(VITALE_CENTRE_GESTIONNAIRE), parametresComplementaire.routage, cmuc, oc, parametresComplementaire.numeroAMC, Mutuelles.widentct, modeGestionCalcule) Then Mutuelles.widentct = -1
+                    If Not recherche_OC(parametresComplementaire.index_beneficiaire, parametresComplementaire.dateDeReference, RTrim(parametresComplementaire.contrat), VITALE.assure.Fields(VITALE_CODE_REGIME), VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE), VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE), parametresComplementaire.routage, cmuc, oc, parametresComplementaire.numeroAMC, Mutuelles.widentct, modeGestionCalcule) Then Mutuelles.widentct = -1
                 End If
                 If Not (parametresComplementaire.contrat = "         M") Then
                     If parametresComplementaire.attestationPresentee Or parametresComplementaire.tagDonneesFiches = True Then
@@ -253,13 +253,13 @@ Partial Module vbcartevitale
                         End If
                     End If
                 End If
-                Formsoin.idmut.Text = nocontratcomp(parametresComplementaire.index_beneficiaire, benef(parametresComplementaire.index_beneficiaire).Fields(VITALE_COMPL_MUTUELLE), date_de_reference_AMC)
+                Formsoin.idmut.Text = nocontratcomp(parametresComplementaire.index_beneficiaire, VITALE.benef(parametresComplementaire.index_beneficiaire).Fields(VITALE_COMPL_MUTUELLE), date_de_reference_AMC)
             Else
                 ' When the contract is the same as the card's, in mode 2 with an agreement row,
                 ' the routing, domain and host computed earlier are copied back into the
                 ' parameters. The contract is then forced with oc.
-                If nocontratcomp(parametresComplementaire.index_beneficiaire, benef(parametresComplementaire.index_beneficiaire).Fields(VITALE_COMPL_MUTUELLE), parametresComplementaire.dateDeReference) = RTrim(parametresComplementaire.contrat) Then
-                    If cbenef(parametresComplementaire.index_beneficiaire).nbdonneescomp > 0 Then
+                If nocontratcomp(parametresComplementaire.index_beneficiaire, VITALE.benef(parametresComplementaire.index_beneficiaire).Fields(VITALE_COMPL_MUTUELLE), parametresComplementaire.dateDeReference) = RTrim(parametresComplementaire.contrat) Then
+                    If VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbdonneescomp > 0 Then
                         If Strfse.facfse.ident.cc.modegestion = 2 Then
                             If Mutuelles.widentct > 0 Then
                                 parametresComplementaire.routage = Strfse.facfse.ident.cc.Routage
@@ -295,7 +295,7 @@ Partial Module vbcartevitale
                 If parametresComplementaire.attestationPresentee Then Strfse.facfse.ident.cc.piecejustif = "2"
                 ' InputBox returns "" on Cancel, which leaves the reference empty.
                 If parametresComplementaire.priseEnCharge Then Strfse.facfse.ident.cc.referencejustif = UCase(InputBox("Saisissez la référence de prise en charge par l'Assurance complémentaire", "TransCAM"))
-                If cbenef(parametresComplementaire.index_beneficiaire).nbmutuelle > 0 Then
+                If VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbmutuelle > 0 Then
                     Strfse.facfse.ident.cc.contrat = RTrim(parametresComplementaire.contrat)
                     ' Traitement de l'aiguillage STS
                     ' Dans le cadre RO, le module de remontera sa valeur propre
@@ -330,26 +330,26 @@ Partial Module vbcartevitale
                     ' Un an avant je regarde si l'assuré bénéficie de droits complémentaires
                     windcomp = inddroitscomp140(parametresComplementaire.index_beneficiaire, VITALE.benef(parametresComplementaire.index_beneficiaire).Fields(VITALE_COMPL_OUVERTURE_DROITS), DateAdd(DateInterval.Year, -1, date_de_reference_AMO))
                     If windcomp > 0 Then
-                        cbenef(parametresComplementaire.index_beneficiaire).mutuelle(windcomp).Fields(VITALE_MUT_IDENT) = RTrim(parametresComplementaire.contrat)
-                        cbenef(parametresComplementaire.index_beneficiaire).mutuelle(windcomp).Fields(VITALE_MUT_INDICTRT) = parametresComplementaire.indicateurDeTraitement
+                        VITALE.cbenef(parametresComplementaire.index_beneficiaire).mutuelle(windcomp).Fields(VITALE_MUT_IDENT) = RTrim(parametresComplementaire.contrat)
+                        VITALE.cbenef(parametresComplementaire.index_beneficiaire).mutuelle(windcomp).Fields(VITALE_MUT_INDICTRT) = parametresComplementaire.indicateurDeTraitement
                         Strfse.facfse.ident.cc.modegestion = 1
                     End If
                 Else
-                    If cbenef(parametresComplementaire.index_beneficiaire).nbdonneescomp > 0 Then
+                    If VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbdonneescomp > 0 Then
                         If Mutuelles.widentct > 0 Then
                             Strfse.facfse.ident.cc.contrat = RTrim(parametresComplementaire.contrat)
-                            vbcartecps.ret = traiteaiguillagests(3, (Not cbvcontratmodifie), parametresComplementaire.attestationPresentee, Mutuelles.widentct, cbenef(parametresComplementaire.index_beneficiaire).donneescomp(1).Fields(VITALE_COMPL_AIGUILLAGESTS), parametresComplementaire.codeSTS, videsinull(wsnapmut.Fields("aiguillageSTS")), zerosinull(wsnapmut.Fields("attestationpapier")), STSCodeSTS, wsnapmut)
+                            vbcartecps.ret = traiteaiguillagests(3, (Not cbvcontratmodifie), parametresComplementaire.attestationPresentee, Mutuelles.widentct, VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp(1).Fields(VITALE_COMPL_AIGUILLAGESTS), parametresComplementaire.codeSTS, videsinull(wsnapmut.Fields("aiguillageSTS")), zerosinull(wsnapmut.Fields("attestationpapier")), STSCodeSTS, wsnapmut)
                             parametresComplementaire.codeSTS = STSCodeSTS
                             Strfse.facfse.ident.cc.domaine = traitedomaine(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, parametresComplementaire.attestationPresentee)
                             Strfse.facfse.ident.cc.hote = traitehote(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, parametresComplementaire.attestationPresentee)
                             Strfse.facfse.ident.cc.aiguillage = parametresComplementaire.codeSTS
-                            Strfse.facfse.ident.cc.contratEDI = cbenef(parametresComplementaire.index_beneficiaire).donneescomp(1).Fields(VITALE_COMPL_COMPEDI)
+                            Strfse.facfse.ident.cc.contratEDI = VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp(1).Fields(VITALE_COMPL_COMPEDI)
                             Strfse.facfse.ident.cc.indictrt = traiteindictrt(Strfse.facfse.ident.cc.modegestion, Not cbvcontratmodifie, parametresComplementaire.index_beneficiaire, parametresComplementaire.attestationPresentee, parametresComplementaire.indicateurDeTraitement, videsinull(wsnapmut.Fields("attestationpapier")), videsinull(wsnapmut.Fields("typeaccord")))
                             Strfse.facfse.ident.cc.noadherent = parametresComplementaire.noAdherent
                             ' Utilisation du routage dans le cas du module O2M
                             Strfse.facfse.ident.cc.Routage = traiteroutage(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, parametresComplementaire.attestationPresentee)
-                            Strfse.facfse.ident.cc.service = cbenef(parametresComplementaire.index_beneficiaire).donneescomp(1).Fields(VITALE_COMPL_SERVICESSTS)
-                            Strfse.facfse.ident.cc.typeservice = cbenef(parametresComplementaire.index_beneficiaire).donneescomp(1).Fields(VITALE_COMPL_TYPSERVSTS)
+                            Strfse.facfse.ident.cc.service = VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp(1).Fields(VITALE_COMPL_SERVICESSTS)
+                            Strfse.facfse.ident.cc.typeservice = VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp(1).Fields(VITALE_COMPL_TYPSERVSTS)
                             Strfse.facfse.ident.cc.identifiantassureAMC = UCase(parametresComplementaire.noAssureAMC)
                             ' The mode is recomputed from the final routing, so it overrides
                             ' modeGestionCalcule. It also picks the date for the one-year lookback
@@ -367,12 +367,12 @@ Partial Module vbcartevitale
                             If windcomp > 0 Then
                                 ' These writes change the card data held in cbenef, so later reads
                                 ' for this beneficiary see the entered values.
-                                cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_COMPB2) = parametresComplementaire.contrat
-                                cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_ADHERENT) = parametresComplementaire.noAdherent
-                                cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_ROUTAGE) = parametresComplementaire.routage
-                                cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_DOMAINE) = parametresComplementaire.domaine
-                                cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_INDICTRT) = parametresComplementaire.indicateurDeTraitement
-                                cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_IDENTHOTE) = parametresComplementaire.hote
+                                VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_COMPB2) = parametresComplementaire.contrat
+                                VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_ADHERENT) = parametresComplementaire.noAdherent
+                                VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_ROUTAGE) = parametresComplementaire.routage
+                                VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_DOMAINE) = parametresComplementaire.domaine
+                                VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_INDICTRT) = parametresComplementaire.indicateurDeTraitement
+                                VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp(windcomp).Fields(VITALE_COMPL_IDENTHOTE) = parametresComplementaire.hote
                                 If Not PSutilisationSTS Or wsnapmut.EOF Or Mutuelles.widentct = 0 Then
                                     utilisationSTS = False
                                 Else

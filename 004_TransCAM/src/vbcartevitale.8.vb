@@ -49,8 +49,7 @@ Partial Module vbcartevitale
                 retabort = MsgBox("Code porteur carte CPS erroné" & vbLf & vbCr & "Entrez à nouveau ce code et recommencez la lecture de la carte VITALE", vbOKCancel)
                 If retabort <> vbCancel Then
                     If Not pasdelecteur Then
-                        fcodepin.ShowDialog()
-                        fcodepin = Nothing
+                        Call New Teleservices.fcodepin().ShowDialog()
                     End If
                     iret = 2
                 Else
@@ -320,7 +319,7 @@ Partial Module vbcartevitale
                     ' Give up: enleve_vitale runs but oklirevitale is set to 0, unlike the failure
                     ' path at the end, which sets -1.
                     enlecturevit = False
-                    oklirevitale = 0
+                    Teleservices.Vitale_declaration.oklirevitale = 0
                     enleve_vitale()
                     Exit Sub
                 ' Retry: the loop reads the card again.
@@ -342,7 +341,7 @@ Partial Module vbcartevitale
                 If VITALE.assure.FieldsCount > 2 Then
                     If carte_en_opposition() = True Then
                         enlecturevit = False
-                        oklirevitale = -1
+                        Teleservices.Vitale_declaration.oklirevitale = -1
                         enleve_vitale()
                         ' The card timer is stopped before the warning, so the card is not read
                         ' again while the message is open.
@@ -352,9 +351,9 @@ Partial Module vbcartevitale
                     End If
                     ' Si ce n'est pas le mm assure
                     If VITALE.assure.Fields(VITALE_NUMERO_IMMAT) <> identvit Or vitpresente = False Then
-                        forclost = CShort(-1)
+                        Teleservices.Vitale_declaration.forclost = CShort(-1)
                         charger_carte_vitale()
-                        oklirevitale = 0
+                        Teleservices.Vitale_declaration.oklirevitale = 0
                     Else
                         If benec > 0 Then
                             Dim i As Short = 0
@@ -382,11 +381,11 @@ Partial Module vbcartevitale
                             End If
                             ' This runs whether or not the block was found.
                             charger_donnees_vitale(benec)
-                            oklirevitale = 0
+                            Teleservices.Vitale_declaration.oklirevitale = 0
                         Else
-                            forclost = CShort(-1)
+                            Teleservices.Vitale_declaration.forclost = CShort(-1)
                             charger_carte_vitale()
-                            oklirevitale = 0
+                            Teleservices.Vitale_declaration.oklirevitale = 0
                         End If
                     End If
                 Else
@@ -401,7 +400,7 @@ Partial Module vbcartevitale
             ' the timer is shortened.
             enleve_vitale()
             contrtim.Interval = timercourtvit
-            oklirevitale = -1
+            Teleservices.Vitale_declaration.oklirevitale = -1
         End If
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         enlecturevit = False
