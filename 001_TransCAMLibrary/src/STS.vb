@@ -1,6 +1,6 @@
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Module STS
+Public Module STS
     ''' <summary>
     ''' Fallback values for groups 3730 and 3740 when the matching parameter is empty. The HM
     ''' values have no fallback and are sent empty.

@@ -109,7 +109,9 @@ Public Class Interface_pour_library_transCAM_entree
         ' the dialog.
         curs = Cursor.Current
         Cursor.Current = Cursors.Default
-        frmSTS.ShowDialog()
+        Dim f As New frmSTS
+        f.pourLibrairie = True
+        f.ShowDialog()
         Cursor.Current = curs
     End Sub
     Sub AfficherErreursTransmission() Implements TransCAM_Library.Formsoin_interface.AfficherErreursTransmission
@@ -293,6 +295,7 @@ Public Class Interface_pour_library_transCAM_entree
     End Sub
     Sub montrerControleCompletCCAM() Implements TransCAM_Library.Formsoin_interface.montrerControleCompletCCAM
         Dim frm As New frmControleComplet
+        frm.forcagesLibrairie = True
         frm.ShowDialog()
         frm = Nothing
     End Sub

@@ -352,8 +352,12 @@ Module STS
 
                 ' Ajout du paramètre "Cabinet en AC ou non" (dans le cadre de l'AC&CO)
                 If Configuration1.Type = 60 Then
+                    ' The library's configuration block, copied field by field into the group.
                     gr.SupprimerChamps()
-                    gr.Buffer = SSVBloc2Buffer(Configuration1)
+                    gr.TypeDeGroupe = Configuration1.Type
+                    For c As Integer = 0 To Configuration1.FieldsCount - 1
+                        gr.AjouterChamp(Configuration1.Fields(c))
+                    Next c
                     cr = FISISV_STS_CompleterZoneEntree(gr.Buffer, gr.Taillebuffer)
                     STS_ConserverEntree(gr)
                 End If
