@@ -1429,6 +1429,30 @@ fin_activerlogiciel:
     End Function
 
     ''' <summary>
+    ''' Whether the sheet holds an act of a voluntary termination of pregnancy: the prestations of
+    ''' the IVG general functional group, as the telemedicine acts are those of the TELEMED group.
+    ''' </summary>
+    Public Function possedeUnActeDeIVG() As Boolean
+        Dim actesIVG As New List(Of String)
+        Dim rs As DAO.Recordset = bdd.OpenRecordset("select CODE from prestations where groupefonctgeneral='IVG'", DAO.RecordsetTypeEnum.dbOpenSnapshot)
+        While Not rs.EOF
+            actesIVG.Add(videsinull(rs.Fields("CODE")))
+            rs.MoveNext()
+        End While
+        rs.Close()
+        For i As Integer = 0 To 201
+            If saisiefse(i).prestasaisie = "" Then Exit For
+            For j As Integer = 0 To 201
+                If facfse.prest(saisiefse(i).prestfac(j)).presta_Renamed = "" Then Exit For
+                If actesIVG.Contains(facfse.prest(saisiefse(i).prestfac(j)).presta_Renamed) Then
+                    Return True
+                End If
+            Next
+        Next
+        Return False
+    End Function
+
+    ''' <summary>
     ''' Scans the DRE records linked to the FSE in rsfse and their stored SSV blocs. Returns
     ''' True as soon as a bloc starting with '001321' has '2' as the fourth character of its
     ''' item 4.

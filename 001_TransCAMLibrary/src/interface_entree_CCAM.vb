@@ -89,6 +89,23 @@ Public Module interface_entree_CCAM
             info = New infosSaisie()
             info.id = rs.Fields("id").Value
             info.libelle = rs.Fields("libelle").Value
+            info.idliste = zerosinull(rs.Fields("idliste"))
+            info.code = videsinull(rs.Fields("codeacte"))
+            info.raccourci = videsinull(rs.Fields("raccourci"))
+            ' A personal act is an entry of one line: the act's activity and phase are its first
+            ' line's, and the entry's amount is what its lines are paid.
+            Dim qd As DAO.QueryDef = CCAM_db.CreateQueryDef("", "PARAMETERS pidsaisie Long; SELECT * FROM CCAM_SaisieLigne WHERE idsaisie = [pidsaisie] ORDER BY idligne")
+            qd.Parameters("pidsaisie").Value = info.id
+            Dim lignes As DAO.Recordset = qd.OpenRecordset(DAO.RecordsetTypeEnum.dbOpenSnapshot)
+            If Not lignes.EOF Then
+                info.activite = videsinull(lignes.Fields("activite"))
+                info.phase = videsinull(lignes.Fields("phasetraitement"))
+            End If
+            Do Until lignes.EOF
+                info.montant += zerosinull(lignes.Fields("montantpaye"))
+                lignes.MoveNext()
+            Loop
+            lignes.Close()
             getListeSaisieCCAM.Add(info)
             rs.MoveNext()
         Loop
@@ -1598,6 +1615,15 @@ Public Module interface_entree_CCAM
     Public Structure infosSaisie
         Public id As Integer
         Public libelle As String
+        ''' <summary>
+        ''' The list the entry belongs to (CCAM_Saisie.idliste; 2 for the personal CCAM acts).
+        ''' </summary>
+        Public idliste As Integer
+        Public code As String
+        Public raccourci As String
+        Public activite As String
+        Public phase As String
+        Public montant As Decimal
     End Structure
 
     Public Structure infosAssociation
