@@ -1231,6 +1231,13 @@ Public Module Interface_entree_cps
     End Function
 
     ''' <summary>
+    ''' The practitioner's kind for a specialty code: R, A, B or H.
+    ''' </summary>
+    Public Function dettypps(ByVal specia As Short) As String
+        Return vbcartecps.dettypps(specia)
+    End Function
+
+    ''' <summary>
     ''' The type comes from the specialty of the current situation, and any letter other than R, A,
     ''' B or H gives NonDefini.
     ''' </summary>

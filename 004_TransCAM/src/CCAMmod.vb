@@ -59,7 +59,6 @@ Public CCAM_db As Database
 Public CCAM_ini As String
 Public CCAM_acte As Recordset
 Public CCAM_arbo As Recordset
-Public CCAM_ReferentielAsauver As Boolean
 
 ''' <summary>
 ''' These globals are set by the entry points before a form is shown, so only one search, detail or

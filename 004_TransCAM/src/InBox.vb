@@ -174,30 +174,30 @@ Friend Class InBox
             ' Str puts a leading space before positive numbers, and Trim removes it before the
             ' value is written.
             Param = Trim(Str(_PixelsToTwipsX(Me.Width)))
-            Result = WritePrivateProfileString("inbox", "widthn", Param, tcecini)
+            Result = declare32.WritePrivateProfileString("inbox", "widthn", Param, tcecini)
             Param = Trim(Str(_PixelsToTwipsY(Me.Height)))
-            Result = WritePrivateProfileString("inbox", "heightn", Param, tcecini)
+            Result = declare32.WritePrivateProfileString("inbox", "heightn", Param, tcecini)
             Param = Trim(Str(_PixelsToTwipsY(Me.Top)))
-            Result = WritePrivateProfileString("inbox", "topn", Param, tcecini)
+            Result = declare32.WritePrivateProfileString("inbox", "topn", Param, tcecini)
             Param = Trim(Str(_PixelsToTwipsX(Me.Left)))
-            Result = WritePrivateProfileString("inbox", "leftn", Param, tcecini)
+            Result = declare32.WritePrivateProfileString("inbox", "leftn", Param, tcecini)
         End If
 
         ' The keys count from 1 (col1widthn) while the columns count from 0.
         Param = Trim(Str((listeLot.Get_Colwidth(0))))
-        Result = WritePrivateProfileString("inbox", "col1widthn", Param, tcecini)
+        Result = declare32.WritePrivateProfileString("inbox", "col1widthn", Param, tcecini)
         Param = Trim(Str(listeLot.Get_Colwidth(1)))
-        Result = WritePrivateProfileString("inbox", "col2widthn", Param, tcecini)
+        Result = declare32.WritePrivateProfileString("inbox", "col2widthn", Param, tcecini)
         Param = Trim(Str(listeLot.Get_Colwidth(2)))
-        Result = WritePrivateProfileString("inbox", "col3widthn", Param, tcecini)
+        Result = declare32.WritePrivateProfileString("inbox", "col3widthn", Param, tcecini)
         Param = Trim(Str(listeLot.Get_Colwidth(3)))
-        Result = WritePrivateProfileString("inbox", "col4widthn", Param, tcecini)
+        Result = declare32.WritePrivateProfileString("inbox", "col4widthn", Param, tcecini)
         Param = Trim(Str(listeLot.Get_Colwidth(4)))
-        Result = WritePrivateProfileString("inbox", "col5widthn", Param, tcecini)
+        Result = declare32.WritePrivateProfileString("inbox", "col5widthn", Param, tcecini)
         Param = Trim(Str(listeLot.Get_Colwidth(5)))
-        Result = WritePrivateProfileString("inbox", "col6widthn", Param, tcecini)
+        Result = declare32.WritePrivateProfileString("inbox", "col6widthn", Param, tcecini)
         Param = Trim(Str(listeLot.Get_Colwidth(6)))
-        Result = WritePrivateProfileString("inbox", "col7widthn", Param, tcecini)
+        Result = declare32.WritePrivateProfileString("inbox", "col7widthn", Param, tcecini)
 
     End Sub
 

@@ -587,14 +587,14 @@ L0:
 
         ' Sizes are stored in twips, matching how PositionnerEcran reads them.
         nom_section = Trim(Str(ImprimanteUtil._PixelsToTwipsX(Me.Width)))
-        sret = WritePrivateProfileString("ListeActes", "width", nom_section, tcecini)
+        sret = declare32.WritePrivateProfileString("ListeActes", "width", nom_section, tcecini)
 
         nom_section = Trim(Str(ImprimanteUtil._PixelsToTwipsY(Me.Height)))
-        sret = WritePrivateProfileString("ListeActes", "height", nom_section, tcecini)
+        sret = declare32.WritePrivateProfileString("ListeActes", "height", nom_section, tcecini)
 
         'select la dernière tab sélectionnée
         inte = Trim(Str(Tabstrip1.SelectedIndex + 1))
-        sret = WritePrivateProfileString("ListeActes", "tabstrip", inte, tcecini)
+        sret = declare32.WritePrivateProfileString("ListeActes", "tabstrip", inte, tcecini)
 
     End Sub
 

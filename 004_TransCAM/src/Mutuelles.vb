@@ -820,7 +820,7 @@ Module Mutuelles
         End If
         calcultotfds(Formsoin.tpamo.Checked, Formsoin.tpcomp.Checked, Formsoin.regacc.Text = "08")
         voirenregpartiel()
-        chdonfds()
+        Formsoin.chdonfds()
 
     End Sub
 

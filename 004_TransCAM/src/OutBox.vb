@@ -1310,7 +1310,7 @@ ERR_PositionnerBoutons:
             rsListeLot.MoveFirst()
             rsListeLot.Move(Codelot)
             rsListeLot.Edit()
-            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.AENVOYER_1
+            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_AENVOYER
             rsListeLot.Fields("ENV_ARL_PROV").Value = False
             rsListeLot.Update()
         End If
@@ -1319,7 +1319,7 @@ ERR_PositionnerBoutons:
             rsListeLot.MoveFirst()
             rsListeLot.Move(Codelot)
             rsListeLot.Edit()
-            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ATRAITERMAN_6
+            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ATRAITERMANUELLEMENT
             rsListeLot.Fields("ENV_ARL_PROV").Value = False
             rsListeLot.Update()
         End If
@@ -1329,7 +1329,7 @@ ERR_PositionnerBoutons:
             rsListeLot.MoveFirst()
             rsListeLot.Move(Codelot)
             rsListeLot.Edit()
-            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ARLRECU_4
+            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ARLRECU
             rsListeLot.Fields("ENV_ACCEPTE").Value = False
             rsListeLot.Fields("ENV_ARL_PROV").Value = False
             rsListeLot.Update()
@@ -1339,7 +1339,7 @@ ERR_PositionnerBoutons:
             rsListeLot.MoveFirst()
             rsListeLot.Move(Codelot)
             rsListeLot.Edit()
-            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ARLRECU_4
+            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ARLRECU
             rsListeLot.Fields("ENV_ACCEPTE").Value = True
             rsListeLot.Fields("ENV_ARL_PROV").Value = False
             rsListeLot.Update()

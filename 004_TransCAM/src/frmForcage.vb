@@ -92,10 +92,10 @@ Friend Class frmForcage
     Private Sub frmForcage_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         ' GetPrivateProfileInt returns the given default (640, 433, 50, 3) when the key is missing
         ' from the file.
-        Me.Width = DeclareCS32.GetPrivateProfileInt("Forcage", "widthn", 640, TransCAM.structures_publiques_generales.tcecini)
-        Me.Height = DeclareCS32.GetPrivateProfileInt("Forcage", "heightn", 433, TransCAM.structures_publiques_generales.tcecini)
-        Me.Top = DeclareCS32.GetPrivateProfileInt("Forcage", "topn", 50, TransCAM.structures_publiques_generales.tcecini)
-        Me.Left = DeclareCS32.GetPrivateProfileInt("Forcage", "leftn", 3, TransCAM.structures_publiques_generales.tcecini)
+        Me.Width = DeclareCS32.GetPrivateProfileInt("Forcage", "widthn", 640, structures_publiques_generales.tcecini)
+        Me.Height = DeclareCS32.GetPrivateProfileInt("Forcage", "heightn", 433, structures_publiques_generales.tcecini)
+        Me.Top = DeclareCS32.GetPrivateProfileInt("Forcage", "topn", 50, structures_publiques_generales.tcecini)
+        Me.Left = DeclareCS32.GetPrivateProfileInt("Forcage", "leftn", 3, structures_publiques_generales.tcecini)
         ' Label1 heads listNF, the errors that must be corrected, and Label2 heads listF, the
         ' errors that may be overridden.
         Label1.Text = "Les erreurs suivantes doivent impérativement être " & vbCrLf & "corrigées avant l'enregistrement de la facture :"
@@ -133,16 +133,16 @@ Friend Class frmForcage
             ' saved in twips, converted from the pixel values of the form.
             TextBuffer = Trim(Str(Teleservices.ImprimanteUtil._PixelsToTwipsX(Me.Width)))
 
-            res = DeclareCS32.WritePrivateProfileString("Forcage", "width", TextBuffer, TransCAM.structures_publiques_generales.tcecini) 'Do not change the file name! ANSI text.
+            res = DeclareCS32.WritePrivateProfileString("Forcage", "width", TextBuffer, structures_publiques_generales.tcecini) 'Do not change the file name! ANSI text.
             TextBuffer = Trim(Str(Teleservices.ImprimanteUtil._PixelsToTwipsY(Me.Height)))
 
-            res = DeclareCS32.WritePrivateProfileString("Forcage", "height", TextBuffer, TransCAM.structures_publiques_generales.tcecini) 'Do not change the file name! ANSI text.
+            res = DeclareCS32.WritePrivateProfileString("Forcage", "height", TextBuffer, structures_publiques_generales.tcecini) 'Do not change the file name! ANSI text.
             TextBuffer = Trim(Str(Teleservices.ImprimanteUtil._PixelsToTwipsY(Me.Top)))
 
-            res = DeclareCS32.WritePrivateProfileString("Forcage", "top", TextBuffer, TransCAM.structures_publiques_generales.tcecini) 'Do not change the file name! ANSI text.
+            res = DeclareCS32.WritePrivateProfileString("Forcage", "top", TextBuffer, structures_publiques_generales.tcecini) 'Do not change the file name! ANSI text.
             TextBuffer = Trim(Str(Teleservices.ImprimanteUtil._PixelsToTwipsX(Me.Left)))
 
-            res = DeclareCS32.WritePrivateProfileString("Forcage", "left", TextBuffer, TransCAM.structures_publiques_generales.tcecini) 'Do not change the file name! ANSI text.
+            res = DeclareCS32.WritePrivateProfileString("Forcage", "left", TextBuffer, structures_publiques_generales.tcecini) 'Do not change the file name! ANSI text.
 
         End If
 

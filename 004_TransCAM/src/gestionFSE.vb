@@ -82,7 +82,7 @@ Friend Class gestionFSE
             End If
 
             donfds.initnoufds()
-            donfds.loadrecto()
+            Formsoin.loadrecto()
 
             Formsoin.Montantregle.Text = ""
             Formsoin.mtpaye.Text = ""

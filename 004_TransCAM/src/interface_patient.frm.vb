@@ -20,7 +20,7 @@ Partial Friend Class frmpatient
             Dim sql As String
             sql = "select * from patient where identifiant=" & patient_base.listeIdentifiantsPatients(lispat.SelectedIndex) & ""
 
-            patient_base.db_dyna_patient(sql)
+            accesbd32.db_dyna_patient(sql)
             With Vitale_declaration.dyna_patient
                 ' EOF and BOF both true means the query returned no row.
                 If .EOF And .BOF Then
@@ -237,7 +237,7 @@ EventExitSub:
         End If
         ' The Vitale label combo is reloaded only when a regime was returned.
         If Len(ADR_infos.regime) > 0 Then
-            chargercombolibellesvitale(Me, ADR_infos.regime)
+            vbcartevitale.chargercombolibellesvitale(Me, ADR_infos.regime)
         End If
 
 
@@ -362,7 +362,7 @@ EventExitSub:
                 Dim sql As String
                 sql = "delete from patient where identifiant=" & patient_base.listeIdentifiantsPatients(lispat.SelectedIndex) & ";"
 
-                patient_base.base_patient.Execute(sql)
+                accesbd32.base_patient.Execute(sql)
                 Command1_Click(Command1, New System.EventArgs())
 
             End If

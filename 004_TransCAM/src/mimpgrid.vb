@@ -316,7 +316,7 @@ Module mimpgrid
             Case 0
                 ' When choix_imprimante returns 0, printing is abandoned before anything is sent.
                 If modimp.choix_imprimante = 0 Then
-                    System.Windows.Forms.Cursor.Current = vbnormal
+                    System.Windows.Forms.Cursor.Current = declare32.vbnormal
                     Exit Sub
                 End If
                 ' Orientation 1 reads nblignep, otherwise nblignel. Preview and export keep
@@ -336,7 +336,7 @@ Module mimpgrid
                 imp.Font = VB6.FontChangeSize(imp.Font, 10)
             Case 1
                 If mi_nomfichierexport = "" Then
-                    System.Windows.Forms.Cursor.Current = vbnormal
+                    System.Windows.Forms.Cursor.Current = declare32.vbnormal
                     Exit Sub
                 End If
                 ' An existing export file is deleted first, so no older bytes remain past the new
@@ -429,7 +429,7 @@ Module mimpgrid
                 FileClose(1)
         End Select
 erreurimp:
-        System.Windows.Forms.Cursor.Current = vbnormal
+        System.Windows.Forms.Cursor.Current = declare32.vbnormal
 
     End Sub
     Public Sub impression_grille_selection(ByRef ngrille As Object, ByRef entete As String, ByRef dateedition As Object, ByRef fichierini As Object, ByRef apercu As Object, ByRef tableauselection As Object)
@@ -467,7 +467,7 @@ erreurimp:
                 frmapercu.Picapercu.Font = VB6.FontChangeSize(frmapercu.Picapercu.Font, 12)
             Case 0
                 If modimp.choix_imprimante = 0 Then
-                    System.Windows.Forms.Cursor.Current = vbnormal
+                    System.Windows.Forms.Cursor.Current = declare32.vbnormal
                     Exit Sub
                 End If
                 If imp.Orientation = 1 Then

@@ -185,7 +185,7 @@ Module Wanadoo
                     ' caller treats as failure.
                     ret = FISISV_WANADOOlogout()
                     ret = FISISV_WANADOOclose()
-                    System.Windows.Forms.Cursor.Current = vbnormal
+                    System.Windows.Forms.Cursor.Current = declare32.vbnormal
 
                     TransEcrireResultat()
                     WANADOOEnvoyerFichiers = 0
@@ -228,7 +228,7 @@ Module Wanadoo
 
         Loop
 
-        System.Windows.Forms.Cursor.Current = vbnormal
+        System.Windows.Forms.Cursor.Current = declare32.vbnormal
 
         ResultatTransec = "Transmission effectuée correctement"
         ResultatTransecInt = vbTrue
@@ -245,7 +245,7 @@ BASE__bugNumeroLot:
 
         msg = "ERREUR programme : " & ErrorToString()
         Log(msg)
-        System.Windows.Forms.Cursor.Current = vbnormal
+        System.Windows.Forms.Cursor.Current = declare32.vbnormal
         DAODBEngine_definst.Rollback()
         WANADOOEnvoyerFichiers = vbFalse
         Exit Function
@@ -306,13 +306,13 @@ BASE__bugNumeroLot:
             reponse = FISISV_WANADOOclose()
             ResultatTransec = "Erreur de récupération des ARL et RSP"
             ResultatTransecInt = vbFalse
-            System.Windows.Forms.Cursor.Current = vbnormal
+            System.Windows.Forms.Cursor.Current = declare32.vbnormal
             TransEcrireResultat()
             Log("Erreur de récupération des ARL et RSP")
             WANADOOrecevoir = vbFalse
             Exit Function
         End If
-        System.Windows.Forms.Cursor.Current = vbnormal
+        System.Windows.Forms.Cursor.Current = declare32.vbnormal
 
         ResultatTransec = "Transmission effectuée correctement"
         ResultatTransecInt = vbTrue
@@ -364,7 +364,7 @@ BASE__bugNumeroLot:
                 MsgBox("Enregistrement PRATICIEN non valide (Champ noidentnat invalide)" & Chr(13) & Chr(10) & "Télétransmission IMPOSSIBLE" & Chr(13) & Chr(10) & "Contactez le support technique TransCAM", MsgBoxStyle.Critical, "TransCAM")
                 ResultatTransec = "Enregistrement PRATICIEN non valide (Champ noidentnat invalide), télétransmission IMPOSSIBLE : contactez le support technique TransCAM"
                 ResultatTransecInt = vbFalse
-                System.Windows.Forms.Cursor.Current = vbnormal
+                System.Windows.Forms.Cursor.Current = declare32.vbnormal
                 TransEcrireResultat()
                 WANADOOTransferts = vbFalse
                 Exit Function
@@ -395,12 +395,12 @@ BASE__bugNumeroLot:
                                 ' shown only when bJeCause is set.
                                 Case -1001
                                     If bJeCause Then
-                                        System.Windows.Forms.Cursor.Current = vbnormal
+                                        System.Windows.Forms.Cursor.Current = declare32.vbnormal
                                         MsgBox("Transmission annulée par l'utilisateur.", MsgBoxStyle.Exclamation, "TransCAM")
                                     End If
                                     ResultatTransec = "Transmission annulée par l'utilisateur."
                                     ResultatTransecInt = vbFalse
-                                    System.Windows.Forms.Cursor.Current = vbnormal
+                                    System.Windows.Forms.Cursor.Current = declare32.vbnormal
                                     TransEcrireResultat()
                                     WANADOOTransferts = vbFalse
                                     Exit Function
@@ -409,7 +409,7 @@ BASE__bugNumeroLot:
                                     ResultatTransec = "Erreur rencontrée dans WANADOOinit : " & passtossy
                                     Log("Erreur rencontrée dans WANADOOinit : " & passtossy)
                                     ResultatTransecInt = vbFalse
-                                    System.Windows.Forms.Cursor.Current = vbnormal
+                                    System.Windows.Forms.Cursor.Current = declare32.vbnormal
                                     TransEcrireResultat()
                                     WANADOOTransferts = vbFalse
                                     Exit Function
@@ -420,7 +420,7 @@ BASE__bugNumeroLot:
                             passtossy = FISISV_WANADOOclose()
                             ResultatTransec = "Erreur de connexion, login=" & RecupRSSid(idfacreel)
                             ResultatTransecInt = vbFalse
-                            System.Windows.Forms.Cursor.Current = vbnormal
+                            System.Windows.Forms.Cursor.Current = declare32.vbnormal
                             TransEcrireResultat()
                             Log("Erreur de connexion, login=" & RecupRSSid(idfacreel))
                             WANADOOTransferts = vbFalse
@@ -440,7 +440,7 @@ BASE__bugNumeroLot:
                             If Not (WANADOOEnvoyerFichiers(idfacreel, -1) = CShort(True)) Then
                                 ResultatTransec = "Erreur d'envoi des fichiers : no de cps = " & idfacreel
                                 ResultatTransecInt = vbFalse
-                                System.Windows.Forms.Cursor.Current = vbnormal
+                                System.Windows.Forms.Cursor.Current = declare32.vbnormal
                                 TransEcrireResultat()
                                 Log("Erreur d'envoi des fichiers : no de cps = " & idfacreel)
 
@@ -455,11 +455,11 @@ BASE__bugNumeroLot:
                             passtossy = TransTraiterLotsPraticienSansARL(idfacreel)
 
                         Else
-                            System.Windows.Forms.Cursor.Current = vbnormal
+                            System.Windows.Forms.Cursor.Current = declare32.vbnormal
 
                             ResultatTransec = "Erreur de réception des fichiers : no de cps = " & idfacreel
                             ResultatTransecInt = vbFalse
-                            System.Windows.Forms.Cursor.Current = vbnormal
+                            System.Windows.Forms.Cursor.Current = declare32.vbnormal
                             TransEcrireResultat()
                             Log("Erreur de réception des fichiers : no de cps = " & idfacreel)
 
@@ -496,7 +496,7 @@ BASE__bugNumeroLot:
             passtossy = FISISV_WANADOOclose()
         End If
 
-        System.Windows.Forms.Cursor.Current = vbnormal
+        System.Windows.Forms.Cursor.Current = declare32.vbnormal
 
         If (bJeCause) Then
             If Not (bal2connect) Then
