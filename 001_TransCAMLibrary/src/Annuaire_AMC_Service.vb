@@ -40,9 +40,9 @@ Public Module AnnuaireAMCService
         ' Bloc support Vitale (4 champs)
         TypeMT.donneesVitale.carte = New Teleservices.ServiceDMT.type_support_carte
         If (encoursagrement = 1) Or (carte_de_test) Then
-            TypeMT.donneesVitale.carte.nature = Teleservices.ServiceDMT.type_nature._5
+            TypeMT.donneesVitale.carte.nature = Teleservices.ServiceDMT.type_nature.T
         Else
-            TypeMT.donneesVitale.carte.nature = Teleservices.ServiceDMT.type_nature._1
+            TypeMT.donneesVitale.carte.nature = Teleservices.ServiceDMT.type_nature.R
         End If
 
 
@@ -72,7 +72,7 @@ Public Module AnnuaireAMCService
         TypeMT.donneesVitale.beneficiaire.identite.nomDetaille.nomFamille = nom_usuel
         TypeMT.donneesVitale.beneficiaire.identite.nomDetaille.nomUsuel = nom_usuel
         TypeMT.donneesVitale.beneficiaire.identite.nomDetaille.nomUsage = Nothing
-        TypeMT.donneesVitale.beneficiaire.identite.nomDetaille.civilite = Teleservices.ServiceDMT.long_civilite._0
+        TypeMT.donneesVitale.beneficiaire.identite.nomDetaille.civilite = Teleservices.ServiceDMT.long_civilite.Item1
         If structures_publiques_cartevitale.benec = 1 Then
             TypeMT.donneesVitale.beneficiaire.porteur = "1"
         Else
@@ -458,6 +458,16 @@ Public Module AnnuaireAMCService
         End Try
         Return False
     End Function
+
+    ''' <summary>
+    ''' Writes the object as XML into the file (replaced), with the given namespaces when there are.
+    ''' </summary>
+    Private Sub exporterVersLog(ByVal fichier As String, ByVal objet As Object, ByVal typeObjet As Type, ByVal espaces As Xml.Serialization.XmlSerializerNamespaces)
+        Using flux As New StreamWriter(fichier, False)
+            Dim serialiseur As New Xml.Serialization.XmlSerializer(typeObjet)
+            If espaces Is Nothing Then serialiseur.Serialize(flux, objet) Else serialiseur.Serialize(flux, objet, espaces)
+        End Using
+    End Sub
 
     Private Function getDateDMT(ByVal dateNaissance) As String
         ' Takes the first eight characters and inserts dashes at 4 then 7, the second offset

@@ -296,7 +296,7 @@ TransKillTempNoname_err:
 
             ' Dir returns an empty string when no file matches. Only then is the name also checked
             ' against the database.
-            If Dir(sFichierBal, vbNormal) = "" Then
+            If Dir(sFichierBal, FileAttribute.Normal) = "" Then
 
                 'Si le fichier n'a pas été trouvé sur le disque, il ne doit pas
                 'être encore présent dans la table 'Envoi_lot'. Si ça arrivait
@@ -344,6 +344,40 @@ TransKillTempNoname_err:
 
     End Function
 
+
+    ''' <summary>
+    ''' Codes of the mailbox's destinations that are not a two-digit insurance regime read from a
+    ''' card (funds, regional offices, overseas, other exchanges). None has a recipient type of its
+    ''' own except the front-office invoice (FE); the regimes are looked up in TYPEDEST.
+    ''' </summary>
+    Private Const clRegimeCPAM As Integer = 100
+    Private Const clRegimeCRAMAlsace As Integer = 101
+    Private Const clRegimeCRAMPicardie As Integer = 102
+    Private Const clRegimeCRAMMartinique As Integer = 103
+    Private Const clRegimeCPAMTOMNord As Integer = 104
+    Private Const clRegimeCPAMTOMSud As Integer = 105
+    Private Const clRegimeMSATOMNord As Integer = 106
+    Private Const clRegimeMSATOMSud As Integer = 107
+    Private Const clRegimeRSITOMNord As Integer = 108
+    Private Const clRegimeRSITOMSud As Integer = 109
+    Private Const clRegimeCNRACL As Integer = 110
+    Private Const clRegimeETUDIANTMUTUELLE As Integer = 111
+    Private Const clRegimeETUDIANTSS As Integer = 112
+    Private Const clRegimePRESTBULLETIN1 As Integer = 113
+    Private Const clRegimePRESTBULLETIN2 As Integer = 114
+    Private Const clRegimeFACTUREFRONT As Integer = 115
+    Private Const clRegimeETABPAIEMENTDIRECT As Integer = 116
+    Private Const clRegimePHARMASSURWEB As Integer = 117
+    Private Const clRegimePHARMASSURPALM As Integer = 118
+    Private Const clRegimeSCORVITAL As Integer = 119
+    Private Const clRegimeEBP As Integer = 120
+    Private Const clRegimeTEMSPyth As Integer = 121
+    Private Const clRegimeTEMSDMX As Integer = 122
+    Private Const clRegimeTEMSNagano As Integer = 123
+    Private Const clRegimeDADSU As Integer = 124
+    Private Const clRegimeDUCSWEB As Integer = 125
+    Private Const clRegimeRSIRECI As Integer = 126
+    Private Const clRegimeENVOICDDO As Integer = 127
 
     ''' <summary>
     ''' Returns the two-character recipient type for a scheme. The listed schemes give an empty

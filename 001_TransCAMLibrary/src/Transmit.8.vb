@@ -302,7 +302,7 @@ Public Function TransTraiterUnARLouRSP_BALin(ByVal AppelAvantEnvoi As Boolean, B
                             ElseIf Left(rsarl.Fields("ARL_CODE_TRAIT").Value, 4) = "5001" Or Left(rsarl.Fields("ARL_CODE_TRAIT").Value, 4) = "5002" Then
                                 rsenvoi_lot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ATRAITERMANUELLEMENT
                                 chainelog = "Ce lot a reçu un ARL négatif de type 5001 (Lot créé depuis plus de 90 jours) ou 5002 (Lot postdaté de plus de 2 jours). Le traitement de ce lot doit se poursuivre manuellement. L'état de ce lot est maintenant 'A traiter manuellement'."
-                                TransGenererErreurTraitement(0, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot a reçu un ARL négatif de type 5001 ou 5002", chainelog)
+                                TransGenererErreurTraitement(0, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot a reçu un ARL négatif de type 5001 ou 5002", chainelog, DBNull.Value, DBNull.Value, DBNull.Value)
                             Else
                                 rsenvoi_lot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ARLRECU
                             End If
@@ -321,10 +321,10 @@ Public Function TransTraiterUnARLouRSP_BALin(ByVal AppelAvantEnvoi As Boolean, B
                                 If NullDonneZero(rsenvoi_lot.Fields("NB_TRANS")) >= iNbMaxTransLot Then
                                     rsenvoi_lot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ATRAITERMANUELLEMENT ' car trop de transmissions
                                     chainelog = " Vous devez envoyer à votre caisse un duplicata papier des factures contenues dans ce lot."
-                                    TransGenererErreurTraitement(0, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot n'a toujours pas reçu d'ARL positif après " & NullDonneZero(rsenvoi_lot.Fields("NB_TRANS")) & " transmissions.", chainelog)
+                                    TransGenererErreurTraitement(0, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot n'a toujours pas reçu d'ARL positif après " & NullDonneZero(rsenvoi_lot.Fields("NB_TRANS")) & " transmissions.", chainelog, DBNull.Value, DBNull.Value, DBNull.Value)
                                 Else
                                     chainelog = "Vous devez supprimer ce lot et remettre en lot les factures qu'il contient."
-                                    TransGenererErreurTraitement(0, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot a reçu un ARL négatif.", chainelog)
+                                    TransGenererErreurTraitement(0, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot a reçu un ARL négatif.", chainelog, DBNull.Value, DBNull.Value, DBNull.Value)
                                 End If
                             End If
                             ssql2 = "SELECT DISTINCTROW stockage_des.SDES_CODE, stockage_DES.SDES_ARL, stockage_DES.SDES_DATE_ARL, stockage_DES.SDES_ACCEPTEE, stockage_des.SDES_ANNULEE, stockage_des.SDES_ATRAITERMAN, stockage_DES.SDES_NO_LOT From stockage_DES WHERE (((stockage_DES.SDES_NO_LOT)=" & rsenvoi_lot.Fields("ENV_CODE").Value & "));"
@@ -343,7 +343,7 @@ Public Function TransTraiterUnARLouRSP_BALin(ByVal AppelAvantEnvoi As Boolean, B
                                             If iRetour Then INTcode = iRetour
                                         End If
                                         chainelog = "Ce lot a reçu un ARL négatif de type 1002 (Structure FSE incorrecte). La facture incriminée a été annulée automatiquement. Vous devez imprimer et traiter cette facture manuellement."
-                                        TransGenererErreurTraitement(INTcode, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot a reçu un ARL négatif de type 1002", chainelog)
+                                        TransGenererErreurTraitement(INTcode, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot a reçu un ARL négatif de type 1002", chainelog, DBNull.Value, DBNull.Value, DBNull.Value)
                                     Case "2004" 'Fin de lot KO
                                         'il faut annuler la facture incriminée
                                         'Il faut facture parasite
@@ -353,7 +353,7 @@ Public Function TransTraiterUnARLouRSP_BALin(ByVal AppelAvantEnvoi As Boolean, B
                                             If iRetour Then INTcode = iRetour
                                         End If
                                         chainelog = "Ce lot a reçu un ARL négatif de type 2004 (Fin de lot incorrecte). La facture incriminée a été annulée automatiquement. Vous devez imprimer et traiter cette facture manuellement."
-                                        TransGenererErreurTraitement(INTcode, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot a reçu un ARL négatif de type 2004", chainelog)
+                                        TransGenererErreurTraitement(INTcode, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot a reçu un ARL négatif de type 2004", chainelog, DBNull.Value, DBNull.Value, DBNull.Value)
                                     Case "2500" 'FSE KO
                                         'il faut annuler la facture incriminée
                                         'Il faut facture parasite
@@ -363,7 +363,7 @@ Public Function TransTraiterUnARLouRSP_BALin(ByVal AppelAvantEnvoi As Boolean, B
                                             If iRetour Then INTcode = iRetour
                                         End If
                                         chainelog = "Ce lot a reçu un ARL négatif de type 2500 (FSE ou DRE avec déchiffrement impossible). La facture incriminée a été annulée automatiquement. Vous devez imprimer et traiter cette facture manuellement."
-                                        TransGenererErreurTraitement(INTcode, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot a reçu un ARL négatif de type 2500", chainelog)
+                                        TransGenererErreurTraitement(INTcode, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot a reçu un ARL négatif de type 2500", chainelog, DBNull.Value, DBNull.Value, DBNull.Value)
                                     Case "2501" 'FSE KO
                                         INTcode = Val(Left(rsarl.Fields("ARL_LIBELLE_TRAIT").Value, 9))
                                         If InStr(UCase(rsarl.Fields("ARL_LIBELLE_TRAIT").Value), "DRE") > 0 Then
@@ -371,7 +371,7 @@ Public Function TransTraiterUnARLouRSP_BALin(ByVal AppelAvantEnvoi As Boolean, B
                                             If iRetour Then INTcode = iRetour
                                         End If
                                         chainelog = "Ce lot a reçu un ARL négatif de type 2501 (FSE ou DRE avec chiffrement erroné). La facture incriminée a été annulée automatiquement. Vous devez imprimer et traiter cette facture manuellement."
-                                        TransGenererErreurTraitement(INTcode, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot a reçu un ARL négatif de type 2501", chainelog)
+                                        TransGenererErreurTraitement(INTcode, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot a reçu un ARL négatif de type 2501", chainelog, DBNull.Value, DBNull.Value, DBNull.Value)
                                     Case "3002" ' CPS en oppositon donc on annule automatiquement
                                         'il faut annuler la facture incriminée
                                         'Il faut facture parasite
@@ -381,7 +381,7 @@ Public Function TransTraiterUnARLouRSP_BALin(ByVal AppelAvantEnvoi As Boolean, B
                                             If iRetour Then INTcode = iRetour
                                         End If
                                         chainelog = "Ce lot a reçu un ARL négatif de type 3002 (CPS en opposition). La facture incriminée a été annulée automatiquement. Il est conseillé d'imprimer et de traiter cette facture manuellement."
-                                        TransGenererErreurTraitement(INTcode, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot a reçu un ARL négatif de type 3002", chainelog)
+                                        TransGenererErreurTraitement(INTcode, rsenvoi_lot.Fields("ENV_CODE").Value, "Ce lot a reçu un ARL négatif de type 3002", chainelog, DBNull.Value, DBNull.Value, DBNull.Value)
                                 End Select
                             End If 'ARL_CODE_TRAIT
                             rsstockage_des = base_envoi.OpenRecordset(ssql2, DAO.RecordsetTypeEnum.dbOpenDynaset)

@@ -13,6 +13,12 @@ Public Class choixconvention
 
     Dim tableaumemo() As Integer, selindex As Integer
     ''' <summary>
+    ''' The choice, read back by the callers once the dialog is closed: the number of the chosen
+    ''' row's agreement (0 when none was chosen) and its contract number.
+    ''' </summary>
+    Public windicechoixcomp As Integer
+    Public wcontchoixcomp As String
+    ''' <summary>
     ''' Returns the number of rows added. Existing items in versqui are not cleared.
     ''' </summary>
     Public Function remplirlistecomp(ByRef rsa As DAO.Recordset, ByRef frm As Object, ByRef versqui As System.Windows.Forms.ListView, ByRef rcs As String) As Integer
@@ -87,6 +93,32 @@ Public Class choixconvention
         If remplirlistecomp = 1 Then windicechoixcomp = tableaumemo(remplirlistecomp)
 
         System.Windows.Forms.Cursor.Current = declare32.vbnormal
+    End Function
+    ''' <summary>
+    ''' Fills the list from the AMC directory's answer, one row a result; a row's number is its
+    ''' place in resultats counted from 1. Returns the number of rows added.
+    ''' </summary>
+    Public Function remplirlistecompDeResultats(ByRef resultats() As fr.annuaireamc.ws.Resultat, ByRef frm As Object, ByRef versqui As System.Windows.Forms.ListView, ByRef rcs As String) As Integer
+        Dim x As System.Windows.Forms.ListViewItem
+        Dim i As Integer
+        ReDim tableaumemo(0)
+        versqui.Visible = False
+        For i = 0 To resultats.Length - 1
+            remplirlistecompDeResultats = remplirlistecompDeResultats + 1
+            ReDim Preserve tableaumemo(remplirlistecompDeResultats)
+            tableaumemo(remplirlistecompDeResultats) = i + 1
+            x = versqui.Items.Add(videsinull(resultats(i).code_csr))
+            x.SubItems.Add(videsinull(resultats(i).libelle_csr))
+            x.SubItems.Add(videsinull(resultats(i).code_type_convention))
+            x.SubItems.Add(videsinull(resultats(i).type_adresse))
+            x.SubItems.Add(videsinull(resultats(i).resultat))
+            x.SubItems.Add(videsinull(resultats(i).libelle_reseau))
+            Do While x.SubItems.Count < versqui.Columns.Count
+                x.SubItems.Add("")
+            Loop
+        Next i
+        versqui.Visible = True
+        If remplirlistecompDeResultats = 1 Then windicechoixcomp = tableaumemo(remplirlistecompDeResultats)
     End Function
     Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
         If lv1.SelectedItems.Count = 0 Then

@@ -53,13 +53,13 @@ Partial Public Class ftableausuivitierspayants
                     selectionEstGestionUnique = estGestionUnique(nfact)
                     'Menu d'envoie des rapports de reclamation
                     If rapportDeReclamationAmoGUDisponible() Then
-                        If typeErreurAmo <> RapportDeReclamation.typeErreurPourReclamation.Default And e.ColumnIndex = 7 Then
+                        If typeErreurAmo <> RapportDeReclamation.typeErreurPourReclamation.Succes And e.ColumnIndex = 7 Then
                             ContextMenugrille.Items.Add("Envoyer un rapport de réclamation pour la part AMO", Nothing, AddressOf envoyerRapportReclamationAMO)
                         End If
                         ' The AMC report check is nested in the AMO one, so the AMC item needs the
                         ' AMO report to be available too.
                         If rapportDeReclamationAmcDisponible() Then
-                            If typeErreurAmc <> RapportDeReclamation.typeErreurPourReclamation.Default And e.ColumnIndex = 8 Then
+                            If typeErreurAmc <> RapportDeReclamation.typeErreurPourReclamation.Succes And e.ColumnIndex = 8 Then
                                 ContextMenugrille.Items.Add("Envoyer un rapport de réclamation pour la part AMC", Nothing, AddressOf envoyerRapportReclamationAMC)
                             End If
                         End If
@@ -68,11 +68,11 @@ Partial Public Class ftableausuivitierspayants
                         ' report. Otherwise both shares must be in error and the AMC report must
                         ' be available.
                         If selectionEstGestionUnique Then
-                            If (typeErreurAmo <> RapportDeReclamation.typeErreurPourReclamation.Default Or typeErreurAmc <> RapportDeReclamation.typeErreurPourReclamation.Default) And (e.ColumnIndex = 7 Or e.ColumnIndex = 8) Then
+                            If (typeErreurAmo <> RapportDeReclamation.typeErreurPourReclamation.Succes Or typeErreurAmc <> RapportDeReclamation.typeErreurPourReclamation.Succes) And (e.ColumnIndex = 7 Or e.ColumnIndex = 8) Then
                                 ContextMenugrille.Items.Add("Envoyer un rapport de réclamation pour les parts AMO et AMC", Nothing, AddressOf envoyerRapportReclamationAMOetAMC)
                             End If
                         Else
-                            If typeErreurAmo <> RapportDeReclamation.typeErreurPourReclamation.Default And typeErreurAmc <> RapportDeReclamation.typeErreurPourReclamation.Default And (e.ColumnIndex = 7 Or e.ColumnIndex = 8) Then
+                            If typeErreurAmo <> RapportDeReclamation.typeErreurPourReclamation.Succes And typeErreurAmc <> RapportDeReclamation.typeErreurPourReclamation.Succes And (e.ColumnIndex = 7 Or e.ColumnIndex = 8) Then
                                 If rapportDeReclamationAmcDisponible() Then
                                     ContextMenugrille.Items.Add("Envoyer un rapport de réclamation pour les parts AMO et AMC", Nothing, AddressOf envoyerRapportReclamationAMOetAMC)
                                 End If

@@ -313,7 +313,7 @@ Public Class gestionFSE
 			' Resizes seliris to RowCount + 1 flags, indices 0 to RowCount, keeping the values
 			' just set. With 3 rows the array holds indices 0 to 3.
 			ReDim Preserve seliris(Listefs.RowCount)
-			mimpgrid.imprimerbordereauiris(Listefs, PrintDialogfisigrille, Nothing, 60, 60, "Arial", 10, seliris)
+			Interface_entree_librairie.imprimerbordereauiris(Listefs, PrintDialogfisigrille, Nothing, 60, 60, "Arial", 10, seliris)
 			System.Windows.Forms.Cursor.Current = declare32.vbnormal
 		End If
 	End Sub

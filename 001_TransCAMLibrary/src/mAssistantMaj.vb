@@ -183,6 +183,24 @@ Public Module mAssistantMaj
     '   si la spécialité de la maj ou * correspond à la spécialité de la bdd
     '       ET
     '   si la version actuelle du logiciel entre la version min déclarée pour la maj et max déclarée pour la maj
+    ''' <summary>
+    ''' Unfolds an update's list of specialties: values and ranges separated by commas ("1-99",
+    ''' "1,21,24-29"), "*" for every specialty. Each specialty is given without leading zeros.
+    ''' </summary>
+    Private Function deplieListeSpecialites(ByVal liste As String) As List(Of String)
+        Dim res As New List(Of String)
+        If Trim(liste) = "*" Then liste = "1-99"
+        For Each element As String In liste.Split(","c)
+            Dim bornes() As String = element.Split("-"c)
+            If IsNumeric(bornes(0)) And IsNumeric(bornes(bornes.Length - 1)) Then
+                For s As Integer = CInt(bornes(0)) To CInt(bornes(bornes.Length - 1))
+                    res.Add(CStr(s))
+                Next
+            End If
+        Next
+        Return res
+    End Function
+
     Private Function majApplicable(desc As descriptionMaj) As Boolean
         If situec = 0 Then Return False
         Dim specialiteCPS As String = CStr(CInt(situcps(situec).Fields(13)))
@@ -242,6 +260,12 @@ Public Module mAssistantMaj
     Private retourMethode As structures_publiques_librairie.BasicCallbackMethode
     Private retourMethodeMajFichiers As StreamParameterCallbackMethode
     Public assistantMajFichierThreads As New List(Of Thread)
+    ''' <summary>
+    ''' Size of the updates being applied and the part of it done, that ProgressBarPercent shows as a
+    ''' percentage (nothing is drawn while the size is 0).
+    ''' </summary>
+    Public tailleMajTot As Long
+    Public etatMajTot As Long
     Private assistantMajSynchronizingObject As Form = Nothing
 
     Private Sub synchroniser(res As Boolean)
@@ -341,6 +365,7 @@ Public Module mAssistantMaj
 
 
 #Region "Package d'images disque C"
+    Private Const CSIDL_LOCAL_APPDATA As Integer = &H1C
     Public Function GetSpecialFolderPath(ByVal dossier As Integer, ByVal hwnd As Integer) As String
         Dim Folder As String
         Folder = Space(256)
@@ -673,7 +698,7 @@ Public Module mAssistantMaj
     End Function
 
     Private Function getFileSize(ByVal url As String) As Long
-        Using ws As New Net.WebClient()
+        Using ws As New WebClient()
             Using ws.OpenRead(url)
                 Return Long.Parse(ws.ResponseHeaders("Content-Length").ToString)
             End Using

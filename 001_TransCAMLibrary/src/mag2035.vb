@@ -179,7 +179,7 @@ tratlien:
                     FileOpen(2, My.Application.Info.DirectoryPath & "\tempag.ag", OpenMode.Append)
                     Log("Suppression fse ag2035 : open de tempag : " & My.Application.Info.DirectoryPath & "\tempag.ag OK")
                     ' Boucle de lecture jusqu'à la fin du fichier
-                    Do Until EOF(3)
+                    Do Until FileSystem.EOF(3)
                         ' Reads one byte at a time. LF ends a line, CR is dropped, and PrintLine
                         ' writes each kept line back with CRLF. Text after the last LF is never
                         ' written.

@@ -377,7 +377,7 @@ Module mimpgrid
         imprimerbordereauiris = 0
         '---------------
         'calculer coeff pour correspondances grille ecran avec taille papier
-        Dim cpt As Long
+        Dim cpt As Integer
         Dim largeurecran As Integer
         bordereauiris = True
         fgr = Listefs

@@ -1229,6 +1229,7 @@ Public Module interface_entree_vitale
               parametresComplementaire.domaine = traitedomaine(recmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, parametresComplementaire.attestationPresentee)
 
               ' The STS routing code is worked out again only after the contract has been changed.
+              Dim windcodeaiguillagests As Short
               If cbvcontratmodifie Then
                 If VITALE.cbenef(index_beneficiaire).nbdonneescomp > 0 Then
                   windcodeaiguillagests = traiteaiguillagests(1, False, parametresComplementaire.attestationPresentee, widentct, VITALE.cbenef(index_beneficiaire).donneescomp(1).Fields(VITALE_COMPL_AIGUILLAGESTS), parametresComplementaire.codeSTS, videsinull(recmut.Fields("aiguillageSTS")), zerosinull(recmut.Fields("attestationpapier")), parametresComplementaire.codeSTS, recmut)

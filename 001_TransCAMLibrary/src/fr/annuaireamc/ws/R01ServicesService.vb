@@ -33,7 +33,7 @@ Namespace fr.annuaireamc.ws
             MyBase.New
             ' Goes through the shadowing Url setter below, which checks the previous URL before
             ' assigning.
-            Me.Url = My.MySettings.Default.TransCAM_Library_dr_annuaireamc_ws_R01ServicesService
+            Me.Url = My.MySettings.Default.TransCAM_Library_fr_annuaireamc_ws_R01ServicesService
             ' A local endpoint gets the current Windows user's credentials, and the flag stays
             ' False so a later move to a remote URL removes them. Any other URL counts as
             ' explicitly set, so the Url setter never changes credentials.
