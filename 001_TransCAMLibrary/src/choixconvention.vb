@@ -13,8 +13,8 @@ Public Class choixconvention
 
     Dim tableaumemo() As Integer, selindex As Integer
     ''' <summary>
-    ''' The choice, read back by the callers once the dialog is closed: the number of the chosen
-    ''' row's agreement (0 when none was chosen) and its contract number.
+    ''' The result that the callers read back once the dialog closes: the chosen agreement's index
+    ''' and contract number, 0 and "" when none was chosen.
     ''' </summary>
     Public windicechoixcomp As Integer
     Public wcontchoixcomp As String

@@ -1,8 +1,6 @@
-' Stand-in for ADODB (ActiveX Data Objects, a COM library that is not here). The Ag2035 accounting base
-' that the library reads through it (Provider=Microsoft.Jet.OLEDB.4.0;Data Source=…mdb) is opened with the
-' DAO stand-in, as an SQLite file, and read with its recordsets: a connection opened on the file named in
-' its connection string, and a forward read of the rows of a SELECT.
-
+' Stand-in for ADO (ADODB), the COM data library that is not here. The Ag2035 export opens the accounting
+' base with a Jet OLE DB connection string and reads it through recordsets: the connection opens the file
+' named by Data Source through the DAO stand-in (an SQLite file), and a recordset is a snapshot of the query.
 Namespace ADODB
 
     Public Enum ObjectStateEnum
@@ -12,61 +10,63 @@ Namespace ADODB
 
     Public Class Connection
         Public Property ConnectionString As String = ""
-        Friend Database As DAO.Database
+        Friend Db As DAO.Database
 
-        Public ReadOnly Property State As ObjectStateEnum
+        Public ReadOnly Property State As Integer
             Get
-                Return If(Database Is Nothing, ObjectStateEnum.adStateClosed, ObjectStateEnum.adStateOpen)
+                Return If(Db Is Nothing, ObjectStateEnum.adStateClosed, ObjectStateEnum.adStateOpen)
             End Get
         End Property
 
-        ''' <summary>
-        ''' Opens the file that the connection string's Data Source names.
-        ''' </summary>
-        Public Sub Open(Optional ConnectionString As String = "")
+        ''' <summary>Opens the file that the connection string names by Data Source.</summary>
+        Public Sub Open(Optional ConnectionString As String = "", Optional UserID As String = "", Optional Password As String = "", Optional Options As Integer = -1)
             If ConnectionString <> "" Then Me.ConnectionString = ConnectionString
-            Dim source As String = Nothing
+            Dim source As String = ""
             For Each part In Me.ConnectionString.Split(";"c)
-                Dim kv = part.Split(New Char() {"="c}, 2)
-                If kv.Length = 2 AndAlso kv(0).Trim().Equals("Data Source", StringComparison.OrdinalIgnoreCase) Then source = kv(1).Trim()
+                Dim k = part.IndexOf("="c)
+                If k > 0 AndAlso part.Substring(0, k).Trim().Equals("Data Source", StringComparison.OrdinalIgnoreCase) Then source = part.Substring(k + 1).Trim()
             Next
-            If String.IsNullOrEmpty(source) Then Throw New InvalidOperationException("Aucune source de données dans la chaîne de connexion.")
-            Database = New DAO.DBEngine().OpenDatabase(source)
+            Db = New DAO.DBEngine().OpenDatabase(source)
         End Sub
 
         Public Sub Close()
-            If Database IsNot Nothing Then Database.Close()
-            Database = Nothing
+            If Db IsNot Nothing Then Db.Close()
+            Db = Nothing
         End Sub
     End Class
 
     Public Class Recordset
-        Private rs As DAO.Recordset
+        Private Rs As DAO.Recordset
 
-        Public Sub Open(Source As Object, ActiveConnection As Object)
-            Dim cn As Connection = CType(ActiveConnection, Connection)
-            rs = cn.Database.OpenRecordset(CStr(Source), DAO.RecordsetTypeEnum.dbOpenSnapshot)
+        Public Sub Open(Optional Source As Object = Nothing, Optional ActiveConnection As Object = Nothing, Optional CursorType As Integer = -1, Optional LockType As Integer = -1, Optional Options As Integer = -1)
+            Rs = DirectCast(ActiveConnection, Connection).Db.OpenRecordset(CStr(Source), DAO.RecordsetTypeEnum.dbOpenSnapshot)
         End Sub
 
         Public ReadOnly Property EOF As Boolean
             Get
-                Return rs.EOF
+                Return Rs.EOF
+            End Get
+        End Property
+
+        Public ReadOnly Property BOF As Boolean
+            Get
+                Return Rs.BOF
             End Get
         End Property
 
         Public ReadOnly Property Fields As DAO.Fields
             Get
-                Return rs.Fields
+                Return Rs.Fields
             End Get
         End Property
 
         Public Sub MoveNext()
-            rs.MoveNext()
+            Rs.MoveNext()
         End Sub
 
         Public Sub Close()
-            rs.Close()
-            rs = Nothing
+            Rs.Close()
+            Rs = Nothing
         End Sub
     End Class
 

@@ -1176,6 +1176,7 @@ Public Module interface_entree_vitale
     Dim recmut As DAO.Recordset
     Dim nocontratcompcmu As String
     Dim nocontratcompCaisseCmu As String
+    Dim windcodeaiguillagests As Short
 
     If rech_date_AMO(date_de_reference_AMO, Strfse.facfse.ident.datpres, Strfse.facfse.ident.datfse, typps, situcps(situec).Fields(13), False, date_de_reference_AMO, dateDeReference, VITALE.assure.Fields(VITALE_CODE_REGIME)) <> 1 Then
       dateDeReference = date_de_reference_AMO
@@ -1229,7 +1230,6 @@ Public Module interface_entree_vitale
               parametresComplementaire.domaine = traitedomaine(recmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, parametresComplementaire.attestationPresentee)
 
               ' The STS routing code is worked out again only after the contract has been changed.
-              Dim windcodeaiguillagests As Short
               If cbvcontratmodifie Then
                 If VITALE.cbenef(index_beneficiaire).nbdonneescomp > 0 Then
                   windcodeaiguillagests = traiteaiguillagests(1, False, parametresComplementaire.attestationPresentee, widentct, VITALE.cbenef(index_beneficiaire).donneescomp(1).Fields(VITALE_COMPL_AIGUILLAGESTS), parametresComplementaire.codeSTS, videsinull(recmut.Fields("aiguillageSTS")), zerosinull(recmut.Fields("attestationpapier")), parametresComplementaire.codeSTS, recmut)
