@@ -120,7 +120,7 @@ Friend Class ChoixRegion
     ''' Maps a department number to a mask index. Any department not listed falls back to Ile de
     ''' France (9). No department maps to the overseas indices 7, 8, 11, 12 or 17.
     ''' </summary>
-    Private Function getImageIndexFromDepartement(departement As String) As Integer
+    Private Shared Function getImageIndexFromDepartement(departement As String) As Integer
         Dim i As Integer
         Select Case departement
             Case "75", "91", "92", "93", "94", "95", "77", "78" 'Ile de France
@@ -205,7 +205,13 @@ Friend Class ChoixRegion
         Return i
     End Function
 
-    Private Function getRegionCode(index As Integer) As String
+    ''' <summary>
+    ''' The code of the region a department lies in, as the region's mask is found for it.
+    ''' </summary>
+    Public Shared Function getRegionCodeDeDepartement(departement As String) As String
+        Return getRegionCode(getImageIndexFromDepartement(departement))
+    End Function
+    Private Shared Function getRegionCode(index As Integer) As String
         Dim str As String
         Select Case index
             Case 0

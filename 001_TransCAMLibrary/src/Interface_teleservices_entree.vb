@@ -32,7 +32,7 @@ Public Class Interface_teleservices_entree
         Return True
     End Function
 
-    Public Function getIdentifiantPraticienCourant(identtableprat As Integer) As String
+    Public Function getIdentifiantPraticienCourant(identtableprat As Integer) As String Implements Teleservices_interface.getIdentifiantPraticienCourant
         Dim lerset As DAO.Recordset
         lerset = bdd.OpenRecordset("select noidentfac, cleidentfac from praticien where idps = " & identtableprat & " and noidentfac <> null and cleidentfac <> null", DAO.RecordsetTypeEnum.dbOpenSnapshot, dbOptions)
         ' No matching practitioner gives an empty string, not an error. The result is the number
@@ -46,11 +46,23 @@ Public Class Interface_teleservices_entree
         lerset = Nothing
     End Function
 
-    Public Function getInfosPatientBaseSelection(numSecu As String, dateNaissance As String, rang As String) As donnpatass Implements Teleservices_interface.getInfosPatientBaseSelection
-        Return interface_librairie.getInfosPatientBaseSelection(numSecu, dateNaissance, rang)
+    ''' <summary>
+    ''' The teleservices read a patient as the shared structures give it; the library's own patient
+    ''' record is copied into it field by field (Nothing stays Nothing).
+    ''' </summary>
+    Private Function versDonnpatass(ByVal p As structures_publiques_cartevitale.donnpatass) As Global.structures_publiques_cartevitale.donnpatass
+        If p Is Nothing Then Return Nothing
+        Return New Global.structures_publiques_cartevitale.donnpatass With {.identPatient = p.identPatient, .nom = p.nom, .prenom = p.prenom,
+            .nomass = p.nomass, .prenomass = p.prenomass, .adresse = p.adresse, .cp = p.cp, .ville = p.ville, .datenais = p.datenais,
+            .numeroimm = p.numeroimm, .qualite = p.qualite, .typident = p.typident, .datefindroits = p.datefindroits,
+            .datefincentpcent = p.datefincentpcent, .libellecv = p.libellecv, .regime = p.regime, .patient_tla = p.patient_tla}
     End Function
 
-    Public Function getPieceJustificativeAMC() As String
+    Public Function getInfosPatientBaseSelection(numSecu As String, dateNaissance As String, rang As String) As Global.structures_publiques_cartevitale.donnpatass Implements Teleservices_interface.getInfosPatientBaseSelection
+        Return versDonnpatass(interface_librairie.getInfosPatientBaseSelection(numSecu, dateNaissance, rang))
+    End Function
+
+    Public Function getPieceJustificativeAMC() As String Implements Teleservices_interface.getPieceJustificativeAMC
         Return Strfse.facfse.ident.cc.piecejustif
     End Function
 
@@ -198,8 +210,8 @@ Public Class Interface_teleservices_entree
         End If
     End Function
 
-    Public Function getListePraticiens() As List(Of infoPraticien) Implements Teleservices_interface.getListePraticiens
-        Dim ret As New List(Of infoPraticien)
+    Public Function getListePraticiens() As List(Of structures_publiques_generales.infoPraticien) Implements Teleservices_interface.getListePraticiens
+        Dim ret As New List(Of structures_publiques_generales.infoPraticien)
 
         ' This shared list is rebuilt on every call, in the same order as the returned list.
         listeIdentifiantsPraticiens.Clear()
@@ -210,10 +222,10 @@ Public Class Interface_teleservices_entree
         lerset = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot, dbOptions)
         If Not (lerset.EOF And lerset.BOF) Then
             lerset.MoveFirst()
-            Dim infosPraticien As infoPraticien
+            Dim infosPraticien As structures_publiques_generales.infoPraticien
             Do While Not lerset.EOF
                 listeIdentifiantsPraticiens.Add(lerset.Fields("IdPS").Value)
-                infosPraticien = New infoPraticien
+                infosPraticien = New structures_publiques_generales.infoPraticien
 
                 infosPraticien.idPS = lerset.Fields("IdPS").Value
                 infosPraticien.nomPs = lerset.Fields("nomps").Value
@@ -230,7 +242,7 @@ Public Class Interface_teleservices_entree
         End If
         Return ret
     End Function
-    Public Function getInfosPraticien(idPraticien As String) As infoPraticien Implements Teleservices_interface.getInfosPraticien
+    Public Function getInfosPraticien(idPraticien As String) As structures_publiques_generales.infoPraticien Implements Teleservices_interface.getInfosPraticien
         Dim lerset As DAO.Recordset
         ' CInt throws if idPraticien is not numeric.
         lerset = bdd.OpenRecordset("select * from praticien where idps = " & CInt(idPraticien), DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
@@ -239,9 +251,9 @@ Public Class Interface_teleservices_entree
             lerset = Nothing
             ' An unknown practitioner is reported as idPS -1 with empty strings rather than
             ' Nothing.
-            Return New infoPraticien With {.idPS = -1, .nomPs = "", .prenomPs = "", .identifiantFacturationPs = "", .rppsPs = "", .specialite = "", .finess = ""}
+            Return New structures_publiques_generales.infoPraticien With {.idPS = -1, .nomPs = "", .prenomPs = "", .identifiantFacturationPs = "", .rppsPs = "", .specialite = "", .finess = ""}
         Else
-            Dim infosPraticien As New infoPraticien
+            Dim infosPraticien As New structures_publiques_generales.infoPraticien
             infosPraticien.idPS = CInt(idPraticien)
             infosPraticien.nomPs = lerset.Fields("nomps").Value
             infosPraticien.prenomPs = videsinull(lerset.Fields("prenomps"))
@@ -254,7 +266,7 @@ Public Class Interface_teleservices_entree
             Return infosPraticien
         End If
     End Function
-    Public Function getInfosPraticienCourant() As infoPraticien Implements Teleservices_interface.getInfosPraticienCourant
+    Public Function getInfosPraticienCourant() As structures_publiques_generales.infoPraticien Implements Teleservices_interface.getInfosPraticienCourant
         Return getInfosPraticien(identtableprat)
     End Function
 
@@ -276,16 +288,16 @@ Public Class Interface_teleservices_entree
         Return interface_librairie.getMessageRecu(numMess)
     End Function
 
-    Public Function getInfosPatientCourant() As donnpatass Implements Teleservices_interface.getInfosPatientCourant
-        Return interface_librairie.getInfosPatientBase()
+    Public Function getInfosPatientCourant() As Global.structures_publiques_cartevitale.donnpatass Implements Teleservices_interface.getInfosPatientCourant
+        Return versDonnpatass(interface_librairie.getInfosPatientBase())
     End Function
 
     Public Sub ajouteLogApplication(message As String) Implements Teleservices_interface.ajouteLogApplication
         interface_librairie.ajouteLogApplication(message)
     End Sub
 
-    Public Function getInfosPatientBaseIdent(identPatient As Integer) As donnpatass Implements Teleservices_interface.getInfosPatientBaseIdent
-        Return interface_librairie.getInfosPatientBaseIdent(identPatient)
+    Public Function getInfosPatientBaseIdent(identPatient As Integer) As Global.structures_publiques_cartevitale.donnpatass Implements Teleservices_interface.getInfosPatientBaseIdent
+        Return versDonnpatass(interface_librairie.getInfosPatientBaseIdent(identPatient))
     End Function
 
     Public Sub afficherPopUp(message As String, Optional type As PopupErreurType = PopupErreurType._2, Optional titre As String = "") Implements Teleservices_interface.afficherPopUp

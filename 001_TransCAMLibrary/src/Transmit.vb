@@ -21,6 +21,7 @@ Partial Module Transmit
     'UPGRADE_WARNING: Le type de l'objet iNbMaxTransLot a été modifié de Integer à Short
     Public iNbMaxTransLot As Short
     Public trans_nblots As Integer
+    Public trans_nblotsPJ As Integer
     Public trans_nbarl As Integer
     Public trans_nbrsp As Integer
     Public trans_nbArlRR As Integer

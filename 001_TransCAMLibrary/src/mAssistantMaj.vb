@@ -183,28 +183,10 @@ Public Module mAssistantMaj
     '   si la spécialité de la maj ou * correspond à la spécialité de la bdd
     '       ET
     '   si la version actuelle du logiciel entre la version min déclarée pour la maj et max déclarée pour la maj
-    ''' <summary>
-    ''' Unfolds an update's list of specialties: values and ranges separated by commas ("1-99",
-    ''' "1,21,24-29"), "*" for every specialty. Each specialty is given without leading zeros.
-    ''' </summary>
-    Private Function deplieListeSpecialites(ByVal liste As String) As List(Of String)
-        Dim res As New List(Of String)
-        If Trim(liste) = "*" Then liste = "1-99"
-        For Each element As String In liste.Split(","c)
-            Dim bornes() As String = element.Split("-"c)
-            If IsNumeric(bornes(0)) And IsNumeric(bornes(bornes.Length - 1)) Then
-                For s As Integer = CInt(bornes(0)) To CInt(bornes(bornes.Length - 1))
-                    res.Add(CStr(s))
-                Next
-            End If
-        Next
-        Return res
-    End Function
-
     Private Function majApplicable(desc As descriptionMaj) As Boolean
         If situec = 0 Then Return False
         Dim specialiteCPS As String = CStr(CInt(situcps(situec).Fields(13)))
-        Dim listeSpecialiteMaj As List(Of String) = deplieListeSpecialites(desc.specialite)
+        Dim listeSpecialiteMaj As List(Of String) = majbaseref.getListeSpecialites(desc.specialite)
         Dim histos As DAO.Recordset = bdd.OpenRecordset("select * from HistoriqueMAJ")
         If listeSpecialiteMaj.Contains(specialiteCPS) AndAlso (desc.logicielConcerne = "" Or desc.logicielConcerne.ToUpper = nomApplication.ToUpper) Then
             Dim versionCourrante As Long = Convert.ToInt64(VB6.Format(My.Application.Info.Version.Major, "00") & VB6.Format(My.Application.Info.Version.Minor, "00") & VB6.Format(My.Application.Info.Version.Revision, "00000"))
@@ -580,7 +562,7 @@ Public Module mAssistantMaj
     End Function
 
     ' Fonction qui analyse les paramètres d'une ligne et les retournent sous forme d'un tableau, fonction des "
-    Private Function getParametres(ligneParametres As String) As String()
+    Friend Function getParametres(ligneParametres As String) As String()
         Dim res As New List(Of String)
         Dim trouveTextMode As Boolean = False
         res.Add("")

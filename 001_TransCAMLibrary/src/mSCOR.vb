@@ -215,7 +215,7 @@ Module mSCOR
                 If type(0) <> "PAPIER" Then
                     ' Docref is the same name written into Adresse, so the link matches the
                     ' encrypted file inside the ZIP.
-                    encryptFileOpenSSL(kvp.Key, currentCertificat, dirZipScor & "/" & Docref)
+                    Teleservices.CryptoUtil.encryptFileOpenSSL(kvp.Key, currentCertificat, dirZipScor & "/" & Docref)
                 End If
 
             End If
@@ -402,7 +402,7 @@ Module mSCOR
 
         If modecentredesante Then
             Dim codePrat As Integer = rsFSenv.Fields("SDES_CODE_PRATICIEN").Value
-            retInfo = getInfosPraticien(codePrat)
+            retInfo = teleservices_librairie.getInfosPraticien(codePrat)
 
             rpps = Left(retInfo.rppsPs, 11)
 
@@ -789,7 +789,7 @@ Module mSCOR
 
         Dim fileNameCrypted = dirZipScor + "/" + "D-" & indexScanOrdo.ToString("000") & ".pkcs7"
 
-        encryptFileOpenSSL(fileName, currentCertificat, fileNameCrypted)
+        Teleservices.CryptoUtil.encryptFileOpenSSL(fileName, currentCertificat, fileNameCrypted)
     End Sub
 
 
@@ -1574,7 +1574,7 @@ Module mSCOR
             'Il faut récupérer la valeur du code généré automatiquement.
             rsarl.Fields("REC_CODEBAL").Value = pCodeBal
             rsarl.Fields("REC_NOM_FICHIER").Value = pFile
-            rsarl.Fields("REC_CHEMIN_FICHIER").Value = setCheminFinalFichier(pPathName)
+            rsarl.Fields("REC_CHEMIN_FICHIER").Value = pPathName
             rsarl.Fields("REC_DATE_RECEPT").Value = Today & " " & TimeOfDay
             rsarl.Update()
             ' MoveLast is relied on to land on the row just added, whose REC_CODE is copied into
@@ -1959,7 +1959,7 @@ Module mSCOR
             Return True
         End If
 
-        Dim infos As structures_publiques_generales.infoPraticien = getInfosPraticien(rs.Fields("SDES_CODE_PRATICIEN").Value)
+        Dim infos As structures_publiques_generales.infoPraticien = teleservices_librairie.getInfosPraticien(rs.Fields("SDES_CODE_PRATICIEN").Value)
 
         Dim typeFSE As String = ""
 
@@ -2167,7 +2167,7 @@ Module mSCOR
 
 
         Try
-            Dim infos As structures_publiques_generales.infoPraticien = getInfosPraticien(rs.Fields("SDES_CODE_PRATICIEN").Value)
+            Dim infos As structures_publiques_generales.infoPraticien = teleservices_librairie.getInfosPraticien(rs.Fields("SDES_CODE_PRATICIEN").Value)
 
             rs.Edit()
             rs.Fields("SDES_AVEC_SCOR").Value = True
@@ -2209,7 +2209,7 @@ Module mSCOR
 
         Dim dosierFSE = getBalBase(rs) & "\SCOR\" & _numFse
 
-        Dim infos As structures_publiques_generales.infoPraticien = getInfosPraticien(rs.Fields("SDES_CODE_PRATICIEN").Value)
+        Dim infos As structures_publiques_generales.infoPraticien = teleservices_librairie.getInfosPraticien(rs.Fields("SDES_CODE_PRATICIEN").Value)
 
         Dim statut As StatutPJSCOR = getStatutPJScorSpecialite(infos.specialite, videsinull(rs.Fields("SDES_ACTES_FACTURE")), rs.Fields("SDES_TYPE_FSE").Value, dosierFSE)
         rs.Close()

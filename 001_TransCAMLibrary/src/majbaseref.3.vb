@@ -415,14 +415,26 @@ L0:
     ''' <summary>
     ''' Keeps dated price periods per prestation and specia. A matching start date updates the
     ''' prices in place. Any other start date ends the current period the day before and adds a new
-    ''' row.
+    ''' row. The current period is looked for within the zone, within the convention, or among the
+    ''' periods that hold the start date, when asked.
     ''' </summary>
-    Public Sub majbase_majprixprest(ByVal prestation As String, ByVal sup As Boolean, ByVal specia As Integer, ByVal zonetarif As Integer, ByVal prixconv As Double, ByVal prixauto As Double, ByVal convention As Integer, ByVal majornuit As Double, ByVal majordjf As Double, ByVal debutvalid As Date, ByVal finvalid As Date)
+    Public Sub majbase_majprixprest(ByVal prestation As String, ByVal sup As Boolean, ByVal specia As Integer, ByVal zonetarif As Integer, ByVal prixconv As Double, ByVal prixauto As Double, ByVal convention As Integer, ByVal majornuit As Double, ByVal majordjf As Double, ByVal debutvalid As Date, ByVal finvalid As Date, Optional ByVal selectionZoneTarifaire As Boolean = False, Optional ByVal selectionConvention As Boolean = False, Optional ByVal dansIntervalleDate As Boolean = False)
         Dim rs As DAO.Recordset
         Dim nums As DAO.Recordset
         Dim numpp As Integer
-        sqlstr = "select * from prixprest" & posteuro & " where prestation='" & Replace(prestation, "'", "''") & "' and specia=" & specia
-        rs = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
+        If selectionZoneTarifaire Or selectionConvention Or dansIntervalleDate Then
+            Dim qdf As DAO.QueryDef = bdd.CreateQueryDef("", "PARAMETERS pprest Text ( 255 ), pspecia Long, pzone Long, pconv Long, pdate DateTime; select * from prixprest" & posteuro & " where prestation=[pprest] and specia=[pspecia]" &
+                IIf(selectionZoneTarifaire, " and zonetarif=[pzone]", "") & IIf(selectionConvention, " and convention=[pconv]", "") & IIf(dansIntervalleDate, " and debutvalid<=[pdate] and finvalid>=[pdate]", ""))
+            qdf.Parameters("pprest").Value = prestation
+            qdf.Parameters("pspecia").Value = specia
+            qdf.Parameters("pzone").Value = zonetarif
+            qdf.Parameters("pconv").Value = convention
+            qdf.Parameters("pdate").Value = debutvalid
+            rs = qdf.OpenRecordset(DAO.RecordsetTypeEnum.dbOpenDynaset)
+        Else
+            sqlstr = "select * from prixprest" & posteuro & " where prestation='" & Replace(prestation, "'", "''") & "' and specia=" & specia
+            rs = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
+        End If
         sqlstr = "select max(numero) as maxnum from prixprest" & posteuro
         nums = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
         ' The new row number is the current maximum plus one, read before the insert.

@@ -6,7 +6,13 @@ Partial Module majbaseref
 #Region "Prestations"
 
     
-    Sub majbase_majsaisieactes(ByVal acte As String, ByVal sup As Boolean, ByVal acte_saisi As String, ByVal special As Integer, ByVal acte_equiv As String, ByVal prix_acte As Double, ByVal coef_autorise As Boolean, Optional ByVal debutvalid As Date = #12:00:00 AM#)
+    ''' <summary>
+    ''' An existing entry has its price changed, and with justePrix off its act, equivalent and
+    ''' coefficient as well. With the advanced options, the entry is also kept out of the list or
+    ''' not, and takes the act's complement and spending qualifier; a former price given replaces the
+    ''' one kept.
+    ''' </summary>
+    Sub majbase_majsaisieactes(ByVal acte As String, ByVal sup As Boolean, ByVal acte_saisi As String, ByVal special As Integer, ByVal acte_equiv As String, ByVal prix_acte As Double, ByVal coef_autorise As Boolean, Optional ByVal debutvalid As Date = #12:00:00 AM#, Optional ByVal justePrix As Boolean = True, Optional ByVal utiliseOptionsAvancees As Boolean = False, Optional ByVal presenceListe As Boolean = False, Optional ByVal complementPrestation As String = "", Optional ByVal qualificatif_depense As String = "", Optional ByVal ancien_prix As String = "")
         Dim bddrefasp As DAO.Recordset
         ' The existing row is looked up by matching the acte argument against the acte_saisi
         ' column, within the given specialite. The table name carries the posteuro suffix.
@@ -29,22 +35,38 @@ Partial Module majbaseref
                 bddrefasp.Fields("ancien_prix_acte").Value = 0
                 bddrefasp.Fields("ancien_prix_date_fin").Value = debutvalid.AddDays(-1)
             End If
+            majbase_saisieactes_options(bddrefasp, utiliseOptionsAvancees, presenceListe, complementPrestation, qualificatif_depense, ancien_prix)
             ' Update(1, False) is DAO's regular update, with Force off.
             bddrefasp.Update(1, False)
         Else
             ' MAJ d'un prix
-            If bddrefasp.Fields("prix_acte").Value <> prix_acte Then
+            If bddrefasp.Fields("prix_acte").Value <> prix_acte Or Not justePrix Or utiliseOptionsAvancees Or ancien_prix <> "" Then
                 bddrefasp.Edit()
-                If debutvalid <> DateTime.MinValue Then
+                If debutvalid <> DateTime.MinValue And bddrefasp.Fields("prix_acte").Value <> prix_acte Then
                     bddrefasp.Fields("ancien_prix_acte").Value = bddrefasp.Fields("prix_acte").Value
                     bddrefasp.Fields("ancien_prix_date_fin").Value = debutvalid.AddDays(-1)
                 End If
                 bddrefasp.Fields("prix_acte").Value = prix_acte
+                If Not justePrix Then
+                    bddrefasp.Fields("acte").Value = acte
+                    bddrefasp.Fields("acte_equiv").Value = acte_equiv
+                    bddrefasp.Fields("coef_autorise").Value = coef_autorise
+                End If
+                majbase_saisieactes_options(bddrefasp, utiliseOptionsAvancees, presenceListe, complementPrestation, qualificatif_depense, ancien_prix)
                 bddrefasp.Update(1, False)
             End If
         End If
         bddrefasp.Close()
         bddrefasp = Nothing
+    End Sub
+
+    Private Sub majbase_saisieactes_options(ByVal rs As DAO.Recordset, ByVal utiliseOptionsAvancees As Boolean, ByVal presenceListe As Boolean, ByVal complementPrestation As String, ByVal qualificatif_depense As String, ByVal ancien_prix As String)
+        If utiliseOptionsAvancees Then
+            rs.Fields("pasliste").Value = Not presenceListe
+            rs.Fields("COMPLEMENT_PREST").Value = complementPrestation
+            rs.Fields("QUALIF_DEPENSE").Value = qualificatif_depense
+        End If
+        If ancien_prix <> "" Then rs.Fields("ancien_prix_acte").Value = CDbl(ancien_prix)
     End Sub
 
     Sub majbase_majprestation(ByVal code As String, ByVal sup As Boolean, ByVal libelle As String, ByVal forcage As String, ByVal nonsoumisemtm As Boolean, ByVal type As String, ByVal typenomenclature As String, ByVal groupefonctgeneral As String, ByVal groupefonctdetail As String, ByVal codageaffine As Boolean)

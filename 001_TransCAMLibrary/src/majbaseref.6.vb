@@ -16,11 +16,11 @@ Partial Module majbaseref
     End Sub
     Public Sub majbase_majSaisieActesListeSpecialites(acte As String, sup As Boolean, acte_saisi As String, _
                 specialites As String, acte_equiv As String, prix_acte As Double, _
-                coef_autorise As Boolean, Optional debutvalid As Date = Nothing)
+                coef_autorise As Boolean, Optional debutvalid As Date = Nothing, Optional justePrix As Boolean = True)
         Dim salistespecialites As List(Of String)
         salistespecialites = getListeSpecialites(specialites)
         For rech = 0 To salistespecialites.Count - 1
-            majbase_majsaisieactes(acte, sup, acte_saisi, Convert.ToInt32(salistespecialites.Item(rech)), acte_equiv, prix_acte, coef_autorise, debutvalid)
+            majbase_majsaisieactes(acte, sup, acte_saisi, Convert.ToInt32(salistespecialites.Item(rech)), acte_equiv, prix_acte, coef_autorise, debutvalid, justePrix)
         Next
     End Sub
 

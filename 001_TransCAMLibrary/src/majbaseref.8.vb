@@ -151,4 +151,98 @@ Partial Module majbaseref
 
 #End Region
 
+#Region "Tables de référence d'une ligne de mise à jour"
+
+    ' The reference rows that an NGAP update line names (Interface_teleservices_entree.appliquerLigneNGAP):
+    ' each row is found by its key, added when missing, and removed instead when sup is set.
+
+    Private Function ouvrirSelection(ByVal requete As String, ByVal ParamArray valeurs() As Object) As DAO.Recordset
+        Dim qdf As DAO.QueryDef = bdd.CreateQueryDef("", requete)
+        For i As Integer = 0 To valeurs.Length - 1
+            qdf.Parameters(i).Value = valeurs(i)
+        Next
+        Return qdf.OpenRecordset(DAO.RecordsetTypeEnum.dbOpenDynaset)
+    End Function
+
+    ''' <summary>
+    ''' The T153 row of the act with this CCAM act, exemption justification and kind of insurance
+    ''' (all empty: the act's own row, as the three-argument form keeps it) exists when the act is
+    ''' excluded from the care pathway for them, and does not otherwise.
+    ''' </summary>
+    Public Sub majbase_majT153(ByVal prestation As String, ByVal sup As Boolean, ByVal acteccam As String, ByVal exclups As Boolean, ByVal justifexo As String, ByVal natureassu As String)
+        Dim rs As DAO.Recordset = ouvrirSelection("PARAMETERS pprest Text ( 255 ), pccam Text ( 255 ), pjust Text ( 255 ), pnat Text ( 255 ); select * from T153 where prestation=[pprest] and iif(acteccam is null,'',acteccam)=[pccam] and iif(justifexo is null,'',justifexo)=[pjust] and iif(natureassu is null,'',natureassu)=[pnat]", prestation, acteccam, justifexo, natureassu)
+        If rs.EOF And rs.BOF Then
+            If exclups And Not sup Then
+                rs.AddNew()
+                rs.Fields("prestation").Value = prestation
+                If acteccam <> "" Then rs.Fields("acteccam").Value = acteccam
+                If justifexo <> "" Then rs.Fields("justifexo").Value = justifexo
+                If natureassu <> "" Then rs.Fields("natureassu").Value = natureassu
+                rs.Update()
+            End If
+        ElseIf Not exclups Or sup Then
+            rs.Delete()
+        End If
+        rs.Close()
+    End Sub
+
+    ''' <summary>
+    ''' The act in the rule table T21X number notable.
+    ''' </summary>
+    Public Sub majbase_majT21X(ByVal notable As Integer, ByVal presta As String, ByVal sup As Boolean)
+        Dim rs As DAO.Recordset = ouvrirSelection("PARAMETERS pnum Long, ppresta Text ( 255 ); select * from T21X where notable=[pnum] and presta=[ppresta]", notable, presta)
+        If rs.EOF And rs.BOF Then
+            If Not sup Then
+                rs.AddNew()
+                rs.Fields("notable").Value = notable
+                rs.Fields("presta").Value = presta
+                rs.Update()
+            End If
+        ElseIf sup Then
+            rs.Delete()
+        End If
+        rs.Close()
+    End Sub
+
+    ''' <summary>
+    ''' A specialty with its fields in the order the reference table update copies them.
+    ''' </summary>
+    Public Sub majbase_majspecialite(ByVal code As Integer, ByVal libelle As String, ByVal ouvratp As Boolean, ByVal autorisessvitale As Boolean, ByVal adsagemin As Integer, ByVal adsagemax As Integer, ByVal hadsagemin As Integer, ByVal hadsagemax As Integer, ByVal excluparc As Boolean)
+        Dim rs As DAO.Recordset = ouvrirSelection("PARAMETERS pcode Long; select * from specialites where code=[pcode]", code)
+        If rs.EOF And rs.BOF Then
+            rs.AddNew()
+            rs.Fields("code").Value = code
+        Else
+            rs.Edit()
+        End If
+        rs.Fields("libelle").Value = libelle
+        rs.Fields("ouvratp").Value = ouvratp
+        rs.Fields("autorisessvitale").Value = autorisessvitale
+        rs.Fields("adsagemin").Value = adsagemin
+        rs.Fields("adsagemax").Value = adsagemax
+        rs.Fields("hadsagemin").Value = hadsagemin
+        rs.Fields("hadsagemax").Value = hadsagemax
+        rs.Fields("excluparc").Value = excluparc
+        rs.Update()
+        rs.Close()
+    End Sub
+
+    ''' <summary>
+    ''' The list of specialties ("1-80", "1,21,24-29") that may bill the act.
+    ''' </summary>
+    Public Sub majbase_majPrestaSpecialites(ByVal prestation As String, ByVal specialites As String)
+        Dim rs As DAO.Recordset = ouvrirSelection("PARAMETERS pprest Text ( 255 ); select * from PrestaSpecialites where prestation=[pprest]", prestation)
+        If rs.EOF And rs.BOF Then
+            rs.AddNew()
+            rs.Fields("prestation").Value = prestation
+        Else
+            rs.Edit()
+        End If
+        rs.Fields("specialites").Value = specialites
+        rs.Update()
+        rs.Close()
+    End Sub
+
+#End Region
+
 End Module

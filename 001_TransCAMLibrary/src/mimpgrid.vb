@@ -46,6 +46,11 @@ Module mimpgrid
     Public linesPerPage As Integer = 72
     Public fgtitre() As String
     Private WithEvents PrintDocumentfisigrille As New PrintDocument
+    ''' <summary>
+    ''' The document whose printer settings the printing of other files (the SCOR attachments) uses and
+    ''' keeps from one file to the next.
+    ''' </summary>
+    Public PrintDocumentGeneral As New PrintDocument
     Public Enum typeselectionexport
         exportertout = 1
         selectionsurtableau = 2

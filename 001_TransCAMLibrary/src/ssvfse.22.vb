@@ -83,6 +83,22 @@ Partial Public Module ssvfse
         Next
     End Function
     ''' <summary>
+    ''' True when the act is one that joins the main act of its line (a supplement, a complement or
+    ''' a travel allowance: any type in the prestations table other than "A" or blank); an act
+    ''' missing from the table gives parDefaut.
+    ''' </summary>
+    Public Function estActeSecondaireOuComplementaire(ByVal code As String, ByVal parDefaut As Boolean) As Boolean
+        Dim qdf As DAO.QueryDef = bdd.CreateQueryDef("", "PARAMETERS pcode Text ( 255 ); select * from prestations where code=[pcode]")
+        qdf.Parameters("pcode").Value = VB.Trim(code)
+        Dim rs As DAO.Recordset = qdf.OpenRecordset(DAO.RecordsetTypeEnum.dbOpenSnapshot)
+        If rs.EOF And rs.BOF Then
+            estActeSecondaireOuComplementaire = parDefaut
+        Else
+            estActeSecondaireOuComplementaire = Trim(videsinull(rs.Fields("Type"))) <> "" And videsinull(rs.Fields("Type")) <> "A"
+        End If
+        rs.Close()
+    End Function
+    ''' <summary>
     ''' Under convention "0" the base is rebuilt from the tariff; any other convention keeps the
     ''' base passed in.
     ''' </summary>

@@ -158,6 +158,7 @@ Public Module structures_publiques_fse
         ETATLOT_ATRAITERMANUELLEMENT
         ETATLOT_TRAITEMANUELLEMENT
         ETATLOT_ARECONSTITUER
+        ETATLOT_ENATTENTEPJ
         ETATLOT_INCONNU = 99
     End Enum
 
