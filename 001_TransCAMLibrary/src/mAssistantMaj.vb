@@ -186,7 +186,7 @@ Public Module mAssistantMaj
     Private Function majApplicable(desc As descriptionMaj) As Boolean
         If situec = 0 Then Return False
         Dim specialiteCPS As String = CStr(CInt(situcps(situec).Fields(13)))
-        Dim listeSpecialiteMaj As List(Of String) = deplieListeSpecialites(desc.specialite)
+        Dim listeSpecialiteMaj As List(Of String) = majbaseref.getListeSpecialites(desc.specialite)
         Dim histos As DAO.Recordset = bdd.OpenRecordset("select * from HistoriqueMAJ")
         If listeSpecialiteMaj.Contains(specialiteCPS) AndAlso (desc.logicielConcerne = "" Or desc.logicielConcerne.ToUpper = nomApplication.ToUpper) Then
             Dim versionCourrante As Long = Convert.ToInt64(VB6.Format(My.Application.Info.Version.Major, "00") & VB6.Format(My.Application.Info.Version.Minor, "00") & VB6.Format(My.Application.Info.Version.Revision, "00000"))
@@ -242,6 +242,12 @@ Public Module mAssistantMaj
     Private retourMethode As structures_publiques_librairie.BasicCallbackMethode
     Private retourMethodeMajFichiers As StreamParameterCallbackMethode
     Public assistantMajFichierThreads As New List(Of Thread)
+    ''' <summary>
+    ''' Size of the updates being applied and the part of it done, that ProgressBarPercent shows as a
+    ''' percentage (nothing is drawn while the size is 0).
+    ''' </summary>
+    Public tailleMajTot As Long
+    Public etatMajTot As Long
     Private assistantMajSynchronizingObject As Form = Nothing
 
     Private Sub synchroniser(res As Boolean)
@@ -341,6 +347,7 @@ Public Module mAssistantMaj
 
 
 #Region "Package d'images disque C"
+    Private Const CSIDL_LOCAL_APPDATA As Integer = &H1C
     Public Function GetSpecialFolderPath(ByVal dossier As Integer, ByVal hwnd As Integer) As String
         Dim Folder As String
         Folder = Space(256)
@@ -555,7 +562,7 @@ Public Module mAssistantMaj
     End Function
 
     ' Fonction qui analyse les paramètres d'une ligne et les retournent sous forme d'un tableau, fonction des "
-    Private Function getParametres(ligneParametres As String) As String()
+    Friend Function getParametres(ligneParametres As String) As String()
         Dim res As New List(Of String)
         Dim trouveTextMode As Boolean = False
         res.Add("")
@@ -673,7 +680,7 @@ Public Module mAssistantMaj
     End Function
 
     Private Function getFileSize(ByVal url As String) As Long
-        Using ws As New Net.WebClient()
+        Using ws As New WebClient()
             Using ws.OpenRead(url)
                 Return Long.Parse(ws.ResponseHeaders("Content-Length").ToString)
             End Using
