@@ -2,6 +2,15 @@ Imports TransCAM_Library.structures_publiques_xml.retourExportXMLStr
 
 Public Module Interface_entree_xml
 
+    ''' <summary>
+    ''' The complementary contract's modegestion for an imported invoice: 2 with DRE or dressfse, 1
+    ''' otherwise, as the program's own import sets it.
+    ''' </summary>
+    Public Enum modes_TS
+        electronique = 1
+        papier = 2
+    End Enum
+
     Public Sub chargerLigneXML(indexLigne As Integer)
         Call trfsexml.chargerLigneXML(indexLigne)
     End Sub

@@ -64,16 +64,16 @@ Module AdrService
 
     Private forcerAppelDuService As Boolean = False
 
-    Public Function createMessageID() As ServiceADR.AttributedURIType
-        Dim z As New ServiceADR.AttributedURIType
+    Public Function createMessageID() As Teleservices.ServiceAUTH_APCV.AttributedURIType
+        Dim z As New Teleservices.ServiceAUTH_APCV.AttributedURIType
         ' The message ID uses the "uuid:" URN form, with a new GUID for every request.
         z.Value = "uuid:" & Guid.NewGuid.ToString
         Return z
     End Function
 
 
-    Public Function createContexteLPS(ByVal Emetteur As String, ByVal Nom As String, ByVal IDAM As String, ByVal Version As String) As ServiceADR.ContexteLPS
-        Dim z As New ServiceADR.ContexteLPS
+    Public Function createContexteLPS(ByVal Emetteur As String, ByVal Nom As String, ByVal IDAM As String, ByVal Version As String) As Teleservices.ServiceAUTH_APCV.ContexteLPS
+        Dim z As New Teleservices.ServiceAUTH_APCV.ContexteLPS
         z.Emetteur = Emetteur
 
         Dim temps As Date = Date.UtcNow
@@ -84,8 +84,8 @@ Module AdrService
         z.Id = Guid.NewGuid.ToString
         z.Version = "01_00"
         z.Nature = "CTXLPS"    'serviceADR.NatureType.CTXLPS
-        z.LPS = New ServiceADR.LOGICIEL
-        z.LPS.IDAM = New ServiceADR.IdentiteStringRef
+        z.LPS = New Teleservices.ServiceAUTH_APCV.LOGICIEL
+        z.LPS.IDAM = New Teleservices.ServiceAUTH_APCV.IdentiteStringRef
         z.LPS.IDAM.R = "4"
         z.LPS.IDAM.Value = IDAM
         z.LPS.Version = Version
@@ -95,14 +95,14 @@ Module AdrService
         Return z
     End Function
 
-    Public Function Create_Bam(ByVal cps_id As String) As ServiceADR.ContexteBAM
-        Dim bam As New ServiceADR.ContexteBAM
+    Public Function Create_Bam(ByVal cps_id As String) As Teleservices.ServiceAUTH_APCV.ContexteBAM
+        Dim bam As New Teleservices.ServiceAUTH_APCV.ContexteBAM
         bam.Version = "01_02"
         bam.Id = Guid.NewGuid.ToString
         ' This timestamp is local time, while the LPS context time is UTC.
         bam.Temps = Date.Now
         bam.Emetteur = cps_id
-        bam.COUVERTURE = New ServiceADR.Couverture
+        bam.COUVERTURE = New Teleservices.ServiceAUTH_APCV.Couverture
 
         bam.COUVERTURE.GrandRegime = code_Regime
         Try
@@ -120,12 +120,12 @@ Module AdrService
             End If
         Catch
         End Try
-        bam.COUVERTURE.ASSURE = New ServiceADR.Assure
-        bam.COUVERTURE.ASSURE.Id = New ServiceADR.NIR
+        bam.COUVERTURE.ASSURE = New Teleservices.ServiceAUTH_APCV.Assure
+        bam.COUVERTURE.ASSURE.Id = New Teleservices.ServiceAUTH_APCV.NIR
         bam.COUVERTURE.ASSURE.Id.Num = NIR_Assure
         bam.COUVERTURE.ASSURE.Id.Cle = cle_NIR_Assure
 
-        bam.COUVERTURE.BENEFICIAIRE = New ServiceADR.Beneficiaire
+        bam.COUVERTURE.BENEFICIAIRE = New Teleservices.ServiceAUTH_APCV.Beneficiaire
 
 
         bam.COUVERTURE.BENEFICIAIRE.DateNai = getDateText_YYYY_MM_DD_FromXMLDate(date_Naissance)
@@ -134,7 +134,7 @@ Module AdrService
         bam.COUVERTURE.BENEFICIAIRE.Rang = rang
         ' The certified beneficiary NIR block is sent only when a beneficiary NIR was read.
         If NIR_Beneficiaire <> "" Then
-            bam.COUVERTURE.BENEFICIAIRE.Nir = New ServiceADR.NIRCertifie
+            bam.COUVERTURE.BENEFICIAIRE.Nir = New Teleservices.ServiceAUTH_APCV.NIRCertifie
             bam.COUVERTURE.BENEFICIAIRE.Nir.Num = NIR_Beneficiaire
             bam.COUVERTURE.BENEFICIAIRE.Nir.Cle = cle_NIR_Beneficiaire
             ' DateCertificationSpecified decides whether the optional certification date is
@@ -149,21 +149,21 @@ Module AdrService
         Return bam
     End Function
 
-    Public Function Create_Adr_Request() As ServiceADR.Requete_SE_REQ_ADR
-        Dim adrr As New ServiceADR.Requete_SE_REQ_ADR
+    Public Function Create_Adr_Request() As Teleservices.Requete_SE_REQ_ADR
+        Dim adrr As New Teleservices.Requete_SE_REQ_ADR
         adrr.DatedeReference = CDate(getDateText_YYYY_MM_DD_From_DD_MM_YYYY(dateReference))
-        adrr.BeneficiaireDeSoins = New ServiceADR.BeneficiaireDeSoins_SE_REQ_ADR
+        adrr.BeneficiaireDeSoins = New Teleservices.BeneficiaireDeSoins_SE_REQ_ADR
         adrr.BeneficiaireDeSoins.DatedeNaissance = getDateText_YYYY_MM_DD_FromXMLDate(date_Naissance)
-        adrr.BeneficiaireDeSoins.SituationAdministrativeAMO = New ServiceADR.SituationAdministrativeAMO_SE_REQ_ADR
+        adrr.BeneficiaireDeSoins.SituationAdministrativeAMO = New Teleservices.SituationAdministrativeAMO_SE_REQ_ADR
         adrr.BeneficiaireDeSoins.SituationAdministrativeAMO.RangdeNaissance = rang
         If NIR_Beneficiaire.Length > 0 Then
-            adrr.BeneficiaireDeSoins.NIRcertifie = New ServiceADR.Matricule_SE_REQ_ADR
+            adrr.BeneficiaireDeSoins.NIRcertifie = New Teleservices.Matricule_SE_REQ_ADR
             adrr.BeneficiaireDeSoins.NIRcertifie.Num = NIR_Beneficiaire
             adrr.BeneficiaireDeSoins.NIRcertifie.Cle = cle_NIR_Beneficiaire
         End If
 
-        adrr.BeneficiaireDeSoins.Assure = New ServiceADR.Assure_SE_REQ_ADR
-        adrr.BeneficiaireDeSoins.Assure.NIRassure = New ServiceADR.Matricule_SE_REQ_ADR
+        adrr.BeneficiaireDeSoins.Assure = New Teleservices.Assure_SE_REQ_ADR
+        adrr.BeneficiaireDeSoins.Assure.NIRassure = New Teleservices.Matricule_SE_REQ_ADR
         adrr.BeneficiaireDeSoins.Assure.NIRassure.Num = NIR_Assure
         adrr.BeneficiaireDeSoins.Assure.NIRassure.Cle = cle_NIR_Assure
         Return (adrr)
@@ -400,11 +400,11 @@ Module AdrService
                     'ne rien faire
                 End Try
             End If
-            Dim serviceAdr As New ServiceADR.ADRServicePortTypeClient
-            Dim security As New ServiceADR.SecurityHeaderType
+            Dim serviceAdr As New Teleservices.ADRServicePortTypeClient
+            Dim security As New Teleservices.ServiceAUTH_APCV.SecurityHeaderType
 
 
-            Dim tcp As ServiceADR.ContexteLPS
+            Dim tcp As Teleservices.ServiceAUTH_APCV.ContexteLPS
             ' The IDAM sent in the LPS context depends on encoursagrement or a test card.
             If encoursagrement = 1 Or ServiceCommon.carte_de_test = True Then
                 tcp = createContexteLPS(type_Id_National & id_National, "TRANSCAM", "TRN00NF12AW0", versiontc)
@@ -412,15 +412,15 @@ Module AdrService
                 tcp = createContexteLPS(type_Id_National & id_National, "TRANSCAM", "TRN00NF12CW1", versiontc)
             End If
 
-            Dim bam As ServiceADR.ContexteBAM
+            Dim bam As Teleservices.ServiceAUTH_APCV.ContexteBAM
             bam = Create_Bam(type_Id_National & id_National)
-            Dim adrrq As ServiceADR.Requete_SE_REQ_ADR
+            Dim adrrq As Teleservices.Requete_SE_REQ_ADR
             adrrq = Create_Adr_Request()
             'debug
 
             ServiceCommon.serializeToFile(Application.StartupPath & "/TLSI/testAdr.xml", adrrq, "http://www.InterRegimes.fr/HR5")
 
-            Dim request As New ServiceADR.acquerirLesDroitsRequest(security, tcp, createMessageID(), bam, adrrq)
+            Dim request As New Teleservices.acquerirLesDroitsRequest(security, tcp, createMessageID(), bam, adrrq)
 
 
             ' Log line format: date;time;REQUETE;DEB; followed by the request number padded to 8

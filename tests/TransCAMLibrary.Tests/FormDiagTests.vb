@@ -1,20 +1,35 @@
+Imports System.IO
 Imports TransCAM_Library
 Imports Xunit
 
 Public Class FormDiagTests
     ''' <summary>
-    ''' The diagnostic screen's designer gathers its lights into control arrays: a click on one light raises
-    ''' the array's Click with that light as sender, and GetIndex gives back its index.
+    ''' The diagnostic screen gathers its lights into control arrays: a click on the third green light
+    ''' reaches the form's own handler with that light's index, which opens the card reader's log in
+    ''' the viewer (here a "notepad" on the PATH that notes what it was given).
     ''' </summary>
     <Fact>
-    Public Sub LightArraysRaiseClickWithTheLightIndex()
-        Using f As New FormDiag()
-            Dim index As Short = -1
-            AddHandler f.vert.Click, Sub(sender, e) index = f.vert.GetIndex(sender)
-            f.Show()
-            f._vert_2.PerformClick()
-            Assert.Equal(2S, index)
-            Assert.Equal(3S, f.vert.UBound)
-        End Using
+    Public Sub GreenLightOpensTheLogOfItsTest()
+        Dim dossier = Path.Combine(Path.GetTempPath(), "diag-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dossier)
+        Dim note = Path.Combine(dossier, "ouvert.txt")
+        File.WriteAllText(Path.Combine(dossier, "notepad"), "#!/bin/sh" & vbLf & "echo ""$1"" > '" & note & "'" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(dossier, "notepad")).WaitForExit()
+        Dim ancien = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", dossier & ":" & ancien)
+        Try
+            Using f As New FormDiag()
+                f.Show()
+                f._vert_2.PerformClick()
+                For i = 1 To 50
+                    If File.Exists(note) Then Exit For
+                    Threading.Thread.Sleep(100)
+                Next
+                Assert.EndsWith("LECTEUR.log", File.ReadAllText(note).Trim())
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("PATH", ancien)
+            Directory.Delete(dossier, True)
+        End Try
     End Sub
 End Class
