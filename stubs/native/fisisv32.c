@@ -26,6 +26,7 @@
 #define SRT_INITIALISE 54784
 #define STS_INITIALISE 54896
 #define BLOC_INEXISTANT (-1)
+#define FIN_DES_BLOCS (-4) /* après le dernier bloc : ce qui arrête les boucles (ssvfse, Transmit, TrapError) */
 
 typedef struct {
     int type;
@@ -207,7 +208,7 @@ int FISISV_MajDateLecteur(const char *lecteur, const char *tampon, int lg)
 int FISISV_RecupStruct(int indice, char *tampon, int lg)
 {
     if (indice < 0 || indice >= nb_blocs)
-        return BLOC_INEXISTANT;
+        return FIN_DES_BLOCS;
     char *t = bloc_en_tampon(&blocs[indice]);
     copier_chaine(tampon, lg, t);
     free(t);
