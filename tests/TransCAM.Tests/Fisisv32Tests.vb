@@ -24,22 +24,12 @@ Public Class Fisisv32Tests
         IO.Directory.Delete(cartes, True)
     End Sub
 
+    ' The card's blocks are read through the library's own reading code in TransCAMLibrary.Tests
+    ' (CarteVitaleTests); here, the codes vbcartevitale.controle_erreur_lecture_vitale handles:
+    ' wrong PIN, no card, no practitioner card.
     <Fact>
-    Public Sub VitaleCardIsReadFromItsDataFile()
+    Public Sub ReadingAnswersTheCodesOfAMissingCardOrAWrongPin()
         Dim tbv As String = New String(" "c, 64000)
-        Assert.Equal(0, Fisisv32.FISISV_LireDroitsVitale("CPS", "Log_SV", "4321", "20260110"))
-        Assert.Equal(101, Fisisv32.FISISV_RecupStruct(0, tbv, 64000))
-        Dim assure = InterfaceSSV.SSVBuffer2Bloc(tbv)
-        Assert.Equal({"2900613055012", "11", "01", "131"}, {assure.Fields(7), assure.Fields(8), assure.Fields(9), assure.Fields(10)})
-        tbv = New String(" "c, 64000)
-        Assert.Equal(104, Fisisv32.FISISV_RecupStruct(1, tbv, 64000))
-        Dim beneficiaire = InterfaceSSV.SSVBuffer2Bloc(tbv)
-        Assert.Equal({"DURAND", "LÉA", "19900615"}, {beneficiaire.Fields(0), beneficiaire.Fields(2), beneficiaire.Fields(11)})
-        Assert.Equal(18, beneficiaire.FieldsCount)
-        Assert.Equal(105, Fisisv32.FISISV_RecupStruct(2, tbv, 64000))
-        Assert.True(Fisisv32.FISISV_RecupStruct(3, tbv, 64000) < 0)
-
-        ' The codes vbcartevitale.controle_erreur_lecture_vitale handles: wrong PIN, no card.
         Assert.Equal(61443, Fisisv32.FISISV_LireDroitsVitale("CPS", "Log_SV", "1111", "20260110"))
         Assert.True(Fisisv32.FISISV_RecupStruct(0, tbv, 64000) < 0)
         IO.File.Delete(IO.Path.Combine(cartes, "vitale.txt"))

@@ -2,6 +2,7 @@ Imports System.IO
 Imports TransCAM_Library
 Imports Xunit
 
+<Collection("bibliotheque")>
 Public Class FormDiagTests
     ''' <summary>
     ''' The diagnostic screen gathers its lights into control arrays: a click on the third green light
