@@ -747,8 +747,16 @@ CREATE TABLE saisie_actes (
   specialite TEXT
 );
 CREATE TABLE saisie_actesE (
+  acte TEXT,
+  acte_equiv TEXT,
   acte_saisi TEXT,
+  ancien_prix_acte DOUBLE,
+  ANCIEN_PRIX_DATE_FIN DATETIME,
+  coef_autorise BIT,
+  COMPLEMENT_PREST TEXT,
+  pasliste BIT,
   prix_acte DOUBLE,
+  QUALIF_DEPENSE TEXT,
   specialite TEXT
 );
 CREATE TABLE specialites (
