@@ -220,6 +220,10 @@ Public Module interface_entree_tarifs
         majbaseref.majbase_maj20180401(False)
     End Sub
 
+    Public Sub majbase_majFR81()
+        majbaseref.majbase_majFR81()
+    End Sub
+
     Public Sub majbase_maj20180601()
         majbaseref.majbase_maj20180601()
     End Sub

@@ -75,6 +75,8 @@ Public Module mAssistantMaj
 
 
     Public listeApplicables As List(Of descriptionMaj)
+    Public erreurMaj As Boolean
+    Public questionMajPosee As Boolean
     Public Function videSiNothingAtt(ByVal att As XmlAttribute) As String
         If att Is Nothing Then Return ""
         Return att.Value
@@ -262,7 +264,8 @@ Public Module mAssistantMaj
     End Sub
     Private Sub rechercherMajThread()
         listeApplicables = New List(Of descriptionMaj)
-        If Not chargerFichierMaj() Then
+        erreurMaj = Not chargerFichierMaj()
+        If erreurMaj Then
             synchroniser(False)
         End If
         Try

@@ -22,6 +22,10 @@ Partial Module majbaseref
         majbase_nonDisponible("actes de téléconsultation")
     End Sub
 
+    Public Sub majbase_majFR81()
+        majbase_nonDisponible("actes de Mayotte")
+    End Sub
+
     Private Sub majbase_nonDisponible(ByVal miseAJour As String)
         interface_entree_generale_librairie.Log("Mise à jour des " & miseAJour & " : données absentes de cette version, base inchangée")
         MsgBox("Mise à jour des " & miseAJour & " non disponible dans cette version." & vbNewLine & "Nombre d'actes traités : 0")

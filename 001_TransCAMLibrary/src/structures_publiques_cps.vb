@@ -21,13 +21,16 @@ Public Module structures_publiques_cps
 
     Public Enum typeCps
         ''' <summary>
-        ''' NonDefini is fixed at 0, and the other members follow as 1 to 4.
+        ''' NonDefini is fixed at 0, and the other members follow as 1 to 7.
         ''' </summary>
         NonDefini = 0
         Prescripteur
         Auxiliaire
         Biologiste
         Pharmacien
+        cps_titulaire_accessoire
+        HORLIGNE_1
+        CPS_SERVICE
     End Enum
 
     ''' <summary>

@@ -280,7 +280,7 @@ Module AdrService
                             ' An id_National starting with "99" marks a test card, and that
                             ' selects the first IDAM in ADR_Service_Private.
                             If Left(id_National, 2) = "99" Then
-                                ServiceCommon.carte_de_test = True
+                                TransCAM_Library.structures_publiques_cps.carte_de_test = True
                             End If
 
                         ElseIf nc.LocalName = "cle_Id_National" Then
@@ -406,7 +406,7 @@ Module AdrService
 
             Dim tcp As Teleservices.ServiceAUTH_APCV.ContexteLPS
             ' The IDAM sent in the LPS context depends on encoursagrement or a test card.
-            If encoursagrement = 1 Or ServiceCommon.carte_de_test = True Then
+            If encoursagrement = 1 Or TransCAM_Library.structures_publiques_cps.carte_de_test = True Then
                 tcp = createContexteLPS(type_Id_National & id_National, "TRANSCAM", "TRN00NF12AW0", versiontc)
             Else
                 tcp = createContexteLPS(type_Id_National & id_National, "TRANSCAM", "TRN00NF12CW1", versiontc)
@@ -418,7 +418,7 @@ Module AdrService
             adrrq = Create_Adr_Request()
             'debug
 
-            ServiceCommon.serializeToFile(Application.StartupPath & "/TLSI/testAdr.xml", adrrq, "http://www.InterRegimes.fr/HR5")
+            Teleservices.ServiceCommon.serializeToFile(Application.StartupPath & "/TLSI/testAdr.xml", adrrq, "http://www.InterRegimes.fr/HR5")
 
             Dim request As New Teleservices.acquerirLesDroitsRequest(security, tcp, createMessageID(), bam, adrrq)
 
@@ -439,7 +439,7 @@ Module AdrService
             Dim b As Boolean
             ' If initialization fails, the method returns before any call, with no log entry and
             ' no error file.
-            b = ServiceCommon.common_service_initialization(serviceAdr.Endpoint, useVitale, identifiant_Type + cle_Identifiant_Type, code_specialite, type_Id_National + id_National, numserie.PadLeft(12, "0"c), compteur, TransCAM_Library.Mmain.G_resCPS, TransCAM_Library.Mmain.G_resVitale)
+            b = Teleservices.ServiceCommon.common_service_initialization(serviceAdr.Endpoint, useVitale, identifiant_Type + cle_Identifiant_Type, code_specialite, type_Id_National + id_National, numserie.PadLeft(12, "0"c), compteur, TransCAM_Library.Mmain.G_resCPS, TransCAM_Library.Mmain.G_resVitale)
 
             If Not b Then
                 Return
@@ -450,14 +450,14 @@ Module AdrService
                 Dim adrResponseContent = serviceAdr.acquerirLesDroits(request)
                 ' The reply is written twice: once to ADRResponse.xml for the caller, and once
                 ' under the cache key for same-day reuse.
-                ServiceCommon.serializeToFile(Application.StartupPath & "/TLSI/ADRResponse.xml", adrResponseContent, "http://www.InterRegimes.fr/HR5")
+                Teleservices.ServiceCommon.serializeToFile(Application.StartupPath & "/TLSI/ADRResponse.xml", adrResponseContent, "http://www.InterRegimes.fr/HR5")
 
-                ServiceCommon.serializeToFile(fileAdr, adrResponseContent, "http://www.InterRegimes.fr/HR5")
+                Teleservices.ServiceCommon.serializeToFile(fileAdr, adrResponseContent, "http://www.InterRegimes.fr/HR5")
 
             Catch ex As ServiceModel.FaultException
 
                 Dim stringCode As String = ""
-                messageErreur = ServiceCommon.GetMessageFault(ex, stringCode)
+                messageErreur = Teleservices.ServiceCommon.GetMessageFault(ex, stringCode)
 
                 messagelog = DateTime.Now.ToLongDateString() & ": message id = " & tcp.Id & ": cps = " & id_National & ": lpsInst = " & tcp.LPS.Instance & " : erreur = " & messageErreur
                 My.Computer.FileSystem.WriteAllText(Application.StartupPath & "/TLSI/FisiADR.log", messagelog, True)

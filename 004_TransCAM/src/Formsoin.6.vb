@@ -382,7 +382,7 @@ Partial Friend Class Formsoin
 
         '--------lecture qr code---------------------------------------------
         LordeRia.LectQrCode.lectQrCode_Instance = New LordeRia.LectQrCode
-        LordeRia.LectQrCode.lectQrCode_Instance.type = LordeRia.LectQrCode.typeLecture.qrLecteur
+        LordeRia.LectQrCode.lectQrCode_Instance.type = LordeRia.LectQrCode.typeLecture.generique
         Teleservices.frmLectQrCode.frmQrCode = New Teleservices.frmLectQrCode()
         Teleservices.frmLectQrCode.frmQrCode.locSync = Me
         Teleservices.frmLectQrCode.frmQrCode.majIdPrescIdentite = AddressOf retour_qr_code_INS
@@ -398,9 +398,9 @@ Partial Friend Class Formsoin
         rafraichirQrCode()
 
         '-------lecture carte Vitale---------
-        If ServiceCommon.factory IsNot Nothing Then
-            If ServiceCommon.factory.cardReader IsNot Nothing Then
-                ServiceCommon.factory.cardReader.lireVitale = New LordeRia.NFCReader.CallBack_LireVitale(AddressOf TransCAM_Library.structures_publiques_librairie.interface_librairie.lireVitale_callback)
+        If CommonServices.factory IsNot Nothing Then
+            If CommonServices.factory.cardReader IsNot Nothing Then
+                CommonServices.factory.cardReader.lireVitale = New LordeRia.NFCReader.CallBack_LireVitale(AddressOf TransCAM_Library.structures_publiques_librairie.interface_librairie.lireVitale_callback)
             End If
         End If
     End Sub
@@ -497,7 +497,7 @@ Partial Friend Class Formsoin
             fsevalid.CheckState = System.Windows.Forms.CheckState.Unchecked
         Else
             '-------on regarde si le titulaire de la cps actuelle est interlocuteur ou pas-----
-            If Interface_entree_cps.getTypeCpsActuelle() = typeCps.cps_titulaire_accessoire Then
+            If Interface_entree_cps.getTypeCpsActuelle() = TransCAM_Library.structures_publiques_cps.typeCps.cps_titulaire_accessoire Then
                 ' repssvitale is preset from the CPS type and read back after frmchoixssvitale
                 ' closes.
                 repssvitale = 1    ' le chef de cabinet est présent

@@ -115,7 +115,7 @@ Friend Class ListeActes
         nxx = 0
 
         If snapLignes.EOF Then
-            ServiceCommon.Log("Pas de CCAM_Saisieligne idSaisie = " & idSaisie)
+            CommonServices.Log("Pas de CCAM_Saisieligne idSaisie = " & idSaisie)
         End If
         Do While Not snapLignes.EOF
             Dim acteCCAM As String = CType(snapLignes.Fields("acte").Value, String)
@@ -181,7 +181,7 @@ Friend Class ListeActes
                         ' key. The convention price is then looked up at today's date.
                         If unInfoActe.prixUnitaire = 0D And Len(acteCCAM) <= 3 Then
 
-                            Dim snapActesNGAP = interface_entree_tarifs.getRecordsetTarifSecu(Date.Now, acteCCAM, False)
+                            Dim snapActesNGAP = getRecordsetTarifSecu(Date.Now, acteCCAM, False)
 
                             If Not snapActesNGAP Is Nothing Then
                                 'on récupère les montants de ce que remboursera la secu
@@ -196,7 +196,7 @@ Friend Class ListeActes
                         End If
 
                         'application des modificateurs
-                        Dim gtypmodifi As New Strfse.tableaumodificateursCCAM
+                        Dim gtypmodifi As New TransCAM_Library.Strfse.tableaumodificateursCCAM
                         ' Indices 0 to 5; the loop fills from 1, one modifier character per slot.
                         ' A sixth character raises an exception, and the Catch logs it and keeps
                         ' the sum of earlier lines.
@@ -235,14 +235,14 @@ Friend Class ListeActes
                     Loop
 
                 Catch ex As Exception
-                    ServiceCommon.Log("Erreur pbl sur CCAM_Saisieligne avec idsaisie=" & idSaisie & vbCrLf & ex.Message & vbCrLf & ex.StackTrace)
+                    CommonServices.Log("Erreur pbl sur CCAM_Saisieligne avec idsaisie=" & idSaisie & vbCrLf & ex.Message & vbCrLf & ex.StackTrace)
                 End Try
             Else
-                ServiceCommon.Log("Pas de CCAM_InfosPraticien : " & valIdps)
+                CommonServices.Log("Pas de CCAM_InfosPraticien : " & valIdps)
             End If
             snapInfosPraticien.Close()
         Else
-            ServiceCommon.Log("Pas de saisie : " & idSaisie)
+            CommonServices.Log("Pas de saisie : " & idSaisie)
         End If
         snapSaisie.Close()
 
@@ -461,7 +461,7 @@ Friend Class ListeActes
         'Supprimer une saisie de la BD CCAM_Saisie
         On Error GoTo L0
         ' With no selected cell, SelectedCells(0) throws and L0 exits silently.
-        If supprimerSaisieCCAM(CInt(FGsaisies.Rows.Item(FGsaisies.SelectedCells(0).RowIndex).Cells(0).Value), True) Then
+        If supprimerSaisieCCAM(CInt(FGsaisies.Rows.Item(FGsaisies.SelectedCells(0).RowIndex).Cells(0).Value)) Then
 
             ChargerSaisiesEnregistrees()
             ' After deletion the line text returns to the value it had when the form was shown.
@@ -968,7 +968,7 @@ L0:
             idSaisie = CInt(FGsaisies.Rows.Item(FGsaisies.SelectedCells(0).RowIndex).Cells(0).Value)
         End If
 
-        miseAJourPrestationSaisiesLigne(idSaisie, pfds.ligec, Formsoin.FormSoin_Instance.CASAME.Checked, saisiefse(pfds.ligec).prestasaisie)
+        miseAJourPrestationSaisiesLigne(idSaisie, pfds.ligec, Formsoin.FormSoin_Instance.CASAME.Checked)
 
     End Sub
 
@@ -990,7 +990,7 @@ L0:
         ' An empty or cancelled description saves nothing.
         If result = "" Then Exit Sub
 
-        Dim idSaisie As Integer = ajouterSaisiePraticien(result, CInt(Tabstrip1.SelectedTab.Tag))
+        Dim idSaisie As Integer = ajouterSaisiePraticien(result)
 
         Dim tabsSaisie() As String
         tabsSaisie = Split(tbSaisie.Text, "+")

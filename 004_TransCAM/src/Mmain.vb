@@ -10,6 +10,16 @@ Option Explicit On
 Module Mmain
 
     ''' <summary>
+    ''' The payment terminal link that mnuCB drives (iModeCB, which the library sets from the ini's
+    ''' general/lienascomcb): none, or the TC_AscCB program; mnuCB does nothing for modeCBSes.
+    ''' </summary>
+    Public Enum CtModeCB
+        modeCBAucun = 0
+        modeCBAsc = 1
+        modeCBSes = 2
+    End Enum
+
+    ''' <summary>
     ''' The MDI main window. frmMain sets it at the start of its Load, before the library is
     ''' initialised, so the library's callbacks find it.
     ''' </summary>
@@ -44,5 +54,20 @@ Module Mmain
     Public Sub chargercombobanques()
         Formsoin.FormSoin_Instance.chargementbanques()
     End Sub
+
+    ''' <summary>
+    ''' The prices (prixprest) of an act valid at a date, for the specialty, zone and convention of
+    ''' the current practitioner's situation (any specialty with toutesSpecialites); newest first.
+    ''' </summary>
+    Public Function getRecordsetTarifSecu(ByVal dateReference As Date, ByVal acte As String, ByVal toutesSpecialites As Boolean) As DAO.Recordset
+        Dim qdf As DAO.QueryDef = bdd.CreateQueryDef("", "PARAMETERS pprest Text ( 255 ), pspecia Long, pzone Long, pconv Long, pdate DateTime; select * from prixprest" & posteuro &
+            " where prestation=[pprest] and zonetarif=[pzone] and convention=[pconv] and debutvalid<=[pdate] and finvalid>=[pdate]" & IIf(toutesSpecialites, "", " and specia=[pspecia]") & " order by debutvalid desc")
+        qdf.Parameters("pprest").Value = acte
+        qdf.Parameters("pspecia").Value = Val(situcps(situec).Fields(13))
+        qdf.Parameters("pzone").Value = Val(situcps(situec).Fields(14))
+        qdf.Parameters("pconv").Value = Val(situcps(situec).Fields(12))
+        qdf.Parameters("pdate").Value = dateReference
+        Return qdf.OpenRecordset(DAO.RecordsetTypeEnum.dbOpenSnapshot)
+    End Function
 
 End Module

@@ -1051,6 +1051,7 @@ Module Mutuelles
             If Not identtrouve And (dynsoc.RecordCount > 1 Or GetPrivateProfileint("general", "afficheconventionunique", 1, tcecini) = 1) Then
                 windicechoixcomp = 0
                 wcontchoixcomp = ""
+                Dim choixconvention As New TransCAM_Library.choixconvention
                 nbchoix = choixconvention.remplirlistecomp(dynsoc, choixconvention, choixconvention.lv1, regime & caisse & centre)
                 If nbchoix = 0 Then
                     ident = 0
@@ -1060,11 +1061,11 @@ Module Mutuelles
                     ' without showing the dialog. ident comes from windicechoixcomp, which was
                     ' reset to 0 before filling.
                     If nbchoix = 1 And GetPrivateProfileint("general", "afficheconventionunique", 1, tcecini) = 0 Then
-                        ident = windicechoixcomp
+                        ident = choixconvention.windicechoixcomp
                         choixconvention.Close()
                     Else
                         choixconvention.ShowDialog()
-                        My.Forms.choixconvention = Nothing
+                        windicechoixcomp = choixconvention.windicechoixcomp
                         ident = windicechoixcomp
                         If ident = 0 Then numOC = ""
                     End If
@@ -1225,6 +1226,7 @@ Module Mutuelles
                     ' more than one row or afficheconventionunique is 1 (its default), even for a
                     ' single row.
                     If (dynsoc.RecordCount > 1 Or GetPrivateProfileint("general", "afficheconventionunique", 1, tcecini) = 1) And Not identtrouve Then
+                        Dim choixconvention As New TransCAM_Library.choixconvention
                         choixconvention.Show()
                         windicechoixcomp = 0
                         wcontchoixcomp = ""
@@ -1233,7 +1235,7 @@ Module Mutuelles
                         ' filling must be hidden first.
                         choixconvention.Visible = False
                         choixconvention.ShowDialog()
-                        My.Forms.choixconvention = Nothing
+                        windicechoixcomp = choixconvention.windicechoixcomp : wcontchoixcomp = choixconvention.wcontchoixcomp
                         ident = windicechoixcomp
                         ' If no convention number was chosen on a grouped search, the contract
                         ' number stands as numOC.

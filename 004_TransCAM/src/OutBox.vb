@@ -16,6 +16,11 @@ Friend Class OutBox
 	' - Modifications :
 	'   xx/xx/2007  ---   Prise en charge du regroupement de feuilles de soins (RSS + LGO)
 	Private bSelectChange As Short
+	''' <summary>
+	''' Set when the box is opened from the Scor departure menu (MnuDepartScor_Click); the box shows
+	''' and sends the same lots either way.
+	''' </summary>
+	Public pourScor As Boolean
 
 	
 	' Liste des lots à envoyer

@@ -1332,7 +1332,7 @@ Module accesAdr
         End If
 
         Try
-            lireCartePS_Internal(g_cps, g_resVitale, code_porteur)
+            Teleservices.ServiceCommon.lireCartePS_Internal(g_cps, g_resVitale, code_porteur)
         Catch e As Exception
 
         End Try
@@ -1460,7 +1460,7 @@ Module accesAdr
             Try
                 ' A failed card initialisation stops the call. An exception raised by it is
                 ' swallowed and the call continues.
-                If Not initialiser_carte_vitale(TransCAM_Library.Mmain.G_resVitale, CVcompteur) Then
+                If Not Teleservices.ServiceCommon.initialiser_carte_vitale(TransCAM_Library.Mmain.G_resVitale, CVcompteur) Then
                     Exit Sub
                 End If
             Catch e As Exception

@@ -566,7 +566,7 @@ Handles parcnatsoinexcl.Click
         If benec Then
             ' Reprint parameters are set before the sheet is printed.
             set_parametres_reimpression_fse()
-            interface_entree_Transmission.impressionNouvelleFeuilleLib(facfse.ident.datfse, False)
+            interface_entree_Transmission.impressionNouvelleFeuilleLib()
         Else
             MsgBox(
                 "Pas de patient en cours pour l'édition de la feuille de soins : Choisissez un patient ou bien lisez une carte VITALE" _

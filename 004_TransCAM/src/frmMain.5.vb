@@ -89,22 +89,22 @@ Partial Class frmMain
                         If indpr >= pfds.premlig And indpr <= (pfds.premlig + pfds.nbligs1 - 1) Then
                             ' The line currently in focus is saved and reloaded first, before
                             ' focus moves to the new line. Otherwise its edits would be lost.
-                            SP_LostFocus(FormSoin_Instance.tableaucp(pfds.oligec - pfds.premlig), saisiefse(pfds.oligec).prestasaisie, pfds.oligec)
+                            SP_LostFocus(Formsoin.FormSoin_Instance.tableaucp(pfds.oligec - pfds.premlig), saisiefse(pfds.oligec).prestasaisie, pfds.oligec)
                             set_parametres_ligne_presta()
                             chgdetfds_interface((pfds.oligec))
                             ' Agreement data is copied from the previous line to the new one. The
                             ' "now" variant does not do this.
                             interface_entree_tarifs.recopieentente_lib((indpr), (indpr - 1))
                             forclost = False
-                            SP_Gotfocus(FormSoin_Instance.tableaucp(indpr - pfds.premlig), saisiefse(indpr).prestasaisie, indpr, True)
+                            SP_Gotfocus(Formsoin.FormSoin_Instance.tableaucp(indpr - pfds.premlig), saisiefse(indpr).prestasaisie, indpr, True)
                             pfds.oligec = indpr
-                            FormSoin_Instance.datact(indpr - pfds.premlig).Text = saisiefse(indpr).datesaisie
+                            Formsoin.FormSoin_Instance.datact(indpr - pfds.premlig).Text = saisiefse(indpr).datesaisie
                             set_parametres_ligne_presta()
                             chgdetfds_interface((indpr))
                             recopierDetailsPrestation(indpr)
                             set_parametres_calcul_base_taux_remb()
                             recalcul_fse()
-                            FormSoin_Instance.voirenregpartiel()
+                            Formsoin.FormSoin_Instance.voirenregpartiel()
                         Else
                             ' The line is off the displayed page, so only the data and totals are
                             ' recomputed. No control is touched.
@@ -113,7 +113,7 @@ Partial Class frmMain
                             recopierDetailsPrestation(indpr)
                             set_parametres_calcul_base_taux_remb()
                             recalcul_fse()
-                            FormSoin_Instance.voirenregpartiel()
+                            Formsoin.FormSoin_Instance.voirenregpartiel()
                         End If
                         Exit Do
                     End If
@@ -148,13 +148,13 @@ Partial Class frmMain
                         ' the day after the previous line.
                         saisiefse(indpr).datesaisie = CDate(Now).ToString("dd/MM/yyyy")
                         If indpr >= pfds.premlig And indpr <= (pfds.premlig + pfds.nbligs1 - 1) Then
-                            SP_LostFocus(FormSoin_Instance.tableaucp(pfds.oligec - pfds.premlig), saisiefse(pfds.oligec).prestasaisie, pfds.oligec)
+                            SP_LostFocus(Formsoin.FormSoin_Instance.tableaucp(pfds.oligec - pfds.premlig), saisiefse(pfds.oligec).prestasaisie, pfds.oligec)
                             set_parametres_ligne_presta()
                             chgdetfds_interface((pfds.oligec))
                             forclost = False
-                            SP_Gotfocus(FormSoin_Instance.tableaucp(indpr - pfds.premlig), saisiefse(indpr).prestasaisie, indpr, True)
+                            SP_Gotfocus(Formsoin.FormSoin_Instance.tableaucp(indpr - pfds.premlig), saisiefse(indpr).prestasaisie, indpr, True)
                             pfds.oligec = indpr
-                            FormSoin_Instance.datact(indpr - pfds.premlig).Text = saisiefse(indpr).datesaisie
+                            Formsoin.FormSoin_Instance.datact(indpr - pfds.premlig).Text = saisiefse(indpr).datesaisie
                             set_parametres_ligne_presta()
                             chgdetfds_interface((indpr))
                             recopierDetailsPrestation(indpr)
@@ -162,7 +162,7 @@ Partial Class frmMain
                             recalcul_fse()
                             ' Totals on the sheet are refreshed only when the line is on the
                             ' displayed page.
-                            FormSoin_Instance.miseAJourTotal_Fse()
+                            Formsoin.FormSoin_Instance.miseAJourTotal_Fse()
                         Else
                             set_parametres_ligne_presta()
                             chgdetfds_interface((indpr))
@@ -189,7 +189,7 @@ Partial Class frmMain
         Dim indpr As Short
         Dim i As Short
 
-        SP_LostFocus(FormSoin_Instance.tableaucp(pfds.oligec - pfds.premlig), saisiefse(pfds.oligec).prestasaisie, pfds.oligec)
+        SP_LostFocus(Formsoin.FormSoin_Instance.tableaucp(pfds.oligec - pfds.premlig), saisiefse(pfds.oligec).prestasaisie, pfds.oligec)
         set_parametres_ligne_presta()
         chgdetfds_interface((pfds.oligec))
 
@@ -201,7 +201,7 @@ Partial Class frmMain
         ' their dates displayed.
         For indpr = 0 To (pfds.nbligs1 - 1)
             If saisiefse(indpr).prestasaisie = "" Then Exit For
-            FormSoin_Instance.datact(indpr - pfds.premlig).Text = saisiefse(indpr).datesaisie
+            Formsoin.FormSoin_Instance.datact(indpr - pfds.premlig).Text = saisiefse(indpr).datesaisie
         Next indpr
 
         For indpr = 0 To (pfds.nbligs1 - 1)
@@ -209,12 +209,12 @@ Partial Class frmMain
             forclost = False
             ' Each filled line is given focus and then loses it, so the focus handlers recompute
             ' it. DoEvents lets the queued window messages run between the two steps.
-            SP_Gotfocus(FormSoin_Instance.tableaucp(indpr), saisiefse(indpr).prestasaisie, indpr, False)
+            SP_Gotfocus(Formsoin.FormSoin_Instance.tableaucp(indpr), saisiefse(indpr).prestasaisie, indpr, False)
             For i = 1 To 100
                 System.Windows.Forms.Application.DoEvents()
             Next
             forclost = False
-            SP_LostFocus(FormSoin_Instance.tableaucp(indpr), saisiefse(indpr).prestasaisie, indpr)
+            SP_LostFocus(Formsoin.FormSoin_Instance.tableaucp(indpr), saisiefse(indpr).prestasaisie, indpr)
             For i = 1 To 100
                 System.Windows.Forms.Application.DoEvents()
             Next
@@ -239,13 +239,13 @@ Partial Class frmMain
         interface_entree_librairie.initialisationNouvelleFeuilleDeSoins()
 
 
-        FormSoin_Instance.loadrecto()
+        Formsoin.FormSoin_Instance.loadrecto()
 
-        FormSoin_Instance.Montantregle.Text = ""
-        FormSoin_Instance.mtpaye.Text = ""
+        Formsoin.FormSoin_Instance.Montantregle.Text = ""
+        Formsoin.FormSoin_Instance.mtpaye.Text = ""
 
 
-        FormSoin_Instance.c(5).Text = "0.00"
+        Formsoin.FormSoin_Instance.c(5).Text = "0.00"
         Dim inc As Short
         For inc = 1 To 100
             System.Windows.Forms.Application.DoEvents()
@@ -284,7 +284,7 @@ Partial Class frmMain
             ' is not really leaving it.
             forclost = True
             ' on force le passage par SP_lostfocus pour sauver les données affichées
-            SP_LostFocus(FormSoin_Instance.tableaucp(pfds.oligec - pfds.premlig), saisiefse(pfds.oligec).prestasaisie, pfds.oligec)
+            SP_LostFocus(Formsoin.FormSoin_Instance.tableaucp(pfds.oligec - pfds.premlig), saisiefse(pfds.oligec).prestasaisie, pfds.oligec)
             set_parametres_ligne_presta()
             chgdetfds_interface((pfds.oligec))
             ' forcagelecture stays True only while the detail dialog is open and is reset right
@@ -292,14 +292,14 @@ Partial Class frmMain
             TransCAM_Library.Declarat.forcagelecture = True
             set_parametres_calcul_base_taux_remb()
             recalcul_fse()
-            FormSoin_Instance.miseAJourTotal_Fse()
+            Formsoin.FormSoin_Instance.miseAJourTotal_Fse()
             ' The blinking cursor timer is stopped during the dialog. It is turned back on only
             ' when options/curseurclignotant in the ini file is 1, otherwise it stays off.
-            FormSoin_Instance.Timercurseur.Enabled = False
+            Formsoin.FormSoin_Instance.Timercurseur.Enabled = False
             frmdetailCCAM.ShowDialog()
             frmdetailCCAM = Nothing
             Dim x As Integer = GetPrivateProfileInt("options", "curseurclignotant", 0, tcecini)
-            If x = 1 Then FormSoin_Instance.Timercurseur.Enabled = True
+            If x = 1 Then Formsoin.FormSoin_Instance.Timercurseur.Enabled = True
             TransCAM_Library.Declarat.forcagelecture = False
         Else
             MsgBox("L'écran de détail ne peut être appelé que sur une saisie correcte" + vbCr + vbLf + "ou sur une saisie dont seule la fin est incorrecte...", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "TransCAM")
@@ -471,9 +471,9 @@ Partial Class frmMain
 
         Dim prenomactuel As String
 
-        prenomactuel = FormSoin_Instance.t(2).Text
+        prenomactuel = Formsoin.FormSoin_Instance.t(2).Text
         ' A False return from loadnewdoc stops here, with no question asked.
-        If Not FormSoin_Instance.loadnewdoc() Then Exit Sub ' vidage de la fenetre
+        If Not Formsoin.FormSoin_Instance.loadnewdoc() Then Exit Sub ' vidage de la fenetre
         For inc = 1 To 2000
             System.Windows.Forms.Application.DoEvents()
         Next
@@ -482,8 +482,8 @@ Partial Class frmMain
         If prenomactuel = "" Then Exit Sub
         'si on venait juste de saisir, on relit le dernier patient saisi
         If Not dyna_patient.EOF() And Not dyna_patient.BOF() Then
-            FormSoin_Instance.t(2).Text = CType(dyna_patient.Fields("nom").Value, String).ToUpper()
-            FormSoin_Instance.t(3).Text = CType(dyna_patient.Fields("prenom").Value, String).ToUpper()
+            Formsoin.FormSoin_Instance.t(2).Text = CType(dyna_patient.Fields("nom").Value, String).ToUpper()
+            Formsoin.FormSoin_Instance.t(3).Text = CType(dyna_patient.Fields("prenom").Value, String).ToUpper()
         End If
 
         Titre = "Attention!"
@@ -501,13 +501,13 @@ Partial Class frmMain
             Case MsgBoxResult.Yes
                 'declaration de type accident
                 facfse.ident.accfse = "O"
-                FormSoin_Instance.Check1(0).CheckState = System.Windows.Forms.CheckState.Checked
-                FormSoin_Instance.optfds.SelectedIndex = 0
+                Formsoin.FormSoin_Instance.Check1(0).CheckState = System.Windows.Forms.CheckState.Checked
+                Formsoin.FormSoin_Instance.optfds.SelectedIndex = 0
 
             Case MsgBoxResult.No
                 facfse.ident.accfse = "N"
-                FormSoin_Instance.Check1(0).CheckState = System.Windows.Forms.CheckState.Unchecked
-                FormSoin_Instance.optfds.SelectedIndex = 1
+                Formsoin.FormSoin_Instance.Check1(0).CheckState = System.Windows.Forms.CheckState.Unchecked
+                Formsoin.FormSoin_Instance.optfds.SelectedIndex = 1
 
         End Select
     End Sub

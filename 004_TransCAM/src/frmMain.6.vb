@@ -146,7 +146,7 @@ Partial Friend Class frmMain
         If retourExport.retour_ok = True Then
             If DeclareCS32.GetPrivateProfileInt("options", "xmlimprimauto", 0, structures_publiques_generales.tcecini) = 1 Then
                 set_parametres_reimpression_fse()
-                interface_entree_Transmission.impressionNouvelleFeuilleLib(Strfse.facfse.ident.datfse, False)
+                interface_entree_Transmission.impressionNouvelleFeuilleLib()
             End If
             set_parametres_calcul_base_taux_remb()
             recalcul_fse()
@@ -324,9 +324,9 @@ erreur:
             Case "gretoursreg_Click"
                 gretoursreg_Click(sender, e)
             Case "Ixranix"
-                Interface_entree_librairie.activerLogiciel(Interface_entree_librairie._logiciel.Ixranix)
+                Interface_entree_librairie.activerLogiciel(Interface_entree_librairie.logiciel.IxraNix)
             Case "Ag2035"
-                Interface_entree_librairie.activerLogiciel(Interface_entree_librairie._logiciel.Ag2035)
+                Interface_entree_librairie.activerLogiciel(Interface_entree_librairie.logiciel.Ag2035)
             Case "retourTLA_Click"
                 retourTLA_Click(sender, e)
             Case "MnuDepartScor_Click"
@@ -423,8 +423,8 @@ erreur:
 
     ''' <summary>
     ''' Sets the update icon from the applicable update list and may prompt the user. A major update
-    ''' is an application update (majApp) with priority at or above majeure. The icon reflects only
-    ''' non-majApp entries, and installation entries (appInst) count only from majeure upward.
+    ''' is an application update (CD) with priority at or above majeure. The icon reflects only
+    ''' non-CD entries, and installation entries (Logiciel) count only from majeure upward.
     ''' </summary>
     Public Sub retourMaj()
         Dim majAuth As Long
@@ -439,20 +439,20 @@ erreur:
             End If
 
             Dim maxPrio As mAssistantMaj.tPriorite = 0
-            ' Example: a majApp entry at majeure and a secondary non-majApp entry give the
+            ' Example: a CD entry at majeure and a secondary non-CD entry give the
             ' miseajour2 icon, majAuth = 1, and one major update to offer.
             For i = 0 To mAssistantMaj.listeApplicables.Count - 1
-                If mAssistantMaj.listeApplicables(i).type = mAssistantMaj.typeMaj.majApp And mAssistantMaj.listeApplicables(i).priorite >= mAssistantMaj.tPriorite.majeure Then
+                If mAssistantMaj.listeApplicables(i).type = mAssistantMaj.typeMaj.CD And mAssistantMaj.listeApplicables(i).priorite >= mAssistantMaj.tPriorite.majeure Then
                     listeMajMajeur.Add(mAssistantMaj.listeApplicables(i))
                 End If
-                If mAssistantMaj.listeApplicables(i).priorite > maxPrio And Not (mAssistantMaj.listeApplicables(i).type = mAssistantMaj.typeMaj.appInst And mAssistantMaj.listeApplicables(i).priorite < mAssistantMaj.tPriorite.majeure) And Not (mAssistantMaj.listeApplicables(i).type = mAssistantMaj.typeMaj.majApp) Then
+                If mAssistantMaj.listeApplicables(i).priorite > maxPrio And Not (mAssistantMaj.listeApplicables(i).type = mAssistantMaj.typeMaj.Logiciel And mAssistantMaj.listeApplicables(i).priorite < mAssistantMaj.tPriorite.majeure) And Not (mAssistantMaj.listeApplicables(i).type = mAssistantMaj.typeMaj.CD) Then
                     maxPrio = mAssistantMaj.listeApplicables(i).priorite
                 End If
             Next
-            If maxPrio <= mAssistantMaj.tPriorite.negligeable Then
+            If maxPrio <= mAssistantMaj.tPriorite.Mineure Then
                 mnuMaj.Image = My.Resources.miseajour1
             Else
-                If maxPrio <= mAssistantMaj.tPriorite.Secondair Then
+                If maxPrio <= mAssistantMaj.tPriorite.Intermediaire Then
                     mnuMaj.Image = My.Resources.miseajour2
                     majAuth = 1
                 Else
@@ -599,16 +599,12 @@ erreur:
     Private Sub RemettreLesSaisiesEnregistréesAuTarifDeRéférenceToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RemettreLesSaisiesEnregistréesAuTarifDeRéférenceToolStripMenuItem.Click
         Dim maj As New majSaisies
 
-        Dim listeCCAMPerso As Dictionary(Of Integer, String)
         Dim listeSaisies As Dictionary(Of Integer, String)
-        Dim pathnametarif As String = ""
-        listeSaisies = CCAMmod.getListeSaisies(False, pathnametarif, Nothing)
-        listeCCAMPerso = CCAMmod.getListeCCAMPerso()
+        listeSaisies = maj.getListeSaisiesModifiees()
 
         ' The dialog opens only when there is at least one saved entry to reset.
         If listeSaisies.Count > 0 Then
             maj.listeSaisiesModifiees = listeSaisies
-            maj.listeCCAMPerso = listeCCAMPerso
             maj.ShowDialog()
 
         End If

@@ -109,29 +109,17 @@ Partial Friend Class frmMain
     End Sub
 
     Public Sub brouillon_lire_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles brouillon_lire.Click
-        Dim phrase As String
-        Dim i As Integer
-        Dim retour As Boolean
-        Dim r As New rendubloc
-        'On recupere la patientele
-        retour = recupdebenef(r)
-        'On affiche les beneficiaires
-        r.dbgrid1.Columns.Add("NOM", "NOM")
-        r.dbgrid1.Columns.Add("PRENOM", "PRENOM")
-        r.dbgrid1.Columns.Add("N.F.F.", "NFF")
-        r.dbgrid1.Columns.Add("Date de naissance", "DTNES")
-        r.dbgrid1.Columns.Add("Code lecture VITALE", "COLEC")
-        r.dbgrid1.Columns.Add("Date lecture", "DATLEC")
-        r.dbgrid1.Columns.Add("Adresse Ligne 1", "ADR1")
-        r.dbgrid1.Columns.Add("Adresse Ligne 2", "ADR2")
-        r.dbgrid1.Columns.Add("Code Postal", "CP")
-        r.dbgrid1.Columns.Add("Ville", "VILLE")
-        r.dbgrid1.Columns.Add("Eléments spéciaux", "ELTSP")
-        r.dbgrid1.Columns.Add("Date de mise à jour", "DATMAJ")
-        r.nomficherendu = Net_Path & "\repdbk.tmp"
-        r.critere_sortie = 7
-        r.combo = 1
-        r.Show()
+        ' The draft that brouillon_enreg stored for the current practitioner and patient is loaded.
+        Dim qdf As DAO.QueryDef = TransCAM_Library.accesbd32.base_brouillon.CreateQueryDef("", "PARAMETERS pprat Long, ppat Long; select SDES_CODE from brouillon_DES where SDES_code_praticien=[pprat] and SDES_nopatient=[ppat]")
+        qdf.Parameters("pprat").Value = identtableprat
+        qdf.Parameters("ppat").Value = TransCAM_Library.structures_publiques_librairie.interface_librairie.getIdentifiantPatientCourantBase()
+        Dim rs As DAO.Recordset = qdf.OpenRecordset(DAO.RecordsetTypeEnum.dbOpenSnapshot)
+        If rs.EOF Then
+            MsgBox("Pas de brouillon pour ce patient")
+        Else
+            Interface_entree_librairie.charger_brouillon(rs.Fields("SDES_CODE").Value)
+        End If
+        rs.Close()
     End Sub
     Private Sub cartfen_Click()
         demarrersimulateur()

@@ -99,7 +99,7 @@ Partial Friend Class frmpatient
 
                     ' The box is checked only when the stored convention equals field 2 of
                     ' bloc1cps and medecinreferent is set.
-                    If fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("conventionreferent")) = structures_publiques_cps.bloc1cps.Fields(2) And Declarat.medecinreferent Then
+                    If fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("conventionreferent")) = structures_publiques_cps.bloc1cps.Fields(2) And TransCAM_Library.Declarat.medecinreferent Then
                         Check2.CheckState = System.Windows.Forms.CheckState.Checked
                     Else
                         Check2.CheckState = System.Windows.Forms.CheckState.Unchecked
@@ -275,8 +275,8 @@ EventExitSub:
         FrmNouveauPatientAdr.ParentRect = Me.Bounds
         FrmNouveauPatientAdr.ShowDialog()
         ' Every difference category is enabled whenever ADR was chosen and the status is not
-        ' EnDefaut.
-        If Not (statutAdr = StatutAdrType.EnDefaut) And FrmNouveauPatientAdr.useAdr Then
+        ' EnErreur.
+        If Not (statutAdr = StatutAdrType.EnErreur) And FrmNouveauPatientAdr.useAdr Then
 
             differencesAdrFrm.useToutesDifferences = True
             differencesAdrFrm.useDifferencesGenerales = True
@@ -287,7 +287,7 @@ EventExitSub:
             differencesAdrFrm.useDifferencesCouverture = True
         End If
 
-        Dim parametresDifferencesADR As New parametresDifferencesADRStructure
+        Dim parametresDifferencesADR As New TransCAM_Library.structures_publiques_cartevitale.parametresDifferencesADRStructure
 
 
         parametresDifferencesADR.regime = FrmNouveauPatientAdr.RegimeTextBox.Text
@@ -317,7 +317,7 @@ EventExitSub:
         caisseOriginalPatient = FrmNouveauPatientAdr.CodeCaisseTextBox.Text
         ' ADR values are applied only when the status is Connecte or carteVitale and the user
         ' chose ADR in the dialog.
-        If FrmNouveauPatientAdr.useAdr And (statutAdr = StatutAdrType.Connecte Or statutAdr = StatutAdrType.carteVitale) Then
+        If FrmNouveauPatientAdr.useAdr And statutAdr = StatutAdrType.Succès Then
             differencesAdrFrm.useDifferencesAssuranceMaladie = True
             useDifferencesAt = True
             differencesAdrFrm.useDifferencesCouverture = True
@@ -327,9 +327,9 @@ EventExitSub:
             ' centre boxes hold the values returned by ADR instead of the typed ones.
             mettreAJourInformationsPatientsAvecAdr()
         Else
-            If FrmNouveauPatientAdr.useAdr And statutAdr = StatutAdrType.EnDefaut Then
+            If FrmNouveauPatientAdr.useAdr And statutAdr = StatutAdrType.EnErreur Then
 
-                If erreurAdr = adrErreurType.InconnuADR Then
+                If erreurAdr = adrErreurType.ValeurInconnueRetournée Then
                     Label_ADR.Text = "Valeur Inconnue retournée par ADR"
                 Else
                     Label_ADR.Text = "Erreur ADR"
@@ -363,7 +363,7 @@ EventExitSub:
                 sql = "delete from patient where identifiant=" & patient_base.listeIdentifiantsPatients(lispat.SelectedIndex) & ";"
 
                 accesbd32.base_patient.Execute(sql)
-                Command1_Click(Command1, New System.EventArgs())
+                chglispat()
 
             End If
         End If
@@ -381,7 +381,7 @@ EventExitSub:
             ' Setting Text inside TextChanged raises the event again unless the text is unchanged,
             ' so trtdatechange must return an already formatted date as it is, or this handler
             ' calls itself again.
-            Dim texteOpt As String = trtdatechange(Text_Renamed(Index))
+            Dim texteOpt As String = TransCAM_Library.interface_entree_generale_librairie.trtdatechange(Text_Renamed(Index))
             Text_Renamed(Index).Text = texteOpt
             If Not IsDate(Text_Renamed(Index).Text) Then
                 ' OLE colour &HFF is red and marks text that is not a date. &H80000008 is the

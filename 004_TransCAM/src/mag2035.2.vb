@@ -679,7 +679,7 @@ Partial Module mag2035
             Dim ecart As Double
             If GetPrivateProfileint("options", "agaut", 0, tcecini) = 1 And facfse.prest(saisiefse(e).prestfac(t)).montantpaye <> 0 Then
                 'cas 1 et operations egales
-                If reglement_egal(mreglement.ereglement.pai(1).monnaie, posteuro) Then
+                If (mreglement.ereglement.pai(1).monnaie = "E" And UCase(posteuro) = "E") Or (mreglement.ereglement.pai(1).monnaie <> "E" And UCase(posteuro) <> "E") Then
                     d2 = VB6.Format(CDbl(facfse.prest(saisiefse(e).prestfac(t)).montantpaye - CDbl(facfse.prest(saisiefse(e).prestfac(t)).baseremb)), "######0.00")
                 Else
                     'cas 2 - conversion 6.55957 uniq

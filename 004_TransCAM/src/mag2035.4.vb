@@ -160,14 +160,14 @@ Partial Module mag2035
             nbslot = typeblocs(jcp).Type
             nbslot = typeblocs(jcp).FieldsCount
             Select Case typeblocs(jcp).Type
-                Case InterfaceSSV.SSVBloc.Codes.TELE1110_ENREG_LOT
+                Case 1110
                     ' A YYYYMMDD field becomes DD/MM/YY.
                     datelot = Mid(typeblocs(jcp).Fields(2), 7, 2) & "/" & Mid(typeblocs(jcp).Fields(2), 5, 2) & "/" & Mid(typeblocs(jcp).Fields(2), 3, 2)
 
-                Case InterfaceSSV.SSVBloc.Codes.TELE1410_REF_LOT_PAIEMENT
+                Case 1410
                     scpamo = typeblocs(jcp).Fields(0)
 
-                Case InterfaceSSV.SSVBloc.Codes.TELE1910_ECRITURE
+                Case 1910
                     numcpoupardetail = Val(typeblocs(jcp).Fields(0))
                     If typeblocs(jcp).Fields(1) = "0" Then
                         tauxrembs = 0
@@ -211,7 +211,7 @@ Partial Module mag2035
                         End If
                     End If
 
-                Case InterfaceSSV.SSVBloc.Codes.TELE1450_DATA_DATE
+                Case 1450
                 Case 2100
             End Select
         Next jcp

@@ -66,7 +66,7 @@ Partial Module mag2035
                                     If result_msgbox = vbYes Then
                                         tb2035.Edit()
                                         tb2035.Fields("libelle").Value = Trim(nomfichierlien)
-                                        tb2035.Update(UpdateCriteriaEnum.dbUpdateRegular)
+                                        tb2035.Update(DAO.UpdateTypeEnum.dbUpdateRegular)
                                     End If
                                 End If
                                 ' Closed here because Exit Sub skips the closing done after
@@ -85,7 +85,7 @@ Partial Module mag2035
                     tb2035.Fields("libelle").Value = Trim(nomfichierlien)
                     tb2035.Fields("mswin").Value = 2
                     tb2035.Fields("delirien").Value = 1
-                    tb2035.Update(UpdateCriteriaEnum.dbUpdateRegular)
+                    tb2035.Update(DAO.UpdateTypeEnum.dbUpdateRegular)
 
                     tb2035.Close()
                     tb2035 = Nothing

@@ -729,11 +729,11 @@ erreurimp:
             biris_monttotrc = 0
             biris_nbfac = 0
         End If
-        For i As Long = 0 To fgr.Columns.Count - 1
+        For i As Integer = 0 To fgr.Columns.Count - 1
             larget = larget + fgr.Columns(i).Width + 1
         Next
         If larget > fgr.Width Then larget = fgr.Width
-        For i As Long = 0 To fgr.Columns.Count - 1
+        For i As Integer = 0 To fgr.Columns.Count - 1
             ' Each column's share of the printed width, in percent. Columns 200 and 300 wide sum
             ' to 502; with a grid 400 wide larget is capped at 400, giving 50 and 75. Shares can
             ' therefore total over 100 when the columns are wider than the grid.

@@ -39,7 +39,7 @@ Friend Class paramListeActes
                     ' With the newTarifsPersos setting on, List2 comes from CCAM_Saisie, and
                     ' listeIdSaisie holds its ids in display order.
                     Dim idSaisie As Integer = listeIdSaisie(i)
-                    interface_entree_CCAM.supprimerSaisieCCAM(idSaisie, False)
+                    interface_entree_CCAM.supprimerSaisieCCAM(idSaisie)
                 Else
                     rs2.Edit()
                     rs2.Fields("pasliste").Value = True
@@ -137,7 +137,10 @@ Friend Class paramListeActes
                 Dim rs3 As DAO.Recordset
                 rs3 = CCAMmod.CCAM_db.OpenRecordset("Select * from CCAM_Saisie WHERE idliste = 1 and idps = " & identtableprat)
                 While Not rs3.EOF
-                    Dim infos As interface_entree_CCAM.infosSaisie = interface_entree_CCAM.getInfoSaisieCCAMDeRs(rs3)
+                    Dim infos As interface_entree_CCAM.infosSaisie
+                    For Each infos In interface_entree_CCAM.getListeSaisieCCAM()
+                        If infos.id = rs3.Fields("id").Value Then Exit For
+                    Next
 
                     Dim prest As String = videsinull(rs3.Fields("raccourci"))
                     If prest.Length = 0 Then
@@ -235,6 +238,25 @@ Friend Class paramListeActes
         rs2.Edit()
         rs2.Fields("pasliste").Value = True
         rs2.Update(, False)
+        yadesmodifs = True
+        ChargerListes()
+    End Sub
+
+    ''' <summary>
+    ''' Adds the acts selected in List1 to the list, as a double click on one of them does.
+    ''' </summary>
+    Private Sub Command2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+        On Error Resume Next
+        Dim i As Integer
+        rs1.MoveFirst()
+        For i = 0 To Me.List1.Items.Count - 1
+            If List1.GetSelected(i) Then
+                rs1.Edit()
+                rs1.Fields("pasliste").Value = False
+                rs1.Update(, False)
+            End If
+            rs1.MoveNext()
+        Next
         yadesmodifs = True
         ChargerListes()
     End Sub

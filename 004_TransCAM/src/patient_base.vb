@@ -9,7 +9,7 @@ Imports TransCAM_Library.interface_entree_generale_librairie
 Imports TransCAM_Library.Strfse
 Imports TransCAM_Library.structures_publiques_librairie
 Imports TransCAM_Library.UpgradeSupport
-Imports cps = Teleservices.structures_publiques_cps
+Imports cps = TransCAM_Library.structures_publiques_cps
 
 Public Module patient_base
     ''' <summary>
@@ -483,7 +483,7 @@ Public Module patient_base
         If Global.structures_publiques_cartevitale.VITALE_TYPE_LECTURE = 2 Then
             ' The adherent number is written only when a contract is present and voirdroitscomp
             ' answers "O" at the AMC reference date. Otherwise the stored number is kept.
-            If Strfse.facfse.ident.cc.contrat <> "" And Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
+            If Strfse.facfse.ident.cc.contrat <> "" And Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, TransCAM_Library.Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
                 dyna_patient.Fields("noadhermut").Value = Strfse.facfse.ident.cc.noadherent
             End If
             dyna_patient.Fields("identmutuelle").Value = Rtrim(Strfse.facfse.ident.cc.contrat)
@@ -499,14 +499,14 @@ Public Module patient_base
                         Global.structures_publiques_cartevitale.VITALE_COMPL_MUTUELLE
                         )
             ' droitsmutuelle stores the raw answer of voirdroitscomp at the AMC reference date.
-            dyna_patient.Fields("droitsmutuelle").Value = Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, Strfse.facfse.ident.en_AME, Date.MinValue)
+            dyna_patient.Fields("droitsmutuelle").Value = Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, TransCAM_Library.Strfse.facfse.ident.en_AME, Date.MinValue)
             dyna_patient.Fields("garantiesmutuelle").Value = Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
                         Global.structures_publiques_cartevitale.VITALE_COMPL_GARANTIES
                         )
             ' Outside TLA mode the adherent number follows the same rule, but the test is on the
             ' adherent number itself rather than on the contract.
             If Not Global.structures_publiques_cartevitale.VITALE_MODE_TLA Then
-                If Strfse.facfse.ident.cc.noadherent <> "" And Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
+                If Strfse.facfse.ident.cc.noadherent <> "" And Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, TransCAM_Library.Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
                     dyna_patient.Fields("noadhermut").Value = Strfse.facfse.ident.cc.noadherent
                 End If
             End If
