@@ -331,6 +331,10 @@ Namespace DAO
                         Buffer(k) = CInt(cmd.ExecuteScalar())
                     End Using
                     Changed(k) = True
+                ElseIf c.Type = DataTypeEnum.dbBoolean AndAlso c.Table >= 0 Then
+                    ' A Jet Yes/No field is never Null: a new row's starts at No.
+                    Buffer(k) = False
+                    Changed(k) = True
                 End If
             Next
             EditMode = EditAdd
