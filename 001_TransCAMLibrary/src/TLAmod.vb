@@ -163,7 +163,7 @@ Module TLAmod
             ElseIf specialite = "21" Then
                 TLA_FonctionsAutorisees = 2
             Else
-                rr = dettypps(pratRs.Fields("specialite").Value)
+                rr = vbcartecps.dettypps(pratRs.Fields("specialite").Value)
 
                 Select Case rr
                     Case "H"
