@@ -90,6 +90,10 @@ Public Module Mmain
             structures_publiques_cartevitale.patient(ir) = New structures_publiques_cartevitale.donnpatass ' 20 patients
         Next ir
 
+        ' The online services, and through them the SESAM-Vitale library that reads the CPS, are
+        ' started before charger_donnees_initiales asks the CPS PIN.
+        Teleservices.interface_entree_TLSI.initialiser_librairie(New Interface_teleservices_entree)
+
         ' On False a message has already been shown, and the rest of startup is skipped.
         If Not charger_donnees_initiales() Then Return False
 

@@ -82,6 +82,7 @@ Public Module interface_entree_TLSI
         End If
         teleservices_librairie = interfaceParente
         TLSI_librairie = New Interface_TLSI
+        recupererCheminFisisv32Ini()
         Return True
     End Function
 

@@ -9,6 +9,7 @@
  * code VB découpe (InterfaceSSV.SSVBuffer2Bloc) : « 000101<#F>champ<#F>champ<#F> ». Les fonctions
  * DATABLOC construisent et relisent les blocs de cette même forme. */
 #include "commun.h"
+#include "fisisv32.h"
 
 #include <stdio.h>
 #include <stdlib.h>
@@ -28,14 +29,8 @@
 #define BLOC_INEXISTANT (-1)
 #define FIN_DES_BLOCS (-4) /* après le dernier bloc : ce qui arrête les boucles (ssvfse, Transmit, TrapError) */
 
-typedef struct {
-    int type;
-    int nb;
-    char **champs;
-} Bloc;
-
-static Bloc *blocs;  /* résultat de la dernière lecture, rendu par FISISV_RecupStruct */
-static int nb_blocs;
+Bloc *blocs;  /* résultat de la dernière lecture, rendu par FISISV_RecupStruct */
+int nb_blocs;
 static Bloc databloc; /* bloc en cours de construction par les fonctions DATABLOC */
 
 static void vider_bloc(Bloc *b)
@@ -90,7 +85,7 @@ static void tampon_en_bloc(const char *t, Bloc *b)
 
 /* Lit un fichier de cartes dans la liste des blocs, vidée d'abord ; rend 0 s'il n'existe pas.
  * Le code porteur (ligne « code=… ») va dans code s'il est demandé. */
-static int lire_fichier(const char *nom, char *code, size_t lg_code)
+int lire_fichier(const char *nom, char *code, size_t lg_code)
 {
     char chemin[4096], ligne[8192];
     vider_blocs();
@@ -124,7 +119,7 @@ static int lire_fichier(const char *nom, char *code, size_t lg_code)
 
 /* La CPS doit être dans le lecteur et, si le code porteur est donné, être le sien (un code vide
  * ou commençant par Chr(0) est tapé sur le clavier du lecteur). */
-static int verifier_cps(const char *code_porteur)
+int verifier_cps(const char *code_porteur)
 {
     char code[64] = "";
     if (!lire_fichier("cps.txt", code, sizeof code))

@@ -5,6 +5,10 @@
  * (voir commun.c). Les chaînes passent en UTF-8, les longueurs rendues comptent des caractères. */
 #include "commun.h"
 
+#define _GNU_SOURCE
+#include <ctype.h>
+#include <dlfcn.h>
+#include <libgen.h>
 #include <stdint.h>
 #include <stdio.h>
 #include <stdlib.h>
@@ -13,6 +17,7 @@
 #include <sys/stat.h>
 #include <sys/statvfs.h>
 #include <time.h>
+#include <unistd.h>
 
 /* ---- fichiers ini ---------------------------------------------------------------------- */
 
@@ -409,3 +414,36 @@ int GetDiskFreeSpaceA(const char *racine, int *secteurs_par_cluster, int *octets
     *clusters_total = total > 0x7FFFFFFF ? 0x7FFFFFFF : (int)total;
     return 1;
 }
+
+/* ---- bibliothèques chargées par le code ------------------------------------------------ */
+
+/* Une DLL nommée par son chemin Windows se charge là où il mène ; sinon, comme sous Windows, à
+ * côté du programme, c'est-à-dire à côté de ce stand-in, où native.targets copie les autres : sous
+ * son nom exact, puis en lib<nom>.so. */
+void *LoadLibraryA(const char *nom)
+{
+    char *chemin = chemin_unix(nom), ici[4096], essai[8192];
+    void *h = access(chemin, F_OK) == 0 ? dlopen(chemin, RTLD_NOW) : NULL;
+    Dl_info info;
+    if (!h && dladdr((void *)LoadLibraryA, &info)) {
+        char *base = strrchr(chemin, '/') ? strrchr(chemin, '/') + 1 : chemin, *point;
+        snprintf(ici, sizeof ici, "%s", info.dli_fname);
+        snprintf(essai, sizeof essai, "%s/%s", dirname(ici), base);
+        h = dlopen(essai, RTLD_NOW);
+        if (!h) {
+            snprintf(essai, sizeof essai, "%s/lib%s", ici, base);
+            if ((point = strrchr(essai, '.')) && strcasecmp(point, ".dll") == 0)
+                *point = 0;
+            for (char *p = essai + strlen(ici) + 4; *p; p++)
+                *p = tolower((unsigned char)*p);
+            strcat(essai, ".so");
+            h = dlopen(essai, RTLD_NOW);
+        }
+    }
+    free(chemin);
+    return h;
+}
+
+void *GetProcAddress(void *module, const char *nom) { return module ? dlsym(module, nom) : NULL; }
+
+int FreeLibrary(void *module) { return module && dlclose(module) == 0; }

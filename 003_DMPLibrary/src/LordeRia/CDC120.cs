@@ -148,6 +148,9 @@ namespace LordeRia
 
         public static int FISISV_LireCartePS(string readerCPS, string readerVIT, string cardholderCode)
         {
+            if (!FISISV_InitInstance())
+                return (-1);
+
             // Mode 1 reads the practitioner card with its holder code, and the dates are left
             // null.
             return (Tools.TrapFISISVError(FISISV_SSV.PRIVE_LireCarte(1, readerCPS, readerVIT, null, null, cardholderCode)));
