@@ -12,7 +12,10 @@ Partial Friend Class Formsoin
 		enSaisieActe = False
 		fListeActes = Nothing
 		'This call is required by the Windows Form Designer.
+		' The boxes it checks raise their handlers, which recalculate no sheet before it is made.
+		enInitialisation = True
 		InitializeComponent()
+		enInitialisation = False
 		MdiParent = frmMain
         frmMain.Show()
     End Sub
