@@ -26,6 +26,11 @@ Partial Friend Class frmMain
         End If
         ' The program's screens read the same ini through the shared settings.
         structures_publiques_generales.tcecini = structures_publiques_librairie.tcecini
+        ' The patients' base, which the care sheet and the patient screens read, is the program's own.
+        Dim chaine As String = Space(255)
+        Dim lon As Integer = GetPrivateProfileString("general", "basepatient", "", chaine, 250, tcecini)
+        basepatient = Microsoft.VisualBasic.Left(chaine, lon)
+        open_base_patient()
         interface_entree_generale_librairie.initialiser_surface_parent(Me.ClientRectangle)
         load_toolbar(ToolStrip1, "")
 
