@@ -82,6 +82,9 @@ Public Module interface_entree_TLSI
         End If
         teleservices_librairie = interfaceParente
         TLSI_librairie = New Interface_TLSI
+        recupererCheminFisisv32Ini()
+        ' The services write their logs there (TLSI/FisiADR.log…).
+        Directory.CreateDirectory(Application.StartupPath + "/TLSI")
         Return True
     End Function
 
