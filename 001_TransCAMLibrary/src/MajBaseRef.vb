@@ -1,6 +1,6 @@
 Option Compare Text
 Imports ADODB
-Partial Module majbaseref
+Partial Public Module majbaseref
 
     Private Const Liste_Generalistes As String = "1,22,23"
     ''' <summary>
