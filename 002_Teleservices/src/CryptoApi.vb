@@ -2,7 +2,7 @@ Imports System.Runtime.InteropServices
 Imports System.Security.Cryptography
 Imports System.ComponentModel
 
-Friend Class CryptoApi
+Public Class CryptoApi
 
 #Region "Implémentation Microsoft CryptoApi avec gestion des CRL"
     Public Const CERT_QUERY_OBJECT_FILE As Integer = 1
