@@ -1,6 +1,6 @@
 Option Strict Off
 
-Partial Module Fisisv32
+Partial Public Module Fisisv32
     '------------------------------------------------------------------------------
     ' Description des codes erreurs retournées par la DLL
     ' - code erreur 0 : OK
