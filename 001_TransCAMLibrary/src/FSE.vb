@@ -141,7 +141,7 @@ Public Class FSE
     ''' lecture d'une facture à partir d'un enregistrement que l'on vient d'ouvrir
     ''' </summary>
     Public Shared Sub LireFactureDansFacFSE(ByRef facture_fse As Strfse.facture, ByRef rsl As DAO.Recordset)
-        Dim ssvbloc() As structures_publiques_fse.SSVBloc
+        Dim ssvbloc() As SSVBloc
         Dim nbreSsvBloc As Integer = 0
         Dim est_acte_secondaire As Boolean
         Dim SsvBufferToString As String

@@ -94,7 +94,7 @@ Public Interface Formsoin_interface
     Sub ajout_patient_xml(ByVal patientnvxml As structures_publiques_cartevitale.patientcreationxml)
     Overloads Function exportXmlPatient(ByVal patientxml As structures_publiques_xml.patientcartexml, ByVal nomAssure As String, ByVal nomBeneficiaire As String) As structures_publiques_xml.retourExportXMLStr
     Function rechercher_patient_vitale(ByVal indvitale As Short) As Boolean
-    Sub TLA_MAJ_DonneesComp(ByVal donneesCompTLA() As structures_publiques_fse.SSVBloc, ByVal nbdonneesCompTLA As Short)
+    Sub TLA_MAJ_DonneesComp(ByVal donneesCompTLA() As SSVBloc, ByVal nbdonneesCompTLA As Short)
 
     Function getInfoRtfDeBasePatient(ByVal typeInfoAChercher As String, ByRef infoRetournee As String) As Boolean
 

@@ -30,9 +30,9 @@ Module InterfaceSSV
     ''' This splits a reader message into its numeric type (the first six characters) and its
     ''' fields. Non-numeric type text gives Type 0.
     ''' </summary>
-    Public Function SSVBuffer2Bloc(ByVal buf As String) As structures_publiques_fse.SSVBloc
+    Public Function SSVBuffer2Bloc(ByVal buf As String) As SSVBloc
 		
-		Dim B As structures_publiques_fse.SSVBloc
+		Dim B As SSVBloc
         Dim PosDeb As Integer
         Dim PosFin As Integer
 		
@@ -92,7 +92,7 @@ Module InterfaceSSV
 	''' Re-reading does not always return the same block, because types 1, 2 and 105 are trimmed or
 	''' padded when parsed.
 	''' </summary>
-	Public Function SSVBloc2Buffer(ByRef pBloc As structures_publiques_fse.SSVBloc) As String
+	Public Function SSVBloc2Buffer(ByRef pBloc As SSVBloc) As String
 		
 		Dim B As String
 		Dim i As Short
@@ -125,7 +125,7 @@ Module InterfaceSSV
         Dim i As Short
 
         Dim pConfiguration As New Compatibility.VB6.FixedLengthString(32000)
-        Dim pBloc As structures_publiques_fse.SSVBloc
+        Dim pBloc As SSVBloc
 
         Dim LecteurPhysiqueConstructeur As New Compatibility.VB6.FixedLengthString(5)
         Dim LecteurPhysiqueTypeLecteur As New Compatibility.VB6.FixedLengthString(5)
@@ -225,7 +225,7 @@ Module InterfaceSSV
         Dim i As Short
 
         Dim pConfiguration As New Compatibility.VB6.FixedLengthString(32000)
-        Dim pBloc As structures_publiques_fse.SSVBloc
+        Dim pBloc As SSVBloc
 
         Dim LecteurPhysiqueConstructeur As New Compatibility.VB6.FixedLengthString(5)
         Dim LecteurPhysiqueTypeLecteur As New Compatibility.VB6.FixedLengthString(5)

@@ -8,8 +8,8 @@ Public Module Mmain
     Public sesamini As String
     Public sesamini2 As String
     Public parentRect As Rectangle
-    Public Configuration1 As structures_publiques_fse.SSVBloc
-    Public Configuration2 As structures_publiques_fse.SSVBloc
+    Public Configuration1 As SSVBloc
+    Public Configuration2 As SSVBloc
     Public psnormeretour As String
 
     '***************************************************************
@@ -193,7 +193,7 @@ Public Module Mmain
         Dim i3 As Integer
         Dim i4 As Integer
         Dim iconfig As Integer
-        Dim SSVMASTER As structures_publiques_fse.SSVBloc
+        Dim SSVMASTER As SSVBloc
 
         Dim mem80 As Integer
         Dim mem81 As Short

@@ -30,19 +30,19 @@ Partial Module Transmit
 		
 		' Re formate les entetes
 		If pCurType = "2" Then ' Entete des fichiers 1390
-			Dim SSV_Blocs As structures_publiques_fse.SSVBloc
+			Dim SSV_Blocs As SSVBloc
 			' This path never sets a receiver, so destinataire comes back empty.
 			destinataire = ""
 			
 			SSV_Blocs.FieldsCount = 1
 			ReDim SSV_Blocs.Fields(1)
-			Dim SSV_Blocs_92 As structures_publiques_fse.SSVBloc
+			Dim SSV_Blocs_92 As SSVBloc
 			SSV_Blocs_92.FieldsCount = 4
 			ReDim SSV_Blocs_92.Fields(4)
-			Dim SSV_Blocs_94 As structures_publiques_fse.SSVBloc
+			Dim SSV_Blocs_94 As SSVBloc
 			SSV_Blocs_94.FieldsCount = 3
 			ReDim SSV_Blocs_94.Fields(3)
-			Dim Altered_SSV_Bloc As structures_publiques_fse.SSVBloc
+			Dim Altered_SSV_Bloc As SSVBloc
 			
 			Dim SSVBloc1_Buffer As String
 			Dim SSVBloc2_Buffer As String
@@ -50,9 +50,9 @@ Partial Module Transmit
 			
 			Dim SSV_ResultBuffer As New Microsoft.VisualBasic.Compatibility.VB6.FixedLengthString(32001)
 			Dim SSV_FichierBuffer As New Microsoft.VisualBasic.Compatibility.VB6.FixedLengthString(32001)
-			Dim EnteteSSV As structures_publiques_fse.SSVBloc
+			Dim EnteteSSV As SSVBloc
 			EnteteSSV = InterfaceSSV.SSVBuffer2Bloc(rslot.Fields("ENV_IDENT_LOT").Value)
-			Dim FinSSV As structures_publiques_fse.SSVBloc
+			Dim FinSSV As SSVBloc
 			' Bloc de regroupement de fichier
 			SSV_Blocs.Type = 90 ' id = 90
 			SSV_Blocs.Fields(0) = rslot.Fields("ENV_REGROUP_FIC").Value
@@ -111,7 +111,7 @@ Partial Module Transmit
 				Exit Function
 			End If
 			
-			FinSSV = New structures_publiques_fse.SSVBloc
+			FinSSV = New SSVBloc
 			
 			FinSSV = InterfaceSSV.SSVBuffer2Bloc(SSV_FichierBuffer.Value)
 			
@@ -123,16 +123,16 @@ Partial Module Transmit
 			
 			Dim Organisme As String
 			
-			Dim SSV_Blocs As structures_publiques_fse.SSVBloc
+			Dim SSV_Blocs As SSVBloc
 			SSV_Blocs.FieldsCount = 1
 			ReDim SSV_Blocs.Fields(1)
-			Dim SSV_Blocs_12 As structures_publiques_fse.SSVBloc
+			Dim SSV_Blocs_12 As SSVBloc
 			SSV_Blocs_12.FieldsCount = 7
 			ReDim SSV_Blocs_12.Fields(7)
-			Dim SSV_Blocs_14 As structures_publiques_fse.SSVBloc
+			Dim SSV_Blocs_14 As SSVBloc
 			SSV_Blocs_14.FieldsCount = 3
 			ReDim SSV_Blocs_14.Fields(3)
-			Dim Altered_SSV_Bloc As structures_publiques_fse.SSVBloc
+			Dim Altered_SSV_Bloc As SSVBloc
 			
 			Dim SSVBloc1_Buffer As String = ""
 			Dim SSVBloc2_Buffer As String = ""
@@ -141,7 +141,7 @@ Partial Module Transmit
 			Dim SSV_ResultBuffer As New Microsoft.VisualBasic.Compatibility.VB6.FixedLengthString(32001)
 			Dim SSV_FichierBuffer As New Microsoft.VisualBasic.Compatibility.VB6.FixedLengthString(32001)
 			Dim regime As Integer
-			Dim EnteteSSV As structures_publiques_fse.SSVBloc
+			Dim EnteteSSV As SSVBloc
 			' Characters 17-18 of ENV_REGROUP_FIC hold the regime. CInt throws if they are not
 			' numeric.
 			regime = CInt(Mid(rslot.Fields("ENV_REGROUP_FIC").Value, 17, 2))
@@ -266,8 +266,8 @@ Partial Module Transmit
 				Exit Function
 			End If
 			
-			Dim FinSSV As structures_publiques_fse.SSVBloc
-			FinSSV = New structures_publiques_fse.SSVBloc
+			Dim FinSSV As SSVBloc
+			FinSSV = New SSVBloc
 			
 			FinSSV = InterfaceSSV.SSVBuffer2Bloc(SSV_FichierBuffer.Value)
 			

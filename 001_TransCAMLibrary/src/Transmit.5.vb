@@ -13,10 +13,10 @@ Partial Module Transmit
         Dim balnum As Integer
         Dim bfs As Boolean
         Dim regroup As String
-        Dim bloc_en_cours As structures_publiques_fse.SSVBloc
+        Dim bloc_en_cours As SSVBloc
         Dim sql As String
         Dim entetelot As String
-        Dim blocsans As structures_publiques_fse.SSVBloc
+        Dim blocsans As SSVBloc
         Dim rsFSE, rsFSESans As DAO.Recordset
         Dim blocenvoi As String
         Dim x As String

@@ -12,8 +12,8 @@ Public Function TransTraiterUnARLouRSP_BALin(ByVal AppelAvantEnvoi As Boolean, B
     Dim sSQL As String 'Chaine SQL
     Dim iTempo As Integer 'Variable de temporisation
     Dim iRetour As Integer 'Valeur de retour de la fonction
-    Dim myssvbloc1 As structures_publiques_fse.SSVBloc
-    Dim myssvbloc2 As structures_publiques_fse.SSVBloc
+    Dim myssvbloc1 As SSVBloc
+    Dim myssvbloc2 As SSVBloc
     Dim rsarl As DAO.Recordset
     Dim rsenvoi_lot As DAO.Recordset 'Recordset sur la table envoi_lot
     Dim ssql2 As String 'Chaine SQL 3

@@ -781,8 +781,8 @@ Public Module accesAdr
                             ReDim Preserve ADR_infosComplementaires.mutuelles(searchedIndex)
                             ReDim Preserve ADR_infosComplementaires.permuts(searchedIndex)
 
-                            Dim ssvPerMut As New structures_publiques_fse.SSVBloc
-                            Dim ssvMut As New structures_publiques_fse.SSVBloc
+                            Dim ssvPerMut As New SSVBloc
+                            Dim ssvMut As New SSVBloc
 
                             ssvPerMut.Fields = New String(2) {}
                             ssvPerMut.FieldsCount = 2

@@ -4,7 +4,7 @@ Module mbrouillon
     Public stojc As Stockage.descsto
     Public ractable As String
     Public rsbr As DAO.Recordset
-    Public brouillon(100) As structures_publiques_fse.SSVBloc
+    Public brouillon(100) As SSVBloc
 
     ''' <summary>
     ''' Returns 0 without storing when the first entry line has no act or no patient is chosen, and

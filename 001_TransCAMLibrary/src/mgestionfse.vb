@@ -395,7 +395,7 @@ errsignerfse:
         Dim listActesInBloc1130 As New List(Of structures_publiques_fse.tPresta) 'contient des couples (code acte, date acte)
 
 
-        Dim ssvBloc As structures_publiques_fse.SSVBloc
+        Dim ssvBloc As SSVBloc
         While Not rsfse.EOF
             ssvBloc = SSVBuffer2Bloc(rsfse.Fields("sfse_ssvbloc").Value)
             If ssvBloc.Type = "1110" Then
@@ -679,7 +679,7 @@ errsignerfse:
         Return True
     End Function
 
-    Public Function fseOkConvention2016(params As structures_publiques_fse.parametresAvancesRecherche, bloc As structures_publiques_fse.SSVBloc) As Boolean
+    Public Function fseOkConvention2016(params As structures_publiques_fse.parametresAvancesRecherche, bloc As SSVBloc) As Boolean
         ' Blocks of other types always pass, as do criteria left empty or zero. A single failing
         ' block is enough for the caller to reject the whole claim.
         If bloc.Type = 1160 And params.nirBenef.Length > 0 Then
@@ -742,7 +742,7 @@ errsignerfse:
             nblues = 1
         End If
 
-        Dim ssvBloc As structures_publiques_fse.SSVBloc
+        Dim ssvBloc As SSVBloc
 
         While Not rs.EOF
 

@@ -444,7 +444,7 @@ Module modimp
         Dim varpath As String
         Dim varpath3 As String
         Dim varint As Object
-        Dim tabssv() As structures_publiques_fse.SSVBloc
+        Dim tabssv() As SSVBloc
         Dim rsdes As Recordset
         Dim rsfse As Recordset
 

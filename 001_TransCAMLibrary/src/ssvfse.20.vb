@@ -187,7 +187,7 @@ coeffaux:
                         ' Only blocks whose text starts with "001610" are decoded. Field 3 is
                         ' compared with the act code and field 1 with the act date.
                         If Left(blocbrut, 6) = "001610" Then
-                            Dim bloc As structures_publiques_fse.SSVBloc
+                            Dim bloc As SSVBloc
                             bloc = InterfaceSSV.SSVBuffer2Bloc(blocbrut)
                             Dim prescoderech As String = bloc.Fields(3)
                             Dim datederech As String = bloc.Fields(1)

@@ -231,7 +231,7 @@ Partial Public Module ssvfse
                 ret = FISISV_SRT_CompleterZoneEntree(Ident, Len(SSVBloc2Buffer(Strfse.fsessv(indsv))))
             Next
 
-            Dim un_identifiant As structures_publiques_fse.SSVBloc
+            Dim un_identifiant As SSVBloc
             un_identifiant.Fields = New String(0) {}
             un_identifiant.FieldsCount = 1
             un_identifiant.Type = 3500

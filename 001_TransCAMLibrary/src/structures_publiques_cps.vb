@@ -90,28 +90,86 @@ Public Module structures_publiques_cps
     End Enum
 
 ' structure dans un premier temps utilisé pour la signature
-    Public situcps(0 To 10) As SSVBloc
+    ' The card's blocks and situations are those of the services' library (DMPLibrary), which
+    ' the teleservices and the program read too.
+    Public Property situcps As SSVBloc()
+        Get
+            Return Global.structures_publiques_cps.situcps
+        End Get
+        Set(value As SSVBloc())
+            Global.structures_publiques_cps.situcps = value
+        End Set
+    End Property
     ''' <summary>
     ''' situcps and situcps2 each hold 11 blocs, indexes 0 to 10, and every bloc has Fields set to
     ''' Nothing until filled.
     ''' </summary>
-    Public situcps2(0 To 10) As SSVBloc
+    Public Property situcps2 As SSVBloc()
+        Get
+            Return Global.structures_publiques_cps.situcps2
+        End Get
+        Set(value As SSVBloc())
+            Global.structures_publiques_cps.situcps2 = value
+        End Set
+    End Property
 
-    Public bloc1cps As SSVBloc
-    Public bloc1cps2 As SSVBloc
+    Public Property bloc1cps As SSVBloc
+        Get
+            Return Global.structures_publiques_cps.bloc1cps
+        End Get
+        Set(value As SSVBloc)
+            Global.structures_publiques_cps.bloc1cps = value
+        End Set
+    End Property
+    Public Property bloc1cps2 As SSVBloc
+        Get
+            Return Global.structures_publiques_cps.bloc1cps2
+        End Get
+        Set(value As SSVBloc)
+            Global.structures_publiques_cps.bloc1cps2 = value
+        End Set
+    End Property
 
     Public indbcps As Integer
 
-    Public situec As Short  'test cpa a la transmission
+    Public Property situec As Short  'test cpa a la transmission
+        Get
+            Return Global.structures_publiques_cps.situec
+        End Get
+        Set(value As Short)
+            Global.structures_publiques_cps.situec = value
+        End Set
+    End Property
 
-    Public situec2 As Short  'secretaire
+    Public Property situec2 As Short  'secretaire
+        Get
+            Return Global.structures_publiques_cps.situec2
+        End Get
+        Set(value As Short)
+            Global.structures_publiques_cps.situec2 = value
+        End Set
+    End Property
     ''' <summary>
     ''' A Short, not a Boolean.
     ''' </summary>
-    Public cpspresente As Short
+    Public Property cpspresente As Short
+        Get
+            Return CShort(If(Global.structures_publiques_cps.cpspresente, -1, 0))
+        End Get
+        Set(value As Short)
+            Global.structures_publiques_cps.cpspresente = value <> 0
+        End Set
+    End Property
     Public enlecturecps As Short
     Public enlecturecps2 As Short
-    Public identtableprat As Integer
+    Public Property identtableprat As Integer
+        Get
+            Return Global.structures_publiques_cps.identtableprat
+        End Get
+        Set(value As Integer)
+            Global.structures_publiques_cps.identtableprat = value
+        End Set
+    End Property
 
     Public moderemplacement As Short
     ''' <summary>

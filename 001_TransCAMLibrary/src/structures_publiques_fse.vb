@@ -5,15 +5,6 @@
 Public Module structures_publiques_fse
 
     ''' <summary>
-    ''' A new bloc has Fields set to Nothing. FieldsCount is stored separately and not derived from
-    ''' Fields.Length, so whoever fills Fields must set both.
-    ''' </summary>
-    Public Structure SSVBloc
-        Dim Type As Integer
-        Dim Fields() As String
-        Dim FieldsCount As Integer
-    End Structure
-    ''' <summary>
     ''' A single recordset shared by every caller of the module.
     ''' </summary>
     Public rsfse As DAO.Recordset

@@ -3,7 +3,7 @@ Public Module structures_publiques_sts
     ''' The array and its count are stored apart; keep STS_NbResultats equal to the filled entries
     ''' whenever the array is resized.
     ''' </summary>
-    Public STS_Resultats() As structures_publiques_fse.SSVBloc
+    Public STS_Resultats() As SSVBloc
     Public STS_NbResultats As Integer
     Public STS_DernierNoPresta As Integer
     Public wcontratcompm As String

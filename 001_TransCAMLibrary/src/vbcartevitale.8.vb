@@ -164,7 +164,7 @@ Partial Module vbcartevitale
         Return returnValue
     End Function
 
-    Public Function getDonnesAt(ByRef accidentTravail As structures_publiques_fse.SSVBloc, ByVal id_at As Integer) As String
+    Public Function getDonnesAt(ByRef accidentTravail As SSVBloc, ByVal id_at As Integer) As String
         'retourne le texte des informations de l'AT N° id_at
         Dim returnValue As String
 

@@ -15,7 +15,7 @@ Partial Module vbcartevitale
     Public oldnum As String
     Public oldnompre As String
     ' Vitale 2 Group IO
-    Public assurecomp131 As structures_publiques_fse.SSVBloc
+    Public assurecomp131 As SSVBloc
     Public identvit As String
     Public tbv As String
     Public indbvit As Short

@@ -710,7 +710,7 @@ Friend Class FormDiag
 		Dim lVER As Integer
 		Dim Frame1 As String
 		Dim res As Integer
-		Dim ssvbloc As InterfaceSSV.SSVBloc
+		Dim ssvbloc As SSVBloc
 		Dim Fields() As String
         Dim sTemp3 As New VB6.FixedLengthString(32000)
         Dim NomLeci As New VB6.FixedLengthString(255)

@@ -128,7 +128,7 @@ Friend Class GroupeSV
             Buffer = Tampon
         End Get
         Set(ByVal Value As String)
-            Dim Bloc As InterfaceSSV.SSVBloc
+            Dim Bloc As SSVBloc
             Dim Scan As Integer
 
             ' The value is trimmed before parsing. The type and every field are then replaced by

@@ -850,7 +850,7 @@ Public Class Interface_pour_library_transCAM_entree
         Return TransCAM_Library.patient_base.rechercher_patient_vitale(indvitale)
     End Function
 
-    Public Sub TLA_MAJ_DonneesComp(ByVal donneesCompTLA() As TransCAM_Library.structures_publiques_fse.SSVBloc, _
+    Public Sub TLA_MAJ_DonneesComp(ByVal donneesCompTLA() As SSVBloc, _
                                    ByVal nbdonneesCompTLA As Short) Implements TransCAM_Library.Formsoin_interface.TLA_MAJ_DonneesComp
         TransCAM_Library.patient_base.TLA_MAJ_DonneesComp(donneesCompTLA, nbdonneesCompTLA)
     End Sub

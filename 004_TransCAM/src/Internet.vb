@@ -30,7 +30,7 @@ Module Internet
         ' A non-zero situationcourante limits the run to the practitioner of the current card.
         ' Otherwise every practitioner with a billing identifier is processed.
         If GetPrivateProfileint("ParamEnv", "situationcourante", 1, tcecini) Then
-            rs_cps = bdd.OpenRecordset("select * from praticien where idps = " & vbcartecps.identtableprat & " and noidentfac <> null and cleidentfac <> null")
+            rs_cps = bdd.OpenRecordset("select * from praticien where idps = " & structures_publiques_cps.identtableprat & " and noidentfac <> null and cleidentfac <> null")
         Else
             rs_cps = bdd.OpenRecordset("select * from praticien where noidentfac <> null and cleidentfac <> null")
             'ASV 1.30 on traite tous les cabinets si gestion des centre de factu
@@ -600,7 +600,7 @@ Module Internet
                     rs_lot2.Update()
 
 
-                    interface_entree_generale_librairie.Log("Envoi " & IIf(icompression = 1, "compressé ", "") & "internet lot=" & rs_lot2.Fields("ENV_CODE").Value & " Numéro envoi=" & rs_lot2.Fields("NB_TRANS").Value & " Praticien=" & nocps & " from=" & GetBALSesamVitale(vbcartecps.identtableprat) & " Message=" & sujetMessage & " Destinataire=" & ToD & " Contenu=" & Sujet & suffixe_compression)
+                    interface_entree_generale_librairie.Log("Envoi " & IIf(icompression = 1, "compressé ", "") & "internet lot=" & rs_lot2.Fields("ENV_CODE").Value & " Numéro envoi=" & rs_lot2.Fields("NB_TRANS").Value & " Praticien=" & nocps & " from=" & GetBALSesamVitale(structures_publiques_cps.identtableprat) & " Message=" & sujetMessage & " Destinataire=" & ToD & " Contenu=" & Sujet & suffixe_compression)
 
                     rs_lot2.MoveNext()
                 End While

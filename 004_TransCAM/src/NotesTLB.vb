@@ -468,7 +468,7 @@ L1:
     End Function
 
     '-------------SSV---------------------------------------------------------------
-    Private Function DumpSSVbloc(ByRef S As InterfaceSSV.SSVBloc) As String
+    Private Function DumpSSVbloc(ByRef S As SSVBloc) As String
         ' Writes the Type, then each field, each followed by "<#F>": Type T with fields a and b
         ' gives "T<#F>a<#F>b<#F>". With no fields the result ends in two markers, "T<#F><#F>". Any
         ' error while reading the block returns "null".

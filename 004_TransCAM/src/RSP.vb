@@ -6,7 +6,7 @@ Module RSP
     'Creation : 04/02/2005
     'Modif : 21/02/2005
     Public rsListeErreur As DAO.Recordset
-    Public Buffer As InterfaceSSV.SSVBloc
+    Public Buffer As SSVBloc
     Public Resultat, desti, NoLot, nofact As String
     Public bderr As DAO.Database
     Public dynerr, snaperr As DAO.Recordset
@@ -467,7 +467,7 @@ L0:     datefic = Now
         Dim longueur As Integer
 
         'Lecture du mandataire depuis le fichier de configuration
-        longueur = GetPrivateProfileString("RSP", vbcartecps.bloc1cps.Fields(2) & "mandataire01", "", buf.Value, 250, tcecini)
+        longueur = GetPrivateProfileString("RSP", structures_publiques_cps.bloc1cps.Fields(2) & "mandataire01", "", buf.Value, 250, tcecini)
         ' GetPrivateProfileString returns the number of characters it copied, and Left keeps only
         ' those. When the key is missing, wmandataire is empty and every mandataire filter below
         ' lets all lines through.
@@ -659,7 +659,7 @@ L0:     RSPTraiteRSP = 0
                 ' Lines are stored only when no mandataire is configured, or when it matches the
                 ' 020 record or the card field. Lines for other mandataires are skipped, but they
                 ' still count in the 990 total.
-                If wmandataire = "" Or wmandataire = RSPmandataire Or wmandataire = vbcartecps.bloc1cps.Fields(2) Then
+                If wmandataire = "" Or wmandataire = RSPmandataire Or wmandataire = structures_publiques_cps.bloc1cps.Fields(2) Then
                     ' Column 86 is passed as sup. "S" sends the amount to montantsup instead of
                     ' montantact. Amounts are in cents in columns 53 to 60, signed by column 61.
                     ' For example, "00001250" with "N" gives -12.50.
@@ -675,7 +675,7 @@ L0:     RSPTraiteRSP = 0
             Case "250" ' Mvt financier		supplément sans detail
 
                 retour = retour & "Mouv Financier: " & Microsoft.VisualBasic.Right(wstr, Len(wstr) - 5) & vbCrLf
-                If wmandataire = "" Or wmandataire = RSPmandataire Or wmandataire = vbcartecps.bloc1cps.Fields(2) Then
+                If wmandataire = "" Or wmandataire = RSPmandataire Or wmandataire = structures_publiques_cps.bloc1cps.Fields(2) Then
                     If Mid(wstr, 38, 1) = "P" Then 'positif
                         updbdm250("", Val(Mid(wstr, 30, 8)) / 100, Val(nofact), wstr, Val(identRSP))
                     Else
@@ -686,7 +686,7 @@ L0:     RSPTraiteRSP = 0
             Case "261"
 
                 retour = retour & "Paiements ponctuels ou forfait: " & Microsoft.VisualBasic.Right(wstr, Len(wstr) - 5) & vbCrLf
-                If wmandataire = "" Or wmandataire = RSPmandataire Or wmandataire = vbcartecps.bloc1cps.Fields(2) Then
+                If wmandataire = "" Or wmandataire = RSPmandataire Or wmandataire = structures_publiques_cps.bloc1cps.Fields(2) Then
                     updbdm261("", Val(Mid(wstr, 11, 8)) / 100, Val(nofact), wstr, Val(identRSP))
                 End If
 

@@ -83,10 +83,10 @@ Module Strfse
         Dim nbforcageacteNGAP As Short
         Dim forcageacteNGAP() As String
 
-        Dim FormuleSTSacte As InterfaceSSV.SSVBloc
-        Dim DescFormuleSTSacte As InterfaceSSV.SSVBloc
-        Dim LibFormuleSTSacte As InterfaceSSV.SSVBloc
-        Dim ChoixFormuleSTSacte() As InterfaceSSV.SSVBloc
+        Dim FormuleSTSacte As SSVBloc
+        Dim DescFormuleSTSacte As SSVBloc
+        Dim LibFormuleSTSacte As SSVBloc
+        Dim ChoixFormuleSTSacte() As SSVBloc
         Dim nbChoixFormuleSTSacte As Short
 
         ''' <summary>
@@ -186,10 +186,10 @@ Module Strfse
         Dim acteexoneranthorsfact As Boolean
         Dim cc As complementairemutuelle
         <VBFixedString(1)> Dim justifcomp As String
-        Dim FormuleSTSfacture As InterfaceSSV.SSVBloc
-        Dim DescFormuleSTSfacture As InterfaceSSV.SSVBloc
-        Dim LibFormuleSTSfacture As InterfaceSSV.SSVBloc
-        Dim ChoixFormuleSTSfacture() As InterfaceSSV.SSVBloc
+        Dim FormuleSTSfacture As SSVBloc
+        Dim DescFormuleSTSfacture As SSVBloc
+        Dim LibFormuleSTSfacture As SSVBloc
+        Dim ChoixFormuleSTSfacture() As SSVBloc
         Dim nbChoixFormuleSTSfacture As Short
         Dim STSidentModule As String
         Dim STSversionModule As String
@@ -464,7 +464,7 @@ Module Strfse
     ''' </summary>
     Public facfse As facture
     Public indpfse As Short
-    Public fsessv() As InterfaceSSV.SSVBloc
+    Public fsessv() As SSVBloc
 
      ''' <summary>
      ''' Record layouts made of fixed-width Char arrays. The number in each name matches the group
@@ -912,7 +912,7 @@ Module Strfse
                     Case 1120 'Informations du praticien
                         ' The practitioner line is written only when the claim's identifier
                         ' differs from field 8 of the current CPS situation.
-                        If Trim(Montantfac(0)) <> vbcartecps.situcps(vbcartecps.situec).Fields(8) Then lesActesFacture = lesActesFacture & "Praticien " & Trim(Montantfac(0)) & " " & Trim(Montantfac(1)) & vbCrLf
+                        If Trim(Montantfac(0)) <> structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(8) Then lesActesFacture = lesActesFacture & "Praticien " & Trim(Montantfac(0)) & " " & Trim(Montantfac(1)) & vbCrLf
                     Case 1130 'Informations de l'assure
                         lesActesFacture = lesActesFacture & "Assuré " & Trim(Montantfac(1)) & "/" & Trim(Montantfac(2)) & vbCrLf
                     Case 1150

@@ -157,7 +157,7 @@ Partial Module Tauremb
                 ' accident rate win.
                 If tauxt03 = 100 And Strfse.facfse.ident.matfse <> "O" And Strfse.facfse.ident.acctfse <> "O" Then
                     taux = tauxt03 : codjustifCCAM = justift03 : tauxrembCCAM = 1 : GoTo sortie
-                ElseIf mControlesCCAM.TC2TC3(rangacte, vbcartecps.situcps(vbcartecps.situec).Fields(12), remdatexec, prestaremb, prestaCCAM, baseremb_CCAM, baserembhorsforfait_CCAM, baserembthAMO_CCAM, tauxTC2TC3, rcod_65) Then
+                ElseIf mControlesCCAM.TC2TC3(rangacte, structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(12), remdatexec, prestaremb, prestaCCAM, baseremb_CCAM, baserembhorsforfait_CCAM, baserembthAMO_CCAM, tauxTC2TC3, rcod_65) Then
                     taux = tauxTC2TC3 : codjustifCCAM = rcod_65 : tauxrembCCAM = 1 : GoTo sortie
                 Else
                     Select Case typresc

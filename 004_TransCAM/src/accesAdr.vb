@@ -22,8 +22,8 @@ Module accesAdr
     Public ADR_ville As String = ""
     Public ADR_dateDeNaissance As String = ""
 
-    Public ADR_beneficiaire As InterfaceSSV.SSVBloc = Nothing
-    Public ADR_assure As InterfaceSSV.SSVBloc = Nothing
+    Public ADR_beneficiaire As SSVBloc = Nothing
+    Public ADR_assure As SSVBloc = Nothing
 
     Public ADR_rang As String = ""
     Public ADR_qualite As String = ""
@@ -38,14 +38,14 @@ Module accesAdr
     Public ADR_debutCouverture As String = ""
     Public ADR_finCouverture As String = ""
     Public ADR_nbPerCc As Integer = 0
-    Public ADR_percc As InterfaceSSV.SSVBloc()
+    Public ADR_percc As SSVBloc()
     Public ADR_codeSituationParticuliere As String = ""
     Public ADR_DroitsAMO As Boolean = False
-    Public ADR_amoFamille As InterfaceSSV.SSVBloc
+    Public ADR_amoFamille As SSVBloc
     Public ADR_nbPerAmo As Integer = 0
-    Public ADR_perdAmo As InterfaceSSV.SSVBloc()
+    Public ADR_perdAmo As SSVBloc()
     Public ADR_nbrufcomp As Integer = 0
-    Public ADR_rufcomp As InterfaceSSV.SSVBloc
+    Public ADR_rufcomp As SSVBloc
     Public ADR_AMC_OrganismeComplementaire As String = ""
     Public ADR_AMC_ServiceSTS As String = ""
     Public ADR_AMC_Mode As String = ""
@@ -58,30 +58,30 @@ Module accesAdr
     Public ADR_AMC_Fin As String = ""
 
     Public ADR_nbPerMutuelle As Integer = 0
-    Public ADR_mutuelles() As InterfaceSSV.SSVBloc
-    Public ADR_permuts() As InterfaceSSV.SSVBloc
+    Public ADR_mutuelles() As SSVBloc
+    Public ADR_permuts() As SSVBloc
 
     Public ADR_organismeAT As String = ""
-    Public ADR_accidentTravail As InterfaceSSV.SSVBloc = Nothing
+    Public ADR_accidentTravail As SSVBloc = Nothing
     ''' <summary>
     ''' Slot 0 is the default accident. Slots 1 and 2 are the first two declared accidents.
     ''' </summary>
     Public ADR_codePresentationSupportAmoAT(3) As String
     Public ADR_nbAt As Integer = 0
 
-    Public ADR_VITALE_assure As InterfaceSSV.SSVBloc
-    Public ADR_VITALE_beneficiaire As InterfaceSSV.SSVBloc
-    Public ADR_VITALE_amoFamille As InterfaceSSV.SSVBloc
+    Public ADR_VITALE_assure As SSVBloc
+    Public ADR_VITALE_beneficiaire As SSVBloc
+    Public ADR_VITALE_amoFamille As SSVBloc
     Public ADR_VITALE_nbPerAmo As Integer = 0
-    Public ADR_VITALE_perdAmo As InterfaceSSV.SSVBloc()
-    Public ADR_VITALE_accidentTravail As InterfaceSSV.SSVBloc
+    Public ADR_VITALE_perdAmo As SSVBloc()
+    Public ADR_VITALE_accidentTravail As SSVBloc
     Public ADR_VITALE_nbPerCc As Integer = 0
-    Public ADR_VITALE_percc As InterfaceSSV.SSVBloc()
+    Public ADR_VITALE_percc As SSVBloc()
     Public ADR_VITALE_nbPerMutuelle As Integer = 0
-    Public ADR_VITALE_mutuelles() As InterfaceSSV.SSVBloc
-    Public ADR_VITALE_permuts() As InterfaceSSV.SSVBloc
+    Public ADR_VITALE_mutuelles() As SSVBloc
+    Public ADR_VITALE_permuts() As SSVBloc
     Public ADR_VITALE_nbrufcomp As Integer = 0
-    Public ADR_VITALE_rufcomp As InterfaceSSV.SSVBloc
+    Public ADR_VITALE_rufcomp As SSVBloc
     Public ADR_AME_CHECKING As Boolean = False
 
 
@@ -762,7 +762,7 @@ Module accesAdr
                             ' must go from 1 to ADR_nbPerAmo. ADR_percc, ADR_mutuelles and
                             ' ADR_permuts follow the same rule.
                             ReDim Preserve ADR_perdAmo(ADR_nbPerAmo)
-                            Dim per_amo As New InterfaceSSV.SSVBloc
+                            Dim per_amo As New SSVBloc
                             ReDim per_amo.Fields(2)
                             per_amo.FieldsCount = 2
                             per_amo.Type = PER_AMO_TYPE
@@ -797,7 +797,7 @@ Module accesAdr
 
                             ADR_nbPerCc += 1
                             ReDim Preserve ADR_percc(ADR_nbPerCc)
-                            Dim per_cc As New InterfaceSSV.SSVBloc
+                            Dim per_cc As New SSVBloc
                             ReDim per_cc.Fields(4)
                             per_cc.FieldsCount = PERCC_FIELDS_COUNT
                             per_cc.Type = PER_CC_TYPE
@@ -987,8 +987,8 @@ Module accesAdr
                             Dim k As Integer = ADR_nbPerMutuelle
                             ReDim Preserve ADR_mutuelles(k)
                             ReDim Preserve ADR_permuts(k)
-                            Dim per_mut As New InterfaceSSV.SSVBloc
-                            Dim mut As New InterfaceSSV.SSVBloc
+                            Dim per_mut As New SSVBloc
+                            Dim mut As New SSVBloc
                             ReDim per_mut.Fields(2)
                             per_mut.FieldsCount = 2
                             per_mut.Type = PERIODE_MUTUELLE_TYPE
@@ -1062,7 +1062,7 @@ Module accesAdr
                                                                 ' ADR_rufcomp is replaced each time, so only the
                                                                 ' last code read is kept.
                                                                 ADR_nbrufcomp = ADR_nbrufcomp + 1
-                                                                ADR_rufcomp = New InterfaceSSV.SSVBloc
+                                                                ADR_rufcomp = New SSVBloc
                                                                 ADR_rufcomp.FieldsCount = 1
                                                                 ADR_rufcomp.Type = RUF_TYPE
                                                                 ADR_rufcomp.Fields = New String(1) {}

@@ -1,4 +1,4 @@
-Option Compare Text
+﻿Option Compare Text
 Option Strict Off
 Option Explicit On
 
@@ -37,6 +37,8 @@ Partial Friend Class frmMain
         ' The care sheet is the default Formsoin instance, so the screens that name Formsoin and
         ' those that use FormSoin_Instance work on the same sheet.
         Formsoin.FormSoin_Instance = Formsoin
+        ' The practitioner card gives the sheet its settings (lines, size) before the sheet loads.
+        interface_librairie.lire_carte_ps_interface()
         Formsoin.FormSoin_Instance.Show()
         interface_librairie.montrerMessageAttente(False)
 

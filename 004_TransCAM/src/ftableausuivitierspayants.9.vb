@@ -261,7 +261,7 @@ Partial Class ftableausuivitierspayants
         Dim resultat As Integer, foncrendu As Integer, Laterre As String
         Dim nofse As Integer, objetrs As DAO.Recordset, prat As DAO.Recordset
         Dim listeoperation As String, Premierenregistrement As Integer
-        prat = bdd.OpenRecordset("select * from praticien where idps =" & vbcartecps.identtableprat, 2)
+        prat = bdd.OpenRecordset("select * from praticien where idps =" & structures_publiques_cps.identtableprat, 2)
         listeoperation = ""
         initnoufds()
         certifie = False

@@ -384,8 +384,8 @@ Friend Class gestionFSE
         bordereauiris = True
         fgr = Listefs
 
-        Dim adbordereau As String = vbcartecps.bloc1cps.Fields(5) & " " & vbcartecps.bloc1cps.Fields(6) & _
-            " (" & vbcartecps.situcps(situec).Fields(8) & vbcartecps.situcps(situec).Fields(9) & ")"
+        Dim adbordereau As String = structures_publiques_cps.bloc1cps.Fields(5) & " " & structures_publiques_cps.bloc1cps.Fields(6) & _
+            " (" & structures_publiques_cps.situcps(situec).Fields(8) & structures_publiques_cps.situcps(situec).Fields(9) & ")"
 
         imprimerbordereauiris(PrintDialogfisigrille, PrintDocumentfisigrille, {"%date     Bordereau d'accompagnement    titre   %page / %totalpages", _
                 adbordereau, "REGLEMENT : AU PRATICIEN", "", ""}, 60, 60, "Arial", 10, mimpgrid.typeselectionexport.selectionsurtableau, seliris)

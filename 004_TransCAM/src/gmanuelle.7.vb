@@ -144,7 +144,7 @@ Partial Module gmanuelle
                 ' Check2 is ticked only when the stored referent convention equals field 2 of the
                 ' current CPS card block and medecinreferent is True; either condition failing
                 ' leaves it unticked.
-                If accesbd32.videsinull(dyna_patient.Fields("conventionreferent")) = vbcartecps.bloc1cps.Fields(2) And medecinreferent = True Then
+                If accesbd32.videsinull(dyna_patient.Fields("conventionreferent")) = structures_publiques_cps.bloc1cps.Fields(2) And medecinreferent = True Then
                     frmpatient.Check2.CheckState = System.Windows.Forms.CheckState.Checked
                 Else
                     frmpatient.Check2.CheckState = System.Windows.Forms.CheckState.Unchecked

@@ -363,8 +363,8 @@ Partial Module mControlesCCAM
 			' The executant comes from entry MDetail.Indc, which is the same for every line. If it
 			' has no identifier, fields 8 and 9 of the current CPS situation are used instead.
 			If Trim(saisiefse(MDetail.Indc).executantligne.numident) = "" Then
-				[Structure].AjouterChamp(vbcartecps.situcps(vbcartecps.situec).Fields(8))
-				[Structure].AjouterChamp(vbcartecps.situcps(vbcartecps.situec).Fields(9))
+				[Structure].AjouterChamp(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(8))
+				[Structure].AjouterChamp(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(9))
 			Else
 				[Structure].AjouterChamp(Trim(saisiefse(MDetail.Indc).executantligne.numident))
 				[Structure].AjouterChamp(Trim(saisiefse(MDetail.Indc).executantligne.cleident))

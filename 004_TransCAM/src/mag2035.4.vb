@@ -20,7 +20,7 @@ Partial Module mag2035
         Dim msg As String
         Dim jcp, ibloc, nbslot, longueur As Integer
         Dim scpamo As String = ""
-        Dim typeblocs() As InterfaceSSV.SSVBloc
+        Dim typeblocs() As SSVBloc
 
         'variables  Ag2035
         Dim datesoin As String = ""

@@ -204,7 +204,7 @@ Module mdetailCCAM
         Dim l, j, k As Short
         Dim code As Object
 
-        If vbcartecps.situcps(vbcartecps.situec).Fields(13) = 37 And detail <> "" Then
+        If structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(13) = 37 And detail <> "" Then
             '==> Dans le cadre de la saisie de la detail ne pas prendre en
             'compte le controle de présence
             ReDim tableau(1)

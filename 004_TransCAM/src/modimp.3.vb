@@ -16,7 +16,7 @@ Partial Module modimp
     Public Function reimpression_d_une_fse_new(ByVal pd As PrintDocument, ByRef nofse As Object, ByVal e As PrintPageEventArgs) As Boolean ' Reimpression_d_une_fse V920_4 - 20/01/2014
         Dim trfse As New VB6.FixedLengthString(32001), qqq As Object
         Dim I, ilib As Short
-        Dim rst, rss, rsb As DAO.Recordset : Dim bloc_ssv() As InterfaceSSV.SSVBloc
+        Dim rst, rss, rsb As DAO.Recordset : Dim bloc_ssv() As SSVBloc
         Dim recherche_Cfx, wrep As String
         Dim rep, msg As Object
 

@@ -1396,7 +1396,7 @@ sortie:
 
         condaccesdirect = 0
         ' The specialty code from field 13 is inserted without quotes, so it must be numeric.
-        sqlstr = "select * from specialites where code=" & vbcartecps.situcps(situec).Fields(13)
+        sqlstr = "select * from specialites where code=" & structures_publiques_cps.situcps(situec).Fields(13)
         rs = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
 
         If rs.EOF And rs.BOF Then

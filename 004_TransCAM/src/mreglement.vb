@@ -323,7 +323,7 @@ Module mreglement
 							rs2.Fields("novisite").Value = nofact
 							rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 							rs2.Fields("hp").Value = "1"
-							rs2.Fields("identps").Value = vbcartecps.identtableprat
+							rs2.Fields("identps").Value = structures_publiques_cps.identtableprat
 							rs2.Fields("identpatient").Value = rsdes.Fields("SDES_NOPATIENT").Value
 							rs2.Fields("devise").Value = "E"
 							rs2.Fields("datefds").Value = rsdes.Fields("sdes_datfse").Value
@@ -352,7 +352,7 @@ Module mreglement
 									rs2.Fields("novisite").Value = nofact
 									rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 									rs2.Fields("hp").Value = "1"
-									rs2.Fields("identps").Value = vbcartecps.identtableprat
+									rs2.Fields("identps").Value = structures_publiques_cps.identtableprat
 									rs2.Fields("identpatient").Value = rsdes.Fields("SDES_NOPATIENT").Value
 									rs2.Fields("devise").Value = "E"
 									rs2.Fields("datefds").Value = rsdes.Fields("sdes_datfse").Value
@@ -377,7 +377,7 @@ Module mreglement
 								rs2.Fields("novisite").Value = nofact
 								rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 								rs2.Fields("hp").Value = "1"
-								rs2.Fields("identps").Value = vbcartecps.identtableprat
+								rs2.Fields("identps").Value = structures_publiques_cps.identtableprat
 								rs2.Fields("identpatient").Value = rsdes.Fields("SDES_NOPATIENT").Value
 								rs2.Fields("devise").Value = "E"
 								rs2.Fields("datefds").Value = rsdes.Fields("sdes_datfse").Value
@@ -399,7 +399,7 @@ Module mreglement
 								rs2.Fields("novisite").Value = nofact
 								rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 								rs2.Fields("hp").Value = "1"
-								rs2.Fields("identps").Value = vbcartecps.identtableprat
+								rs2.Fields("identps").Value = structures_publiques_cps.identtableprat
 								rs2.Fields("identpatient").Value = rsdes.Fields("SDES_NOPATIENT").Value
 								rs2.Fields("devise").Value = "E"
 								rs2.Fields("datefds").Value = rsdes.Fields("sdes_datfse").Value
@@ -425,7 +425,7 @@ Module mreglement
 									rs2.Fields("novisite").Value = nofact
 									rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 									rs2.Fields("hp").Value = "1"
-									rs2.Fields("identps").Value = vbcartecps.identtableprat
+									rs2.Fields("identps").Value = structures_publiques_cps.identtableprat
 									rs2.Fields("identpatient").Value = rsdes.Fields("SDES_NOPATIENT").Value
 									rs2.Fields("devise").Value = "E"
 									rs2.Fields("datefds").Value = rsdes.Fields("sdes_datfse").Value
@@ -448,7 +448,7 @@ Module mreglement
 								rs2.Fields("novisite").Value = nofact
 								rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 								rs2.Fields("hp").Value = "1"
-								rs2.Fields("identps").Value = vbcartecps.identtableprat
+								rs2.Fields("identps").Value = structures_publiques_cps.identtableprat
 								rs2.Fields("identpatient").Value = rsdes.Fields("SDES_NOPATIENT").Value
 								rs2.Fields("devise").Value = "E"
 								rs2.Fields("datefds").Value = rsdes.Fields("sdes_datfse").Value

@@ -91,7 +91,7 @@ Partial Module ssvfse
 			
 			' denombrement takes wdenombrement only for these card values. Otherwise it keeps its
 			' own value.
-			If vbcartecps.typps = "B" Or vbcartecps.situcps(vbcartecps.situec).Fields(13) = "37" Then
+			If vbcartecps.typps = "B" Or structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(13) = "37" Then
 				facfse.prest(saisiefse(indfse1).prestfac(indfse2)).denombrement = wdenombrement
 			End If
 			' Derives the unit price when none is set, e.g. montantpaye 60, coefficient 2,

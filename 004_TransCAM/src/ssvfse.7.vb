@@ -12,7 +12,7 @@ Partial Module ssvfse
     Public Function mise_en_forme_fse() As Short
 
         Dim ret As Short
-        Dim stru As InterfaceSSV.SSVBloc
+        Dim stru As SSVBloc
         Dim i As Integer
         Dim retstockage As Integer
 

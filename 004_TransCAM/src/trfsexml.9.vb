@@ -118,7 +118,7 @@ Partial Module trfsexml
         Public sEXE As String
         Public ssassure As String 'cps.numss
         Public ssbenef As String
-        Public rangsv As Short 'vbcartecps.situec
+        Public rangsv As Short 'structures_publiques_cps.situec
         Public libellevitale As String
         Public situationssvitale As String 'vbcartecps.typesitssvitale
     End Structure
@@ -193,7 +193,7 @@ Partial Module trfsexml
         Dim FISISV_MSG_OUTPUT As String
         ' Without a current card situation the function returns False before any input zone is
         ' opened. situec is also used below to index situcps, so it must be positive.
-        If vbcartecps.situec <= 0 Then Exit Function
+        If structures_publiques_cps.situec <= 0 Then Exit Function
 
         '25/07/2018
         Dim ip As Integer
@@ -258,8 +258,8 @@ Partial Module trfsexml
             If Trim(saisiefse(MDetail.indc).executantligne.numident) = "" Then
                 ' When the line has no identifier of its own, fields 8 and 9 of the current card
                 ' situation stand in for the identifier and its key.
-                mdetailCCAM.gsvmotcle.AjouterChamp(vbcartecps.situcps(vbcartecps.situec).fields(8))
-                mdetailCCAM.gsvmotcle.AjouterChamp(vbcartecps.situcps(vbcartecps.situec).fields(9))
+                mdetailCCAM.gsvmotcle.AjouterChamp(structures_publiques_cps.situcps(structures_publiques_cps.situec).fields(8))
+                mdetailCCAM.gsvmotcle.AjouterChamp(structures_publiques_cps.situcps(structures_publiques_cps.situec).fields(9))
             Else
                 mdetailCCAM.gsvmotcle.AjouterChamp(Trim(saisiefse(indice).executantligne.numident))
                 mdetailCCAM.gsvmotcle.AjouterChamp(Trim(saisiefse(indice).executantligne.cleident))

@@ -32,14 +32,8 @@ Module vbcartecps
     ''' cpspresente and enlecturecps are Short but are also assigned True, which stores -1. Test
     ''' them against 0, not against 1.
     ''' </summary>
-    Public cpspresente As Short
     Public pasdemessagecpsnonpresente As Boolean
-    Public bloc1cps2 As SSVBloc
-    Public bloc1cps As SSVBloc
     Public typps As String
-    Public situec As Short
-    Public situec2 As Short
-    Public identtableprat As Integer
     Public CaisseExecutant As Short
     Public ecccps As Short
     Public identcps As String
@@ -89,8 +83,6 @@ Module vbcartecps
     Public Const CPS_HABILITATION_FSE As Short = 19 'Habilitation "flux SESAM" : transmission en mode flux SESAM (FSE)
     Public Const CPS_HABILITATION_LOT As Short = 20 'Habilitation "Lots" en ligne: transmission en mode lot (FSE de groupe)
 
-    Public situcps(5) As SSVBloc
-    Public situcps2(5) As SSVBloc
 
     Public optioncoordination As New Compatibility.VB6.FixedLengthString(1)
     Public datepreminstall As New Compatibility.VB6.FixedLengthString(10)

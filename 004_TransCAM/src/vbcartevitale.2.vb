@@ -177,8 +177,8 @@ Partial Module vbcartevitale
                 If VITALE_TYPE_LECTURE = 2 Then
                     ' New SSVBloc(0) {} holds one element at index 0, so the zero counts are what
                     ' mark the blocks empty. Keep counts and arrays in step.
-                    VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbmutuelle = 0 : VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbdonneescomp = 0 : VITALE.cbenef(parametresComplementaire.index_beneficiaire).mutuelle = New InterfaceSSV.SSVBloc(0) {} : VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp = New InterfaceSSV.SSVBloc(0) {}
-                    VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbpermutuelle = 0 : VITALE.cbenef(parametresComplementaire.index_beneficiaire).perdmut = New InterfaceSSV.SSVBloc(0) {}
+                    VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbmutuelle = 0 : VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbdonneescomp = 0 : VITALE.cbenef(parametresComplementaire.index_beneficiaire).mutuelle = New SSVBloc(0) {} : VITALE.cbenef(parametresComplementaire.index_beneficiaire).donneescomp = New SSVBloc(0) {}
+                    VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbpermutuelle = 0 : VITALE.cbenef(parametresComplementaire.index_beneficiaire).perdmut = New SSVBloc(0) {}
                 End If
             End If
         Else

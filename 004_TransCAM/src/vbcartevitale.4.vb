@@ -33,7 +33,7 @@ Partial Module vbcartevitale
         Dim nbpercc As Short
         Dim acte As Short
 
-        acte = Tauremb.rech_date_AMO(datexec, Strfse.facfse.ident.datpres, Strfse.facfse.ident.datfse, vbcartecps.typps, vbcartecps.situcps(vbcartecps.situec).Fields(13), gestionSiserie, dernieredate, dateservice, VITALE.assure.Fields(VITALE_CODE_REGIME))
+        acte = Tauremb.rech_date_AMO(datexec, Strfse.facfse.ident.datpres, Strfse.facfse.ident.datfse, vbcartecps.typps, structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(13), gestionSiserie, dernieredate, dateservice, VITALE.assure.Fields(VITALE_CODE_REGIME))
 
         ' When no AMO date is returned, the current date and time is used as the service date.
         If acte <> 1 Then dateservice = Now()

@@ -20,7 +20,7 @@ Partial Module vbcartevitale
     Public oldnum As String
     Public oldnompre As String
 
-    Public assurecomp131 As InterfaceSSV.SSVBloc
+    Public assurecomp131 As SSVBloc
     ''' <summary>
     ''' VITALE is a value-type structure, so assigning it to a local copies every field, and changes
     ''' to that copy never reach this shared instance.

@@ -348,7 +348,7 @@ BASE__bugNumeroLot:
         ' A nonzero situationcourante (the default is 1) limits the run to the practitioner of the
         ' current card; 0 takes every practitioner.
         If (GetPrivateProfileint("ParamEnv", "situationcourante", 1, tcecini) <> 0) Then
-            royal_mydossier = bdd.OpenRecordset("select * from praticien where idps = " & vbcartecps.identtableprat & " and noidentfac <> null and cleidentfac <> null")
+            royal_mydossier = bdd.OpenRecordset("select * from praticien where idps = " & structures_publiques_cps.identtableprat & " and noidentfac <> null and cleidentfac <> null")
         Else
             royal_mydossier = bdd.OpenRecordset("select * from praticien where noidentfac <> null and cleidentfac <> null")
         End If

@@ -14,12 +14,12 @@ Public Class StockageTests
                                                  .nosecu = "2900613055012", .typefs = "N", .codepraticien = 1}
             Dim no = Stockage.CreerStockage(accesbd32.bdd, "stockage", ds)
             Assert.True(no > 0)
-            Dim blocs(2) As structures_publiques_fse.SSVBloc
-            blocs(0) = New structures_publiques_fse.SSVBloc With {.Type = 1101, .Fields = {"0001", "20260110"}, .FieldsCount = 2}
-            blocs(1) = New structures_publiques_fse.SSVBloc With {.Type = 1201, .Fields = {"C", "1", "26.50"}, .FieldsCount = 3}
+            Dim blocs(2) As SSVBloc
+            blocs(0) = New SSVBloc With {.Type = 1101, .Fields = {"0001", "20260110"}, .FieldsCount = 2}
+            blocs(1) = New SSVBloc With {.Type = 1201, .Fields = {"C", "1", "26.50"}, .FieldsCount = 3}
             Assert.Equal(-1S, Stockage.Stocker(accesbd32.bdd, "stockage", no, blocs))
 
-            Dim lus(3) As structures_publiques_fse.SSVBloc
+            Dim lus(3) As SSVBloc
             Assert.Equal(-1S, Stockage.RecupererStockage(accesbd32.bdd, "stockage", no, lus))
             Assert.Equal({1101, 1201, 0}, {lus(0).Type, lus(1).Type, lus(2).Type})
             Assert.Equal({"C", "1", "26.50"}, lus(1).Fields.Take(lus(1).FieldsCount))

@@ -535,7 +535,7 @@ CREATE TABLE praticien (
   statutexercice TEXT,
   stsaffichageinformation TEXT,
   stsassistanceauto LONG,
-  traiterretours LONG,
+  traiterretours LONG DEFAULT 0,
   typcarteps TEXT,
   typidentfacps LONG,
   typidentnat TEXT,
