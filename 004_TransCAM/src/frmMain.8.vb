@@ -26,6 +26,10 @@ Partial Friend Class frmMain
         End If
         ' The program's screens read the same ini through the shared settings.
         structures_publiques_generales.tcecini = structures_publiques_librairie.tcecini
+        ' They work on the bases that the library has opened.
+        bdd = TransCAM_Library.accesbd32.bdd
+        base_envoi = TransCAM_Library.accesbd32.base_envoi
+        base_brouillon = TransCAM_Library.accesbd32.base_brouillon
         ' The patients' base, which the care sheet and the patient screens read, is the program's own.
         Dim chaine As String = Space(255)
         Dim lon As Integer = GetPrivateProfileString("general", "basepatient", "", chaine, 250, tcecini)

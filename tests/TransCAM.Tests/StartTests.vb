@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Reflection
 Imports TransCAM
 Imports System.Windows.Forms
@@ -21,5 +22,61 @@ Public Class StartTests
         Finally
             fenetre.Dispose()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The program started as the README says, on fresh bases where the card's practitioner is known
+    ''' (the PIN typed on the reader): frmMain's Load initialises the library and reads the practitioner
+    ''' card, which records the card's holder in the ini, and the care sheet opens with no error.
+    ''' </summary>
+    <Fact>
+    Public Sub TheStartReadsThePractitionerCardAndOpensTheCareSheet()
+        Dim racine = AppDomain.CurrentDomain.BaseDirectory
+        While Not File.Exists(Path.Combine(racine, "TransCAM.sln"))
+            racine = Path.GetDirectoryName(racine.TrimEnd("/"c))
+        End While
+        Dim dossier = Path.Combine(Path.GetTempPath(), "transcam-start-" & Guid.NewGuid().ToString("N"))
+        Using p = Process.Start(New ProcessStartInfo("sh", Path.Combine(racine, "004_TransCAM/src/setup/makedb.sh") & " " & dossier) With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+        Dim bd = New DAO.DBEngineClass().OpenDatabase(Path.Combine(dossier, "sesam32.mdb"))
+        Dim praticien = bd.OpenRecordset("praticien")
+        praticien.AddNew()
+        ' The card's holder and situation as cps.txt gives them, so that the card matches its record.
+        For Each champ As String In ("nomps=DUPONT;prenomps=JEANNE;noidentnat=99900012345;typidentnat=8;cleidentnat=6;typcarteps=0;" &
+                                     "numerosituation=48;modeexercice=0;statutexercice=1;secteuractivite=31;typidentstruc=4;noidentstruc=999000123;" &
+                                     "cleidentstruc=4;raisonsocstruc=CABINET DUPONT;noidentfac=991234567;cleidentfac=8;codconventionnel=1;specialite=01;" &
+                                     "zonetarifaire=24;zoneik=00;agrement1=0;agrement2=0;agrement3=0;habfse=1;hablot=1;caisseexecutant=991;optioncoordination=N;Password=secret").Split(";"c)
+            praticien.Fields(champ.Split("="c)(0)).Value = champ.Split("="c)(1)
+        Next
+        praticien.Fields("datepreminstall").Value = Date.FromOADate(0)
+        praticien.Fields("dateinstallsm").Value = Date.FromOADate(0)
+        praticien.Update()
+        Dim mutuelle = bd.OpenRecordset("mutuelles4")
+        mutuelle.AddNew()
+        mutuelle.Fields("specialite").Value = 1
+        mutuelle.Update()
+        bd.Close()
+        Dim ini = Path.Combine(dossier, "tcsoin.ini")
+        File.WriteAllText(ini, File.ReadAllText(Path.Combine(racine, "004_TransCAM/src/setup/tcsoin.ini")).Replace("004_TransCAM\src\setup\bd", dossier) & "codepinlecteur=1" & vbLf)
+
+        Dim depart As New ProcessStartInfo("mono", """" & GetType(frmMain).Assembly.Location & """ " & ini) With {
+            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = racine}
+        depart.EnvironmentVariables("LANG") = "fr_FR.UTF-8"
+        depart.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using programme = Process.Start(depart)
+            Dim limite = Now.AddSeconds(90)
+            While Now < limite AndAlso Not File.ReadAllText(ini).Contains("lastcps=DUPONT") AndAlso Not programme.HasExited
+                Threading.Thread.Sleep(500)
+            End While
+            Threading.Thread.Sleep(5000)
+            Dim enMarche = Not programme.HasExited
+            If enMarche Then programme.Kill()
+            Dim sortie = programme.StandardOutput.ReadToEnd() & programme.StandardError.ReadToEnd()
+            Assert.True(enMarche, sortie)
+            Assert.Contains("lastcps=DUPONT", File.ReadAllText(ini))
+            Assert.DoesNotContain("Exception", sortie)
+        End Using
+        Directory.Delete(dossier, True)
     End Sub
 End Class

@@ -1,6 +1,6 @@
 -- CCAM.mdb: the CCAM acts, their tree and key words, and each practitioner's own acts and entries
 -- ([general] baseccam of fisiccam.ini or tcsoin.ini).
--- Plain SQL (SQLite). Jet types by name: LONG, SHORT, BYTE, DOUBLE, CURRENCY, DATETIME, BIT, TEXT, MEMO;
+-- Plain SQL (SQLite). Jet types by name: LONG, SHORT, BYTE, DOUBLE, CURRENCY, DATETIME, BIT (a Yes/No, false until set), TEXT, MEMO;
 -- an INTEGER PRIMARY KEY AUTOINCREMENT is a Jet counter.
 
 CREATE TABLE ccam_acte (
@@ -45,7 +45,7 @@ CREATE TABLE ccam_parametres (
 );
 CREATE TABLE CCAM_Praticien (
   id INTEGER PRIMARY KEY AUTOINCREMENT,
-  acteperso BIT,
+  acteperso BIT DEFAULT 0,
   activite TEXT,
   code_acte TEXT,
   frequence LONG,
