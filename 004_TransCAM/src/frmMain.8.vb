@@ -30,6 +30,11 @@ Partial Friend Class frmMain
         bdd = TransCAM_Library.accesbd32.bdd
         base_envoi = TransCAM_Library.accesbd32.base_envoi
         base_brouillon = TransCAM_Library.accesbd32.base_brouillon
+        ' and know them by the names the library read from the ini (the purge compacts baseenvoi).
+        basefactu = TransCAM_Library.accesbd32.basefactu
+        baseenvoi = TransCAM_Library.accesbd32.baseenvoi
+        basemedic = TransCAM_Library.accesbd32.basemedic
+        basetnb = TransCAM_Library.accesbd32.basetnb
         ' The patients' base, which the care sheet and the patient screens read, is the program's own.
         Dim chaine As String = Space(255)
         Dim lon As Integer = GetPrivateProfileString("general", "basepatient", "", chaine, 250, tcecini)

@@ -237,7 +237,20 @@ Namespace DAO
                 While fr < t.Count AndAlso Not t(fr).IsWord("FROM")
                     fr += 1
                 End While
+                ' DELETE t.* FROM t LEFT JOIN u ON … WHERE …: the rows of t that the joined
+                ' select finds, DELETE FROM t WHERE rowid IN (SELECT t.rowid FROM t LEFT JOIN u …)
+                Dim target As String = Nothing
+                For k = d To fr - 1
+                    If target Is Nothing AndAlso t(k).IsName AndAlso k + 2 < fr AndAlso t(k + 1).Text = "." AndAlso t(k + 2).Text = "*" Then target = t(k).Text
+                Next
                 If fr < t.Count AndAlso fr > d Then t.RemoveRange(d, fr - d)
+                fr = d
+                If fr < t.Count AndAlso t.Skip(fr).TakeWhile(Function(x) Not x.IsWord("WHERE")).Any(Function(x) x.IsWord("JOIN")) Then
+                    If target Is Nothing Then target = t.Skip(fr + 1).First(Function(x) x.IsName).Text
+                    t.Insert(fr + 1, New Tok(TokKind.Op, " " & target & " WHERE rowid IN (SELECT " & target & ".rowid FROM"))
+                    Dim fin = PrevSig(t, t.Count)
+                    t.Insert(If(fin >= 0 AndAlso t(fin).Text = ";", fin, t.Count), New Tok(TokKind.Op, ")"))
+                End If
             End If
 
             If isSelect AndAlso withRowids Then AddRowids(t, first, plan)

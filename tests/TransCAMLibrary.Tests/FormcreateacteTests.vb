@@ -22,6 +22,8 @@ Public Class FormcreateacteTests
                 TransCAM_Library.structures_publiques_cps.situcps(1).Fields(13) = "01"
                 TransCAM_Library.structures_publiques_cps.situcps(1).Fields(14) = "10"
                 SPrestLib.SP_Rs = bdd.OpenRecordset("select * from prestations", DAO.RecordsetTypeEnum.dbOpenSnapshot)
+                ' The euro price tables, as the library's start chooses them by default (devisetrans 2).
+                declare32.posteuro = "e"
                 Dim prive = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
                 Using fenetre As New Formcreateacte()
                     fenetre.Show()
@@ -31,10 +33,10 @@ Public Class FormcreateacteTests
                     fenetre.Text3.Text = "12,50"
                     GetType(Formcreateacte).GetMethod("Command1_Click", prive).Invoke(fenetre, {Nothing, EventArgs.Empty})
                 End Using
-                Dim rs = bdd.OpenRecordset("select * from prixprest where prestation='ZZA'")
+                Dim rs = bdd.OpenRecordset("select * from prixprestE where prestation='ZZA'")
                 Assert.Equal({12.5, 1.0, 10.0, 1.0}, {CDbl(rs.Fields("prixconv").Value), CDbl(rs.Fields("specia").Value), CDbl(rs.Fields("zonetarif").Value), CDbl(rs.Fields("convention").Value)})
                 Assert.Equal(Today, CDate(rs.Fields("debutvalid").Value))
-                rs = bdd.OpenRecordset("select * from saisie_actes where acte_saisi='ZZA'")
+                rs = bdd.OpenRecordset("select * from saisie_actesE where acte_saisi='ZZA'")
                 Assert.Equal({"1", "ZZA"}, {CStr(rs.Fields("specialite").Value), CStr(rs.Fields("acte_equiv").Value)})
                 rs = bdd.OpenRecordset("select * from prestations where code='ZZA'")
                 Assert.Equal({"Acte d'essai", "A"}, {CStr(rs.Fields("libelle").Value), CStr(rs.Fields("forcage").Value)})

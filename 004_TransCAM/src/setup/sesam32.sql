@@ -650,7 +650,9 @@ CREATE TABLE prixprestE (
   finvalid DATETIME,
   majordjf DOUBLE,
   majornuit DOUBLE,
+  numero LONG,
   prestation TEXT,
+  prixauto DOUBLE,
   prixconv DOUBLE,
   specia LONG,
   zonetarif TEXT
