@@ -146,6 +146,11 @@ Partial Friend Class frmMain
         Formsoin.FormSoin_Instance.mtpaye.Text = ""
     End Sub
 
+    Public Sub gprati_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles gprati.Click
+        ' The practitioners of the base; its default instance, which majprati reads when it saves.
+        frmps.ShowDialog()
+    End Sub
+
     Public Sub meffse_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles meffse.Click
         set_parametres_mise_en_forme_fse()
         Interface_entree_librairie.mise_en_forme_fse()
