@@ -1,6 +1,6 @@
 Imports Microsoft.VisualBasic.Compatibility
 Imports TransCAM_Library.structures_publiques_cps
-Imports TransCAM_Library.structures_publiques_cartevitale
+Imports structures_publiques_cartevitale
 Imports TransCAM_Library.structures_publiques_librairie
 Imports TransCAM_Library.structures_publiques_fse
 

@@ -6,7 +6,7 @@ Imports System.IO
 Imports System.Windows.Forms
 Imports System.Threading
 Imports System.Xml
-Imports TransCAM_Library.structures_publiques_cartevitale
+Imports structures_publiques_cartevitale
 Imports TransCAM_Library.structures_publiques_fse
 Imports TransCAM_Library.structures_publiques_librairie
 
@@ -1347,24 +1347,24 @@ Public Module accesAdr
 
         Dim parametresAdr As New TransCAM_Library.structures_publiques_librairie.appelAdrStructure
 
-        parametresAdr.nirAssure = TransCAM_Library.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_NUMERO_IMMAT)
-        parametresAdr.cle_nir_assure = TransCAM_Library.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CLE_MATRICULE)
+        parametresAdr.nirAssure = Global.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_NUMERO_IMMAT)
+        parametresAdr.cle_nir_assure = Global.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CLE_MATRICULE)
         ' benec must be a valid index into VITALE.benef.
-        parametresAdr.dateNaissance = TransCAM_Library.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE)
+        parametresAdr.dateNaissance = Global.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE)
         parametresAdr.dateReference = (dateReference)
-        parametresAdr.regime = TransCAM_Library.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CODE_REGIME)
-        parametresAdr.code_caisse = TransCAM_Library.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE)
-        parametresAdr.code_centre = TransCAM_Library.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE)
-        parametresAdr.rang = TransCAM_Library.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_RANG_GEMELLAIRE)
+        parametresAdr.regime = Global.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CODE_REGIME)
+        parametresAdr.code_caisse = Global.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE)
+        parametresAdr.code_centre = Global.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE)
+        parametresAdr.rang = Global.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_RANG_GEMELLAIRE)
         parametresAdr.useVitale = useVitale
-        parametresAdr.numserie_vitale = TransCAM_Library.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_NUMERO_SERIE)
+        parametresAdr.numserie_vitale = Global.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_NUMERO_SERIE)
         'BT147016 : ce qui est retourné par la Vitale lecture physique
-        parametresAdr.nir_beneficiaire = TransCAM_Library.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_NIR_CERTIFIE)
+        parametresAdr.nir_beneficiaire = Global.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_NIR_CERTIFIE)
         ' An absent certified NIR is sent as an empty string, not Nothing.
         If parametresAdr.nir_beneficiaire Is Nothing Then
             parametresAdr.nir_beneficiaire = ""
         End If
-        parametresAdr.cle_nir_beneficiaire = TransCAM_Library.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_CLE_NIR_CERTIFIE)
+        parametresAdr.cle_nir_beneficiaire = Global.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_CLE_NIR_CERTIFIE)
 
 
         If useVitale Then
@@ -1374,7 +1374,7 @@ Public Module accesAdr
             parametresAdr.date_certification = ""
 
         Else
-            parametresAdr.date_certification = TransCAM_Library.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_DATE_NIR_CERTIFIE)
+            parametresAdr.date_certification = Global.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_DATE_NIR_CERTIFIE)
             If IsNumeric(parametresAdr.date_certification) Then
                 Try
                     ' An all-zero certification date is sent as empty; so is a numeric value too

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports Microsoft.VisualBasic.Compatibility
-Imports TransCAM_Library.structures_publiques_cartevitale
+Imports structures_publiques_cartevitale
 Imports TransCAM_Library.structures_publiques_cps
 Imports TransCAM_Library.structures_publiques_librairie
 Partial Module mControlesCCAM

@@ -4,7 +4,7 @@ Option Explicit On
 Imports System.Windows.Forms
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Imports stockage_fichiers_ini = TransCAM_Library.structures_publiques_librairie
-Imports VITALE = TransCAM_Library.structures_publiques_cartevitale
+Imports VITALE = structures_publiques_cartevitale
 Imports TransCAM_Library.interface_entree_generale_librairie
 Imports Declarations = TransCAM_Library.Declarat
 Imports TransCAM_Library.majcsv

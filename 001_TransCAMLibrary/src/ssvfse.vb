@@ -4,7 +4,7 @@ Imports VB = Microsoft.VisualBasic
 Imports System.DirectoryServices.Protocols
 Imports DAO
 Imports Outils
-Imports TransCAM_Library.structures_publiques_cartevitale
+Imports structures_publiques_cartevitale
 Imports System.ServiceModel
 Imports TransCAM_Library.ssvfse
 Imports TransCAM_Library.remboursecamcs

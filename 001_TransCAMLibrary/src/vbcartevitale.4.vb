@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
-Imports TransCAM_Library.structures_publiques_cartevitale
+Imports structures_publiques_cartevitale
 Partial Module vbcartevitale
 
     ''' <summary>

@@ -1,4 +1,4 @@
-imports TransCAM_Library.structures_publiques_cartevitale
+imports structures_publiques_cartevitale
 imports TransCAM_Library.donnees_publiques_cartevitale
 imports TransCAM_Library.structures_publiques_serveur
 imports TransCAM_Library.structures_publiques_librairie

@@ -4,7 +4,7 @@ Imports LordeRia
 Imports System.Security.Cryptography
 Imports System.Windows
 
-Partial Module vbcartevitale
+Public Partial Module vbcartevitale
     Public CVcompteur As Integer
     Public CVetatpresence As Integer
     Public CVetattension As Integer

@@ -833,7 +833,7 @@ Public Class Interface_pour_library_transCAM_entree
             getContratMutuelleBasePatient = videsinull(Teleservices.Vitale_declaration.dyna_patient.Fields("identmutuelle"))
         End If
     End Function
-    Public Sub ajout_patient_xml(ByVal patientnvxml As TransCAM_Library.structures_publiques_cartevitale.patientcreationxml) Implements TransCAM_Library.Formsoin_interface.ajout_patient_xml
+    Public Sub ajout_patient_xml(ByVal patientnvxml As Global.structures_publiques_cartevitale.patientcreationxml) Implements TransCAM_Library.Formsoin_interface.ajout_patient_xml
         TransCAM_Library.patient_base.ajout_patient_xml(patientnvxml)
     End Sub
     Public Sub charger_vitale_manuel(ByVal en_smg As Boolean) Implements TransCAM_Library.Formsoin_interface.charger_vitale_manuel
@@ -895,10 +895,10 @@ Public Class Interface_pour_library_transCAM_entree
                                                 contrat_vitale_sans_date_de_validite As Boolean) Implements TransCAM_Library.Formsoin_interface.SetPeriodesMutuelleDeBasePatient
         TransCAM_Library.patient_base.SetPeriodesMutuelleDeBasePatient(index_beneficiaire, contrat_vitale_sans_date_de_validite)
     End Sub
-    Public Function getInfosPatientBase() As TransCAM_Library.structures_publiques_cartevitale.donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBase
+    Public Function getInfosPatientBase() As Global.structures_publiques_cartevitale.donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBase
         Return TransCAM_Library.patient_base.getInfosPatientBase(dyna_patient)
     End Function
-    Public Function getInfosPatientBaseSelection(ByVal numSecu As String, ByVal dateNaissance As String, ByVal rang As String) As TransCAM_Library.structures_publiques_cartevitale.donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBaseSelection
+    Public Function getInfosPatientBaseSelection(ByVal numSecu As String, ByVal dateNaissance As String, ByVal rang As String) As Global.structures_publiques_cartevitale.donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBaseSelection
         ' Each value has its quotes doubled so it stays inside one SQL literal.
         Dim dyna As DAO.Recordset = TransCAM_Library.patient_base.base_patient.OpenRecordset("select * from patient where secuassu = '" & Replace(numSecu, "'", "''") & "' and datelunaire = '" & Replace(dateNaissance, "'", "''") & "' and ranggem = '" & Replace(rang, "'", "''") & "'", _
                                                                                          DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
@@ -1373,14 +1373,14 @@ Public Class Interface_pour_library_transCAM_entree
             End If
         End If
     End Function
-    Public Function getInfosPatientBaseTb(ByRef tbPatientLoc As DAO.Recordset) As TransCAM_Library.structures_publiques_cartevitale.donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBaseTb
+    Public Function getInfosPatientBaseTb(ByRef tbPatientLoc As DAO.Recordset) As Global.structures_publiques_cartevitale.donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBaseTb
 
     End Function
     ''' <summary>
     ''' With no patient recordset or no current row, both names come back empty rather than raising.
     ''' </summary>
-    Public Function getInfosPatientCourant() As TransCAM_Library.structures_publiques_cartevitale.infosGeneralesPatient Implements Formsoin_interface.getInfosPatientCourant
-        Dim retourInfosPatient As New TransCAM_Library.structures_publiques_cartevitale.infosGeneralesPatient
+    Public Function getInfosPatientCourant() As Global.structures_publiques_cartevitale.infosGeneralesPatient Implements Formsoin_interface.getInfosPatientCourant
+        Dim retourInfosPatient As New Global.structures_publiques_cartevitale.infosGeneralesPatient
 
         If dyna_patient Is Nothing Then
             retourInfosPatient.nomFamille = ""
@@ -1430,7 +1430,7 @@ Public Class Interface_pour_library_transCAM_entree
     Public Sub ajouteLogApplication(ByVal message As String) Implements Formsoin_interface.ajouteLogApplication
         Log(message)
     End Sub
-    Public Function getInfosPatientBaseIdent(identPatient As Integer) As TransCAM_Library.structures_publiques_cartevitale.donnpatass Implements Formsoin_interface.getInfosPatientBaseIdent
+    Public Function getInfosPatientBaseIdent(identPatient As Integer) As Global.structures_publiques_cartevitale.donnpatass Implements Formsoin_interface.getInfosPatientBaseIdent
 
     End Function
     Public Overloads Sub afficherPopUp(ByVal message As String, _

@@ -665,7 +665,7 @@ Module Mutuelles
         Dim datdep As Date
         Dim indrsmut As Integer
         ' With no beneficiary selected on the card, complementary payment cannot apply.
-        If vbcartevitale.benec = 0 Then
+        If structures_publiques_cartevitale.benec = 0 Then
             Formsoin.tpcomp.CheckState = CheckState.Unchecked
             facfse.Ident.tpcomp = "N"
             facfse.Ident.mutuelleforcee = False
@@ -714,7 +714,7 @@ Module Mutuelles
                         Else
                             provmoda = True
                         End If
-                        indrsmut = rech_date_AMO(date_de_reference_AMO, facfse.Ident.datpres, facfse.Ident.datfse, typps, situcps(situec).Fields(13), provmoda, date_de_reference_AMO, datdep, vbcartevitale.VITALE.assure.Fields(VITALE_CODE_REGIME))
+                        indrsmut = rech_date_AMO(date_de_reference_AMO, facfse.Ident.datpres, facfse.Ident.datfse, typps, situcps(situec).Fields(13), provmoda, date_de_reference_AMO, datdep, structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CODE_REGIME))
                         ' When rech_date_AMO does not return 1, rights are checked at the AMO
                         ' reference date instead of the date it found.
                         If indrsmut <> 1 Then

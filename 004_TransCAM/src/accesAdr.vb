@@ -466,9 +466,9 @@ Module accesAdr
         ' Otherwise the reply alone fills the fields. currentAdrBeneficiaire selects which card
         ' beneficiary is copied.
         If VITALE.benef IsNot Nothing Then
-            If VITALE.benef(vbcartevitale.currentAdrBeneficiaire).FieldsCount = BENEFICIAIRE_FIELDS_COUNT Then
+            If VITALE.benef(structures_publiques_cartevitale.currentAdrBeneficiaire).FieldsCount = BENEFICIAIRE_FIELDS_COUNT Then
                 For i As Int16 = 0 To ADR_beneficiaire.FieldsCount - 1
-                    ADR_beneficiaire.Fields(i) = VITALE.benef(vbcartevitale.currentAdrBeneficiaire).Fields(i)
+                    ADR_beneficiaire.Fields(i) = VITALE.benef(structures_publiques_cartevitale.currentAdrBeneficiaire).Fields(i)
                 Next
             End If
         End If
@@ -478,7 +478,7 @@ Module accesAdr
         ADR_assure.Type = ASSURE_TYPE
         ' The copy loop below can overwrite this slot when the card's insured block has
         ' ASSURE_FIELDS_COUNT fields.
-        ADR_assure.Fields(vbcartevitale.VITALE_TYPE_IDENTIFICATION) = "A"
+        ADR_assure.Fields(structures_publiques_cartevitale.VITALE_TYPE_IDENTIFICATION) = "A"
 
         If VITALE.assure.FieldsCount = ASSURE_FIELDS_COUNT Then
             For i As Int16 = 0 To ADR_assure.FieldsCount - 1
@@ -555,35 +555,35 @@ Module accesAdr
 
                         Case "NOMDEFAMILLE"
                             ADR_nomFamille = Trim(xml_node.InnerText)
-                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_NOM_PATRO) = Trim(xml_node.InnerText)
+                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_NOM_PATRO) = Trim(xml_node.InnerText)
 
                         Case "NOMUSUEL"
                             ADR_nomUsuel = Trim(xml_node.InnerText)
-                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_NOM_USUEL) = Trim(xml_node.InnerText)
+                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_NOM_USUEL) = Trim(xml_node.InnerText)
 
                         Case "PRENOM"
                             ADR_prenom = Trim(xml_node.InnerText)
-                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_PRENOM) = Trim(xml_node.InnerText)
+                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_PRENOM) = Trim(xml_node.InnerText)
 
                         Case "ADRESSELIGNE2"
                             ADR_adresse_ligne1 = xml_node.InnerText
-                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_ADRESSE) = xml_node.InnerText
+                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_ADRESSE) = xml_node.InnerText
 
                         Case "ADRESSELIGNE3"
                             ADR_intituleAdresse = xml_node.InnerText
-                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_ADRESSE2) = xml_node.InnerText
+                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_ADRESSE2) = xml_node.InnerText
 
                         Case "ADRESSELIGNE4"
                             ADR_rue = xml_node.InnerText
-                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_ADRESSE3) = xml_node.InnerText
+                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_ADRESSE3) = xml_node.InnerText
 
                         Case "ADRESSELIGNE5"
                             ADR_adresse_ligne4 = xml_node.InnerText
-                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_ADRESSE4) = xml_node.InnerText
+                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_ADRESSE4) = xml_node.InnerText
 
                         Case "ADRESSELIGNE6"
                             ADR_adresse_ligne5 = xml_node.InnerText
-                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_ADRESSE5) = xml_node.InnerText
+                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_ADRESSE5) = xml_node.InnerText
                             ADR_ville = xml_node.InnerText
                             Dim firstNb As Integer = -1
                             Dim endNb As Integer = -1
@@ -602,21 +602,21 @@ Module accesAdr
                             ' Dates are stored as yyyyMMdd followed by "0000", twelve characters
                             ' in all.
                             ADR_dateDeNaissance = dateNaiss.ToString("yyyyMMdd0000")
-                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_DATE_NAISSANCE) = ADR_dateDeNaissance
+                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_DATE_NAISSANCE) = ADR_dateDeNaissance
 
                         Case "NIRCERTIFIE"
                             For Each nirNode As Xml.XmlNode In xml_node.ChildNodes
                                 Dim nirNodeName As String = nirNode.LocalName.ToUpper
                                 Select Case nirNodeName
                                     Case "NUM"
-                                        ADR_beneficiaire.Fields(vbcartevitale.VITALE_NIR_CERTIFIE) = nirNode.InnerText
+                                        ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_NIR_CERTIFIE) = nirNode.InnerText
                                     Case "CLE"
-                                        ADR_beneficiaire.Fields(vbcartevitale.VITALE_CLE_NIR_CERTIFIE) = nirNode.InnerText
+                                        ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_CLE_NIR_CERTIFIE) = nirNode.InnerText
                                 End Select
                             Next
 
                         Case "DATEDECERTIFICATIONDUNIR"
-                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_DATE_NIR_CERTIFIE) = xml_node.InnerText
+                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_DATE_NIR_CERTIFIE) = xml_node.InnerText
 
                         Case "SITUATIONADMINISTRATIVEAMO"
                             For Each xml_subnode As Xml.XmlNode In xml_node.ChildNodes
@@ -624,11 +624,11 @@ Module accesAdr
                                 Select Case subNodeName
                                     Case "RANGDENAISSANCE"
                                         ADR_rang = xml_subnode.InnerText
-                                        ADR_beneficiaire.Fields(vbcartevitale.VITALE_RANG_GEMELLAIRE) = xml_subnode.InnerText
+                                        ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_RANG_GEMELLAIRE) = xml_subnode.InnerText
 
                                     Case "CODEQUALITE"
                                         ADR_qualite = xml_subnode.InnerText
-                                        ADR_beneficiaire.Fields(vbcartevitale.VITALE_QUALITE) = xml_subnode.InnerText
+                                        ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_QUALITE) = xml_subnode.InnerText
 
                                     Case "CODEEXISTENCEDECLARATIONDEMTT"
                                         ' "1" maps to False. Any other value, including an empty
@@ -639,7 +639,7 @@ Module accesAdr
                                         Else
                                             ADR_existenceDeclarationMedecinTraitant = True
                                         End If
-                                        ADR_beneficiaire.Fields(vbcartevitale.VITALE_RUF_AMO) = xml_subnode.InnerText
+                                        ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_RUF_AMO) = xml_subnode.InnerText
                                 End Select
                             Next
 
@@ -652,16 +652,16 @@ Module accesAdr
                                             Dim subsubNodeName As String = xml_subsubnode.LocalName.ToUpper
                                             Select Case subsubNodeName
                                                 Case "NUM"
-                                                    ADR_assure.Fields(vbcartevitale.VITALE_NUMERO_IMMAT) = xml_subsubnode.InnerText
+                                                    ADR_assure.Fields(structures_publiques_cartevitale.VITALE_NUMERO_IMMAT) = xml_subsubnode.InnerText
 
                                                 Case "CLE"
-                                                    ADR_assure.Fields(vbcartevitale.VITALE_CLE_MATRICULE) = xml_subsubnode.InnerText
+                                                    ADR_assure.Fields(structures_publiques_cartevitale.VITALE_CLE_MATRICULE) = xml_subsubnode.InnerText
                                             End Select
                                         Next
 
                                     Case "CODEGESTIONAMASSURE"
                                         ADR_code_gestion = xml_subnode.InnerText
-                                        ADR_assure.Fields(vbcartevitale.VITALE_CODE_GESTION) = xml_subnode.InnerText
+                                        ADR_assure.Fields(structures_publiques_cartevitale.VITALE_CODE_GESTION) = xml_subnode.InnerText
 
                                     Case "SERVICEAMOFAMILLE"
 
@@ -696,15 +696,15 @@ Module accesAdr
                                             Select Case subsubNodeName
                                                 Case "CODEREGIME"
                                                     ADR_regime = xml_subsubnode.InnerText
-                                                    ADR_assure.Fields(vbcartevitale.VITALE_CODE_REGIME) = xml_subsubnode.InnerText
+                                                    ADR_assure.Fields(structures_publiques_cartevitale.VITALE_CODE_REGIME) = xml_subsubnode.InnerText
 
                                                 Case "CODECAISSEGESTIONNAIRE"
                                                     ADR_caisse = xml_subsubnode.InnerText
-                                                    ADR_assure.Fields(vbcartevitale.VITALE_CAISSE_GESTIONNAIRE) = xml_subsubnode.InnerText
+                                                    ADR_assure.Fields(structures_publiques_cartevitale.VITALE_CAISSE_GESTIONNAIRE) = xml_subsubnode.InnerText
 
                                                 Case "CODECENTREGESTIONNAIRE"
                                                     ADR_centre = xml_subsubnode.InnerText
-                                                    ADR_assure.Fields(vbcartevitale.VITALE_CENTRE_GESTIONNAIRE) = xml_subsubnode.InnerText
+                                                    ADR_assure.Fields(structures_publiques_cartevitale.VITALE_CENTRE_GESTIONNAIRE) = xml_subsubnode.InnerText
 
                                                 Case "CODEPRESENTATIONSUPPORTAMO"
                                                     ADR_codePresentationSupportAmo = xml_subsubnode.InnerText
@@ -740,9 +740,9 @@ Module accesAdr
                                 End Select
                             Next
 
-                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_SERVICE_AMO) = codeSituationParticuliere
-                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_DEBUT_SERVICE_AMO) = debut.ToString("yyyyMMdd0000")
-                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_FIN_SERVICE_AMO) = fin.ToString("yyyyMMdd0000")
+                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_SERVICE_AMO) = codeSituationParticuliere
+                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_DEBUT_SERVICE_AMO) = debut.ToString("yyyyMMdd0000")
+                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_FIN_SERVICE_AMO) = fin.ToString("yyyyMMdd0000")
 
                             ' Counting in days makes the test inclusive at both ends: the
                             ' situation counts when debut <= ADR_refDate <= fin. When several
@@ -1012,32 +1012,32 @@ Module accesAdr
                                             Select Case subsubNodeName
                                                 Case "IDENTIFIANTDEORGANISMECOMPLEMENTAIREGU"
                                                     ident_amc = xml_subsubnode.InnerText
-                                                    mut.Fields(vbcartevitale.VITALE_MUT_IDENT) = xml_subsubnode.InnerText
+                                                    mut.Fields(structures_publiques_cartevitale.VITALE_MUT_IDENT) = xml_subsubnode.InnerText
 
                                                 Case "CODEGARANTIESEFFECTIVES"
                                                     ' The received guarantee text is not kept. The
                                                     ' effective guarantees are always stored as eight
                                                     ' "O".
                                                     garantie = "OOOOOOOO"
-                                                    mut.Fields(vbcartevitale.VITALE_MUT_GARANTIES) = "OOOOOOOO"
+                                                    mut.Fields(structures_publiques_cartevitale.VITALE_MUT_GARANTIES) = "OOOOOOOO"
 
                                                 Case "CODEINDICATEURDETRAITEMENTENGU"
                                                     ' The value is padded to two characters, so "5"
                                                     ' becomes "05".
                                                     indic_tiers_payant = xml_subsubnode.InnerText.PadLeft(2, "0"c) '2 caractéres'
-                                                    mut.Fields(vbcartevitale.VITALE_MUT_INDICTRT) = xml_subsubnode.InnerText.PadLeft(2, "0"c) '2 caractéres'
+                                                    mut.Fields(structures_publiques_cartevitale.VITALE_MUT_INDICTRT) = xml_subsubnode.InnerText.PadLeft(2, "0"c) '2 caractéres'
 
                                                 Case "TYPEDESERVICEASSOCIECONTRATENGU"
                                                     type_service = xml_subsubnode.InnerText
-                                                    mut.Fields(vbcartevitale.VITALE_MUT_TYPSERVSTS) = xml_subsubnode.InnerText
+                                                    mut.Fields(structures_publiques_cartevitale.VITALE_MUT_TYPSERVSTS) = xml_subsubnode.InnerText
 
                                                 Case "IDENTIFIANTDEORGANISMECOMPLEMENTAIRE"
                                                     service_payant = xml_subsubnode.InnerText
-                                                    mut.Fields(vbcartevitale.VITALE_MUT_SERVICESSTS) = xml_subsubnode.InnerText
+                                                    mut.Fields(structures_publiques_cartevitale.VITALE_MUT_SERVICESSTS) = xml_subsubnode.InnerText
 
                                                 Case "CODEAIGUILLAGESTSENGU"
                                                     type_traitement = xml_subsubnode.InnerText
-                                                    mut.Fields(vbcartevitale.VITALE_MUT_AIGUILLAGESTS) = xml_subsubnode.InnerText
+                                                    mut.Fields(structures_publiques_cartevitale.VITALE_MUT_AIGUILLAGESTS) = xml_subsubnode.InnerText
 
                                                 Case "PERIODESDEDROITSENGU"
                                                     For Each xml_subsubsubnode As Xml.XmlNode In xml_subsubnode.ChildNodes
@@ -1045,10 +1045,10 @@ Module accesAdr
                                                         Select Case subsubsubNodeName
                                                             Case "DATEDEDEBUTDESDROITSGU"
                                                                 debut_droit = CDate(xml_subsubsubnode.InnerText)
-                                                                per_mut.Fields(vbcartevitale.VITALE_MUT_DEBUTDROITS) = debut_droit.ToString("yyyyMMdd0000")
+                                                                per_mut.Fields(structures_publiques_cartevitale.VITALE_MUT_DEBUTDROITS) = debut_droit.ToString("yyyyMMdd0000")
                                                             Case "DATEDEFINDESDROITSGU"
                                                                 fin_droit = CDate(xml_subsubsubnode.InnerText)
-                                                                per_mut.Fields(vbcartevitale.VITALE_MUT_FINDROITS) = fin_droit.ToString("yyyyMMdd0000")
+                                                                per_mut.Fields(structures_publiques_cartevitale.VITALE_MUT_FINDROITS) = fin_droit.ToString("yyyyMMdd0000")
                                                         End Select
                                                     Next
 

@@ -26,6 +26,7 @@ Friend Class choixbenvit
 	Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click, Listebenef.DoubleClick
 		If Listebenef.SelectedIndex < 0 Then Exit Sub
 		vitpresente = True
+		vitale_presente = True
 		benec = Listebenef.SelectedIndex + 1
 		charger_donnees_vitale(benec)
 		donnpatient.rechercher_patient_vitale(benec)

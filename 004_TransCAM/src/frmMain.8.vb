@@ -1,4 +1,4 @@
-﻿Option Compare Text
+Option Compare Text
 Option Strict Off
 Option Explicit On
 

@@ -21,33 +21,33 @@ Friend Class frmcmu
 	End Sub
 
 	Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
-		Dim typeComplementaire As TransCAM_Library.structures_publiques_cartevitale.typeComplementaireEnum
+		Dim typeComplementaire As Global.structures_publiques_cartevitale.typeComplementaireEnum
 		Dim lettre As Integer = -1
 		If Option1.Checked Then
-			typeComplementaire = TransCAM_Library.structures_publiques_cartevitale.typeComplementaireEnum.CMU_Caisse
+			typeComplementaire = Global.structures_publiques_cartevitale.typeComplementaireEnum.CMU_Caisse
 		ElseIf Option2.Checked Then
-			typeComplementaire = TransCAM_Library.structures_publiques_cartevitale.typeComplementaireEnum.CMU_Complementaire_Autre
+			typeComplementaire = Global.structures_publiques_cartevitale.typeComplementaireEnum.CMU_Complementaire_Autre
 		ElseIf Option3.Checked Then
-			typeComplementaire = TransCAM_Library.structures_publiques_cartevitale.typeComplementaireEnum.CMU_Complementaire_TiersPayantCoordonne
+			typeComplementaire = Global.structures_publiques_cartevitale.typeComplementaireEnum.CMU_Complementaire_TiersPayantCoordonne
 		ElseIf Option4.Checked Then
-			typeComplementaire = TransCAM_Library.structures_publiques_cartevitale.typeComplementaireEnum.SortantDeCMU
+			typeComplementaire = Global.structures_publiques_cartevitale.typeComplementaireEnum.SortantDeCMU
 		ElseIf Option5.Checked Then
-			typeComplementaire = TransCAM_Library.structures_publiques_cartevitale.typeComplementaireEnum.ACS_A : lettre = 0
+			typeComplementaire = Global.structures_publiques_cartevitale.typeComplementaireEnum.ACS_A : lettre = 0
 		ElseIf Option6.Checked Then
-			typeComplementaire = TransCAM_Library.structures_publiques_cartevitale.typeComplementaireEnum.ACS_B : lettre = 1
+			typeComplementaire = Global.structures_publiques_cartevitale.typeComplementaireEnum.ACS_B : lettre = 1
 		Else
-			typeComplementaire = TransCAM_Library.structures_publiques_cartevitale.typeComplementaireEnum.ACS_C : lettre = 2
+			typeComplementaire = Global.structures_publiques_cartevitale.typeComplementaireEnum.ACS_C : lettre = 2
 		End If
 		If lettre >= 0 Then ACStypechoix = lettre * 10 + IIf(Check1.Checked, 1, 2)
 		Interface_entree_vitale.setTypeCMU_ACS(typeComplementaire, lettre >= 0 And Check1.Checked, Check2.Checked)
 		Mutuelles.cmuabandon = False
-		TransCAM_Library.structures_publiques_cartevitale.cmuabandon = False
+		Global.structures_publiques_cartevitale.cmuabandon = False
 		Me.Close()
 	End Sub
 
 	Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
 		Mutuelles.cmuabandon = True
-		TransCAM_Library.structures_publiques_cartevitale.cmuabandon = True
+		Global.structures_publiques_cartevitale.cmuabandon = True
 		Me.Close()
 	End Sub
 End Class

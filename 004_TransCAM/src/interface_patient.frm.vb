@@ -287,7 +287,7 @@ EventExitSub:
             differencesAdrFrm.useDifferencesCouverture = True
         End If
 
-        Dim parametresDifferencesADR As New TransCAM_Library.structures_publiques_cartevitale.parametresDifferencesADRStructure
+        Dim parametresDifferencesADR As New Global.structures_publiques_cartevitale.parametresDifferencesADRStructure
 
 
         parametresDifferencesADR.regime = FrmNouveauPatientAdr.RegimeTextBox.Text

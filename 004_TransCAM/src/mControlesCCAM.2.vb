@@ -172,7 +172,7 @@ Partial Module mControlesCCAM
                 For ipr = 0 To 201
                     ' Without a valid beneficiary and CPS situation nothing is sent and wnbr stays
                     ' 0.
-                    If (vbcartevitale.benec >= 1 And structures_publiques_cps.situec >= 1) Then   'porteur valide
+                    If (structures_publiques_cartevitale.benec >= 1 And structures_publiques_cps.situec >= 1) Then   'porteur valide
                         If saisiefse(indc).prestfac(ipr) = 0 Then
                             Exit For
                         End If

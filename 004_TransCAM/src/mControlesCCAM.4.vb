@@ -44,7 +44,7 @@ Partial Module mControlesCCAM
 
       ' The beneficiary and the practitioner situation must both be positive before any line is
       ' sent.
-      If vbcartevitale.benec > 0 And structures_publiques_cps.situec > 0 Then
+      If structures_publiques_cartevitale.benec > 0 And structures_publiques_cps.situec > 0 Then
          nbactes = nbactes + 1
          gsvmotcle.SupprimerChamps()
          gsvmotcle.TypeDeGroupe = 3450

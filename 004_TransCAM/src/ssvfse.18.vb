@@ -47,7 +47,7 @@ Partial Module ssvfse
 
         ' Nothing is computed without a selected beneficiary and a selected practitioner
         ' situation. In that case, the line's base and rate are zeroed instead.
-        If vbcartevitale.benec > 0 And structures_publiques_cps.situec > 0 Then
+        If structures_publiques_cartevitale.benec > 0 And structures_publiques_cps.situec > 0 Then
             'saisie de la nature de l'acte
             If facfse.wprest(indicework).wnoprestfac = 0 Then
                 ' The method leaves the line untouched when no prest entry is attached.

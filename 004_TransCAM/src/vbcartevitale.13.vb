@@ -385,27 +385,6 @@ Partial Module vbcartevitale
         assurecomp131.Fields(13) = "" 'non identifié (adresse postale non transmise dans la carte vitale 1)
     End Sub
 
-    ''' <summary>
-    ''' Call Initialize before touching benef or cbenef, because VBFixedArray does not allocate the
-    ''' arrays.
-    ''' </summary>
-    Public Structure cartevitale
-
-        Public assure As SSVBloc
-        Public amofamille As SSVBloc
-        Public accidenttravail As SSVBloc
-        <VBFixedArray(19)> Dim benef() As SSVBloc
-        <VBFixedArray(19)> Dim cbenef() As complementbeneficiaire140
-        Public orgadest As String
-        Public centreinfo As String
-
-        Public Sub Initialize()
-            ' ReDim with 19 gives 20 entries, indexes 0 to 19.
-            ReDim benef(19)
-            ReDim cbenef(19)
-        End Sub
-
-    End Structure
     Public Class parametresComplementaireStructure
 
         Public dateDeReference As Date

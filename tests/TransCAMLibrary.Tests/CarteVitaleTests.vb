@@ -4,7 +4,7 @@ Imports System.Threading
 Imports TransCAM_Library
 Imports Xunit
 Imports cps = TransCAM_Library.structures_publiques_cps
-Imports cv = TransCAM_Library.structures_publiques_cartevitale
+Imports cv = structures_publiques_cartevitale
 Imports lib_ = TransCAM_Library.structures_publiques_librairie
 
 <Collection("bibliotheque")>

@@ -97,7 +97,7 @@ Public Module interface_entree_vitale
     vbcartevitale.chargerconstcommelirevitale()
   End Sub
 
-  Public Function valider_parametres_degrade(parametresDegrade As structures_publiques_cartevitale.parametresDegradeStructure) As Boolean
+  Public Function valider_parametres_degrade(parametresDegrade As structures_publiques_generalesVB.parametresDegradeStructure) As Boolean
     valider_parametres_degrade = moduleValidationParametres.valider_parametres_degrade(parametresDegrade)
   End Function
 
@@ -1054,7 +1054,7 @@ Public Module interface_entree_vitale
     estNirFictif = Mid$(nir, 1, 7) = "2555555" And Mid$(nir, 11, 3) = "042"
   End Function
 
-  Public Sub positionnement_tiers_payant(paramsTiersPayant As structures_publiques_cartevitale.parametresPositionnementTiersPayant, ByRef tpAMO As Boolean, ByRef tpAMC As Boolean, ByRef DRE As Boolean)
+  Public Sub positionnement_tiers_payant(paramsTiersPayant As structures_publiques_generalesVB.parametresPositionnementTiersPayant, ByRef tpAMO As Boolean, ByRef tpAMC As Boolean, ByRef DRE As Boolean)
     moduleValidationParametres.positionnement_tiers_payant(paramsTiersPayant, tpAMO, tpAMC, DRE)
   End Sub
 

@@ -1,5 +1,5 @@
 Imports TransCAM_Library
-Imports TransCAM_Library.structures_publiques_cartevitale
+Imports structures_publiques_cartevitale
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 ''' <summary>
