@@ -29,7 +29,9 @@ typedef struct {
 
 static void lire_ini(const char *chemin, Ini *f)
 {
-    FILE *fp = fopen(chemin, "rb");
+    /* Un nom vide ou un dossier ne se lit pas : les valeurs par défaut valent, comme sous Windows. */
+    struct stat st;
+    FILE *fp = stat(chemin, &st) == 0 && S_ISREG(st.st_mode) ? fopen(chemin, "rb") : NULL;
     char *tout = NULL, *p, *q;
     long t = 0;
     f->l = NULL;
