@@ -30,6 +30,7 @@ Friend Class choixbenvit
 		benec = Listebenef.SelectedIndex + 1
 		charger_donnees_vitale(benec)
 		donnpatient.rechercher_patient_vitale(benec)
+		Formsoin.FormSoin_Instance.chdonfds()
 		Me.Close()
 	End Sub
 

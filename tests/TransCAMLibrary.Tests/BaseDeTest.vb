@@ -17,14 +17,14 @@ Public Class BaseDeTest
             p.WaitForExit()
             If p.ExitCode <> 0 Then Throw New IOException("makedb.sh: " & p.ExitCode)
         End Using
-        accesbd32.bdd = Nothing
-        accesbd32.basefactu = Path.Combine(Dossier, "sesam32.mdb")
-        accesbd32.open_bddration()
+        TransCAM_Library.accesbd32.bdd = Nothing
+        TransCAM_Library.accesbd32.basefactu = Path.Combine(Dossier, "sesam32.mdb")
+        TransCAM_Library.accesbd32.open_bddration()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        accesbd32.bdd.Close()
-        accesbd32.bdd = Nothing
+        TransCAM_Library.accesbd32.bdd.Close()
+        TransCAM_Library.accesbd32.bdd = Nothing
         Directory.Delete(Dossier, True)
     End Sub
 End Class
