@@ -833,6 +833,8 @@ Public Module Strfse
 		Dim wlieuexec As Short
 		Dim preventioncommune As Boolean
 		Dim cpreventionc As String
+		' True while the line's PAV was added by the program rather than typed.
+		Dim pavGenere As Boolean
 		Public Sub Initialize()
 			ReDim prestfac(201)
 		End Sub

@@ -451,7 +451,12 @@ Module Strfse
     'Declaration des variables publiques
     'saisiefse etant la variable contenant les prestas saisis a l'ecran
 
-    Public saisiefse(maxlign) As lignesaisie
+    ' The library's own lines: its pricing and its save read them.
+    Public ReadOnly Property saisiefse As TransCAM_Library.Strfse.lignesaisie()
+        Get
+            Return TransCAM_Library.Strfse.saisiefse
+        End Get
+    End Property
 
     Public apparmt As appareil
     Public messagenofse As String 'd'ASS_LEC

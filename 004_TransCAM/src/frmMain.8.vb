@@ -35,6 +35,8 @@ Partial Friend Class frmMain
         baseenvoi = TransCAM_Library.accesbd32.baseenvoi
         basemedic = TransCAM_Library.accesbd32.basemedic
         basetnb = TransCAM_Library.accesbd32.basetnb
+        ' and the CCAM base, where the care sheet looks up the acts typed on its lines.
+        If TransCAM_Library.CCAMmod.CCAM_Init(structures_publiques_librairie.tcecini, "general", "baseccam") Then CCAM_db = TransCAM_Library.CCAMmod.CCAM_db
         ' The patients' base, which the care sheet and the patient screens read, is the program's own.
         Dim chaine As String = Space(255)
         Dim lon As Integer = GetPrivateProfileString("general", "basepatient", "", chaine, 250, tcecini)
