@@ -270,6 +270,8 @@ Partial Friend Class Formsoin
             nomoriente.AutoCompleteMode = System.Windows.Forms.AutoCompleteMode.None
         End If
         TransCAM_Library.interface_entree_reglement.chargerDateListeTiersPayantsDefaut()
+        ' The first sheet's payment state, as each save resets it for the next one.
+        TransCAM_Library.interface_entree_reglement.initialiserReglement()
         ' tableaucp has slots 0 to 14, and rows 0 to 13 are filled. Each control array gets
         ' indices 1 to 13 loaded next to index 0.
         ReDim tableaucp(14)
@@ -290,6 +292,7 @@ Partial Friend Class Formsoin
         modifcomboprescripteur = False
         Mmain.chargerComboSpecialitePrescripteursSNCF()
         Mmain.chargerComboPrescripteurs()
+        chargementreglements()
         chgfds = True    'on force la mise a jour des coordonnees patients
         Dim TmpNouvellefds As Object
         Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
