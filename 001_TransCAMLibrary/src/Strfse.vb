@@ -736,6 +736,8 @@ Public Module Strfse
 	Public Structure prestation_facturee
 		
 		Dim num_prestation As Integer
+		' Abatement of a travel allowance (IK), in percent: 0, 50 or 100 (the program's frmInfosCompPresta).
+		Dim tauxabat As Integer
 		Dim presta_Renamed As String
 		Dim complementp As String
 		Dim quantite As Single
@@ -859,6 +861,10 @@ Public Module Strfse
 	
 	Public Structure identfse
 		Dim fsevalid As String
+		' The sheet is made with the context of the Vitale application (APCV) retrieved from the
+		' program's menu, and the teleservices then use that context.
+		Dim avecAPCV As Boolean
+		Dim avecAPCVTeleservice As Boolean
 		<VBFixedArray(10)> Dim nofse() As Integer
 		<VBFixedArray(10)> Dim couvfse() As couverturefse
 		Dim nofseann As Integer

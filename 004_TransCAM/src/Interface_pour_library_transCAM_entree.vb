@@ -190,7 +190,7 @@ Public Class Interface_pour_library_transCAM_entree
         ' In management mode 2 the second tab is selected. The validity dates are filled only when
         ' exactly one complementary block exists, since blocks are indexed from 1. Each date keeps
         ' its first 10 characters.
-        If Strfse.facfse.ident.cc.modegestion = 2 Then
+        If TransCAM_Library.Strfse.facfse.ident.cc.modegestion = 2 Then
             frmcompmanuel.Tabstrip1.SelectedIndex = 1
 
             If VITALE.cbenef(benec).nbdonneescomp > 0 Then
@@ -206,16 +206,16 @@ Public Class Interface_pour_library_transCAM_entree
         ' Keeps the user's input and pre-fills every complementary field from the current sheet
         ' before the dialog opens.
         frmcompmanuel.conserversaisie = True
-        frmcompmanuel.Text2.Text = Strfse.facfse.ident.cc.contrat
-        frmcompmanuel.Text3.Text = Strfse.facfse.ident.cc.Routage
-        frmcompmanuel.Text1.Text = Strfse.facfse.ident.cc.noadherent
-        frmcompmanuel.Text4.Text = Strfse.facfse.ident.cc.domaine
-        frmcompmanuel.Text5.Text = Strfse.facfse.ident.cc.indictrt
-        frmcompmanuel.Text6.Text = Strfse.facfse.ident.cc.hote
-        frmcompmanuel.Text10.Text = Strfse.facfse.ident.cc.aiguillage
-        frmcompmanuel.Text7.Text = Strfse.facfse.ident.cc.identifiantassureAMC
-        frmcompmanuel.Text12.Text = Strfse.facfse.ident.cc.typeconvention
-        frmcompmanuel.Text13.Text = Strfse.facfse.ident.cc.criteresecondaire
+        frmcompmanuel.Text2.Text = TransCAM_Library.Strfse.facfse.ident.cc.contrat
+        frmcompmanuel.Text3.Text = TransCAM_Library.Strfse.facfse.ident.cc.Routage
+        frmcompmanuel.Text1.Text = TransCAM_Library.Strfse.facfse.ident.cc.noadherent
+        frmcompmanuel.Text4.Text = TransCAM_Library.Strfse.facfse.ident.cc.domaine
+        frmcompmanuel.Text5.Text = TransCAM_Library.Strfse.facfse.ident.cc.indictrt
+        frmcompmanuel.Text6.Text = TransCAM_Library.Strfse.facfse.ident.cc.hote
+        frmcompmanuel.Text10.Text = TransCAM_Library.Strfse.facfse.ident.cc.aiguillage
+        frmcompmanuel.Text7.Text = TransCAM_Library.Strfse.facfse.ident.cc.identifiantassureAMC
+        frmcompmanuel.Text12.Text = TransCAM_Library.Strfse.facfse.ident.cc.typeconvention
+        frmcompmanuel.Text13.Text = TransCAM_Library.Strfse.facfse.ident.cc.criteresecondaire
 
         frmcompmanuel.ShowDialog()
 
@@ -502,41 +502,41 @@ Public Class Interface_pour_library_transCAM_entree
         Formsoin.FormSoin_Instance.t.Item(2).Text = patientxml.nom
         Formsoin.FormSoin_Instance.t.Item(3).Text = patientxml.prenom
 
-        Strfse.facfse.ident.datfse = facxml.ident.DateFSE
+        TransCAM_Library.Strfse.facfse.ident.datfse = facxml.ident.DateFSE
         Formsoin.FormSoin_Instance.datefds.Text = facxml.ident.DateFSE.ToString("dd/MM/yyyy")
 
-        Strfse.facfse.ident.aldfse = facxml.ident.aldfse
+        TransCAM_Library.Strfse.facfse.ident.aldfse = facxml.ident.aldfse
         If facxml.ident.aldfse = "O" Then
             Formsoin.FormSoin_Instance.Check2.CheckState = System.Windows.Forms.CheckState.Checked
         Else
             Formsoin.FormSoin_Instance.Check2.CheckState = System.Windows.Forms.CheckState.Unchecked
         End If
 
-        Strfse.facfse.ident.accfse = facxml.ident.accfse
+        TransCAM_Library.Strfse.facfse.ident.accfse = facxml.ident.accfse
         If facxml.ident.accfse = "O" Then
             Formsoin.FormSoin_Instance.Check1.Item(0).CheckState = System.Windows.Forms.CheckState.Checked
             ' Accident, work accident and maternity all read the same dateaccmat field. Accident
             ' and work accident show it in dateacc, maternity in datmat.
-            Strfse.facfse.ident.dateaccmat = CDate(facxml.ident.dateaccmat).ToString("dd/MM/yyyy")
-            Formsoin.FormSoin_Instance.dateacc.Text = Strfse.facfse.ident.dateaccmat
+            TransCAM_Library.Strfse.facfse.ident.dateaccmat = CDate(facxml.ident.dateaccmat).ToString("dd/MM/yyyy")
+            Formsoin.FormSoin_Instance.dateacc.Text = TransCAM_Library.Strfse.facfse.ident.dateaccmat
         Else
             Formsoin.FormSoin_Instance.Check1.Item(0).CheckState = System.Windows.Forms.CheckState.Unchecked
         End If
 
-        Strfse.facfse.ident.acctfse = facxml.ident.acctfse
+        TransCAM_Library.Strfse.facfse.ident.acctfse = facxml.ident.acctfse
         If facxml.ident.acctfse = "O" Then
             Formsoin.FormSoin_Instance.Check1.Item(1).CheckState = System.Windows.Forms.CheckState.Checked
-            Strfse.facfse.ident.dateaccmat = CDate(facxml.ident.dateaccmat).ToString("dd/MM/yyyy")
-            Formsoin.FormSoin_Instance.dateacc.Text = Strfse.facfse.ident.dateaccmat
+            TransCAM_Library.Strfse.facfse.ident.dateaccmat = CDate(facxml.ident.dateaccmat).ToString("dd/MM/yyyy")
+            Formsoin.FormSoin_Instance.dateacc.Text = TransCAM_Library.Strfse.facfse.ident.dateaccmat
         Else
             Formsoin.FormSoin_Instance.Check1.Item(1).CheckState = System.Windows.Forms.CheckState.Unchecked
         End If
 
-        Strfse.facfse.ident.matfse = facxml.ident.matfse
+        TransCAM_Library.Strfse.facfse.ident.matfse = facxml.ident.matfse
         If facxml.ident.matfse = "O" Then
             Formsoin.FormSoin_Instance.mater.CheckState = System.Windows.Forms.CheckState.Checked
-            Strfse.facfse.ident.dateaccmat = CDate(facxml.ident.dateaccmat).ToString("dd/MM/yyyy")
-            Formsoin.FormSoin_Instance.datmat.Text = Strfse.facfse.ident.dateaccmat
+            TransCAM_Library.Strfse.facfse.ident.dateaccmat = CDate(facxml.ident.dateaccmat).ToString("dd/MM/yyyy")
+            Formsoin.FormSoin_Instance.datmat.Text = TransCAM_Library.Strfse.facfse.ident.dateaccmat
         Else
             Formsoin.FormSoin_Instance.mater.CheckState = System.Windows.Forms.CheckState.Unchecked
         End If
@@ -567,13 +567,13 @@ Public Class Interface_pour_library_transCAM_entree
         ' The prescription date is taken only if it parses as a date; otherwise the field keeps
         ' its value.
         If IsDate(facxml.ident.datpres) Then
-            Strfse.facfse.ident.datpres = CDate(facxml.ident.datpres).ToString("dd/MM/yyyy")
+            TransCAM_Library.Strfse.facfse.ident.datpres = CDate(facxml.ident.datpres).ToString("dd/MM/yyyy")
             Formsoin.FormSoin_Instance._saiprescripteur_0.Text = CDate(facxml.ident.datpres).ToString("dd/MM/yyyy")
         End If
 
         Formsoin.FormSoin_Instance._combosaiprescripteur_1.Text = facxml.ident.nomprescrip
-        Strfse.facfse.ident.idprescripteur = facxml.ident.idprescripteur
-        Formsoin.FormSoin_Instance._saiprescripteur_2.Text = Strfse.facfse.ident.idprescripteur
+        TransCAM_Library.Strfse.facfse.ident.idprescripteur = facxml.ident.idprescripteur
+        Formsoin.FormSoin_Instance._saiprescripteur_2.Text = TransCAM_Library.Strfse.facfse.ident.idprescripteur
 
 
         ' forclost is raised while lines are loaded straight as results and lowered for lines
@@ -756,7 +756,7 @@ Public Class Interface_pour_library_transCAM_entree
             'si nonassuré CMU declarer ainsi (une seule ligne de soins à zero et pas de
             'complémentaire, on coche la case CMU
             'si CMU, que ne sois pas ensuite accidentable
-            Strfse.facfse.ident.topcmu = True
+            TransCAM_Library.Strfse.facfse.ident.topcmu = True
             Formsoin.FormSoin_Instance.CMU.CheckState = System.Windows.Forms.CheckState.Checked
 
         End If

@@ -341,7 +341,7 @@ Module Interface_pour_library_transCAM_sortie
                 TransCAM_Library.Strfse.facfse.ident.avecAdr = True
                 Formsoin.FormSoin_Instance.UtiliseAdrText.Visible = True
                 Dim apcv_string As String = ""
-                If Strfse.facfse.ident.avecAPCV Then
+                If TransCAM_Library.Strfse.facfse.ident.avecAPCV Then
                     apcv_string = "APCV / "
                 End If
                 If TransCAM_Library.Strfse.facfse.ident.avecAdrMutuelle Then

@@ -464,10 +464,6 @@ Module Strfse
     ''' Set by VisualiserActes to True when the first error row is not marked corrected.
     ''' </summary>
     Public messagetraitefse As Boolean
-    ''' <summary>
-    ''' Its arrays stay Nothing until facfse.Initialize is called.
-    ''' </summary>
-    Public facfse As facture
     Public indpfse As Short
     Public fsessv() As SSVBloc
 

@@ -272,7 +272,7 @@ Partial Friend Class frmdetailCCAM
         If enchargementdetail Then Exit Sub
         ' A complement chosen in the list (List2) closes it.
         List2.Visible = False
-        Strfse.facfse.wprest(detpremlig + Index + 1).wcomplementp = comp(Index).Text
+        TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wcomplementp = comp(Index).Text
     End Sub
 
     Private Sub nomenc_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles nomenc.Leave

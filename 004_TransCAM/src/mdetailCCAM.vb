@@ -114,13 +114,13 @@ Module mdetailCCAM
     ''' </summary>
     Function CodeNatureAssurance() As String
 
-        If (Strfse.facfse.ident.acctfse = "O") Then
+        If (TransCAM_Library.Strfse.facfse.ident.acctfse = "O") Then
             Return "AT"
-        ElseIf (Strfse.facfse.ident.matfse = "O") Then
+        ElseIf (TransCAM_Library.Strfse.facfse.ident.matfse = "O") Then
             Return "MA"
-        ElseIf (Strfse.facfse.ident.prevention = "O") Then
+        ElseIf (TransCAM_Library.Strfse.facfse.ident.prevention = "O") Then
             Return "PM"
-        ElseIf (Strfse.facfse.ident.SMGfse = "O") Then
+        ElseIf (TransCAM_Library.Strfse.facfse.ident.SMGfse = "O") Then
             Return "SG"
         Else
             Return "AS"

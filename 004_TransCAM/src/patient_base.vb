@@ -483,17 +483,17 @@ Public Module patient_base
         If Global.structures_publiques_cartevitale.VITALE_TYPE_LECTURE = 2 Then
             ' The adherent number is written only when a contract is present and voirdroitscomp
             ' answers "O" at the AMC reference date. Otherwise the stored number is kept.
-            If Strfse.facfse.ident.cc.contrat <> "" And Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, TransCAM_Library.Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
-                dyna_patient.Fields("noadhermut").Value = Strfse.facfse.ident.cc.noadherent
+            If TransCAM_Library.Strfse.facfse.ident.cc.contrat <> "" And Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, TransCAM_Library.Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
+                dyna_patient.Fields("noadhermut").Value = TransCAM_Library.Strfse.facfse.ident.cc.noadherent
             End If
-            dyna_patient.Fields("identmutuelle").Value = Rtrim(Strfse.facfse.ident.cc.contrat)
-            dyna_patient.Fields("hotegestionnaireAMC").Value = Strfse.facfse.ident.cc.hote
-            dyna_patient.Fields("traitementAMC").Value = Strfse.facfse.ident.cc.indictrt
-            dyna_patient.Fields("domaineAMC").Value = Trim(Strfse.facfse.ident.cc.domaine)
-            dyna_patient.Fields("routagefluxAMC").Value = Strfse.facfse.ident.cc.Routage
-            dyna_patient.Fields("aiguillageSTS").Value = Strfse.facfse.ident.cc.aiguillage
-            dyna_patient.Fields("noamc").Value = Strfse.facfse.ident.cc.numeroAMC
-            dyna_patient.Fields("noassureAMC").Value = Strfse.facfse.ident.cc.identifiantassureAMC
+            dyna_patient.Fields("identmutuelle").Value = Rtrim(TransCAM_Library.Strfse.facfse.ident.cc.contrat)
+            dyna_patient.Fields("hotegestionnaireAMC").Value = TransCAM_Library.Strfse.facfse.ident.cc.hote
+            dyna_patient.Fields("traitementAMC").Value = TransCAM_Library.Strfse.facfse.ident.cc.indictrt
+            dyna_patient.Fields("domaineAMC").Value = Trim(TransCAM_Library.Strfse.facfse.ident.cc.domaine)
+            dyna_patient.Fields("routagefluxAMC").Value = TransCAM_Library.Strfse.facfse.ident.cc.Routage
+            dyna_patient.Fields("aiguillageSTS").Value = TransCAM_Library.Strfse.facfse.ident.cc.aiguillage
+            dyna_patient.Fields("noamc").Value = TransCAM_Library.Strfse.facfse.ident.cc.numeroAMC
+            dyna_patient.Fields("noassureAMC").Value = TransCAM_Library.Strfse.facfse.ident.cc.identifiantassureAMC
         Else
             dyna_patient.Fields("identmutuelle").Value = Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
                         Global.structures_publiques_cartevitale.VITALE_COMPL_MUTUELLE
@@ -506,8 +506,8 @@ Public Module patient_base
             ' Outside TLA mode the adherent number follows the same rule, but the test is on the
             ' adherent number itself rather than on the contract.
             If Not Global.structures_publiques_cartevitale.VITALE_MODE_TLA Then
-                If Strfse.facfse.ident.cc.noadherent <> "" And Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, TransCAM_Library.Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
-                    dyna_patient.Fields("noadhermut").Value = Strfse.facfse.ident.cc.noadherent
+                If TransCAM_Library.Strfse.facfse.ident.cc.noadherent <> "" And Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, TransCAM_Library.Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
+                    dyna_patient.Fields("noadhermut").Value = TransCAM_Library.Strfse.facfse.ident.cc.noadherent
                 End If
             End If
             dyna_patient.Fields("garantiesmutuelle").Value = Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
@@ -642,7 +642,7 @@ Public Module patient_base
                 dyna_patient.Fields("villeassu").Value = Global.structures_publiques_cartevitale.patient(indpati).ville
             End If
         End If
-        If Strfse.facfse.ident.patientmedecinreferent Then
+        If TransCAM_Library.Strfse.facfse.ident.patientmedecinreferent Then
             ' conventionreferent takes field 2 of the CPS block only when the invoice marks the
             ' patient as having a referring doctor.
             dyna_patient.Fields("conventionreferent").Value = Global.structures_publiques_cps.bloc1cps.Fields(2)

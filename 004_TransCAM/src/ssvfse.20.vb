@@ -35,8 +35,8 @@ Partial Module ssvfse
 
         ' Totals are taken before any reread or recalculation so that the check after the
         ' confirmation dialog can tell whether the amounts moved.
-        mtotremb = Strfse.facfse.ident.mttotal
-        mduremb = Strfse.facfse.ident.mtdu
+        mtotremb = TransCAM_Library.Strfse.facfse.ident.mttotal
+        mduremb = TransCAM_Library.Strfse.facfse.ident.mtdu
         ' forclost stays at -1 while the acts and signing-terminal checks run and is set to 0 only
         ' once they pass. An early exit leaves it at -1.
         Teleservices.Vitale_declaration.forclost = -1

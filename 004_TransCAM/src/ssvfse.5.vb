@@ -305,7 +305,7 @@ finfse_NGAP:
     ''' Formats a line for the SMG service lignefacture. It counts the amount as both billed and
     ''' reimbursed.
     ''' </summary>
-    Public Function mise_en_forme_ligne_fse_SMG(ByRef modeCalculSTS As Boolean, ByRef datesaisie As Object, ByRef lignefacture As prestation_facturee) As Short
+    Public Function mise_en_forme_ligne_fse_SMG(ByRef modeCalculSTS As Boolean, ByRef datesaisie As Object, ByRef lignefacture As TransCAM_Library.Strfse.prestation_facturee) As Short
         Dim wstat As Short
         Dim motif As String
 

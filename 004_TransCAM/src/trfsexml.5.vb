@@ -29,37 +29,37 @@ Partial Module trfsexml
         End If
         Formsoin.t(2).Text = patientxml.nom
         Formsoin.t(3).Text = patientxml.prenom
-        strfse.facfse.ident.datfse = VB6.Format(facxml.ident.DateFSE, "dd/mm/yyyy")
+        TransCAM_Library.Strfse.facfse.ident.datfse = VB6.Format(facxml.ident.DateFSE, "dd/mm/yyyy")
         Formsoin.datefds.Text = VB6.Format(facxml.ident.DateFSE, "dd/mm/yyyy")
-        strfse.facfse.ident.aldfse = facxml.ident.aldfse
+        TransCAM_Library.Strfse.facfse.ident.aldfse = facxml.ident.aldfse
         If facxml.ident.aldfse = "O" Then
             Formsoin.Check2.CheckState = CheckState.Checked
         Else
             Formsoin.Check2.CheckState = CheckState.Unchecked
         End If
-        strfse.facfse.ident.accfse = facxml.ident.accfse
+        TransCAM_Library.Strfse.facfse.ident.accfse = facxml.ident.accfse
         If facxml.ident.accfse = "O" Then
             Formsoin.Check1(0).CheckState = CheckState.Checked
             ' Accident, work accident and maternity share the single dateaccmat field. The last
             ' flag set decides its value.
-            strfse.facfse.ident.dateaccmat = VB6.Format(facxml.ident.dateaccmat, "dd/mm/yyyy")
-            Formsoin.dateacc.Text = strfse.facfse.ident.dateaccmat
+            TransCAM_Library.Strfse.facfse.ident.dateaccmat = VB6.Format(facxml.ident.dateaccmat, "dd/mm/yyyy")
+            Formsoin.dateacc.Text = TransCAM_Library.Strfse.facfse.ident.dateaccmat
         Else
             Formsoin.Check1(0).CheckState = CheckState.Unchecked
         End If
-        strfse.facfse.ident.acctfse = facxml.ident.acctfse
+        TransCAM_Library.Strfse.facfse.ident.acctfse = facxml.ident.acctfse
         If facxml.ident.acctfse = "O" Then
             Formsoin.Check1(1).CheckState = CheckState.Checked
-            strfse.facfse.ident.dateaccmat = VB6.Format(facxml.ident.dateaccmat, "dd/mm/yyyy")
-            Formsoin.dateacc.Text = strfse.facfse.ident.dateaccmat
+            TransCAM_Library.Strfse.facfse.ident.dateaccmat = VB6.Format(facxml.ident.dateaccmat, "dd/mm/yyyy")
+            Formsoin.dateacc.Text = TransCAM_Library.Strfse.facfse.ident.dateaccmat
         Else
             Formsoin.Check1(1).CheckState = CheckState.Unchecked
         End If
-        strfse.facfse.ident.matfse = facxml.ident.matfse
+        TransCAM_Library.Strfse.facfse.ident.matfse = facxml.ident.matfse
         If facxml.ident.matfse = "O" Then
             Formsoin.mater.CheckState = CheckState.Checked
-            strfse.facfse.ident.dateaccmat = VB6.Format(facxml.ident.dateaccmat, "dd/mm/yyyy")
-            Formsoin.datmat.Text = strfse.facfse.ident.dateaccmat
+            TransCAM_Library.Strfse.facfse.ident.dateaccmat = VB6.Format(facxml.ident.dateaccmat, "dd/mm/yyyy")
+            Formsoin.datmat.Text = TransCAM_Library.Strfse.facfse.ident.dateaccmat
         Else
             Formsoin.mater.CheckState = CheckState.Unchecked
         End If
@@ -81,7 +81,7 @@ Partial Module trfsexml
         ' The prescription date is taken only if it parses as a date. Otherwise the field is left
         ' as it was.
         If IsDate(facxml.ident.datpres) Then
-            strfse.facfse.ident.datpres = VB6.Format(CDate(facxml.ident.datpres), "dd/mm/yyyy")
+            TransCAM_Library.Strfse.facfse.ident.datpres = VB6.Format(CDate(facxml.ident.datpres), "dd/mm/yyyy")
             Formsoin._saiprescripteur_0.Text = VB6.Format(CDate(facxml.ident.datpres), "dd/mm/yyyy")
         End If
         ' The database lookup runs only when the XML gives a prescriber name but no ID.
@@ -130,8 +130,8 @@ Partial Module trfsexml
             mrs.Close()
             mrs = Nothing
         End If
-        strfse.facfse.ident.idprescripteur = facxml.ident.idprescripteur
-        Formsoin._saiprescripteur_2.Text = strfse.facfse.ident.idprescripteur
+        TransCAM_Library.Strfse.facfse.ident.idprescripteur = facxml.ident.idprescripteur
+        Formsoin._saiprescripteur_2.Text = TransCAM_Library.Strfse.facfse.ident.idprescripteur
         Dim libpath As String
         Dim nompat As String
         Dim prenpat As String
@@ -239,9 +239,9 @@ Partial Module trfsexml
             razcontratcomp()
             ' Management mode is 2 when DRE or dressfse is set, and 1 otherwise.
             If facxml.ident.DRE Or facxml.ident.dressfse Then
-                strfse.facfse.ident.cc.modegestion = 2
+                TransCAM_Library.Strfse.facfse.ident.cc.modegestion = 2
             Else
-                strfse.facfse.ident.cc.modegestion = 1
+                TransCAM_Library.Strfse.facfse.ident.cc.modegestion = 1
             End If
             forcecontratcompxml(benec, facxml.ident.contratcomp, facxml.ident.DateFSE)
             chargecontratcompxml()
@@ -254,7 +254,7 @@ Partial Module trfsexml
             Formsoin.tpcomp.CheckState = CheckState.Unchecked
         End If
         If facxml.ident.forcermode = "2" Then
-            strfse.facfse.ident.cc.piecejustif = "2"
+            TransCAM_Library.Strfse.facfse.ident.cc.piecejustif = "2"
         End If
 
         For i As Short = 1 To 10
@@ -268,8 +268,8 @@ Partial Module trfsexml
             ' If rech_date_AMO does not return 1, the complementary cover search uses
             ' date_de_reference_AMC as its date.
             If Not (Tauremb.rech_date_AMO(date_de_reference_AMO, _
-                                  strfse.facfse.ident.datpres, _
-                                  strfse.facfse.ident.datfse, _
+                                  TransCAM_Library.Strfse.facfse.ident.datpres, _
+                                  TransCAM_Library.Strfse.facfse.ident.datfse, _
                                   typps, _
                                   situcps(situec).Fields(13), _
                                   ok_part, _
@@ -323,7 +323,7 @@ Partial Module trfsexml
         calculbasetauxremb()
         calcultotfds(Formsoin.tpamo.Checked, Formsoin.tpcomp.Checked, Formsoin.regacc.Text = "08")
         If facxml.ident.attcmu Then
-            strfse.facfse.ident.topcmu = True
+            TransCAM_Library.Strfse.facfse.ident.topcmu = True
             Formsoin.CMU.CheckState = CheckState.Checked
         End If
         chargerfsexml = 0

@@ -461,7 +461,7 @@ Partial Module vbcartevitale
                 dftest = CStr(datedefin)
                 ' rech_date_AMO receives dftest by position, and whatever it leaves there becomes
                 ' the new datedefin.
-                t = rech_date_AMO(datedefin, Strfse.facfse.ident.datpres, Strfse.facfse.ident.datfse, typps, situcps(situec).Fields(13), o, CStr(datedefin), dftest, VITALE.assure.Fields(VITALE_CODE_REGIME))
+                t = rech_date_AMO(datedefin, TransCAM_Library.Strfse.facfse.ident.datpres, TransCAM_Library.Strfse.facfse.ident.datfse, typps, situcps(situec).Fields(13), o, CStr(datedefin), dftest, VITALE.assure.Fields(VITALE_CODE_REGIME))
                 datedefin = dftest
                 If t <> 1 Then d2 = Now
                 ' The benef fields are a flat list. Each group is a count followed by its entries:
