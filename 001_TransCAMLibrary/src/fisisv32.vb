@@ -358,7 +358,8 @@ Partial Public Module Fisisv32
     ''' <summary>
     ''' Group types of the table consultations (TB): the practitioner context sent with a request, and
     ''' the regrouping codes, their modifications and the search result read back. The numbers are
-    ''' those the FISISV32 stand-in gives these groups; it does not serve the SRT tables yet.
+    ''' those the FISISV32 stand-in gives these groups; its referential is empty (a search gives a
+    ''' 3920 group with no act).
     ''' </summary>
     Public Const SSVTypTB_Intervenant As Integer = 3901
     Public Const SSVTypTB_CodeRegroupementActeCCAM As Integer = 3911
