@@ -64,6 +64,11 @@ Public Class StartTests
             .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = racine}
         depart.EnvironmentVariables("LANG") = "fr_FR.UTF-8"
         depart.EnvironmentVariables("MONO_IOMAP") = "all"
+        ' The Windows folder, where the program reads the ini files it names without a folder, is the test's.
+        depart.EnvironmentVariables("TRANSCAM_WINDOWS") = dossier
+        For Each nom In {"fisisv32.ini", "transcam.ini"}
+            File.Copy(Path.Combine(racine, "004_TransCAM/src/setup", nom), Path.Combine(dossier, nom))
+        Next
         Using programme = Process.Start(depart)
             Dim limite = Now.AddSeconds(90)
             While Now < limite AndAlso Not File.ReadAllText(ini).Contains("lastcps=DUPONT") AndAlso Not programme.HasExited
