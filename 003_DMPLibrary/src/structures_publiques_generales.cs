@@ -21,6 +21,13 @@ public static class structures_publiques_generales
     public static string nomApplication = "";
     /// <summary>1 while the program runs against the qualification (test) services.</summary>
     public static int encoursagrement;
+    /// <summary>A setting of the program's ini file (tcecini); the default when it has none.</summary>
+    public static string parametre(string section, string cle, string defaut)
+    {
+        string valeur = new string(' ', 255);
+        return valeur.Substring(0, TraitementSydetiaCA.DeclareCS32.GetPrivateProfileString(section, cle, defaut, valeur, 255, tcecini));
+    }
+
     /// <summary>Options passed to OpenRecordset.</summary>
     public static object dbOptions;
     /// <summary>The DMP document types (JDV_J66), loaded on first use.</summary>

@@ -79,7 +79,8 @@ namespace DMPLibrary
 
         public void ApplyClientBehavior(ServiceEndpoint endpoint, ClientRuntime clientRuntime)
         {
-            clientRuntime.ClientMessageInspectors.Add(this);
+            // The same inspectors under their first name: Mono implements only this one.
+            clientRuntime.MessageInspectors.Add(this);
         }
 
         #endregion

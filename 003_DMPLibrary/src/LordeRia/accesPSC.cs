@@ -15,6 +15,14 @@ namespace LordeRia
     {
         public static string StatePSC = "";
 
+        /// <summary>
+        /// The addresses of Pro Santé Connect's relay, of its sign-in pages and of the APIs reached
+        /// through it: the [PSC] settings of the program's ini, by default the constants.
+        /// </summary>
+        static string relais { get { return structures_publiques_generales.parametre("PSC", "relais", "https://www.dalneria.example/PSCPython"); } }
+        static string pages { get { return structures_publiques_generales.parametre("PSC", "pages", "https://www.test.dalneria.example/PSC"); } }
+        static string api(string cle, string defaut) { return structures_publiques_generales.parametre("PSC", cle, defaut); }
+
         public class tokenPSC
         {
             public string AccessTokenPSCBase64 { get; set; }
@@ -145,7 +153,7 @@ namespace LordeRia
                     ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12; // Force TLS 1.2
                     using (WebClient wc = new WebClient())
                     {
-                        byte[] ba = wc.DownloadData("https://www.test.dalneria.example/PSC/" + returnPath + ".txt");
+                        byte[] ba = wc.DownloadData(pages + "/" + returnPath + ".txt");
                         string reponse = System.Text.Encoding.UTF8.GetString(ba);
                         const string ACCESS_TOKEN = "acces token\r\n";
                         const string ID_TOKEN = "id_token\r\n";
@@ -228,7 +236,7 @@ namespace LordeRia
                 client = new HttpClient(handler);
 
             }
-            string url = "https://www.dalneria.example/PSCPython/disconnect";
+            string url = relais + "/disconnect";
             var request = new HttpRequestMessage(HttpMethod.Post, url);
             request.Headers.Add("accept", "application/json");
             var data = new Dictionary<string, string>();
@@ -251,7 +259,7 @@ namespace LordeRia
 
         public static async Task<string> RefreshProSanteConnectAsync(string nationalId = "", string test = "")
         {
-            string url = "https://www.dalneria.example/PSCPython/refresh";
+            string url = relais + "/refresh";
             var request = new HttpRequestMessage(HttpMethod.Post, url);
             request.Headers.Add("accept", "application/json");
             var data = new Dictionary<string, string>();
@@ -322,7 +330,7 @@ namespace LordeRia
                 };
 
                 client = new HttpClient(handler);
-                string url = "https://www.dalneria.example/PSCPython/connect";
+                string url = relais + "/connect";
                 var request = new HttpRequestMessage(HttpMethod.Post, url);
                 request.Headers.Add("accept", "application/json");
                 var data = new Dictionary<string, string>();
@@ -388,7 +396,7 @@ namespace LordeRia
 
         public static async Task<string> GetAccessTokenAsync()
         {
-            string url = "https://www.dalneria.example/PSCPython/getAccessToken";
+            string url = relais + "/getAccessToken";
             var request = new HttpRequestMessage(HttpMethod.Post, url);
             request.Headers.Add("accept", "application/json");
             var data = new Dictionary<string, string>();
@@ -445,7 +453,7 @@ namespace LordeRia
             {
                 url = "logiciel=ixranix&" + url;
             }
-            url = "https://www.test.dalneria.example/PSC/index.html?" + url + "&state=" + StatePSC;
+            url = pages + "/index.html?" + url + "&state=" + StatePSC;
             string sExeEdge = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) + @"/Microsoft/Edge/Application/msedge.exe";
             if (System.IO.File.Exists(sExeEdge) == false)
             {
@@ -519,7 +527,7 @@ namespace LordeRia
 
         public static async Task<string> AppelServeurAPIPSC(string requete, string cheminServeur, string endpoint, string test = "")
         {
-            var request = new HttpRequestMessage(HttpMethod.Post, "https://www.dalneria.example/PSCPython/requeteAPI");
+            var request = new HttpRequestMessage(HttpMethod.Post, relais + "/requeteAPI");
             request.Headers.Add("accept", "application/json");
             var data = new Dictionary<string, string>();
             data.Add("url", cheminServeur);
@@ -564,7 +572,7 @@ namespace LordeRia
 
         public static async Task<string> AppelServeurPSC2(string cheminServeur, string test = "")
         {
-            var request = new HttpRequestMessage(HttpMethod.Post, "https://www.dalneria.example/PSCPython/exchangeToken");
+            var request = new HttpRequestMessage(HttpMethod.Post, relais + "/exchangeToken");
             request.Headers.Add("accept", "application/json");
             var data = new Dictionary<string, string>();
             data.Add("url", cheminServeur);
@@ -602,7 +610,7 @@ namespace LordeRia
             // Needs a prior sign-in. A null _tokenPrincipalPSC throws here.
             url = url + "&token=" + Uri.EscapeDataString(_tokenPrincipalPSC.AccessTokenPSCBase64 ?? "");
             url += "&scope=all";
-            url = "https://www.test.dalneria.example/PSC/EndPointRetourApplication/index.php?" + url + "&state=" + StatePSC;
+            url = pages + "/EndPointRetourApplication/index.php?" + url + "&state=" + StatePSC;
             string sExeEdge = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) + @"/Microsoft/Edge/Application/msedge.exe";
             if (System.IO.File.Exists(sExeEdge) == false)
             {
@@ -648,11 +656,11 @@ namespace LordeRia
             {
                 // test == "1" selects the qualification host, and any other value selects
                 // production.
-                cheminServeur = "https://qualiflps-services-ps-tlsm.ameli.fr/lps";
+                cheminServeur = api("apiTest", "https://qualiflps-services-ps-tlsm.ameli.fr/lps");
             }
             else
             {
-                cheminServeur = "https://services-ps-tlsm.ameli.fr/lps";
+                cheminServeur = api("api", "https://services-ps-tlsm.ameli.fr/lps");
             }
             return AppelServeurPSCAPI_sync(requete, cheminServeur, endpoint, test);
         }
@@ -674,11 +682,11 @@ namespace LordeRia
             string cheminServeur = "";
             if (test == "1")
             {
-                cheminServeur = "https://qualiflps-services-ps-tlsm.ameli.fr/token-exchange";
+                cheminServeur = api("echangeTest", "https://qualiflps-services-ps-tlsm.ameli.fr/token-exchange");
             }
             else
             {
-                cheminServeur = "https://services-ps-tlsm.ameli.fr/token-exchange";
+                cheminServeur = api("echange", "https://services-ps-tlsm.ameli.fr/token-exchange");
             }
             return AppelServeurPSC_sync(cheminServeur, test);
         }

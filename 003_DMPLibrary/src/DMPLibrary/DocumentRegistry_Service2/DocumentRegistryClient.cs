@@ -21,11 +21,19 @@ namespace DMPLibrary.DocumentRegistry_Service2 {
             return Channel.DocumentRegistry_UpdateDocumentSetAsync(submitObjectsRequest);
         }
         
+        RegistryResponseType_Response IDocumentRegistry_Service.DocumentRegistry_UpdateDocumentSet(SubmitObjectsRequest_Request request) {
+            return Channel.DocumentRegistry_UpdateDocumentSet(request);
+        }
+
+        AdhocQueryResponse_Response IDocumentRegistry_Service.DocumentRegistry_RegistryStoredQuery(AdhocQueryRequest_Request request) {
+            return Channel.DocumentRegistry_RegistryStoredQuery(request);
+        }
+
        public RegistryResponseType DocumentRegistry_UpdateDocumentSet(SubmitObjectsRequest submitObjectsRequest) {
 				SubmitObjectsRequest_Request inValue = new SubmitObjectsRequest_Request();
 				inValue.CustomData= submitObjectsRequest;
 
-            Task<RegistryResponseType_Response> task = Channel.DocumentRegistry_UpdateDocumentSetAsync(inValue);
+            Task<RegistryResponseType_Response> task = Task.FromResult(Channel.DocumentRegistry_UpdateDocumentSet(inValue));
 			task.Wait();
             return task.Result.ResponseData;
         }
@@ -39,7 +47,7 @@ namespace DMPLibrary.DocumentRegistry_Service2 {
 				AdhocQueryRequest_Request inValue = new AdhocQueryRequest_Request();
 				inValue.CustomData= adhocQueryRequest;
 
-            Task<AdhocQueryResponse_Response> task = Channel.DocumentRegistry_RegistryStoredQueryAsync(inValue);
+            Task<AdhocQueryResponse_Response> task = Task.FromResult(Channel.DocumentRegistry_RegistryStoredQuery(inValue));
 			task.Wait();
             return task.Result.ResponseData;
         }

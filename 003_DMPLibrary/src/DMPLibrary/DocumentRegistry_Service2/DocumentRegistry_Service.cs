@@ -54,6 +54,8 @@ using System.Security.Cryptography.X509Certificates;
 	[System.Diagnostics.DebuggerStepThroughAttribute()]
 	[System.ComponentModel.DesignerCategoryAttribute("code")]
 	[System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="urn:oasis:names:tc:ebxml-regrep:xsd:query:3.0")]
+	// Mono's WCF names a message part after its type's root, not after the part.
+	[System.Xml.Serialization.XmlRootAttribute("AdhocQueryRequest", Namespace="urn:oasis:names:tc:ebxml-regrep:xsd:query:3.0", IsNullable=false)]
 	public class AdhocQueryRequest : RegistryRequestType {
 		
 		private ResponseOptionType responseOptionField;
@@ -148,6 +150,8 @@ using System.Security.Cryptography.X509Certificates;
 	[System.SerializableAttribute()]
 	[System.ComponentModel.DesignerCategoryAttribute("code")]
 	[System.Xml.Serialization.XmlTypeAttribute(AnonymousType=true, Namespace="urn:oasis:names:tc:ebxml-regrep:xsd:query:3.0")]
+	// Mono's WCF names a message part after its type's root, not after the part.
+	[System.Xml.Serialization.XmlRootAttribute("AdhocQueryResponse", Namespace="urn:oasis:names:tc:ebxml-regrep:xsd:query:3.0", IsNullable=false)]
 	public class AdhocQueryResponse : RegistryResponseType {
 		
 		private IdentifiableType[] registryObjectListField;

@@ -221,6 +221,15 @@ namespace DMPLibrary.DocumentRegistry_Service2 {
         [System.ServiceModel.XmlSerializerFormatAttribute(SupportFaults = true)]
         System.Threading.Tasks.Task<RegistryResponseType_Response> DocumentRegistry_UpdateDocumentSetAsync(SubmitObjectsRequest_Request request);
 
+        // The synchronous forms of the same operations: Mono's WCF client runs only these (a Task form gives no result there).
+        [System.ServiceModel.OperationContractAttribute(Action = "urn:ihe:iti:2010:UpdateDocumentSet", ReplyAction = "*")]
+        [System.ServiceModel.XmlSerializerFormatAttribute(SupportFaults = true)]
+        RegistryResponseType_Response DocumentRegistry_UpdateDocumentSet(SubmitObjectsRequest_Request request);
+
+        [System.ServiceModel.OperationContractAttribute(Action = "urn:ihe:iti:2007:RegistryStoredQuery", ReplyAction = "*")]
+        [System.ServiceModel.XmlSerializerFormatAttribute(SupportFaults = true)]
+        AdhocQueryResponse_Response DocumentRegistry_RegistryStoredQuery(AdhocQueryRequest_Request request);
+
         [System.ServiceModel.OperationContractAttribute(Action = "urn:ihe:iti:2007:RegistryStoredQuery", ReplyAction = "*")]
         [System.ServiceModel.XmlSerializerFormatAttribute(SupportFaults = true)]
         System.Threading.Tasks.Task<AdhocQueryResponse_Response> DocumentRegistry_RegistryStoredQueryAsync(AdhocQueryRequest_Request request);

@@ -25,13 +25,17 @@ using System.Threading.Tasks;
 			return Channel.setAuthorizationAsync(action, role);
 		}
 
+		setAuthorizationResponse IHabilitationsEndPointImplService.setAuthorization(actionType action, string role) {
+			return Channel.setAuthorization(action, role);
+		}
+
 		public setAuthorizationResponse SetAuthorization(actionType action, Nullable<roleType> role) {
 			string roleValue = null;
 			if (role.HasValue) {
 				roleValue = role.ToString();
 			}
 
-			Task<setAuthorizationResponse> task = Channel.setAuthorizationAsync(action, roleValue);
+			Task<setAuthorizationResponse> task = Task.FromResult(Channel.setAuthorization(action, roleValue));
 			task.Wait();
 			return task.Result;
 		}

@@ -36,5 +36,11 @@ namespace DMPLibrary.HabilitationService {
         [System.ServiceModel.XmlSerializerFormatAttribute(SupportFaults = true)]
         [return: System.ServiceModel.MessageParameterAttribute(Name = "return")]
         System.Threading.Tasks.Task<setAuthorizationResponse> setAuthorizationAsync(actionType action, string role);
+
+        // The synchronous form of the same operation: Mono's WCF client runs only this one (its Task form gives no result there).
+        [System.ServiceModel.OperationContractAttribute(Action = "urn:si-dmp-habilitations:HabilitationsEndPoint:setAuthorization", ReplyAction = "*")]
+        [System.ServiceModel.XmlSerializerFormatAttribute(SupportFaults = true)]
+        [return: System.ServiceModel.MessageParameterAttribute(Name = "return")]
+        setAuthorizationResponse setAuthorization(actionType action, string role);
     }
 }

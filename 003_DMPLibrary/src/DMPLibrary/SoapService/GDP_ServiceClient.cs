@@ -27,6 +27,14 @@ namespace DMPLibrary.SoapService {
             return base.Channel.PatientGetDemographicsAsync(request);
         }
         
+        PRPA_IN201311UV02_ResponseType_Response IGDP_Service.PatientAdd(PRPA_IN201311UV02_Request request) {
+            return base.Channel.PatientAdd(request);
+        }
+
+        PRPA_IN201308UV02_Response IGDP_Service.PatientGetDemographics(PRPA_IN201307UV02_Request request) {
+            return base.Channel.PatientGetDemographics(request);
+        }
+
         public PRPA_IN201314UV02_ResponseType PatientRevise(PRPA_IN201314UV02 request) { 
             PRPA_IN201314UV02_Request inValue = new PRPA_IN201314UV02_Request();
             inValue.CustomData = request;
@@ -40,7 +48,7 @@ namespace DMPLibrary.SoapService {
         public PRPA_IN201311UV02_ResponseType PatientAdd(PRPA_IN201311UV02 request) { 
             PRPA_IN201311UV02_Request inValue = new PRPA_IN201311UV02_Request();
             inValue.CustomData = request;
-            System.Threading.Tasks.Task<PRPA_IN201311UV02_ResponseType_Response> retVal = base.Channel.PatientAddAsync(inValue);
+            System.Threading.Tasks.Task<PRPA_IN201311UV02_ResponseType_Response> retVal = System.Threading.Tasks.Task.FromResult(base.Channel.PatientAdd(inValue));
             retVal.Wait();
             return retVal.Result.ResponseData;
         }
@@ -48,7 +56,7 @@ namespace DMPLibrary.SoapService {
         public PRPA_IN201308UV02 PatientGetDemographics(PRPA_IN201307UV02 request) { 
             PRPA_IN201307UV02_Request inValue = new PRPA_IN201307UV02_Request();
             inValue.CustomData = request;
-            System.Threading.Tasks.Task<PRPA_IN201308UV02_Response> retVal = base.Channel.PatientGetDemographicsAsync(inValue);
+            System.Threading.Tasks.Task<PRPA_IN201308UV02_Response> retVal = System.Threading.Tasks.Task.FromResult(base.Channel.PatientGetDemographics(inValue));
             // Result is read only after Wait, so any failure has already been thrown at that
             // point.
             retVal.Wait();

@@ -6,23 +6,30 @@ using System.Xml.Serialization;
 namespace DMPLibrary.SoapService
 {
     /// <summary>
-    /// Patient search client. Its binding comes from the named configuration endpoint, and
-    /// urlService uses the "patientsPDQ" sub-path.
+    /// Patient search client, at the "patientsPDQ" sub-path.
     /// </summary>
     class RecherchePatientService : SoapServiceBase
     {
         private PDQSupplierServiceClient service;
         public RecherchePatientService(X509Certificate2 clientCertificate)
         {
-            service = new PDQSupplierServiceClient("PatientSpecificEndPointImplServiceSoapBinding");
+            // Its binding is built as the other DMP services build theirs: the endpoint configuration
+            // that this name stood for is in no settings file.
+            var binding1 = new System.ServiceModel.WSHttpBinding(System.ServiceModel.SecurityMode.Transport);
+            binding1.Security.Transport.ClientCredentialType = System.ServiceModel.HttpClientCredentialType.Certificate;
+            service = new PDQSupplierServiceClient(binding1, new System.ServiceModel.EndpointAddress(DMP_Domain + "/patientsPDQ"));
             
             initialiserService<IPDQSupplierService>(clientCertificate, service, "patientsPDQ");
         }
 
         public PRPA_IN201306UV02 recherchePatient(PRPA_IN201305UV02 hl7rechercheMessage, System.Xml.XmlElement vihfElt )
         {
-            // Only the request is written to disk. No headers are built and the reply is not
-            // logged.
+            // The VIHF assertion goes in the headers, as for the other patient services. Only the
+            // request is written to disk; the reply is not logged.
+            ContextMessageInspector forgeHeader = new ContextMessageInspector();
+            forgeHeader._headers = createNewArrayHeader("urn:hl7-org:v3:PRPA_IN201305UV02", vihfElt);
+            forgeHeader.oAuthHeader = this.service.oAuthHeader;
+            service.Endpoint.EndpointBehaviors.Add(forgeHeader);
             var mySerializer2 = new XmlSerializer(typeof(PRPA_IN201305UV02));
             using (var writer = new StreamWriter("requestRecherchePatient.xml"))
             {

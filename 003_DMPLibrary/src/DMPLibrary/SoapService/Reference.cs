@@ -856,6 +856,15 @@ namespace DMPLibrary.SoapService {
         [System.ServiceModel.OperationContractAttribute(Action = "urn:hl7-org:v3:PRPA_IN201307UV02", ReplyAction = "*")]
         [System.ServiceModel.XmlSerializerFormatAttribute(SupportFaults = true)]
         System.Threading.Tasks.Task<PRPA_IN201308UV02_Response> PatientGetDemographicsAsync(PRPA_IN201307UV02_Request request);
+
+        // The synchronous forms of the same operations: Mono's WCF client runs only these (a Task form gives no result there).
+        [System.ServiceModel.OperationContractAttribute(Action = "urn:hl7-org:v3:PRPA_IN201311UV02", ReplyAction = "*")]
+        [System.ServiceModel.XmlSerializerFormatAttribute(SupportFaults = true)]
+        PRPA_IN201311UV02_ResponseType_Response PatientAdd(PRPA_IN201311UV02_Request request);
+
+        [System.ServiceModel.OperationContractAttribute(Action = "urn:hl7-org:v3:PRPA_IN201307UV02", ReplyAction = "*")]
+        [System.ServiceModel.XmlSerializerFormatAttribute(SupportFaults = true)]
+        PRPA_IN201308UV02_Response PatientGetDemographics(PRPA_IN201307UV02_Request request);
     }
 }
 
@@ -880,12 +889,25 @@ namespace DMPLibrary.RecherchePatientsPDQService {
         [System.ServiceModel.OperationContractAttribute(Action = "urn:hl7-org:v3:PRPA_IN201305UV02", ReplyAction = "*")]
         [System.ServiceModel.XmlSerializerFormatAttribute(SupportFaults = true)]
         System.Threading.Tasks.Task<PRPA_IN201306UV02_Response> FindCandidatesQueryAsync(PRPA_IN201305UV02_Request request);
+
+        // The synchronous forms of the same operation: Mono's WCF client runs only this one (its Task form gives no result there).
+        [System.ServiceModel.OperationContractAttribute(Action = "urn:hl7-org:v3:PRPA_IN201305UV02", ReplyAction = "*")]
+        [System.ServiceModel.XmlSerializerFormatAttribute(SupportFaults = true)]
+        PRPA_IN201306UV02_Response FindCandidatesQuery(PRPA_IN201305UV02_Request request);
     }
 
     /// <summary>Synchronous wrapper over the async channel, as for the patients service client.</summary>
     public class PDQSupplierServiceClient : AdvancedSoapHttpClientProtocol2<IPDQSupplierService>, IPDQSupplierService {
         public PDQSupplierServiceClient(string endpointConfigurationName) :
                 base(endpointConfigurationName) {
+        }
+
+        public PDQSupplierServiceClient(System.ServiceModel.Channels.Binding binding, System.ServiceModel.EndpointAddress remoteAddress) :
+                base(binding, remoteAddress) {
+        }
+
+        PRPA_IN201306UV02_Response IPDQSupplierService.FindCandidatesQuery(PRPA_IN201305UV02_Request request) {
+            return base.Channel.FindCandidatesQuery(request);
         }
 
         public System.Threading.Tasks.Task<PRPA_IN201306UV02_Response> FindCandidatesQueryAsync(PRPA_IN201305UV02_Request request) {
@@ -895,7 +917,7 @@ namespace DMPLibrary.RecherchePatientsPDQService {
         public PRPA_IN201306UV02 FindCandidatesQuery(PRPA_IN201305UV02 request) {
             PRPA_IN201305UV02_Request inValue = new PRPA_IN201305UV02_Request();
             inValue.CustomData = request;
-            System.Threading.Tasks.Task<PRPA_IN201306UV02_Response> retVal = base.Channel.FindCandidatesQueryAsync(inValue);
+            System.Threading.Tasks.Task<PRPA_IN201306UV02_Response> retVal = System.Threading.Tasks.Task.FromResult(base.Channel.FindCandidatesQuery(inValue));
             retVal.Wait();
             return retVal.Result.ResponseData;
         }

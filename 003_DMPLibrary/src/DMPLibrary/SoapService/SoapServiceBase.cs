@@ -30,10 +30,10 @@ namespace DMPLibrary.SoapService
         public static string DMP_Domain_Release_PSC = "https://api-lps.dmp.gouv.fr/si-dmp-server/v2/services";
 
         /// <summary>
-        /// Because this is a mutable static, changing it affects only services constructed
-        /// afterwards.
+        /// [DMP] adresse of the program's ini, the release root by default. Because this is a
+        /// mutable static, changing it affects only services constructed afterwards.
         /// </summary>
-        public static string DMP_Domain = DMP_Domain_Release;
+        public static string DMP_Domain = structures_publiques_generales.parametre("DMP", "adresse", DMP_Domain_Release);
 
 
         public static string DMP_Domain_Test_PartageEntreEditeurs = "https://dev1.lps2.dmp.gouv.fr/si-dmp-server/v2/services";

@@ -57,6 +57,8 @@ namespace DMPLibrary.VIHF
             string instant = date.ToString("yyyy-MM-ddTHH:mm:ssZ");
             XmlElement assertion = doc.CreateElement("saml2", "Assertion", saml);
             doc.AppendChild(assertion);
+            // Declared here, so the form signed (canonical, from the tree) is also the one received.
+            assertion.SetAttribute("xmlns:xsi", xsi);
             assertion.SetAttribute("ID", id);
             assertion.SetAttribute("IssueInstant", instant);
             assertion.SetAttribute("Version", "2.0");
@@ -81,7 +83,10 @@ namespace DMPLibrary.VIHF
                 ce.SetAttribute("code", r.code);
                 ce.SetAttribute("codeSystem", r.codeSystem);
                 ce.SetAttribute("displayName", r.displayName);
-                ce.SetAttribute("type", xsi, "CE");
+                // Named with its prefix, as PurposeOfUse does, so the signed form is the one sent.
+                XmlAttribute type = doc.CreateAttribute("xsi", "type", xsi);
+                type.Value = "CE";
+                ce.SetAttributeNode(type);
                 valeur.AppendChild(ce);
             }
             Attribut(attributs, "Secteur_Activite", Secteur_Activite);

@@ -85,6 +85,15 @@ namespace DMPLibrary.Tools.ihe.exchangeServices {
         [OperationContractAttribute(Action = "urn:ihe:iti:2007:RetrieveDocumentSet", ReplyAction = "*")]
         [XmlSerializerFormatAttribute(SupportFaults = true)]
         Task<RetrieveDocumentSetResponse_Response> DocumentRepository_RetrieveDocumentSetAsync(RetrieveDocumentSetRequest_Request request);
+
+        // The synchronous forms of the same operations: Mono's WCF client runs only these (a Task form gives no result there).
+        [OperationContractAttribute(Action = "urn:ihe:iti:2007:ProvideAndRegisterDocumentSet-b", ReplyAction = "*")]
+        [XmlSerializerFormatAttribute(SupportFaults = true)]
+        RegistryResponseType_Response DocumentRepository_ProvideAndRegisterDocumentSet_b(ProvideAndRegisterDocumentSetRequest_Request request);
+
+        [OperationContractAttribute(Action = "urn:ihe:iti:2007:RetrieveDocumentSet", ReplyAction = "*")]
+        [XmlSerializerFormatAttribute(SupportFaults = true)]
+        RetrieveDocumentSetResponse_Response DocumentRepository_RetrieveDocumentSet(RetrieveDocumentSetRequest_Request request);
     }
 
     /// <summary>
@@ -104,10 +113,18 @@ namespace DMPLibrary.Tools.ihe.exchangeServices {
             return Channel.DocumentRepository_RetrieveDocumentSetAsync(request);
         }
 
+        RegistryResponseType_Response IDocumentRepositoryService.DocumentRepository_ProvideAndRegisterDocumentSet_b(ProvideAndRegisterDocumentSetRequest_Request request) {
+            return Channel.DocumentRepository_ProvideAndRegisterDocumentSet_b(request);
+        }
+
+        RetrieveDocumentSetResponse_Response IDocumentRepositoryService.DocumentRepository_RetrieveDocumentSet(RetrieveDocumentSetRequest_Request request) {
+            return Channel.DocumentRepository_RetrieveDocumentSet(request);
+        }
+
         public RegistryResponseType ProvideAndRegisterDocumentSetb(ProvideAndRegisterDocumentSetRequestType request) {
             ProvideAndRegisterDocumentSetRequest_Request inValue = new ProvideAndRegisterDocumentSetRequest_Request();
             inValue.CustomData = request;
-            Task<RegistryResponseType_Response> task = Channel.DocumentRepository_ProvideAndRegisterDocumentSet_bAsync(inValue);
+            Task<RegistryResponseType_Response> task = Task.FromResult(Channel.DocumentRepository_ProvideAndRegisterDocumentSet_b(inValue));
             task.Wait();
             return task.Result.ResponseData;
         }
@@ -115,7 +132,7 @@ namespace DMPLibrary.Tools.ihe.exchangeServices {
         public RetrieveDocumentSetResponseType RetrieveDocumentSet(DocumentRequest[] request) {
             RetrieveDocumentSetRequest_Request inValue = new RetrieveDocumentSetRequest_Request();
             inValue.DocumentRequest = request;
-            Task<RetrieveDocumentSetResponse_Response> task = Channel.DocumentRepository_RetrieveDocumentSetAsync(inValue);
+            Task<RetrieveDocumentSetResponse_Response> task = Task.FromResult(Channel.DocumentRepository_RetrieveDocumentSet(inValue));
             task.Wait();
             return task.Result.ResponseData;
         }
