@@ -4,7 +4,7 @@ Imports System.IO
 Imports System.IO.Compression
 Imports System.Text
 
-Module traiterMessage
+Public Module traiterMessage
     ''' <summary>
     ''' Module-level, so the last loaded metadata and document stay visible to later calls.
     ''' chargerFichierHNET reuses CDAEnCours when it is set.

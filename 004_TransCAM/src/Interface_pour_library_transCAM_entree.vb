@@ -19,6 +19,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 ''' </summary>
 Public Class Interface_pour_library_transCAM_entree
     Implements TransCAM_Library.Formsoin_interface
+    Implements Teleservices.Teleservices_interface_dossier_patient, Teleservices.Communication_Interface
     Sub visualiser_ARL() Implements TransCAM_Library.Formsoin_interface.visualiser_ARL
         TransCAM.visuarl.ShowDialog()
         visuarl = Nothing
@@ -1461,4 +1462,176 @@ Public Class Interface_pour_library_transCAM_entree
     Public Sub setLibelleLigne(ByVal ligne As Integer, ByVal libelle As String) Implements Formsoin_interface.setLibelleLigne
         Formsoin.FormSoin_Instance.setLibelleLigne(ligne, libelle)
     End Sub
+#Region "Dossier patient et messages des téléservices"
+
+    ' The teleservices' patient file is the program's patients' base (base_patient): patients by
+    ' identity, created there, read by identifier. The program keeps no medical document, HPRIM
+    ' result or medical summary: the messages' documents are not filed, and its log says so.
+
+    ''' <summary>The practitioner that the received message is for (Communication_Interface.setMedecin).</summary>
+    Private medecinMessage As String = ""
+
+    Public Function getBasePatientSoftwareDirectory() As String Implements Teleservices.Teleservices_interface_dossier_patient.getBasePatientSoftwareDirectory
+        Return My.Application.Info.DirectoryPath
+    End Function
+
+    ''' <summary>The practitioner's names and identifiers, for the DMP, from the current practitioner's record.</summary>
+    Public Sub chargerInformationsMedecinDeIni() Implements Teleservices.Teleservices_interface_dossier_patient.chargerInformationsMedecinDeIni
+        Dim praticien As structures_publiques_generales.infoPraticien = Teleservices.teleservices_librairie.getInfosPraticienCourant()
+        With DMPLibrary.AuthentificationUtil.AuthentificationUtil_instance
+            .nom_Patronymique_medecin = videsinothing(praticien.nomPs)
+            .prenom_Usuel_medecin = videsinothing(praticien.prenomPs)
+            .identifiant_facturation = videsinothing(praticien.identifiantFacturationPs)
+            .vrai_code_specialite = videsinothing(praticien.specialite)
+        End With
+    End Sub
+
+    ''' <summary>Reads the CPS card's certificates (authentication, signature) and the practitioner they name.</summary>
+    Public Function LireCPS_DossierPatient(codePorteur As String) As Boolean Implements Teleservices.Teleservices_interface_dossier_patient.LireCPS_DossierPatient
+        Return DMPLibrary.AuthentificationUtil.AuthentificationUtil_instance.loadCertificates(DMPLibrary.ServicesDMP.BaseService.useCPS, True)
+    End Function
+
+    ''' <summary>The MSSanté settings ([MsSante]) stand in the program's ini.</summary>
+    Public Function getConfigIniMsSante() As String Implements Teleservices.Teleservices_interface_dossier_patient.getConfigIniMsSante
+        Return structures_publiques_generales.tcecini
+    End Function
+
+    ''' <summary>The patient of this identity (birth or used name, first name, birth date; or NIR), -1 when none.</summary>
+    Public Function getNumPatient(nomNaissance As String, nomUtilise As String, prenom As String, dateNaissance As String, nir As String) As Integer Implements Teleservices.Teleservices_interface_dossier_patient.getNumPatient
+        Dim qd As DAO.QueryDef = base_patient.CreateQueryDef("", "PARAMETERS pnomjf Text, pnom Text, pprenom Text, pdnaiss DateTime, pnir Text; " &
+            "select identifiant from patient where (secu = [pnir] and [pnir] <> '') or ((nomjf = [pnomjf] or nom = [pnomjf] or nom = [pnom]) and prenom = [pprenom] and dnaiss = [pdnaiss])")
+        qd.Parameters("pnomjf").Value = videsinothing(nomNaissance)
+        qd.Parameters("pnom").Value = videsinothing(nomUtilise)
+        qd.Parameters("pprenom").Value = videsinothing(prenom)
+        qd.Parameters("pdnaiss").Value = If(IsDate(dateNaissance), CDate(dateNaissance), Nothing)
+        qd.Parameters("pnir").Value = videsinothing(nir)
+        Dim rs As DAO.Recordset = qd.OpenRecordset(DAO.RecordsetTypeEnum.dbOpenSnapshot)
+        getNumPatient = If(rs.EOF, -1, CInt(rs.Fields("identifiant").Value))
+        rs.Close()
+    End Function
+
+    ''' <summary>A new patient of the patients' base, numbered after the last one; gives its identifier.</summary>
+    Public Function CreerPatient(nom As String, prenom As String, dateNaissance As Date, nomUtilise As String, sexe As Integer, dateCreation As Date, dateModification As Date, nir As String) As Integer Implements Teleservices.Teleservices_interface_dossier_patient.CreerPatient
+        Dim dernier As DAO.Recordset = base_patient.OpenRecordset("select max (identifiant) as [maxid] from patient", DAO.RecordsetTypeEnum.dbOpenSnapshot)
+        Dim identifiant As Integer = If(IsDBNull(dernier.Fields("maxid").Value), 1, CInt(dernier.Fields("maxid").Value) + 1)
+        dernier.Close()
+        Dim rs As DAO.Recordset = base_patient.OpenRecordset("patient", DAO.RecordsetTypeEnum.dbOpenDynaset)
+        rs.AddNew()
+        rs.Fields("identifiant").Value = identifiant
+        rs.Fields("nomjf").Value = nom
+        rs.Fields("nom").Value = If(videsinothing(nomUtilise).Length > 0, nomUtilise, nom)
+        rs.Fields("prenom").Value = prenom
+        rs.Fields("dnaiss").Value = dateNaissance
+        ' The sexes as the INS gives them (1 man, 2 woman), stored as the card's reading stores them.
+        If sexe = 1 Then rs.Fields("sEXE").Value = "H"
+        If sexe = 2 Then rs.Fields("sEXE").Value = "F"
+        rs.Fields("secu").Value = nir
+        rs.Fields("datecre").Value = dateCreation
+        rs.Fields("datemaj").Value = dateModification.ToString("dd/MM/yyyy")
+        rs.Update()
+        rs.Close()
+        Return identifiant
+    End Function
+
+    Public Function getRecordsetPatient(idPatient As Integer) As DAO.Recordset Implements Teleservices.Teleservices_interface_dossier_patient.getRecordsetPatient
+        Dim qd As DAO.QueryDef = base_patient.CreateQueryDef("", "PARAMETERS pident Long; select * from patient where identifiant = [pident]")
+        qd.Parameters("pident").Value = idPatient
+        Return qd.OpenRecordset(DAO.RecordsetTypeEnum.dbOpenDynaset)
+    End Function
+
+    Public Function getHprimDatabase() As DAO.Database Implements Teleservices.Teleservices_interface_dossier_patient.getHprimDatabase
+        Return Nothing
+    End Function
+
+    Public Function getHprimDirectory() As String Implements Teleservices.Teleservices_interface_dossier_patient.getHprimDirectory
+        Return ""
+    End Function
+
+    Public Function getInfosDocument(idTable As Integer, index As Integer) As Teleservices.infosDocument Implements Teleservices.Teleservices_interface_dossier_patient.getInfosDocument
+        Return Nothing
+    End Function
+
+    Public Function getNomFichierCorrespondance(idCorrespondance As Integer) As String Implements Teleservices.Teleservices_interface_dossier_patient.getNomFichierCorrespondance
+        Return ""
+    End Function
+
+    ''' <summary>The CIP7 inside a CIP13 (34009, the seven digits, the key).</summary>
+    Public Function getCip7FromCip13(cip13 As String) As String Implements Teleservices.Teleservices_interface_dossier_patient.getCip7FromCip13
+        Return Mid(cip13, 6, 7)
+    End Function
+
+    ''' <summary>No drug base gives the CIS here: the caller keeps the code it has.</summary>
+    Public Function getCisFromCip7(cip7 As String) As String Implements Teleservices.Teleservices_interface_dossier_patient.getCisFromCip7
+        Throw New InvalidOperationException("Pas de base des médicaments pour le code CIS de " & cip7)
+    End Function
+
+    Public Sub validerDocumentsRecusPatient(idPatient As String) Implements Teleservices.Teleservices_interface_dossier_patient.validerDocumentsRecusPatient
+    End Sub
+
+    Public Sub EnvoyerVSM_DMP_Patient(idPatient As String) Implements Teleservices.Teleservices_interface_dossier_patient.EnvoyerVSM_DMP_Patient
+        Log("Pas de synthèse médicale à envoyer au DMP pour le patient " & idPatient)
+    End Sub
+
+    ''' <summary>
+    ''' Sends a document to the patient's DMP through 003's services: the record must exist, the
+    ''' practitioner is authorised on it first if need be, then the file goes as a CDA of its type.
+    ''' </summary>
+    Public Sub Envoyer_FichierCDA_DMP(fichier As String, titre As String, type As Teleservices.typeDocumentDMP, idDocument As Integer, typeDoc As DMPLibrary.VIHF.Role, idPatient As String) Implements Teleservices.Teleservices_interface_dossier_patient.Envoyer_FichierCDA_DMP
+        Dim rs As DAO.Recordset = getRecordsetPatient(CInt(idPatient))
+        If rs.EOF Then Exit Sub
+        Dim ins As String = videsinull(rs.Fields("secu"))
+        DMPLibrary.ServicesDMP.BaseService.date_Naissance = CDate(rs.Fields("dnaiss").Value).ToString("yyyyMMdd")
+        Dim envoi As New DMPLibrary.ServicesDMP.Alimentation With {.patientIns = ins, .nom_Famille = videsinull(rs.Fields("nom")),
+            .prenom_Beneficiaire = videsinull(rs.Fields("prenom")), .sexePatient = If(videsinull(rs.Fields("sEXE")) = "F", "F", "M"),
+            .instanceLogiciel = "1", .patient_id = idPatient, .titreDocument = titre, .commentaireDocument = "", .codeTypeDocument = typeDoc.code,
+            .classeDocument = If(type = Teleservices.typeDocumentDMP.Ordonnance, "12", If(type = Teleservices.typeDocumentDMP.VSM, "11", "10")),
+            .documentPath = fichier, .visibiliteDocument = New String() {}, .instanceDocumentId = CInt(type) & "." & idDocument}
+        rs.Close()
+        DMPLibrary.ServicesDMP.BaseService.rafraichirVIHF(ins)
+        Dim etat As DMPLibrary.tInfosDMP = New DMPLibrary.ServicesDMP.CreationPatient With {.patientIns = ins}.getInfosPatient(DMPLibrary.ServicesDMP.BaseService.vihfElement)
+        If etat.erreur.CodeErreur <> "DMPOk" Or etat.statutDMP <> DMPLibrary.tStatutDMP.ACTIF Then
+            afficherPopUp("Pas de DMP actif pour ce patient " & etat.erreur.LibelleErreur)
+            Exit Sub
+        End If
+        If etat.statutAutorisation <> DMPLibrary.tStatutAutorisation.VALIDE Then
+            If Not New DMPLibrary.ServicesDMP.SetAuthorization With {.patientIns = ins}.launchExample(DMPLibrary.ServicesDMP.BaseService.useCPS, DMPLibrary.HabilitationService.actionType.AJOUT, jeSuisMedecinTraitant(), False) Then Exit Sub
+        End If
+        envoi.initialiserVariablesXDS(DMPLibrary.ServicesDMP.BaseService.useCPS)
+        Dim dateEnvoi As Date = Date.UtcNow
+        Dim erreur As DMPLibrary.tErreursDMP = envoi.lancerService(envoi.loadCDADocument(fichier, dateEnvoi), dateEnvoi)
+        If erreur.CodeErreur <> "DMPOk" Then afficherPopUp("Envoi au DMP : " & erreur.CodeErreur & " " & erreur.LibelleErreur)
+    End Sub
+
+    Public Sub setMedecin(identifiantMedecin As String) Implements Teleservices.Communication_Interface.setMedecin
+        medecinMessage = identifiantMedecin
+    End Sub
+
+    Public Function chargerFichierCDA(memPJ As IO.MemoryStream, folderPath As String, emetteur As String, ByRef annule As Boolean) As String Implements Teleservices.Communication_Interface.chargerFichierCDA
+        Log("Document CDA de " & emetteur & " pour " & medecinMessage & " non classé (" & folderPath & ")")
+        annule = True
+        Return ""
+    End Function
+
+    Public Sub saveVariablesBio(cdaFile As DMPLibrary.Tools.CDAReader.CDAFile, numPatient As Integer) Implements Teleservices.Communication_Interface.saveVariablesBio
+        Log("Résultats de biologie non gardés pour le patient " & numPatient)
+    End Sub
+
+    Public Sub ajouteHistoriqueCDAPatientInconnu(folderPath As String, objet As String, emetteur As String, infosPatient As Structures_publiques_services.INDIVIDU_INS) Implements Teleservices.Communication_Interface.ajouteHistoriqueCDAPatientInconnu
+        Log("Message " & objet & " de " & emetteur & " : patient inconnu " & infosPatient.nom_naissance & " " & infosPatient.prenom & " (" & folderPath & ")")
+    End Sub
+
+    Public Sub ajouteHistoriqueCDAPatientInconnuDeCDA(fichier As String) Implements Teleservices.Communication_Interface.ajouteHistoriqueCDAPatientInconnuDeCDA
+        Log("Document " & fichier & " : patient inconnu")
+    End Sub
+
+    Public Sub majHistoriqueDocument(patientInconnu As String) Implements Teleservices.Communication_Interface.majHistoriqueDocument
+        Log("Document du patient " & patientInconnu & " non classé")
+    End Sub
+
+    Public Function ajouterPiecesJointesDossierPatient(avecXML As Boolean, pj As Object, identifiantMedecin As String, idPatient As String, nomNaissance As String, nomUtilise As String, prenom As String, dateNaissance As String) As Boolean Implements Teleservices.Communication_Interface.ajouterPiecesJointesDossierPatient
+        Log("Pièces jointes pour " & nomNaissance & " " & prenom & " non classées")
+        Return False
+    End Function
+
+#End Region
 End Class

@@ -24,6 +24,9 @@ Partial Friend Class frmMain
         If Not interface_entree_generale_librairie.initialiser_librairie(New Interface_pour_library_transCAM_entree, "DALNERIA", "TransCAM") Then
             End
         End If
+        ' The teleservices' patient file and received messages are the program's own, as their host.
+        Teleservices.teleservices_dossier_patient = interface_librairie
+        Teleservices.traiterMessage.Communication_librairie = interface_librairie
         ' The program's screens read the same ini through the shared settings.
         structures_publiques_generales.tcecini = structures_publiques_librairie.tcecini
         ' They work on the bases that the library has opened.
