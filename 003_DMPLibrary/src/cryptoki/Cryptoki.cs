@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.IO;
 using Net.Pkcs11Interop.Common;
 using Net.Pkcs11Interop.HighLevelAPI;
 
@@ -30,9 +31,11 @@ namespace cryptoki
         private static Cryptoki instance;
         internal readonly IPkcs11Library library;
 
+        /// <summary>The library is taken beside the assemblies when it is there, as Mono takes a DllImport's.</summary>
         private Cryptoki()
         {
-            library = Factories.Pkcs11LibraryFactory.LoadPkcs11Library(Factories, LibraryPath, AppType.MultiThreaded);
+            string aCote = Path.Combine(Path.GetDirectoryName(typeof(Cryptoki).Assembly.Location), LibraryPath);
+            library = Factories.Pkcs11LibraryFactory.LoadPkcs11Library(Factories, File.Exists(aCote) ? aCote : LibraryPath, AppType.MultiThreaded);
         }
 
         public static Cryptoki Instance
@@ -261,8 +264,12 @@ namespace cryptoki
         {
             this.session = session;
             List<IObjectAttribute> template = new List<IObjectAttribute>();
+            // A class is given as a 32-bit value, as Windows holds CK_ULONG: it goes on as a number,
+            // in this platform's CK_ULONG.
             foreach (CryptokiAttribute a in pattern)
-                template.Add(Cryptoki.Factories.ObjectAttributeFactory.Create((CKA)a.Type, a.Value));
+                template.Add(a.Type == CryptokiAttribute.CryptokiType.Class
+                    ? Cryptoki.Factories.ObjectAttributeFactory.Create(CKA.CKA_CLASS, (ulong)BitConverter.ToUInt32(a.Value, 0))
+                    : Cryptoki.Factories.ObjectAttributeFactory.Create((CKA)a.Type, a.Value));
             session.session.FindObjectsInit(template);
             ouvert = true;
         }
