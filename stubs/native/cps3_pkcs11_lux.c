@@ -4,7 +4,9 @@
  * la carte de cps.txt quand ce fichier est dans le dossier des cartes (dossier_cartes(), voir
  * commun.c). La carte porte, sous les libellés que le code cherche, le certificat de signature
  * (cps-certificat.pem, « Certificat de Signature CPS ») et sa clé privée RSA (cps-cle.pem,
- * « CPS_PRIV_SIG »), que seule la session ouverte par le code porteur (code= de cps.txt) voit ; la
+ * « CPS_PRIV_SIG »), que seule la session ouverte par le code porteur (code= de cps.txt) voit, et le
+ * même certificat comme certificat d'authentification (« Certificat d'Authentification CPS », que le
+ * DMP cherche) ; la
  * clé signe pour de bon (CKM_SHA256_RSA_PKCS, avec libcrypto d'OpenSSL). Le code porteur est vérifié
  * par le code de fisisv32.c (compilé avec celui-ci) : c'est la même carte. Seules les fonctions que
  * le code appelle sont là ; les autres répondent CKR_FUNCTION_NOT_SUPPORTED. */
@@ -21,19 +23,21 @@
 
 #define SLOT 1
 #define NB_SESSIONS 16
-#define CERTIFICAT 1 /* poignées des deux objets de la carte */
+#define CERTIFICAT 1 /* poignées des objets de la carte */
 #define CLE 2
+#define CERTIFICAT_AUTH 3 /* le certificat d'authentification (le même certificat, la carte n'en a qu'un) */
 #define LIBELLE_CERTIFICAT "Certificat de Signature CPS"
 #define LIBELLE_CLE "CPS_PRIV_SIG"
+#define LIBELLE_CERTIFICAT_AUTH "Certificat d'Authentification CPS"
 
 static int initialise, connecte;
 static struct {
-    int ouverte, rw, recherche, trouves[2], nb_trouves, signature;
+    int ouverte, rw, recherche, trouves[3], nb_trouves, signature;
 } sessions[NB_SESSIONS + 1];
 static unsigned char *certificat; /* DER */
 static int lg_certificat;
 static EVP_PKEY *cle;
-static CK_OBJECT_CLASS classes[] = {0, CKO_CERTIFICATE, CKO_PRIVATE_KEY};
+static CK_OBJECT_CLASS classes[] = {0, CKO_CERTIFICATE, CKO_PRIVATE_KEY, CKO_CERTIFICATE};
 
 /* Un champ de texte PKCS#11 : complété d'espaces, sans NUL. */
 static void remplir(unsigned char *champ, size_t lg, const char *texte)
@@ -278,7 +282,7 @@ static int attribut(CK_OBJECT_HANDLE objet, CK_ATTRIBUTE_TYPE type, const void *
     static const CK_BBOOL vrai = CK_TRUE, faux = CK_FALSE;
     static const CK_CERTIFICATE_TYPE x509 = CKC_X_509;
     static const CK_KEY_TYPE rsa = CKK_RSA;
-    const char *libelle = objet == CERTIFICAT ? LIBELLE_CERTIFICAT : LIBELLE_CLE;
+    const char *libelle = objet == CERTIFICAT ? LIBELLE_CERTIFICAT : objet == CLE ? LIBELLE_CLE : LIBELLE_CERTIFICAT_AUTH;
     switch (type) {
     case CKA_CLASS:
         *valeur = &classes[objet], *lg = sizeof classes[objet];
@@ -302,7 +306,7 @@ static int attribut(CK_OBJECT_HANDLE objet, CK_ATTRIBUTE_TYPE type, const void *
         return 1;
     case CKA_CERTIFICATE_TYPE:
         *valeur = &x509, *lg = sizeof x509;
-        return objet == CERTIFICAT;
+        return objet != CLE;
     case CKA_KEY_TYPE:
         *valeur = &rsa, *lg = sizeof rsa;
         return objet == CLE;
@@ -316,7 +320,7 @@ static int attribut(CK_OBJECT_HANDLE objet, CK_ATTRIBUTE_TYPE type, const void *
 /* Les objets de la carte que la session voit : la clé privée après le code porteur. */
 static int visible(CK_OBJECT_HANDLE objet)
 {
-    return (objet == CERTIFICAT && certificat) || (objet == CLE && cle && ouverte_par_le_code());
+    return ((objet == CERTIFICAT || objet == CERTIFICAT_AUTH) && certificat) || (objet == CLE && cle && ouverte_par_le_code());
 }
 
 CK_RV C_GetAttributeValue(CK_SESSION_HANDLE h, CK_OBJECT_HANDLE objet, CK_ATTRIBUTE_PTR modele, CK_ULONG nb)
@@ -354,7 +358,7 @@ CK_RV C_FindObjectsInit(CK_SESSION_HANDLE h, CK_ATTRIBUTE_PTR modele, CK_ULONG n
         return CKR_OPERATION_ACTIVE;
     sessions[h].recherche = 1;
     sessions[h].nb_trouves = 0;
-    for (CK_OBJECT_HANDLE objet = CERTIFICAT; objet <= CLE; objet++) {
+    for (CK_OBJECT_HANDLE objet = CERTIFICAT; objet <= CERTIFICAT_AUTH; objet++) {
         int retenu = visible(objet);
         for (CK_ULONG i = 0; retenu && i < nb; i++) {
             const void *valeur;
@@ -378,8 +382,8 @@ CK_RV C_FindObjects(CK_SESSION_HANDLE h, CK_OBJECT_HANDLE_PTR objets, CK_ULONG m
     *nb = 0;
     while (*nb < max && sessions[h].nb_trouves > 0) {
         objets[(*nb)++] = sessions[h].trouves[0];
-        sessions[h].trouves[0] = sessions[h].trouves[1];
         sessions[h].nb_trouves--;
+        memmove(sessions[h].trouves, sessions[h].trouves + 1, sessions[h].nb_trouves * sizeof sessions[h].trouves[0]);
     }
     return CKR_OK;
 }

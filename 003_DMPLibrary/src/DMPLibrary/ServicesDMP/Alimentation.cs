@@ -906,7 +906,13 @@ namespace DMPLibrary.ServicesDMP
                 manifest.AppendChild(manifestElt);
 
                 DMPLibrary.IHEXades.ExtendedSignedXml signedXml = new DMPLibrary.IHEXades.ExtendedSignedXml();
-                signedXml.SigningKey = signatureCertificate.PrivateKey;
+                // A CPS card's key does not leave the card: the signature value is then the card's
+                // (the factory's SHA256-RSA), over the same canonical SignedInfo, in place of the
+                // value of a passing key.
+                bool parLaCarte = signatureCertificate.PrivateKey == null && CommonServices.factory != null;
+                signedXml.SigningKey = parLaCarte ? RSA.Create() : signatureCertificate.PrivateKey;
+                if (parLaCarte)
+                    signedXml.SignedInfo.SignatureMethod = "http://www.w3.org/2001/04/xmldsig-more#rsa-sha256";
                 signedXml.KeyInfo = keyInfo;
                 // SignedInfo uses inclusive C14N with comments, the same transform the manifest
                 // reference applies.
@@ -986,7 +992,18 @@ namespace DMPLibrary.ServicesDMP
                 signedXml.ComputeSignature(); 
                 // The result is an XML declaration followed by the Signature element, encoded as
                 // UTF-8.
-                returnValue = new XmlDocument().CreateXmlDeclaration("1.0", "UTF-8", null).OuterXml+signedXml.GetXml().OuterXml;
+                XmlElement signature = signedXml.GetXml();
+                if (parLaCarte)
+                {
+                    XmlDocument signedInfo = new XmlDocument();
+                    signedInfo.PreserveWhitespace = true;
+                    signedInfo.AppendChild(signedInfo.ImportNode(signedXml.SignedInfo.GetXml(), true));
+                    XmlDsigC14NWithCommentsTransform c14n = new XmlDsigC14NWithCommentsTransform();
+                    c14n.LoadInput(signedInfo);
+                    string canonique = new StreamReader((Stream)c14n.GetOutput(typeof(Stream)), Encoding.UTF8).ReadToEnd();
+                    signature.GetElementsByTagName("SignatureValue", SignedXml.XmlDsigNamespaceUrl)[0].InnerText = CommonServices.factory.signData(canonique);
+                }
+                returnValue = new XmlDocument().CreateXmlDeclaration("1.0", "UTF-8", null).OuterXml+signature.OuterXml;
             }
             catch (Exception e)
             {
