@@ -31,7 +31,9 @@ Public Module KapLink
 
             ' adresse et port du serveur de la tablette de signature : section [KapLink] de tcsoin.ini
             Dim adresse As String = Space(255)
-            adresse = Left(adresse, GetPrivateProfileString("KapLink", "adresse", "127.0.0.1", adresse, 255, tcecini))
+            ' The call fills adresse: it is read apart, before Left takes the filled value.
+            Dim lu As Integer = GetPrivateProfileString("KapLink", "adresse", "127.0.0.1", adresse, 255, tcecini)
+            adresse = Left(adresse, lu)
             KapLinkServerWebSocket = New WebSocketServer(adresse, GetPrivateProfileInt("KapLink", "port", 45002, tcecini))
             KapLinkServerWebSocket.messageReceivedHandler = New Structures_publiques_services.StringCallbackMethode(AddressOf KapLink.messageReceived)
             KapLinkServerWebSocket.clientConnected = New WebSocketServer.OnClientConnectDelegate(AddressOf KapLink.clientConnected)

@@ -629,6 +629,11 @@ Public Class TableauDeBord
         End Try
     End Sub
 
+    'ferme le tableau de bord
+    Private Sub Command2_Click(sender As System.Object, e As System.EventArgs) Handles Command2.Click
+        Me.Close()
+    End Sub
+
     'lance le programme d'export après avoir récupéré les données dans un fichier
     Private Sub Command6_Click(sender As System.Object, e As System.EventArgs) Handles Command6.Click
         Dim ids As New List(Of Integer)

@@ -389,7 +389,8 @@ namespace LordeRia
             }
             catch (Exception ex)
             {
-                System.Windows.MessageBox.Show(ex.Message);
+                // Windows Forms' message box: the sign-in also runs where WPF is not (Mono).
+                System.Windows.Forms.MessageBox.Show(ex.Message);
                 return "";
             }
         }
