@@ -2,8 +2,24 @@ Imports System.IO
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 Public Module Mmain
-    Public G_resCPS As String
-    Public G_resVitale As String
+    ' The readers' resources stand once, in the teleservices' ServiceCommon, which reads the cards
+    ' for the PIN and the signature: the library's module hands them on.
+    Public Property G_resCPS As String
+        Get
+            Return Teleservices.ServiceCommon.G_resCPS
+        End Get
+        Set(value As String)
+            Teleservices.ServiceCommon.G_resCPS = value
+        End Set
+    End Property
+    Public Property G_resVitale As String
+        Get
+            Return Teleservices.ServiceCommon.G_resVitale
+        End Get
+        Set(value As String)
+            Teleservices.ServiceCommon.G_resVitale = value
+        End Set
+    End Property
     Public G_resCPS2 As String
     Public sesamini As String
     Public sesamini2 As String
@@ -913,7 +929,10 @@ erreur_chargement_fisisv32_dll:
         codepinlecteur = GetPrivateProfileint("general", "codepinlecteur", 0, tcecini)
         ' charger le code pin
         If codepinlecteur <> 1 And Not pasdelecteur Then
-            interface_librairie.demanderCodePinDemarrage()
+            ' A PIN that the card refuses is asked again, until the card takes it or the holder cancels.
+            Do
+                interface_librairie.demanderCodePinDemarrage()
+            Loop Until lectureOK Or annuleCPS
         ElseIf pasdelecteur = 0 Then 'pas de code demandé et lecteur présent
             cpspresente = True
         End If

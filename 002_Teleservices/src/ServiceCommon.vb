@@ -251,10 +251,16 @@ Public Module ServiceCommon
     End Function
 
     ''' <summary>
-    ''' lit la carte CPS avec le code porteur saisi puis prépare la signature des assertions
+    ''' lit la carte CPS avec le code porteur saisi puis prépare la signature des assertions ; un code
+    ''' refusé par la carte est signalé comme la librairie le signale (interface_entree_cps)
     ''' </summary>
     Public Function lireCartePS_CodePin(ByVal codePin As String) As Boolean
         Dim retour As Integer = LordeRia.CDC120.FISISV_LireCartePS(G_resCPS, G_resVitale, codePin)
+        If retour = &HF003 Then
+            MsgBox("Attention code porteur invalide" & vbLf & vbCr & "Vérifiez-le et réessayez" & vbLf & vbCr &
+                   "Attention vous risquez de bloquer votre carte au bout de trois tentatives" & vbLf & vbCr &
+                   "Sinon annulez l'opération")
+        End If
         codepinOK = (retour = 0)
         If codepinOK Then lireCartePS_Internal(G_resCPS, G_resVitale, codePin)
         Return codepinOK

@@ -122,14 +122,23 @@ int lire_fichier(const char *nom, char *code, size_t lg_code)
     return 1;
 }
 
-/* La CPS doit être dans le lecteur et, si le code porteur est donné, être le sien (un code vide
- * ou commençant par Chr(0) est tapé sur le clavier du lecteur). */
+/* La CPS doit être dans le lecteur et son code porteur vérifié. Comme une carte, elle le reste
+ * une fois le bon code donné : un mauvais code ou son retrait la verrouillent, et un code vide ou
+ * commençant par Chr(0) (le code déjà donné) ne passe que sur une carte déverrouillée. Cet état est
+ * celui du processus, que partagent les stand-ins qui lisent la carte (FISISV32, SSVW32, le module
+ * PKCS#11) : la variable d'environnement TRANSCAM_CPS_DEVERROUILLEE (1 ou 0). */
 int verifier_cps(const char *code_porteur)
 {
     char code[64] = "";
-    if (!lire_fichier("cps.txt", code, sizeof code))
+    const char *etat;
+    if (!lire_fichier("cps.txt", code, sizeof code)) {
+        setenv("TRANSCAM_CPS_DEVERROUILLEE", "0", 1);
         return CPS_ABSENTE;
-    if (code_porteur && code_porteur[0] && strcmp(code_porteur, code) != 0) {
+    }
+    if (code_porteur && code_porteur[0])
+        setenv("TRANSCAM_CPS_DEVERROUILLEE", strcmp(code_porteur, code) == 0 ? "1" : "0", 1);
+    etat = getenv("TRANSCAM_CPS_DEVERROUILLEE");
+    if (!etat || strcmp(etat, "1") != 0) {
         vider_blocs();
         return CODE_PORTEUR_ERRONE;
     }

@@ -16,7 +16,8 @@ extern Bloc *blocs;
 extern int nb_blocs;
 /* Lit un fichier de cartes du dossier des cartes dans blocs ; rend 0 s'il n'existe pas. */
 int lire_fichier(const char *nom, char *code, size_t lg_code);
-/* 0 si la CPS est dans le lecteur et que le code porteur donné est le sien, sinon le code d'erreur. */
+/* 0 si la CPS est dans le lecteur et son code porteur vérifié (celui donné ou un précédent), sinon le
+ * code d'erreur. */
 int verifier_cps(const char *code_porteur);
 
 #endif

@@ -50,4 +50,24 @@ Public Class CarteCpsTests
         Assert.True(signature.CheckSignature(CType(certificat, X509Certificate2), True))
         Assert.Equal("CPS", doc.GetElementsByTagName("AuthnContextClassRef", "urn:oasis:names:tc:SAML:2.0:assertion")(0).InnerText)
     End Sub
+
+    ' A wrong PIN is refused with the library's message (closed here as the holder closes it), and
+    ' the card stays locked: the read that the start makes next, with no PIN, is refused too.
+    <Fact>
+    Public Sub AWrongPinIsRefusedAndTheCardStaysLocked()
+        Dim messages = 0
+        Using minuterie As New Windows.Forms.Timer With {.Interval = 100}
+            AddHandler minuterie.Tick, Sub()
+                                           For Each f In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
+                                               messages += 1
+                                               f.Close()
+                                           Next
+                                       End Sub
+            minuterie.Start()
+            Assert.False(ServiceCommon.lireCartePS_CodePin("0000"))
+        End Using
+        Assert.True(messages > 0)
+        Assert.NotEqual(AssertionFactory.CPS_Status.CPS_ACTIVE, ServiceCommon.getCPS_Status())
+        Assert.Equal(&HF003, LordeRia.CDC120.FISISV_LireCartePS("CPS", "Log_SV", vbNullChar))
+    End Sub
 End Class

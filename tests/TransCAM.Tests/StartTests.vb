@@ -66,6 +66,8 @@ Public Class StartTests
         depart.EnvironmentVariables("MONO_IOMAP") = "all"
         ' The Windows folder, where the program reads the ini files it names without a folder, is the test's.
         depart.EnvironmentVariables("TRANSCAM_WINDOWS") = dossier
+        ' The PIN typed on the reader's keypad, which the reader stand-in lacks: the card is already unlocked.
+        depart.EnvironmentVariables("TRANSCAM_CPS_DEVERROUILLEE") = "1"
         For Each nom In {"fisisv32.ini", "transcam.ini"}
             File.Copy(Path.Combine(racine, "004_TransCAM/src/setup", nom), Path.Combine(dossier, nom))
         Next
