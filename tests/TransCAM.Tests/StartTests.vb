@@ -58,7 +58,7 @@ Public Class StartTests
         mutuelle.Update()
         bd.Close()
         Dim ini = Path.Combine(dossier, "tcsoin.ini")
-        File.WriteAllText(ini, File.ReadAllText(Path.Combine(racine, "004_TransCAM/src/setup/tcsoin.ini")).Replace("004_TransCAM\src\setup\bd", dossier) & "codepinlecteur=1" & vbLf)
+        File.WriteAllText(ini, File.ReadAllText(Path.Combine(racine, "004_TransCAM/src/setup/tcsoin.ini")).Replace("004_TransCAM\src\setup\bd", dossier).Replace("[general]", "[general]" & vbLf & "codepinlecteur=1"))
 
         Dim depart As New ProcessStartInfo("mono", """" & GetType(frmMain).Assembly.Location & """ " & ini) With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = racine}
