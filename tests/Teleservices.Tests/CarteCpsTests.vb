@@ -31,6 +31,8 @@ Public Class CarteCpsTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(dossier, True)
+        ' The folder that AssertionPS makes as "<instance>\TLSI\", where Mono does not map the backslashes.
+        If Directory.Exists(dossier & "\TLSI\") Then Directory.Delete(dossier & "\TLSI\", True)
     End Sub
 
     ' The right PIN makes the card active, which the care sheet's save checks (getCPS_Status), and the
