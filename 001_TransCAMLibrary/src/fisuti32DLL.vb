@@ -1,6 +1,6 @@
 Imports Microsoft.VisualBasic.Compatibility.VB6
 
-Module fisuti32DLL
+Public Module fisuti32DLL
     Declare Function fisuti32_VersionNumber Lib "fisuti32.DLL" () As Integer
     Declare Function fisuti32_ListeFenetres Lib "fisuti32.DLL" (ByVal pbuf As String, ByVal lbuf As Integer, ByVal lWithCaptionOnly As Integer, ByVal lAppOnly As Integer) As Integer
     Declare Function fisuti32_DateDePaques Lib "fisuti32.DLL" (ByVal pDateSur10 As String) As Integer

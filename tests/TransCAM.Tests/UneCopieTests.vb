@@ -10,15 +10,15 @@ Public Class UneCopieTests
         "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "AutoPurg", "AutoPurgMod", "CasParticuliers",
         "CCAMhorscab", "CCAMmod", "CCAMreindex", "CertificateUtil", "choixat", "choixremplace", "choixsitucps",
         "ContexteLPS", "CryptoUtil", "Declarat", "donnpatient", "donnps", "ErreurCorrection", "ErreursTrans",
-        "fcodepinFSE", "Fisisv32", "fisuti32DLL", "FormCreateActeCCAM", "FormDiag", "frmInfo",
-        "ftableausuivitierspayants", "gestionFSE", "gmanuelle", "GroupeSV", "IdentiteStringRef", "impfds",
-        "InfosLecteurGalss", "interface_entree_TLSI", "InterfaceSSV", "Internet", "LOGICIEL", "long_civilite",
-        "mag2035", "majcsv", "Mbaseremb", "mbiolog", "mbrouillon", "mControlesCCAM", "MDetail", "mdetailCCAM",
-        "MessageInspector", "mimpgrid", "mJsonUtil", "Mmain", "mmajus", "modimp", "modVersion", "mOutils",
+        "fcodepinFSE", "Fisisv32", "FormCreateActeCCAM", "FormDiag", "frmInfo", "ftableausuivitierspayants",
+        "gestionFSE", "gmanuelle", "GroupeSV", "IdentiteStringRef", "impfds", "interface_entree_TLSI", "InterfaceSSV",
+        "Internet", "LOGICIEL", "long_civilite", "mag2035", "majcsv", "Mbaseremb", "mbrouillon", "mControlesCCAM",
+        "MDetail", "mdetailCCAM", "MessageInspector", "mimpgrid", "mJsonUtil", "Mmain", "mmajus", "modimp", "mOutils",
         "mpaiements", "mparcoursdesoins", "mreglement", "mSMG", "mtesttarifs", "Mutuelles", "NotesTLB", "OutBox",
         "patient_base", "Rembkilo", "Requete", "Resultat", "RSP", "RSS", "Sesvcon", "SignFSE", "SMTPUtil", "ssvfse",
-        "Stockage", "StreamUtil", "Strfse", "structures_publiques_cps", "STS", "Tauremb", "TLAmod", "TPACS", "trfsexml", "type_modeUseSecure",
-        "type_nature", "type_type_carte", "UpgradeSupport", "vbcartecps", "vbcartevitale", "Wanadoo"}
+        "Stockage", "StreamUtil", "Strfse", "structures_publiques_cps", "STS", "Tauremb", "TLAmod", "TPACS",
+        "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "UpgradeSupport", "vbcartecps",
+        "vbcartevitale", "Wanadoo"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
