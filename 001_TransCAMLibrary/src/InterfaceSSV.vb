@@ -7,7 +7,7 @@ Imports System.Windows.Forms
 ''' This converts reader messages between text and blocks, and writes the workstation reader
 ''' configuration to a file.
 ''' </summary>
-Module InterfaceSSV
+Public Module InterfaceSSV
 	
     ''' <summary>
     ''' This separator marks both ends of every field, so field values must not contain it.

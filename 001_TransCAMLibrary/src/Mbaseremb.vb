@@ -1,6 +1,6 @@
 Imports DAO
 
-Module Mbaseremb
+Public Module Mbaseremb
     Public resul As Short
     Public snapcle As Recordset
     Public snapirm As Recordset

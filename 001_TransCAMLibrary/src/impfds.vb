@@ -1,6 +1,6 @@
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Module impfds
+Public Module impfds
     Public nomimpfds As String
     Public prenomimpfds As String
     Public secuimpfds As String

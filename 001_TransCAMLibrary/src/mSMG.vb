@@ -4,7 +4,7 @@ Imports VB = Microsoft.VisualBasic
 Imports System.Data.SqlClient
 Imports VB6 = Microsoft.VisualBasic.Compatibility
 
-Module mSMG
+Public Module mSMG
     ''' <summary>
     ''' Sum of bases, authorised extensions included, from the last calculation; reset to 0 at each
     ''' call.

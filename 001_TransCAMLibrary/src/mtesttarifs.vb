@@ -1,6 +1,6 @@
 Imports DAO
 Imports Microsoft.VisualBasic.Compatibility
-Module mtesttarifs
+Public Module mtesttarifs
     Public testtarifs As Boolean
     Public deplafichier As Integer
     ''' <summary>

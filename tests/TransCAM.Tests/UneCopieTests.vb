@@ -8,17 +8,15 @@ Public Class UneCopieTests
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
         "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "AutoPurg", "AutoPurgMod", "CasParticuliers",
-        "CCAMhorscab", "CCAMmod", "CCAMreindex", "CertificateUtil", "choixat", "choixremplace", "choixsitucps",
-        "ContexteLPS", "CryptoUtil", "Declarat", "donnpatient", "donnps", "ErreurCorrection", "ErreursTrans",
-        "fcodepinFSE", "Fisisv32", "FormCreateActeCCAM", "FormDiag", "frmInfo", "ftableausuivitierspayants",
-        "gestionFSE", "gmanuelle", "GroupeSV", "IdentiteStringRef", "impfds", "interface_entree_TLSI", "InterfaceSSV",
-        "Internet", "LOGICIEL", "long_civilite", "mag2035", "majcsv", "Mbaseremb", "mbrouillon", "mControlesCCAM",
-        "MDetail", "mdetailCCAM", "MessageInspector", "mimpgrid", "mJsonUtil", "Mmain", "mmajus", "modimp", "mOutils",
-        "mpaiements", "mparcoursdesoins", "mreglement", "mSMG", "mtesttarifs", "Mutuelles", "NotesTLB", "OutBox",
-        "patient_base", "Rembkilo", "Requete", "Resultat", "RSP", "RSS", "Sesvcon", "SignFSE", "SMTPUtil", "ssvfse",
-        "Stockage", "StreamUtil", "Strfse", "structures_publiques_cps", "STS", "Tauremb", "TLAmod", "TPACS",
-        "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "UpgradeSupport", "vbcartecps",
-        "vbcartevitale", "Wanadoo"}
+        "CCAMhorscab", "CCAMmod", "CCAMreindex", "CertificateUtil", "choixremplace", "choixsitucps", "ContexteLPS",
+        "CryptoUtil", "Declarat", "donnpatient", "donnps", "ErreurCorrection", "ErreursTrans", "fcodepinFSE",
+        "Fisisv32", "FormCreateActeCCAM", "FormDiag", "frmInfo", "ftableausuivitierspayants", "gestionFSE",
+        "gmanuelle", "IdentiteStringRef", "interface_entree_TLSI", "Internet", "LOGICIEL", "long_civilite", "mag2035",
+        "majcsv", "mbrouillon", "mControlesCCAM", "MDetail", "mdetailCCAM", "MessageInspector", "mimpgrid",
+        "mJsonUtil", "Mmain", "mmajus", "modimp", "mOutils", "mpaiements", "mparcoursdesoins", "mreglement",
+        "Mutuelles", "NotesTLB", "OutBox", "patient_base", "Requete", "Resultat", "RSP", "RSS", "SignFSE", "SMTPUtil",
+        "ssvfse", "Stockage", "StreamUtil", "Strfse", "structures_publiques_cps", "STS", "Tauremb", "TLAmod", "TPACS",
+        "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartecps", "vbcartevitale", "Wanadoo"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
