@@ -1,4 +1,4 @@
-Partial Module Tauremb
+Public Partial Module Tauremb
     Public tauxmanuelreg7 As Single
     ''' <summary>
     ''' These recordsets are shared module state. selectt81 reuses snapspec and snapncf, so a nested

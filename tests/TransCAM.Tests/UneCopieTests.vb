@@ -7,16 +7,16 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "AutoPurg", "AutoPurgMod", "CasParticuliers",
-        "CCAMhorscab", "CCAMmod", "CCAMreindex", "CertificateUtil", "choixremplace", "choixsitucps", "ContexteLPS",
-        "CryptoUtil", "Declarat", "donnpatient", "donnps", "ErreurCorrection", "ErreursTrans", "fcodepinFSE",
-        "Fisisv32", "FormCreateActeCCAM", "FormDiag", "frmInfo", "ftableausuivitierspayants", "gestionFSE",
-        "gmanuelle", "IdentiteStringRef", "interface_entree_TLSI", "Internet", "LOGICIEL", "long_civilite", "mag2035",
-        "majcsv", "mbrouillon", "mControlesCCAM", "MDetail", "mdetailCCAM", "MessageInspector", "mimpgrid",
-        "mJsonUtil", "Mmain", "mmajus", "modimp", "mOutils", "mpaiements", "mparcoursdesoins", "mreglement",
-        "Mutuelles", "NotesTLB", "OutBox", "patient_base", "Requete", "Resultat", "RSP", "RSS", "SignFSE", "SMTPUtil",
-        "ssvfse", "Stockage", "StreamUtil", "Strfse", "structures_publiques_cps", "STS", "Tauremb", "TLAmod", "TPACS",
-        "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartecps", "vbcartevitale", "Wanadoo"}
+        "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "CasParticuliers", "CCAMhorscab", "CCAMmod",
+        "CCAMreindex", "CertificateUtil", "choixremplace", "choixsitucps", "ContexteLPS", "CryptoUtil", "Declarat",
+        "donnpatient", "donnps", "ErreurCorrection", "ErreursTrans", "fcodepinFSE", "Fisisv32", "FormCreateActeCCAM",
+        "FormDiag", "frmInfo", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef", "interface_entree_TLSI",
+        "Internet", "LOGICIEL", "long_civilite", "mag2035", "majcsv", "mbrouillon", "mControlesCCAM", "MDetail",
+        "mdetailCCAM", "MessageInspector", "mimpgrid", "mJsonUtil", "Mmain", "mmajus", "modimp", "mOutils",
+        "mpaiements", "mparcoursdesoins", "mreglement", "Mutuelles", "NotesTLB", "OutBox", "patient_base", "Requete",
+        "Resultat", "RSP", "RSS", "SignFSE", "SMTPUtil", "ssvfse", "Stockage", "StreamUtil", "Strfse",
+        "structures_publiques_cps", "STS", "TLAmod", "TPACS", "trfsexml", "type_modeUseSecure", "type_nature",
+        "type_type_carte", "vbcartecps", "vbcartevitale", "Wanadoo"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
