@@ -10,9 +10,11 @@ Imports DAO
 ''' Module state shared between PrintPage calls: impnfimp_i, radia_ion, the line settings, wfont and
 ''' the margins keep their values from one page to the next.
 ''' </summary>
-Module modimp
+Public Module modimp
     Public nblignesfseimp As Short
     Public interlignesfseimp As Short
+    Public abandonchoiximprimante As Boolean
+    Public pd As System.Drawing.Printing.PrintDocument
     Public radia_ion As String
     Public numpagefse As Short
     Public impald As Short
@@ -1699,4 +1701,30 @@ Module modimp
         End If
     End Sub
 
+    ''' <summary>
+    ''' Returns 0 on cancel or error; Return True becomes -1 as a Short, so callers must test for 0,
+    ''' not 1.
+    ''' </summary>
+    Public Function choix_imprimante() As Short
+        On Error GoTo erreurx
+
+        abandonchoiximprimante = False
+
+        ' Normal cursor while the dialog is open, wait cursor afterwards.
+        Windows.Forms.Cursor.Current = Cursors.Default
+
+        Dim result As DialogResult = New PrintDialog().ShowDialog()
+
+        Windows.Forms.Cursor.Current = Cursors.WaitCursor
+
+        If result = Windows.Forms.DialogResult.Cancel Then
+            Return 0
+        End If
+
+        Return True
+
+erreurx:
+        Return 0
+
+    End Function
 End Module

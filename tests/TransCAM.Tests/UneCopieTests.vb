@@ -10,13 +10,13 @@ Public Class UneCopieTests
         "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "CasParticuliers", "CCAMhorscab", "CCAMmod",
         "CCAMreindex", "CertificateUtil", "choixremplace", "choixsitucps", "ContexteLPS", "CryptoUtil", "Declarat",
         "donnpatient", "donnps", "ErreurCorrection", "ErreursTrans", "fcodepinFSE", "Fisisv32", "FormCreateActeCCAM",
-        "FormDiag", "frmInfo", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef", "interface_entree_TLSI",
-        "Internet", "LOGICIEL", "long_civilite", "mag2035", "majcsv", "mbrouillon", "mControlesCCAM", "MDetail",
-        "mdetailCCAM", "MessageInspector", "mimpgrid", "mJsonUtil", "Mmain", "mmajus", "modimp", "mOutils",
-        "mpaiements", "mparcoursdesoins", "mreglement", "Mutuelles", "NotesTLB", "OutBox", "patient_base", "Requete",
-        "Resultat", "RSP", "RSS", "SignFSE", "SMTPUtil", "ssvfse", "Stockage", "StreamUtil", "Strfse",
-        "structures_publiques_cps", "STS", "TLAmod", "TPACS", "trfsexml", "type_modeUseSecure", "type_nature",
-        "type_type_carte", "vbcartecps", "vbcartevitale", "Wanadoo"}
+        "frmInfo", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef", "interface_entree_TLSI", "Internet",
+        "LOGICIEL", "long_civilite", "mag2035", "majcsv", "mbrouillon", "mControlesCCAM", "MDetail", "mdetailCCAM",
+        "MessageInspector", "mimpgrid", "mJsonUtil", "Mmain", "mmajus", "mOutils", "mpaiements", "mparcoursdesoins",
+        "mreglement", "Mutuelles", "NotesTLB", "OutBox", "patient_base", "Requete", "Resultat", "RSP", "RSS",
+        "SignFSE", "SMTPUtil", "ssvfse", "Stockage", "StreamUtil", "Strfse", "structures_publiques_cps", "STS",
+        "TLAmod", "TPACS", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartecps",
+        "vbcartevitale", "Wanadoo"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
