@@ -951,3 +951,10 @@ CREATE TABLE typedest (
   regime LONG,
   typedestinataire TEXT
 );
+
+-- The reference rows that a fresh base needs: the payment modes the care sheet offers (Fonction > Mode de
+-- règlement picks Espèces, Chèque and CB by their place: 0, 1 and 3), the social security ceiling that the
+-- options show (PMSS, in cents, the code's default), the specialty of the shipped CPS card (01).
+INSERT INTO modereglement (ident, libelle) VALUES (0, 'Espèces'), (1, 'Chèque'), (2, 'Virement'), (3, 'Carte bancaire');
+INSERT INTO parametres (nom, valeur) VALUES ('PMSS', '294600');
+INSERT INTO specialites (code, libelle) VALUES (1, 'Médecine générale');
