@@ -289,7 +289,16 @@ Public Module Declarat
     Public devisetrans As Short
     Public enchargsoin As Short
     Public wsignerfse As Short
-    Public oklirevitale As Short
+    ' Whether the card timer may read the Vitale card: the teleservices' flag, which the program's
+    ' timer tests and its care sheet sets.
+    Public Property oklirevitale As Short
+        Get
+            Return Teleservices.Vitale_declaration.oklirevitale
+        End Get
+        Set(value As Short)
+            Teleservices.Vitale_declaration.oklirevitale = value
+        End Set
+    End Property
     Public oklirecps As Short
     Public loginpresente As Short
 #If DEBUG Then

@@ -16,7 +16,16 @@ Public Partial Module vbcartevitale
     Public oldnompre As String
     ' Vitale 2 Group IO
     Public assurecomp131 As SSVBloc
-    Public identvit As String
+    ' The insured's number of the card on the sheet: the teleservices' one, which the program's
+    ' beneficiary choice sets too.
+    Public Property identvit As String
+        Get
+            Return Teleservices.Vitale_declaration.identvit
+        End Get
+        Set(value As String)
+            Teleservices.Vitale_declaration.identvit = value
+        End Set
+    End Property
     Public tbv As String
     Public indbvit As Short
     Public timerlongvit As Integer

@@ -21,7 +21,6 @@ Partial Module vbcartevitale
     ''' </summary>
     Public eccbenvit As Boolean
     Public alsacemoselle As String
-    Public identvit As String
     Public tbv As String
     ' The number of blocks of the Vitale card read by the library, one past its last beneficiary.
     Public Property indbvit As Short
