@@ -384,6 +384,9 @@ Partial Friend Class Formsoin
         Dim shift As Short = System.Windows.Forms.Control.ModifierKeys \ &H10000
         Dim x As Single = Teleservices.ImprimanteUtil._PixelsToTwipsX(eventArgs.X)
         Dim y As Single = Teleservices.ImprimanteUtil._PixelsToTwipsY(eventArgs.Y)
+        ' The box clicked takes the keyboard, also when it is still the sheet's active control from
+        ' before a window that took the focus (Mono does not give it back to that control itself).
+        eventSender.Focus()
 
         ' A row without a valid date does not react to any mouse button.
         If Not IsDate(saisiefse(eventSender.tag).datesaisie) Then
