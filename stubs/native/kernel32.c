@@ -402,9 +402,13 @@ int SetFileAttributesA(const char *fichier, uint32_t attributs)
 int GetDiskFreeSpaceA(const char *racine, int *secteurs_par_cluster, int *octets_par_secteur,
                       int *clusters_libres, int *clusters_total)
 {
-    char *chemin = chemin_unix(racine ? racine : "c:\\");
+    char *chemin = chemin_unix(racine ? racine : "c:\\"), *p = chemin;
     struct statvfs s;
-    int r = statvfs(chemin, &s) == 0;
+    int r;
+    /* Une racine qui ne nomme pas de dossier d'ici (« 0:\ », la lettre qu'un chemin relatif
+     * donne) : le dossier le plus proche au-dessus, le dossier courant pour un chemin relatif. */
+    while (!(r = statvfs(p, &s) == 0) && strcmp(p, "/") && strcmp(p, "."))
+        p = dirname(p);
     free(chemin);
     if (!r)
         return 0;
