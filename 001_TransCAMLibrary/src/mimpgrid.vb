@@ -242,6 +242,8 @@ Module mimpgrid
             ' line, longer cells are cut to that length.
             mi_largeurcolonne(i) = Len(ngrille.Text)
         Next i
+        ' The page's lines, which the preview and the page breaks read.
+        mi_pageapercu.Initialize()
         For n = 1 To 90
             mi_pageapercu.ligne(n) = ""
         Next

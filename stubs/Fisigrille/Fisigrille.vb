@@ -245,8 +245,9 @@ Public Class Fisigrille
         End Set
     End Property
 
+    ''' <summary>Width of column col in twips (15 a pixel), as the older grid gave it to the printing.</summary>
     Public Function colwidth(ByVal col As Integer) As Integer
-        Return Get_Colwidth(col)
+        Return Get_Colwidth(col) * 15
     End Function
 
     ''' <summary>0 left, 1 right, 2 centre, as the column's cells are aligned.</summary>
