@@ -2,7 +2,7 @@ Option Compare Text
 
 Imports DAO
 
-Partial Module majbaseref
+Partial Public Module majbaseref
 
     ''' <summary>
     ''' Refreshes one local reference table, chosen by typemaj, from the reference database at path

@@ -355,7 +355,7 @@ erreur:
     End Sub
 
 
-    Private Sub TableauDeSuiviDesFacturationsEnTiersPayantsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TableauDeSuiviDesFacturationsEnTriersPayantsToolStripMenuItem.Click
+    Private Sub TableauDeSuiviDesFacturationsEnTiersPayantsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TableauDeSuiviDesFacturationsEnTriersPayantsToolStripMenuItem.Click, gtiersarecevoir.Click
         Dim instance As New ftableausuivitierspayants()
         instance.enchargement = True
         instance.ShowDialog()
