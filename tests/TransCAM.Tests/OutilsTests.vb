@@ -122,6 +122,8 @@ Public Class OutilsTests
     Public Sub TheLogOpensInTheViewerBesideTheProgram()
         Dim fenetre As New frmMain()
         Try
+            ' The journal that the library writes beside the program.
+            TransCAM_Library.interface_entree_generale_librairie.Log("Outils > Visualiser le journal")
             fenetre.visujournal_Click(Nothing, EventArgs.Empty)
             Dim journal = Path.GetDirectoryName(GetType(frmMain).Assembly.Location) & "\TransCAM.log"
             Dim visionneuse As Process = Nothing
