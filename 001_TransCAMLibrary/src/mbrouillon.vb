@@ -30,7 +30,7 @@ Module mbrouillon
         End If
 
         stojc.nofseann = 0
-        stojc.datefseann = "0"
+        stojc.datefseann = DateTime.FromOADate(0)
         stojc.datfse = Strfse.facfse.ident.datfse
         stojc.aldfse = Strfse.facfse.ident.aldfse
         stojc.accfse = Strfse.facfse.ident.accfse

@@ -25,6 +25,9 @@ Module Mmain
     ''' </summary>
     Public fMainForm As frmMain
 
+    ' The program's folder (App.Path), where its working files go (the draft list's repdbk.tmp).
+    Public ReadOnly Net_Path As String = My.Application.Info.DirectoryPath
+
     ''' <summary>
     ''' Fills the care sheet's prescriber list with the prescribers of the base, in the library's
     ''' order, so that an index of the list is an index of the library's prescriber identifiers.

@@ -372,7 +372,7 @@ Partial Class frmMain
         Me.brouillon_lire.Name = "brouillon_lire"
         Me.brouillon_lire.Size = New System.Drawing.Size(316, 22)
         Me.brouillon_lire.Text = "Ouvrir &Brouillon"
-        Me.brouillon_lire.Visible = False
+        Me.brouillon_lire.Visible = True
         '
         'brouillon_enreg
         '

@@ -105,22 +105,57 @@ Partial Friend Class frmMain
 
     Public Sub brouillon_enreg_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles brouillon_enreg.Click
         Dim r As Integer
-        r = stockage_saisie_brouillon()
+        r = Interface_entree_librairie.stockage_saisie_brouillon()
     End Sub
 
     Public Sub brouillon_lire_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles brouillon_lire.Click
-        ' The draft that brouillon_enreg stored for the current practitioner and patient is loaded.
-        Dim qdf As DAO.QueryDef = TransCAM_Library.accesbd32.base_brouillon.CreateQueryDef("", "PARAMETERS pprat Long, ppat Long; select SDES_CODE from brouillon_DES where SDES_code_praticien=[pprat] and SDES_nopatient=[ppat]")
-        qdf.Parameters("pprat").Value = identtableprat
-        qdf.Parameters("ppat").Value = TransCAM_Library.structures_publiques_librairie.interface_librairie.getIdentifiantPatientCourantBase()
-        Dim rs As DAO.Recordset = qdf.OpenRecordset(DAO.RecordsetTypeEnum.dbOpenSnapshot)
-        If rs.EOF Then
-            MsgBox("Pas de brouillon pour ce patient")
-        Else
-            Interface_entree_librairie.charger_brouillon(rs.Fields("SDES_CODE").Value)
-        End If
-        rs.Close()
+        Dim phrase As String
+        Dim i As Integer
+        Dim retour As Boolean
+        Dim r As New rendubloc
+        'On recupere la patientele
+        retour = recupdebenef(r)
+        'On affiche les beneficiaires
+        r.dbgrid1.Columns.Add("NOM", "NOM")
+        r.dbgrid1.Columns.Add("PRENOM", "PRENOM")
+        r.dbgrid1.Columns.Add("N.F.F.", "NFF")
+        r.dbgrid1.Columns.Add("Date de naissance", "DTNES")
+        r.dbgrid1.Columns.Add("Code lecture VITALE", "COLEC")
+        r.dbgrid1.Columns.Add("Date lecture", "DATLEC")
+        r.dbgrid1.Columns.Add("Adresse Ligne 1", "ADR1")
+        r.dbgrid1.Columns.Add("Adresse Ligne 2", "ADR2")
+        r.dbgrid1.Columns.Add("Code Postal", "CP")
+        r.dbgrid1.Columns.Add("Ville", "VILLE")
+        r.dbgrid1.Columns.Add("Eléments spéciaux", "ELTSP")
+        r.dbgrid1.Columns.Add("Date de mise à jour", "DATMAJ")
+        r.nomficherendu = Net_Path & "\repdbk.tmp"
+        r.critere_sortie = 7
+        r.combo = 1
+        r.Show()
     End Sub
+
+    ''' <summary>
+    ''' The drafts that Ouvrir Brouillon lists: those of the current practitioner for the patient on the
+    ''' sheet (a draft stored replaces the patient's earlier one), with the fields its columns show:
+    ''' NFF the draft's number, NOM and PRENOM. False when there is none.
+    ''' </summary>
+    Private Function recupdebenef(ByVal r As rendubloc) As Boolean
+        Dim qdf As DAO.QueryDef = TransCAM_Library.accesbd32.base_brouillon.CreateQueryDef("", "PARAMETERS pprat Long, ppat Long; select SDES_CODE as NFF, sdes_nompatient as NOM, sdes_prenompatient as PRENOM from brouillon_DES where SDES_code_praticien=[pprat] and SDES_nopatient=[ppat]")
+        qdf.Parameters("pprat").Value = identtableprat
+        ' The patient's number as the draft's store takes it: 0 for a patient not in the base.
+        Dim patient As structures_publiques_cartevitale.donnpatass = TransCAM_Library.structures_publiques_librairie.interface_librairie.getInfosPatientBase()
+        qdf.Parameters("ppat").Value = If(patient Is Nothing, 0, patient.identPatient)
+        Dim rs As DAO.Recordset = qdf.OpenRecordset(DAO.RecordsetTypeEnum.dbOpenSnapshot)
+        For Each champ As String In {"NFF", "NOM", "PRENOM"}
+            r.beneficiaires.Columns.Add(champ)
+        Next
+        Do Until rs.EOF
+            r.beneficiaires.Rows.Add(rs.Fields("NFF").Value, videsinull(rs.Fields("NOM")), videsinull(rs.Fields("PRENOM")))
+            rs.MoveNext()
+        Loop
+        rs.Close()
+        Return r.beneficiaires.Rows.Count > 0
+    End Function
     Private Sub cartfen_Click()
         demarrersimulateur()
     End Sub
