@@ -66,9 +66,10 @@ Module CertificateUtil
 
 
         ' connexion à l'annuaire
-        Dim conn = New LdapConnection(New LdapDirectoryIdentifier(annuaire))
+        Dim conn As LdapConnection = Nothing
 
         Try
+            conn = New LdapConnection(New LdapDirectoryIdentifier(annuaire))
             conn.AuthType = AuthType.Anonymous
             conn.SessionOptions.ProtocolVersion = 3
             Dim certAttrs(1) As String
@@ -94,7 +95,7 @@ Module CertificateUtil
 
         Finally
             ' fermeture de la connexion
-            conn.Dispose()
+            If conn IsNot Nothing Then conn.Dispose()
         End Try
 
         Return Nothing

@@ -677,6 +677,10 @@ Namespace DAO
         Public Shared Operator -(a As Field, b As Object) As Object
             Return a.Value - b
         End Operator
+        ' A total that adds a field's value (EV79TRTRSP: mtacf = mtacf + rs!montantact).
+        Public Shared Operator +(a As Object, b As Field) As Object
+            Return a + b.Value
+        End Operator
         Public Shared Operator &(a As Field, b As Object) As Object
             Return a.Value & b
         End Operator

@@ -38,7 +38,7 @@ Bloc *blocs;  /* résultat de la dernière lecture, rendu par FISISV_RecupStruct
 int nb_blocs;
 static Bloc databloc; /* bloc en cours de construction par les fonctions DATABLOC */
 
-static void vider_bloc(Bloc *b)
+void vider_bloc(Bloc *b)
 {
     for (int i = 0; i < b->nb; i++)
         free(b->champs[i]);
@@ -47,13 +47,13 @@ static void vider_bloc(Bloc *b)
     b->nb = 0;
 }
 
-static void ajouter_champ(Bloc *b, const char *texte, size_t lg)
+void ajouter_champ(Bloc *b, const char *texte, size_t lg)
 {
     b->champs = realloc(b->champs, (b->nb + 1) * sizeof(char *));
     b->champs[b->nb++] = strndup(texte, lg);
 }
 
-static void vider_blocs(void)
+void vider_blocs(void)
 {
     for (int i = 0; i < nb_blocs; i++)
         vider_bloc(&blocs[i]);
@@ -63,7 +63,7 @@ static void vider_blocs(void)
 }
 
 /* « 000101<#F>a<#F>b<#F> » ; un bloc sans champ donne « 000105<#F> ». */
-static char *bloc_en_tampon(const Bloc *b)
+char *bloc_en_tampon(const Bloc *b)
 {
     size_t lg = 7 + strlen(SEPARATEUR);
     for (int i = 0; i < b->nb; i++)
@@ -76,7 +76,7 @@ static char *bloc_en_tampon(const Bloc *b)
 }
 
 /* L'inverse : le texte après le dernier séparateur est ignoré, comme dans SSVBuffer2Bloc. */
-static void tampon_en_bloc(const char *t, Bloc *b)
+void tampon_en_bloc(const char *t, Bloc *b)
 {
     const char *p = strstr(t, SEPARATEUR), *q;
     vider_bloc(b);
@@ -137,7 +137,7 @@ int verifier_cps(const char *code_porteur)
 }
 
 /* Ajoute à la liste des blocs rendus un bloc de nb champs vides. */
-static Bloc *nouveau_bloc(int type, int nb)
+Bloc *nouveau_bloc(int type, int nb)
 {
     blocs = realloc(blocs, (nb_blocs + 1) * sizeof(Bloc));
     Bloc *b = &blocs[nb_blocs++];

@@ -18,5 +18,12 @@ extern int nb_blocs;
 int lire_fichier(const char *nom, char *code, size_t lg_code);
 /* 0 si la CPS est dans le lecteur et que le code porteur donné est le sien, sinon le code d'erreur. */
 int verifier_cps(const char *code_porteur);
+/* Les blocs et leur forme « 000101<#F>champ<#F> » (fisisv32.c), que fisisv32_lots.c partage. */
+void vider_bloc(Bloc *b);
+void ajouter_champ(Bloc *b, const char *texte, size_t lg);
+void vider_blocs(void);
+char *bloc_en_tampon(const Bloc *b);
+void tampon_en_bloc(const char *t, Bloc *b);
+Bloc *nouveau_bloc(int type, int nb);
 
 #endif

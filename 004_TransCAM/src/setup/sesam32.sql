@@ -711,12 +711,12 @@ CREATE TABLE retourpaiements (
   libellevir2 TEXT,
   lieuexecution TEXT,
   lot TEXT,
-  montantact DOUBLE,
-  montantsup DOUBLE,
-  mtalsace DOUBLE,
+  montantact DOUBLE DEFAULT 0,
+  montantsup DOUBLE DEFAULT 0,
+  mtalsace DOUBLE DEFAULT 0,
   mtamcdemande TEXT,
   mtamodemande DOUBLE,
-  mtcomp DOUBLE,
+  mtcomp DOUBLE DEFAULT 0,
   Natureass TEXT,
   NIRindiv TEXT,
   nomass TEXT,
@@ -951,3 +951,7 @@ CREATE TABLE typedest (
   regime LONG,
   typedestinataire TEXT
 );
+-- The receiving body of the test card's insurer (regime 01, fund 131) and its recipient type,
+-- which the lot file's header names.
+INSERT INTO orgadest (caisse, centre, centreinfo, destinataire, libelle, regime) VALUES (131, '0002', '131', '131', 'CPAM de test', 1);
+INSERT INTO typedest (regime, typedestinataire) VALUES (1, 'CP');
