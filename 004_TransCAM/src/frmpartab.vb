@@ -7,8 +7,8 @@ Option Explicit On
 ''' </summary>
 Friend Class frmpartab
     Inherits System.Windows.Forms.Form
-    Dim m_base As System.Data.OleDb.OleDbConnection
-    Dim m_da As System.Data.OleDb.OleDbDataAdapter
+    Dim m_base As DAO.OleDb.OleDbConnection
+    Dim m_da As DAO.OleDb.OleDbDataAdapter
     Dim m_dt As DataTable = Nothing
 
 
@@ -30,14 +30,14 @@ Friend Class frmpartab
                 Call EcrireParametre(bdd, "FORCAGEU", "1")
         End Select
 
-        Dim cmdbuilder As System.Data.OleDb.OleDbCommandBuilder
+        Dim cmdbuilder As DAO.OleDb.OleDbCommandBuilder
         Dim dt As DataTable
 
         Try
             ' The builder must exist on m_da before Update. It generates the insert, update and
             ' delete commands from the adapter's select, so the selected columns need a primary
             ' key or unique column for edits and deletes to be written back.
-            cmdbuilder = New System.Data.OleDb.OleDbCommandBuilder(m_da)
+            cmdbuilder = New DAO.OleDb.OleDbCommandBuilder(m_da)
             ' GetChanges returns Nothing when no row was added, changed or deleted, and then
             ' nothing is sent to the database.
             dt = m_dt.GetChanges()
@@ -92,201 +92,201 @@ Friend Class frmpartab
         Select Case typpar
             Case Is = 0
                 Me.Text = "Paramétrage table spécialités"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
 
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from specialites order by libelle", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from specialites order by libelle", m_base)
             Case Is = 1
                 Me.Text = "Paramétrage table organismes destinataires"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
 
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from orgadest order by regime,caisse", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from orgadest order by regime,caisse", m_base)
             Case Is = 2
                 Me.Text = "Paramétrage table modes de règlement"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
 
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from modereglement order by ident", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from modereglement order by ident", m_base)
                 ' With the grid disabled, the payment modes can only be viewed, printed or
                 ' exported.
                 dbgrid1.Enabled = False
             Case Is = 3
                 Me.Text = "Paramétrage table banques médecin"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
 
                 ' Only the columns listed here are shown, and only they can be written back by the
                 ' command builder.
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select nom, nombanque, codebanque, codeguichet, numerodecompte, cle, domiciliation, comptecomptable from banquemedecin", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select nom, nombanque, codebanque, codeguichet, numerodecompte, cle, domiciliation, comptecomptable from banquemedecin", m_base)
             Case Is = 4
                 Me.Text = "Paramétrage table remboursements mutuelles"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
 
                 ' Rows with no specialty are shown together with those of the current specialty.
                 ' The specialty value is placed into the SQL text as is, without quotes.
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from mutuelles4 where (specialite is null or specialite=" + situcps(situec).Fields(13) + ") order by numcontrat", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from mutuelles4 where (specialite is null or specialite=" + situcps(situec).Fields(13) + ") order by numcontrat", m_base)
 
 
             Case Is = 5
                 Me.Text = "Paramétrage table banques patients"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
 
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from banque order by nom", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from banque order by nom", m_base)
 
             Case Is = 6
                 Me.Text = "Paramétrage table prestations"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
 
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from prestations order by code", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from prestations order by code", m_base)
 
             Case Is = 7
                 Me.Text = "Paramétrage table Compléments prestations"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
 
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from prestadiv order by codeprestation", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from prestadiv order by codeprestation", m_base)
 
             Case Is = 8
                 Me.Text = "Paramétrage de la numérotation des lots"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + baseenvoi)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + baseenvoi)
                 m_base.Open()
 
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from numlot", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from numlot", m_base)
 
             Case Is = 9
                 Me.Text = "Paramétrage table nécessité d'entente pour une presta"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
 
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from entente order by specialite, codeprestation, coefficient", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from entente order by specialite, codeprestation, coefficient", m_base)
 
 
             Case Is = 10
                 Me.Text = "Paramétrage de la Compatibilité bénéficiaire prestation"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
 
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from prestaqual", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from prestaqual", m_base)
 
             Case Is = 11
                 Me.Text = "Paramétrage des taux de remboursement AMO"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
 
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from tauremb1", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from tauremb1", m_base)
 
             Case Is = 12
                 Me.Text = "Paramétrage de la table nationale de biologie"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basetnb)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basetnb)
                 m_base.Open()
 
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from tnb order by code", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from tnb order by code", m_base)
 
             Case Is = 13
                 Me.Text = "Paramétrage de la table des types de destinataires"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
 
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from typedest order by regime", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from typedest order by regime", m_base)
 
             Case Is = 14
                 Me.Text = "Paramétrage de la table des regroupements AMC"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
 
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from mutregroup order by amc", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from mutregroup order by amc", m_base)
 
             Case Is = 15
                 Me.Text = "Paramétrage de la table des correspondances mutuelles"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
 
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from mutcorresp order by regcaicen, mutnum", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from mutcorresp order by regcaicen, mutnum", m_base)
 
             Case Is = 17
                 Me.Text = "Paramétrage de la table des Associations prestations"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
 
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from prestaass order by presta, associe, specia", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from prestaass order by presta, associe, specia", m_base)
 
             Case Is = 18
                 Me.Text = "Paramétrage de la table des Compatibilités Accident / AT"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from Gestionaccident order by regime, caisse", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from Gestionaccident order by regime, caisse", m_base)
 
             Case Is = 19
                 Me.Text = "Paramétrage de la table des Correspondance"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from agccam order by ccam", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from agccam order by ccam", m_base)
 
             Case Is = 20
                 Me.Text = "Paramétrage de la table des Majorations de coordination selon le contexte"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from T17BIS order by convention, coord, acte", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from T17BIS order by convention, coord, acte", m_base)
 
             Case Is = 21
                 Me.Text = "Paramétrage de la table des dépassements possibles selon le contexte"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from A0T2", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from A0T2", m_base)
 
             Case Is = 22
                 Me.Text = "Paramétrage de la table des exclusions en fonction de la nature des soins"
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from T153", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from T153", m_base)
 
             Case Is = 23
                 Me.Text = "Paramétrage de la table des spécialités exclues du parcours de soins"
 
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
                 ' These are the same tables as cases 0 and 6, limited to code, label and one flag
                 ' column. Saving from here touches only those columns.
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select code, libelle, excluparc from specialites", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select code, libelle, excluparc from specialites", m_base)
             Case Is = 24
                 Me.Text = "Paramétrage de la table des Prestations soumises à la majoration du T.M."
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select code, libelle, nonsoumisemtm from prestations", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select code, libelle, nonsoumisemtm from prestations", m_base)
             Case Is = 25
                 Me.Text = "Paramétrage de la table des spécialités utilisées dans les calculs SNCF"
 
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from T20X", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from T20X", m_base)
             Case Is = 26
                 Me.Text = "Paramétrage de la table des prestations utilisées dans les calculs SNCF"
 
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from T21X", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from T21X", m_base)
             Case Is = 27
                 Me.Text = "Paramétrage de la table des prestations impliquant un contexte d'urgence"
 
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from T05BIS", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from T05BIS", m_base)
             Case Is = 28
                 Me.Text = "Paramétrage de la table des diminution de taux hors parcours de soins"
 
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
                 m_base.Open()
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from T14", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from T14", m_base)
             Case Is = 29
                 Me.Text = "Paramétrage de la table des confrères médecins traitants"
 
-                m_base = New System.Data.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basepatient)
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basepatient)
                 m_base.Open()
-                m_da = New System.Data.OleDb.OleDbDataAdapter("select * from confrere order by nom, prenom", m_base)
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from confrere order by nom, prenom", m_base)
 
         End Select
         m_dt = New DataTable

@@ -131,19 +131,23 @@ Public Class Fisigrille
     End Sub
 
     ' Draws one line, each text cut to its column and aligned as the cell (or, for the headers, the column) is on screen.
+    ' Each text is measured and drawn at its point: Mono's printing draws nothing in a layout rectangle only one line high.
     Private Sub dessinerLigne(ByVal g As Graphics, ByVal colonnes As List(Of DataGridViewColumn), ByVal largeursPage As List(Of Single),
                               ByVal x As Single, ByVal y As Single, ByVal hauteur As Single, ByVal textes As List(Of String), ByVal rang As DataGridViewRow)
         For i As Integer = 0 To colonnes.Count - 1
-            Using format As New StringFormat(StringFormatFlags.NoWrap)
-                format.Trimming = StringTrimming.EllipsisCharacter
-                Select Case If(rang Is Nothing, colonnes(i).InheritedStyle, rang.Cells(colonnes(i).Index).InheritedStyle).Alignment
-                    Case DataGridViewContentAlignment.TopRight, DataGridViewContentAlignment.MiddleRight, DataGridViewContentAlignment.BottomRight
-                        format.Alignment = StringAlignment.Far
-                    Case DataGridViewContentAlignment.TopCenter, DataGridViewContentAlignment.MiddleCenter, DataGridViewContentAlignment.BottomCenter
-                        format.Alignment = StringAlignment.Center
-                End Select
-                g.DrawString(textes(i), impFont, Brushes.Black, New RectangleF(x, y, largeursPage(i), hauteur), format)
-            End Using
+            Dim texte As String = textes(i)
+            While texte.Length > 0 AndAlso g.MeasureString(texte, impFont).Width > largeursPage(i)
+                texte = texte.Substring(0, texte.Length - 1)
+            End While
+            Dim reste As Single = largeursPage(i) - g.MeasureString(texte, impFont).Width
+            Select Case If(rang Is Nothing, colonnes(i).InheritedStyle, rang.Cells(colonnes(i).Index).InheritedStyle).Alignment
+                Case DataGridViewContentAlignment.TopRight, DataGridViewContentAlignment.MiddleRight, DataGridViewContentAlignment.BottomRight
+                    g.DrawString(texte, impFont, Brushes.Black, x + reste, y)
+                Case DataGridViewContentAlignment.TopCenter, DataGridViewContentAlignment.MiddleCenter, DataGridViewContentAlignment.BottomCenter
+                    g.DrawString(texte, impFont, Brushes.Black, x + reste / 2, y)
+                Case Else
+                    g.DrawString(texte, impFont, Brushes.Black, x, y)
+            End Select
             x += largeursPage(i)
         Next
     End Sub
