@@ -363,7 +363,7 @@ erreur:
     End Sub
 
     Private Sub TableauDesVirementsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TableauDesVirementsToolStripMenuItem.Click
-        Declare32Struct.retoursreglement = True
+        declare32.retoursreglement = True
         ftableaudesvirements.ShowDialog()
     End Sub
 

@@ -30,14 +30,14 @@ Partial Friend Class frmMain
     Public Sub aspoi_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles aspoi.Click
         ' typpar is shared state read by frmpartab. Each menu command sets its own value (7, 17, 3
         ' or 19) before creating the form, and a later command overwrites it.
-        Declare32Struct.typpar = 7
+        declare32.typpar = 7
         Dim i As New frmpartab
         i.Show()
         ' Show is modeless, so this only clears the local reference; the form stays open.
         i = Nothing
     End Sub
     Public Sub aspom_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles aspom.Click
-        Declare32Struct.typpar = 17
+        declare32.typpar = 17
         Dim i As New frmpartab
         i.Show()
         i = Nothing
@@ -67,7 +67,7 @@ Partial Friend Class frmMain
     End Sub
 
     Public Sub banqmed_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles banqmed.Click
-        Declare32Struct.typpar = 3
+        declare32.typpar = 3
         ' The column widths below are set by index, so each Add must keep its place. Indexes 0 to
         ' 7 follow the order of the Add calls.
         Dim i As New frmpartab
@@ -138,7 +138,7 @@ Partial Friend Class frmMain
     End Sub
 
     Public Sub correspAgc_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles correspAgc.Click
-        Declare32Struct.typpar = 19
+        declare32.typpar = 19
         Dim i As New frmpartab
         i.Show()
         i = Nothing

@@ -222,13 +222,13 @@ Partial Friend Class frmMain
 
     Public Sub gretoursreg_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles gretoursreg.Click
         ' The returns by payment, as the transfers' table shows them.
-        Declare32Struct.retoursreglement = True
+        declare32.retoursreglement = True
         ftableaudesvirements.ShowDialog()
     End Sub
 
     Public Sub gretoursTP_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles gretoursTP.Click
         ' The returns by care sheet.
-        Declare32Struct.retoursreglement = False
+        declare32.retoursreglement = False
         ftableaudesvirements.ShowDialog()
     End Sub
 
@@ -272,7 +272,7 @@ Partial Friend Class frmMain
     ''' Updates table typeMaj (majref's numbering) from the reference base.
     ''' </summary>
     Private Sub importerBaseReference(ByVal typeMaj As Short)
-        Declare32Struct.typemajbaseref = typeMaj
+        declare32.typemajbaseref = typeMaj
         majref.ShowDialog()
         majref = Nothing
     End Sub

@@ -3,7 +3,7 @@ Option Strict Off
 Option Explicit On
 Imports Microsoft.VisualBasic.Compatibility
 ''' <summary>
-''' Dialog that updates the reference table chosen by Declare32Struct.typemajbaseref and keeps its
+''' Dialog that updates the reference table chosen by declare32.typemajbaseref and keeps its
 ''' own position in the ini file.
 ''' </summary>
 Friend Class majref
@@ -43,7 +43,7 @@ Friend Class majref
         End If
         ' The table to update is chosen by the same typemajbaseref value that Load used for the
         ' label.
-        TransCAM_Library.Interface_entree_librairie.majBasesReference(Text1.Text, Text2.Text, Label3, Declare32Struct.typemajbaseref, specialitepspourmajbaseref)
+        TransCAM_Library.Interface_entree_librairie.majBasesReference(Text1.Text, Text2.Text, Label3, declare32.typemajbaseref, specialitepspourmajbaseref)
         Me.Close()
         System.Windows.Forms.Cursor.Current = Cursors.Default
         MsgBox("Vous devez redémarrer TransCAM pour que les modifications soient prises en compte")
@@ -59,7 +59,7 @@ Friend Class majref
         ' Option Compare Text makes this share-prefix test case-insensitive.
         If Strings.Left(My.Application.Info.DirectoryPath, 9) = "\\NTSERV1" Then Text1.Text = "c:\transcam\ref\sesam32rf.mdb"
         Text2.Text = TransCAM_Library.accesbd32.basefactu
-        Select Case Declare32Struct.typemajbaseref
+        Select Case declare32.typemajbaseref
             Case 0
                 Label3.Text = "Mettre à jour la table : organismes destinataires"
             Case 1
@@ -84,7 +84,13 @@ Friend Class majref
                 Label3.Text = "Mettre à jour la table : 2 annexe 0"
             Case 20
                 Label3.Text = "Mettre à jour la table : Correspondances mutuelles"
-            ' Codes 6–11, 14, 16, 18 and anything above 20 have no table, so the timer closes the
+            Case 18
+                Label3.Text = "Mettre à jour la table : Gestion accidents"
+            Case 21
+                Label3.Text = "Mettre à jour la table : Regroupements mutuelles"
+            Case 23
+                Label3.Text = "Mettre à jour la table : Régimes et centres de service"
+            ' Codes 6–11, 14, 16, 22 and anything above 23 have no table, so the timer closes the
             ' dialog just after Load finishes.
             Case Else
                 Timer1.Enabled = True

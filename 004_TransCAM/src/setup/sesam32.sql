@@ -665,6 +665,21 @@ CREATE TABLE RECEPTION_ARL (
   REC_MESSAGE MEMO,
   REC_NOM_FICHIER TEXT
 );
+-- The regimes and the centres de service: the reference imports copy the regimes (codes and labels below)
+-- and empty the centres.
+CREATE TABLE regimes (
+  code TEXT,
+  libelle TEXT
+);
+INSERT INTO regimes (code, libelle) VALUES ('01', 'Régime général'), ('02', 'Régime agricole'),
+  ('03', 'Travailleurs indépendants'), ('04', 'SNCF'), ('05', 'RATP'), ('06', 'Marins (ENIM)'),
+  ('07', 'Mines'), ('08', 'Militaires'), ('10', 'Clercs et employés de notaires'), ('17', 'Cultes');
+CREATE TABLE centreservice (
+  regime TEXT,
+  caisse TEXT,
+  centre TEXT,
+  libelle TEXT
+);
 CREATE TABLE remplacant (
   ident INTEGER PRIMARY KEY AUTOINCREMENT,
   datesremplacement TEXT,
