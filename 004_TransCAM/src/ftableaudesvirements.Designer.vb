@@ -17,6 +17,11 @@
 	'Required by the Windows Form Designer
 	Private components As System.ComponentModel.IContainer
 	Public WithEvents Listevirements As System.Windows.Forms.ListBox
+	Public WithEvents Listedetail As System.Windows.Forms.ListBox
+	Public WithEvents dateDebut As System.Windows.Forms.DateTimePicker
+	Public WithEvents dateFin As System.Windows.Forms.DateTimePicker
+	Public WithEvents Labeldu As System.Windows.Forms.Label
+	Public WithEvents Labelau As System.Windows.Forms.Label
 	Public WithEvents cmdFermer As System.Windows.Forms.Button
 	'NOTE: The following procedure is required by the Windows Form Designer
 	'It can be modified using the Windows Form Designer.
@@ -24,19 +29,61 @@
 	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Me.Listevirements = New System.Windows.Forms.ListBox()
+        Me.Listedetail = New System.Windows.Forms.ListBox()
+        Me.dateDebut = New System.Windows.Forms.DateTimePicker()
+        Me.dateFin = New System.Windows.Forms.DateTimePicker()
+        Me.Labeldu = New System.Windows.Forms.Label()
+        Me.Labelau = New System.Windows.Forms.Label()
         Me.cmdFermer = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
+        'Labeldu
+        '
+        Me.Labeldu.Location = New System.Drawing.Point(12, 15)
+        Me.Labeldu.Name = "Labeldu"
+        Me.Labeldu.Size = New System.Drawing.Size(30, 20)
+        Me.Labeldu.Text = "Du"
+        '
+        'dateDebut
+        '
+        Me.dateDebut.Format = System.Windows.Forms.DateTimePickerFormat.Short
+        Me.dateDebut.Location = New System.Drawing.Point(45, 12)
+        Me.dateDebut.Name = "dateDebut"
+        Me.dateDebut.Size = New System.Drawing.Size(110, 20)
+        Me.dateDebut.TabIndex = 2
+        '
+        'Labelau
+        '
+        Me.Labelau.Location = New System.Drawing.Point(170, 15)
+        Me.Labelau.Name = "Labelau"
+        Me.Labelau.Size = New System.Drawing.Size(30, 20)
+        Me.Labelau.Text = "au"
+        '
+        'dateFin
+        '
+        Me.dateFin.Format = System.Windows.Forms.DateTimePickerFormat.Short
+        Me.dateFin.Location = New System.Drawing.Point(203, 12)
+        Me.dateFin.Name = "dateFin"
+        Me.dateFin.Size = New System.Drawing.Size(110, 20)
+        Me.dateFin.TabIndex = 3
+        '
         'Listevirements
         '
-        Me.Listevirements.Location = New System.Drawing.Point(12, 12)
+        Me.Listevirements.Location = New System.Drawing.Point(12, 42)
         Me.Listevirements.Name = "Listevirements"
-        Me.Listevirements.Size = New System.Drawing.Size(496, 240)
+        Me.Listevirements.Size = New System.Drawing.Size(676, 160)
         Me.Listevirements.TabIndex = 0
+        '
+        'Listedetail
+        '
+        Me.Listedetail.Location = New System.Drawing.Point(12, 210)
+        Me.Listedetail.Name = "Listedetail"
+        Me.Listedetail.Size = New System.Drawing.Size(676, 160)
+        Me.Listedetail.TabIndex = 4
         '
         'cmdFermer
         '
-        Me.cmdFermer.Location = New System.Drawing.Point(433, 263)
+        Me.cmdFermer.Location = New System.Drawing.Point(613, 380)
         Me.cmdFermer.Name = "cmdFermer"
         Me.cmdFermer.Size = New System.Drawing.Size(75, 25)
         Me.cmdFermer.TabIndex = 1
@@ -46,8 +93,13 @@
         'ftableaudesvirements
         '
         Me.CancelButton = Me.cmdFermer
-        Me.ClientSize = New System.Drawing.Size(520, 300)
+        Me.ClientSize = New System.Drawing.Size(700, 417)
+        Me.Controls.Add(Me.Labeldu)
+        Me.Controls.Add(Me.dateDebut)
+        Me.Controls.Add(Me.Labelau)
+        Me.Controls.Add(Me.dateFin)
         Me.Controls.Add(Me.Listevirements)
+        Me.Controls.Add(Me.Listedetail)
         Me.Controls.Add(Me.cmdFermer)
         Me.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
