@@ -89,6 +89,20 @@ Public Class OutilsTests
     End Sub
 
     ''' <summary>
+    ''' Table T2 (Spécialités Actes) is loaded from the file chosen, one act and its specialties a
+    ''' line; the titles' line is passed over.
+    ''' </summary>
+    <Fact>
+    Public Sub TheActsSpecialtiesAreLoadedFromTheFileChosen()
+        Using base As New BaseDeTest()
+            Dim fichier = Path.Combine(base.Dossier, "t2.csv")
+            File.WriteAllLines(fichier, {"""code"";""specialites""", """G"";""1-80""", "ZZP;1,21,24-29"})
+            Choisir(Sub(f) f.T2SpécialitésActesToolStripMenuItem.PerformClick(), Saisir(fichier, "Open"))
+            Assert.Equal({"G 1-80", "ZZP 1,21,24-29"}, Lire("select prestation & ' ' & specialites from PrestaSpecialites order by prestation"))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The test base is a copy of the billing base where the patients have no name, address or
     ''' number left; the billing base keeps them.
     ''' </summary>

@@ -1,11 +1,9 @@
 Imports System.Globalization
-Imports System.IO
 Imports System.Threading
 Imports TransCAM
 Imports Xunit
 
-' Paramètres' conventions, personal tariffs and acts' specialties, chosen from the main window's
-' menu on a fresh base.
+' Paramètres' conventions and personal tariffs, chosen from the main window's menu on a fresh base.
 Public Class ParametresTests
     ''' <summary>
     ''' The conventions' update creates the convention of the contract number typed in.
@@ -62,25 +60,5 @@ Public Class ParametresTests
         Finally
             Thread.CurrentThread.CurrentCulture = culture
         End Try
-    End Sub
-
-    ''' <summary>
-    ''' Table T2 (Spécialités Actes) is loaded from the file chosen, one act and its specialties a
-    ''' line; the titles' line is passed over.
-    ''' </summary>
-    <Fact>
-    Public Sub TheActsSpecialtiesAreLoadedFromTheFileChosen()
-        Using base As New BaseDeTest()
-            Dim fichier = Path.Combine(base.Dossier, "t2.csv")
-            File.WriteAllLines(fichier, {"""code"";""specialites""", """G"";""1-80""", "ZZP;1,21,24-29"})
-            Choisir(Sub(f) f.T2SpécialitésActesToolStripMenuItem.PerformClick(), Saisir(fichier, "Open"))
-            Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset("select * from PrestaSpecialites order by prestation")
-            Dim lignes As New List(Of String)
-            Do Until rs.EOF
-                lignes.Add(rs.Fields("prestation").Value & " " & rs.Fields("specialites").Value)
-                rs.MoveNext()
-            Loop
-            Assert.Equal({"G 1-80", "ZZP 1,21,24-29"}, lignes)
-        End Using
     End Sub
 End Class
