@@ -61,7 +61,7 @@ Partial Friend Class frmMain
         ' is what skips a file already processed.
         Dim receptions As DAO.Recordset = base_envoi.OpenRecordset("SELECT * FROM RECEPTION_ARL WHERE REC_NOM_FICHIER LIKE 'ARL*'", DAO.RecordsetTypeEnum.dbOpenDynaset)
         Do Until receptions.EOF
-            If Dir(videsinull(receptions.Fields("REC_CHEMIN_FICHIER"))) <> "" Then receptions.Delete()
+            If System.IO.File.Exists(videsinull(receptions.Fields("REC_CHEMIN_FICHIER"))) Then receptions.Delete()
             receptions.MoveNext()
         Loop
         receptions.Close()
