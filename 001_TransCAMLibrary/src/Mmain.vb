@@ -683,6 +683,9 @@ erreur_chargement_fisisv32_dll:
         Else
             G_resVitale = Microsoft.VisualBasic.Left(chaine, i1)
         End If
+        ' The teleservices read the cards in the same readers (their CPS PIN and signature session).
+        Teleservices.ServiceCommon.G_resCPS = G_resCPS
+        Teleservices.ServiceCommon.G_resVitale = G_resVitale
 
 
         If GetPrivateProfileint("general", "teleservices", 0, tcecini) = 1 Then

@@ -152,7 +152,7 @@ Public Module AdrService
                 End Try
             End If
 
-            Dim client As New ADRServicePortTypeClient()
+            Dim client As New ADRServicePortTypeClient(LiaisonTeleservice(AdresseLPS()), New EndpointAddress(AdresseLPS()))
             Dim hdr As SecurityHeaderType = New SecurityHeaderType()
 
             messagelog = Format(Now, "dd/MM/yyyy;HH:mm:ss:ff") & ";REQUETE;DEB;" & Format(noreq, "00000000") & vbCrLf

@@ -55,9 +55,6 @@ Public Module ApcvService
             If lastContextAPCV Is Nothing Then
                 Return
             End If
-            ' This client takes its binding from the application configuration. AuthentifierAPCV
-            ' builds its own binding instead.
-            Dim APCV As New Teleservices.ServiceAUTH_APCV.ServiceAUTHClient()
             Dim security As New SecurityHeaderType()
 
             Dim server_auth_url As String = ""
@@ -65,10 +62,11 @@ Public Module ApcvService
             ' host here, in AuthentifierAPCV, in SignerAPCV and in creerContexteLPS_APCV. Keep all
             ' four in step, or the context and the endpoint will belong to different environments.
             If (encoursagrement = 1) Or carte_de_test Then
-                server_auth_url = "https://qualiflps.ecv-xp.sesam-vitale.fr:443/wssoap/apcv/auth/1/0"
+                server_auth_url = structures_publiques_generales.parametre("Teleservices", "apcvauth", "https://qualiflps.ecv-xp.sesam-vitale.fr:443/wssoap/apcv/auth/1/0")
             Else
-                server_auth_url = "https://ias.apcv.sesam-vitale.fr:443/wssoap/apcv/auth/1/0"
+                server_auth_url = structures_publiques_generales.parametre("Teleservices", "apcvauth", "https://ias.apcv.sesam-vitale.fr:443/wssoap/apcv/auth/1/0")
             End If
+            Dim APCV As New Teleservices.ServiceAUTH_APCV.ServiceAUTHClient(LiaisonTeleservice(server_auth_url), New EndpointAddress(server_auth_url))
             commonAPCVInit(server_auth_url, APCV.Endpoint)
             Dim lps As ContexteLPS = creerContexteLPS_APCV()
             DetruireContexteAPCV(APCV, lps)
@@ -210,20 +208,15 @@ Public Module ApcvService
 
             server_full_path = ""
             If (encoursagrement = 1) Or carte_de_test Then
-                server_full_path = "https://qualiflps.ecv-xp.sesam-vitale.fr:443/wssoap/apcv/auth/1/0"
+                server_full_path = structures_publiques_generales.parametre("Teleservices", "apcvauth", "https://qualiflps.ecv-xp.sesam-vitale.fr:443/wssoap/apcv/auth/1/0")
             Else
-                server_full_path = "https://ias.apcv.sesam-vitale.fr:443/wssoap/apcv/auth/1/0"
+                server_full_path = structures_publiques_generales.parametre("Teleservices", "apcvauth", "https://ias.apcv.sesam-vitale.fr:443/wssoap/apcv/auth/1/0")
             End If
 
-            ' Transport security means HTTPS only, with no message-level security.
-            Dim _binding As New WSHttpBinding(SecurityMode.Transport)
-            ' 50,000,000 bytes, about 47.7 MB. The WCF default of 65,536 bytes is too small for
-            ' profiles that list many beneficiaries.
-            _binding.MaxReceivedMessageSize = 50000000
             Dim _ep As New EndpointAddress(server_full_path)
 
 
-            APCV = New Teleservices.ServiceAUTH_APCV.ServiceAUTHClient(_binding, _ep)
+            APCV = New Teleservices.ServiceAUTH_APCV.ServiceAUTHClient(LiaisonTeleservice(server_full_path), _ep)
 
 
             Dim security As New SecurityHeaderType()
@@ -393,17 +386,16 @@ Public Module ApcvService
 
             Log("Debut Service Signature APCV")
 
-            APCV = New Teleservices.ServiceSignAPCV.ServiceSIGNClient()
-
             Dim security As New SecurityHeaderType()
 
             Dim server_sign_url As String = ""
             If (encoursagrement = 1) Or carte_de_test Then
-                server_sign_url = "https://qualiflps.ecv-xp.sesam-vitale.fr//wssoap/apcv/sign/1/0"
+                server_sign_url = structures_publiques_generales.parametre("Teleservices", "apcvsign", "https://qualiflps.ecv-xp.sesam-vitale.fr//wssoap/apcv/sign/1/0")
             Else
-                server_sign_url = "https://ias.apcv.sesam-vitale.fr:443/wssoap/apcv/sign/1/0"
+                server_sign_url = structures_publiques_generales.parametre("Teleservices", "apcvsign", "https://ias.apcv.sesam-vitale.fr:443/wssoap/apcv/sign/1/0")
 
             End If
+            APCV = New Teleservices.ServiceSignAPCV.ServiceSIGNClient(LiaisonTeleservice(server_sign_url), New EndpointAddress(server_sign_url))
 
 
             commonAPCVInit(server_sign_url, APCV.Endpoint)

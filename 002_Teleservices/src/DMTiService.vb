@@ -216,7 +216,7 @@ Public Module DMTiService
                 Dim date_entree As Date = ServiceCommon.GetDateText_YYYY_MM_DD_From_DD_MM_YYYY(DateTime.Now)
                 Dim att As String = Format(DateAndTime.Year(date_entree), "0000") & Format(DateAndTime.Month(date_entree), "00") & Format(date_entree.Day, "00")
 
-                Dim client As New DMTServiceClient
+                Dim client As New DMTServiceClient(LiaisonTeleservice(AdresseLPS()), New EndpointAddress(AdresseLPS()))
                 Dim soapHeaderSecurityTele As New SecurityHeaderType
                 ' Leading zeros are stripped, then the value is padded back to 12. "0000123" gives
                 ' "000000000123", and an all-zero serial gives twelve zeros.

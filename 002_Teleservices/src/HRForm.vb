@@ -326,7 +326,7 @@ Partial Public Class HRForm
                 If ServiceCommon.nom_patronymique = "" Then
                     ServiceCommon.nom_patronymique = ServiceCommon.nom_usuel ' si rien, ls nom patronymique est nommusuel
                 End If
-                Dim hrService As New ServiceHR.HRServiceClient
+                Dim hrService As New ServiceHR.HRServiceClient(LiaisonTeleservice(AdresseLPS()), New EndpointAddress(AdresseLPS()))
                 Dim sHeader As SecurityHeaderType = New SecurityHeaderType()
                 Dim LPSContext As ContexteLPS
                 ' A test card selects the test LPS identifier. Every other card uses the
@@ -350,7 +350,7 @@ Partial Public Class HRForm
                 messagelog = Format(Now, "dd/MM/yyyy;HH:mm:ss:ff") & ";" & "REQUETE" & ";DEB;" & Format(noreq, "00000000") & vbCrLf
                 My.Computer.FileSystem.WriteAllText(Application.StartupPath & "/TLSI/FisiHRI.log", messagelog, True)
                 DeclareCS32.GetPrivateProfileInt("FisiHRI", "tracexmlrq", 0, tcecini)
-                ServiceCommon.SerializeToFile("TLSI/testHisto.xml", donnees_Histo, "http://www.InterRegimes.fr/HR5")
+                ServiceCommon.SerializeToFile(Application.StartupPath & "/TLSI/testHisto.xml", donnees_Histo, "http://www.InterRegimes.fr/HR5")
                 Dim dateNow As Date = Date.Today
 
                 If (donnees_Histo IsNot Nothing) Then
@@ -369,7 +369,8 @@ Partial Public Class HRForm
                     End If
                 End If
 
-                If Not avecAPCV Then 'si on ne fonctionne pas avec l'APCV
+                ' sans contexte ApCV (aucun lu depuis le démarrage), il n'y a pas d'identifiant à vider ni à transmettre
+                If Not avecAPCV AndAlso ApcvService.lastContextAPCV IsNot Nothing Then 'si on ne fonctionne pas avec l'APCV
                     ApcvService.lastContextAPCV.Identifiant = "" ' on met cet identifiant vide pour pouvoir obtenir un vrai avec AUTH_CPS et CPS
                     'on appelera donc l'APCV lors du verrouillage via CPS
                     'sinon l'identification CPS est bypassée et si l'APCV est locké, il échouera
@@ -386,7 +387,7 @@ Partial Public Class HRForm
                     ServiceCommon.numserie.PadLeft(12, "0"c),
                     ServiceCommon.compteur,
                     G_resCPS,
-                    G_resVitale, hrService.Endpoint, "", ApcvService.lastContextAPCV.Identifiant) Then
+                    G_resVitale, hrService.Endpoint, "", If(ApcvService.lastContextAPCV Is Nothing, "", ApcvService.lastContextAPCV.Identifiant)) Then
                     Me.Cursor = Cursors.Default
                     Exit Sub
 

@@ -126,7 +126,7 @@ Public Module IMTservice
                 End Try
             End If
 
-            Dim medecin As DMTServiceClient = New DMTServiceClient
+            Dim medecin As DMTServiceClient = New DMTServiceClient(LiaisonTeleservice(AdresseLPS()), New EndpointAddress(AdresseLPS()))
             Dim securityHead As SecurityHeaderType = New SecurityHeaderType
             Dim compteurreq As Long = 0
             ' compteurreq is always zero here, so the counter field reads "00000000".

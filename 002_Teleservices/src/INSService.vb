@@ -223,7 +223,7 @@ Public Module INSservice
             'si pas de reponse enregistrée on lance le process normal
             'Envoi de la demande d'identité
             Dim service As ServiceIDIR.DIRServiceClient
-            service = New ServiceIDIR.DIRServiceClient()
+            service = New ServiceIDIR.DIRServiceClient(LiaisonTeleservice(AdresseLPS()), New EndpointAddress(AdresseLPS()))
             Dim assertions(0) As ServiceIDIR.AssertionType
             assertions(0) = New ServiceIDIR.AssertionType()
 
@@ -514,7 +514,7 @@ Public Module INSservice
 
             'Envoi de la demande d'identité
             Dim service As ServiceICIR.CIRServiceClient
-            service = New ServiceICIR.CIRServiceClient()
+            service = New ServiceICIR.CIRServiceClient(LiaisonTeleservice(AdresseLPS()), New EndpointAddress(AdresseLPS()))
             Dim assertions(0) As ServiceICIR.AssertionType
 
             Dim normNumserie As String = numserie.ToString.TrimStart("0").PadLeft(12, "0")

@@ -162,14 +162,7 @@ Public Module ServiceCommon
     ''' <param name="endPoint">le point d'accès du service</param>
     Public Function common_service_initialization(ByRef endPoint As ServiceEndpoint, ByVal useVitale As Boolean, ByVal identifiant_Type As String, ByVal code_specialite As String, ByVal cps_id As String, ByVal vitale_id As String, ByVal compteur As Integer, ByVal g_cps As String, ByVal g_resVitale As String) As Boolean
 
-        Dim url As String = ""
-        ' Either condition switches every call to the qualification endpoint instead of
-        ' production.
-        If encoursagrement = 1 Or carte_de_test = True Then
-            url = "https://qualiflps.services-ps.ameli.fr/lps"
-        Else
-            url = "https://services-ps.ameli.fr/lps"
-        End If
+        Dim url As String = AdresseLPS()
         endPoint.Address = New EndpointAddress(url)
         ' ajout des assertions
         If factory Is Nothing Then
@@ -403,13 +396,7 @@ Public Module ServiceCommon
     Public Function common_service_initialization(ByVal useVitale As Boolean, ByVal identifiant_Type As String, ByVal code_specialite As String, ByVal cps_id As String, ByVal vitale_id As String, ByVal compteur As Integer, ByVal g_cps As String, ByVal g_resVitale As String, ByRef endPoint As ServiceEndpoint, ByVal url As String, ByVal contexteAPCV As String) As Boolean
         tlsi_mutex.Wait()
         Try
-            If url = "" Then
-                If encoursagrement = 1 Or carte_de_test = True Then
-                    url = "https://qualiflps.services-ps.ameli.fr/lps"
-                Else
-                    url = "https://services-ps.ameli.fr/lps"
-                End If
-            End If
+            If url = "" Then url = AdresseLPS()
             endPoint.Address = New EndpointAddress(url)
             If factory Is Nothing Then
                 factory = New AssertionFactory
@@ -442,6 +429,32 @@ Public Module ServiceCommon
         Finally
             release_tlsi_mutex()
         End Try
+    End Function
+
+    ''' <summary>
+    ''' adresse des téléservices de l'assurance maladie : celle de qualification en agrément ou avec
+    ''' une carte de test, sinon celle de production, à moins que la clé lps de la section
+    ''' [Teleservices] de tcsoin.ini ne la donne
+    ''' </summary>
+    Public Function AdresseLPS() As String
+        ' Either condition switches every call to the qualification endpoint instead of
+        ' production.
+        If encoursagrement = 1 Or carte_de_test = True Then
+            Return structures_publiques_generales.parametre("Teleservices", "lps", "https://qualiflps.services-ps.ameli.fr/lps")
+        End If
+        Return structures_publiques_generales.parametre("Teleservices", "lps", "https://services-ps.ameli.fr/lps")
+    End Function
+
+    ''' <summary>
+    ''' liaison des clients des téléservices : SOAP 1.2 sur HTTP, sous TLS pour une adresse https ;
+    ''' sans WS-Addressing, les contrats portant eux-mêmes l'en-tête MessageID
+    ''' </summary>
+    Public Function LiaisonTeleservice(ByVal url As String) As Channels.Binding
+        Dim transport As Channels.HttpTransportBindingElement = New Channels.HttpTransportBindingElement
+        If url.StartsWith("https:", StringComparison.OrdinalIgnoreCase) Then transport = New Channels.HttpsTransportBindingElement
+        ' les profils ApCV qui listent de nombreux bénéficiaires dépassent les 64 Ko par défaut
+        transport.MaxReceivedMessageSize = 50000000
+        Return New Channels.CustomBinding(New Channels.TextMessageEncodingBindingElement(Channels.MessageVersion.Soap12, System.Text.Encoding.UTF8), transport)
     End Function
 
     ' objet sérialisé en XML, en chaîne

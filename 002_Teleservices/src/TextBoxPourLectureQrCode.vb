@@ -24,9 +24,10 @@ Public Class TextBoxPourLectureQrCode
     End Sub
 
     Protected Overrides Sub WndProc(ByRef e As Message)
-        ' 15 is the Win32 WM_PAINT message. It bypasses the base handler, so the image replaces
-        ' the text box's own painting.
+        ' 15 is the Win32 WM_PAINT message. The base handler paints (and so validates) the box
+        ' first, then the image is drawn over the text box's own painting.
         If e.Msg = 15 Then
+            MyBase.WndProc(e)
             Using graphics = System.Drawing.Graphics.FromHwnd(Handle)
                 ' Dessiner l'image
                 If img2 IsNot Nothing Then

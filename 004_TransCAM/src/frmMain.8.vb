@@ -19,6 +19,8 @@ Partial Friend Class frmMain
         ' fMainForm is set first: the library's callbacks reach the main window through it while
         ' it starts.
         fMainForm = Me
+        ' The teleservices' instance folder (their TLSI logs and assertions) is the program's own.
+        CommonServices.cheminInstanceApplication = Application.StartupPath
         ' The library reads the ini named on the command line (tcsoin.ini without one), opens the
         ' bases and the readers. On failure it has already said why.
         If Not interface_entree_generale_librairie.initialiser_librairie(New Interface_pour_library_transCAM_entree, "DALNERIA", "TransCAM") Then

@@ -45,8 +45,9 @@ namespace LordeRia
         public void ApplyClientBehavior(ServiceEndpoint endpoint, ClientRuntime clientRuntime)
         {
             // The same instance is used for every call on the channel, so RequestMessage and
-            // soapAction hold the last request built.
-            clientRuntime.ClientMessageInspectors.Add(this);
+            // soapAction hold the last request built. MessageInspectors is the collection that
+            // every runtime implements (Mono's ClientMessageInspectors throws NotImplemented).
+            clientRuntime.MessageInspectors.Add(this);
         }
 
         public void ApplyDispatchBehavior(ServiceEndpoint endpoint, EndpointDispatcher endpointDispatcher)

@@ -1,0 +1,96 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Runtime.Remoting.Messaging
+Imports System.Runtime.Remoting.Proxies
+Imports Teleservices
+
+' What a test of the online services starts from, as the program gives it to 002: the insurer's services
+' stand-in (stubs/ServicesAssurance) on a free port of this machine, named by the ini's [Teleservices]
+' section; the teleservices initialised with a host that notes each popup; the CPS card of
+' stubs/native/cartes read with its PIN; the Vitale card of its beneficiary (vitale.txt) chosen.
+Public Class ServicesEnLigne
+    Implements IDisposable
+
+    Public ReadOnly Racine As String = AppDomain.CurrentDomain.BaseDirectory
+    Public ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "transcam-services-" & Guid.NewGuid().ToString("N"))
+    Public ReadOnly Hote As New HoteTeleservices
+    Private ReadOnly serveur As HttpListener
+
+    Public Sub New()
+        While Not File.Exists(Path.Combine(Racine, "TransCAM.sln"))
+            Racine = Path.GetDirectoryName(Racine.TrimEnd("/"c))
+        End While
+        Directory.CreateDirectory(Path.Combine(Dossier, "TLSI"))
+        Dim libre As New TcpListener(IPAddress.Loopback, 0)
+        libre.Start()
+        Dim adresse = "http://127.0.0.1:" & CType(libre.LocalEndpoint, IPEndPoint).Port & "/"
+        libre.Stop()
+        serveur = ServicesAssurance.Serveur.Demarrer(adresse, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "donnees.xml"))
+        File.WriteAllLines(Path.Combine(Dossier, "tcsoin.ini"), {"[Teleservices]", "lps=" & adresse & "lps",
+                           "apcvauth=" & adresse & "wssoap/apcv/auth/1/0", "apcvsign=" & adresse & "wssoap/apcv/sign/1/0"})
+        File.WriteAllLines(Path.Combine(Dossier, "fisisv32.ini"), {"[Options]", "repdll=" & Path.Combine(Racine, "stubs/native/bin/1.40.14")})
+        structures_publiques_generales.tcecini = Path.Combine(Dossier, "tcsoin.ini")
+        CommonServices.cheminInstanceApplication = Dossier
+        interface_entree_TLSI.initialiser_librairie(CType(Hote.GetTransparentProxy(), Teleservices_interface))
+        structures_publiques_generales.fisisv32ini = Path.Combine(Dossier, "fisisv32.ini")
+
+        ' The CPS card (cps.txt) as the library's read of it leaves its blocks, then its PIN typed.
+        ServiceCommon.G_resCPS = "CPS"
+        ServiceCommon.G_resVitale = "Log_SV"
+        structures_publiques_cps.bloc1cps.Fields = {"0", "8", "99900012345", "6", "22", "DUPONT", "JEANNE"}
+        structures_publiques_cps.situec = 1
+        structures_publiques_cps.situcps(1).Fields = Enumerable.Repeat("", 21).ToArray()
+        structures_publiques_cps.situcps(1).Fields(8) = "991234567"
+        structures_publiques_cps.situcps(1).Fields(9) = "8"
+        structures_publiques_cps.situcps(1).Fields(13) = "01"
+        If Not ServiceCommon.lireCartePS_CodePin("1234") Then Throw New InvalidOperationException("carte CPS illisible")
+
+        ' The Vitale card (vitale.txt) as the library's read of it leaves it, its beneficiary chosen.
+        structures_publiques_cartevitale.chargerconstcommelirevitale()
+        structures_publiques_cartevitale.chargerconstcommedroitsvitaleunquarante()
+        structures_publiques_cartevitale.VITALE.Initialize()
+        structures_publiques_cartevitale.VITALE.assure.Fields = New String(14) {}
+        structures_publiques_cartevitale.VITALE.assure.Fields(structures_publiques_cartevitale.VITALE_NUMERO_SERIE) = "0123456789"
+        structures_publiques_cartevitale.VITALE.assure.Fields(structures_publiques_cartevitale.VITALE_NUMERO_IMMAT) = "1850375123456"
+        structures_publiques_cartevitale.VITALE.assure.Fields(structures_publiques_cartevitale.VITALE_CLE_MATRICULE) = "41"
+        structures_publiques_cartevitale.VITALE.assure.Fields(structures_publiques_cartevitale.VITALE_CODE_REGIME) = "01"
+        structures_publiques_cartevitale.VITALE.assure.Fields(structures_publiques_cartevitale.VITALE_CAISSE_GESTIONNAIRE) = "751"
+        structures_publiques_cartevitale.VITALE.assure.Fields(structures_publiques_cartevitale.VITALE_CENTRE_GESTIONNAIRE) = "0001"
+        structures_publiques_cartevitale.VITALE.benef(1).Fields = New String(17) {}
+        structures_publiques_cartevitale.VITALE.benef(1).FieldsCount = 18
+        structures_publiques_cartevitale.VITALE.benef(1).Fields(structures_publiques_cartevitale.VITALE_NOM_PATRO) = "MARTIN"
+        structures_publiques_cartevitale.VITALE.benef(1).Fields(structures_publiques_cartevitale.VITALE_PRENOM) = "PAUL"
+        structures_publiques_cartevitale.VITALE.benef(1).Fields(structures_publiques_cartevitale.VITALE_DATE_NAISSANCE) = "198503170000"
+        structures_publiques_cartevitale.VITALE.benef(1).Fields(structures_publiques_cartevitale.VITALE_RANG_GEMELLAIRE) = "1"
+        structures_publiques_cartevitale.VITALE.benef(1).Fields(structures_publiques_cartevitale.VITALE_NIR_CERTIFIE) = "1850375123456"
+        structures_publiques_cartevitale.VITALE.benef(1).Fields(structures_publiques_cartevitale.VITALE_CLE_NIR_CERTIFIE) = "41"
+        structures_publiques_cartevitale.benec = 1
+        structures_publiques_cartevitale.vitale_presente = True
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        serveur.Stop()
+        Directory.Delete(Dossier, True)
+    End Sub
+End Class
+
+' The program's side of the teleservices (Teleservices_interface): each call is noted with its
+' arguments, and answers its type's default.
+Public Class HoteTeleservices
+    Inherits RealProxy
+
+    Public ReadOnly Appels As New List(Of String)
+
+    Public Sub New()
+        MyBase.New(GetType(Teleservices_interface))
+    End Sub
+
+    Public Overrides Function Invoke(msg As IMessage) As IMessage
+        Dim appel = CType(msg, IMethodCallMessage)
+        Appels.Add(appel.MethodName & " " & String.Join(" | ", appel.Args.Select(Function(a) Convert.ToString(a))))
+        Dim retour = CType(appel.MethodBase, Reflection.MethodInfo).ReturnType
+        Return New ReturnMessage(If(retour.IsValueType AndAlso retour IsNot GetType(Void), Activator.CreateInstance(retour), Nothing),
+                                 Nothing, 0, appel.LogicalCallContext, appel)
+    End Function
+End Class
