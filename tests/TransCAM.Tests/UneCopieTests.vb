@@ -12,11 +12,10 @@ Public Class UneCopieTests
         "donnpatient", "donnps", "ErreurCorrection", "ErreursTrans", "fcodepinFSE", "Fisisv32", "FormCreateActeCCAM",
         "frmInfo", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef", "interface_entree_TLSI", "Internet",
         "LOGICIEL", "long_civilite", "mag2035", "majcsv", "mbrouillon", "mControlesCCAM", "MDetail", "mdetailCCAM",
-        "MessageInspector", "mimpgrid", "mJsonUtil", "Mmain", "mmajus", "mOutils", "mpaiements", "mparcoursdesoins",
-        "mreglement", "Mutuelles", "NotesTLB", "OutBox", "patient_base", "Requete", "Resultat", "RSP", "RSS",
-        "SignFSE", "SMTPUtil", "ssvfse", "Stockage", "StreamUtil", "Strfse", "structures_publiques_cps", "STS",
-        "TLAmod", "TPACS", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartecps",
-        "vbcartevitale", "Wanadoo"}
+        "mimpgrid", "Mmain", "mmajus", "mOutils", "mpaiements", "mparcoursdesoins", "mreglement", "Mutuelles",
+        "NotesTLB", "OutBox", "patient_base", "Requete", "Resultat", "RSP", "RSS", "SignFSE", "SMTPUtil", "ssvfse",
+        "Stockage", "Strfse", "structures_publiques_cps", "STS", "TLAmod", "TPACS", "trfsexml", "type_modeUseSecure",
+        "type_nature", "type_type_carte", "vbcartecps", "vbcartevitale", "Wanadoo"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names

@@ -60,5 +60,43 @@ namespace DMPLibrary.Tools
                 bytes = input.Read(buffer, 0, buffer.Length);
             }
         }
+
+        /// <summary>The data compressed with Deflate; null if the compression fails.</summary>
+        public static byte[] CompressDeflate(byte[] data)
+        {
+            try
+            {
+                using (var inputStream = new MemoryStream())
+                {
+                    // Disposing the DeflateStream writes the final block before the array is read.
+                    using (var outputStream = new System.IO.Compression.DeflateStream(inputStream, System.IO.Compression.CompressionMode.Compress))
+                        outputStream.Write(data, 0, data.Length);
+                    return inputStream.ToArray();
+                }
+            }
+            catch (System.Exception)
+            {
+                return null;
+            }
+        }
+
+        /// <summary>The data decompressed from Deflate; null if it is not Deflate data.</summary>
+        public static byte[] DeCompressDeflate(byte[] data)
+        {
+            try
+            {
+                using (var retour = new MemoryStream())
+                using (var dataStream = new MemoryStream(data))
+                {
+                    using (var outputStream = new System.IO.Compression.DeflateStream(dataStream, System.IO.Compression.CompressionMode.Decompress))
+                        outputStream.CopyTo(retour);
+                    return retour.ToArray();
+                }
+            }
+            catch (System.Exception)
+            {
+                return null;
+            }
+        }
     }
 }
