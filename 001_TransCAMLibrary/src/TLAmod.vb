@@ -2,7 +2,7 @@ Imports DAO
 Imports TLSi_AssertionLibrary
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Module TLAmod
+Public Module TLAmod
     ' ****************************************
     '  DEFINITIONS
     Const TLA_TITRE As String = "TransCAM - Identification TLA"

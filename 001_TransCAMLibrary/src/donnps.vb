@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Module donnps
+Public Module donnps
     Structure situ
         Dim modexe As Short
         Dim sectact As Short

@@ -1,7 +1,7 @@
 Imports VB = Microsoft.VisualBasic
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Module vbcartecps
+Public Module vbcartecps
     Public rs As DAO.Recordset
     Public identremplace, cleidentremplace, cleidentremplacant As String
     Public nosituremplace, CaisseExecutant As Short

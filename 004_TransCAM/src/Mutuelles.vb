@@ -815,7 +815,7 @@ Module Mutuelles
         ' which depend on both.
         calculbasetauxremb()
         'Pour les cas ou l'on revient dans cette procèdure via génération d'une nouvelle FSE car TOTM 150 (Li Table atos, non seulement en J1K , mais en J0)
-        If STS.STS_ErreurRencontree = True And vbcartecps.STSassistanceAuto = True And vbcartecps.utilisationSTS Then
+        If STS.STS_ErreurRencontree = True And vbcartecps.STSassistanceAuto = True And structures_publiques_sts.utilisationSTS Then
             STS_Tarification(True, STS_DernierMotifAppel, STS_DernierNoPresta, True)
         End If
         calcultotfds(Formsoin.tpamo.Checked, Formsoin.tpcomp.Checked, Formsoin.regacc.Text = "08")

@@ -89,7 +89,7 @@ Module RSS
         Dim nocpsrecherche As String
         ' In replacement mode the batches are looked up under the replaced identifier plus its
         ' key, not under nocps.
-        If vbcartecps.moderemplacement = 1 Then
+        If structures_publiques_cps.moderemplacement = 1 Then
             nocpsrecherche = vbcartecps.identremplace & vbcartecps.cleidentremplace
         Else
             nocpsrecherche = nocps
@@ -195,7 +195,7 @@ Module RSS
                     End If
                 End If
 
-                If vbcartecps.moderemplacement = 1 Then
+                If structures_publiques_cps.moderemplacement = 1 Then
                     NomFichier = "00000" & vbcartecps.identremplace & vbcartecps.cleidentremplace
                 Else
                     NomFichier = Rs.Fields("ENV_ARL_EMETTEUR").Value
@@ -538,7 +538,7 @@ erreur:
         RepINBOX = RepOUTBOXCPSId & RepINBOX
         RepERR = RepOUTBOXCPSId & RepERR
         Dim nocpsrecherche As String
-        If vbcartecps.moderemplacement = 1 Then
+        If structures_publiques_cps.moderemplacement = 1 Then
             nocpsrecherche = vbcartecps.identremplace & vbcartecps.cleidentremplace
             Log("Réception des fichier du PS : " & nocpsrecherche & " (Mode remplacement)")
         Else

@@ -158,7 +158,7 @@ Module TLAmod
             Else
                 ' dettypps gives a rule letter: A gives 2, R gives 1, and H, B or any other letter
                 ' gives 0.
-                regles = dettypps(rs.Fields("specialite").Value)
+                regles = vbcartecps.dettypps(rs.Fields("specialite").Value)
 
                 Select Case regles
                     Case "H"

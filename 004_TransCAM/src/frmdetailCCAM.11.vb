@@ -328,7 +328,7 @@ Partial Friend Class frmdetailCCAM
 
     Private Sub Command4_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command4.Click
         ' Reads the CPS card and shows its performer.
-        vbcartecps.charger_carte_ps()
+        vbcartecps.charger_carte_ps(False, False, 0)
         DET_AffichageExecutant()
     End Sub
 

@@ -105,7 +105,7 @@ Partial Module trfsexml
                                      "Entrez son identification", _
                                      "Identifiant prescripteur")
                     If presc <> "" Then
-                        If controlecle(presc) < 0 Then
+                        If donnps.controlecle(presc) < 0 Then
                             MsgBox("La clé du prescripteur est invalide. Le numéro n'est pas pris en compte")
                         Else
                             If controlepres(presc) < 0 Then

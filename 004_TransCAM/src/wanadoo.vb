@@ -39,7 +39,7 @@ Module Wanadoo
 
         ' In replacement mode the batches are looked up under the replacing identity plus its key,
         ' not under nocps.
-        If (vbcartecps.moderemplacement = 1) Then
+        If (structures_publiques_cps.moderemplacement = 1) Then
             idfacreel = vbcartecps.identremplace & vbcartecps.cleidentremplace
         Else
             idfacreel = nocps
@@ -137,7 +137,7 @@ Module Wanadoo
                 End If
                 ' In replacement mode the sender in the subject is five zeros plus the replacing
                 ' identity and key, instead of ENV_ARL_EMETTEUR.
-                If (vbcartecps.moderemplacement = 1) Then
+                If (structures_publiques_cps.moderemplacement = 1) Then
                     ceNoCPS = "00000" & vbcartecps.identremplace & vbcartecps.cleidentremplace
                 Else
                     ceNoCPS = LOT.Fields("ENV_ARL_EMETTEUR").Value
@@ -291,7 +291,7 @@ BASE__bugNumeroLot:
         repertoirebal = repertoirebal & racine & repertoirein
         repertoireout = repertoireout & racine & repertoireerr
 
-        If (vbcartecps.moderemplacement = 1) Then
+        If (structures_publiques_cps.moderemplacement = 1) Then
             idfacreel = vbcartecps.identremplace & vbcartecps.cleidentremplace
             Log("Réception des fichier du PS : " & idfacreel & " (Mode remplacement)")
         Else
