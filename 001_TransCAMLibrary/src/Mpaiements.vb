@@ -1,4 +1,4 @@
-Module mpaiements
+Public Module mpaiements
     Public dnr As DAO.Recordset, bqmed As DAO.Recordset
     ''' <summary>
     ''' eurofranc multiplies by this rate and franceuro divides by it, so it is the number of francs

@@ -1069,6 +1069,8 @@ Public Module Strfse
 			standard
 			datePrescription
 			dateFacture
+			cTrim0
+			cDFSE
 		End Enum
 		''' <summary>
 		''' Creates nofse and couvfse with bounds 0 to cmaxfse (11 slots) and croix_a_imprimer with

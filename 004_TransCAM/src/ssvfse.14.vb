@@ -165,7 +165,7 @@ Partial Module ssvfse
         Strfse.fsessv(indfsessv).Type = 2030
         Strfse.fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
         Strfse.fsessv(indfsessv).Fields(1) = "O"
-        Strfse.fsessv(indfsessv).Fields(2) = mmajus.ucasejc(Strfse.saisiefse(indfse1).cpreventionc)
+        Strfse.fsessv(indfsessv).Fields(2) = ucasejc(Strfse.saisiefse(indfse1).cpreventionc)
         
         Return 1
     End Function

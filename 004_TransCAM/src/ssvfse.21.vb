@@ -35,7 +35,7 @@ Partial Module ssvfse
                 ' Balances when the entry plus the converted difference between montanttotalregle
                 ' and mtdu is within 0.009 of zero, which allows for rounding. Otherwise only
                 ' partial payment (regpar) is enabled and both full-save buttons are disabled.
-                If CDbl(entree) + conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mtdu) > 0.009 Or CDbl(entree) + conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mtdu) < -0.009 Then
+                If CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mtdu) > 0.009 Or CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mtdu) < -0.009 Then
                     Formsoin.regpar.Enabled = True
                     Formsoin.enregreg.Enabled = False
                     fMainForm.enregregseul.Enabled = False
@@ -45,7 +45,7 @@ Partial Module ssvfse
                     fMainForm.enregregseul.Enabled = True
                 End If
             Else
-                If CDbl(entree) + conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mttotal) > 0.009 Or CDbl(entree) + conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mttotal) < -0.009 Then
+                If CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mttotal) > 0.009 Or CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mttotal) < -0.009 Then
                     Formsoin.regpar.Enabled = True
                     Formsoin.enregreg.Enabled = False
                     fMainForm.enregregseul.Enabled = False
