@@ -352,15 +352,15 @@ Partial Module mControlesCCAM
         ' Entries are 1-based and appended without looking for an existing line and check pair, so
         ' the same pair can be stored twice.
         nForcages = nForcages + 1
-        ReDim Preserve tForcages(nForcages)
-        tForcages(nForcages).Wligne = z
-        tForcages(nForcages).controle = nControle
+        ReDim Preserve tForcages_Renamed(nForcages)
+        tForcages_Renamed(nForcages).Wligne = z
+        tForcages_Renamed(nForcages).controle = nControle
         ' Entries whose Texte is only a placeholder need pMessage, because otherwise the
         ' placeholder is stored as the label.
         If Len(pMessage) = 0 Then
-            tForcages(nForcages).libelle = facfse.wprestCCAM(z).tControles_Renamed(nControle).Texte & pDonnee
+            tForcages_Renamed(nForcages).libelle = facfse.wprestCCAM(z).tControles_Renamed(nControle).Texte & pDonnee
         Else
-            tForcages(nForcages).libelle = pMessage
+            tForcages_Renamed(nForcages).libelle = pMessage
         End If
 
     End Sub
@@ -375,8 +375,8 @@ Partial Module mControlesCCAM
 
             ' An entry passes only if its check is both forcable and forced. The first entry that
             ' is not stops the scan with False, and an empty list gives True.
-            If facfse.wprestCCAM(tForcages(i).Wligne).tControles_Renamed(tForcages(i).controle).Forcable Then
-                If facfse.wprestCCAM(tForcages(i).Wligne).tControles_Renamed(tForcages(i).controle).Force Then
+            If facfse.wprestCCAM(tForcages_Renamed(i).Wligne).tControles_Renamed(tForcages_Renamed(i).controle).Forcable Then
+                If facfse.wprestCCAM(tForcages_Renamed(i).Wligne).tControles_Renamed(tForcages_Renamed(i).controle).Force Then
                 Else
                     forcageOK = False
                     Exit For

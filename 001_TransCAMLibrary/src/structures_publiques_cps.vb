@@ -183,9 +183,32 @@ Public Module structures_publiques_cps
     '          CCAM                                     #
     ' ################################################ #
     'au niveau de l'onglet outil information
-    Public gestionCCAM As Boolean
-    Public gestionNGAP As Boolean
-    Public gestionExecutant As Boolean
+    ' The practitioner's CCAM, NGAP and performer options are those of the services' library too,
+    ' which the program's screens (the detailed entry) read.
+    Public Property gestionCCAM As Boolean
+        Get
+            Return Global.structures_publiques_cps.gestionCCAM
+        End Get
+        Set(value As Boolean)
+            Global.structures_publiques_cps.gestionCCAM = value
+        End Set
+    End Property
+    Public Property gestionNGAP As Boolean
+        Get
+            Return Global.structures_publiques_cps.gestionNGAP
+        End Get
+        Set(value As Boolean)
+            Global.structures_publiques_cps.gestionNGAP = value
+        End Set
+    End Property
+    Public Property gestionExecutant As Boolean
+        Get
+            Return Global.structures_publiques_cps.gestionExecutant
+        End Get
+        Set(value As Boolean)
+            Global.structures_publiques_cps.gestionExecutant = value
+        End Set
+    End Property
 
 
     Public rsPraticien As DAO.Recordset

@@ -144,6 +144,23 @@ Partial Friend Class frmdetailCCAM
     Private Sub ccam_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ccam.Leave
         Dim Index As Short = ccam.GetIndex(eventSender)
         Dim indexW As Integer = indexWork + Index
+        ' A code typed on the add row becomes a new line, priced from the reference as an act
+        ' added from the search list is.
+        If Index = indexAjoutCCAM Then
+            Dim code As String = UCase(Trim(ccam(Index).Text))
+            If code = "" Or code = UCase(LIB_AJOUT) Then Exit Sub
+            If Not interface_entree_CCAM.CCAM_ActeExiste(CDate(datprest(0).Text), code) Then
+                MsgBox("L'acte '" & code & "' n'existe pas dans le référentiel CCAM.", MsgBoxStyle.Exclamation, "TransCAM")
+                ccam(Index).Text = LIB_AJOUT
+                Exit Sub
+            End If
+            set_parametres_calcul_base_taux_remb()
+            If interface_entree_vitale.DETCCAM_AjouterPrestationManuel(Index, datprest(0).Text, Formsoin.FormSoin_Instance.CASAME.CheckState = System.Windows.Forms.CheckState.Checked, Option2.Checked, code, interface_entree_CCAM.CCAM_RecupMontant(code, Defaut_Activite, Defaut_Phase, CDate(datprest(0).Text), False), Defaut_Activite, Defaut_Phase, False) Then
+                DETCCAM_AfficherScrollbar()
+                DETCCAM_AffichageDetail(indexWork)
+            End If
+            Exit Sub
+        End If
         If indexW > wmaxLignCCAM Then Exit Sub
         If Trim(ccam(Index).Text) = Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(indexW).wacteCCAM) Then Exit Sub
         ' A code that is not in the reference gets its message and the line keeps its act.

@@ -58,6 +58,23 @@ Partial Friend Class frmdetailCCAM
         Next c
     End Sub
 
+    ' OK: the library checks the detail (CCAM, performer, NGAP) and, when it holds, writes it back
+    ' into the sheet's line (validerDetail); the detail then closes. Annuler is the form's cancel.
+    Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
+        Dim executant As New TransCAM_Library.Strfse.executant
+        If Trim(Text1.Text) <> "" Then
+            executant.numident = Microsoft.VisualBasic.Left(Text1.Text, 8)
+            executant.cleident = Microsoft.VisualBasic.Right(Text1.Text, 1)
+            executant.specia = Trim(FrmDetailsExecutant.specialite)
+            executant.zonetarif = Trim(FrmDetailsExecutant.zoneTarifaire)
+            executant.condexer = Trim(FrmDetailsExecutant.conditionExercice)
+            executant.codeconv = Trim(Val(FrmDetailsExecutant.codeConvention))
+            executant.RPPS = Trim(FrmDetailsExecutant.rpps)
+            executant.structure_Renamed = Trim(FrmDetailsExecutant.numero_structure)
+        End If
+        If Interface_entree_librairie.validerDetail(CDate(datprest(0).Text), Option2.Checked, NoFINESS.Text, IdFiliere.Text, executant, radionbis.SelectedIndex) Then Me.Close()
+    End Sub
+
     ' The details of the performer: speciality, tariff zone, conditions, RPPS, structure.
     Private Sub Bt_details_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Bt_details.Click
         FrmDetailsExecutant.ShowDialog()

@@ -278,7 +278,7 @@ Partial Friend Class frmdetailCCAM
 
   End Sub
 
-  Private Sub Optionrccam_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+  Private Sub Optionrccam_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Optionrccam.CheckedChanged
     ' CheckedChanged fires for the option being cleared and for the one being set. Acting only on
     ' the checked one runs the refresh once per switch.
     If eventSender.Checked Then

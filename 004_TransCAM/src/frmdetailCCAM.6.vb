@@ -262,7 +262,7 @@ Partial Friend Class frmdetailCCAM
     End Sub
 	
 	
-	Private Sub TimerRechCCAM_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub TimerRechCCAM_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TimerRechCCAM.Tick
 		TimerRechCCAM.Enabled = False
 		
 		' Nothing is searched unless bCCAM is True. The timer is still switched off, so it does

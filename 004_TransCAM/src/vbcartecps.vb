@@ -20,9 +20,6 @@ Module vbcartecps
     Public prenomremplace As String
     Public nomremplacant As String
     Public prenomremplacant As String
-    Public gestionCCAM As Boolean
-    Public gestionNGAP As Boolean
-    Public gestionExecutant As Boolean
     Public utilisationSTS As Boolean
     Public STSassistanceAuto As Boolean
     Public STSaffichageInformation As Boolean

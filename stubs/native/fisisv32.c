@@ -7,10 +7,8 @@
  * Une ligne par bloc : « numéro|champ|champ|… » ; les lignes vides et celles qui commencent par #
  * sont ignorées. Les blocs lus sont rendus un à un par FISISV_RecupStruct, dans la forme que le
  * code VB découpe (InterfaceSSV.SSVBuffer2Bloc) : « 000101<#F>champ<#F>champ<#F> ». Les fonctions
- * DATABLOC construisent et relisent les blocs de cette même forme.
- * Le référentiel SRT (tables et règles CCAM) est vide : il n'a ni donnée ni règle. Une consultation
- * ne rend aucun groupe, une règle ou un contrôle ne demande rien (0, aucun forçage), une recherche
- * rend un groupe 3920 sans acte (« 0 » résultat) et la version un groupe 3600 aux champs vides. */
+ * DATABLOC construisent et relisent les blocs de cette même forme. Le référentiel SRT est dans
+ * fisisv32_srt.c. */
 #include "commun.h"
 #include "fisisv32.h"
 
@@ -31,14 +29,12 @@
 #define STS_INITIALISE 54896
 #define BLOC_INEXISTANT (-1)
 #define FIN_DES_BLOCS (-4) /* après le dernier bloc : ce qui arrête les boucles (ssvfse, Transmit, TrapError) */
-#define SRT_VERSION 3600            /* groupe des versions du référentiel (mInfos) */
-#define SRT_RESULTAT_RECHERCHE 3920 /* SSVTypTB_Resultat_Recherche */
 
 Bloc *blocs;  /* résultat de la dernière lecture, rendu par FISISV_RecupStruct */
 int nb_blocs;
 static Bloc databloc; /* bloc en cours de construction par les fonctions DATABLOC */
 
-static void vider_bloc(Bloc *b)
+void vider_bloc(Bloc *b)
 {
     for (int i = 0; i < b->nb; i++)
         free(b->champs[i]);
@@ -47,13 +43,13 @@ static void vider_bloc(Bloc *b)
     b->nb = 0;
 }
 
-static void ajouter_champ(Bloc *b, const char *texte, size_t lg)
+void ajouter_champ(Bloc *b, const char *texte, size_t lg)
 {
     b->champs = realloc(b->champs, (b->nb + 1) * sizeof(char *));
     b->champs[b->nb++] = strndup(texte, lg);
 }
 
-static void vider_blocs(void)
+void vider_blocs(void)
 {
     for (int i = 0; i < nb_blocs; i++)
         vider_bloc(&blocs[i]);
@@ -76,7 +72,7 @@ static char *bloc_en_tampon(const Bloc *b)
 }
 
 /* L'inverse : le texte après le dernier séparateur est ignoré, comme dans SSVBuffer2Bloc. */
-static void tampon_en_bloc(const char *t, Bloc *b)
+void tampon_en_bloc(const char *t, Bloc *b)
 {
     const char *p = strstr(t, SEPARATEUR), *q;
     vider_bloc(b);
@@ -137,7 +133,7 @@ int verifier_cps(const char *code_porteur)
 }
 
 /* Ajoute à la liste des blocs rendus un bloc de nb champs vides. */
-static Bloc *nouveau_bloc(int type, int nb)
+Bloc *nouveau_bloc(int type, int nb)
 {
     blocs = realloc(blocs, (nb_blocs + 1) * sizeof(Bloc));
     Bloc *b = &blocs[nb_blocs++];
@@ -268,93 +264,5 @@ int FISISV_DATABLOC_ChargerBufferSSV(const char *tampon)
     if (!tampon)
         return BLOC_INEXISTANT;
     tampon_en_bloc(tampon, &databloc);
-    return 0;
-}
-
-/* ---- référentiel SRT (vide) ------------------------------------------------------------- */
-
-/* Référentiel, base CCAM, date de modification, variante, commentaire, révision, logiciel. */
-int FISISV_SRT_LireVersion(void)
-{
-    vider_blocs();
-    nouveau_bloc(SRT_VERSION, 7);
-    return 0;
-}
-
-/* Le nombre d'actes trouvés, puis les actes : aucun. */
-static int aucun_acte(void)
-{
-    vider_blocs();
-    Bloc *b = nouveau_bloc(SRT_RESULTAT_RECHERCHE, 0);
-    ajouter_champ(b, "0", 1);
-    return 0;
-}
-
-int FISISV_SRT_RechercherParMotCle(const char *mot_cle, int cadre)
-{
-    (void)mot_cle, (void)cadre;
-    return aucun_acte();
-}
-
-int FISISV_SRT_RechercherParFiltre(const char *filtre)
-{
-    (void)filtre;
-    return aucun_acte();
-}
-
-/* Consultations, règles et contrôles : aucun groupe en réponse. */
-static int aucun_groupe(void)
-{
-    vider_blocs();
-    return 0;
-}
-
-/* La zone d'entrée n'est lue par aucune règle : elle n'est pas gardée. */
-int FISISV_SRT_CommencerZoneEntree(void) { return aucun_groupe(); }
-
-int FISISV_SRT_CompleterZoneEntree(const char *bloc, int lg)
-{
-    (void)bloc, (void)lg;
-    return 0;
-}
-
-int FISISV_SRT_AfficherZoneEntree(void) { return 0; }
-
-int FISISV_SRT_ConsulterDonnee(const char *identifiant, const char *date)
-{
-    (void)identifiant, (void)date;
-    return aucun_groupe();
-}
-
-int FISISV_SRT_ControlerDonnees(const char *identifiant, const char *date)
-{
-    (void)identifiant, (void)date;
-    return aucun_groupe();
-}
-
-int FISISV_SRT_AppliquerRegle(const char *identifiant)
-{
-    (void)identifiant;
-    return aucun_groupe();
-}
-
-int FISISV_SRT_ControleComplet(void) { return aucun_groupe(); }
-
-/* Sans donnée, rien à modifier ni à sauvegarder. */
-int FISISV_SRT_ModifierDonnee(const char *identifiant, const char *date)
-{
-    (void)identifiant, (void)date;
-    return 0;
-}
-
-int FISISV_SRT_AnnulerModification(const char *identifiant)
-{
-    (void)identifiant;
-    return 0;
-}
-
-int FISISV_SRT_SauvegarderReferentiel(const char *commentaire)
-{
-    (void)commentaire;
     return 0;
 }

@@ -1,26 +1,65 @@
 Imports TransCAM_Library
 Imports Xunit
 Imports cps = TransCAM_Library.structures_publiques_cps
+Imports lib_ = TransCAM_Library.structures_publiques_librairie
 
+' The CCAM referential the reader's library consults is the shipped one
+' (stubs/native/cartes/referentiel.txt).
 <Collection("bibliotheque")>
 Public Class ReferentielCcamTests
-    ''' <summary>
-    ''' A CCAM line is priced by the referential's C-Pu rule (the BC1 check of the act
-    ''' recalculation); the stand-in's referential holds no rule, so the act is accepted and keeps
-    ''' the unit price it has.
-    ''' </summary>
-    <Fact>
-    Public Sub CcamLineIsAcceptedWhenNoRuleApplies()
+    Private Shared ReadOnly Jour As Date = #12/15/2026#
+
+    Private Shared Sub Praticien()
+        Environment.SetEnvironmentVariable("TRANSCAM_CARTES", Nothing)
         cps.situec = 1
         cps.situcps(1).Fields = Enumerable.Repeat("", 20).ToArray()
-        cps.situcps(1).Fields(12) = "0"
+        cps.situcps(1).Fields(12) = "1"
         cps.situcps(1).Fields(13) = "01"
+    End Sub
+
+    Private Shared Sub LigneCCAM(ligne As Integer, acte As String)
+        Strfse.facfse.wprestCCAM(ligne).Initialize()
+        Strfse.facfse.wprestCCAM(ligne).wacteCCAM = acte
+        Strfse.facfse.wprestCCAM(ligne).wactiviteCCAM = "1"
+        Strfse.facfse.wprestCCAM(ligne).wphasetraitementCCAM = "0"
+    End Sub
+
+    ''' <summary>
+    ''' The detailed entry's pricing of a line: a CCAM act of the referential is found and gets its
+    ''' price from the referential's C-Pu rule; a code that the referential lacks is not found.
+    ''' </summary>
+    <Fact>
+    Public Sub CcamActIsFoundAndPricedAndAnUnknownCodeIsNot()
+        Praticien()
+        Assert.True(interface_entree_CCAM.CCAM_ActeExiste(Jour, "DEQP003"))
+        Assert.False(interface_entree_CCAM.CCAM_ActeExiste(Jour, "ABCD123"))
         ReDim Strfse.facfse.wprestCCAM(1)
-        Strfse.facfse.wprestCCAM(1).wacteCCAM = "HBQK002"
-        Strfse.facfse.wprestCCAM(1).wactiviteCCAM = "1"
-        Strfse.facfse.wprestCCAM(1).wphasetraitementCCAM = "0"
-        Strfse.facfse.wprestCCAM(1).wprixunitaire = 19.2
-        Assert.True(interface_entree_CCAM.CalculMontantPrestation("1", 1, #1/10/2026#))
-        Assert.Equal(19.2, Strfse.facfse.wprestCCAM(1).wprixunitaire)
+        LigneCCAM(1, "DEQP003")
+        Assert.True(interface_entree_CCAM.CalculMontantPrestation("1", 1, Jour))
+        Assert.Equal(14.26, Strfse.facfse.wprestCCAM(1).wprixunitaire)
+    End Sub
+
+    ''' <summary>
+    ''' The detail's check of the invoice's acts together (C-Compatibilite): two acts that the
+    ''' referential declares incompatible are refused with the rule's message, which the forcing
+    ''' list shows; a single act passes.
+    ''' </summary>
+    <Fact>
+    Public Sub IncompatibleActsAreRefusedWithTheRulesMessage()
+        Praticien()
+        lib_.indc = 0
+        Strfse.saisiefse(0).executantligne.numident = ""
+        ReDim Strfse.facfse.wprestCCAM(2)
+        LigneCCAM(1, "QZJA002")
+        LigneCCAM(2, "QZJA001")
+        mControlesCCAM.nForcages = 0
+        ReDim mControlesCCAM.tForcages_Renamed(0)
+
+        lib_.wmaxLignCCAM = 1
+        Assert.True(mControlesCCAM.RC15RC17(Jour, Jour))
+        lib_.wmaxLignCCAM = 2
+        Assert.False(mControlesCCAM.RC15RC17(Jour, Jour))
+        Assert.Equal({"L'acte QZJA001 n'est pas compatible avec l'acte QZJA002"},
+                     Interface_entree_librairie.getListeForcages().Select(Function(f) f.Texte).ToArray())
     End Sub
 End Class

@@ -11,7 +11,7 @@ CREATE TABLE ccam_acte (
   parent LONG
 );
 CREATE TABLE ccam_arborescence (
-  id LONG,
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
   libelle TEXT,
   libelle_recherche TEXT,
   niveau LONG,
