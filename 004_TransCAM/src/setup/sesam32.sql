@@ -665,6 +665,21 @@ CREATE TABLE RECEPTION_ARL (
   REC_MESSAGE MEMO,
   REC_NOM_FICHIER TEXT
 );
+-- The regimes and the centres de service: the reference imports copy the regimes (codes and labels below)
+-- and empty the centres.
+CREATE TABLE regimes (
+  code TEXT,
+  libelle TEXT
+);
+INSERT INTO regimes (code, libelle) VALUES ('01', 'Régime général'), ('02', 'Régime agricole'),
+  ('03', 'Travailleurs indépendants'), ('04', 'SNCF'), ('05', 'RATP'), ('06', 'Marins (ENIM)'),
+  ('07', 'Mines'), ('08', 'Militaires'), ('10', 'Clercs et employés de notaires'), ('17', 'Cultes');
+CREATE TABLE centreservice (
+  regime TEXT,
+  caisse TEXT,
+  centre TEXT,
+  libelle TEXT
+);
 CREATE TABLE remplacant (
   ident INTEGER PRIMARY KEY AUTOINCREMENT,
   datesremplacement TEXT,
@@ -711,12 +726,12 @@ CREATE TABLE retourpaiements (
   libellevir2 TEXT,
   lieuexecution TEXT,
   lot TEXT,
-  montantact DOUBLE,
-  montantsup DOUBLE,
-  mtalsace DOUBLE,
+  montantact DOUBLE DEFAULT 0,
+  montantsup DOUBLE DEFAULT 0,
+  mtalsace DOUBLE DEFAULT 0,
   mtamcdemande TEXT,
   mtamodemande DOUBLE,
-  mtcomp DOUBLE,
+  mtcomp DOUBLE DEFAULT 0,
   Natureass TEXT,
   NIRindiv TEXT,
   nomass TEXT,
@@ -951,3 +966,15 @@ CREATE TABLE typedest (
   regime LONG,
   typedestinataire TEXT
 );
+
+-- The reference rows that a fresh base needs: the payment modes the care sheet offers (Fonction > Mode de
+-- règlement picks Espèces, Chèque and CB by their place: 0, 1 and 3), the social security ceiling that the
+-- options show (PMSS, in cents, the code's default), the specialty of the shipped CPS card (01).
+INSERT INTO modereglement (ident, libelle) VALUES (0, 'Espèces'), (1, 'Chèque'), (2, 'Virement'), (3, 'Carte bancaire');
+INSERT INTO parametres (nom, valeur) VALUES ('PMSS', '294600');
+INSERT INTO specialites (code, libelle) VALUES (1, 'Médecine générale');
+
+-- The receiving body of the test card's insurer (regime 01, fund 131) and its recipient type,
+-- which the lot file's header names.
+INSERT INTO orgadest (caisse, centre, centreinfo, destinataire, libelle, regime) VALUES (131, '0002', '131', '131', 'CPAM de test', 1);
+INSERT INTO typedest (regime, typedestinataire) VALUES (1, 'CP');
