@@ -49,9 +49,11 @@ Partial Friend Class Formsoin
 		End Select
 	End Sub
 
-	' The complementary part: its contract, then the sheet computed again with it.
+	' The complementary part: computed by the STS when the practitioner uses them
+	' (definitionPartComplementaireSTS), else its contract typed in, then the sheet computed again
+	' with it.
 	Private Sub BtnSTS_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BtnSTS.Click
-		interface_librairie.recharge_complementaire_de_facture_controlechampsfse()
+		If Not Interface_entree_complementaire.definitionPartComplementaireSTS() Then interface_librairie.recharge_complementaire_de_facture_controlechampsfse()
 	End Sub
 
 	' The buttons of the bar: print the sheet, print the acts.
