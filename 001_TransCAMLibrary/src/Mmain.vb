@@ -183,15 +183,15 @@ Public Module Mmain
     Public Sub majchampbdd(ByRef rs, ByRef Champ, ByRef valmem)
         If TypeOf valmem Is Short Then
             If accesbd32.zerosinull(rs.Fields(Champ)) <> valmem Then
-                rs.Fields(Champ) = valmem
+                rs.Fields(Champ).Value = valmem
             End If
         ElseIf TypeOf valmem Is Double Then
             If accesbd32.zerorsinull(rs.Fields(Champ)) <> valmem Then
-                rs.Fields(Champ) = valmem
+                rs.Fields(Champ).Value = valmem
             End If
         Else
             If accesbd32.videsinull(rs.Fields(Champ)) <> valmem Then
-                rs.Fields(Champ) = valmem
+                rs.Fields(Champ).Value = valmem
             End If
         End If
     End Sub
