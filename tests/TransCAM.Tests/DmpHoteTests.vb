@@ -35,6 +35,7 @@ Public Class DmpHoteTests
                 File.Copy(table, Path.Combine(racine, "tables", Path.GetFileName(table)))
             Next
             CommonServices.cheminInstanceApplication = racine
+            Dim dossierCourant = Directory.GetCurrentDirectory()
             Directory.SetCurrentDirectory(racine)
             Dim empreinte = New X509Certificate2(Path.Combine(checkout, "stubs/ServeurDMP/serveur.pem")).GetCertHashString()
             ServicePointManager.ServerCertificateValidationCallback = Function(s, c, ch, e) c.GetCertHashString() = empreinte
@@ -57,6 +58,8 @@ Public Class DmpHoteTests
             Assert.Equal("DMPOk", err.CodeErreur)
             Assert.Contains(documents, Function(d) d.oid.EndsWith(".2.7.1") AndAlso d.nomDocument = "Compte rendu")
             serveur.Arreter()
+            ' The folder goes with the base: the tests after this one work in the folder they started in.
+            Directory.SetCurrentDirectory(dossierCourant)
         End Using
         Threading.Thread.CurrentThread.CurrentCulture = culture
     End Sub
