@@ -55,7 +55,9 @@ Namespace DAO
             Dim f As JetFile = Nothing
             If Not Opened.TryGetValue(p, f) Then
                 f = New JetFile With {.Location = p}
-                f.Conn = New SqliteConnection("Data Source=" & p & ";Version=3;Default Timeout=30")
+                ' Jet takes no part in the thread's System.Transactions transaction (one left current on
+                ' the thread after a teleservice call would hold every base's writes until it ended).
+                f.Conn = New SqliteConnection("Data Source=" & p & ";Version=3;Default Timeout=30;Enlist=False")
                 f.Conn.Open()
                 Opened(p) = f
             End If
