@@ -2589,6 +2589,33 @@ suite:
     End Sub
 
     ''' <summary>
+    ''' Permet de charger le fichier des centres de service du GIE (régime, caisse, centre, libellé)
+    ''' </summary>
+    ''' <param name="wfichier">nom du fichier à importer</param>
+    ''' <remarks>séparateur point virgule, guillemets autour des champs, une ligne de titres</remarks>
+    Public Sub chargerFichierCentresService(wfichier As String)
+        ' Replaces the whole centreservice table; the fields of a line fill its columns in order.
+        Dim rs As DAO.Recordset = bdd.OpenRecordset("select * from centreservice", DAO.RecordsetTypeEnum.dbOpenDynaset)
+        Do Until rs.EOF
+            rs.Delete()
+            rs.MoveNext()
+        Loop
+        For Each ligne As String In IO.File.ReadAllLines(wfichier, System.Text.Encoding.Default)
+            ' The titles' line starts with a quoted "cod…", as the GIE's other tables.
+            If ligne <> "" And Left(ligne, 4) <> Chr(34) & "cod" Then
+                Dim champs() As String = Split(ligne, ";")
+                rs.AddNew()
+                For i As Integer = 0 To Math.Min(champs.Length, rs.Fields.Count) - 1
+                    rs.Fields(i).Value = enlevequotes(champs(i))
+                Next
+                rs.Update()
+            End If
+        Next
+        rs.Close()
+        MsgBox(" La table a été rechargée avec succès ")
+    End Sub
+
+    ''' <summary>
     ''' Permet de définir un remplacement régulier via un appel à l'assistant de définition des remplacements réguliers
     ''' </summary>
     ''' <param name="identRemplace">Idententifiant du praticien remplacé</param>

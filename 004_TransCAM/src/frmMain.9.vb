@@ -6,8 +6,8 @@ Imports TransCAM_Library
 
 ''' <summary>
 ''' The last menu handlers: the deposit at the bank and the acts' statistics of Gestion; the
-''' conventions, AMC groupings and personal tariffs of Paramètres; Outils' forced processing of the
-''' returns and its special tools (invoice numbers, prices, annex tables, test base).
+''' conventions, AMC groupings, service centres and personal tariffs of Paramètres; Outils' forced
+''' processing of the returns and its special tools (invoice numbers, prices, annex tables, test base).
 ''' </summary>
 Partial Friend Class frmMain
     Inherits System.Windows.Forms.Form
@@ -43,6 +43,15 @@ Partial Friend Class frmMain
 
     Public Sub majtrmuti_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles majtrmuti.Click
         importerBaseReference(21)
+    End Sub
+
+    Public Sub majtcsm_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles majtcsm.Click
+        ouvrirTableReference(30)
+    End Sub
+
+    Public Sub impcsgie_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles impcsgie.Click
+        Dim fichier As String = choisirFichierGIE("Table des centres de service du GIE")
+        If fichier <> "" Then Interface_entree_librairie.chargerFichierCentresService(fichier)
     End Sub
 
     Public Sub majtarperso_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles majtarperso.Click

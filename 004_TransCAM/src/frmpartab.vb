@@ -19,7 +19,7 @@ Friend Class frmpartab
     Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
         Select Case typpar
             ' Each group of typpar values maps to one flag. Values not listed here, such as 0 to
-            ' 8, 12 to 15, 19, 21, 28 and 29, save without setting any flag.
+            ' 8, 12 to 15, 19, 21 and 28 to 30, save without setting any flag.
             Case 9, 10, 11, 17
                 Call EcrireParametre(bdd, "FORCAGEC", "1")
             Case Is = 18
@@ -287,6 +287,11 @@ Friend Class frmpartab
                 m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basepatient)
                 m_base.Open()
                 m_da = New DAO.OleDb.OleDbDataAdapter("select * from confrere order by nom, prenom", m_base)
+            Case Is = 30
+                Me.Text = "Paramétrage de la table des centres de service"
+                m_base = New DAO.OleDb.OleDbConnection("provider=microsoft.jet.oledb.4.0;data source=" + basefactu)
+                m_base.Open()
+                m_da = New DAO.OleDb.OleDbDataAdapter("select * from centreservice order by regime, caisse, centre", m_base)
 
         End Select
         m_dt = New DataTable

@@ -4,7 +4,7 @@ Imports TransCAM
 ' A menu item of the main window chosen as the user does it, on the test's fresh bases (those that
 ' frmMain's Load hands to the program's screens, with an ini beside them), and the windows that it
 ' opens answered in turn: each answer is run on the next window that shows, which is closed if the
-' answer left it open.
+' answer left it open with no result.
 Friend Module MenuDeTest
     Public Sub Choisir(choix As Action(Of frmMain), ParamArray reponses() As Action(Of Form))
         accesbd32.bdd = TransCAM_Library.accesbd32.bdd
@@ -13,6 +13,8 @@ Friend Module MenuDeTest
         accesbd32.basefactu = TransCAM_Library.accesbd32.basefactu
         TransCAM_Library.structures_publiques_librairie.tcecini = IO.Path.Combine(IO.Path.GetDirectoryName(accesbd32.basefactu), "tcsoin.ini")
         structures_publiques_generales.tcecini = TransCAM_Library.structures_publiques_librairie.tcecini
+        ' A window closed before this one may have left its last messages.
+        Application.DoEvents()
         Dim vues As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
         Dim suivantes As New Queue(Of Action(Of Form))(reponses)
         Dim fini = False
@@ -31,7 +33,7 @@ Friend Module MenuDeTest
                                                        Try
                                                            If suivantes.Count > 0 Then suivantes.Dequeue()(f)
                                                        Finally
-                                                           If f.Visible Then f.Close()
+                                                           If f.Visible And f.DialogResult = DialogResult.None Then f.Close()
                                                        End Try
                                                    End Sub
                          minuteur.Start()

@@ -1,9 +1,12 @@
+Imports System.IO
 Imports System.Globalization
 Imports System.Threading
+Imports System.Windows.Forms
 Imports TransCAM
 Imports Xunit
 
-' Paramètres' conventions and personal tariffs, chosen from the main window's menu on a fresh base.
+' Paramètres' conventions, personal tariffs, service centres and reference imports, chosen from the
+' main window's menu on a fresh base.
 Public Class ParametresTests
     ''' <summary>
     ''' The conventions' update creates the convention of the contract number typed in.
@@ -60,5 +63,51 @@ Public Class ParametresTests
         Finally
             Thread.CurrentThread.CurrentCulture = culture
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The service centres: the GIE's file chosen fills their table (its titles' line passed over), which
+    ''' their update then shows in the table editor, after its two warnings.
+    ''' </summary>
+    <Fact>
+    Public Sub TheServiceCentresOfTheGieFileAreShownInTheirTable()
+        Using base As New BaseDeTest()
+            Dim fichier = Path.Combine(base.Dossier, "centres.csv")
+            File.WriteAllLines(fichier, {"""code régime"";""caisse"";""centre"";""libellé""", """01"";""751"";""0001"";""CENTRE DE PARIS""", "02;131;0002;CENTRE DE MARSEILLE"})
+            Choisir(Sub(f) f.impcsgie.PerformClick(), Saisir(fichier, "Open"), Bouton("OK"))
+            Choisir(Sub(f) f.majtcsm.PerformClick(), Bouton("Yes"), Bouton("Yes"))
+            Dim editeur = Application.OpenForms.OfType(Of frmpartab)().Single()
+            Dim lignes = CType(editeur.dbgrid1.DataSource, DataTable).Rows.Cast(Of DataRow)().Select(Function(r) String.Join(" ", {"regime", "caisse", "centre", "libelle"}.Select(Function(c) r(c)))).ToList()
+            editeur.Btannuler.PerformClick()
+            Assert.Equal({"01 751 0001 CENTRE DE PARIS", "02 131 0002 CENTRE DE MARSEILLE"}, lignes)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The imports from the reference base that the menus ask for, the AMC groupings (Paramètres) and
+    ''' the reimbursement rates (Outils, T4Ter): majref names the table, and its start copies the rows.
+    ''' </summary>
+    <Fact>
+    Public Sub TheReferenceImportsOfTheMenusCopyTheRows()
+        Using base As New BaseDeTest()
+            Dim reference = New DAO.DBEngineClass().OpenDatabase(Path.Combine(base.Dossier, "ref", "sesam32rf.mdb"))
+            reference.Execute("insert into mutregroup (AMC, typconv, orgsignataire, libelleOC) values ('12345678', 'TP', '99', 'MUTUELLE DU TEST')")
+            reference.Execute("insert into tauremb1 (codecouverture, typeps, tauxremb) values ('00100', 'M', 70)")
+            reference.Close()
+            Dim titres As New List(Of String)
+            Dim importer = Sub(f As Form)
+                               Dim fenetre = DirectCast(f, majref)
+                               titres.Add(fenetre.Label3.Text)
+                               fenetre.Text1.Text = Path.Combine(base.Dossier, "ref", "sesam32rf.mdb")
+                               fenetre.Command2.PerformClick()
+                           End Sub
+            Choisir(Sub(f) f.majtrmuti.PerformClick(), importer, Bouton("OK"))
+            Choisir(Sub(f) f.T4TerToolStripMenuItem.PerformClick(), importer, Bouton("OK"))
+            Assert.Equal({"Mettre à jour la table : Regroupements mutuelles", "Mettre à jour la table : Taux de remboursement SS"}, titres)
+            Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset("select libelleOC from mutregroup")
+            Assert.Equal("MUTUELLE DU TEST", rs.Fields(0).Value)
+            rs = TransCAM_Library.accesbd32.bdd.OpenRecordset("select tauxremb from tauremb1")
+            Assert.Equal(70.0, CDbl(rs.Fields(0).Value))
+        End Using
     End Sub
 End Class

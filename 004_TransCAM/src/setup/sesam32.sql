@@ -943,6 +943,7 @@ CREATE TABLE tauremb1 (
   debutvalid DATETIME,
   finvalid DATETIME,
   justifexo TEXT,
+  numero LONG,
   prest TEXT,
   regimepat LONG,
   tauxremb DOUBLE,
