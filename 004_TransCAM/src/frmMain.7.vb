@@ -88,6 +88,12 @@ Partial Friend Class frmMain
         i.dbgrid1.Columns(6).Width = 80
         i.dbgrid1.Columns.Add("Compte compta", "Compte compta")
         i.dbgrid1.Columns(7).Width = 80
+        ' Each column shows the field of the editor's query at its place (else the grid adds the
+        ' fields after these columns, and what is typed in these is not saved).
+        Dim champs() As String = {"nom", "nombanque", "codebanque", "codeguichet", "numerodecompte", "cle", "domiciliation", "comptecomptable"}
+        For k As Integer = 0 To 7
+            i.dbgrid1.Columns(k).DataPropertyName = champs(k)
+        Next
         i.Show()
         i = Nothing
     End Sub

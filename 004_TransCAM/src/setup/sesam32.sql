@@ -93,8 +93,13 @@ CREATE TABLE banque (
   nom TEXT
 );
 CREATE TABLE banquemedecin (
+  cle TEXT,
   codebanque TEXT,
   codeguichet TEXT,
+  comptecomptable TEXT,
+  domiciliation TEXT,
+  nom TEXT,
+  nombanque TEXT,
   numerodecompte LONG
 );
 CREATE TABLE brouillon_DES (
