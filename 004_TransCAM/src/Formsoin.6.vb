@@ -427,7 +427,7 @@ Partial Friend Class Formsoin
             ' Errors while opening the patient form are skipped, and patFrm is still cleared
             ' afterwards.
             On Error Resume Next
-            patFrm = New frmpatient()
+            patFrm = My.Forms.frmpatient
             patFrm.isLoadingPatientInfos = True
             patFrm.Hide()
             patFrm.infosPatient = LordeRia.LectQrCode.lectQrCode_Instance.infosIdentite

@@ -27,7 +27,7 @@ Public Class FrmNouveauPatientAdr
     Private Sub Sans_Adr_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Sans_Adr_Button.Click
         useAdr = False
 
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub Adr_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Adr_Button.Click
@@ -114,8 +114,9 @@ Public Class FrmNouveauPatientAdr
             frmDifferencesAdr.useDifferencesAt = True
             frmDifferencesAdr.useDifferencesCouverture = True
         End If
-        ' The dialog is hidden whether or not the lookup failed.
-        Me.Hide()
+        ' The dialog closes whether or not the lookup failed (closed, not hidden: Mono leaves the owner
+        ' of a modal dialog disabled when the dialog is only hidden; a closed modal dialog stays readable).
+        Me.Close()
     End Sub
     Private Sub DateNaissanceTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DateNaissanceTextBox.TextChanged
 

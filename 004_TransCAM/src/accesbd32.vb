@@ -17,7 +17,15 @@ Module accesbd32
     Public bdd As Database
     Public base_envoi As Database
     Public base_brouillon As Database
-    Public dyna_patient As Recordset
+    ''' <summary>The patients' recordset is the one that the library and the teleservices read.</summary>
+    Public Property dyna_patient As Recordset
+        Get
+            Return Teleservices.Vitale_declaration.dyna_patient
+        End Get
+        Set(value As Recordset)
+            Teleservices.Vitale_declaration.dyna_patient = value
+        End Set
+    End Property
     Public snap_patient As Recordset
     Public snap_orgadest As Recordset
     Public snap_jc As Recordset

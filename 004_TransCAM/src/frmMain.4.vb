@@ -501,7 +501,7 @@ Handles parcnatsoinexcl.Click
         gmanuelle.typrpat = 0
         ' From here on, any error is ignored and the remaining lines still run.
         On Error Resume Next
-        patFrm = New TransCAM.frmpatient
+        patFrm = My.Forms.frmpatient
         ' isLoadingPatientInfos is set before the form is shown, and typrpat is set to 0
         ' beforehand.
         patFrm.isLoadingPatientInfos = True

@@ -127,7 +127,7 @@ Partial Friend Class frmMain
 
     Public Sub choipat_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles choipat.Click
         typrpat = False
-        patFrm = New frmpatient()
+        patFrm = My.Forms.frmpatient
         ' The flag is set before the form is shown, so it applies from the start of the dialog.
         patFrm.isLoadingPatientInfos = True
         patFrm.Hide()

@@ -48,7 +48,7 @@ Partial Friend Class frmpatient
 	Public WithEvents Label22 As System.Windows.Forms.Label
 	Public WithEvents _Label2_1 As System.Windows.Forms.Label
 	Public WithEvents _Label2_5 As System.Windows.Forms.Label
-    Private Sub Text_Renamed_KeyPress(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub Text_Renamed_KeyPress(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Text_Renamed.KeyPress
         conv_keyascii(eventArgs)
         eventSender.text = trtpmdate(eventSender, eventArgs)
         Dim keyascii As Short = Asc(eventArgs.KeyChar)
@@ -61,7 +61,7 @@ Partial Friend Class frmpatient
             eventSender.text = trtpmdate(eventSender, eventArgs)
         End If
     End Sub
-    Private Sub Text_Renamed_MouseDown(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs)
+    Private Sub Text_Renamed_MouseDown(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles Text_Renamed.MouseDown
         ' MouseButtons values are Left &H100000, Right &H200000 and Middle &H400000, so dividing
         ' gives the 1, 2 and 4 codes. Button = 2 means right click.
         Dim Button As Short = eventArgs.Button \ &H100000
@@ -91,22 +91,22 @@ Partial Friend Class frmpatient
 	''' <summary>
 	''' Any user edit enables modifier, and loads do not.
 	''' </summary>
-	Private Sub _Text_9_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub _Text_9_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_9.TextChanged
         If Not isLoadingPatientInfos Then modifier.Enabled = True
     End Sub
-    Private Sub _Text_10_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_10_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_10.TextChanged
         If Not isLoadingPatientInfos Then modifier.Enabled = True
     End Sub
-    Private Sub _Text_11_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_11_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_11.TextChanged
         If Not isLoadingPatientInfos Then modifier.Enabled = True
     End Sub
-    Private Sub _Text_12_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_12_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_12.TextChanged
         If Not isLoadingPatientInfos Then modifier.Enabled = True
     End Sub
-    Private Sub _Text_13_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_13_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_13.TextChanged
         If Not isLoadingPatientInfos Then modifier.Enabled = True
     End Sub
-    Private Sub _Text_14_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_14_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_14.TextChanged
         If Not isLoadingPatientInfos Then modifier.Enabled = True
     End Sub
 
@@ -114,7 +114,7 @@ Partial Friend Class frmpatient
     ''' Number box: reformats as typed and, when no anonymous entry is active, records the value as
     ''' the patient's own.
     ''' </summary>
-    Private Sub _Text_15_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_15_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_15.TextChanged
 
         If Not isLoadingPatientInfos Then modifier.Enabled = True
 
@@ -135,7 +135,7 @@ Partial Friend Class frmpatient
     ''' An edit to the key, fund, birth date or other identity and insurance boxes also turns off
     ''' both differencesAdrFrm flags, not just marks the record changed.
     ''' </summary>
-    Private Sub _Text_16_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_16_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_16.TextChanged
 
         If Not isLoadingPatientInfos Then
             modifier.Enabled = True
@@ -148,7 +148,7 @@ Partial Friend Class frmpatient
         End If
 
     End Sub
-    Private Sub _Text_17_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_17_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_17.TextChanged
 
         If Not isLoadingPatientInfos Then
             modifier.Enabled = True
@@ -158,7 +158,7 @@ Partial Friend Class frmpatient
 
     End Sub
 
-    Private Sub _Text_18_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_18_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_18.TextChanged
 
         If Not isLoadingPatientInfos Then
             modifier.Enabled = True
@@ -171,7 +171,7 @@ Partial Friend Class frmpatient
         End If
     End Sub
 
-    Private Sub _Text_20_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_20_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_20.TextChanged
 
         If Not isLoadingPatientInfos Then
             modifier.Enabled = True
@@ -180,7 +180,7 @@ Partial Friend Class frmpatient
         End If
 
     End Sub
-    Private Sub _Text_19_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_19_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_19.TextChanged
 
         If Not isLoadingPatientInfos Then
             modifier.Enabled = True
@@ -227,7 +227,7 @@ Partial Friend Class frmpatient
 
     End Sub
 
-    Private Sub Check1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Check1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Check1.CheckedChanged
 
         If Not isLoadingPatientInfos Then
             modifier.Enabled = True
@@ -238,76 +238,76 @@ Partial Friend Class frmpatient
 
     End Sub
 
-    Private Sub _Text_29_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_29_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_29.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
-    Private Sub _Text_28_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_28_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_28.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
-    Private Sub _Text_23_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_23_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_23.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
-    Private Sub _Text_24_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_24_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_24.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
-    Private Sub _Text_30_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_30_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_30.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
-    Private Sub _Text_31_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_31_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_31.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
-    Private Sub Text4_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Text4_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Text4.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
-    Private Sub _Text_25_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_25_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_25.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
-    Private Sub Text3_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Text3_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Text3.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
-    Private Sub Text5_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Text5_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Text5.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
-    Private Sub Text6_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Text6_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Text6.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
-    Private Sub aiguillageSTS_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
-        If Not isLoadingPatientinfos Then modifier.Enabled = True
-    End Sub
-
-    Private Sub _Text_0_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub aiguillageSTS_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles aiguillageSTS.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
 
-    Private Sub _Text_1_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_0_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_0.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
 
-    Private Sub _Text_2_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_1_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_1.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
 
-    Private Sub _Text_3_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_2_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_2.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
 
-    Private Sub _Text_4_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_3_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_3.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
 
-    Private Sub _Text_5_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_4_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_4.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
 
-    Private Sub _Text_6_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_5_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_5.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
 
-    Private Sub _Text_7_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_6_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_6.TextChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
 
-    Private Sub _Text_8_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_7_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_7.TextChanged
+        If Not isLoadingPatientinfos Then modifier.Enabled = True
+    End Sub
+
+    Private Sub _Text_8_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_8.TextChanged
 
         If Not isLoadingPatientinfos Then
             modifier.Enabled = True
@@ -321,11 +321,11 @@ Partial Friend Class frmpatient
             dateNaissanceOriginalPatient = _Text_8.Text
         End If
     End Sub
-    Private Sub Check2_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Check2_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Check2.CheckedChanged
         If Not isLoadingPatientinfos Then modifier.Enabled = True
     End Sub
 
-    Private Sub _Text_21_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_21_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_21.TextChanged
         If Not isLoadingPatientinfos Then
             modifier.Enabled = True
             differencesAdrFrm.useDifferencesAssuranceMaladie = False
@@ -333,7 +333,7 @@ Partial Friend Class frmpatient
         End If
     End Sub
 
-    Private Sub _Text_22_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_22_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_22.TextChanged
         If Not isLoadingPatientinfos Then
             modifier.Enabled = True
             differencesAdrFrm.useDifferencesAssuranceMaladie = False
@@ -341,13 +341,13 @@ Partial Friend Class frmpatient
         End If
     End Sub
 
-    Private Sub frmpatient_Move(sender As Object, e As EventArgs)
+    Private Sub frmpatient_Move(sender As Object, e As EventArgs) Handles Me.Move
         ' Keeps differencesAdrFrm against the right edge of this form, top aligned. For example, a
         ' form at (100, 50) with width 600 puts it at (700, 50).
         differencesAdrFrm.Location = New System.Drawing.Point(Me.Location.X + Me.Width, Me.Location.Y)
     End Sub
 
-    Private Sub _Text_27_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _Text_27_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _Text_27.TextChanged
         If Not isLoadingPatientinfos Then
             modifier.Enabled = True
             differencesAdrFrm.useDifferencesAssuranceMaladie = False
@@ -356,7 +356,7 @@ Partial Friend Class frmpatient
     End Sub
 
 
-    Private Sub Text10_TextChanged(sender As Object, e As EventArgs)
+    Private Sub Text10_TextChanged(sender As Object, e As EventArgs) Handles Text10.TextChanged
         If Not isLoadingPatientinfos Then
             modifier.Enabled = True
             differencesAdrFrm.useDifferencesAssuranceMaladie = False
@@ -374,7 +374,7 @@ Partial Friend Class frmpatient
     ''' SelectedIndex is already &gt;= 0, so they skip saving the originals and the patient's real
     ''' values stay intact for the Else branch.
     ''' </summary>
-    Private Sub cbNirFictif_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cbNirFictif_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbNirFictif.SelectedIndexChanged
         If cbNirFictif.SelectedIndex >= 0 Then
             Dim tooltip1 As New ToolTip
             tooltip1.AutoPopDelay = 0
@@ -421,7 +421,7 @@ Partial Friend Class frmpatient
         facfse.ident.fseAnonyme = cbNirFictif.SelectedIndex
     End Sub
 
-    Private Sub cbNirFictif_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub cbNirFictif_KeyDown(sender As Object, e As KeyEventArgs) Handles cbNirFictif.KeyDown
 
         If e.KeyCode = Keys.Delete Then
             ' Going back to -1 raises SelectedIndexChanged, which restores the patient's own

@@ -7,7 +7,13 @@ Imports TransCAM_Library
 Partial Friend Class frmpatient
     Inherits System.Windows.Forms.Form
 
-    Public Sub clicklist()
+    ' The patients listed when the form opens; what fills the boxes from then on is the user's.
+    Private Sub frmpatient_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+        chglispat()
+        isLoadingPatientInfos = False
+    End Sub
+
+    Public Sub clicklist() Handles lispat.SelectedIndexChanged
         Dim variable As Short
         ' Only boxes 0 to 27 are cleared here. Boxes 28 to 31 are always assigned further down.
         For variable = 0 To 27
@@ -18,7 +24,7 @@ Partial Friend Class frmpatient
             gmanuelle.suppatient = 0
             gmanuelle.noupatient = 0
             Dim sql As String
-            sql = "select * from patient where identifiant=" & patient_base.listeIdentifiantsPatients(lispat.SelectedIndex) & ""
+            sql = "select * from patient where identifiant=" & VB6.GetItemData(lispat, lispat.SelectedIndex) & ""
 
             accesbd32.db_dyna_patient(sql)
             With Vitale_declaration.dyna_patient
@@ -136,7 +142,7 @@ Partial Friend Class frmpatient
         End If
     End Sub
 
-    Private Sub modifier_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub modifier_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles modifier.Click
         ' When typrpat is not zero the save is skipped, but the jump still lands on the line that
         ' disables the modify button.
         If gmanuelle.typrpat <> 0 Then GoTo EventExitSub
@@ -150,7 +156,7 @@ Partial Friend Class frmpatient
         ' If no patient is selected in the list, -1 is passed to val_patient.
         num_ident = -1
         If lispat.SelectedIndex > -1 Then
-            num_ident = patient_base.listeIdentifiantsPatients(lispat.SelectedIndex)
+            num_ident = VB6.GetItemData(lispat, lispat.SelectedIndex)
         End If
         patient_base.val_patient(num_ident)
 
@@ -246,7 +252,7 @@ EventExitSub:
         _Text_27.Text = ADR_infos.qualite
 
     End Sub
-    Private Sub Nouveau_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub Nouveau_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles nouveau.Click
         IMTservice.frmSync = Formsoin.FormSoin_Instance
 
         Dim variable As Object
@@ -351,16 +357,16 @@ EventExitSub:
 
     End Sub
 
-    Private Sub supprimer_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub supprimer_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles supprimer.Click
 
         ' The confirmation is asked only when supprimerPatient returns True.
-        If patient_base.supprimerPatient(patient_base.listeIdentifiantsPatients(lispat.SelectedIndex), lispat.GetItemText(lispat.SelectedItem)) Then
+        If patient_base.supprimerPatient(VB6.GetItemData(lispat, lispat.SelectedIndex), lispat.GetItemText(lispat.SelectedItem)) Then
             Dim reponse As Short
             reponse = MsgBox("Confirmez-vous la suppression du patient " & lispat.GetItemText(lispat.SelectedItem), MsgBoxStyle.YesNo)
             ' 6 is the value MsgBox returns for Yes.
             If reponse = 6 Then
                 Dim sql As String
-                sql = "delete from patient where identifiant=" & patient_base.listeIdentifiantsPatients(lispat.SelectedIndex) & ";"
+                sql = "delete from patient where identifiant=" & VB6.GetItemData(lispat, lispat.SelectedIndex) & ";"
 
                 accesbd32.base_patient.Execute(sql)
                 chglispat()
@@ -371,7 +377,7 @@ EventExitSub:
     End Sub
 
 
-    Private Sub Text_Renamed_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub Text_Renamed_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Text_Renamed.TextChanged
         Dim Index As Short = Text_Renamed.GetIndex(eventSender)
         If Index = 27 Then
         End If
@@ -393,7 +399,7 @@ EventExitSub:
             End If
         End If
     End Sub
-    Private Sub Text_Renamed_DoubleClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub Text_Renamed_DoubleClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Text_Renamed.DoubleClick
         Dim libel As String
         Dim Index As Short = Text_Renamed.GetIndex(eventSender)
         If lispat.SelectedIndex > -1 Then
@@ -415,7 +421,7 @@ EventExitSub:
 
         End If
     End Sub
-    Private Sub Text_Renamed_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs)
+    Private Sub Text_Renamed_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles Text_Renamed.KeyDown
         Dim keyCode As Short = eventArgs.KeyCode
         ' Dividing by &H10000 keeps only the modifier bits: 1 for Shift, 2 for Control and 4 for
         ' Alt, added together.

@@ -1,0 +1,48 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports TransCAM
+Imports Xunit
+
+<Collection("bibliotheque")>
+Public Class PatientsTests
+    ''' <summary>
+    ''' Fichier > Patients, as its callers open it (the default instance, which the module code reads):
+    ''' Enregistrer creates the new patient typed, Rechercher lists it, choosing it in the list fills
+    ''' the boxes, an address typed and Enregistrer saves it.
+    ''' </summary>
+    <Fact>
+    Public Sub APatientIsCreatedSearchedAndEdited()
+        Using base As New BaseDeTest()
+            TransCAM.accesbd32.base_patient = TransCAM_Library.accesbd32.bdd
+            TransCAM_Library.structures_publiques_librairie.tcecini = Path.Combine(base.Dossier, "tcsoin.ini")
+            TransCAM_Library.structures_publiques_librairie.interface_librairie = New Interface_pour_library_transCAM_entree()
+            structures_publiques_cps.bloc1cps.Fields = Enumerable.Repeat("", 8).ToArray()
+            Dim fiche = TransCAM.My.MyProject.Forms.frmpatient
+            fiche.Show()
+            ' A new patient, as Nouveau leaves the form (its dialog needs the care sheet): the boxes typed.
+            gmanuelle.modpatient = 0
+            gmanuelle.noupatient = -1
+            For Each saisie In {(2, "MARTIN"), (4, "PAUL"), (8, "15/05/1985"), (9, "MARTIN"), (10, "PAUL"), (15, "1850575123456"),
+                                (16, "73"), (17, "01"), (18, "131"), (26, "A"), (27, "0")}
+                fiche.Text_Renamed(saisie.Item1).Text = saisie.Item2
+            Next
+            fiche.Text10.Text = "1"
+            fiche.modifier.PerformClick()
+
+            fiche.critrech.Text = "MAR"
+            fiche.Command1.PerformClick()
+            Assert.Equal(1, fiche.lispat.Items.Count)
+            fiche.lispat.SelectedIndex = 0
+            Assert.Equal("1850575123456", fiche._Text_15.Text.Replace(" ", ""))
+            fiche.Text_Renamed(5).Text = "3 RUE DES LILAS"
+            fiche.modifier.PerformClick()
+            fiche.Close()
+            Dim patient = TransCAM_Library.accesbd32.bdd.OpenRecordset("select * from patient")
+            Assert.Equal("MARTIN", patient.Fields("nom").Value)
+            Assert.Equal("3 RUE DES LILAS", patient.Fields("adresse").Value)
+            Assert.Equal(#5/15/1985#, patient.Fields("dnaiss").Value)
+            patient.MoveNext()
+            Assert.True(patient.EOF)
+        End Using
+    End Sub
+End Class
