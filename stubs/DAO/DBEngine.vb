@@ -55,7 +55,8 @@ Namespace DAO
             Dim f As JetFile = Nothing
             If Not Opened.TryGetValue(p, f) Then
                 f = New JetFile With {.Location = p}
-                f.Conn = New SqliteConnection("Data Source=" & p & ";Version=3;Default Timeout=30")
+                ' Jet takes no part in an ambient System.Transactions transaction (Enlist=False).
+                f.Conn = New SqliteConnection("Data Source=" & p & ";Version=3;Default Timeout=30;Enlist=False")
                 f.Conn.Open()
                 Opened(p) = f
             End If

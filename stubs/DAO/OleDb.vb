@@ -15,7 +15,7 @@ Namespace DAO.OleDb
         Friend ReadOnly Sqlite As SqliteConnection
 
         Public Sub New(connectionString As String)
-            Sqlite = New SqliteConnection("Data Source=" & JetFile.LocalPath(CStr(New DbConnectionStringBuilder() With {.ConnectionString = connectionString}("data source"))) & ";Version=3;Default Timeout=30")
+            Sqlite = New SqliteConnection("Data Source=" & JetFile.LocalPath(CStr(New DbConnectionStringBuilder() With {.ConnectionString = connectionString}("data source"))) & ";Version=3;Default Timeout=30;Enlist=False")
         End Sub
 
         Public Sub Open()

@@ -13,6 +13,7 @@ Public Class DmpHoteTests
     Public Sub TheHostSendsTheDocumentOfAPatientOfItsBaseToTheDmp()
         ' The identities come with their dates day first, as on a French system.
         Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Dim dossierCourant = Directory.GetCurrentDirectory()
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
         Using base As New BaseDeTest()
             Dim racine = base.Dossier
@@ -57,6 +58,7 @@ Public Class DmpHoteTests
             Assert.Equal("DMPOk", err.CodeErreur)
             Assert.Contains(documents, Function(d) d.oid.EndsWith(".2.7.1") AndAlso d.nomDocument = "Compte rendu")
             serveur.Arreter()
+            Directory.SetCurrentDirectory(dossierCourant)
         End Using
         Threading.Thread.CurrentThread.CurrentCulture = culture
     End Sub
