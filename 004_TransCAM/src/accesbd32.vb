@@ -17,7 +17,7 @@ Module accesbd32
     Public bdd As Database
     Public base_envoi As Database
     Public base_brouillon As Database
-    ''' <summary>The patients' recordset is the one that the library and the teleservices read.</summary>
+    ' The patient on the sheet: the teleservices' record, which the library and its host read too.
     Public Property dyna_patient As Recordset
         Get
             Return Teleservices.Vitale_declaration.dyna_patient

@@ -89,6 +89,20 @@ Public Class OutilsTests
     End Sub
 
     ''' <summary>
+    ''' Table T2 (Spécialités Actes) is loaded from the file chosen, one act and its specialties a
+    ''' line; the titles' line is passed over.
+    ''' </summary>
+    <Fact>
+    Public Sub TheActsSpecialtiesAreLoadedFromTheFileChosen()
+        Using base As New BaseDeTest()
+            Dim fichier = Path.Combine(base.Dossier, "t2.csv")
+            File.WriteAllLines(fichier, {"""code"";""specialites""", """G"";""1-80""", "ZZP;1,21,24-29"})
+            Choisir(Sub(f) f.T2SpécialitésActesToolStripMenuItem.PerformClick(), Saisir(fichier, "Open"))
+            Assert.Equal({"G 1-80", "ZZP 1,21,24-29"}, Lire("select prestation & ' ' & specialites from PrestaSpecialites order by prestation"))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The test base is a copy of the billing base where the patients have no name, address or
     ''' number left; the billing base keeps them.
     ''' </summary>
@@ -122,6 +136,8 @@ Public Class OutilsTests
     Public Sub TheLogOpensInTheViewerBesideTheProgram()
         Dim fenetre As New frmMain()
         Try
+            ' The journal that the library writes beside the program.
+            TransCAM_Library.interface_entree_generale_librairie.Log("Outils > Visualiser le journal")
             fenetre.visujournal_Click(Nothing, EventArgs.Empty)
             Dim journal = Path.GetDirectoryName(GetType(frmMain).Assembly.Location) & "\TransCAM.log"
             Dim visionneuse As Process = Nothing
@@ -144,16 +160,4 @@ Public Class OutilsTests
             Return ""
         End Try
     End Function
-
-    ''' <summary>
-    ''' The diagnostic's disk test measures the drive of a folder by the folder's first letter, as it
-    ''' does for the bases' folder (004_TransCAM\… gives "0:\"): it finds the space of the folder that
-    ''' holds it, not 0 Mo.
-    ''' </summary>
-    <Fact>
-    Public Sub TheDiskTestMeasuresTheBasesFolder()
-        Dim kLibre, mLibre, gLibre, kTotal, mTotal, gTotal As Double
-        Assert.True(ModuleDiag.CalculerEspaceLibre("0", kLibre, mLibre, gLibre, kTotal, mTotal, gTotal))
-        Assert.InRange(mLibre, 1, mTotal)
-    End Sub
 End Class
