@@ -28,4 +28,28 @@ Public Class VitaleTests
             End Try
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The card timer (frmMain) reads the card while the sheet's flag lets it, and the library's
+    ''' read clears that flag, so the polling stops; the beneficiary that the program's choice loads
+    ''' gives the insured's number that the library compares at its next read, which therefore does
+    ''' not load the card again nor reopen the choice.
+    ''' </summary>
+    <Fact>
+    Public Sub TheCardReadStopsThePollingAndTheChoiceMakesItTheCardOnTheSheet()
+        Using base As New BaseDeTest()
+            Dim hote As New HoteDeTest()
+            Try
+                Teleservices.Vitale_declaration.oklirevitale = -1
+                Assert.True(LireCarteVitale(base, hote))
+                Assert.Equal(0S, Teleservices.Vitale_declaration.oklirevitale)
+
+                TransCAM.vbcartevitale.charger_donnees_vitale(1)
+                Assert.Equal("2900613055012", TransCAM_Library.vbcartevitale.identvit)
+            Finally
+                Environment.SetEnvironmentVariable("TRANSCAM_CARTES", Nothing)
+                lib_.interface_librairie = Nothing
+            End Try
+        End Using
+    End Sub
 End Class

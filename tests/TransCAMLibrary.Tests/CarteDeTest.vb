@@ -29,6 +29,9 @@ Public Module CarteDeTest
         For i = 0 To 19
             cv.patient(i) = New cv.donnpatass()
         Next
+        ' No card read yet, as at a start (an earlier test's card is not this one).
+        cv.benec = 0
+        cv.vitale_presente = False
         TransCAM_Library.Interface_entree_librairie.initialisationNouvelleFeuilleDeSoins()
         Return TransCAM_Library.interface_entree_vitale.lectureCarteVitale(Nothing, "10/01/2026", False, False, False)
     End Function

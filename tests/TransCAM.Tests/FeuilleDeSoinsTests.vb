@@ -1,0 +1,228 @@
+Imports System.Globalization
+Imports System.IO
+Imports System.Runtime.Remoting.Messaging
+Imports System.Threading
+Imports System.Windows.Forms
+Imports TransCAM_Library
+Imports Xunit
+Imports lib_ = TransCAM_Library.structures_publiques_librairie
+Imports sfse = TransCAM_Library.Strfse
+
+' A care sheet of the card of stubs/native/cartes (PIN 1234), on fresh bases made from the shipped
+' schema: a Vitale card of two beneficiaries (the second chosen), two acts made by the express act
+' window and typed on two lines, priced. The sheet itself cannot be built here (it shows the main
+' window, whose Load starts the library from the ini named on the process's command line): the test
+' makes the start's steps and the hand-overs of the sheet, and calls what the sheet calls.
+Public Class FeuilleDeSoinsTests
+    Implements IDisposable
+
+    ' The library's host: the program's own (Interface_pour_library_transCAM_entree) for the check
+    ' of the acts typed; the payment as the sheet records it when it is saved (reglementPartielFsoin:
+    ' the amount due, the mode and payer chosen in their lists, the patient as payer); the other
+    ' calls, which would draw on the window, are only noted.
+    Private Class HoteDuProgramme
+        Inherits HoteDeTest
+        Private ReadOnly programme As New TransCAM.Interface_pour_library_transCAM_entree()
+        Public Montant, Payeur As String, Mode, Tiers As Integer
+
+        Public Overrides Function Invoke(msg As IMessage) As IMessage
+            Dim appel = CType(msg, IMethodCallMessage)
+            Select Case appel.MethodName
+                Case "verifierSaisie"
+                    Dim arguments = appel.Args
+                    appel.MethodBase.Invoke(programme, arguments)
+                    Return New ReturnMessage(Nothing, arguments, arguments.Length, appel.LogicalCallContext, appel)
+                Case "reglementpartiel"
+                    Dim regle = Montant
+                    Return New ReturnMessage(interface_entree_reglement.reglementpartiel(regle, Mode, Tiers, Payeur, Montant, "", "", False), Nothing, 0, appel.LogicalCallContext, appel)
+            End Select
+            Return MyBase.Invoke(msg)
+        End Function
+    End Class
+
+    Private ReadOnly culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+    Private ReadOnly base As New BaseDeTest()
+    Private ReadOnly hote As New HoteDuProgramme()
+    ' The messages shown, closed as their reader closes them; the express act window is filled.
+    Private ReadOnly messages As New List(Of String)
+    Private ReadOnly minuterie As New Windows.Forms.Timer With {.Interval = 200}
+    Private acteAFaire As String()
+    Private ReadOnly jour As String = Today.ToString("dd/MM/yyyy")
+
+    Public Sub New()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Dim racine = AppDomain.CurrentDomain.BaseDirectory
+        While Not File.Exists(Path.Combine(racine, "TransCAM.sln"))
+            racine = Path.GetDirectoryName(racine.TrimEnd("/"c))
+        End While
+        File.WriteAllText(Path.Combine(base.Dossier, "tcsoin.ini"), File.ReadAllText(Path.Combine(racine, "004_TransCAM/src/setup/tcsoin.ini")).Replace("004_TransCAM\src\setup\bd", base.Dossier))
+        File.Copy(Path.Combine(racine, "004_TransCAM/src/setup/transcam.ini"), Path.Combine(base.Dossier, "transcam.ini"))
+        File.WriteAllLines(Path.Combine(base.Dossier, "fisisv32.ini"), {"[Options]", "repdll=" & Path.Combine(racine, "stubs/native/bin/1.40.14")})
+        lib_.tcecini = Path.Combine(base.Dossier, "tcsoin.ini")
+        lib_.fisisoinini = Path.Combine(base.Dossier, "transcam.ini")
+        structures_publiques_generales.fisisv32ini = Path.Combine(base.Dossier, "fisisv32.ini")
+        Directory.CreateDirectory(Path.Combine(base.Dossier, "TLSI"))
+        CommonServices.cheminInstanceApplication = base.Dossier
+        TransCAM_Library.accesbd32.base_envoi = TransCAM_Library.accesbd32.bdd
+        TransCAM_Library.accesbd32.base_brouillon = TransCAM_Library.accesbd32.bdd
+        For Each nom In {"cps.txt", "cps-certificat.pem", "cps-cle.pem", "lecteur.txt"}
+            File.Copy(Path.Combine(racine, "stubs/native/cartes", nom), Path.Combine(base.Dossier, nom))
+        Next
+        File.WriteAllLines(Path.Combine(base.Dossier, "vitale.txt"), {
+            "101|0|0123456789|20301231||||0|1850375123456|41|01|751|0001|10|",
+            "104|MARTIN||PAUL|12 RUE DES LILAS||||75011 PARIS|1850375123456|41||19850317|1|0||||",
+            "105|20240101|20301231", "106|20240101|20301231|0|0100",
+            "104|MARTIN||CLAIRE|12 RUE DES LILAS||||75011 PARIS||||20120904|1|6||||",
+            "105|20240101|20301231", "106|20240101|20301231|0|0100"})
+        Environment.SetEnvironmentVariable("TRANSCAM_CARTES", base.Dossier)
+        ' The card's practitioner, known to the base, with its card's situation.
+        Dim praticien = TransCAM_Library.accesbd32.bdd.OpenRecordset("praticien")
+        praticien.AddNew()
+        For Each champ As String In ("nomps=DUPONT;prenomps=JEANNE;noidentnat=99900012345;typidentnat=8;cleidentnat=6;typcarteps=0;" &
+                                     "numerosituation=48;modeexercice=0;statutexercice=1;secteuractivite=31;typidentstruc=4;noidentstruc=999000123;" &
+                                     "cleidentstruc=4;raisonsocstruc=CABINET DUPONT;noidentfac=991234567;cleidentfac=8;codconventionnel=1;specialite=01;" &
+                                     "zonetarifaire=24;zoneik=00;agrement1=0;agrement2=0;agrement3=0;habfse=1;hablot=1;caisseexecutant=991;optioncoordination=N;Password=secret").Split(";"c)
+            praticien.Fields(champ.Split("="c)(0)).Value = champ.Split("="c)(1)
+        Next
+        praticien.Fields("datepreminstall").Value = Date.FromOADate(0)
+        praticien.Fields("dateinstallsm").Value = Date.FromOADate(0)
+        praticien.Update()
+        Dim mutuelle = TransCAM_Library.accesbd32.bdd.OpenRecordset("mutuelles4")
+        mutuelle.AddNew()
+        mutuelle.Fields("specialite").Value = 1
+        mutuelle.Update()
+        AddHandler minuterie.Tick, Sub()
+                                       For Each f In Application.OpenForms.Cast(Of Form)().ToList()
+                                           If f.GetType().Name = "Formcreateacte" And acteAFaire IsNot Nothing Then
+                                               RemplirActe(f)
+                                           ElseIf f.GetType().Name <> "rendubloc" Then
+                                               Dim texte = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                                               messages.Add(If(texte Is Nothing, f.Text, CStr(texte.GetValue(f))))
+                                               f.Close()
+                                           End If
+                                       Next
+                                   End Sub
+        minuterie.Start()
+
+        ' The start: the host, what the library's start reads from its ini (the upper-case table,
+        ' the euro price tables, the drafts' tables), the CPS card's PIN and read, then what frmMain hands on.
+        lib_.interface_librairie = CType(hote.GetTransparentProxy(), Formsoin_interface)
+        For i = 0 To 19
+            structures_publiques_cartevitale.patient(i) = New structures_publiques_cartevitale.donnpatass()
+        Next
+        TransCAM_Library.Mmain.G_resCPS = "CPS"
+        TransCAM_Library.Mmain.G_resVitale = "Log_SV"
+        TransCAM_Library.Declarat.codepin = "1234"
+        TransCAM_Library.Declarat.lecteurunquarante = True
+        Dim bibliotheque = GetType(Formsoin_interface).Assembly
+        bibliotheque.GetType("TransCAM_Library.mmajus").GetMethod("chgconvc").Invoke(Nothing, Nothing)
+        bibliotheque.GetType("TransCAM_Library.mbrouillon").GetField("ractable").SetValue(Nothing, "brouillon")
+        TransCAM_Library.declare32.devisetarif = 1
+        TransCAM_Library.declare32.posteuro = "e"
+        Assert.True(Teleservices.ServiceCommon.lireCartePS_CodePin("1234"))
+        structures_publiques_cps.cpspresente = 0
+        Assert.True(Interface_entree_cps.lire_carte_ps(Nothing, False, False, 0))
+        If CCAMmod.CCAM_Init(lib_.tcecini, "general", "baseccam") Then TransCAM.CCAMmod.CCAM_db = CCAMmod.CCAM_db
+        TransCAM.SPrest.SP_Init()
+        ' Paramètres > Création/Mise à jour express d'actes NGAP, twice.
+        Assert.True(interface_entree_vitale.initialiserListeSaisieActes())
+        acteAFaire = {"C", "Consultation", "26,50"}
+        Interface_entree_librairie.afficherMiseAJourExpressActeNGAP()
+        acteAFaire = {"V", "Visite", "25,00"}
+        Interface_entree_librairie.afficherMiseAJourExpressActeNGAP()
+        ' The Vitale card read (Fonction > Lire carte Vitale) and its second beneficiary chosen
+        ' (choixbenvit's OK, on the library's side).
+        structures_publiques_cartevitale.benec = 0
+        structures_publiques_cartevitale.vitale_presente = False
+        Interface_entree_librairie.initialisationNouvelleFeuilleDeSoins()
+        Assert.True(interface_entree_vitale.lectureCarteVitale(Nothing, jour, False, False, False))
+        structures_publiques_cartevitale.vitale_presente = True
+        structures_publiques_cartevitale.benec = 2
+        vbcartevitale.charger_donnees_vitale(2)
+        ' The sheet's date and its parcours panel shown, as the sheet hands them on; the acts
+        ' typed on two lines, each checked and priced as its line is left.
+        sfse.facfse.ident.date_fse_ok = True
+        sfse.facfse.ident.datfse = Today
+        sfse.facfse.ident.panelParcoursVisible = True
+        For i As Short = 0 To 1
+            sfse.saisiefse(i).datesaisie = jour
+            sfse.saisiefse(i).prestasaisie = {"C", "V"}(i)
+            Assert.False(Interface_entree_librairie.SP_LostFocus_librairie(sfse.saisiefse(i).prestasaisie, i))
+            Interface_entree_librairie.chg_det_fds(i)
+        Next
+        Interface_entree_librairie.recalculMontantsFse(False, False, False)
+        Assert.Equal({51.5, 51.5}, {sfse.facfse.ident.mttotal, sfse.facfse.ident.mtdu})
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        minuterie.Dispose()
+        Environment.SetEnvironmentVariable("TRANSCAM_CARTES", Nothing)
+        lib_.interface_librairie = Nothing
+        base.Dispose()
+        Thread.CurrentThread.CurrentCulture = culture
+    End Sub
+
+    ' The express act window as its user fills it: code, label, price, then OK.
+    Private Sub RemplirActe(fenetre As Form)
+        Dim prive = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        For i = 0 To 2
+            CType(fenetre.Controls.Find("Text" & (i + 1), True)(0), TextBox).Text = acteAFaire(i)
+            If i = 0 Then fenetre.GetType().GetMethod("Text1_Leave", prive).Invoke(fenetre, {Nothing, EventArgs.Empty})
+        Next
+        acteAFaire = Nothing
+        fenetre.GetType().GetMethod("Command1_Click", prive).Invoke(fenetre, {Nothing, EventArgs.Empty})
+    End Sub
+
+    ''' <summary>
+    ''' The payer (Paiement patient) and the mode (Espèces, from the base's payment modes) chosen,
+    ''' Enregistrer stores the FSE (stockage_DES and its blocks in stockage_FSE) of the beneficiary
+    ''' chosen, and its payment of the whole amount, as enregreg_Click calls them.
+    ''' </summary>
+    <Fact>
+    Public Sub TheSaveStoresTheFseAndItsPayment()
+        interface_entree_reglement.chargerDateListeTiersPayantsDefaut()
+        interface_entree_reglement.initialiserReglement()
+        Assert.Equal({"Espèces", "Chèque", "Virement", "Carte bancaire"}, interface_entree_reglement.chargerListeReglement())
+        sfse.facfse.ident.parcours_de_soins = ParcoursDeSoin.choixnonconcerne
+        sfse.facfse.ident.origine_prescription = ""
+        Assert.True(interface_entree_reglement.setReglement(0))
+        hote.Montant = "51,50" : hote.Mode = 0 : hote.Tiers = 0 : hote.Payeur = "MARTIN CLAIRE"
+        Assert.True(Interface_entree_librairie.enregistrement_fse(jour, 1, "51,50", Nothing))
+        interface_entree_reglement.enregistrerReglement(New lib_.parametresSauvegardeReglement With {
+            .typeReglement = "Paiement patient", .nomCompletPatient = "MARTIN CLAIRE", .dateFeuilleDeSoins = jour}, False, False)
+        Assert.Empty(messages)
+        Dim fse = TransCAM_Library.accesbd32.bdd.OpenRecordset("stockage_DES")
+        Assert.Equal({"MARTIN", "CLAIRE"}, {fse.Fields("sdes_nompatient").Value, fse.Fields("sdes_prenompatient").Value})
+        Assert.True(CInt(TransCAM_Library.accesbd32.bdd.OpenRecordset("select count(*) as n from stockage_FSE where SFSE_CODE_STOCK=" & fse.Fields("SDES_CODE").Value).Fields("n").Value) > 0)
+        Dim paiement = TransCAM_Library.accesbd32.bdd.OpenRecordset("paiements")
+        Assert.Equal({51.5, 0.0}, {CDbl(paiement.Fields("montantpaye").Value), CDbl(paiement.Fields("modereglement").Value)})
+    End Sub
+
+    ''' <summary>
+    ''' The sheet stored as a draft (its Brouillon button), then a new sheet: Fichier > Ouvrir
+    ''' Brouillon lists the draft, and a double click on it puts its acts back on the sheet.
+    ''' </summary>
+    <Fact>
+    Public Sub ADraftIsStoredAndReadBack()
+        Assert.Equal(-1, Interface_entree_librairie.stockage_saisie_brouillon())
+        Interface_entree_librairie.initialisationNouvelleFeuilleDeSoins()
+        Assert.Equal("", sfse.saisiefse(0).prestasaisie)
+
+        Using fenetre As New TransCAM.frmMain()
+            fenetre.brouillon_lire_Click(fenetre.brouillon_lire, EventArgs.Empty)
+            Application.DoEvents()
+            Dim liste = Application.OpenForms.OfType(Of TransCAM.rendubloc)().Single()
+            Try
+                Assert.Equal(1, liste.dbgrid1.Rows.Count)
+                Assert.Equal(String.Join("|", {"", "", "1"}), String.Join("|", liste.dbgrid1.Rows(0).Cells.Cast(Of DataGridViewCell)().Take(3).Select(Function(c) c.Value)))
+                liste.GetType().GetMethod("dbgrid1_CellDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).
+                    Invoke(liste, {liste.dbgrid1, New DataGridViewCellEventArgs(0, 0)})
+            Finally
+                liste.Dispose()
+            End Try
+        End Using
+        Assert.Equal({"C", "V"}, {sfse.saisiefse(0).prestasaisie, sfse.saisiefse(1).prestasaisie})
+        Assert.Equal(jour, sfse.saisiefse(1).datesaisie)
+        Assert.Empty(messages)
+    End Sub
+End Class
