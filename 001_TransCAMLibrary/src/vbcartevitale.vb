@@ -18,7 +18,15 @@ Public Partial Module vbcartevitale
     Public assurecomp131 As SSVBloc
     Public identvit As String
     Public tbv As String
-    Public indbvit As Short
+    ' One past the card's last beneficiary: the teleservices' count, which an ApCV read sets too.
+    Public Property indbvit As Short
+        Get
+            Return Teleservices.Vitale_declaration.indbvit
+        End Get
+        Set(value As Short)
+            Teleservices.Vitale_declaration.indbvit = value
+        End Set
+    End Property
     Public timerlongvit As Integer
     Public timercourtvit As Integer
     Public datelecturevitale As DateTime

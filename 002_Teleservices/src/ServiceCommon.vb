@@ -340,6 +340,8 @@ Public Module ServiceCommon
     Public Function InitialiserStructureTeleservice(ByVal benec As Integer, ByVal useVitale As Boolean) As AppelTeleserviceStructure
         Dim appel As New AppelTeleserviceStructure
         appel.useVitale = useVitale
+        ' sans carte Vitale lue (une ApCV à authentifier), la structure n'a pas de données de carte
+        If VITALE.assure.Fields Is Nothing Then Return appel
         appel.nirAssure = VITALE.assure.Fields(VITALE_NUMERO_IMMAT)
         appel.cle_nir_assure = VITALE.assure.Fields(VITALE_CLE_MATRICULE)
         appel.regime = VITALE.assure.Fields(VITALE_CODE_REGIME)

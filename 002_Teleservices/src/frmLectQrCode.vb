@@ -89,7 +89,9 @@ Public Class frmLectQrCode
             End While
         End If
 
-        If LectQrCode.lectQrCode_Instance.type = LectQrCode.typeLecture.ePrescription Or LectQrCode.lectQrCode_Instance.type = LectQrCode.typeLecture.apcv Then
+        ' A generic read, which LireTexteQrCode sorts by the code's first characters (an ApCV's
+        ' "PB83N8"), waits for the whole code as these do.
+        If LectQrCode.lectQrCode_Instance.type = LectQrCode.typeLecture.ePrescription Or LectQrCode.lectQrCode_Instance.type = LectQrCode.typeLecture.apcv Or LectQrCode.lectQrCode_Instance.type = LectQrCode.typeLecture.generique Then
             ' Waits for at least 6 characters, then until the text ends with "=" or "==" plus
             ' CRLF, or stops growing during one 100 ms pause.
             While (tbQrCode.Text.Length < 6)

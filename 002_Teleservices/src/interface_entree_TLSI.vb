@@ -83,6 +83,8 @@ Public Module interface_entree_TLSI
         teleservices_librairie = interfaceParente
         TLSI_librairie = New Interface_TLSI
         recupererCheminFisisv32Ini()
+        ' The upper-case letters' table that ucasejc reads (the names the services send).
+        chgconvc()
         ' The services write their logs there (TLSI/FisiADR.log…).
         Directory.CreateDirectory(Application.StartupPath + "/TLSI")
         Return True

@@ -396,6 +396,8 @@ Partial Friend Class Formsoin
         Teleservices.frmLectQrCode.frmQrCode.majIdPrescAPCV = AddressOf accesAPCV.appelAUTH_APCV
         LordeRia.LectQrCode.lectQrCode_Instance.tokenVitale = ""
         Teleservices.ApcvService.frmSync = Me
+        ' An ApCV authenticated from its QR code shows its beneficiaries to choose from, as a card read does.
+        Teleservices.ApcvService.retourAPCV = AddressOf My.Forms.frmMain.callback_retourAPCV
         Teleservices.frmLectQrCode.initialiserCallBacks()
         LordeRia.LectQrCode.lectQrCode_Instance.InitialiserGestionQrCode(AddressOf My.Forms.frmMain.rafraichirImageQrCode)
         rafraichirQrCode()

@@ -24,4 +24,23 @@ Public Class ServicesEnLigneTests
             Assert.Contains("PRE " & Date.Today.AddDays(-20).ToString("dd/MM/yyyy") & " DCI  PARACETAMOL", lignes)
         End Using
     End Sub
+
+    ' Fonction > Lire QR Vitale: the QR code of the beneficiary's Vitale card application opens a
+    ' context whose profile stands as the card read; Récupérer Contexte APCV gives that context back,
+    ' and the care sheet's invoice is signed in it.
+    <Fact>
+    Public Sub TheApCVQrCodeOpensAContextThatIsGivenBackAndSigns()
+        accesAPCV.appelAUTH_APCV("PB83N8QZ4KM7XW1T")
+        Dim contexte = ApcvService.lastContextAPCV
+        Assert.True(contexte IsNot Nothing, String.Join(vbLf, services.Hote.Appels))
+        Assert.Equal("MARTIN", structures_publiques_cartevitale.VITALE.benef(1).Fields(structures_publiques_cartevitale.VITALE_NOM_PATRO))
+        Assert.Equal(2, Vitale_declaration.indbvit)
+
+        ApcvService.lastContextAPCV = Nothing
+        accesAPCV.appelAUTH_APCV("", Nothing, Nothing, False, True)
+        Assert.Equal(contexte.Identifiant, ApcvService.lastContextAPCV.Identifiant)
+
+        Dim signature = accesAPCV.appel_signatureAPCV(Date.Today, 30D, 30D, 1, "", {1, 2, 3}, Nothing, New List(Of Tuple(Of String, Double, Date)) From {Tuple.Create("G", 30.0, Date.Today)})
+        Assert.NotEmpty(signature.SignatureFSE)
+    End Sub
 End Class
