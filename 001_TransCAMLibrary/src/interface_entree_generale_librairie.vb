@@ -678,13 +678,10 @@ erreur_log:
     ''' </summary>
     Public Sub erreur(ByRef p As String)
 
-        If Len(p) > 0 Then
-            Log(p & " : " & Err.Number & " (" & ErrorToString() & ")")
-            MsgBox(p & " : " & Err.Number & " (" & ErrorToString() & ")", MsgBoxStyle.Critical, "TransCAM")
-        Else
-            Log("ERREUR : " & Err.Number & " (" & ErrorToString() & ")")
-            MsgBox("ERREUR : " & Err.Number & " (" & ErrorToString() & ")", MsgBoxStyle.Critical, "TransCAM")
-        End If
+        ' The error is read before Log, which clears it.
+        Dim message As String = If(Len(p) > 0, p, "ERREUR") & " : " & Err.Number & " (" & ErrorToString() & ")"
+        Log(message)
+        MsgBox(message, MsgBoxStyle.Critical, "TransCAM")
 
     End Sub
     ''' <summary>

@@ -131,10 +131,10 @@ Friend Class InBox
         ' The colours are copied from Formsoin, so its instance must exist before this window
         ' loads.
         BackColor = Formsoin.FormSoin_Instance.Labpres(0).BackColor
-        ' Sizes are stored in twips and converted to pixels. At 96 dpi that is 15 twips per pixel,
-        ' so the default width of 629 twips is about 42 pixels, which MinimumSize raises to 660.
-        Width = _TwipsToPixelsX(GetPrivateProfileInt("inbox", "widthn", 629, tcecini))
-        Height = _TwipsToPixelsY(GetPrivateProfileInt("inbox", "heightn", 404, tcecini))
+        ' Sizes are stored in twips and converted to pixels; without a stored size the designer's
+        ' stands.
+        Width = _TwipsToPixelsX(GetPrivateProfileInt("inbox", "widthn", _PixelsToTwipsX(Width), tcecini))
+        Height = _TwipsToPixelsY(GetPrivateProfileInt("inbox", "heightn", _PixelsToTwipsY(Height), tcecini))
         Top = _TwipsToPixelsY(GetPrivateProfileInt("inbox", "topn", 0, tcecini))
         Left = _TwipsToPixelsX(GetPrivateProfileInt("inbox", "leftn", 0, tcecini))
         listeLot.BackColor = Formsoin.FormSoin_Instance.t1(0).BackColor
