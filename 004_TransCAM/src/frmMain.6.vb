@@ -355,7 +355,7 @@ erreur:
     End Sub
 
 
-    Private Sub TableauDeSuiviDesFacturationsEnTiersPayantsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TableauDeSuiviDesFacturationsEnTriersPayantsToolStripMenuItem.Click
+    Private Sub TableauDeSuiviDesFacturationsEnTiersPayantsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TableauDeSuiviDesFacturationsEnTriersPayantsToolStripMenuItem.Click, gtiersarecevoir.Click
         Dim instance As New ftableausuivitierspayants()
         instance.enchargement = True
         instance.ShowDialog()
@@ -363,7 +363,7 @@ erreur:
     End Sub
 
     Private Sub TableauDesVirementsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TableauDesVirementsToolStripMenuItem.Click
-        Declare32Struct.retoursreglement = True
+        declare32.retoursreglement = True
         ftableaudesvirements.ShowDialog()
     End Sub
 

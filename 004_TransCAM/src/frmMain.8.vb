@@ -19,11 +19,16 @@ Partial Friend Class frmMain
         ' fMainForm is set first: the library's callbacks reach the main window through it while
         ' it starts.
         fMainForm = Me
+        ' The teleservices' instance folder (their TLSI logs and assertions) is the program's own.
+        CommonServices.cheminInstanceApplication = Application.StartupPath
         ' The library reads the ini named on the command line (tcsoin.ini without one), opens the
         ' bases and the readers. On failure it has already said why.
         If Not interface_entree_generale_librairie.initialiser_librairie(New Interface_pour_library_transCAM_entree, "DALNERIA", "TransCAM") Then
             End
         End If
+        ' The teleservices' patient file and received messages are the program's own, as their host.
+        Teleservices.teleservices_dossier_patient = interface_librairie
+        Teleservices.traiterMessage.Communication_librairie = interface_librairie
         ' The program's screens read the same ini through the shared settings.
         structures_publiques_generales.tcecini = structures_publiques_librairie.tcecini
         ' They work on the bases that the library has opened.
@@ -219,13 +224,13 @@ Partial Friend Class frmMain
 
     Public Sub gretoursreg_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles gretoursreg.Click
         ' The returns by payment, as the transfers' table shows them.
-        Declare32Struct.retoursreglement = True
+        declare32.retoursreglement = True
         ftableaudesvirements.ShowDialog()
     End Sub
 
     Public Sub gretoursTP_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles gretoursTP.Click
         ' The returns by care sheet.
-        Declare32Struct.retoursreglement = False
+        declare32.retoursreglement = False
         ftableaudesvirements.ShowDialog()
     End Sub
 
@@ -269,7 +274,7 @@ Partial Friend Class frmMain
     ''' Updates table typeMaj (majref's numbering) from the reference base.
     ''' </summary>
     Private Sub importerBaseReference(ByVal typeMaj As Short)
-        Declare32Struct.typemajbaseref = typeMaj
+        declare32.typemajbaseref = typeMaj
         majref.ShowDialog()
         majref = Nothing
     End Sub
