@@ -172,6 +172,8 @@ Public Module accesIMT
 
 
         End If
+        ' The call is set up: the lookup's thread may now hand its answer back (lanceCallBack waits for this).
+        IMTservice.initOK = True
         Return True
 
 

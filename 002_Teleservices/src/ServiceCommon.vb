@@ -415,6 +415,9 @@ Public Module ServiceCommon
                 factory.AttributeStatementAPCV = New SamlAttributeStatement
                 factory.AttributeStatementAPCV.addAttribute(New TLSi_AssertionLibrary.SamlAttribute("identifiantContexteApCV", contexteAPCV))
             End If
+            ' the time of the assertions made for this call (their IssueInstant)
+            AssertionFactory.tempsGenerationAdr = Date.Now
+            AssertionFactory.tempsGenerationAdrUTC = Date.UtcNow
             Try
                 If factory.initialize_assertions(False, cps_id, vitale_id, compteur, useVitale, g_cps, g_resVitale, 0, 0, AssertionFactory.CPS_Status.CPS_UNDEFINED, useAPCV) = False Then
                     Return False

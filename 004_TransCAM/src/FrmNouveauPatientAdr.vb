@@ -34,7 +34,7 @@ Public Class FrmNouveauPatientAdr
         Dim dateNaissance As String
         Dim numAssure As String
         Dim numBeneficiaire As String
-        Dim appelParam As appelAdrStructure
+        Dim appelParam As AppelTeleserviceStructure
 
         ' useAdr is True from here on, even when a check below exits early and the dialog stays
         ' open.
@@ -67,7 +67,7 @@ Public Class FrmNouveauPatientAdr
             Exit Sub
         End If
         'Si nous avons tous les éléments pour appeler le sous-système ADR
-        appelParam = New appelAdrStructure
+        appelParam = New AppelTeleserviceStructure
         appelParam.nirAssure = numAssure
         appelParam.cle_nir_assure = cleTextBox.Text
         appelParam.dateNaissance = dateNaissance
@@ -104,7 +104,8 @@ Public Class FrmNouveauPatientAdr
         appelParam.callbackSpecifique = Nothing
         appelParam.synchrone = True
         appelParam.forcerAppelDuService = False
-        AppelerAdr(appelParam)
+        ' The rights query of the teleservices, which leaves its answer where the patient screen reads it (ADR_infos).
+        Teleservices.accesAdr.AppelerAdr(appelParam)
         ' statutAdr is read right after the call, which relies on the synchronous mode set above.
         If statutAdr <> statutAdrType.EnErreur Then
             frmDifferencesAdr.useToutesDifferences = True

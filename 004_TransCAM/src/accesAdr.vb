@@ -132,9 +132,32 @@ Module accesAdr
         Succès
     End Enum
 
-    Public statutAdr As statutAdrType
-    Public erreurAdr As adrErreurType
-    Public texteErreurADR As String
+    ' The state of the last rights query (ADRi) stands once, in 003's Structures_publiques_services,
+    ' which the teleservices' query (Teleservices.accesAdr) sets.
+    Public Property statutAdr As statutAdrType
+        Get
+            Return CType(Global.Structures_publiques_services.statutAdr, statutAdrType)
+        End Get
+        Set(value As statutAdrType)
+            Global.Structures_publiques_services.statutAdr = CType(value, Global.Structures_publiques_services.statutAdrType)
+        End Set
+    End Property
+    Public Property erreurAdr As adrErreurType
+        Get
+            Return CType(Global.Structures_publiques_services.erreurAdr, adrErreurType)
+        End Get
+        Set(value As adrErreurType)
+            Global.Structures_publiques_services.erreurAdr = CType(value, Global.Structures_publiques_services.adrErreurType)
+        End Set
+    End Property
+    Public Property texteErreurADR As String
+        Get
+            Return Global.Structures_publiques_services.texteErreurADR
+        End Get
+        Set(value As String)
+            Global.Structures_publiques_services.texteErreurADR = value
+        End Set
+    End Property
     Private adr_thread As System.Threading.Thread = Nothing
     Private adr_thread_exited_on_form_thread_callback As CallbackMethode
 

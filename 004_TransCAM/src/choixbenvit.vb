@@ -21,6 +21,9 @@ Friend Class choixbenvit
 	Private Sub Listebenef_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Listebenef.SelectedIndexChanged
 		If Listebenef.SelectedIndex < 0 Then Exit Sub
 		TPACS_AffichecontratCB(Me, Listebenef.SelectedIndex + 1, "")
+		' The rights of the beneficiary on the card's reading date, asked of ADRi (its wait and error shown below).
+		Dim libelle As String = ""
+		appel_adr(Me, Listebenef.SelectedIndex + 1, interface_entree_vitale.getDateLectureVitale(libelle))
 	End Sub
 
 	Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click, Listebenef.DoubleClick

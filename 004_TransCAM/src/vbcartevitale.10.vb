@@ -298,7 +298,7 @@ Partial Module vbcartevitale
     ''' <param name="parentForm">la forme qui a lancé l'appel</param>
     ''' <param name="benec">indice du bénéficiaire dans la Vitale</param>
     Public Sub appel_adr(ByRef parentForm As choixbenvit, ByVal benec As Integer, dateReference As Date)
-        Dim adrAppel As appelAdrStructure
+        Dim adrAppel As AppelTeleserviceStructure
 
         ' Selecting the beneficiary already queried does not call the service again.
         ' currentAdrBeneficiaire is set below, before the call, so a repeat click during a pending
@@ -323,7 +323,7 @@ Partial Module vbcartevitale
 
         initializeADRStructuresFromVitale(False)
 
-        adrAppel = New appelAdrStructure
+        adrAppel = New AppelTeleserviceStructure
         adrAppel.nirAssure = VITALE.assure.Fields(VITALE_NUMERO_IMMAT)
         adrAppel.cle_nir_assure = VITALE.assure.Fields(VITALE_CLE_MATRICULE)
         adrAppel.dateNaissance = VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE)
@@ -345,7 +345,8 @@ Partial Module vbcartevitale
         ' through retour_adr.
         adrAppel.synchrone = False
         adrAppel.forcerAppelDuService = True
-        AppelerAdr(adrAppel)
+        ' The rights query of the teleservices (the answer in ADR_infos, its state in statutAdr).
+        Teleservices.accesAdr.AppelerAdr(adrAppel)
 
         Return
     End Sub

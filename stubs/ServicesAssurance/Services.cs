@@ -189,7 +189,7 @@ namespace ServicesAssurance
                         new XElement(ns + "CodeSituation", Attribut(c, "situation")),
                         new XElement(ns + "DatedeDebutdeCouverture", Attribut(c, "debut")),
                         new XElement(ns + "DatedeFindeCouverture", Attribut(c, "fin"))))));
-            return new acquerirLesDroitsResponse { Reponse = new Reponse_SE_INFO_ADR { Any = Contenu(new XElement("r", reponse)) } };
+            return new acquerirLesDroitsResponse { Reponse = new Reponse_SE_INFO_ADR { Any = Contenu(reponse) } };
         }
 
         // ---- INSi: the INS and the reference identity traits ----

@@ -15,13 +15,22 @@ Public Class ServicesEnLigne
     Public ReadOnly Racine As String = AppDomain.CurrentDomain.BaseDirectory
     Public ReadOnly Dossier As String = Path.Combine(Path.GetTempPath(), "transcam-services-" & Guid.NewGuid().ToString("N"))
     Public ReadOnly Hote As New HoteTeleservices
+    ' The program's base (setup/sesam32.sql), which the host gives the teleservices (getSesam32).
+    Public ReadOnly Base As DAO.Database
     Private ReadOnly serveur As HttpListener
 
     Public Sub New()
+        ' The program reads its dates day first, as on a French system (LANG=fr_FR.UTF-8).
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
         While Not File.Exists(Path.Combine(Racine, "TransCAM.sln"))
             Racine = Path.GetDirectoryName(Racine.TrimEnd("/"c))
         End While
         Directory.CreateDirectory(Path.Combine(Dossier, "TLSI"))
+        Using creation = Process.Start(New ProcessStartInfo("sh", Path.Combine(Racine, "004_TransCAM/src/setup/makedb.sh") & " " & Dossier) With {.UseShellExecute = False})
+            creation.WaitForExit()
+        End Using
+        Base = New DAO.DBEngineClass().OpenDatabase(Path.Combine(Dossier, "sesam32.mdb"))
+        Hote.Base = Base
         Dim libre As New TcpListener(IPAddress.Loopback, 0)
         libre.Start()
         Dim adresse = "http://127.0.0.1:" & CType(libre.LocalEndpoint, IPEndPoint).Port & "/"
@@ -29,13 +38,12 @@ Public Class ServicesEnLigne
         serveur = ServicesAssurance.Serveur.Demarrer(adresse, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "donnees.xml"))
         File.WriteAllLines(Path.Combine(Dossier, "tcsoin.ini"), {"[Teleservices]", "lps=" & adresse & "lps",
                            "apcvauth=" & adresse & "wssoap/apcv/auth/1/0", "apcvsign=" & adresse & "wssoap/apcv/sign/1/0"})
-        File.WriteAllLines(Path.Combine(Dossier, "fisisv32.ini"), {"[Options]", "repdll=" & Path.Combine(Racine, "stubs/native/bin/1.40.14")})
         structures_publiques_generales.tcecini = Path.Combine(Dossier, "tcsoin.ini")
         CommonServices.cheminInstanceApplication = Dossier
         interface_entree_TLSI.initialiser_librairie(CType(Hote.GetTransparentProxy(), Teleservices_interface))
-        structures_publiques_generales.fisisv32ini = Path.Combine(Dossier, "fisisv32.ini")
 
-        ' The CPS card (cps.txt) as the library's read of it leaves its blocks, then its PIN typed.
+        ' The CPS card (cps.txt) as the library's read of it leaves its blocks, then its signature
+        ' session opened with its PIN, as the library does once the card is read (accesAdr.lireCartePS).
         ServiceCommon.G_resCPS = "CPS"
         ServiceCommon.G_resVitale = "Log_SV"
         structures_publiques_cps.bloc1cps.Fields = {"0", "8", "99900012345", "6", "22", "DUPONT", "JEANNE"}
@@ -44,7 +52,8 @@ Public Class ServicesEnLigne
         structures_publiques_cps.situcps(1).Fields(8) = "991234567"
         structures_publiques_cps.situcps(1).Fields(9) = "8"
         structures_publiques_cps.situcps(1).Fields(13) = "01"
-        If Not ServiceCommon.lireCartePS_CodePin("1234") Then Throw New InvalidOperationException("carte CPS illisible")
+        ServiceCommon.lireCartePS_Internal("CPS", "Log_SV", "1234")
+        If ServiceCommon.getCPS_Status() <> TLSi_AssertionLibrary.AssertionFactory.CPS_Status.CPS_ACTIVE Then Throw New InvalidOperationException("carte CPS illisible")
 
         ' The Vitale card (vitale.txt) as the library's read of it leaves it, its beneficiary chosen.
         structures_publiques_cartevitale.chargerconstcommelirevitale()
@@ -71,16 +80,18 @@ Public Class ServicesEnLigne
 
     Public Sub Dispose() Implements IDisposable.Dispose
         serveur.Stop()
+        Base.Close()
         Directory.Delete(Dossier, True)
     End Sub
 End Class
 
 ' The program's side of the teleservices (Teleservices_interface): each call is noted with its
-' arguments, and answers its type's default.
+' arguments, and answers its type's default (the program's base for getSesam32).
 Public Class HoteTeleservices
     Inherits RealProxy
 
     Public ReadOnly Appels As New List(Of String)
+    Public Base As DAO.Database
 
     Public Sub New()
         MyBase.New(GetType(Teleservices_interface))
@@ -90,6 +101,7 @@ Public Class HoteTeleservices
         Dim appel = CType(msg, IMethodCallMessage)
         Appels.Add(appel.MethodName & " " & String.Join(" | ", appel.Args.Select(Function(a) Convert.ToString(a))))
         Dim retour = CType(appel.MethodBase, Reflection.MethodInfo).ReturnType
+        If appel.MethodName = "getSesam32" Then Return New ReturnMessage(Base, Nothing, 0, appel.LogicalCallContext, appel)
         Return New ReturnMessage(If(retour.IsValueType AndAlso retour IsNot GetType(Void), Activator.CreateInstance(retour), Nothing),
                                  Nothing, 0, appel.LogicalCallContext, appel)
     End Function

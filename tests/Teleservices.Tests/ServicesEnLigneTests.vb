@@ -43,4 +43,86 @@ Public Class ServicesEnLigneTests
         Dim signature = accesAPCV.appel_signatureAPCV(Date.Today, 30D, 30D, 1, "", {1, 2, 3}, Nothing, New List(Of Tuple(Of String, Double, Date)) From {Tuple.Create("G", 30.0, Date.Today)})
         Assert.NotEmpty(signature.SignatureFSE)
     End Sub
+
+    ' The patient screen's Nouveau (FrmNouveauPatientAdr): the rights of the insured typed in, asked of
+    ' ADRi, come back in ADR_infos, which the screen shows.
+    <Fact>
+    Public Sub TheRightsOfTheTypedInsuredComeBack()
+        Dim appel As New Structures_publiques_services.AppelTeleserviceStructure With {
+            .nirAssure = "1850375123456", .cle_nir_assure = "41", .dateNaissance = "198503170000", .rang = "1", .regime = "01",
+            .dateReference = Date.Today, .useVitale = False, .synchrone = True}
+        accesAdr.AppelerAdr(appel)
+        Assert.True(Structures_publiques_services.statutAdr = Structures_publiques_services.statutAdrType.Succès, Structures_publiques_services.texteErreurADR)
+        Assert.Equal("MARTIN", structures_publiques_cartevitale.ADR_infos.nomFamille)
+        Assert.Equal("751", structures_publiques_cartevitale.ADR_infos.caisse)
+        Assert.True(structures_publiques_cartevitale.ADR_infos.DroitsAMO)
+    End Sub
+
+    ' INSi with the Vitale card (accesINS.appelINS_preparation): the identity of the card's
+    ' beneficiary comes back with its INS and reference traits.
+    <Fact>
+    Public Sub TheInsLookupReturnsTheIdentity()
+        INSservice.verificationSeulementSansInterface = True
+        accesINS.appelINS_preparation(New accesINS.appelINS_preparation_params With {.nomNaissance = "MARTIN", .prenom = "PAUL", .dateNaissance = "1985-03-17", .sexe = "M"})
+        Assert.True(INSservice.ins_assure.code = "00", String.Join(vbLf, services.Hote.Appels))
+        Assert.Equal("1850375123456", INSservice.ins_assure.ins_histo(0).num_identifiant)
+        Assert.Equal("PAUL ANDRE", INSservice.ins_assure.prenoms)
+    End Sub
+
+    ' IMTi for the chosen beneficiary, as appel_imt asks it: their attending doctor comes back to
+    ' the caller's callback.
+    Private Function medecinTraitant() As MTstructure
+        Dim fin As New Threading.ManualResetEvent(False)
+        Assert.True(AccesIMT.AppelerIMT(ServiceCommon.InitialiserStructureTeleservice(1, True), Sub() fin.Set()))
+        Assert.True(fin.WaitOne(15000), String.Join(vbLf, services.Hote.Appels))
+        Return IMTservice.medecinIMT
+    End Function
+
+    <Fact>
+    Public Sub TheAttendingDoctorIsRead()
+        Assert.True(medecinTraitant().Nom = "BERNARD", String.Join(vbLf, services.Hote.Appels))
+        Assert.Equal("10001234567", IMTservice.medecinIMT.idRPPS)
+    End Sub
+
+    ' Gestion > Déclaration médecin traitant, behind its licence check (DMTiService.AppelerDMT): the
+    ' card's practitioner, confirmed in the dialog, is declared; the declaration is kept in the base,
+    ' under the number the service gave it.
+    <Fact>
+    Public Sub TheDeclaredDoctorBecomesTheAttendingDoctor()
+        Dim messages As New List(Of String)
+        Dim reponses As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler reponses.Tick, Sub()
+                                      For Each fenetre In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
+                                          If TypeOf fenetre Is DMTinterface Then
+                                              fenetre.DialogResult = Windows.Forms.DialogResult.OK
+                                          ElseIf fenetre.Modal Then
+                                              messages.Add(String.Join(" ", fenetre.Controls.Cast(Of Windows.Forms.Control)().Select(Function(c) c.Text)))
+                                              fenetre.Close()
+                                          End If
+                                      Next
+                                  End Sub
+        reponses.Start()
+        DMTiService.AppelerDMT("DUPONT", "JEANNE", Nothing, False)
+        reponses.Stop()
+        Dim declaration = services.Base.OpenRecordset("select * from HistoriqueDMT where NIR='1850375123456'")
+        Assert.False(declaration.EOF, String.Join(vbLf, messages.Concat(services.Hote.Appels)))
+        Assert.StartsWith(Date.Today.ToString("yyyyMMdd"), CStr(declaration.Fields("NumDeclaration").Value))
+
+    End Sub
+
+    ' A request whose assertion is not signed by a CPS card is refused: the PS assertion kept in the
+    ' instance folder, altered, is sent again and the service's refusal reaches the user.
+    <Fact>
+    Public Sub AnAlteredAssertionIsRefused()
+        Using historique As New HRForm
+            historique.Show()
+        End Using
+        Dim fichier = IO.Path.Combine(services.Dossier, "TLSI", "assertionPS.xml")
+        IO.File.WriteAllText(fichier, IO.File.ReadAllText(fichier).Replace("DUPONT", "DURAND"))
+        Using historique As New HRForm
+            historique.Show()
+            Assert.Empty(historique.List_Histo.Items)
+        End Using
+        Assert.Contains(services.Hote.Appels, Function(a) a.Contains("ERR_ASSERTION"))
+    End Sub
 End Class
