@@ -47,6 +47,16 @@ Partial Friend Class frmMain
         Dim lon As Integer = GetPrivateProfileString("general", "basepatient", "", chaine, 250, tcecini)
         basepatient = Microsoft.VisualBasic.Left(chaine, lon)
         open_base_patient()
+        ' The program's own upper-case table (mmajus), as the library's start fills the library's.
+        chgconvc()
+        ' The Vitale blocks' field numbers of this reader, as each card read loads them, for a patient
+        ' taken from the base before any card is read.
+        If lecteurunquarante Then
+            chargerconstcommedroitsvitaleunquarante()
+        Else
+            chargerconstcommedroitsvitale()
+            chargerconstcompunquarante()
+        End If
         interface_entree_generale_librairie.initialiser_surface_parent(Me.ClientRectangle)
         load_toolbar(ToolStrip1, "")
 
@@ -224,13 +234,13 @@ Partial Friend Class frmMain
 
     Public Sub gretoursreg_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles gretoursreg.Click
         ' The returns by payment, as the transfers' table shows them.
-        Declare32Struct.retoursreglement = True
+        declare32.retoursreglement = True
         ftableaudesvirements.ShowDialog()
     End Sub
 
     Public Sub gretoursTP_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles gretoursTP.Click
         ' The returns by care sheet.
-        Declare32Struct.retoursreglement = False
+        declare32.retoursreglement = False
         ftableaudesvirements.ShowDialog()
     End Sub
 
@@ -274,7 +284,7 @@ Partial Friend Class frmMain
     ''' Updates table typeMaj (majref's numbering) from the reference base.
     ''' </summary>
     Private Sub importerBaseReference(ByVal typeMaj As Short)
-        Declare32Struct.typemajbaseref = typeMaj
+        declare32.typemajbaseref = typeMaj
         majref.ShowDialog()
         majref = Nothing
     End Sub
