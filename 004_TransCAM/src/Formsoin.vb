@@ -61,7 +61,7 @@ Partial Friend Class Formsoin
 	''' <summary>
 	''' Nothing until some code creates it, unlike a field set up by the designer.
 	''' </summary>
-	Public tpIMT As ToolTip
+	Public tpIMT As New ToolTip
 	''' <summary>
 	''' Integer and Boolean fields start at 0 and False on every new Formsoin.
 	''' </summary>
