@@ -13,7 +13,6 @@ Public Class DmpHoteTests
     Public Sub TheHostSendsTheDocumentOfAPatientOfItsBaseToTheDmp()
         ' The identities come with their dates day first, as on a French system.
         Dim culture = Threading.Thread.CurrentThread.CurrentCulture
-        Dim dossierCourant = Directory.GetCurrentDirectory()
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
         Using base As New BaseDeTest()
             Dim racine = base.Dossier
