@@ -21,6 +21,9 @@ Friend Class choixbenvit
 	Private Sub Listebenef_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Listebenef.SelectedIndexChanged
 		If Listebenef.SelectedIndex < 0 Then Exit Sub
 		TPACS_AffichecontratCB(Me, Listebenef.SelectedIndex + 1, "")
+		' The rights of the beneficiary on the card's reading date, asked of ADRi (its wait and error shown below).
+		Dim libelle As String = ""
+		appel_adr(Me, Listebenef.SelectedIndex + 1, interface_entree_vitale.getDateLectureVitale(libelle))
 	End Sub
 
 	Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click, Listebenef.DoubleClick
@@ -31,6 +34,8 @@ Friend Class choixbenvit
 		charger_donnees_vitale(benec)
 		donnpatient.rechercher_patient_vitale(benec)
 		Formsoin.FormSoin_Instance.chdonfds()
+		' The beneficiary's attending doctor, asked of IMTi: the care sheet shows it when it comes back (retourIMT).
+		Teleservices.AccesIMT.appel_imt(Formsoin.FormSoin_Instance, AddressOf interface_librairie.retourIMT, benec, Date.Today)
 		Me.Close()
 	End Sub
 
