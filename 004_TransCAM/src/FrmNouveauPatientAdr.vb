@@ -27,14 +27,14 @@ Public Class FrmNouveauPatientAdr
     Private Sub Sans_Adr_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Sans_Adr_Button.Click
         useAdr = False
 
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub Adr_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Adr_Button.Click
         Dim dateNaissance As String
         Dim numAssure As String
         Dim numBeneficiaire As String
-        Dim appelParam As appelAdrStructure
+        Dim appelParam As AppelTeleserviceStructure
 
         ' useAdr is True from here on, even when a check below exits early and the dialog stays
         ' open.
@@ -67,7 +67,7 @@ Public Class FrmNouveauPatientAdr
             Exit Sub
         End If
         'Si nous avons tous les éléments pour appeler le sous-système ADR
-        appelParam = New appelAdrStructure
+        appelParam = New AppelTeleserviceStructure
         appelParam.nirAssure = numAssure
         appelParam.cle_nir_assure = cleTextBox.Text
         appelParam.dateNaissance = dateNaissance
@@ -104,7 +104,8 @@ Public Class FrmNouveauPatientAdr
         appelParam.callbackSpecifique = Nothing
         appelParam.synchrone = True
         appelParam.forcerAppelDuService = False
-        AppelerAdr(appelParam)
+        ' The rights query of the teleservices, which leaves its answer where the patient screen reads it (ADR_infos).
+        Teleservices.accesAdr.AppelerAdr(appelParam)
         ' statutAdr is read right after the call, which relies on the synchronous mode set above.
         If statutAdr <> statutAdrType.EnErreur Then
             frmDifferencesAdr.useToutesDifferences = True
@@ -114,8 +115,9 @@ Public Class FrmNouveauPatientAdr
             frmDifferencesAdr.useDifferencesAt = True
             frmDifferencesAdr.useDifferencesCouverture = True
         End If
-        ' The dialog is hidden whether or not the lookup failed.
-        Me.Hide()
+        ' The dialog closes whether or not the lookup failed (closed, not hidden: Mono leaves the owner
+        ' of a modal dialog disabled when the dialog is only hidden; a closed modal dialog stays readable).
+        Me.Close()
     End Sub
     Private Sub DateNaissanceTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DateNaissanceTextBox.TextChanged
 
