@@ -47,8 +47,6 @@ Partial Friend Class frmMain
         Dim lon As Integer = GetPrivateProfileString("general", "basepatient", "", chaine, 250, tcecini)
         basepatient = Microsoft.VisualBasic.Left(chaine, lon)
         open_base_patient()
-        ' The program's own upper-case table (mmajus), as the library's start fills the library's.
-        chgconvc()
         ' The Vitale blocks' field numbers of this reader, as each card read loads them, for a patient
         ' taken from the base before any card is read.
         If lecteurunquarante Then
