@@ -7,7 +7,7 @@ Imports Microsoft.VisualBasic.Compatibility.VB6
 ''' Shared state for the GIE imports: the import functions fill wrecord (conventions) or wrecordc
 ''' (groupings), and the traite* routines later read them by the line numbers the caller selects.
 ''' </summary>
-Module majcsv
+Public Module majcsv
     ''' <summary>
     ''' Entries are filled from index 1; slot 0 is only the placeholder left by ReDim wrecord(0).
     ''' </summary>

@@ -15,9 +15,9 @@ Friend Class frmimptab
 		If MsgBox("Confirmez-vous la mise à jour des éléments sélectionnés ?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, Nothing) = MsgBoxResult.Yes Then
 			Select Case Me.Tag
 				Case "1"
-					traiteMAJconventionsGIE()
+					interface_entree_reglement.traiteMAJconventionsGIE(lignesSelectionnees())
 				Case "2"
-					traitemajregroupementsGIE()
+					interface_entree_reglement.traitemajregroupementsGIE(lignesSelectionnees())
 			End Select
             ' The caller reads resultat_frmimptab. It is 1 after applying or after "ignore all",
             ' and stays 0 on cancel or when the window is closed directly.
@@ -38,9 +38,9 @@ Friend Class frmimptab
 			Loop Until i = ListView1.Items.Count - 1
 			Select Case Me.Tag
 				Case "1"
-					traiteMAJconventionsGIE()
+					interface_entree_reglement.traiteMAJconventionsGIE(lignesSelectionnees())
 				Case "2"
-					traitemajregroupementsGIE()
+					interface_entree_reglement.traitemajregroupementsGIE(lignesSelectionnees())
 			End Select
             resultat_frmimptab = 1
 			Me.Close()
@@ -157,7 +157,14 @@ Friend Class frmimptab
 				' fichier is shown in the title and passed to the import. Load resets it to an
 				' empty string.
 				Me.Text = "Importation table 'Complémentaires' (" & fichier & ")"
-				importtablecomplementairesGIE(CommonDialog1Open, bdd, fichier)
+				Dim conventions As New List(Of frecord)
+				ListView1.Items.Clear()
+				Interface_entree_librairie.importtablecomplementairesGIE(CommonDialog1Open, bdd, fichier, conventions)
+				For j As Integer = 0 To conventions.Count - 1
+					With conventions(j)
+						ajouterLigne(j + 1, libelleAction(.waction), .widentsignataire, .wcriteresecondaire, .wlibellesignataire, .wlibelleorganisme, .wtypeconvention)
+					End With
+				Next
 			Case "2"
 				' This mode sets up only six columns. The seventh keeps its designer width and
 				' text.
@@ -177,8 +184,51 @@ Friend Class frmimptab
 					.Columns.Item(5).Text = "Libellé Org.Signat."
 				End With
 				Me.Text = "Importation table 'Regroupements' (" & fichier & ")"
-				importtableregroupementGIE(CommonDialog1Open, bdd, fichier)
+				Dim regroupements As New List(Of frecordc)
+				ListView1.Items.Clear()
+				Interface_entree_librairie.importtableregroupementGIE(CommonDialog1Open, bdd, fichier, regroupements)
+				For j As Integer = 0 To regroupements.Count - 1
+					With regroupements(j)
+						ajouterLigne(j + 1, libelleAction(.waction), .wAMC, .wcritsec, .wlibelleOC, .wlibelleOS)
+					End With
+				Next
 			Case Else
 		End Select
 	End Sub
+
+	''' <summary>
+	''' One line of the file that the library's import read (its line number in the Tag, which the
+	''' update reads back), with the action and the columns of its mode.
+	''' </summary>
+	Private Sub ajouterLigne(ByVal numero As Integer, ByVal ParamArray colonnes() As String)
+		Dim liste As System.Windows.Forms.ListViewItem = ListView1.Items.Add("")
+		liste.Tag = CStr(numero)
+		For Each texte As String In colonnes
+			liste.SubItems.Add(texte)
+		Next
+	End Sub
+
+	Private Function libelleAction(ByVal action As String) As String
+		Select Case action
+			Case "C", ""
+				Return "Création"
+			Case "S"
+				Return "Suppression"
+			Case "I"
+				Return "Sans changement"
+			Case "M"
+				Return "Modification"
+			Case Else
+				Return action
+		End Select
+	End Function
+
+	''' <summary>The lines as the library's update takes them: each one's number, ticked or not.</summary>
+	Private Function lignesSelectionnees() As List(Of ligneSelectionnesCSV)
+		Dim lignes As New List(Of ligneSelectionnesCSV)
+		For Each item As System.Windows.Forms.ListViewItem In ListView1.Items
+			lignes.Add(New ligneSelectionnesCSV With {.estSelectionnee = item.Checked, .numLigne = CInt(item.Tag)})
+		Next
+		Return lignes
+	End Function
 End Class

@@ -10,7 +10,7 @@ Public Class UneCopieTests
         "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "CCAMhorscab", "CCAMmod", "CCAMreindex",
         "CertificateUtil", "ContexteLPS", "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans",
         "fcodepinFSE", "Fisisv32", "FormCreateActeCCAM", "frmInfo", "ftableausuivitierspayants", "gmanuelle",
-        "IdentiteStringRef", "interface_entree_TLSI", "Internet", "LOGICIEL", "long_civilite", "mag2035", "majcsv",
+        "IdentiteStringRef", "interface_entree_TLSI", "Internet", "LOGICIEL", "long_civilite", "mag2035",
         "mbrouillon", "mControlesCCAM", "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins",
         "mreglement", "Mutuelles", "OutBox", "patient_base", "Requete", "Resultat", "RSP", "RSS", "SignFSE",
         "SMTPUtil", "ssvfse", "Stockage", "structures_publiques_cps", "STS", "TLAmod", "TPACS", "trfsexml",
