@@ -5,7 +5,7 @@ Option Explicit On
 ''' Asks for the CPS holder's PIN before a selection of FSE is signed and sent. The PIN typed goes
 ''' into codepinFSE; a dialog closed without OK leaves codepinFSE at Chr(0), which stops the send.
 ''' </summary>
-Friend Class fcodepinFSE
+Public Class fcodepinFSE
     Inherits System.Windows.Forms.Form
 
     Private Sub fcodepinFSE_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load

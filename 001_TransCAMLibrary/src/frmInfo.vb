@@ -3,7 +3,7 @@ Option Strict Off
 Option Explicit On
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Friend Class frmInfo
+Public Class frmInfo
     Inherits System.Windows.Forms.Form
     Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
         Me.Close()

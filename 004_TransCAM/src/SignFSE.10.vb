@@ -120,6 +120,7 @@ Partial Friend Class SignFSE
         Rs = Nothing
         Try
             ErrContexte = "AVANT CODE PIN 2"
+            Dim fcodepinFSE As New fcodepinFSE
             fcodepinFSE.ShowDialog()
             fcodepinFSE = Nothing
             ' A null-character PIN means the dialog was cancelled. Leaving here, before anything

@@ -647,6 +647,7 @@ Module TLAmod
             End If
         Next
 
+        Dim frmInfo As New frmInfo
         frmInfo.Text = "Informations sur le TLA connecté"
         frmInfo.Texte.Text = infos
         frmInfo.ShowDialog()

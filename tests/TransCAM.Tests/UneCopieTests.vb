@@ -9,12 +9,12 @@ Public Class UneCopieTests
     Private Shared ReadOnly encoreEnDouble As String() = {
         "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "CCAMhorscab", "CCAMmod", "CCAMreindex",
         "CertificateUtil", "ContexteLPS", "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans",
-        "fcodepinFSE", "Fisisv32", "FormCreateActeCCAM", "frmInfo", "ftableausuivitierspayants", "gmanuelle",
-        "IdentiteStringRef", "interface_entree_TLSI", "Internet", "LOGICIEL", "long_civilite", "mag2035",
-        "mbrouillon", "mControlesCCAM", "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins",
-        "mreglement", "Mutuelles", "OutBox", "patient_base", "Requete", "Resultat", "RSP", "RSS", "SignFSE",
-        "SMTPUtil", "ssvfse", "Stockage", "structures_publiques_cps", "STS", "TLAmod", "TPACS", "trfsexml",
-        "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartevitale", "Wanadoo"}
+        "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef",
+        "interface_entree_TLSI", "Internet", "LOGICIEL", "long_civilite", "mag2035", "mbrouillon", "mControlesCCAM",
+        "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
+        "OutBox", "patient_base", "Requete", "Resultat", "RSP", "RSS", "SignFSE", "SMTPUtil", "ssvfse", "Stockage",
+        "structures_publiques_cps", "STS", "TLAmod", "TPACS", "trfsexml", "type_modeUseSecure", "type_nature",
+        "type_type_carte", "vbcartevitale", "Wanadoo"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
