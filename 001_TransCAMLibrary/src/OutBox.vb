@@ -22,6 +22,11 @@ Public Class OutBox
     ''' single reload.
     ''' </summary>
     Dim bSelectChange As Short
+    ''' <summary>
+    ''' Set when the box is opened from the Scor departure menu (MnuDepartScor_Click); the box shows
+    ''' and sends the same lots either way.
+    ''' </summary>
+    Public pourScor As Boolean
 
     ''' <summary>
     ''' Open recordset behind the grid, replaced by every LoadLot. Grid row N was filled from record

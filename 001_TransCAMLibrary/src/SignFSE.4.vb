@@ -54,7 +54,7 @@ Partial Public Class SignFSE
         Dim ModeTexte, EtatTexte As String, TypeFactTexte As String
         Dim EtatFacture As String
 
-        Dim optionsSelectionFSE As structures_publiques_fse.optionsSelectionFseStr
+        Dim optionsSelectionFSE As New structures_publiques_fse.optionsSelectionFseStr
 
         ModeTexte = ""
         EtatTexte = ""

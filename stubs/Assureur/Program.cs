@@ -196,7 +196,10 @@ class Caisse(string dossier, X509Certificate2 certificat, X509Certificate2 cps, 
         return r.Append(A(new StringBuilder("99003"), 31, total.ToString("00000000000") + "P")).Append("@99900@").ToString();
     }
 
-    /// <summary>Le message de retour, ses pièces compressées (« ARL/Z », « RSP/Z »), dans la boîte de l'adresse.</summary>
+    /// <summary>
+    /// Le message de retour, ses pièces compressées (« ARL/Z », « RSP/Z »), dans la boîte de l'adresse.
+    /// Leur texte est en ISO-8859-1, un octet par caractère, comme TransCAM les lit (InputString).
+    /// </summary>
     void Deposer(string adresse, string emetteur, string destinataire, List<(string type, string texte)> pieces)
     {
         var message = new MimeMessage();
@@ -214,7 +217,7 @@ class Caisse(string dossier, X509Certificate2 certificat, X509Certificate2 cps, 
             {
                 var gz = new MemoryStream();
                 using (var z = new GZipStream(gz, CompressionMode.Compress, true))
-                    z.Write(Encoding.UTF8.GetBytes(texte));
+                    z.Write(Encoding.Latin1.GetBytes(texte));
                 gz.Position = 0;
                 var piece = new MimePart("application", "octet-stream")
                 {

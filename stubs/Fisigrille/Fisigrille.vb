@@ -30,6 +30,9 @@ Public Class Fisigrille
     ' Current cell of the older grid's manner: row 0 is the header row, row n the grid's row n - 1.
     Private ligneCourante As Integer
     Private colonneCourante As Integer
+    ' The cell pressed, told once the press has selected it.
+    Private enAppui As Boolean
+    Private clic As DataGridViewCellEventArgs
     ' The print in progress.
     Private WithEvents PrintDocumentgrille As New PrintDocument
     Private impTitre() As String
@@ -65,6 +68,28 @@ Public Class Fisigrille
     Protected Overrides Sub OnColumnAdded(ByVal e As DataGridViewColumnEventArgs)
         If largeurs.ContainsKey(e.Column.Index) Then appliquerLargeur(e.Column, largeurs(e.Column.Index))
         MyBase.OnColumnAdded(e)
+    End Sub
+
+    ''' <summary>
+    ''' A cell clicked with the mouse is told (CellClick) once the click has selected it, as on
+    ''' Windows, where the screens read the clicked row from the selection; Mono's grid tells it
+    ''' before selecting.
+    ''' </summary>
+    Protected Overrides Sub OnCellClick(ByVal e As DataGridViewCellEventArgs)
+        If enAppui Then clic = e Else MyBase.OnCellClick(e)
+    End Sub
+
+    Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+        enAppui = True
+        Try
+            MyBase.OnMouseDown(e)
+        Finally
+            enAppui = False
+        End Try
+        If clic Is Nothing Then Return
+        Dim c = clic
+        clic = Nothing
+        MyBase.OnCellClick(c)
     End Sub
 
     ''' <summary>

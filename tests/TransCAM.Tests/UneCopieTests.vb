@@ -13,8 +13,8 @@ Public Class UneCopieTests
         "frmInfo", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef", "interface_entree_TLSI", "Internet",
         "LOGICIEL", "long_civilite", "mag2035", "majcsv", "mbrouillon", "mControlesCCAM", "MDetail", "mdetailCCAM",
         "MessageInspector", "mimpgrid", "mJsonUtil", "Mmain", "mmajus", "mOutils", "mpaiements", "mparcoursdesoins",
-        "mreglement", "Mutuelles", "NotesTLB", "OutBox", "patient_base", "Requete", "Resultat", "RSP", "RSS",
-        "SignFSE", "SMTPUtil", "ssvfse", "Stockage", "StreamUtil", "Strfse", "structures_publiques_cps", "STS",
+        "mreglement", "Mutuelles", "NotesTLB", "patient_base", "Requete", "Resultat", "RSP", "RSS",
+        "SMTPUtil", "ssvfse", "StreamUtil", "Strfse", "structures_publiques_cps", "STS",
         "TLAmod", "TPACS", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartecps",
         "vbcartevitale", "Wanadoo"}
 

@@ -974,7 +974,7 @@ INSERT INTO modereglement (ident, libelle) VALUES (0, 'Espèces'), (1, 'Chèque'
 INSERT INTO parametres (nom, valeur) VALUES ('PMSS', '294600');
 INSERT INTO specialites (code, libelle) VALUES (1, 'Médecine générale');
 
--- The receiving body of the test card's insurer (regime 01, fund 131) and its recipient type,
--- which the lot file's header names.
-INSERT INTO orgadest (caisse, centre, centreinfo, destinataire, libelle, regime) VALUES (131, '0002', '131', '131', 'CPAM de test', 1);
+-- The receiving body of the test card's insurer (regime 01, fund 751, stubs/native/cartes/vitale.txt)
+-- and its recipient type, which the lot file's header names.
+INSERT INTO orgadest (caisse, centre, centreinfo, destinataire, libelle, regime) VALUES (751, '0001', '751', '751', 'CPAM de test', 1);
 INSERT INTO typedest (regime, typedestinataire) VALUES (1, 'CP');

@@ -1,0 +1,70 @@
+Imports System.Windows.Forms
+Imports TransCAM
+Imports TransCAM_Library
+Imports Xunit
+
+' The program's menus take a stored care sheet the way of a lot: Transmission > Préparation des
+' feuilles de soins signs it and puts it in a lot, Transmettre maintenant sends the lot to the
+' insurer's stand-in (stubs/Assureur, on free ports) and, chosen again, reads its returns: the lot
+' acknowledged, the invoice's AMO part paid (what Corbeille Arrivée and the third-party follow-up
+' list; both take their colours from the care sheet, which needs the whole start).
+<Collection("bibliotheque")>
+Public Class TransmissionTests
+    Const No As Integer = 42
+
+    ''' <summary>
+    ''' The sheet's row clicked once enables Signer la facture; signed, marked for sending and
+    ''' prepared (the CPS PIN asked), it goes in a lot that Transmettre maintenant sends; the next
+    ''' one reads its ARL (the lot accepted) and its RSP (the AMO part paid, the invoice reconciled).
+    ''' </summary>
+    <Fact>
+    Public Sub TheMenusSignSendAndReadTheReturnsOfAStoredFse()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
+        Try
+            Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier)
+                assureur.Preparer(No)
+                structures_publiques_librairie.fisisoinini = IO.Path.Combine(base.Dossier, "transcam.ini")
+                Dim signable = False
+                Choisir(Sub(f) f.trSign.PerformClick(),
+                        Sub(f)
+                            Dim ecran = DirectCast(f, SignFSE)
+                            ' Non signées ticked: the list reloaded with no row selected, as its timer does it.
+                            ecran.ckFS5.Checked = True
+                            ecran.LoadFS()
+                            ecran.ListeFS.ClearSelection()
+                            Cliquer(ecran.ListeFS, 0, 1)
+                            signable = ecran.bSigner.Enabled
+                            ecran.bSigner.PerformClick()
+                            ecran.LoadFS()
+                            Cliquer(ecran.ListeFS, 0, 7)
+                            ecran.bEnvoi.PerformClick()
+                        End Sub,
+                        Saisir("4321", "OK"))
+                Assert.True(signable)
+                Choisir(Sub(f) f.mnuTransfert.PerformClick(), Bouton("Yes"))
+                assureur.AttendreRetours()
+                Choisir(Sub(f) f.mnuTransfert.PerformClick(), Bouton("Yes"))
+
+                Dim lot = Lire("select ENV_ETAT, ENV_ACCEPTE from ENVOI_LOT")
+                Assert.Equal({CInt(structures_publiques_fse.EtatLot.ETATLOT_ARLRECU), True}, {CInt(lot(0)), CBool(lot(1))})
+                Dim paiement = Lire("select fsecreation, montantact, retourtraite from retourpaiements")
+                Assert.Equal({No, 17.5, "P"}, {paiement(0), paiement(1), paiement(2)})
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    Private Shared Function Lire(sql As String) As Object()
+        Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset(sql)
+        Return Enumerable.Range(0, rs.Fields.Count).Select(Function(i) rs.Fields(i).Value).ToArray()
+    End Function
+
+    ''' <summary>The user's press of the mouse on the grid's cell.</summary>
+    Private Shared Sub Cliquer(grille As DataGridView, ligne As Integer, colonne As Integer)
+        Dim r = grille.GetCellDisplayRectangle(colonne, ligne, False)
+        GetType(DataGridView).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+            Invoke(grille, {New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0)})
+    End Sub
+End Class
