@@ -285,9 +285,7 @@ Public Module DMTiService
                         ' FaultException handler below can read contexte.Id.
                         Dim monobjetmt As type_teledeclarerMTResponse = client.TeledeclarerMT(contexte, bam, soapHeaderSecurityTele, ServiceCommon.CreateMessageID, tmt)
 
-                        ' handle_DMT_response(Nothing) parses this file from
-                        ' My.Application.Info.DirectoryPath, not from the response object. The
-                        ' write path and the read path must point to the same file.
+                        ' handle_DMT_response(Nothing) parses this file, not the response object.
                         ServiceCommon.SerializeToFile(Application.StartupPath & "/TLSI/DMTResponse.xml", monobjetmt, "https://qualiflps.services-ps.ameli.fr/lps")
 
                         ' On success the history row is written before the receipt is offered. If
@@ -453,7 +451,7 @@ Public Module DMTiService
         If (path_reponse <> Nothing) Then
             xml_doc.Load(path_reponse)
         Else
-            xml_doc.Load(My.Application.Info.DirectoryPath & "\TLSI\DMTResponse.xml")
+            xml_doc.Load(Application.StartupPath & "/TLSI/DMTResponse.xml")
         End If
 
         ' Only the first REPMTRAIT element is read. If it is absent, the loop throws and

@@ -9,6 +9,7 @@ Imports Xunit
 ' The CPS card of stubs/native/cartes (its PIN 1234) in the reader "CPS", read as the start reads it
 ' once its PIN is typed (fcodepin): ServiceCommon.lireCartePS_CodePin reads the card through the SSV
 ' library (LordeRia.CDC120), then opens the card's signature session through its PKCS#11 module.
+<Collection("carte CPS")>
 Public Class CarteCpsTests
     Implements IDisposable
 
@@ -25,6 +26,8 @@ Public Class CarteCpsTests
         File.WriteAllLines(Path.Combine(dossier, "fisisv32.ini"), {"[Options]", "repdll=" & Path.Combine(racine, "stubs/native/bin/1.40.14")})
         structures_publiques_generales.fisisv32ini = Path.Combine(dossier, "fisisv32.ini")
         CommonServices.cheminInstanceApplication = dossier
+        ' A new assertion factory, as at the program's first card read (another test's stays cached).
+        CommonServices.factory = Nothing
         ServiceCommon.G_resCPS = "CPS"
         ServiceCommon.G_resVitale = "Log_SV"
     End Sub

@@ -5,6 +5,7 @@ Imports System.Xml
 Imports Teleservices
 Imports Xunit
 
+<Collection("carte CPS")>
 Public Class ServiceCommonTests
 
     ' The fault as the service's SOAP 1.2 reply carries it, read back as WCF reads it.

@@ -3,6 +3,7 @@ Imports Xunit
 
 ' Each online service through 002's own code, as the program reaches it, against the insurer's
 ' services stand-in (stubs/ServicesAssurance), signed in with the test CPS card.
+<Collection("carte CPS")>
 Public Class ServicesEnLigneTests
     Implements IDisposable
 
