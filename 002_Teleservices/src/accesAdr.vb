@@ -69,6 +69,24 @@ Public Module accesAdr
     Dim methode As BasicCallbackMethode
     Dim adr_thread_exited_on_form_thread_callback As BasicCallbackMethode
 
+    ''' <summary>
+    ''' Opens the CPS card's signature session with its holder code once the library has read the
+    ''' card. Only a four-digit numeric holder code is passed on; anything else returns silently.
+    ''' </summary>
+    Public Sub lireCartePS(ByVal g_cps As String, ByVal g_resVitale As String, ByVal code_porteur As String)
+        If code_porteur.Length <> 4 Or Not IsNumeric(code_porteur) Then Return
+
+        Try
+            ServiceCommon.lireCartePS_Internal(g_cps, g_resVitale, code_porteur)
+        Catch e As Exception
+            If e.InnerException Is Nothing Then
+                Log("exception dans lireCartePS: " & e.Message & " " & e.StackTrace)
+            Else
+                Log("exception dans lireCartePS : " & e.Message & " " & e.InnerException.Message & " " & e.StackTrace)
+            End If
+        End Try
+    End Sub
+
     Public Function accepteUnChangementDeRegimeOuCaisseAvecAdr(regime As String, caisse As String) As Boolean
         Return True
     End Function
