@@ -322,7 +322,7 @@ Public Module ServiceCommon
             bam.COUVERTURE.BENEFICIAIRE.Nir = New NIRCertifie
             bam.COUVERTURE.BENEFICIAIRE.Nir.Num = NIR_Beneficiaire
             bam.COUVERTURE.BENEFICIAIRE.Nir.Cle = Cle_NIR_Beneficiaire
-            If avecDateCertification And date_Certification_NIR.Length = 8 Then
+            If avecDateCertification And fonctionsCommunes.videsinothing(date_Certification_NIR).Length = 8 Then
                 bam.COUVERTURE.BENEFICIAIRE.Nir.DateCertification = CDate(GetDateText_YYYY_MM_DD_FromXMLDate(date_Certification_NIR))
                 bam.COUVERTURE.BENEFICIAIRE.Nir.DateCertificationSpecified = True
             End If

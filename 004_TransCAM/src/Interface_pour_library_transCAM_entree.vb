@@ -18,6 +18,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 ''' application's forms, to the patient database and to the attending-doctor display.
 ''' </summary>
 Public Class Interface_pour_library_transCAM_entree
+    Inherits Teleservices.Teleservice_interface_acces_dmp
     Implements TransCAM_Library.Formsoin_interface
     Implements Teleservices.Teleservices_interface_dossier_patient, Teleservices.Communication_Interface
     Sub visualiser_ARL() Implements TransCAM_Library.Formsoin_interface.visualiser_ARL
@@ -1632,6 +1633,123 @@ Public Class Interface_pour_library_transCAM_entree
         Log("Pièces jointes pour " & nomNaissance & " " & prenom & " non classées")
         Return False
     End Function
+
+#End Region
+#Region "Accès DMP et INS des téléservices"
+
+    ' The teleservices' DMP and INS host (Teleservice_interface_acces_dmp): the base class reads and
+    ' keeps the patients' INS statuses (StatutIns of the patients' base, which the start hands it). The
+    ' program keeps no DMP document and no MSSanté message: the members that only those need do nothing.
+
+    ''' <summary>The received messages' files stand in the program's folder (recus/).</summary>
+    Public Overrides Function getBaseDirectory() As String
+        Return My.Application.Info.DirectoryPath
+    End Function
+
+    Public Overrides ReadOnly Property teleservice As Structures_publiques_services.teleservice
+        Get
+        End Get
+    End Property
+    Public Overrides Sub initialiserLeDossierPatient(ByVal idPatient As String, ByVal WithTimeOut As Boolean)
+    End Sub
+    Public Overrides Function integrerLeDocument(ByVal doc As Teleservices.infosDocument, ByVal idPatient As String, ByVal sansAttendreReponse As Boolean, ByVal miseAJourDmp As Boolean, ByVal masquerAuxProfessionnels As Boolean, ByVal attente As Boolean) As Boolean
+    End Function
+    Public Overrides Function cacheDocumentAuDMP(ByVal doc As Teleservices.infosDocument) As Boolean
+    End Function
+    Public Overrides Function testerDossier() As Boolean
+    End Function
+    Public Overrides Function hasArchivageDocumentAExecuter(ByVal idPatient As String) As Boolean
+    End Function
+    Public Overrides Function archiveDocumentsDansLeDMP(ByVal idPatient As String, ByVal attendreEtreTermine As Boolean, ByVal ths As Threading.Thread) As Boolean
+    End Function
+    Public Overrides Function integreDocumentDansLeDMP(ByVal idPatient As String, ByVal occurence As Integer, ByVal sansAttendreReponse As Boolean, ByRef text As String, ByVal attente As Boolean) As Boolean
+    End Function
+    Public Overrides Function getPatientEtatApresOIDCheck(ByVal idPatient As String) As Structures_publiques_services.DMP_PATIENT_ETAT
+    End Function
+    Public Overrides Function getDMPInfosLoadOnIDPatient(ByVal idPatient As String) As Teleservices.infosDMPVB
+    End Function
+    Public Overrides Sub chargerDocuments()
+    End Sub
+    Public Overrides Sub interrogerDmp(ByVal queryType As String, Optional ByVal ZoneCode As Integer = 0, Optional ByVal Specialite As String = "")
+    End Sub
+    Public Overrides Function getListeProfessionnels() As List(Of Structures_publiques_services.USER_DMP_PUBLIC)
+    End Function
+    Public Overrides Function getHDS() As Structures_publiques_services.HDS
+    End Function
+    Public Overrides Function getListeDocuments() As List(Of Structures_publiques_services.ClasseDocument)
+    End Function
+    Public Overrides Function getDocument(idPs As Integer, idPatient As Integer, dateDocument As Date, titre As String) As String
+    End Function
+    Public Overrides Function getLastDocument(idPs As Integer, idPatient As Integer, dateDocument As Date, titre As String) As Structures_publiques_services.ClasseDocument
+    End Function
+    Public Overrides Sub majArmoire(ByVal texte As String)
+    End Sub
+    Public Overrides Sub sauvegarderSonSavoirFaire(ByVal certificat As System.Security.Cryptography.X509Certificates.X509Certificate2)
+    End Sub
+    Public Overrides Function getPatientEtatSimule() As Teleservices.EtatIns
+    End Function
+    Public Overrides Sub SimuleEtatINS(ByVal etatINS As Teleservices.EtatIns)
+    End Sub
+    Public Overrides Function getIdPatientNumeroTeleservice(ByVal numeroPatientTeleservice As String) As String
+    End Function
+    Public Overrides Sub majPasswordDMP(ByVal newPass As String)
+    End Sub
+    Public Overrides Sub majMailSupport(ByVal role As String)
+    End Sub
+    Public Overrides Sub validerDocument(ByVal doc As Teleservices.infosDocument)
+    End Sub
+    Public Overrides Function getDocuments(ByVal critere As Structures_publiques_services.GET_DOC, ByVal rechercheSurArmoire As Boolean) As List(Of Structures_publiques_services.ClasseDocument)
+    End Function
+    Public Overrides Sub modifierDateDMP(idPs As Integer, idPatient As Integer, dateDocument As Date, dateManuelle As Date, titre As String, masquerAuxProfessionnels As Boolean)
+    End Sub
+    Public Overrides Sub modifCentreDMP(idPs As Integer, idPatient As Integer, dateDocument As Date, titre As String, newIdCentre As Long)
+    End Sub
+    Public Overrides Sub modifTitreDMP(idPs As Integer, idPatient As Integer, dateDocument As Date, titreActuel As String, nouveauTitre As String)
+    End Sub
+    Public Overrides Sub annulerDepotDMP(idPs As Integer, idPatient As Integer, dateDocument As Date, titre As String, enAttente As Boolean, docEstDmpStructure As Boolean, plusieursOccurences As Boolean)
+    End Sub
+    Public Overrides Sub masquerDocumentDMP(idPs As Integer, idPatient As Integer, dateDocument As Date, titre As String, masquerAuxProfessionnels As Boolean, docEstDmpStructure As Boolean, plusieursOccurences As Boolean)
+    End Sub
+    Public Overrides Function majPasswordINS() As Boolean
+    End Function
+    Public Overrides Sub supprimerDocumentDMP(idPs As Integer, idPatient As Integer, dateDocument As Date, titre As String, docEstDmpStructure As Boolean, plusieursOccurences As Boolean)
+    End Sub
+    Public Overrides Sub accesDmpBrisGlace(idPatient As String, motifAcces As String, texte As String)
+    End Sub
+    Public Overrides Sub restaurerDocumentDMP(idPs As Integer, idPatient As Integer, dateDocument As Date, titre As String, docEstDmpStructure As Boolean, plusieursOccurences As Boolean)
+    End Sub
+    Public Overrides Sub RazCacheDMP(user As String)
+    End Sub
+    Public Overrides Function ConsulterDossier(idPatient As Integer) As Boolean
+    End Function
+    Public Overrides Function recupererDocumentControler(ByVal infos As Structures_publiques_services.ClasseDocument) As String
+    End Function
+    Public Overrides Function verifierSignatureDmp(ByVal infos As Structures_publiques_services.ClasseDocument) As Boolean
+    End Function
+    Public Overrides Function verifierSignatureEnregistreeDmp(ByVal infos As Structures_publiques_services.ClasseDocument) As Boolean
+    End Function
+    Public Overrides Function initRechercheInsIndividu(texteRecherche As String, versAnnuaireSante As Boolean, retourService As Boolean, ByVal dateNaissance As Date, principalementSurPenelopeQualifie As Boolean) As List(Of Structures_publiques_services.INS)
+    End Function
+    Public Overrides Function getInsActifDansIns(texteAtrouver As String, typeRecherche As Structures_publiques_services.TypeInsTrouver, dateNaissance As Date) As List(Of Structures_publiques_services.INS)
+    End Function
+    Public Overrides Function purgerDemandeEnCours() As Boolean
+    End Function
+    Public Overrides Sub effectuerDemandeVerifINS(ByVal idPatient As String, ByVal attendreLaReponse As Boolean, ByVal demandeManuelle As Boolean)
+    End Sub
+    Public Overrides Sub effectuerDemandeRecuperationINS(ByVal idPatient As String, ByVal attendreLaReponse As Boolean, ByVal demandeManuelle As Boolean)
+    End Sub
+    Public Overrides Function reverifierDemandeRecuperationINS(idPatient As String) As Boolean
+    End Function
+    Public Overrides Function analyseINSVerif(ByVal ret As Structures_publiques_services.response, ByVal idPatient As String, ByVal retourService As Boolean, ByVal demandeManuelle As Boolean) As System.Tuple(Of String, Boolean)
+    End Function
+    Public Overrides Function analyseINSReceive(ByVal ret As Structures_publiques_services.response, ByVal idPatient As String) As String
+    End Function
+    Public Overrides Function getIdentitePatientMoteur(numero As String) As String
+    End Function
+    Public Overrides Function getMedecinCorrespondant(idPs As Integer) As String
+    End Function
+    Public Overrides Sub QuitterDMP()
+    End Sub
 
 #End Region
 End Class

@@ -29,6 +29,8 @@ Partial Friend Class frmMain
         ' The teleservices' patient file and received messages are the program's own, as their host.
         Teleservices.teleservices_dossier_patient = interface_librairie
         Teleservices.traiterMessage.Communication_librairie = interface_librairie
+        ' and of their DMP and INS accesses.
+        Teleservices.interface_entree_TLSI.initialiser_acces_dmp(interface_librairie)
         ' The program's screens read the same ini through the shared settings.
         structures_publiques_generales.tcecini = structures_publiques_librairie.tcecini
         ' They work on the bases that the library has opened.
@@ -47,6 +49,8 @@ Partial Friend Class frmMain
         Dim lon As Integer = GetPrivateProfileString("general", "basepatient", "", chaine, 250, tcecini)
         basepatient = Microsoft.VisualBasic.Left(chaine, lon)
         open_base_patient()
+        ' The INS statuses that the teleservices keep (StatutIns) stand in the patients' base.
+        Teleservices.structures_publiques_dmp.dbaseDMP = base_patient
         ' The Vitale blocks' field numbers of this reader, as each card read loads them, for a patient
         ' taken from the base before any card is read.
         If lecteurunquarante Then

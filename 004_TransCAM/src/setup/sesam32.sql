@@ -791,6 +791,22 @@ CREATE TABLE specialites (
   libelle TEXT,
   ouvratp BIT DEFAULT 0
 );
+-- The INS statuses of the patients that the teleservices keep (002's Teleservice_interface_acces_dmp), one row
+-- a check, in the patients' base.
+CREATE TABLE StatutIns (
+  DateVerif DATETIME,
+  ErreurINS TEXT,
+  idPatient LONG,
+  InsC TEXT,
+  LieuNaissance TEXT,
+  NirIndividu TEXT,
+  Nom TEXT,
+  OID TEXT,
+  Prenoms TEXT,
+  Sexe TEXT,
+  StatutIns LONG,
+  TypeValidation TEXT
+);
 CREATE TABLE stockage_DES (
   SDES_CODE INTEGER PRIMARY KEY AUTOINCREMENT,
   SDES_ABSENCEORDO TEXT,
