@@ -100,7 +100,7 @@ Public Module accesINS
             INSservice.numPatientBase = params.numPatientBase
             insBENEC = New Teleservices.ServiceICIR.TraitsDIdentite1
 
-            insBENEC.Prenom = Split(prenom, " ")
+            insBENEC.Prenom = Split(params.prenom, " ")
             insBENEC.DateNaissance = params.dateNaissance
             insBENEC.NomNaissance = params.nomNaissance
             insBENEC.Sexe = params.sexe

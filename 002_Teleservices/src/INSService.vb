@@ -621,6 +621,8 @@ Public Module INSservice
                                 valider = IIf(frm.DialogResult = DialogResult.OK, True, False)
                                 fichierDeTest = frm.fichierINS
                             End If
+                            ' The first names searched, one request each, are the traits' (as typed in the form).
+                            prenoms = insBENEC.Prenom
 
                             ' Normalises the birth date to YYYY-MM-DD before every pass of the
                             ' outer loop, including passes after the form reopens.

@@ -70,6 +70,21 @@ Public Class ServicesEnLigneTests
         Assert.Equal("PAUL ANDRE", INSservice.ins_assure.prenoms)
     End Sub
 
+    ' INSi by the traits given, without a card (accesINS.appelINS_preparation's other branch): one
+    ' search by the first name given.
+    <Fact>
+    Public Sub TheInsLookupByTraitsReturnsTheIdentity()
+        INSservice.verificationSeulementSansInterface = True
+        INSservice.ins_assure = New Structures_publiques_services.INDIVIDU_INS
+        structures_publiques_cartevitale.vitale_presente = False
+        ' not the day's answer kept for the same insured
+        INSservice.forcerAppelDuService = True
+        accesINS.appelINS_preparation(New accesINS.appelINS_preparation_params With {.nomNaissance = "MARTIN", .prenom = "PAUL", .dateNaissance = "1985-03-17", .sexe = "M"})
+        INSservice.forcerAppelDuService = False
+        Assert.True(INSservice.ins_assure.code = "00", String.Join(vbLf, services.Hote.Appels))
+        Assert.Equal("1850375123456", INSservice.ins_assure.ins_histo(0).num_identifiant)
+    End Sub
+
     ' IMTi for the chosen beneficiary, as appel_imt asks it: their attending doctor comes back to
     ' the caller's callback.
     Private Function medecinTraitant() As MTstructure
