@@ -69,8 +69,8 @@ Public Module AnnuaireAMCService
         ' Bloc Nom du bénéficiaire
         TypeMT.donneesVitale.beneficiaire.identite.nomDetaille = New Teleservices.ServiceDMT.type_nomDetaille
         ' Family name and usual name both take nom_usuel, and nomUsage is left Nothing.
-        TypeMT.donneesVitale.beneficiaire.identite.nomDetaille.nomFamille = nom_usuel
-        TypeMT.donneesVitale.beneficiaire.identite.nomDetaille.nomUsuel = nom_usuel
+        TypeMT.donneesVitale.beneficiaire.identite.nomDetaille.nomFamille = ServiceCommon.nom_usuel
+        TypeMT.donneesVitale.beneficiaire.identite.nomDetaille.nomUsuel = ServiceCommon.nom_usuel
         TypeMT.donneesVitale.beneficiaire.identite.nomDetaille.nomUsage = Nothing
         TypeMT.donneesVitale.beneficiaire.identite.nomDetaille.civilite = Teleservices.ServiceDMT.long_civilite.Item1
         If structures_publiques_cartevitale.benec = 1 Then

@@ -7,10 +7,10 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "CCAMhorscab", "CCAMmod", "CCAMreindex",
-        "CertificateUtil", "ContexteLPS", "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans",
-        "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef",
-        "interface_entree_TLSI", "Internet", "LOGICIEL", "long_civilite", "mag2035", "mbrouillon", "mControlesCCAM",
+        "accesAdr", "accesbd32", "AdrService", "CCAMhorscab", "CCAMmod", "CCAMreindex",
+        "CertificateUtil", "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans",
+        "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants", "gmanuelle",
+        "Internet", "long_civilite", "mag2035", "mbrouillon", "mControlesCCAM",
         "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
         "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS",
         "TLAmod", "TPACS", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartevitale",
