@@ -64,8 +64,9 @@ Public Module CertificateUtil
         End Try
     End Sub
     Public Function getDataLDAP(ByVal chaineDeRecherche As String, ByVal attribute As String, ByVal annuaire As String) As Byte()
-        Dim connection As New System.DirectoryServices.Protocols.LdapConnection(New System.DirectoryServices.Protocols.LdapDirectoryIdentifier(annuaire))
+        Dim connection As System.DirectoryServices.Protocols.LdapConnection = Nothing
         Try
+            connection = New System.DirectoryServices.Protocols.LdapConnection(New System.DirectoryServices.Protocols.LdapDirectoryIdentifier(annuaire))
 
             ' Anonymous LDAP v3 read of the single entry named by the search string, using base
             ' scope.
@@ -86,7 +87,7 @@ Public Module CertificateUtil
             Next
         Catch
         Finally
-            connection.Dispose()
+            If connection IsNot Nothing Then connection.Dispose()
 
         End Try
         Return Nothing

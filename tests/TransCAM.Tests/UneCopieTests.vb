@@ -8,7 +8,7 @@ Public Class UneCopieTests
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
         "accesAdr", "accesbd32", "AdrService", "CCAMhorscab", "CCAMmod", "CCAMreindex",
-        "CertificateUtil", "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans",
+        "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans",
         "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants", "gmanuelle",
         "Internet", "long_civilite", "mag2035", "mbrouillon", "mControlesCCAM",
         "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
