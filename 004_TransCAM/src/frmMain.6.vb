@@ -610,6 +610,15 @@ erreur:
         End If
     End Sub
 
+    Private Sub MettreAJourTLAToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles MettreAJourTLAToolStripMenuItem.Click
+        ' Registers the TLA connected as the Vitale reader; its information follows once it is.
+        If Interface_entree_cps.TLA_CreerNouveau() = 0 Then
+            Dim f As New frmInfo With {.Text = "Informations sur le TLA connecté"}
+            f.Texte.Text = interface_entree_Transmission.TLA_AfficherInfo()
+            f.ShowDialog()
+        End If
+    End Sub
+
     Private Sub RécupérerContexteAPCVToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RécupérerContexteAPCVToolStripMenuItem.Click
         Teleservices.accesAPCV.appelAUTH_APCV("", Nothing, Nothing, False, True)
         ' The beneficiary choice follows only when an APCV context was actually obtained.

@@ -13,7 +13,7 @@ Public Class UneCopieTests
         "interface_entree_TLSI", "Internet", "LOGICIEL", "long_civilite", "mag2035", "mbrouillon", "mControlesCCAM",
         "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
         "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS",
-        "TLAmod", "TPACS", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartevitale",
+        "TPACS", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartevitale",
         "Wanadoo"}
 
     ''' <summary>
