@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Imports Microsoft.VisualBasic.Compatibility
-Module MDetail
+Public Module MDetail
 	''' <summary>
 	''' One service code to check, with a flag set when the code is unknown or clashes with a code
 	''' placed after it.

@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports Microsoft.VisualBasic.Compatibility
 
-Partial Module mControlesCCAM
+Public Partial Module mControlesCCAM
     Public tForcages_Renamed() As tForcages
 
     'Nombre de forçages identifiés par TLSi

@@ -10,7 +10,7 @@ Imports OpenPop
 Imports System.Windows.Forms
 Imports Microsoft.VisualBasic.Compatibility.VB6
 
-Partial Module mag2035
+Public Partial Module mag2035
 
     Public reportmontant2035 As Boolean '--- indicateur à activer en cas d'inversion de montants entre le CRDT et le DEBIT
 

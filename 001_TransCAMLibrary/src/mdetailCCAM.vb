@@ -1,6 +1,6 @@
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Module mdetailCCAM
+Public Module mdetailCCAM
 
     Public Structure tablibccam
         Dim code() As String

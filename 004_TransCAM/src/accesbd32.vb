@@ -425,7 +425,7 @@ Module accesbd32
             identtableprat = snappass.Fields("IdPS").Value
             mag2035.varag2035b = videsinull(snappass.Fields("chelien"))
             mag2035.varag2035c = videsinull(snappass.Fields("cherecettes"))
-            mag2035.varag2035n = videsinull(snappass.Fields("chenoemie"))
+            structures_publiques_librairie.varag2035n = videsinull(snappass.Fields("chenoemie"))
             mag2035.ag_comptee2035 = videsinull(snappass.Fields("cpterecettese"))
             mag2035.ag_tiers2035 = videsinull(snappass.Fields("cptetiersamo"))
             mag2035.ag_mut2035 = videsinull(snappass.Fields("cptetiersmut"))

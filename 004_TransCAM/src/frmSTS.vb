@@ -23,8 +23,8 @@ Friend Class frmSTS
 		Else
 			Text1.Text = STS.STS_LibelleErreurRencontree
 			Text2.Text = STS.STS_LibelleWarningRencontre
-			For i = 1 To STS.STS_NbResultats
-				AjouterGroupe(STS.STS_Resultats(i).Type, STS.STS_Resultats(i).Fields, STS.STS_Resultats(i).FieldsCount)
+			For i = 1 To TransCAM_Library.structures_publiques_sts.STS_NbResultats
+				AjouterGroupe(TransCAM_Library.structures_publiques_sts.STS_Resultats(i).Type, TransCAM_Library.structures_publiques_sts.STS_Resultats(i).Fields, TransCAM_Library.structures_publiques_sts.STS_Resultats(i).FieldsCount)
 			Next i
 		End If
 	End Sub

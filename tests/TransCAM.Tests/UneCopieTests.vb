@@ -7,12 +7,12 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "CCAMhorscab", "CCAMmod", "CCAMreindex",
+        "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "CCAMmod", "CCAMreindex",
         "CertificateUtil", "ContexteLPS", "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans",
-        "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef",
-        "interface_entree_TLSI", "Internet", "LOGICIEL", "long_civilite", "mag2035", "mbrouillon", "mControlesCCAM",
-        "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
-        "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS",
+        "Fisisv32", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef",
+        "interface_entree_TLSI", "Internet", "LOGICIEL", "long_civilite", "mbrouillon",
+        "MDetail", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
+        "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse", "structures_publiques_cps",
         "TPACS", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartevitale",
         "Wanadoo"}
 
