@@ -225,4 +225,20 @@ Public Class FeuilleDeSoinsTests
         Assert.Equal(jour, sfse.saisiefse(1).datesaisie)
         Assert.Empty(messages)
     End Sub
+
+    ''' <summary>
+    ''' Part complémentaire with the STS on (the options' default): each act gets its complementary
+    ''' part from the STS rules (stubs/native/cartes/sts.txt, the ticket modérateur for an insurer with
+    ''' no rule of its own), which frmSTS's Valider keeps in the invoice.
+    ''' </summary>
+    <Fact>
+    Public Sub TheStsComputesTheComplementaryPart()
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/native/cartes/sts.txt"), Path.Combine(base.Dossier, "sts.txt"))
+        sfse.facfse.ident.parcours_de_soins = ParcoursDeSoin.choixnonconcerne
+        sfse.facfse.ident.origine_prescription = ""
+        structures_publiques_sts.utilisationSTS = True
+        Assert.True(Interface_entree_complementaire.definitionPartComplementaireSTS())
+        STS.STS_SauvegarderResultatsDansFacture()
+        Assert.Equal({7.95, 7.5}, {sfse.facfse.prest(sfse.saisiefse(0).prestfac(0)).rembcomp, sfse.facfse.prest(sfse.saisiefse(1).prestfac(0)).rembcomp})
+    End Sub
 End Class

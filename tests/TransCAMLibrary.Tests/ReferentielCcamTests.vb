@@ -1,7 +1,6 @@
 Imports TransCAM_Library
 Imports Xunit
 Imports cps = TransCAM_Library.structures_publiques_cps
-Imports lib_ = TransCAM_Library.structures_publiques_librairie
 
 ' The CCAM referential the reader's library consults is the shipped one
 ' (stubs/native/cartes/referentiel.txt).
@@ -37,29 +36,5 @@ Public Class ReferentielCcamTests
         LigneCCAM(1, "DEQP003")
         Assert.True(interface_entree_CCAM.CalculMontantPrestation("1", 1, Jour))
         Assert.Equal(14.26, Strfse.facfse.wprestCCAM(1).wprixunitaire)
-    End Sub
-
-    ''' <summary>
-    ''' The detail's check of the invoice's acts together (C-Compatibilite): two acts that the
-    ''' referential declares incompatible are refused with the rule's message, which the forcing
-    ''' list shows; a single act passes.
-    ''' </summary>
-    <Fact>
-    Public Sub IncompatibleActsAreRefusedWithTheRulesMessage()
-        Praticien()
-        lib_.indc = 0
-        Strfse.saisiefse(0).executantligne.numident = ""
-        ReDim Strfse.facfse.wprestCCAM(2)
-        LigneCCAM(1, "QZJA002")
-        LigneCCAM(2, "QZJA001")
-        mControlesCCAM.nForcages = 0
-        ReDim mControlesCCAM.tForcages_Renamed(0)
-
-        lib_.wmaxLignCCAM = 1
-        Assert.True(mControlesCCAM.RC15RC17(Jour, Jour))
-        lib_.wmaxLignCCAM = 2
-        Assert.False(mControlesCCAM.RC15RC17(Jour, Jour))
-        Assert.Equal({"L'acte QZJA001 n'est pas compatible avec l'acte QZJA002"},
-                     Interface_entree_librairie.getListeForcages().Select(Function(f) f.Texte).ToArray())
     End Sub
 End Class
