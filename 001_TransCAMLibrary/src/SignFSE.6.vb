@@ -155,12 +155,11 @@ Partial Public Class SignFSE
                 Me.bTLA4.Enabled = False
                 Me.bTLA6.Enabled = False
             End If
-            ' Index 0 means no practitioner. Entries are passed one lower, so combo index 3 asks
-            ' TLA_FonctionsAutorisees for entry 2.
+            ' Index 0 means no practitioner; the practitioner of the entry one lower is asked.
             If comboPrat.SelectedIndex > 0 Then
                 ' Any other return value keeps the buttons as set above. bTLA6 is never changed
                 ' here.
-                Select Case TLAmod.TLA_FonctionsAutorisees(comboPrat.SelectedIndex - 1, False, False)
+                Select Case TLAmod.TLA_FonctionsAutorisees(getIdentPraticien(comboPrat.SelectedIndex - 1), False, False)
                 Case 2 ' Rien
                 Case 0 'All
                     Me.bTLA3.Enabled = False

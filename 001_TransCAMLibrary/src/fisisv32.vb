@@ -189,7 +189,9 @@ Partial Public Module Fisisv32
 
     Declare Function FISISV_TLA_CommencerZoneEntree Lib "FISISV32.DLL" Alias "FISISV_TLA_CommencerZoneEntree" () As Integer
 
-    Declare Function FISISV_TLA_CompleterZoneEntree Lib "FISISV32.DLL" Alias "FISISV_TLA_CompleterZoneEntree" (ByVal pBloc As String, ByVal pBlocLen As Integer) As Integer
+    ' The group may hold bytes (the FSE header's group 200 begins with two Chr(0)), which an ANSI
+    ' string would cut: it goes whole, as UTF-16.
+    Declare Function FISISV_TLA_CompleterZoneEntree Lib "FISISV32.DLL" Alias "FISISV_TLA_CompleterZoneEntree" (<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPWStr)> ByVal pBloc As String, ByVal pBlocLen As Integer) As Integer
 
     Declare Function FISISV_TLA_ChargerDonneesTLA Lib "FISISV32.DLL" Alias "FISISV_TLA_ChargerDonneesTLA" (ByVal pResLecteur As String) As Integer
 

@@ -120,6 +120,8 @@ Public Class Interface_pour_library_transCAM_entree
     End Sub
     Public Sub demandeCodePinTLA() Implements TransCAM_Library.Formsoin_interface.demandeCodePinTLA
         Call New Teleservices.fcodepin2().ShowDialog()
+        ' The TLA's functions go on once the card is read with the PIN typed (EchangeCPSok).
+        TransCAM_Library.Declarat.codepin2OK = Teleservices.Vitale_declaration.lectureOK
     End Sub
     Sub affiche_parametres_complementaires(Optional ByVal contrat As String = "", _
                                            Optional ByVal routage As String = "") Implements TransCAM_Library.Formsoin_interface.affiche_parametres_complementaires

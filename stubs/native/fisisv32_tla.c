@@ -24,6 +24,7 @@
 #include "fisisv32.h"
 
 #include <openssl/evp.h>
+#include <stdint.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -247,26 +248,44 @@ int FISISV_TLA_CommencerZoneEntree(void)
     return 0;
 }
 
-/* L'entête FSE (groupe 200) est un champ binaire « A0 05 80 03 nnn » : la tranche est la valeur de
- * l'étiquette 80. */
-int FISISV_TLA_CompleterZoneEntree(const char *bloc, int lg)
+/* Le groupe vient en UTF-16 (il peut tenir des octets), de lg caractères. L'entête FSE (groupe
+ * 200) est un champ binaire « A0 05 80 03 nnn » : la tranche est la valeur de l'étiquette 80 (le
+ * code l'écrit Chr(128), que sa page de code peut faire « € »). Les autres groupes sont du texte. */
+int FISISV_TLA_CompleterZoneEntree(const uint16_t *bloc, int lg)
 {
-    if (!bloc || atoi(bloc) <= 0)
+    char *texte = calloc(3 * (size_t)lg + 1, 1), *t = texte;
+    for (int i = 0; bloc && i < lg; i++)
+        if (bloc[i] < 0x80)
+            *t++ = (char)bloc[i];
+        else if (bloc[i] < 0x800)
+            *t++ = (char)(0xC0 | bloc[i] >> 6), *t++ = (char)(0x80 | (bloc[i] & 0x3F));
+        else
+            *t++ = (char)(0xE0 | bloc[i] >> 12), *t++ = (char)(0x80 | (bloc[i] >> 6 & 0x3F)), *t++ = (char)(0x80 | (bloc[i] & 0x3F));
+    int type = atoi(texte), r = 0;
+    if (type <= 0) {
+        free(texte);
         return STRUCTURE_INCORRECTE;
+    }
     zone = realloc(zone, (nb_zone + 1) * sizeof(Bloc));
     Bloc *z = &zone[nb_zone++];
     memset(z, 0, sizeof *z);
-    if (atoi(bloc) != 200) {
-        tampon_en_bloc(bloc, z);
-        return 0;
+    if (type != 200)
+        tampon_en_bloc(texte, z);
+    else {
+        z->type = 200, r = STRUCTURE_INCORRECTE;
+        for (int i = 10; i + 1 < lg; i++)
+            if ((bloc[i] == 0x80 || bloc[i] == 0x20AC) && i + 2 + bloc[i + 1] <= lg) {
+                char valeur[256];
+                int n = bloc[i + 1] < sizeof valeur ? bloc[i + 1] : 0;
+                for (int k = 0; k < n; k++)
+                    valeur[k] = (char)bloc[i + 2 + k];
+                ajouter_champ(z, valeur, n);
+                r = 0;
+                break;
+            }
     }
-    z->type = 200;
-    for (int i = 10; i + 2 < lg; i++)
-        if ((unsigned char)bloc[i] == 0x80 && i + 2 + (unsigned char)bloc[i + 1] <= lg) {
-            ajouter_champ(z, bloc + i + 2, (unsigned char)bloc[i + 1]);
-            return 0;
-        }
-    return STRUCTURE_INCORRECTE;
+    free(texte);
+    return r;
 }
 
 static const Bloc *groupe_zone(int type1, int type2)
