@@ -935,7 +935,7 @@ Public Module INSservice
         If path_reponse <> Nothing Then
             xmldoc.Load(path_reponse)
         Else
-            xmldoc.Load(My.Application.Info.DirectoryPath & "\TLSI\INSResponse.xml")
+            xmldoc.Load(System.Windows.Forms.Application.StartupPath & "/TLSI/INSResponse.xml")
         End If
 
         ' RESULTAT is looked up first without a namespace, then in the INSiResultat namespace.
@@ -1110,7 +1110,7 @@ Public Module INSservice
         If path_reponse <> Nothing Then
             xmldoc.Load(path_reponse)
         Else
-            xmldoc.Load(My.Application.Info.DirectoryPath & "\TLSI\INSResponse.xml")
+            xmldoc.Load(System.Windows.Forms.Application.StartupPath & "/TLSI/INSResponse.xml")
         End If
 
         ' An answer without CrUnitaire is handled as a search answer and then stored, as happens

@@ -26,6 +26,8 @@ Public Class ServicesEnLigne
             Racine = Path.GetDirectoryName(Racine.TrimEnd("/"c))
         End While
         Directory.CreateDirectory(Path.Combine(Dossier, "TLSI"))
+        ' The program's folder (here the test host's), where the services write their answers (TLSI).
+        Directory.CreateDirectory(Path.Combine(Windows.Forms.Application.StartupPath, "TLSI"))
         Using creation = Process.Start(New ProcessStartInfo("sh", Path.Combine(Racine, "004_TransCAM/src/setup/makedb.sh") & " " & Dossier) With {.UseShellExecute = False})
             creation.WaitForExit()
         End Using

@@ -65,7 +65,7 @@ Public Class ServicesEnLigneTests
     Public Sub TheInsLookupReturnsTheIdentity()
         INSservice.verificationSeulementSansInterface = True
         accesINS.appelINS_preparation(New accesINS.appelINS_preparation_params With {.nomNaissance = "MARTIN", .prenom = "PAUL", .dateNaissance = "1985-03-17", .sexe = "M"})
-        Assert.True(INSservice.ins_assure.code = "00", String.Join(vbLf, services.Hote.Appels))
+        Assert.True(INSservice.ins_assure IsNot Nothing AndAlso INSservice.ins_assure.code = "00", String.Join(vbLf, services.Hote.Appels))
         Assert.Equal("1850375123456", INSservice.ins_assure.ins_histo(0).num_identifiant)
         Assert.Equal("PAUL ANDRE", INSservice.ins_assure.prenoms)
     End Sub
