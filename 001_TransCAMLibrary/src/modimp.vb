@@ -427,7 +427,7 @@ Public Module modimp
             MessageBox.Show(ex.Message)
         End Try
         ' Also reached after an exception, once its message was shown.
-        Call imprimertotalfse_new(nba4, nblignesfseimp, Strfse.facfse.ident.mttotal, e)
+        Call imprimertotalfse_new(nba4, nblignesfseimp, VB6.Format(Strfse.facfse.ident.mttotal, "######0.00"), e)
         Call imprimertotaleneuro_new(nba4, nblignesfseimp, e)
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub

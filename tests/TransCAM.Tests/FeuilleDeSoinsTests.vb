@@ -225,4 +225,51 @@ Public Class FeuilleDeSoinsTests
         Assert.Equal(jour, sfse.saisiefse(1).datesaisie)
         Assert.Empty(messages)
     End Sub
+
+    ''' <summary>
+    ''' Imprimer feuille, with the automatic print option (no dialog): the sheet goes to this machine's
+    ''' default printer (CUPS's PDF queue), and the page printed, read back from its PDF, shows the
+    ''' sheet's date, the insured's number and regime, the patient, the insured, each act with its
+    ''' date and amount, and the total, each on its line of the shipped layout (transcam.ini's fse01).
+    ''' </summary>
+    <Fact>
+    Public Sub ImprimerFeuillePrintsTheSheetOnItsLayout()
+        ' The printed forms' sections of the card's specialty, as the start sets them after the CPS read.
+        Interface_entree_librairie.initialisationParametresFeuilleDeSoins()
+        declare32.WritePrivateProfileString("options", "xmlimprimauto", "1", lib_.tcecini)
+        ' The insured's name, as the sheet hands it on before the print (set_parametres_reimpression_fse).
+        sfse.facfse.ident.nom_assure = "MARTIN" : sfse.facfse.ident.prenom_assure = "PAUL"
+        Dim avant = Travaux().DefaultIfEmpty(0).Max()
+        interface_entree_Transmission.impressionNouvelleFeuilleLib()
+        Dim page As String = Nothing
+        For essai = 1 To 120
+            page = Travaux().Where(Function(n) n > avant).Select(AddressOf TexteImprime).FirstOrDefault(Function(t) t.Contains("MARTIN CLAIRE"))
+            If page IsNot Nothing Then Exit For
+            Thread.Sleep(500)
+        Next
+        Assert.NotNull(page)
+        Dim lignes = page.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) Text.RegularExpressions.Regex.Replace(l.Trim(), " +", " ")).Where(Function(l) l <> "")
+        Dim jour8 = jour.Replace("/", "")
+        Assert.Equal({jour, "1850375123456 41 01 751 0001", "MARTIN CLAIRE", "MARTIN PAUL", jour8 & " C 26,50", jour8 & " V 25,00", "Total 51,50"}, lignes)
+    End Sub
+
+    ''' <summary>The jobs that CUPS has printed (lpstat lists them as PDF-n).</summary>
+    Private Shared Function Travaux() As IEnumerable(Of Integer)
+        Return Executer("lpstat", "-W all -o").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) CInt(l.Split(" "c)(0).Split("-"c).Last()))
+    End Function
+
+    ''' <summary>The text of the PDF that cups-pdf made of a job in ~/PDF, once it is there.</summary>
+    Private Shared Function TexteImprime(travail As Integer) As String
+        Dim dossier = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Dim pdf = If(Directory.Exists(dossier), Directory.GetFiles(dossier, "*-job_" & travail & ".pdf").FirstOrDefault(), Nothing)
+        Return If(pdf Is Nothing, "", Executer("pdftotext", "-layout """ & pdf & """ -"))
+    End Function
+
+    Private Shared Function Executer(programme As String, arguments As String) As String
+        Using p = Process.Start(New ProcessStartInfo(programme, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim sortie = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return sortie
+        End Using
+    End Function
 End Class
