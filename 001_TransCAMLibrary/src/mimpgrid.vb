@@ -5,7 +5,7 @@ Imports System.Drawing
 Imports System.Drawing.Printing
 Imports System.Windows.Forms
 
-Module mimpgrid
+Public Module mimpgrid
     Public mi_fichierini As String ' fichier de lancement
     Public mi_optapercu As Short ' option apercu 0 direct sur imprimante 1 apercu
     Public mi_margegauche As Short ' marge gauche pour apercu et valid
@@ -18,6 +18,7 @@ Module mimpgrid
     Public mi_largeurcolonne(50) As Short 'largeur des colonnes pour impression Cf imp_grid
     Public mi_pageapercu As strpage
     Public mi_deuxiemepartie As Boolean
+    Public mi_nomfichierexport As String
     Public mi_deplafichier As Integer  ' deplacement dans le fichier de sortie
     '-----------------------------gestion variable de taille
     Public forcerpaysage As Boolean ' force l'impression paysage 

@@ -133,10 +133,10 @@ Friend Class InBox
         BackColor = Formsoin.FormSoin_Instance.Labpres(0).BackColor
         ' Sizes are stored in twips and converted to pixels; without a stored size the designer's
         ' stands.
-        Width = _TwipsToPixelsX(GetPrivateProfileInt("inbox", "widthn", _PixelsToTwipsX(Width), tcecini))
-        Height = _TwipsToPixelsY(GetPrivateProfileInt("inbox", "heightn", _PixelsToTwipsY(Height), tcecini))
-        Top = _TwipsToPixelsY(GetPrivateProfileInt("inbox", "topn", 0, tcecini))
-        Left = _TwipsToPixelsX(GetPrivateProfileInt("inbox", "leftn", 0, tcecini))
+        Width = ImprimanteUtil._TwipsToPixelsX(GetPrivateProfileInt("inbox", "widthn", ImprimanteUtil._PixelsToTwipsX(Width), tcecini))
+        Height = ImprimanteUtil._TwipsToPixelsY(GetPrivateProfileInt("inbox", "heightn", ImprimanteUtil._PixelsToTwipsY(Height), tcecini))
+        Top = ImprimanteUtil._TwipsToPixelsY(GetPrivateProfileInt("inbox", "topn", 0, tcecini))
+        Left = ImprimanteUtil._TwipsToPixelsX(GetPrivateProfileInt("inbox", "leftn", 0, tcecini))
         listeLot.BackColor = Formsoin.FormSoin_Instance.t1(0).BackColor
         ' Windows Forms rejects an Interval of 0 or less, so the "timer" key must be positive.
         Timer1.Interval = GetPrivateProfileInt("inbox", "timer", 1000, tcecini)
@@ -173,13 +173,13 @@ Friend Class InBox
         If Me.WindowState = FormWindowState.Normal Then
             ' Str puts a leading space before positive numbers, and Trim removes it before the
             ' value is written.
-            Param = Trim(Str(_PixelsToTwipsX(Me.Width)))
+            Param = Trim(Str(ImprimanteUtil._PixelsToTwipsX(Me.Width)))
             Result = declare32.WritePrivateProfileString("inbox", "widthn", Param, tcecini)
-            Param = Trim(Str(_PixelsToTwipsY(Me.Height)))
+            Param = Trim(Str(ImprimanteUtil._PixelsToTwipsY(Me.Height)))
             Result = declare32.WritePrivateProfileString("inbox", "heightn", Param, tcecini)
-            Param = Trim(Str(_PixelsToTwipsY(Me.Top)))
+            Param = Trim(Str(ImprimanteUtil._PixelsToTwipsY(Me.Top)))
             Result = declare32.WritePrivateProfileString("inbox", "topn", Param, tcecini)
-            Param = Trim(Str(_PixelsToTwipsX(Me.Left)))
+            Param = Trim(Str(ImprimanteUtil._PixelsToTwipsX(Me.Left)))
             Result = declare32.WritePrivateProfileString("inbox", "leftn", Param, tcecini)
         End If
 

@@ -11,7 +11,7 @@ Public Class UneCopieTests
         "CertificateUtil", "ContexteLPS", "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans",
         "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef",
         "interface_entree_TLSI", "Internet", "LOGICIEL", "long_civilite", "mag2035", "mbrouillon", "mControlesCCAM",
-        "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
+        "MDetail", "mdetailCCAM", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
         "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS",
         "TLAmod", "TPACS", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartevitale",
         "Wanadoo"}
