@@ -104,7 +104,7 @@ Public Class ParametresTests
             Choisir(Sub(f) f.majtrmuti.PerformClick(), importer, Bouton("OK"))
             Choisir(Sub(f) f.T4TerToolStripMenuItem.PerformClick(), importer, Bouton("OK"))
             Assert.Equal({"Mettre à jour la table : Regroupements mutuelles", "Mettre à jour la table : Taux de remboursement SS"}, titres)
-            Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset("select libelleOC from mutregroup")
+            Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset("select libelleOC from mutregroup where AMC='12345678'")
             Assert.Equal("MUTUELLE DU TEST", rs.Fields(0).Value)
             rs = TransCAM_Library.accesbd32.bdd.OpenRecordset("select tauxremb from tauremb1")
             Assert.Equal(70.0, CDbl(rs.Fields(0).Value))

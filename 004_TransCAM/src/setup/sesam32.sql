@@ -984,3 +984,9 @@ INSERT INTO specialites (code, libelle) VALUES (1, 'Médecine générale');
 -- and its recipient type, which the lot file's header names.
 INSERT INTO orgadest (caisse, centre, centreinfo, destinataire, libelle, regime) VALUES (751, '0001', '751', '751', 'CPAM de test', 1);
 INSERT INTO typedest (regime, typedestinataire) VALUES (1, 'CP');
+
+-- What the reference imports copy (makedb.sh makes the reference base from this file too): the general
+-- regime's rule for work-accident care sheets, for every fund and centre (Régimes couverts AT >
+-- Importation base de référence), and a complementary insurer's grouping (Regroupements mutuelles).
+INSERT INTO gestionAccident (regime, caisse, centre, risqueat, fseAT, fseatps, refusFSEAVP, fseatic) VALUES (1, 0, 0, '1', '1', '1', '0', '1');
+INSERT INTO mutregroup (AMC, typconv, orgsignataire, libelleOC, libelleOS, Libelletyp) VALUES ('88888888', 'TP', '88888888', 'Mutuelle', 'Mutuelle', 'Tiers payant');
