@@ -7,14 +7,12 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "CCAMhorscab", "CCAMmod", "CCAMreindex",
-        "CertificateUtil", "ContexteLPS", "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans",
-        "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef",
-        "interface_entree_TLSI", "Internet", "LOGICIEL", "long_civilite", "mag2035", "mbrouillon", "mControlesCCAM",
-        "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
-        "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS",
-        "TLAmod", "TPACS", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartevitale",
-        "Wanadoo"}
+        "accesAdr", "accesbd32", "AdrService", "CCAMhorscab", "CCAMmod", "CCAMreindex", "CertificateUtil",
+        "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans", "Fisisv32", "FormCreateActeCCAM",
+        "ftableausuivitierspayants", "gmanuelle", "interface_entree_TLSI", "Internet", "mag2035", "mbrouillon",
+        "mControlesCCAM", "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement",
+        "Mutuelles", "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse",
+        "structures_publiques_cps", "STS", "TLAmod", "TPACS", "trfsexml", "vbcartevitale", "Wanadoo"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
