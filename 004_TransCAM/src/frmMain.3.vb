@@ -511,7 +511,7 @@ erreurfisimaj:
 	
 	Public Sub mnusitefisi_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles mnusitefisi.Click
 		Dim monForm As System.Windows.Forms.Form = Me
-		mOutils.SiteDALNERIA(monForm)
+		Teleservices.mOutils.SiteFISI(monForm)
 	End Sub
 	
 	Public Sub mnuspecncf_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles mnuspecncf.Click

@@ -10,7 +10,7 @@ Public Class UneCopieTests
         "accesAdr", "accesbd32", "AdrService", "CCAMhorscab", "CCAMmod", "CCAMreindex", "CertificateUtil",
         "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans", "Fisisv32", "FormCreateActeCCAM",
         "ftableausuivitierspayants", "gmanuelle", "interface_entree_TLSI", "Internet", "mag2035", "mbrouillon",
-        "mControlesCCAM", "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement",
+        "mControlesCCAM", "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mparcoursdesoins", "mreglement",
         "Mutuelles", "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse",
         "structures_publiques_cps", "STS", "TLAmod", "TPACS", "trfsexml", "vbcartevitale", "Wanadoo"}
 
