@@ -23,6 +23,15 @@ Public Module accesbd32
     Public noidpat As Integer
     Public snappass As Recordset
     Public dynaapp As Recordset
+    ' The patient on the sheet: the teleservices' record, which the library and its host read too.
+    Public Property dyna_patient As Recordset
+        Get
+            Return Teleservices.Vitale_declaration.dyna_patient
+        End Get
+        Set(value As Recordset)
+            Teleservices.Vitale_declaration.dyna_patient = value
+        End Set
+    End Property
 
     Function truesiun(ByRef valeur) As Short
         If valeur = 1 Then
@@ -111,6 +120,14 @@ Public Module accesbd32
             unsitrue = 0
         End If
     End Function
+
+    Public Sub open_base_patient()
+        Try
+            base_patient = DAODBEngine_definst.OpenDatabase(basepatient)
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
+    End Sub
 
     Sub open_base_brouillon()
         Try
@@ -389,4 +406,12 @@ Public Module accesbd32
         End If
     End Function
 
+    ''' <summary>
+    ''' Closes the program's own bases that are open, before the library is closed.
+    ''' </summary>
+    Public Sub fermerBasesTransCAM()
+        For Each base As Database In New Database() {base_patient, base_medic, base_tnbio, bdd, base_envoi, base_brouillon}
+            If base IsNot Nothing Then base.Close()
+        Next
+    End Sub
 End Module

@@ -134,7 +134,7 @@ Friend Class ListeActes
         Dim snapSaisie As DAO.Recordset = CCAM_db.OpenRecordset(requete, DAO.RecordsetTypeEnum.dbOpenSnapshot, dbOptions)
 
         If Not snapSaisie.EOF Then
-            Dim valIdps = videsinull(snapSaisie.Fields("idps"))
+            Dim valIdps = accesbd32.videsinull(snapSaisie.Fields("idps"))
 
             requete = "select * from CCAM_InfosPraticien where idps=" & valIdps
             Dim snapInfosPraticien As DAO.Recordset = CCAM_db.OpenRecordset(requete, DAO.RecordsetTypeEnum.dbOpenSnapshot, dbOptions)
@@ -164,17 +164,17 @@ Friend Class ListeActes
 
                         Dim unInfoActe As New interface_entree_CCAM.infoActeCCAM
 
-                        unInfoActe.codeRegroupement = CCAMmod.CCAM_RecupCodeRegroupement(acteCCAM, videsinull(snapLignes.Fields("activite")), (facfse.ident.datfse))
+                        unInfoActe.codeRegroupement = CCAMmod.CCAM_RecupCodeRegroupement(acteCCAM, accesbd32.videsinull(snapLignes.Fields("activite")), (facfse.ident.datfse))
 
                         If unInfoActe.codeRegroupement = "" Then
-                            unInfoActe.codeRegroupement = videsinull(snapLignes.Fields("regroupement"))
+                            unInfoActe.codeRegroupement = accesbd32.videsinull(snapLignes.Fields("regroupement"))
                         End If
 
                         Dim associe As Boolean
 
                         ' The official price is taken at the invoice date (facfse.ident.datfse),
                         ' not at today's date.
-                        unInfoActe.prixUnitaire = interface_entree_CCAM.CCAM_RecupMontant(acteCCAM, videsinull(snapLignes.Fields("activite")), videsinull(snapLignes.Fields("phasetraitement")), facfse.ident.datfse, associe)
+                        unInfoActe.prixUnitaire = interface_entree_CCAM.CCAM_RecupMontant(acteCCAM, accesbd32.videsinull(snapLignes.Fields("activite")), accesbd32.videsinull(snapLignes.Fields("phasetraitement")), facfse.ident.datfse, associe)
 
 
                         ' A zero price on a code of three characters or fewer is read as an NGAP
@@ -202,7 +202,7 @@ Friend Class ListeActes
                         ' the sum of earlier lines.
                         ReDim gtypmodifi.modAMO(5)
 
-                        Dim textMod = videsinull(snapLignes.Fields("modamo"))
+                        Dim textMod = accesbd32.videsinull(snapLignes.Fields("modamo"))
                         For i = 1 To textMod.Length
                             gtypmodifi.modAMO(i) = textMod(i - 1)
                         Next
@@ -215,7 +215,7 @@ Friend Class ListeActes
 
                         ' Association "2" halves the price after modifiers and rounding, e.g.
                         ' 40.00 becomes 20.00.
-                        If videsinull(snapLignes.Fields("association")) = "2" Then
+                        If accesbd32.videsinull(snapLignes.Fields("association")) = "2" Then
                             prixApresModificateurs = arrondi1(CDbl(interface_entree_generale_librairie.MontantPoint2Virgule(prixApresModificateurs)) / 2)
                         End If
 
@@ -354,21 +354,21 @@ Friend Class ListeActes
 
         snapnat = bdd.OpenRecordset(requete, DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
         Do While Not snapnat.EOF
-            Dim valeur As String = videsinull(snapnat.Fields("acte_saisi"))
+            Dim valeur As String = accesbd32.videsinull(snapnat.Fields("acte_saisi"))
 
             ' Quotes are doubled so the code can sit inside an SQL string literal.
-            Dim requete2 = "select * from prestations where code='" & Replace(videsinull(snapnat.Fields("acte")), "'", "''") & "'"
+            Dim requete2 = "select * from prestations where code='" & Replace(accesbd32.videsinull(snapnat.Fields("acte")), "'", "''") & "'"
             Dim snapPrestations = bdd.OpenRecordset(requete2, DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
             If Not snapPrestations.EOF Then
 
-                valeur = valeur & " : " & videsinull(snapPrestations.Fields("Libelle"))
+                valeur = valeur & " : " & accesbd32.videsinull(snapPrestations.Fields("Libelle"))
             End If
             snapPrestations.Close()
 
             FGPerso.Rows.Add(valeur, zerorsinull(snapnat.Fields("prix_acte")).ToString("0.00") & " €     ")
             ' This list runs parallel to FGPerso: entry i is the code of grid row i.
             ' SelectionnerActe reads it by row index, so rows must stay in insertion order.
-            listeLibellesActeNGAP.Add(videsinull(snapnat.Fields("acte_saisi")))
+            listeLibellesActeNGAP.Add(accesbd32.videsinull(snapnat.Fields("acte_saisi")))
             snapnat.MoveNext()
         Loop
         snapnat.Close()

@@ -197,10 +197,10 @@ Module donnpatient
         End Select
     End Function
     Sub creer_patient(ByVal indp As Integer)
-        accesbd32.db_dyna_add_patient(indp)
+        TransCAM_Library.patient_base.db_dyna_add_patient(indp)
     End Sub
     Sub misajour_patient(ByVal indp)
-        accesbd32.db_dyna_upd_patient(indp)
+        TransCAM_Library.patient_base.db_dyna_upd_patient(indp)
     End Sub
     ''' <summary>
     ''' Doubles every apostrophe so the result can sit inside a single-quoted SQL literal, e.g.

@@ -31,18 +31,9 @@ Partial Friend Class frmMain
         Teleservices.traiterMessage.Communication_librairie = interface_librairie
         ' The program's screens read the same ini through the shared settings.
         structures_publiques_generales.tcecini = structures_publiques_librairie.tcecini
-        ' They work on the bases that the library has opened.
-        bdd = TransCAM_Library.accesbd32.bdd
-        base_envoi = TransCAM_Library.accesbd32.base_envoi
-        base_brouillon = TransCAM_Library.accesbd32.base_brouillon
-        ' and know them by the names the library read from the ini (the purge compacts baseenvoi).
-        basefactu = TransCAM_Library.accesbd32.basefactu
-        baseenvoi = TransCAM_Library.accesbd32.baseenvoi
-        basemedic = TransCAM_Library.accesbd32.basemedic
-        basetnb = TransCAM_Library.accesbd32.basetnb
         ' and the CCAM base, where the care sheet looks up the acts typed on its lines.
         If TransCAM_Library.CCAMmod.CCAM_Init(structures_publiques_librairie.tcecini, "general", "baseccam") Then CCAM_db = TransCAM_Library.CCAMmod.CCAM_db
-        ' The patients' base, which the care sheet and the patient screens read, is the program's own.
+        ' The patients' base, which the care sheet, the patient screens and the library's patient file read.
         Dim chaine As String = Space(255)
         Dim lon As Integer = GetPrivateProfileString("general", "basepatient", "", chaine, 250, tcecini)
         basepatient = Microsoft.VisualBasic.Left(chaine, lon)

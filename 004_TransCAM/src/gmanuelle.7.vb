@@ -11,7 +11,7 @@ Imports System.Reflection
 Partial Module gmanuelle
     '1. Le m١dulo "gmanuelle" est associ٩ ~ l'objet "accesbd32.dyna_patient" (~ la table "patient") tout le long du programme.
     '2. L'objet "dyna_patient" s'ouvre au d٩but de l'ex٩cution par :
-    '"accesbd32.db_dyna_patient(donnpatient.sqlstr)"
+    '"TransCAM_Library.patient_base.db_dyna_patient(donnpatient.sqlstr)"
     '3. Le module "accesbd32" contient toutes les fonctions qui interviennent avec 
     '"dyna_patient" (choix des listes : "accesbd32.chargements" par exemple, etc...)
     '4. Le module "donnpatient" est lui aussi associ٩ ~ l'objet "accesbd32.dyna_patient",
@@ -35,7 +35,7 @@ Partial Module gmanuelle
             suppatient = 0
             noupatient = 0
             a = "select * from patient where identifiant=" & vb6.GetItemData(frmpatient.lispat, frmpatient.lispat.SelectedIndex) & ""
-            accesbd32.db_dyna_patient(a)
+            TransCAM_Library.patient_base.db_dyna_patient(a)
             ' EOF and BOF both True means the query returned no row.
             If Not (accesbd32.dyna_patient.EOF And accesbd32.dyna_patient.BOF) Then
                 ' The file number is shown when present. Otherwise the internal identifier stands
@@ -192,7 +192,7 @@ Partial Module gmanuelle
             suppatient = 0
             noupatient = 0
             donnpatient.sqlstr = "select * from patient where identifiant=" & vb6.GetItemData(frmpatient.lispat, frmpatient.lispat.SelectedIndex) & ""
-            accesbd32.db_dyna_patient(donnpatient.sqlstr)
+            TransCAM_Library.patient_base.db_dyna_patient(donnpatient.sqlstr)
             If Not (accesbd32.dyna_patient.EOF And accesbd32.dyna_patient.BOF) Then
                 accesbd32.dyna_patient.MoveFirst()
                 frmpatient.Text_Renamed(2).Text = dyna_patient.Fields("nom").Value
@@ -213,7 +213,7 @@ Partial Module gmanuelle
             rep = MsgBox("Voulez-vous vraiment supprimer ce patient ?", MsgBoxStyle.OKCancel, "Suppression patient")
             If rep = MsgBoxResult.Ok Then
                 donnpatient.sqlstr = "select * from patient where identifiant=" & vb6.GetItemData(frmpatient.lispat, frmpatient.lispat.SelectedIndex) & ""
-                accesbd32.db_dyna_patient(donnpatient.sqlstr)
+                TransCAM_Library.patient_base.db_dyna_patient(donnpatient.sqlstr)
                 If Not (accesbd32.dyna_patient.EOF And accesbd32.dyna_patient.BOF) Then
                     accesbd32.dyna_patient.MoveFirst()
                     DAODBEngine_definst.BeginTrans()
@@ -233,7 +233,7 @@ Partial Module gmanuelle
         If frmpatient.lispat.SelectedIndex > -1 Then '*******  MODIFICAT3ION PATIENT
             If modpatient <> 0 Then
                 donnpatient.sqlstr = "select * from patient where identifiant=" & vb6.GetItemData(frmpatient.lispat, frmpatient.lispat.SelectedIndex) & ""
-                accesbd32.db_dyna_patient(donnpatient.sqlstr)
+                TransCAM_Library.patient_base.db_dyna_patient(donnpatient.sqlstr)
                 If Not (accesbd32.dyna_patient.EOF And accesbd32.dyna_patient.BOF) Then
                     accesbd32.dyna_patient.MoveFirst()
                     accesbd32.dyna_patient.Edit()
@@ -256,7 +256,7 @@ Partial Module gmanuelle
         '********************************************
         If noupatient <> 0 Then
             donnpatient.sqlstr = "select max (identifiant) as [maxid] from patient"
-            valcmax = accesbd32.base_patient.OpenRecordset(donnpatient.sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
+            valcmax = TransCAM_Library.patient_base.base_patient.OpenRecordset(donnpatient.sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
             ' MAX over an empty table returns Null, so the first patient gets 0. Otherwise the
             ' next identifier is max + 1, e.g. 41 gives 42.
             If IsDBNull(valcmax.fields("maxid").value) Then

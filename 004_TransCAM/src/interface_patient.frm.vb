@@ -26,7 +26,7 @@ Partial Friend Class frmpatient
             Dim sql As String
             sql = "select * from patient where identifiant=" & VB6.GetItemData(lispat, lispat.SelectedIndex) & ""
 
-            accesbd32.db_dyna_patient(sql)
+            TransCAM_Library.patient_base.db_dyna_patient(sql)
             With Vitale_declaration.dyna_patient
                 ' EOF and BOF both true means the query returned no row.
                 If .EOF And .BOF Then
@@ -368,7 +368,7 @@ EventExitSub:
                 Dim sql As String
                 sql = "delete from patient where identifiant=" & VB6.GetItemData(lispat, lispat.SelectedIndex) & ";"
 
-                accesbd32.base_patient.Execute(sql)
+                TransCAM_Library.patient_base.base_patient.Execute(sql)
                 chglispat()
 
             End If

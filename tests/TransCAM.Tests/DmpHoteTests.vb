@@ -20,7 +20,7 @@ Public Class DmpHoteTests
             While Not File.Exists(Path.Combine(checkout, "TransCAM.sln"))
                 checkout = Path.GetDirectoryName(checkout.TrimEnd("/"c))
             End While
-            TransCAM.accesbd32.base_patient = TransCAM_Library.accesbd32.bdd
+            TransCAM_Library.patient_base.base_patient = TransCAM_Library.accesbd32.bdd
             Dim hote As New TransCAM.Interface_pour_library_transCAM_entree()
 
             ' The patient file: a patient created is found by identity, and read by identifier.

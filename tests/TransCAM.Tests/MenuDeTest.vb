@@ -7,11 +7,8 @@ Imports TransCAM
 ' answer left it open with no result.
 Friend Module MenuDeTest
     Public Sub Choisir(choix As Action(Of frmMain), ParamArray reponses() As Action(Of Form))
-        accesbd32.bdd = TransCAM_Library.accesbd32.bdd
-        accesbd32.base_envoi = TransCAM_Library.accesbd32.bdd
         TransCAM_Library.accesbd32.base_envoi = TransCAM_Library.accesbd32.bdd
-        accesbd32.basefactu = TransCAM_Library.accesbd32.basefactu
-        TransCAM_Library.structures_publiques_librairie.tcecini = IO.Path.Combine(IO.Path.GetDirectoryName(accesbd32.basefactu), "tcsoin.ini")
+        TransCAM_Library.structures_publiques_librairie.tcecini = IO.Path.Combine(IO.Path.GetDirectoryName(TransCAM_Library.accesbd32.basefactu), "tcsoin.ini")
         structures_publiques_generales.tcecini = TransCAM_Library.structures_publiques_librairie.tcecini
         ' A window closed before this one may have left its last messages.
         Application.DoEvents()

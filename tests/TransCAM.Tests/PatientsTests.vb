@@ -13,7 +13,7 @@ Public Class PatientsTests
     <Fact>
     Public Sub APatientIsCreatedSearchedAndEdited()
         Using base As New BaseDeTest()
-            TransCAM.accesbd32.base_patient = TransCAM_Library.accesbd32.bdd
+            TransCAM_Library.patient_base.base_patient = TransCAM_Library.accesbd32.bdd
             TransCAM_Library.structures_publiques_librairie.tcecini = Path.Combine(base.Dossier, "tcsoin.ini")
             TransCAM_Library.structures_publiques_librairie.interface_librairie = New Interface_pour_library_transCAM_entree()
             structures_publiques_cps.bloc1cps.Fields = Enumerable.Repeat("", 8).ToArray()

@@ -12,7 +12,7 @@ Public Class TablesTests
     <Fact>
     Public Sub TheTableEditorSavesTheSpecialties()
         Using base As New BaseDeTest()
-            TransCAM.accesbd32.basefactu = Path.Combine(base.Dossier, "sesam32.mdb")
+            TransCAM_Library.accesbd32.basefactu = Path.Combine(base.Dossier, "sesam32.mdb")
             TransCAM_Library.structures_publiques_librairie.tcecini = Path.Combine(base.Dossier, "tcsoin.ini")
             TransCAM_Library.declare32.typpar = 0
             Using editeur As New frmpartab()

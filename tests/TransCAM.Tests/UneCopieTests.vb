@@ -7,8 +7,8 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "accesAdr", "accesbd32", "AdrService", "CCAMhorscab", "CCAMmod", "CCAMreindex", "CertificateUtil",
-        "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans", "Fisisv32", "FormCreateActeCCAM",
+        "accesAdr", "AdrService", "CCAMhorscab", "CCAMmod", "CCAMreindex", "CertificateUtil", "CryptoUtil",
+        "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans", "Fisisv32", "FormCreateActeCCAM",
         "ftableausuivitierspayants", "gmanuelle", "interface_entree_TLSI", "Internet", "mag2035", "mbrouillon",
         "mControlesCCAM", "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mparcoursdesoins", "mreglement",
         "Mutuelles", "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse",
