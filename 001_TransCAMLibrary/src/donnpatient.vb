@@ -1,6 +1,6 @@
 Imports Microsoft.VisualBasic.Compatibility
 
-Module donnpatient
+Public Module donnpatient
     Public libspe As String
     Public psconcerneparcours As Boolean
     Public Function libelleregime(regime As String, caisse As String, centre As String, aveccrlf As Boolean) As String

@@ -332,7 +332,74 @@ Partial Friend Class Formsoin
 	End Sub
 
 	Public Sub charger_sup_assure()
-		donnpatient.charger_sup_assure()
+        ' Clears the four insured fields first so values from a previous patient do not remain
+        ' when benec is 0 or no record is current.
+        With Me
+
+            .r(4).Text = ""
+            .r(5).Text = ""
+            .r(6).Text = ""
+            .r(7).Text = ""
+
+        End With
+        If benec > 0 Then
+            If Not dyna_patient.EOF And Not dyna_patient.BOF Then
+
+                With Me
+                    .r(4).Text = videsinull(dyna_patient.Fields("adresseassu"))
+
+                    .r(5).Text = videsinull(dyna_patient.Fields("cpassu"))
+                    .r(6).Text = videsinull(dyna_patient.Fields("villeassu"))
+                    ' Only ticks the box matching situassu and never unticks the others. A value
+                    ' outside 0 to 15 ticks none.
+                    Select Case zerosinull(dyna_patient.Fields("situassu"))
+                        Case 0
+                            .S0.CheckState = 1
+                        Case 1
+                            .S1.CheckState = 1
+                        Case 2
+                            .S2.CheckState = 1
+                        Case 3
+                            .S3.CheckState = 1
+                        Case 4
+                            .S4.CheckState = 1
+                        Case 5
+                            .S5.CheckState = 1
+                        Case 6
+                            .S6.CheckState = 1
+                        Case 7
+                            .S7.CheckState = 1
+                        Case 8
+                            .S8.CheckState = 1
+                        Case 9
+                            .S9.CheckState = 1
+                        Case 10
+                            .S10.CheckState = 1
+                        Case 11
+                            .S11.CheckState = 1
+                        Case 12
+                            .S12.CheckState = 1
+                        Case 13
+                            .S13.CheckState = 1
+                        Case 14
+                            .S14.CheckState = 1
+                        Case 15
+                            .S15.CheckState = 1
+
+                    End Select
+
+                    ' The note field is filled only for situation 2. For other situations it stays
+                    ' cleared.
+                    If zerosinull(dyna_patient.Fields("situassu")) = 2 Then
+
+                        .r(7).Text = videsinull(dyna_patient.Fields("notesituassu"))
+
+                    End If
+
+                End With
+
+            End If
+        End If
 	End Sub
 
 	Public Function choix_imprimante() As Short

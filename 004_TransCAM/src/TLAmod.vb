@@ -1054,14 +1054,14 @@ Bug:
                                 ' Beneficiary blocks with 10 fields or fewer are skipped. The same
                                 ' donneesCompTLA blocks are written for every beneficiary kept.
                                 If VITALE.benef(i_nfds).FieldsCount > 10 Then
-                                    donnpatient.rechercher_patient_vitale(i_nfds)
+                                    patient_base.rechercher_patient_vitale(i_nfds)
                                     VITALE_MODE_TLA = True
                                     If dyna_patient.EOF Then
                                         Log("Déchargement bénéficiaire : " & VITALE.benef(i_nfds).Fields(VITALE_NOM_PATRO) & " " & VITALE.benef(i_nfds).Fields(VITALE_PRENOM) & " (Création)")
-                                        creer_patient(i_nfds)
+                                        TransCAM_Library.patient_base.db_dyna_add_patient(i_nfds)
                                     Else
                                         Log("Déchargement bénéficiaire : " & dyna_patient.Fields("nomassu").Value & " " & dyna_patient.Fields("prenomassu").Value & " (Mise à jour)")
-                                        misajour_patient(i_nfds)
+                                        TransCAM_Library.patient_base.db_dyna_upd_patient(i_nfds)
                                     End If
                                     VITALE_MODE_TLA = False
 

@@ -1433,7 +1433,7 @@ Module accesAdr
 
         ' Text that IsDate accepts under the current culture is converted directly. Otherwise only
         ' ten-character dd/MM/yyyy text is rearranged to yyyyMMdd and passed to
-        ' donnpatient.isdatelunaire; for example, day 31 of month 02 becomes yyyy0231. "" is
+        ' interface_entree_generale_librairie.isdatelunaire; for example, day 31 of month 02 becomes yyyy0231. "" is
         ' returned on rejection or when the user cancels. A non-empty result always ends with
         ' "0000".
         If IsDate(dateText) Then
@@ -1444,7 +1444,7 @@ Module accesAdr
             xmlDate &= Mid(dateText, 7, 4)
             xmlDate &= Mid(dateText, 4, 2)
             xmlDate &= Mid(dateText, 1, 2)
-            If Not donnpatient.isdatelunaire(xmlDate) Then
+            If Not interface_entree_generale_librairie.isdatelunaire(xmlDate) Then
                 If avecConfirmation Then
                     MsgBox("Attention : format de date de naissance non valide!", MsgBoxStyle.OkOnly)
                 End If

@@ -32,7 +32,7 @@ Friend Class choixbenvit
 		vitale_presente = True
 		benec = Listebenef.SelectedIndex + 1
 		charger_donnees_vitale(benec)
-		donnpatient.rechercher_patient_vitale(benec)
+		patient_base.rechercher_patient_vitale(benec)
 		Formsoin.FormSoin_Instance.chdonfds()
 		' The beneficiary's attending doctor, asked of IMTi: the care sheet shows it when it comes back (retourIMT).
 		Teleservices.AccesIMT.appel_imt(Formsoin.FormSoin_Instance, AddressOf interface_librairie.retourIMT, benec, Date.Today)

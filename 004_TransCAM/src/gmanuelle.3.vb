@@ -325,9 +325,9 @@ Partial Module gmanuelle
                                 carrentcode = carrentcode & Trim(voirsitu(benec, VITALE.benef(benec).Fields(VITALE_SITUATION), date_de_reference_AMO, date_de_reference_AMO))
 
                             Case "NOMASSURE", "NOMASSU"
-                                carrentcode = donnpatient.patient(indpat).nomass
+                                carrentcode = structures_publiques_cartevitale.patient(indpat).nomass
                             Case "PRENOMASSURE", "PRENOMASSU"
-                                carrentcode = donnpatient.patient(indpat).prenomass
+                                carrentcode = structures_publiques_cartevitale.patient(indpat).prenomass
 
                             Case "CONTRATMUTUELLE"
                                 carrentcode = Formsoin.idmut.Text

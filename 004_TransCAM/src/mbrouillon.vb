@@ -30,8 +30,8 @@ Module mbrouillon
         Else
             ' Earlier drafts of this practitioner for this patient are deleted first, so each
             ' patient keeps only the newest draft.
-            donnpatient.sqlstr = "select * from " & ractable & "_DES where SDES_code_praticien=" & Trim(identtableprat) & " and SDES_nopatient=" & Trim(dyna_patient.Fields("identifiant").Value) & ""
-            rsbr = base_brouillon.OpenRecordset(donnpatient.sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset, )
+            Teleservices.Vitale_declaration.sqlstr = "select * from " & ractable & "_DES where SDES_code_praticien=" & Trim(identtableprat) & " and SDES_nopatient=" & Trim(dyna_patient.Fields("identifiant").Value) & ""
+            rsbr = base_brouillon.OpenRecordset(Teleservices.Vitale_declaration.sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset, )
             suppression_brouillon()
         End If
 
@@ -238,8 +238,8 @@ Module mbrouillon
             rsbr.MoveFirst()
 
             'suppression des fse
-            donnpatient.sqlstr = "select * from " & ractable & "_FSE where SFSE_CODE_STOCK=" & Trim(r) & ""
-            rs2 = base_brouillon.OpenRecordset(donnpatient.sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset, )
+            Teleservices.Vitale_declaration.sqlstr = "select * from " & ractable & "_FSE where SFSE_CODE_STOCK=" & Trim(r) & ""
+            rs2 = base_brouillon.OpenRecordset(Teleservices.Vitale_declaration.sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset, )
             Do While (Not rs2.EOF)
                 rs2.Delete()
                 rs2.MoveFirst()

@@ -1612,7 +1612,7 @@ fincrtxml:
     ''' </summary>
     Public Function rechercher_patient_vitale(indvitale As Short) As Boolean
         Dim modesql As String
-        If isdatelunaire(
+        If interface_entree_generale_librairie.isdatelunaire(
             Mid(
                 Global.structures_publiques_cartevitale.VITALE.benef(indvitale).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 1, 8
                 )

@@ -240,9 +240,9 @@ Partial Module ssvfse
             End If
         Next i
 
-        donnpatient.sqlstr = "select * from entente where codeprestation='" & Replace(Trim(eppresta), "'", "''") & "' and specialite=" & Str(epspecia) & ""
+        Teleservices.Vitale_declaration.sqlstr = "select * from entente where codeprestation='" & Replace(Trim(eppresta), "'", "''") & "' and specialite=" & Str(epspecia) & ""
 
-        snapcont = bdd.OpenRecordset(donnpatient.sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
+        snapcont = bdd.OpenRecordset(Teleservices.Vitale_declaration.sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
 
         If snapcont.EOF And snapcont.BOF Then
             controle_entente_prealable = 0

@@ -169,7 +169,7 @@ Partial Module trfsexml
                     benec = patientxml.rangsv
                     charger_donnees_vitale(patientxml.rangsv)
                     'gestion automatique des demande des tp des caisses qui le permettent
-                    donnpatient.rechercher_patient_vitale(patientxml.rangsv)
+                    patient_base.rechercher_patient_vitale(patientxml.rangsv)
                     ' For the CMU contract numbers, third-party payment is ticked for both the
                     ' mandatory and the complementary part. Only unchecked boxes are changed, so
                     ' any other state is kept.
@@ -195,7 +195,7 @@ Partial Module trfsexml
                         vitpresente = True
                         benec = ind
                         charger_donnees_vitale(benec)
-                        donnpatient.rechercher_patient_vitale(benec)
+                        patient_base.rechercher_patient_vitale(benec)
                         ' The accident question is asked only when the XML gave no answer. The
                         ' default button is Cancel, which leaves without setting the care sheet.
                         ' The answer goes into both facxml and facfse, and Check1(0) and optfds

@@ -8,11 +8,11 @@ Public Class UneCopieTests
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
         "accesAdr", "AdrService", "CCAMhorscab", "CCAMmod", "CCAMreindex", "CertificateUtil", "CryptoUtil",
-        "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans", "Fisisv32", "FormCreateActeCCAM",
-        "ftableausuivitierspayants", "gmanuelle", "interface_entree_TLSI", "Internet", "mag2035", "mbrouillon",
-        "mControlesCCAM", "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mparcoursdesoins", "mreglement",
-        "Mutuelles", "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse",
-        "structures_publiques_cps", "STS", "TLAmod", "TPACS", "trfsexml", "vbcartevitale", "Wanadoo"}
+        "Declarat", "ErreurCorrection", "ErreursTrans", "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants",
+        "gmanuelle", "interface_entree_TLSI", "Internet", "mag2035", "mbrouillon", "mControlesCCAM", "MDetail",
+        "mdetailCCAM", "mimpgrid", "Mmain", "mparcoursdesoins", "mreglement", "Mutuelles", "patient_base", "Requete",
+        "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS", "TLAmod", "TPACS",
+        "trfsexml", "vbcartevitale", "Wanadoo"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
