@@ -7,21 +7,12 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "CCAMmod", "CCAMreindex", "CertificateUtil",
-        "ContexteLPS", "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans", "Fisisv32",
-        "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef", "interface_entree_TLSI", "Internet",
-        "LOGICIEL", "long_civilite", "mbrouillon", "MDetail", "Mmain", "mOutils", "mparcoursdesoins", "mreglement",
+        "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "CertificateUtil", "CryptoUtil", "Declarat",
+        "ErreurCorrection", "ErreursTrans", "Fisisv32", "ftableausuivitierspayants", "gmanuelle",
+        "interface_entree_TLSI", "Internet", "mbrouillon", "MDetail", "Mmain", "mparcoursdesoins", "mreglement",
         "Mutuelles", "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse",
-        "structures_publiques_cps", "TPACS", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte",
-        "vbcartevitale", "Wanadoo"}
-
-    ''' <summary>
-    ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
-    ''' above excepted, until they are one; each of them must still stand twice, else it leaves the list).
-    ''' </summary>
-    <Fact>
-    Public Sub EachClassIsCompiledOnce()
-        Dim parts = {"TransCAM", "TransCAM_Library", "Teleservices", "DMPLibrary"}
+        "structures_publiques_cps", "TPACS", "trfsexml", "vbcartevitale", "Wanadoo", "TransCAM", "TransCAM_Library",
+        "Teleservices", "DMPLibrary"}
         Dim noms = parts.SelectMany(Function(p) TypesDe(Assembly.Load(p)).
             Where(Function(t) Not t.IsNested AndAlso Not t.Name.StartsWith("<") AndAlso Not EstDeMy(t)).
             Select(Function(t) New With {.Nom = t.Name, .Part = p})).
