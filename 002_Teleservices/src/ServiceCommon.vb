@@ -346,6 +346,8 @@ Public Module ServiceCommon
     Public Function InitialiserStructureTeleservice(ByVal benec As Integer, ByVal useVitale As Boolean) As AppelTeleserviceStructure
         Dim appel As New AppelTeleserviceStructure
         appel.useVitale = useVitale
+        ' sans carte Vitale lue (une ApCV à authentifier), la structure n'a pas de données de carte
+        If VITALE.assure.Fields Is Nothing Then Return appel
         appel.nirAssure = VITALE.assure.Fields(VITALE_NUMERO_IMMAT)
         appel.cle_nir_assure = VITALE.assure.Fields(VITALE_CLE_MATRICULE)
         appel.regime = VITALE.assure.Fields(VITALE_CODE_REGIME)
@@ -419,6 +421,9 @@ Public Module ServiceCommon
                 factory.AttributeStatementAPCV = New SamlAttributeStatement
                 factory.AttributeStatementAPCV.addAttribute(New TLSi_AssertionLibrary.SamlAttribute("identifiantContexteApCV", contexteAPCV))
             End If
+            ' the time of the assertions made for this call (their IssueInstant)
+            AssertionFactory.tempsGenerationAdr = Date.Now
+            AssertionFactory.tempsGenerationAdrUTC = Date.UtcNow
             Try
                 If factory.initialize_assertions(False, cps_id, vitale_id, compteur, useVitale, g_cps, g_resVitale, 0, 0, AssertionFactory.CPS_Status.CPS_UNDEFINED, useAPCV) = False Then
                     Return False

@@ -396,6 +396,8 @@ Partial Friend Class Formsoin
         Teleservices.frmLectQrCode.frmQrCode.majIdPrescAPCV = AddressOf accesAPCV.appelAUTH_APCV
         LordeRia.LectQrCode.lectQrCode_Instance.tokenVitale = ""
         Teleservices.ApcvService.frmSync = Me
+        ' An ApCV authenticated from its QR code shows its beneficiaries to choose from, as a card read does.
+        Teleservices.ApcvService.retourAPCV = AddressOf My.Forms.frmMain.callback_retourAPCV
         Teleservices.frmLectQrCode.initialiserCallBacks()
         LordeRia.LectQrCode.lectQrCode_Instance.InitialiserGestionQrCode(AddressOf My.Forms.frmMain.rafraichirImageQrCode)
         rafraichirQrCode()
@@ -427,7 +429,7 @@ Partial Friend Class Formsoin
             ' Errors while opening the patient form are skipped, and patFrm is still cleared
             ' afterwards.
             On Error Resume Next
-            patFrm = New frmpatient()
+            patFrm = My.Forms.frmpatient
             patFrm.isLoadingPatientInfos = True
             patFrm.Hide()
             patFrm.infosPatient = LordeRia.LectQrCode.lectQrCode_Instance.infosIdentite
