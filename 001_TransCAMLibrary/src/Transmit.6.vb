@@ -284,6 +284,8 @@ Err_TraiterANR:
 					System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 					vfichier = Dir()
 				Loop
+				' In name order, as Windows lists them: a lot's ARL before its RSP.
+				Array.Sort(vFicRepLot, 1, NbFichiers, StringComparer.OrdinalIgnoreCase)
 
 				For j = 1 To NbFichiers
 
