@@ -1,5 +1,5 @@
 Imports System.Math
-Friend Class ErreurCorrection
+Public Class ErreurCorrection
 	Inherits System.Windows.Forms.Form
 	Dim jcnofse As Integer
     Dim PDateCorr As Date

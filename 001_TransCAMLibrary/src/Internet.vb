@@ -4,7 +4,7 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Imports TransCAM_Library.structures_publiques_fse
 Imports DAO
 
-Module Internet
+Public Module Internet
     Public Function INTERNETTransferts(ByRef bJeCause As Short) As Short
         Dim identifiant As String
         Dim Ret As Integer

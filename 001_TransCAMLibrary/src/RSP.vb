@@ -13,7 +13,7 @@ Imports TransCAM_Library.donfds
 ''' Shared state for one return file. rsp_courant, NoLot, nofact and desti carry values from earlier
 ''' lines to the lines that follow, so records must be handled in file order.
 ''' </summary>
-Module RSP
+Public Module RSP
     Public rsListeErreur As Recordset
     Public Buffer As SSVBloc
     Public Resultat As String

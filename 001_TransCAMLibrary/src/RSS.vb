@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports VB = Microsoft.VisualBasic
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
-Module RSS
+Public Module RSS
 	
 	Dim iARLTraites As Short
 	

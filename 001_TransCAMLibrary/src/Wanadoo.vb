@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Module Wanadoo
+Public Module Wanadoo
 	
 	'Rôle : Envoi de la FSE à Wanadoo Santé
 	'Entrée : numéro du CPS + BAL + FICHIER

@@ -13,14 +13,15 @@ Friend Class frmmessage
     ''' modally.
     ''' </summary>
     Private Sub Cmderreur_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Cmderreur.Click
-        ErreursTrans.cFSE.Text = strfse.messagenofse
+        Dim erreurs As New ErreursTrans
+        erreurs.cFSE.Text = strfse.messagenofse
         If strfse.messagetraitefse Then
-            ErreursTrans.CKNCORN.CheckState = System.Windows.Forms.CheckState.Checked
+            erreurs.CKNCORN.CheckState = System.Windows.Forms.CheckState.Checked
         Else
-            ErreursTrans.CKNCORN.CheckState = System.Windows.Forms.CheckState.Unchecked
+            erreurs.CKNCORN.CheckState = System.Windows.Forms.CheckState.Unchecked
         End If
         Me.Close()
-        ErreursTrans.ShowDialog()
+        erreurs.ShowDialog()
     End Sub
     Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
         Me.Close()
