@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports System.DirectoryServices.Protocols
-Module TPACS
+Public Module TPACS
     Public optionTPACS As Short '0 = message CONTRAT ACS uniquement / 1 (faire tp même hors parcours de soins)
     ''' <summary>
     ''' The values of optionTPACS as trtpremierchoixACS stores them: 0 for the payment coordinated

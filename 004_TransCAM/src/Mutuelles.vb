@@ -729,7 +729,7 @@ Module Mutuelles
                         ' agreement ident is known, and none of the following holds: a coordinated
                         ' ACS contract, CMU, a contract already forced, or piecejustif "2".
                         If (voirdroitscomp(benec, VITALE.benef(benec).Fields(VITALE_COMPL_OUVERTURE_DROITS), datdep) <> "O" Or widentct = 0) And
-                           Not (TPACS.estcontratcompACS(benec) <> "" And facfse.Ident.tpcoordonne) And
+                           Not (TPACS.estcontratcompACS(benec, False) <> "" And facfse.Ident.tpcoordonne) And
                            facfse.Ident.topcmu = 0 And
                            facfse.Ident.mutuelleforcee = False And
                            facfse.Ident.cc.piecejustif <> "2" Then
@@ -862,7 +862,7 @@ Module Mutuelles
             Else
                 ' An ACS contract uses its direct row only for coordinated third-party payment.
                 ' Otherwise it goes through the general searches like any other contract.
-                If TPACS.estcontratcompACS(benef) <> "" Or contrat = NO_CONTRAT_ACS_A Or contrat = NO_CONTRAT_ACS_B Or contrat = NO_CONTRAT_ACS_C Then
+                If TPACS.estcontratcompACS(benef, False) <> "" Or contrat = NO_CONTRAT_ACS_A Or contrat = NO_CONTRAT_ACS_B Or contrat = NO_CONTRAT_ACS_C Then
                     sqlstr = "select * from mutuelles4 where numcontrat='" & quotesql(contrat) & "'"
                     dynsoc = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
                     If dynsoc.EOF And dynsoc.BOF Or Not facfse.Ident.tpcoordonne Then

@@ -42,4 +42,46 @@ Friend Class choixbenvit
 	Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
 		Me.Close()
 	End Sub
+
+    ' The ACS contract's box of the beneficiary chosen (004's TPACS held it; the library's TPACS knows no screen of the program).
+    Public Sub TPACS_AffichecontratCB(ByVal f As choixbenvit, ByVal ind As Short, ByVal type As String, Optional ByVal seulementtexte As Boolean = False)
+        f.LabCMU.Text = "TPI ACS Contrat " & type
+        f.Frame2.Text = "TPI ACS Contrat " & type
+
+        ' With seulementtexte set, only the captions change and every field keeps its content.
+        If Not seulementtexte Then
+            If optionTPACS = 0 Then
+                f.Frame2.Visible = True
+
+                facfse.ident.mutuelleforcee = False
+                f.Text3.Text = "RO"
+                Select Case type
+                    Case "A"
+                        f.Text2.Text = NO_CONTRAT_ACS_A
+                        contratcarte = NO_CONTRAT_ACS_A
+                    Case "B"
+                        f.Text2.Text = NO_CONTRAT_ACS_B
+                        contratcarte = NO_CONTRAT_ACS_B
+                    Case "C"
+                        f.Text2.Text = NO_CONTRAT_ACS_C
+                        contratcarte = NO_CONTRAT_ACS_C
+                    ' An unknown type leaves Text2 and contratcarte unchanged.
+                    Case Else
+                End Select
+                f.Text1.Text = ""
+                f.Text7.Text = ""
+                f.Text10.Text = "U"
+                f.Text8.Text = cvdatejjmmaaaa(VITALE.benef(ind).Fields(VITALE_DEBUT_SERVICE_AMO))
+                f.Text9.Text = cvdatejjmmaaaa(VITALE.benef(ind).Fields(VITALE_FIN_SERVICE_AMO))
+            Else
+                f.Text1.Text = ""
+                f.Text7.Text = ""
+                f.Text3.Text = ""
+                f.Text4.Text = ""
+                f.Text5.Text = ""
+                f.Text6.Text = ""
+                f.Frame2.Visible = False
+            End If
+        End If
+    End Sub
 End Class

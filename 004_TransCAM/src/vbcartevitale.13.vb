@@ -268,7 +268,7 @@ Partial Module vbcartevitale
             ' blank indictrt, tpcomp unticked and no ACS contract.
             If facfse.ident.cc.modegestion = 1 Then
                 If Trim(facfse.ident.cc.indictrt) = "" And complementaire_indiquee And
-                            Formsoin.tpcomp.CheckState <> CheckState.Checked And estcontratcompACS(index_beneficiaire) = "" Then
+                            Formsoin.tpcomp.CheckState <> CheckState.Checked And estcontratcompACS(index_beneficiaire, False) = "" Then
                     rep = MsgBox("Un tiers payant sur la part complémentaire est possible." & vbLf & vbCr & "Voulez-vous faire du tiers payant sur la part complémentaire ?", MsgBoxStyle.YesNo, "Choix patient")
                     If rep = MsgBoxResult.Yes Then
                         Formsoin.tpamo.Checked = True

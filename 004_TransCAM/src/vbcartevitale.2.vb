@@ -27,7 +27,7 @@ Partial Module vbcartevitale
         ' In this first contratCMU140 call only the Boolean result counts: nombre receives both
         ' outputs and is never read, and the code is fetched again below. If all three tests fail,
         ' the function returns True at once, after only the reset and the numeroAMC copy.
-        resultat = voirdroitscomp(parametresComplementaire.index_beneficiaire, VITALE.benef(parametresComplementaire.index_beneficiaire).Fields(VITALE_COMPL_OUVERTURE_DROITS), parametresComplementaire.dateDeReference) = "O" Or estcontratcompACS(parametresComplementaire.index_beneficiaire) <> ""
+        resultat = voirdroitscomp(parametresComplementaire.index_beneficiaire, VITALE.benef(parametresComplementaire.index_beneficiaire).Fields(VITALE_COMPL_OUVERTURE_DROITS), parametresComplementaire.dateDeReference) = "O" Or estcontratcompACS(parametresComplementaire.index_beneficiaire, False) <> ""
         resultat = resultat Or contratCMU140(parametresComplementaire.index_beneficiaire, nombre, nombre, contratTMP, cmucTMP, parametresComplementaire.dateDeReference, "")
         If Not resultat Then Return (True)
 
@@ -38,8 +38,8 @@ Partial Module vbcartevitale
         ' mode 0. Option Compare Text already makes the other "RO" comparisons here
         ' case-insensitive.
         If UCase(parametresComplementaire.routage) = "RO" Then modeGestionCalcule = 1 Else If parametresComplementaire.routage <> "" Then modeGestionCalcule = 2
-        If estcontratcompACS(parametresComplementaire.index_beneficiaire) <> "" Then
-            determineTPACS()
+        If estcontratcompACS(parametresComplementaire.index_beneficiaire, False) <> "" Then
+            TPACS.determineTPACS(Formsoin.tpamo.Checked, Formsoin.tpcomp.Checked)
             TPACS_positionnecontratCB(parametresComplementaire.contrat, parametresComplementaire.routage, wsnapmut, parametresComplementaire.forcageTopM)
         End If
         resultat = contratCMU140(parametresComplementaire.index_beneficiaire, cmucode, nombre, contratTMP, cmucTMP, parametresComplementaire.dateDeReference, "")

@@ -13,7 +13,7 @@ Public Class UneCopieTests
         "interface_entree_TLSI", "LOGICIEL", "long_civilite", "mag2035", "mbrouillon", "mControlesCCAM",
         "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
         "patient_base", "Requete", "Resultat", "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS",
-        "TLAmod", "TPACS", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartevitale"}
+        "TLAmod", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartevitale"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
