@@ -8,14 +8,9 @@ Public Class UneCopieTests
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
         "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "CertificateUtil", "CryptoUtil", "Declarat",
-        "ErreurCorrection", "ErreursTrans", "Fisisv32", "ftableausuivitierspayants", "gmanuelle",
-        "interface_entree_TLSI", "Internet", "mbrouillon", "MDetail", "Mmain", "mparcoursdesoins", "mreglement",
-        "Mutuelles", "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse",
-        "structures_publiques_cps", "TPACS", "trfsexml", "vbcartevitale", "Wanadoo", "TransCAM", "TransCAM_Library",
-        "Teleservices", "DMPLibrary"}
-        Dim noms = parts.SelectMany(Function(p) TypesDe(Assembly.Load(p)).
-            Where(Function(t) Not t.IsNested AndAlso Not t.Name.StartsWith("<") AndAlso Not EstDeMy(t)).
-            Select(Function(t) New With {.Nom = t.Name, .Part = p})).
+        "DMPLibrary", "Fisisv32", "gmanuelle", "interface_entree_TLSI", "mbrouillon", "MDetail", "Mmain",
+        "mparcoursdesoins", "mreglement", "Mutuelles", "patient_base", "Requete", "Resultat", "SMTPUtil", "ssvfse",
+        "structures_publiques_cps", "Teleservices", "TransCAM", "TransCAM_Library", "trfsexml", "vbcartevitale", "<"})).
             GroupBy(Function(x) x.Nom, StringComparer.OrdinalIgnoreCase).
             Where(Function(g) g.Select(Function(x) x.Part).Distinct().Count() > 1).
             ToDictionary(Function(g) g.Key, Function(g) String.Join(",", g.Select(Function(x) x.Part).Distinct()), StringComparer.OrdinalIgnoreCase)
