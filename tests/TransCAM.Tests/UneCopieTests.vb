@@ -7,10 +7,21 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "CertificateUtil", "CryptoUtil", "Declarat",
-        "DMPLibrary", "Fisisv32", "gmanuelle", "interface_entree_TLSI", "mbrouillon", "MDetail", "Mmain",
-        "mparcoursdesoins", "mreglement", "Mutuelles", "patient_base", "Requete", "Resultat", "SMTPUtil", "ssvfse",
-        "structures_publiques_cps", "Teleservices", "TransCAM", "TransCAM_Library", "trfsexml", "vbcartevitale", "<"})).
+        "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "CertificateUtil", "CryptoUtil", "Declarat", "Fisisv32",
+        "gmanuelle", "interface_entree_TLSI", "mbrouillon", "MDetail", "Mmain", "mparcoursdesoins", "mreglement",
+        "Mutuelles", "patient_base", "Requete", "Resultat", "SMTPUtil", "ssvfse", "structures_publiques_cps",
+        "trfsexml", "vbcartevitale"}
+
+    ''' <summary>
+    ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
+    ''' above excepted, until they are one; each of them must still stand twice, else it leaves the list).
+    ''' </summary>
+    <Fact>
+    Public Sub EachClassIsCompiledOnce()
+        Dim parts = {"TransCAM", "TransCAM_Library", "Teleservices", "DMPLibrary"}
+        Dim noms = parts.SelectMany(Function(p) TypesDe(Assembly.Load(p)).
+            Where(Function(t) Not t.IsNested AndAlso Not t.Name.StartsWith("<") AndAlso Not EstDeMy(t)).
+            Select(Function(t) New With {.Nom = t.Name, .Part = p})).
             GroupBy(Function(x) x.Nom, StringComparer.OrdinalIgnoreCase).
             Where(Function(g) g.Select(Function(x) x.Part).Distinct().Count() > 1).
             ToDictionary(Function(g) g.Key, Function(g) String.Join(",", g.Select(Function(x) x.Part).Distinct()), StringComparer.OrdinalIgnoreCase)
