@@ -5,6 +5,7 @@ Option Explicit On
 ''' screen stays visible to all others until it is overwritten.
 ''' </summary>
 Public Module Declarat
+    Public originetp As String 'pourcentage de ticket modérateur
     'Déclaration de la structure des lecteurs cps pour la récupération des données carte CPS
     Structure leccps
         ''' <summary>

@@ -8,12 +8,12 @@ Public Class UneCopieTests
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
         "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "CCAMhorscab", "CCAMmod", "CCAMreindex",
-        "CertificateUtil", "ContexteLPS", "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans",
+        "CertificateUtil", "ContexteLPS", "CryptoUtil", "donnpatient", "ErreurCorrection", "ErreursTrans",
         "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef",
-        "interface_entree_TLSI", "Internet", "LOGICIEL", "long_civilite", "mag2035", "mbrouillon", "mControlesCCAM",
+        "interface_entree_TLSI", "Internet", "LOGICIEL", "mag2035", "mbrouillon", "mControlesCCAM",
         "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
         "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS",
-        "TLAmod", "TPACS", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartevitale",
+        "TLAmod", "TPACS", "trfsexml", "vbcartevitale",
         "Wanadoo"}
 
     ''' <summary>
