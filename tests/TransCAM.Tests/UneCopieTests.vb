@@ -10,7 +10,7 @@ Public Class UneCopieTests
         "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "CCAMhorscab", "CCAMmod", "CCAMreindex",
         "CertificateUtil", "ContexteLPS", "CryptoUtil", "donnpatient", "ErreurCorrection", "ErreursTrans",
         "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef",
-        "interface_entree_TLSI", "Internet", "LOGICIEL", "mag2035", "mbrouillon", "mControlesCCAM",
+        "interface_entree_TLSI", "Internet", "LOGICIEL", "mag2035", "mControlesCCAM",
         "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
         "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS",
         "TLAmod", "TPACS", "trfsexml", "vbcartevitale",
