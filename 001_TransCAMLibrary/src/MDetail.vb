@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Imports Microsoft.VisualBasic.Compatibility
-Module MDetail
+Public Module MDetail
 	''' <summary>
 	''' One service code to check, with a flag set when the code is unknown or clashes with a code
 	''' placed after it.
@@ -11,6 +11,8 @@ Module MDetail
 		Dim incompatibilite As Boolean
 	End Structure
 	Public tableau(200) As tableaupresta
+    Public detligec, detpremlig, nbprvis As Short
+    Public indaffdetail As Short
 	
 	''' <summary>
 	''' Returns -1 (True as a Short) for the listed codes and 0 for any other.

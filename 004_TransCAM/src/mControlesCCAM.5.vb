@@ -360,14 +360,14 @@ Partial Module mControlesCCAM
 			[Structure].AjouterChamp(Compatibility.VB6.Format(Incr, "###0"))
 			[Structure].AjouterChamp(Compatibility.VB6.Format(DatePrestas, "yyyymmdd0000"))
 			[Structure].AjouterChamp(facfse.wprestCCAM(Incr).wacteCCAM) : [Structure].AjouterChamp(facfse.wprestCCAM(Incr).wactiviteCCAM)
-			' The executant comes from entry MDetail.Indc, which is the same for every line. If it
+			' The executant comes from entry structures_publiques_librairie.indc, which is the same for every line. If it
 			' has no identifier, fields 8 and 9 of the current CPS situation are used instead.
-			If Trim(saisiefse(MDetail.Indc).executantligne.numident) = "" Then
+			If Trim(saisiefse(structures_publiques_librairie.indc).executantligne.numident) = "" Then
 				[Structure].AjouterChamp(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(8))
 				[Structure].AjouterChamp(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(9))
 			Else
-				[Structure].AjouterChamp(Trim(saisiefse(MDetail.Indc).executantligne.numident))
-				[Structure].AjouterChamp(Trim(saisiefse(MDetail.Indc).executantligne.cleident))
+				[Structure].AjouterChamp(Trim(saisiefse(structures_publiques_librairie.indc).executantligne.numident))
+				[Structure].AjouterChamp(Trim(saisiefse(structures_publiques_librairie.indc).executantligne.cleident))
 			End If
 			CodeRetour = FISISV32.FISISV_SRT_CompleterZoneEntree([Structure].Buffer, [Structure].Taillebuffer)
 

@@ -255,7 +255,7 @@ Partial Module trfsexml
             mdetailCCAM.gsvmotcle.AjouterChamp(Trim(facfse.prest(b).remboursementexceptionnelCCAM))
             mdetailCCAM.gsvmotcle.AjouterChamp(Trim(facfse.prest(b).supplementchargeCCAM))
             '25/07/2018
-            If Trim(saisiefse(MDetail.indc).executantligne.numident) = "" Then
+            If Trim(saisiefse(structures_publiques_librairie.indc).executantligne.numident) = "" Then
                 ' When the line has no identifier of its own, fields 8 and 9 of the current card
                 ' situation stand in for the identifier and its key.
                 mdetailCCAM.gsvmotcle.AjouterChamp(structures_publiques_cps.situcps(structures_publiques_cps.situec).fields(8))
