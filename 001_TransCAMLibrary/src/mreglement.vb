@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
-Module mreglement
+Public Module mreglement
 
     Public listeIdentifiantsReglements As New List(Of Short)
     Public listeIdentifiantsTiersPayants As New List(Of Short)

@@ -458,6 +458,24 @@ Partial Friend Class Formsoin
 		If Combobanque.SelectedIndex > -1 Then Teleservices.Vitale_declaration.modifcombobanques = False
 	End Sub
 
+	Public Sub voirgrise()
+		
+		' Only the exact text "0,00", with a comma as decimal separator, greys out the payment
+		' inputs. Any other way of writing zero leaves them enabled.
+		If Me.Montantregle.Text = "0,00" Then
+			Me.Text1.Enabled = False
+			Me.Combotiers.Enabled = False
+			Me.Comboreglement.Enabled = False
+			Me.Combobanque.Enabled = False
+			Me.SScheckHP.Enabled = False
+		Else
+			Me.Text1.Enabled = True
+			Me.Combotiers.Enabled = True
+			Me.Comboreglement.Enabled = True
+			Me.Combobanque.Enabled = True
+			Me.SScheckHP.Enabled = True
+		End If
+	End Sub
 	Private Sub Montantregle_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Montantregle.TextChanged
 		voirgrise()
 		voirenregpartiel()

@@ -1930,7 +1930,7 @@ Bug:
                 Next
                 If GetPrivateProfileint("general", "enregregfsetla", 0, tcecini) Then
                     For k = 1 To UBound(nostocks)
-                        enregregfsetla(nostocks(k))
+                        interface_entree_reglement.enregregfsetla(nostocks(k))
                     Next k
                 End If
 
@@ -2301,7 +2301,7 @@ Bug:
                 Next
                 If GetPrivateProfileint("general", "enregregfsetla", 0, tcecini) Then
                     For k = 1 To UBound(nostocks)
-                        enregregfsetla(nostocks(k))
+                        interface_entree_reglement.enregregfsetla(nostocks(k))
                     Next k
                 End If
 

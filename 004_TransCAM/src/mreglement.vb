@@ -155,24 +155,6 @@ Module mreglement
 			mag2035.qtepai2035 = mag2035.qtepai2035 - 1
 		End If
 	End Function
-	Public Sub voirgrise()
-		
-		' Only the exact text "0,00", with a comma as decimal separator, greys out the payment
-		' inputs. Any other way of writing zero leaves them enabled.
-		If Formsoin.Montantregle.Text = "0,00" Then
-			Formsoin.Text1.Enabled = False
-			Formsoin.Combotiers.Enabled = False
-			Formsoin.Comboreglement.Enabled = False
-			Formsoin.Combobanque.Enabled = False
-			Formsoin.SScheckHP.Enabled = False
-		Else
-			Formsoin.Text1.Enabled = True
-			Formsoin.Combotiers.Enabled = True
-			Formsoin.Comboreglement.Enabled = True
-			Formsoin.Combobanque.Enabled = True
-			Formsoin.SScheckHP.Enabled = True
-		End If
-	End Sub
 	''' <summary>
 	''' Deletes every payment row of the invoice. An invoice with no payments is accepted, and the
 	''' function always returns 0.

@@ -11,7 +11,7 @@ Public Class UneCopieTests
         "CertificateUtil", "ContexteLPS", "CryptoUtil", "donnpatient", "ErreurCorrection", "ErreursTrans",
         "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef",
         "interface_entree_TLSI", "Internet", "LOGICIEL", "mag2035", "mControlesCCAM",
-        "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
+        "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "Mutuelles",
         "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS",
         "TLAmod", "TPACS", "trfsexml", "vbcartevitale",
         "Wanadoo"}
