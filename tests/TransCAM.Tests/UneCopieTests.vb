@@ -8,9 +8,9 @@ Public Class UneCopieTests
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
         "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "CCAMhorscab", "CCAMmod", "CCAMreindex",
-        "CertificateUtil", "ContexteLPS", "CryptoUtil", "donnpatient", "ErreurCorrection", "ErreursTrans",
-        "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef",
-        "interface_entree_TLSI", "Internet", "LOGICIEL", "mag2035", "mControlesCCAM",
+        "CertificateUtil", "CryptoUtil", "donnpatient", "ErreurCorrection", "ErreursTrans",
+        "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants", "gmanuelle",
+        "interface_entree_TLSI", "Internet", "mag2035", "mControlesCCAM",
         "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "Mutuelles",
         "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS",
         "TLAmod", "TPACS", "trfsexml", "vbcartevitale",
