@@ -320,7 +320,59 @@ Partial Friend Class Formsoin
 	' Parts of the sheet that other modules hold.
 
 	Public Sub voirenregpartiel()
-		ssvfse.voirenregpartiel()
+        Dim secret As Short
+        Dim entree As String
+        If (IsNumeric(Me.Montantregle.Text) = True) Then
+            entree = Me.Montantregle.Text
+        Else
+            ' A dot-decimal entry the current locale rejects is retried with a comma. Only the
+            ' first dot is replaced, and InStr returns 0 when there is no dot.
+            secret = InStr(1, Me.Montantregle.Text, ".", CompareMethod.Text)
+
+            If (secret <> 0) Then
+                If secret > 1 Then
+                    entree = Trim(VB.Left(Me.Montantregle.Text, secret - 1) & "," & VB.Right(Me.Montantregle.Text, Len(Me.Montantregle.Text) - secret))
+                Else
+                    ' A leading dot such as ".5" becomes "0,5".
+                    entree = Trim("0" & "," & VB.Right(Me.Montantregle.Text, Len(Me.Montantregle.Text) - secret))
+                End If
+            Else
+                entree = Me.Montantregle.Text
+            End If
+        End If
+        ' A failed entry only changes the text colour, and the save buttons keep their previous
+        ' state.
+        If IsNumeric(entree) = False Then
+            Me.Montantregle.ForeColor = System.Drawing.ColorTranslator.FromOle(&HFF)
+        Else
+            Me.Montantregle.ForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
+            ' CheckState 1 is Checked. If either tpamo or tpcomp is ticked, the payment is
+            ' measured against mtdu; otherwise it is measured against mttotal.
+            If Me.tpamo.CheckState = 1 Or Me.tpcomp.CheckState = 1 Then
+                ' Balances when the entry plus the converted difference between montanttotalregle
+                ' and mtdu is within 0.009 of zero, which allows for rounding. Otherwise only
+                ' partial payment (regpar) is enabled and both full-save buttons are disabled.
+                If CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mtdu) > 0.009 Or CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mtdu) < -0.009 Then
+                    Me.regpar.Enabled = True
+                    Me.enregreg.Enabled = False
+                    fMainForm.enregregseul.Enabled = False
+                Else
+                    Me.regpar.Enabled = False
+                    Me.enregreg.Enabled = True
+                    fMainForm.enregregseul.Enabled = True
+                End If
+            Else
+                If CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mttotal) > 0.009 Or CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mttotal) < -0.009 Then
+                    Me.regpar.Enabled = True
+                    Me.enregreg.Enabled = False
+                    fMainForm.enregregseul.Enabled = False
+                Else
+                    Me.regpar.Enabled = False
+                    Me.enregreg.Enabled = True
+                    fMainForm.enregregseul.Enabled = True
+                End If
+            End If
+        End If
 	End Sub
 
 	Public Sub majongpat()

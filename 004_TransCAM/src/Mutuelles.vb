@@ -819,7 +819,7 @@ Module Mutuelles
             STS_Tarification(True, STS_DernierMotifAppel, STS_DernierNoPresta, True)
         End If
         calcultotfds(Formsoin.tpamo.Checked, Formsoin.tpcomp.Checked, Formsoin.regacc.Text = "08")
-        voirenregpartiel()
+        Formsoin.voirenregpartiel()
         Formsoin.chdonfds()
 
     End Sub

@@ -201,7 +201,7 @@ Partial Module trfsexml
         If patientxml.situationssvitale <> "" Then
             ' A non-numeric situation is refused rather than stored.
             If IsNumeric(patientxml.situationssvitale) Then
-                ssvfse.situationsansvitale = patientxml.situationssvitale
+                facfse.ident.situationsansvitale = patientxml.situationssvitale
             Else
                 MsgBox("Situation invalide en mode sans VITALE")
                 Return -1
@@ -227,10 +227,10 @@ Partial Module trfsexml
             ' With no equivalent coverage, the fixed situation "00100" is used.
             If videsinull(libellevitalerec.Fields("couvertequiv")) = "" Then
                 'pas de couverture ald
-                ssvfse.situationsansvitale = "00100"
+                facfse.ident.situationsansvitale = "00100"
             Else
                 'couverture amo du regime de la vitale
-                ssvfse.situationsansvitale = Left(Support.Format(libellevitalerec.Fields("couvertequiv").Value, "00000"), 1) _
+                facfse.ident.situationsansvitale = Left(Support.Format(libellevitalerec.Fields("couvertequiv").Value, "00000"), 1) _
                                         & Support.Format(VITALE.assure.Fields(VITALE_CODE_REGIME), "00") _
                                         & Right(Support.Format(libellevitalerec.Fields("couvertequiv").Value, "00000"), 2)
             End If

@@ -198,28 +198,6 @@ Partial Module ssvfse
 		End If
 	End Sub
 
-    Sub charger_liste_feries()
-
-        Dim reqsql As String
-
-        My.Forms.fjourferie.List1.Items.Clear()
-        Dim rsfer As DAO.Recordset
-        reqsql = "select * from jourferies order by dateferie"
-        rsfer = bdd.OpenRecordset(reqsql, DAO.RecordsetTypeEnum.dbOpenSnapshot)
-        If rsfer.EOF And rsfer.BOF Then
-        Else
-            Do While rsfer.EOF = False
-                ' Each line shows the date as dd/mm/yyyy and carries the row's ident as item data.
-                ' The list is cleared first so a reload does not duplicate it.
-                My.Forms.fjourferie.List1.Items.Add(New VB6.ListBoxItem(VB6.Format(rsfer.Fields("dateferie").Value, "dd/mm/yyyy"), rsfer.Fields("ident").Value))
-                rsfer.MoveNext()
-            Loop
-        End If
-
-        rsfer.Close()
-        rsfer = Nothing
-
-    End Sub
 
     ''' <summary>
     ''' Returns 0 when the act and coefficient pair is already recorded or no row needs prior

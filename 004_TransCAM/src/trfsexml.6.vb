@@ -67,7 +67,7 @@ Partial Module trfsexml
 			' The prestfac list ends at its first zero.
 			If saisiefse(indice).prestfac(aff) = 0 Then Exit Sub
 			fact = saisiefse(indice).prestfac(aff)
-			ceterrorentente = controle_entente_prealable(facfse.prest(fact).presta_Renamed, situcps(situec).Fields(13), facfse.prest(fact).coefficient, "")
+			ceterrorentente = controle_entente_prealable(facfse.prest(fact).presta_Renamed, situcps(situec).Fields(13), facfse.prest(fact).coefficient)
 			' Codes and dates are set only when controle_entente_prealable returns a negative
 			' value for the service.
 			If ceterrorentente < 0 Then

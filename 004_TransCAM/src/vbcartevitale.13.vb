@@ -195,7 +195,7 @@ Partial Module vbcartevitale
         Dim idpresta, ddvalid As String
         Dim rep As MsgBoxResult
 
-        If voirdroitscomp(benec, VITALE.benef(index_beneficiaire).Fields(VITALE_COMPL_OUVERTURE_DROITS), ssvfse.date_de_reference_AMC) = "O" And Formsoin.tpamo.CheckState = CheckState.Checked Then
+        If voirdroitscomp(benec, VITALE.benef(index_beneficiaire).Fields(VITALE_COMPL_OUVERTURE_DROITS), structures_publiques_librairie.date_de_reference_AMC) = "O" And Formsoin.tpamo.CheckState = CheckState.Checked Then
             '#909006
             Formsoin.tpcomp.CheckState = CType(GetPrivateProfileint("options", "tpmut", 0, TCECINI), CheckState)   '#258
             voircompmutuelle140()

@@ -12,7 +12,7 @@ Public Class UneCopieTests
         "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants", "gmanuelle",
         "interface_entree_TLSI", "Internet", "mag2035", "mControlesCCAM",
         "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "Mutuelles",
-        "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS",
+        "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "structures_publiques_cps", "STS",
         "TLAmod", "TPACS", "trfsexml", "vbcartevitale",
         "Wanadoo"}
 
