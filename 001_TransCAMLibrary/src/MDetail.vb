@@ -11,6 +11,8 @@ Public Module MDetail
 		Dim incompatibilite As Boolean
 	End Structure
 	Public tableau(200) As tableaupresta
+    Public detligec, detpremlig, nbprvis As Short
+    Public indaffdetail As Short
 	
 	''' <summary>
 	''' Returns -1 (True as a Short) for the listed codes and 0 for any other.
