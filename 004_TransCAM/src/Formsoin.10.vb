@@ -320,7 +320,59 @@ Partial Friend Class Formsoin
 	' Parts of the sheet that other modules hold.
 
 	Public Sub voirenregpartiel()
-		ssvfse.voirenregpartiel()
+        Dim secret As Short
+        Dim entree As String
+        If (IsNumeric(Me.Montantregle.Text) = True) Then
+            entree = Me.Montantregle.Text
+        Else
+            ' A dot-decimal entry the current locale rejects is retried with a comma. Only the
+            ' first dot is replaced, and InStr returns 0 when there is no dot.
+            secret = InStr(1, Me.Montantregle.Text, ".", CompareMethod.Text)
+
+            If (secret <> 0) Then
+                If secret > 1 Then
+                    entree = Trim(VB.Left(Me.Montantregle.Text, secret - 1) & "," & VB.Right(Me.Montantregle.Text, Len(Me.Montantregle.Text) - secret))
+                Else
+                    ' A leading dot such as ".5" becomes "0,5".
+                    entree = Trim("0" & "," & VB.Right(Me.Montantregle.Text, Len(Me.Montantregle.Text) - secret))
+                End If
+            Else
+                entree = Me.Montantregle.Text
+            End If
+        End If
+        ' A failed entry only changes the text colour, and the save buttons keep their previous
+        ' state.
+        If IsNumeric(entree) = False Then
+            Me.Montantregle.ForeColor = System.Drawing.ColorTranslator.FromOle(&HFF)
+        Else
+            Me.Montantregle.ForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
+            ' CheckState 1 is Checked. If either tpamo or tpcomp is ticked, the payment is
+            ' measured against mtdu; otherwise it is measured against mttotal.
+            If Me.tpamo.CheckState = 1 Or Me.tpcomp.CheckState = 1 Then
+                ' Balances when the entry plus the converted difference between montanttotalregle
+                ' and mtdu is within 0.009 of zero, which allows for rounding. Otherwise only
+                ' partial payment (regpar) is enabled and both full-save buttons are disabled.
+                If CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mtdu) > 0.009 Or CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mtdu) < -0.009 Then
+                    Me.regpar.Enabled = True
+                    Me.enregreg.Enabled = False
+                    fMainForm.enregregseul.Enabled = False
+                Else
+                    Me.regpar.Enabled = False
+                    Me.enregreg.Enabled = True
+                    fMainForm.enregregseul.Enabled = True
+                End If
+            Else
+                If CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mttotal) > 0.009 Or CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mttotal) < -0.009 Then
+                    Me.regpar.Enabled = True
+                    Me.enregreg.Enabled = False
+                    fMainForm.enregregseul.Enabled = False
+                Else
+                    Me.regpar.Enabled = False
+                    Me.enregreg.Enabled = True
+                    fMainForm.enregregseul.Enabled = True
+                End If
+            End If
+        End If
 	End Sub
 
 	Public Sub majongpat()
@@ -332,7 +384,74 @@ Partial Friend Class Formsoin
 	End Sub
 
 	Public Sub charger_sup_assure()
-		donnpatient.charger_sup_assure()
+        ' Clears the four insured fields first so values from a previous patient do not remain
+        ' when benec is 0 or no record is current.
+        With Me
+
+            .r(4).Text = ""
+            .r(5).Text = ""
+            .r(6).Text = ""
+            .r(7).Text = ""
+
+        End With
+        If benec > 0 Then
+            If Not dyna_patient.EOF And Not dyna_patient.BOF Then
+
+                With Me
+                    .r(4).Text = videsinull(dyna_patient.Fields("adresseassu"))
+
+                    .r(5).Text = videsinull(dyna_patient.Fields("cpassu"))
+                    .r(6).Text = videsinull(dyna_patient.Fields("villeassu"))
+                    ' Only ticks the box matching situassu and never unticks the others. A value
+                    ' outside 0 to 15 ticks none.
+                    Select Case zerosinull(dyna_patient.Fields("situassu"))
+                        Case 0
+                            .S0.CheckState = 1
+                        Case 1
+                            .S1.CheckState = 1
+                        Case 2
+                            .S2.CheckState = 1
+                        Case 3
+                            .S3.CheckState = 1
+                        Case 4
+                            .S4.CheckState = 1
+                        Case 5
+                            .S5.CheckState = 1
+                        Case 6
+                            .S6.CheckState = 1
+                        Case 7
+                            .S7.CheckState = 1
+                        Case 8
+                            .S8.CheckState = 1
+                        Case 9
+                            .S9.CheckState = 1
+                        Case 10
+                            .S10.CheckState = 1
+                        Case 11
+                            .S11.CheckState = 1
+                        Case 12
+                            .S12.CheckState = 1
+                        Case 13
+                            .S13.CheckState = 1
+                        Case 14
+                            .S14.CheckState = 1
+                        Case 15
+                            .S15.CheckState = 1
+
+                    End Select
+
+                    ' The note field is filled only for situation 2. For other situations it stays
+                    ' cleared.
+                    If zerosinull(dyna_patient.Fields("situassu")) = 2 Then
+
+                        .r(7).Text = videsinull(dyna_patient.Fields("notesituassu"))
+
+                    End If
+
+                End With
+
+            End If
+        End If
 	End Sub
 
 	Public Function choix_imprimante() As Short

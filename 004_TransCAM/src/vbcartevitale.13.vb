@@ -195,7 +195,7 @@ Partial Module vbcartevitale
         Dim idpresta, ddvalid As String
         Dim rep As MsgBoxResult
 
-        If voirdroitscomp(benec, VITALE.benef(index_beneficiaire).Fields(VITALE_COMPL_OUVERTURE_DROITS), ssvfse.date_de_reference_AMC) = "O" And Formsoin.tpamo.CheckState = CheckState.Checked Then
+        If voirdroitscomp(benec, VITALE.benef(index_beneficiaire).Fields(VITALE_COMPL_OUVERTURE_DROITS), structures_publiques_librairie.date_de_reference_AMC) = "O" And Formsoin.tpamo.CheckState = CheckState.Checked Then
             '#909006
             Formsoin.tpcomp.CheckState = CType(GetPrivateProfileint("options", "tpmut", 0, TCECINI), CheckState)   '#258
             voircompmutuelle140()
@@ -268,7 +268,7 @@ Partial Module vbcartevitale
             ' blank indictrt, tpcomp unticked and no ACS contract.
             If facfse.ident.cc.modegestion = 1 Then
                 If Trim(facfse.ident.cc.indictrt) = "" And complementaire_indiquee And
-                            Formsoin.tpcomp.CheckState <> CheckState.Checked And estcontratcompACS(index_beneficiaire) = "" Then
+                            Formsoin.tpcomp.CheckState <> CheckState.Checked And estcontratcompACS(index_beneficiaire, False) = "" Then
                     rep = MsgBox("Un tiers payant sur la part complémentaire est possible." & vbLf & vbCr & "Voulez-vous faire du tiers payant sur la part complémentaire ?", MsgBoxStyle.YesNo, "Choix patient")
                     If rep = MsgBoxResult.Yes Then
                         Formsoin.tpamo.Checked = True

@@ -7,14 +7,9 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "CCAMmod", "CCAMreindex",
-        "CertificateUtil", "ContexteLPS", "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans",
-        "Fisisv32", "ftableausuivitierspayants", "gmanuelle", "IdentiteStringRef",
-        "interface_entree_TLSI", "Internet", "LOGICIEL", "long_civilite", "mbrouillon",
-        "MDetail", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
-        "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse", "structures_publiques_cps",
-        "TPACS", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartevitale",
-        "Wanadoo"}
+        "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "CertificateUtil", "CryptoUtil", "Fisisv32", "gmanuelle",
+        "interface_entree_TLSI", "Mmain", "mparcoursdesoins", "Mutuelles", "patient_base", "Requete", "Resultat",
+        "SMTPUtil", "structures_publiques_cps", "trfsexml", "vbcartevitale"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
