@@ -36,8 +36,6 @@ Module accesbd32
     Public Sub open_base_patient()
         Try
             base_patient = DAODBEngine_definst.OpenDatabase(basepatient)
-            ' The library finds and creates the patients of the cards it reads (a TLA's visit) in the same base.
-            TransCAM_Library.patient_base.base_patient = base_patient
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
