@@ -7,14 +7,9 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "accesAdr", "accesbd32", "AdrService", "CCAMhorscab", "CCAMmod", "CCAMreindex",
-        "CryptoUtil", "Declarat", "donnpatient", "ErreurCorrection", "ErreursTrans",
-        "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants", "gmanuelle",
-        "Internet", "long_civilite", "mag2035", "mbrouillon", "mControlesCCAM",
-        "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
-        "patient_base", "Requete", "Resultat", "RSP", "RSS", "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS",
-        "TLAmod", "TPACS", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartevitale",
-        "Wanadoo"}
+        "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "CryptoUtil", "Fisisv32", "gmanuelle",
+        "Mmain", "mparcoursdesoins", "Mutuelles", "patient_base", "Requete", "Resultat",
+        "SMTPUtil", "structures_publiques_cps", "trfsexml", "vbcartevitale"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
