@@ -4,14 +4,8 @@ Imports System.Security.Permissions
 Imports Microsoft.Win32
 
 
-Module Fisisv32
+Partial Public Module Fisisv32
 
-    ' fonctions de l'API SESAM-Vitale (FISISV32.DLL) que la lecture des cartes appelle
-    Declare Function FISISV_VersionNumber Lib "FISISV32.DLL" Alias "FISISV_VersionNumber" () As Integer
-    Declare Function FISISV_STS_InitLIB Lib "FISISV32.DLL" Alias "FISISV_STS_InitLIB" () As Integer
-    Declare Function FISISV_TermLIB Lib "FISISV32.DLL" Alias "FISISV_TermLIB" () As Integer
-    Declare Function FISISV_LireConfiguration Lib "FISISV32.DLL" Alias "FISISV_LireConfiguration" () As Integer
-    Declare Function FISISV_RecupStruct Lib "FISISV32.DLL" Alias "FISISV_RecupStruct" (ByVal iIndex As Integer, ByVal pbuf As String, ByVal lbuf As Integer) As Integer
 
     ' nombre de périodes de droits AMO d'un bénéficiaire
     Public Const NB_MAX_PERIODES_DROITS_AMO As Short = 12
@@ -24,12 +18,6 @@ Module Fisisv32
         If l < 0 And l <> -4 Then
             MsgBox("La fonction a renvoyé la valeur " & l)
         End If
-    End Sub
-
-    Sub LibererResourcesAvantFermeture()
-        Dim r As Integer
-        r = GetPrivateProfileInt("general", "libererResources", 0, tcecini)
-        If r = 1 Then FISISV_TermLIB()
     End Sub
 
     ''' <summary>
