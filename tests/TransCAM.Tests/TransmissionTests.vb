@@ -21,6 +21,8 @@ Public Class TransmissionTests
     Public Sub TheMenusSignSendAndReadTheReturnsOfAStoredFse()
         Dim culture = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
+        ' The program's folder (OpenSsl, where the lots are encrypted), as the program's start names it.
+        CommonServices.cheminInstanceApplication = AppDomain.CurrentDomain.BaseDirectory
         Try
             Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier)
                 assureur.Preparer(No)

@@ -7,7 +7,7 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "CryptoUtil", "gmanuelle",
+        "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "gmanuelle",
         "Mmain", "mparcoursdesoins", "Mutuelles", "patient_base", "Requete", "Resultat",
         "SMTPUtil", "structures_publiques_cps", "trfsexml", "vbcartevitale"}
 

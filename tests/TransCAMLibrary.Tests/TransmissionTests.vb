@@ -19,6 +19,8 @@ Public Class TransmissionTests
     ''' <summary>The library reads its dates day first, as on a French system.</summary>
     Public Sub New()
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
+        ' The program's folder (OpenSsl, where the lots are encrypted), as the program's start names it.
+        CommonServices.cheminInstanceApplication = AppDomain.CurrentDomain.BaseDirectory
         AddHandler reponse.Tick, Sub() Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList().ForEach(Sub(f) f.Close())
         reponse.Start()
     End Sub
