@@ -20,9 +20,9 @@ Partial Friend Class frmpatient
             Text_Renamed(variable).Text = ""
         Next
         If lispat.SelectedIndex > -1 Then
-            gmanuelle.modpatient = -1
-            gmanuelle.suppatient = 0
-            gmanuelle.noupatient = 0
+            TransCAM_Library.gmanuelle.modpatient = -1
+            TransCAM_Library.gmanuelle.suppatient = 0
+            TransCAM_Library.gmanuelle.noupatient = 0
             Dim sql As String
             sql = "select * from patient where identifiant=" & VB6.GetItemData(lispat, lispat.SelectedIndex) & ""
 
@@ -160,9 +160,9 @@ Partial Friend Class frmpatient
         End If
         patient_base.val_patient(num_ident)
 
-        gmanuelle.modpatient = 0
-        gmanuelle.suppatient = 0
-        gmanuelle.noupatient = 0
+        TransCAM_Library.gmanuelle.modpatient = 0
+        TransCAM_Library.gmanuelle.suppatient = 0
+        TransCAM_Library.gmanuelle.noupatient = 0
 
         supprimer.Enabled = True
         nouveau.Enabled = True
@@ -263,10 +263,10 @@ EventExitSub:
             Text_Renamed(variable).Text = ""
         Next
 
-        gmanuelle.modpatient = 0
-        gmanuelle.suppatient = 0
+        TransCAM_Library.gmanuelle.modpatient = 0
+        TransCAM_Library.gmanuelle.suppatient = 0
         ' Only the new-patient flag is set, so the save path treats this as a creation.
-        gmanuelle.noupatient = -1
+        TransCAM_Library.gmanuelle.noupatient = -1
 
         modifier.Enabled = False
         supprimer.Enabled = False

@@ -20,8 +20,8 @@ Public Class PatientsTests
             Dim fiche = TransCAM.My.MyProject.Forms.frmpatient
             fiche.Show()
             ' A new patient, as Nouveau leaves the form (its dialog needs the care sheet): the boxes typed.
-            gmanuelle.modpatient = 0
-            gmanuelle.noupatient = -1
+            TransCAM_Library.gmanuelle.modpatient = 0
+            TransCAM_Library.gmanuelle.noupatient = -1
             For Each saisie In {(2, "MARTIN"), (4, "PAUL"), (8, "15/05/1985"), (9, "MARTIN"), (10, "PAUL"), (15, "1850575123456"),
                                 (16, "73"), (17, "01"), (18, "131"), (26, "A"), (27, "0")}
                 fiche.Text_Renamed(saisie.Item1).Text = saisie.Item2
