@@ -301,7 +301,7 @@ Public Class Interface_pour_library_transCAM_entree
         frm = Nothing
     End Sub
     Sub maj_donnees_patient() Implements TransCAM_Library.Formsoin_interface.maj_donnees_patient
-        gmanuelle.maj_donnees_patient()
+        frmpatient.maj_donnees_patient()
     End Sub
     Public Sub reinitialiserMontant() Implements TransCAM_Library.Formsoin_interface.reinitialiserMontant
         Formsoin.FormSoin_Instance.reinitialiserMontant()

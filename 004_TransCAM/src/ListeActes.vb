@@ -147,8 +147,8 @@ Friend Class ListeActes
                 ' This replaces the global current practitioner situation (situcps, situec) with
                 ' the one that owns the saved entry. Each call, including one per row in
                 ' ChargerSaisiesEnregistrees, leaves that state behind.
-                Vitale_declaration.snappass = bdd.OpenRecordset(requete, DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
-                If Not Vitale_declaration.snappass.EOF And Not Vitale_declaration.snappass.BOF Then
+                accesbd32.snappass = bdd.OpenRecordset(requete, DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
+                If Not accesbd32.snappass.EOF And Not accesbd32.snappass.BOF Then
                     situ = 1
                     charger_cps_manuelle(situ)
                     situec = 1 ' Initialisation de l'index du tableau situcps() à la situation 1.

@@ -92,4 +92,297 @@ Friend Class frmps
 	Private Sub cmdFermer_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdFermer.Click
 		Me.Close()
 	End Sub
+
+    Sub majprati()
+        Dim recpr As DAO.Recordset
+        Dim nn As Integer
+        If pratinouveau Then
+            sqlstr = "select * from praticien"
+            recpr = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
+            recpr.AddNew()
+        Else
+            sqlstr = "select * from praticien where idps=" & Trim(CStr(VB6.GetItemData(Me.List1, Me.List1.SelectedIndex))) & ""
+            recpr = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
+            If recpr.EOF And recpr.BOF Then
+                recpr.Close()
+                recpr = Nothing
+                Exit Sub
+            End If
+            recpr.MoveFirst()
+            recpr.Edit()
+        End If
+        recpr.Fields("nomps").Value = Me.nomps.Text
+        recpr.Fields("prenomps").Value = Me.prenomps.Text
+        recpr.Fields("codecivilite").Value = Me.codecivilite.Text
+        recpr.Fields("noidentfac").Value = Me.noidentfac.Text
+        recpr.Fields("cleidentfac").Value = Me.cleidentfac.Text
+        recpr.Fields("codconventionnel").Value = Me.codconvention.Text
+        recpr.Fields("specialite").Value = Me.specialite.Text
+        recpr.Fields("zonetarifaire").Value = Me.zonetarifaire.Text
+        recpr.Fields("zoneik").Value = Me.zoneik.Text
+        recpr.Fields("agrement1").Value = Me.agrement1.Text
+        recpr.Fields("agrement2").Value = Me.agrement2.Text
+        recpr.Fields("agrement3").Value = Me.agrement3.Text
+        If Me.depcmu.CheckState = CheckState.Checked Then
+            recpr.Fields("depcmu").Value = True
+            medecinavecdepassementpourCMU = True
+        Else
+            recpr.Fields("depcmu").Value = False
+            medecinavecdepassementpourCMU = False
+        End If
+        If Me.referent.CheckState = CheckState.Checked Then
+            recpr.Fields("referent").Value = True
+            medecinreferent = True
+        Else
+            recpr.Fields("referent").Value = False
+            medecinreferent = False
+        End If
+
+        If Me.nomps.Text = bloc1cps.Fields(5) Then
+            recpr.Fields("Password").Value = Me.motpass.Text
+        End If
+
+        If pratinouveau Then
+            recpr.Fields("noidentnat").Value = recpr.Fields("noidentfac").Value & recpr.Fields("cleidentfac").Value
+            recpr.Fields("cleidentnat").Value = recpr.Fields("cleidentfac").Value
+            recpr.Fields("typcarteps").Value = "0"
+            recpr.Fields("typidentnat").Value = "0"
+        End If
+
+        If Me.Check1.CheckState = System.Windows.Forms.CheckState.Checked Then
+            recpr.Fields("optioncoordination").Value = "O"
+            optioncoordination.Value = "O"
+        Else
+            recpr.Fields("optioncoordination").Value = "N"
+            optioncoordination.Value = " "
+        End If
+
+        If Me.Check2.CheckState = CheckState.Checked Then
+            recpr.Fields("datepreminstall").Value = CDate(Me.Text1.Text)
+            datepreminstall.Value = Me.Text1.Text
+        Else
+            recpr.Fields("datepreminstall").Value = DateTime.FromOADate(0)
+            datepreminstall.Value = ""
+        End If
+
+        If Me.Check3.CheckState = CheckState.Checked Then
+            recpr.Fields("dateinstallsm").Value = CDate(Me.Text2.Text)
+            dateinstallsm.Value = Me.Text2.Text
+        Else
+            recpr.Fields("dateinstallsm").Value = DateTime.FromOADate(0)
+            dateinstallsm.Value = ""
+        End If
+
+        If Not reinitparcours() Then
+        End If
+
+        recpr.Update()
+
+        If videsinull(recpr.Fields("noidentnat")) = "" Then
+            recpr.Edit()
+            recpr.Fields("noidentnat").Value = recpr.Fields("noidentfac").Value & recpr.Fields("cleidentfac").Value
+            recpr.Fields("cleidentnat").Value = recpr.Fields("cleidentfac").Value
+            recpr.Fields("typcarteps").Value = "0"
+            recpr.Update()
+        End If
+
+        Dim sec1 As String
+        Dim def1 As String
+        Dim val1 As String
+        val1 = "general"
+        sec1 = "tarifantilles"
+        def1 = "0"
+        nn = WritePrivateProfileString(val1, sec1, def1, tcecini)
+        val1 = "general"
+        sec1 = "tarifguyanereunion"
+        def1 = "0"
+        nn = WritePrivateProfileString(val1, sec1, def1, tcecini)
+        val1 = "general"
+        sec1 = "tarifmayotte"
+        def1 = "0"
+        nn = WritePrivateProfileString(val1, sec1, def1, tcecini)
+        If Me.Optiontarif(1).Checked = True And Me.listom.SelectedIndex > -1 Then
+            val1 = "general"
+            sec1 = "tarifOM"
+            def1 = "1"
+            nn = WritePrivateProfileString(val1, sec1, def1, tcecini)
+            Select Case Me.listom.SelectedIndex
+                Case Is = 0
+                    val1 = "general"
+                    sec1 = "tarifantilles"
+                    def1 = "1"
+                    nn = WritePrivateProfileString(val1, sec1, def1, tcecini)
+                Case Is = 1
+                    val1 = "general"
+                    sec1 = "tarifguyanereunion"
+                    def1 = "1"
+                    nn = WritePrivateProfileString(val1, sec1, def1, tcecini)
+                Case Is = 2
+                    val1 = "general"
+                    sec1 = "tarifmayotte"
+                    def1 = "1"
+                    nn = WritePrivateProfileString(val1, sec1, def1, tcecini)
+            End Select
+        Else
+            val1 = "general"
+            sec1 = "tarifOM"
+            def1 = "0"
+            nn = WritePrivateProfileString(val1, sec1, def1, tcecini)
+        End If
+
+        If Me.Checkdesactive.CheckState = CheckState.Checked Then
+            val1 = "general"
+            sec1 = videsinull(recpr.Fields("noidentfac")) & "desactivee"
+            def1 = "1"
+            nn = WritePrivateProfileString(val1, sec1, def1, tcecini)
+        Else
+            val1 = "general"
+            sec1 = videsinull(recpr.Fields("noidentfac")) & "desactivee"
+            If GetPrivateProfileint(val1, sec1, 0, tcecini) = 1 Then
+                nn = WritePrivateProfileString("general", videsinull(recpr.Fields("noidentfac")) & "desactivee", "0", tcecini)
+            End If
+        End If
+    End Sub
+
+    Sub chargercomboprati()
+        Dim recpr As DAO.Recordset
+        Me.List1.Items.Clear()
+        sqlstr = "select * from praticien"
+        recpr = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
+        If Not (recpr.EOF And recpr.BOF) Then
+            recpr.MoveFirst()
+            Do Until (recpr.EOF)
+                If videsinull(recpr.Fields("nomps")) <> "" Then
+                    Me.List1.Items.Add(recpr.Fields("nomps").Value & " (" & recpr.Fields("noidentfac").Value & recpr.Fields("cleidentfac").Value & ")")
+                    VB6.SetItemData(Me.List1, Me.List1.Items.Count - 1, recpr.Fields("IdPS").Value)
+                End If
+                recpr.MoveNext()
+            Loop
+        End If
+        recpr.Close()
+        recpr = Nothing
+    End Sub
+
+    Function controleprati()
+        Dim recprat As DAO.Recordset, cle
+
+        If Me.nomps.Text = "" Then
+            MsgBox("Champ nom du praticien invalide")
+            controleprati = False
+            Exit Function
+        End If
+        If Me.prenomps.Text = "" Then
+            MsgBox("Champ prénom du praticien invalide")
+            controleprati = False
+            Exit Function
+        End If
+        If Me.agrement1.Text = "" Then
+            MsgBox("Premier champ agrément invalide")
+            controleprati = False
+            Exit Function
+        End If
+        If Me.agrement1.Text <> "" Then
+            If Not (IsNumeric(Me.agrement1.Text)) Then
+                MsgBox("Premier champ agrément invalide")
+                controleprati = False
+                Exit Function
+
+            End If
+            If Val(Me.agrement1.Text) > 6 Then
+                MsgBox("Premier champ agrément invalide")
+                controleprati = False
+                Exit Function
+
+            End If
+        End If
+        cle = Me.noidentfac.Text & Me.cleidentfac.Text
+        If donnps.controlecle(cle) < 0 Then
+            Dim qdremp As DAO.QueryDef = bdd.CreateQueryDef("", "PARAMETERS pident Text; select * from remplacant where identremplacant=pident")
+            qdremp.Parameters("pident").Value = Me.noidentfac.Text & Me.cleidentfac.Text
+            recprat = qdremp.OpenRecordset()
+            If recprat.EOF And recprat.BOF Then
+                MsgBox("Champ identification ou cle invalide")
+                controleprati = False
+                recprat.Close()
+                recprat = Nothing
+                Exit Function
+            End If
+            recprat.Close()
+            recprat = Nothing
+        End If
+
+        If Not IsNumeric(Me.zonetarifaire.Text) Then
+            MsgBox("Champ zone tarifaire invalide")
+            controleprati = False
+            Exit Function
+        End If
+        If Not IsNumeric(Me.zoneik.Text) Then
+            MsgBox("Champ zone ik invalide")
+            controleprati = False
+            Exit Function
+        End If
+        If Me.codconvention.Text <> "0" And Me.codconvention.Text <> "1" And Me.codconvention.Text <> "2" And Me.codconvention.Text <> "3" Then
+            MsgBox("Champ code convention du praticien invalide")
+            controleprati = False
+            Exit Function
+        End If
+        If Not IsNumeric(Me.specialite.Text) Then
+            MsgBox("Le code spécialité doit être numérique")
+            controleprati = False
+            Exit Function
+        End If
+        If Val(Me.specialite.Text) < 1 Or Val(Me.specialite.Text) > 80 Then
+            MsgBox("Le code spécialité doit être compris entre 1 et 80")
+            controleprati = False
+            Exit Function
+        End If
+        If Val(Me.specialite.Text) = 50 Then
+            MsgBox("La spécialité 50 (Pharmacie) est interdite")
+            controleprati = False
+            Exit Function
+        End If
+
+        If Not IsNumeric(Me.zonetarifaire.Text) Then
+            MsgBox("La zone tarifaire doit être numérique")
+            controleprati = False
+            Exit Function
+        End If
+        If pratinouveau Then
+            sqlstr = "PARAMETERS pnom Text, pprenom Text, pident Text; select * from praticien where nomps=pnom and prenomps=pprenom and noidentfac=pident"
+            Dim qdprat As DAO.QueryDef = bdd.CreateQueryDef("", sqlstr)
+            qdprat.Parameters("pnom").Value = UCase(Me.nomps.Text)
+            qdprat.Parameters("pprenom").Value = UCase(Me.prenomps.Text)
+            qdprat.Parameters("pident").Value = Me.noidentfac.Text
+            recprat = qdprat.OpenRecordset(DAO.RecordsetTypeEnum.dbOpenDynaset)
+            If recprat.EOF And recprat.BOF Then
+                'pas d'erreur
+            Else
+                MsgBox("Praticien déjà présent")
+                controleprati = False
+                Exit Function
+            End If
+        End If
+        If Me.Check2.CheckState = CheckState.Checked Then
+            If Not IsDate(Me.Text1.Text) Then
+                MsgBox("Date installation invalide")
+                controleprati = False
+                Exit Function
+            End If
+        End If
+        If Me.Check3.CheckState = CheckState.Checked Then
+            If Not IsDate(Me.Text2.Text) Then
+                MsgBox("Date installation invalide")
+                controleprati = False
+                Exit Function
+            End If
+        End If
+        If Me.Checkdesactive.CheckState = CheckState.Checked Then
+            If VB6.GetItemData(Me.List1, Me.List1.SelectedIndex) = identtableprat Then
+                MsgBox("Vous ne pouvez pas vous désactiver vous-même" & vbCrLf & "Utilisez éventuellement une autre situation d'exercice")
+                controleprati = False
+                Exit Function
+            End If
+        End If
+        controleprati = True
+    End Function
 End Class

@@ -438,4 +438,414 @@ EventExitSub:
         End If
 
     End Sub
+
+    Public Sub chglispat()
+        Cursor.Current = Cursors.WaitCursor
+        Me.lispat.Items.Clear()
+        ' An empty search box lists every patient.
+        If Me.critrech.Text = "" Then
+            Vitale_declaration.sqlstr = "select * from patient order by nom, prenom"
+        Else
+            ' Text after the last space is read as the first name and text before it as the
+            ' surname, so "DUPONT JEAN" also matches nom DUPONT* with prenom JEAN*.
+            If InStrRev(Me.critrech.Text, " ") = 0 Then
+                ' The * is the DAO LIKE wildcard, so names match by prefix while secu must match
+                ' exactly.
+                Vitale_declaration.sqlstr = "select * from patient where nom like '" & trtaccentforlike(epuresql((Me.critrech.Text))) & "*' or secu='" & epuresql((Me.critrech.Text)) & "' or nomassu like '" & trtaccentforlike(epuresql(Me.critrech.Text)) & "*' order by nom, prenom"
+            Else
+                Dim partnom As String = trtaccentforlike(Microsoft.VisualBasic.Left(epuresql(Me.critrech.Text), InStrRev(Me.critrech.Text, " ") - 1))
+                Dim partprenom As String = trtaccentforlike(Microsoft.VisualBasic.Right(epuresql(Me.critrech.Text), Len(epuresql(Me.critrech.Text)) - InStrRev(Me.critrech.Text, " ")))
+                Vitale_declaration.sqlstr = "select * from patient where nom like '" & trtaccentforlike(epuresql((Me.critrech.Text))) & "*' or secu='" & epuresql((Me.critrech.Text)) & "' or nomassu like '" & trtaccentforlike(epuresql(Me.critrech.Text)) & "*' or (nom like '" & partnom & "*' and prenom like '" & partprenom & "*') or (nomassu like '" & partnom & "*' and prenomassu like '" & partprenom & "*') order by nom, prenom"
+            End If
+        End If
+        db_dyna_patient(Vitale_declaration.sqlstr)
+        ' A recordset with both EOF and BOF set is empty, and only then is the prefix search
+        ' tried.
+        If Not (Vitale_declaration.dyna_patient.EOF And Vitale_declaration.dyna_patient.BOF) Then
+            Vitale_declaration.dyna_patient.MoveFirst()
+            Do While Not Vitale_declaration.dyna_patient.EOF
+                Dim lnom As Integer
+                Dim dtns As String
+                Dim check As String
+                ' Shorter surnames get more padding so the tab before the first name falls near
+                ' the same column; a 6-letter name gets 20 spaces.
+                lnom = Len(Vitale_declaration.dyna_patient.Fields("nom").Value)
+                If lnom = 0 Then
+                    check = Space(35)
+                ElseIf lnom <= 8 Then
+                    check = Space(20)
+                ElseIf lnom <= 15 Then
+                    check = Space(5)
+                Else
+                    check = ""
+                End If
+                If Len(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("dnaiss"))) = 0 Or Not IsDate(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("dnaiss"))) Then
+                    ' An 8-character datelunaire is read as yyyymmdd and shown as dd/mm/yyyy, so
+                    ' "20010315" becomes "15/03/2001".
+                    If Len(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("datelunaire"))) = 8 Then
+                        dtns = Mid(Vitale_declaration.dyna_patient.Fields("datelunaire").Value, 7, 2) & "/" & Mid(Vitale_declaration.dyna_patient.Fields("datelunaire").Value, 5, 2) & "/" & Microsoft.VisualBasic.Left(Vitale_declaration.dyna_patient.Fields("datelunaire").Value, 4)
+                    Else
+                        dtns = "??/??/????"
+                    End If
+                Else
+                    dtns = VB6.Format(Vitale_declaration.dyna_patient.Fields("dnaiss").Value, "dd/mm/yyyy")
+                End If
+                ' The check runs before the add, so the list stops at 32761 entries and the user
+                ' is told it is only partly loaded.
+                If Me.lispat.Items.Count > 32760 Then
+                    Cursor.Current = Cursors.Default
+                    MsgBox("La liste a dépassé le maximum " & Chr(13) & Chr(10) & "Elle n'est que partiellement chargée")
+                    Exit Do
+                End If
+                Me.lispat.Items.Add(dtns & Space(4) & Vitale_declaration.dyna_patient.Fields("nom").Value & check & Chr(9) & Vitale_declaration.dyna_patient.Fields("prenom").Value)
+                VB6.SetItemData(Me.lispat, Me.lispat.Items.Count - 1, Str(Vitale_declaration.dyna_patient.Fields("identifiant").Value))
+                Vitale_declaration.dyna_patient.MoveNext()
+            Loop
+            Cursor.Current = Cursors.Default
+        Else
+            ' If the text starts with a digit, it is taken as the start of a social security
+            ' number; otherwise it is matched against surname and insured person's name only.
+            If IsNumeric(Microsoft.VisualBasic.Left(Me.critrech.Text, 1)) Then
+                Vitale_declaration.sqlstr = "select * from patient where secu like'" & epuresql(Me.critrech.Text) & "*' order by nom"
+            Else
+                Vitale_declaration.sqlstr = "select * from patient where nom like'" & trtaccentforlike(epuresql(Me.critrech.Text)) & "*' or nomassu like '" & trtaccentforlike(epuresql(Me.critrech.Text)) & "*' order by nom"
+            End If
+            db_dyna_patient(Vitale_declaration.sqlstr)
+            If Not (Vitale_declaration.dyna_patient.EOF And Vitale_declaration.dyna_patient.BOF) Then
+                Vitale_declaration.dyna_patient.MoveFirst()
+                Do While Not Vitale_declaration.dyna_patient.EOF
+                    Dim lnom As Integer
+                    Dim cnom As String
+                    lnom = Len(Vitale_declaration.dyna_patient.Fields("nom").Value)
+                    If lnom = 0 Then
+                        cnom = Space(35)
+                    ElseIf lnom <= 8 Then
+                        cnom = Space(20)
+                    ElseIf lnom <= 15 Then
+                        cnom = Space(5)
+                    Else
+                        cnom = ""
+                    End If
+                    Me.lispat.Items.Add(VB6.Format(Vitale_declaration.dyna_patient.Fields("dnaiss").Value, "dd/mm/yyyy") & Space(4) & Vitale_declaration.dyna_patient.Fields("nom").Value & cnom & Chr(9) & Vitale_declaration.dyna_patient.Fields("prenom").Value)
+                    VB6.SetItemData(Me.lispat, Me.lispat.Items.Count - 1, Str(Vitale_declaration.dyna_patient.Fields("identifiant").Value))
+                    Vitale_declaration.dyna_patient.MoveNext()
+                Loop
+                Cursor.Current = Cursors.Default
+            Else
+                Cursor.Current = Cursors.Default
+            End If
+        End If
+    End Sub
+
+	Public Function controle_patient() As Short
+		Dim cle As Short
+		Dim matricule As String
+		' When field 17 evaluates to 3 ("3" or "03"), a three-character field 19 is padded to four
+		' with a trailing "0".
+		If Val(Me.Text_Renamed(17).Text) = 3 Then
+			If Len(Me.Text_Renamed(19).Text) = 3 Then
+				Me.Text_Renamed(19).Text = Me.Text_Renamed(19).Text & "0"
+			End If
+		End If
+		If Me.Text_Renamed(17).Text = "01" Then
+			If Me.Text_Renamed(18).Text = "000" Then
+				MsgBox("Caisse invalide pour le régime général")
+				controle_patient = -1
+				Exit Function
+			End If
+		End If
+		
+		If Me._Text_9.Text = "" Then
+			MsgBox("Nom de l'assuré obligatoire")
+			controle_patient = -1
+			Exit Function
+		End If
+		
+		If Me._Text_10.Text = "" Then
+			MsgBox("Prénom de l'assuré obligatoire")
+			controle_patient = -1
+			Exit Function
+		End If
+		
+		If Me.Text_Renamed(2).Text = "" Then
+			MsgBox("Nom du patient obligatoire")
+			controle_patient = -1
+			Exit Function
+		End If
+		
+		If Not IsDate(Me.Text_Renamed(8).Text) Then
+			If Not controle_date_lunaire(Me.Text_Renamed(8).Text) Then
+				MsgBox("Date de naissance invalide entrez une date sous la forme JJ/MM/AAAA")
+				controle_patient = -1
+				Exit Function
+			End If
+		End If
+		
+		If Not IsNumeric(Me.Text10.Text) Then
+			MsgBox("Rang gemmellaire non numérique")
+			controle_patient = -1
+			Exit Function
+		End If
+		
+		
+		matricule = Me._Text_15.Text
+		' Spaces are stripped before the 13-character check, and the stripped value is what gets
+		' key-checked.
+		matricule = matricule.Replace(" ", "")
+		If Len(matricule) <> 13 Then
+			MsgBox("Numéro SS invalide")
+			controle_patient = -1
+			Exit Function
+		End If
+		
+		If Me.Text_Renamed(28).Text <> "" Then
+			If Not IsDate(Me.Text_Renamed(28).Text) Then
+				MsgBox("Date de fin droits mutuelle invalide")
+				controle_patient = -1
+				Exit Function
+			End If
+		End If
+		
+		If Me.Text_Renamed(21).Text <> "" Then
+			If Not IsDate(Me.Text_Renamed(21).Text) Then
+				MsgBox("Date de fin droits invalide")
+				controle_patient = -1
+				Exit Function
+			End If
+		End If
+		
+		If Me.Text_Renamed(22).Text <> "" Then
+			If Not IsDate(Me.Text_Renamed(22).Text) Then
+				MsgBox("Date de fin droits 100% invalide")
+				controle_patient = -1
+				Exit Function
+			End If
+		End If
+		
+		If Len(Me._Text_16.Text) <> 2 Then
+			MsgBox("Clé Numéro SS invalide")
+			controle_patient = -1
+			Exit Function
+		End If
+		If Not IsNumeric(Me._Text_16.Text) Then
+			MsgBox("Clé Numéro SS non numérique")
+			controle_patient = -1
+			Exit Function
+		End If
+		
+		cle = Val(Me._Text_16.Text)
+		
+		If gmanuelle.controlecleassure(matricule, cle) < 0 Then
+			MsgBox("Clé Numéro SS non valide")
+			controle_patient = -1
+			Exit Function
+		End If
+		
+		
+		If Me.Text_Renamed(26).Text = "" Or (Me.Text_Renamed(26).Text <> "A" And Me.Text_Renamed(26).Text <> "B") Then
+			MsgBox("Type immatriculation invalide")
+			controle_patient = -1
+			Exit Function
+		End If
+		If Me.Text_Renamed(27).Text = "" Or Not IsNumeric(Me.Text_Renamed(27).Text) Then
+			MsgBox("Qualité du beneficiaire invalide")
+			controle_patient = -1
+			Exit Function
+		End If
+		' Accepted values are 0 to 6, 8 and 9.
+		If Val(Me.Text_Renamed(27).Text) < 0 Or Val(Me.Text_Renamed(27).Text) > 9 Or Val(Me.Text_Renamed(27).Text) = 7 Then
+			MsgBox("Qualité du beneficiaire invalide")
+			controle_patient = -1
+			Exit Function
+		End If
+		controle_patient = 0
+	End Function
+	
+	
+
+    ''' <summary>
+    ''' The comparisons against the stored record must run before the assignments below, because
+    ''' afterwards every field equals the form value. Any single difference clears tla_recup, and it
+    ''' is never set back here.
+    ''' </summary>
+    Sub maj_donnees_patient()
+        Dim chaine As String
+        Dim modifs As Boolean
+        '------------------------------------------------------------------------------
+        ' vérifier si le patient était enregistré à partir d'un flux réception
+        '------------------------------------------------------------------------------
+        If Vitale_declaration.dyna_patient.Fields("tla_recup").Value Then
+            If Vitale_declaration.dyna_patient.Fields("nom").Value <> Me.Text_Renamed(2).Text Then
+                modifs = True
+            End If
+            If Vitale_declaration.dyna_patient.Fields("prenom").Value <> Me.Text_Renamed(4).Text Then
+                modifs = True
+            End If
+            If IsDate(Me.Text_Renamed(8).Text) Then
+                If Vitale_declaration.dyna_patient.Fields("dnaiss").Value <> CDate(Me.Text_Renamed(8).Text) Then
+                    modifs = True
+                End If
+            End If
+            If Not IsDate(Me.Text_Renamed(8).Text) Or Microsoft.VisualBasic.Len(Me.Text_Renamed(8).Text) = 10 Then
+                If Vitale_declaration.dyna_patient.Fields("datelunaire").Value <> gmanuelle.mef_date_lunaire(Me.Text_Renamed(8).Text) Then
+                    modifs = True
+                End If
+            End If
+
+            If Vitale_declaration.dyna_patient.Fields("secuassu").Value <> Me._Text_15.Text Then
+                modifs = True
+            End If
+            If Vitale_declaration.dyna_patient.Fields("clesecuassu").Value <> Me._Text_16.Text Then
+                modifs = True
+            End If
+            If Vitale_declaration.dyna_patient.Fields("qualite").Value <> Val(Me.Text_Renamed(27).Text) Then
+                modifs = True
+            End If
+            If Vitale_declaration.dyna_patient.Fields("regime").Value <> Me.Text_Renamed(17).Text Then
+                modifs = True
+            End If
+            If Vitale_declaration.dyna_patient.Fields("caissegest").Value <> Me.Text_Renamed(18).Text Then
+                modifs = True
+            End If
+            If Vitale_declaration.dyna_patient.Fields("centregest").Value <> Me.Text_Renamed(19).Text Then
+                modifs = True
+            End If
+            If Vitale_declaration.dyna_patient.Fields("ranggem").Value <> Me.Text10.Text Then
+                modifs = True
+            End If
+            If modifs = True Then
+                Vitale_declaration.dyna_patient.Fields("tla_recup").Value = 0
+            End If
+        End If
+
+        Vitale_declaration.dyna_patient.Fields("nom").Value = Me.Text_Renamed(2).Text
+        Vitale_declaration.dyna_patient.Fields("nomjf").Value = Me.Text_Renamed(3).Text
+        Vitale_declaration.dyna_patient.Fields("prenom").Value = Me.Text_Renamed(4).Text
+        Vitale_declaration.dyna_patient.Fields("adresse").Value = Me.Text_Renamed(5).Text
+        Vitale_declaration.dyna_patient.Fields("cp").Value = Me.Text_Renamed(6).Text
+        Vitale_declaration.dyna_patient.Fields("ville").Value = Me.Text_Renamed(7).Text
+
+        If Not IsDate(Me.Text_Renamed(8).Text) Or Microsoft.VisualBasic.Len(Me.Text_Renamed(8).Text) = 10 Then
+            Vitale_declaration.dyna_patient.Fields("datelunaire").Value = gmanuelle.mef_date_lunaire(Me.Text_Renamed(8).Text)
+        Else
+            ' A valid date of another length is normalized first, e.g. "5/3/1990" becomes
+            ' "05/03/1990" before conversion.
+            Vitale_declaration.dyna_patient.Fields("datelunaire").Value = gmanuelle.mef_date_lunaire(VB6.Format(CDate(Me.Text_Renamed(8).Text), "dd/mm/yyyy"))
+        End If
+
+        If IsDate(Me.Text_Renamed(8).Text) Then
+            ' An invalid date leaves dnaiss unchanged.
+            Vitale_declaration.dyna_patient.Fields("dnaiss").Value = CDate(Me.Text_Renamed(8).Text)
+        End If
+
+        Vitale_declaration.dyna_patient.Fields("nomassu").Value = Me.Text_Renamed(9).Text
+        Vitale_declaration.dyna_patient.Fields("prenomassu").Value = Me.Text_Renamed(10).Text
+        Vitale_declaration.dyna_patient.Fields("adresseassu").Value = Me.Text_Renamed(11).Text
+        Vitale_declaration.dyna_patient.Fields("cpassu").Value = Me.Text_Renamed(12).Text
+        Vitale_declaration.dyna_patient.Fields("villeassu").Value = Me.Text_Renamed(13).Text
+
+        chaine = Me._Text_15.Text
+        chaine = chaine.Replace(" ", "")
+        Vitale_declaration.dyna_patient.Fields("secuassu").Value = chaine
+        Vitale_declaration.dyna_patient.Fields("clesecuassu").Value = Me._Text_16.Text
+        Vitale_declaration.dyna_patient.Fields("regime").Value = Me.Text_Renamed(17).Text
+        ' Val turns non-numeric text into 0, and "12ab" into 12.
+        Vitale_declaration.dyna_patient.Fields("caissegest").Value = Val(Me.Text_Renamed(18).Text)
+        Vitale_declaration.dyna_patient.Fields("centregest").Value = Val(Me.Text_Renamed(19).Text)
+        Vitale_declaration.dyna_patient.Fields("codegestion").Value = Me.Text_Renamed(20).Text
+
+        Vitale_declaration.dyna_patient.Fields("identmutuelle").Value = Me.Text_Renamed(23).Text
+        Vitale_declaration.dyna_patient.Fields("garantiesmutuelle").Value = Me.Text_Renamed(24).Text
+        Vitale_declaration.dyna_patient.Fields("noadhermut").Value = Me.Text_Renamed(25).Text
+
+        ' Str puts a leading space before positive numbers, and Trim removes it, so the stored
+        ' values are "0", "1" or "2".
+        Vitale_declaration.dyna_patient.Fields("droitsmutuelle").Value = Trim(Str(Me.Check1.CheckState))
+
+        Vitale_declaration.dyna_patient.Fields("datefinmutuelle").Value = accesbd32.nullsivide(Me.Text_Renamed(28).Text)
+
+        Vitale_declaration.dyna_patient.Fields("routagefluxAMC").Value = Me.Text3.Text
+        Vitale_declaration.dyna_patient.Fields("domaineAMC").Value = Me.Text4.Text
+        Vitale_declaration.dyna_patient.Fields("traitementAMC").Value = Me.Text5.Text
+        Vitale_declaration.dyna_patient.Fields("hotegestionnaireAMC").Value = Me.Text6.Text
+        Vitale_declaration.dyna_patient.Fields("aiguillageSTS").Value = Me.aiguillageSTS.Text
+
+        Vitale_declaration.dyna_patient.Fields("noamc").Value = Me.Text_Renamed(30).Text
+        Vitale_declaration.dyna_patient.Fields("noassureAMC").Value = Me.Text_Renamed(31).Text
+
+        Vitale_declaration.dyna_patient.Fields("datedebutcomp").Value = accesbd32.nullsivide(Me.Text_Renamed(29).Text)
+        Vitale_declaration.dyna_patient.Fields("ranggem").Value = Me.Text10.Text
+        Vitale_declaration.dyna_patient.Fields("typeimmat").Value = Me.Text_Renamed(26).Text
+        Vitale_declaration.dyna_patient.Fields("qualite").Value = Val(Me.Text_Renamed(27).Text)
+
+        ' Empty text stores Null; any other text must be a date or CDate throws.
+        If Me.Text_Renamed(21).Text = "" Then
+            Vitale_declaration.dyna_patient.Fields("datefindroits").Value = System.DBNull.Value
+        Else
+            Vitale_declaration.dyna_patient.Fields("datefindroits").Value = CDate(Me.Text_Renamed(21).Text)
+        End If
+
+        If Me.Text_Renamed(22).Text = "" Then
+            Vitale_declaration.dyna_patient.Fields("datefincentpcent").Value = System.DBNull.Value
+        Else
+            Vitale_declaration.dyna_patient.Fields("datefincentpcent").Value = CDate(Me.Text_Renamed(22).Text)
+        End If
+
+        ' With no selection, 0 is stored.
+        If Me.Combo1.SelectedIndex > -1 Then
+            Vitale_declaration.dyna_patient.Fields("libellecartevitale").Value = VB6.GetItemData(Me.Combo1, Me.Combo1.SelectedIndex)
+        Else
+            Vitale_declaration.dyna_patient.Fields("libellecartevitale").Value = 0
+        End If
+
+        ' When unchecked, the field is cleared only if it still holds this card's value, so a
+        ' value from elsewhere is kept.
+        If Me.Check2.CheckState = System.Windows.Forms.CheckState.Checked Then
+            Vitale_declaration.dyna_patient.Fields("conventionreferent").Value = bloc1cps.Fields(2)
+        Else
+            If fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("conventionreferent")) = bloc1cps.Fields(2) Then
+                Vitale_declaration.dyna_patient.Fields("conventionreferent").Value = ""
+            End If
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Does nothing when no patient is selected or the identifier matches no record.
+    ''' </summary>
+    Sub ok_choix_patient()
+        If Me.lispat.SelectedIndex > -1 Then
+            Vitale_declaration.sqlstr = "select * from patient where identifiant=" & VB6.GetItemData(Me.lispat, Me.lispat.SelectedIndex)
+            Vitale_declaration.identpatient = VB6.GetItemData(Me.lispat, Me.lispat.SelectedIndex)
+            db_dyna_patient(Vitale_declaration.sqlstr)
+            If Not (Vitale_declaration.dyna_patient.EOF And Vitale_declaration.dyna_patient.BOF) Then
+                Vitale_declaration.dyna_patient.MoveFirst()
+                'beneficiaire
+                Formsoin.r(0).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("secuassu"))
+                Formsoin.r(1).Text = fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("clesecuassu"))
+                'patient
+                Formsoin.t(3).Text = Vitale_declaration.dyna_patient.Fields("prenom").Value
+                Formsoin.r(10).Text = Vitale_declaration.dyna_patient.Fields("nom").Value
+                Formsoin.r(11).Text = Vitale_declaration.dyna_patient.Fields("prenom").Value
+
+                '========================================================================================================
+                'cette procedure verifie l'existence d'une carte et initialise les données patient et bénéficiaire
+                '========================================================================================================
+
+                benec = 1
+                ' The extra parentheses pass a copy of benec, so the call cannot reset it through
+                ' this argument. Only a direct assignment to benec inside the call can make the
+                ' test below true.
+                TransCAM_Library.patient_base.charger_vitale_manuel(False)
+                If benec = 0 Then
+                    Exit Sub
+                End If
+                ' TLA data is loaded only when mdfse(4) is checked.
+                If Formsoin.mdfse(4).Checked = True Then
+                    charger_donnees_patient_tla()
+                End If
+                Formsoin.FormSoin_Instance.chdonfds()
+            End If
+        End If
+    End Sub
 End Class

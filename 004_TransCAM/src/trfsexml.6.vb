@@ -51,7 +51,7 @@ Partial Module trfsexml
 				Formsoin.r(11).Text = CStr(dyna_patient.Fields("prenom").Value)
 				benec = 1
 				chargerconstcommelirevitale()
-				gmanuelle.charger_vitale_manuel(benec)
+				TransCAM_Library.patient_base.charger_vitale_manuel(False)
 				VITALE.assure.FieldsCount = 9
 				conversion4_101()
 				If benec = 0 Then Exit Sub

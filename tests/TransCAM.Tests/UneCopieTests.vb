@@ -9,10 +9,10 @@ Public Class UneCopieTests
     Private Shared ReadOnly encoreEnDouble As String() = {
         "accesAdr", "AdrService", "CCAMhorscab", "CCAMmod", "CCAMreindex", "CertificateUtil", "CryptoUtil",
         "Declarat", "ErreurCorrection", "ErreursTrans", "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants",
-        "gmanuelle", "interface_entree_TLSI", "Internet", "mag2035", "mbrouillon", "mControlesCCAM", "MDetail",
-        "mdetailCCAM", "mimpgrid", "Mmain", "mparcoursdesoins", "mreglement", "Mutuelles", "Requete", "Resultat",
-        "RSP", "RSS", "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS", "TLAmod", "TPACS", "trfsexml",
-        "vbcartevitale", "Wanadoo"}
+        "interface_entree_TLSI", "Internet", "mag2035", "mbrouillon", "mControlesCCAM", "MDetail", "mdetailCCAM",
+        "mimpgrid", "Mmain", "mparcoursdesoins", "mreglement", "Mutuelles", "Requete", "Resultat", "RSP", "RSS",
+        "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS", "TLAmod", "TPACS", "trfsexml", "vbcartevitale",
+        "Wanadoo"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
