@@ -7,12 +7,9 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "accesAdr", "AdrService", "CCAMhorscab", "CCAMmod", "CCAMreindex", "CertificateUtil", "CryptoUtil",
-        "Declarat", "ErreurCorrection", "ErreursTrans", "Fisisv32", "FormCreateActeCCAM", "ftableausuivitierspayants",
-        "interface_entree_TLSI", "Internet", "mag2035", "mbrouillon", "mControlesCCAM", "MDetail", "mdetailCCAM",
-        "mimpgrid", "Mmain", "mparcoursdesoins", "mreglement", "Mutuelles", "Requete", "Resultat", "RSP", "RSS",
-        "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS", "TLAmod", "TPACS", "trfsexml", "vbcartevitale",
-        "Wanadoo"}
+        "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "CertificateUtil", "CryptoUtil", "Fisisv32",
+        "interface_entree_TLSI", "Mmain", "mparcoursdesoins", "Mutuelles", "Requete", "Resultat", "SMTPUtil",
+        "structures_publiques_cps", "trfsexml", "vbcartevitale"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
