@@ -7,9 +7,9 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "CertificateUtil", "CryptoUtil", "Fisisv32", "gmanuelle",
-        "interface_entree_TLSI", "Mmain", "mparcoursdesoins", "Mutuelles", "patient_base", "Requete", "Resultat",
-        "SMTPUtil", "structures_publiques_cps", "trfsexml", "vbcartevitale"}
+        "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "CertificateUtil", "CryptoUtil", "Fisisv32",
+        "interface_entree_TLSI", "Mmain", "mparcoursdesoins", "Mutuelles", "Requete", "Resultat", "SMTPUtil",
+        "structures_publiques_cps", "trfsexml", "vbcartevitale"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
