@@ -171,7 +171,7 @@ class Caisse(string dossier, X509Certificate2 certificat, X509Certificate2 cps, 
 
     /// <summary>
     /// Le retour de paiement (enregistrements séparés par « @ », tels que RSP.trtetiq les lit) : pour
-    /// chaque facture, son numéro (100) et une ligne 210 qui paie sa part AMO.
+    /// chaque facture, son numéro (100) et une ligne 210 qui paie sa part AMO ; le virement (071) est daté du jour.
     /// </summary>
     static string Rsp(string emetteur, string noLot, List<string[]> factures)
     {
@@ -179,7 +179,8 @@ class Caisse(string dossier, X509Certificate2 certificat, X509Certificate2 cps, 
         static StringBuilder A(StringBuilder s, int position, string valeur) => s.Append(' ', Math.Max(0, position - 1 - s.Length)).Append(valeur);
         var r = new StringBuilder();
         r.Append(A(A(new StringBuilder("000OT" + emetteur.PadRight(14)[..14]), 62, "580"), 70, "U")).Append('@')
-            .Append("08000").Append(noLot).Append('@').Append("081  01").Append('@');
+            .Append("08000").Append(noLot).Append('@').Append("081  01").Append('@')
+            .Append("071  ").Append(DateTime.Today.ToString("ddMMyy")).Append('@');
         long total = 0;
         foreach (var f in factures)
         {

@@ -984,3 +984,9 @@ INSERT INTO specialites (code, libelle) VALUES (1, 'Médecine générale');
 -- and its recipient type, which the lot file's header names.
 INSERT INTO orgadest (caisse, centre, centreinfo, destinataire, libelle, regime) VALUES (751, '0001', '751', '751', 'CPAM de test', 1);
 INSERT INTO typedest (regime, typedestinataire) VALUES (1, 'CP');
+
+-- The reimbursement rate of the test card's coverage (regime 01, practitioner type R of specialty 01, coverage
+-- code 00100: no ALD and the situation 0100 of stubs/native/cartes/vitale.txt): 70 %, the AMO part of an act,
+-- which the care sheet's third-party payment (Tiers payant AMO) asks the insurer for.
+INSERT INTO tauremb1 (codecouverture, debutvalid, finvalid, justifexo, numero, regimepat, tauxremb, typeps)
+  VALUES ('00100', '2000-01-01 00:00:00', '2099-12-31 00:00:00', '0', 1, 1, 70, 'R');
