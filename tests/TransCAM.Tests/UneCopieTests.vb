@@ -7,13 +7,9 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "accesAdr", "accesbd32", "AdrService", "ADRServicePortType", "CCAMhorscab", "CCAMmod", "CCAMreindex",
-        "CertificateUtil", "ContexteLPS", "CryptoUtil", "Declarat", "donnpatient",
-        "Fisisv32", "FormCreateActeCCAM", "gmanuelle", "IdentiteStringRef",
-        "interface_entree_TLSI", "LOGICIEL", "long_civilite", "mag2035", "mbrouillon", "mControlesCCAM",
-        "MDetail", "mdetailCCAM", "mimpgrid", "Mmain", "mOutils", "mparcoursdesoins", "mreglement", "Mutuelles",
-        "patient_base", "Requete", "Resultat", "SMTPUtil", "ssvfse", "structures_publiques_cps", "STS",
-        "TLAmod", "trfsexml", "type_modeUseSecure", "type_nature", "type_type_carte", "vbcartevitale"}
+        "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "CertificateUtil", "CryptoUtil", "Fisisv32",
+        "interface_entree_TLSI", "Mmain", "mparcoursdesoins", "Mutuelles", "Requete", "Resultat", "SMTPUtil",
+        "structures_publiques_cps", "trfsexml", "vbcartevitale"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names

@@ -791,6 +791,22 @@ CREATE TABLE specialites (
   libelle TEXT,
   ouvratp BIT DEFAULT 0
 );
+-- The INS statuses of the patients that the teleservices keep (002's Teleservice_interface_acces_dmp), one row
+-- a check, in the patients' base.
+CREATE TABLE StatutIns (
+  DateVerif DATETIME,
+  ErreurINS TEXT,
+  idPatient LONG,
+  InsC TEXT,
+  LieuNaissance TEXT,
+  NirIndividu TEXT,
+  Nom TEXT,
+  OID TEXT,
+  Prenoms TEXT,
+  Sexe TEXT,
+  StatutIns LONG,
+  TypeValidation TEXT
+);
 CREATE TABLE stockage_DES (
   SDES_CODE INTEGER PRIMARY KEY AUTOINCREMENT,
   SDES_ABSENCEORDO TEXT,
@@ -990,3 +1006,9 @@ INSERT INTO typedest (regime, typedestinataire) VALUES (1, 'CP');
 -- which the care sheet's third-party payment (Tiers payant AMO) asks the insurer for.
 INSERT INTO tauremb1 (codecouverture, debutvalid, finvalid, justifexo, numero, regimepat, tauxremb, typeps)
   VALUES ('00100', '2000-01-01 00:00:00', '2099-12-31 00:00:00', '0', 1, 1, 70, 'R');
+
+-- What the reference imports copy (makedb.sh makes the reference base from this file too): the general
+-- regime's rule for work-accident care sheets, for every fund and centre (Régimes couverts AT >
+-- Importation base de référence), and a complementary insurer's grouping (Regroupements mutuelles).
+INSERT INTO gestionAccident (regime, caisse, centre, risqueat, fseAT, fseatps, refusFSEAVP, fseatic) VALUES (1, 0, 0, '1', '1', '1', '0', '1');
+INSERT INTO mutregroup (AMC, typconv, orgsignataire, libelleOC, libelleOS, Libelletyp) VALUES ('88888888', 'TP', '88888888', 'Mutuelle', 'Mutuelle', 'Tiers payant');
