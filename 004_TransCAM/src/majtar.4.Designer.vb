@@ -122,11 +122,11 @@ Partial Class majtar
 		Me.List4.TabIndex = 2
 		Me.List4.SelectionMode = System.Windows.Forms.SelectionMode.MultiExtended
 		Me.Frame2.Controls.Add(Me.Label8)
-		Me.Frame2.Controls.Add(Me.List3)
 		Me.Frame2.Controls.Add(Me.List1)
+		Me.Frame2.Controls.Add(Me.List3)
 		Me.Frame2.Controls.Add(Me.Label9)
-		Me.Frame2.Controls.Add(Me.List4)
 		Me.Frame2.Controls.Add(Me.List2)
+		Me.Frame2.Controls.Add(Me.List4)
 		Me.Label1.Location = New System.Drawing.Point(8, 398)
 		Me.Label1.Name = "Label1"
 		Me.Label1.Size = New System.Drawing.Size(110, 16)

@@ -29,7 +29,7 @@ Public Class ParametresTests
 
     ''' <summary>
     ''' The personal tariffs' update opens on the personal acts' tab, where an act is read (it is new:
-    ''' the screen says so) and saved for the specialty chosen.
+    ''' the screen says so) and saved for the specialty chosen in the list in front.
     ''' </summary>
     <Fact>
     Public Sub ThePersonalTariffsOpenOnThePersonalActsTab()
@@ -48,7 +48,8 @@ Public Class ParametresTests
                         Sub(f)
                             Dim tarifs = DirectCast(f, majtar)
                             onglet = tarifs.SSTab1.SelectedIndex
-                            tarifs.List1.SetSelected(0, True)
+                            ' The specialty is chosen in the list the user sees at its place.
+                            DirectCast(tarifs.Frame2.GetChildAtPoint(tarifs.List1.Location + New Drawing.Size(5, 5)), ListBox).SetSelected(0, True)
                             tarifs.Text8.Text = "ZZP"
                             tarifs.Command9.PerformClick()
                             tarifs.Text9.Text = "ZZP"
