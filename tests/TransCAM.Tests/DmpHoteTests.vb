@@ -63,4 +63,31 @@ Public Class DmpHoteTests
         End Using
         Threading.Thread.CurrentThread.CurrentCulture = culture
     End Sub
+
+    ' The host of the teleservices' DMP and INS accesses keeps a patient's INS as the INSi lookup
+    ' stores it (StatutIns of the patients' base, which the start hands it), and reads it back.
+    <Fact>
+    Public Sub TheHostKeepsThePatientsInsStatus()
+        Using base As New BaseDeTest()
+            Dim hote As New TransCAM.Interface_pour_library_transCAM_entree()
+            Teleservices.structures_publiques_dmp.dbaseDMP = TransCAM_Library.accesbd32.bdd
+            TransCAM_Library.structures_publiques_librairie.interface_librairie = hote
+            Teleservices.structures_publiques_generalesVB.teleservices_librairie = New TransCAM_Library.Interface_teleservices_entree()
+            Dim reponse As New Structures_publiques_services.INS With {.num_identifiant = "1850375123456", .cle = "41", .OID = "1.2.250.1.213.1.4.8"}
+            Teleservices.INSservice.ins_assure = New Structures_publiques_services.INDIVIDU_INS With {.nom_naissance = "MARTIN", .prenoms = "PAUL ANDRE", .sexe = "M", .ins_histo = New List(Of Structures_publiques_services.INS) From {reponse}}
+            ' An error is shown in a message box: closed, as a user would.
+            Dim fermer As New Windows.Forms.Timer With {.Interval = 300}
+            AddHandler fermer.Tick, Sub() Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList().ForEach(Sub(f) f.Close())
+            fermer.Start()
+            Try
+                hote.enregistrePatientINS("7", True)
+                Assert.Equal(Ins, hote.getIndividusINS("7").NirIndividu)
+                Assert.Equal(Structures_publiques_services.statutIdentite.Recuperee, hote.getStatutIdentite("7").Item1)
+            Finally
+                fermer.Dispose()
+                Teleservices.structures_publiques_dmp.dbaseDMP = Nothing
+                TransCAM_Library.structures_publiques_librairie.interface_librairie = Nothing
+            End Try
+        End Using
+    End Sub
 End Class
