@@ -376,11 +376,43 @@ Partial Friend Class Formsoin
 	End Sub
 
 	Public Sub majongpat()
-		vbcartevitale.majongpat()
+        If facfse.ident.topcmu = True Then
+            Me.topcmu.Text = "TOPCMU"
+        Else
+            Me.topcmu.Text = ""
+        End If
+        Me.idmut.Text = facfse.ident.cc.contrat
+        Me.modegestion.Text = facfse.ident.cc.modegestion
+        Me.indictrt.Text = facfse.ident.cc.indictrt
+        Me.forcagesamo.Text = ""
+        Me.forcagescomp.Text = ""
+        Dim i As Short
+        ' Codes are joined without a separator, from index 1 to the count. A zero count leaves the
+        ' field empty.
+        For i = 1 To facfse.ident.nbforcageFACAMO
+            Me.forcagesamo.Text = Me.forcagesamo.Text & facfse.ident.forcageFACAMO(i)
+        Next
+        For i = 1 To facfse.ident.nbforcageFACAMC
+            Me.forcagescomp.Text = Me.forcagescomp.Text & facfse.ident.forcageFACAMC(i)
+        Next
 	End Sub
 
 	Public Sub affnoupatient()
-		vbcartevitale.affnoupatient()
+        Me.t(2).Text = ""
+        Me.t(3).Text = ""
+        Me.nompat.Text = ""
+        Me.prenompat.Text = ""
+        Me.nomass.Text = ""
+        Me.prenomass.Text = ""
+        Me.Labdnaiss.Text = ""
+        Me.r(2).Text = ""
+        Me.r(3).Text = ""
+        Me.r(4).Text = ""
+        Me.r(5).Text = ""
+        Me.r(6).Text = ""
+        Me.r(10).Text = ""
+        Me.r(11).Text = ""
+        Me.r(12).Text = ""
 	End Sub
 
 	Public Sub charger_sup_assure()

@@ -95,9 +95,9 @@ Module Mutuelles
         If presencevitale Then
             If modegestion = 2 Then
 
-                windcomp = inddroitscomp140(beneficiairevitale, VITALE.benef(beneficiairevitale).Fields(VITALE_COMPL_OUVERTURE_DROITS), date_de_reference_AMC)
+                windcomp = interface_entree_vitale.inddroitscomp140(beneficiairevitale, date_de_reference_AMC)
             Else
-                windcomp = inddroitscomp140(beneficiairevitale, VITALE.benef(beneficiairevitale).Fields(VITALE_COMPL_OUVERTURE_DROITS), date_de_reference_AMO)
+                windcomp = interface_entree_vitale.inddroitscomp140(beneficiairevitale, date_de_reference_AMO)
             End If
             If windcomp > 0 Then
 
@@ -687,8 +687,8 @@ Module Mutuelles
             If Formsoin.tpcomp.CheckState = CheckState.Checked Then
                 ' AMC rights must be open ("O" or "S") at the AMC reference date, and AMO
                 ' third-party payment must be checked.
-                If voirdroitscomp(benec, VITALE.benef(benec).Fields(VITALE_COMPL_OUVERTURE_DROITS), date_de_reference_AMC) <> "O" And
-                    voirdroitscomp(benec, VITALE.benef(benec).Fields(VITALE_COMPL_OUVERTURE_DROITS), date_de_reference_AMC) <> "S" Or
+                If interface_entree_vitale.voirdroitscomp(benec, date_de_reference_AMC, Formsoin.FormSoin_Instance.CASAME.CheckState = CheckState.Checked) <> "O" And
+                    interface_entree_vitale.voirdroitscomp(benec, date_de_reference_AMC, Formsoin.FormSoin_Instance.CASAME.CheckState = CheckState.Checked) <> "S" Or
                     Formsoin.tpamo.CheckState <> CheckState.Checked Then
                     Formsoin.tpcomp.CheckState = CheckState.Unchecked
                     facfse.Ident.tpcomp = "N"
@@ -728,7 +728,7 @@ Module Mutuelles
                         ' A contract is chosen by hand only when rights are not open or no
                         ' agreement ident is known, and none of the following holds: a coordinated
                         ' ACS contract, CMU, a contract already forced, or piecejustif "2".
-                        If (voirdroitscomp(benec, VITALE.benef(benec).Fields(VITALE_COMPL_OUVERTURE_DROITS), datdep) <> "O" Or widentct = 0) And
+                        If (interface_entree_vitale.voirdroitscomp(benec, datdep, Formsoin.FormSoin_Instance.CASAME.CheckState = CheckState.Checked) <> "O" Or widentct = 0) And
                            Not (TPACS.estcontratcompACS(benec, False) <> "" And facfse.Ident.tpcoordonne) And
                            facfse.Ident.topcmu = 0 And
                            facfse.Ident.mutuelleforcee = False And
@@ -845,7 +845,7 @@ Module Mutuelles
                 recherche_OC = True
             End If
         Else
-            If contratCMU140(benef, 0, modegestion, "", "", dateref, contrat) Then
+            If interface_entree_vitale.contratCMU140(benef, 0, modegestion, "", "", dateref, contrat) Then
                 sqlstr = "select * from mutuelles4 where numcontrat='" & quotesql(contrat) & "' and presta is null"
                 dynsoc = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
                 If dynsoc.EOF And dynsoc.BOF Then

@@ -345,7 +345,7 @@ againe:
         Cursor.Current = Cursors.Default
         TrapError(retlec)
 
-        Select Case controle_erreur_lecture_vitale(retlec)
+        Select Case controle_erreur_lecture_vitale(retlec, False)
             Case 1
                 enlecturevit = False
                 Teleservices.Vitale_declaration.oklirevitale = 0
@@ -386,7 +386,7 @@ againe:
                     End If
                     ' A different card, or no card present before, triggers a full reload.
                     ' Otherwise only the selected beneficiary is refreshed.
-                    If VITALE.assure.Fields(VITALE_NUMERO_IMMAT) <> identvit Or Not vitpresente Then
+                    If VITALE.assure.Fields(VITALE_NUMERO_IMMAT) <> identvit Or Not Teleservices.Vitale_declaration.vitpresente Then
                         charger_carte_vitale_xml()
                         Teleservices.Vitale_declaration.oklirevitale = 0
                     ElseIf benec > 0 Then

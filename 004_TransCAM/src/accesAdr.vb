@@ -214,7 +214,7 @@ Module accesAdr
         If codeSituationCourant = "" Then
             Exit Sub
         End If
-        alsacemoselle = "N"
+        Teleservices.Vitale_declaration.alsacemoselle = "N"
 
         Select Case ADR_regime
             Case "01"
@@ -223,7 +223,7 @@ Module accesAdr
                 Select Case codeSituationCourant
                     Case "0105", "0106", "0107", "0108", "0109"
                     Case "0110"
-                        alsacemoselle = "O"
+                        Teleservices.Vitale_declaration.alsacemoselle = "O"
                 End Select
 
             Case "02"
@@ -232,7 +232,7 @@ Module accesAdr
                     Case "0205", "0206", "0207"
                     Case "0225", "0226"
                     Case "0227"
-                        alsacemoselle = "O"
+                        Teleservices.Vitale_declaration.alsacemoselle = "O"
                 End Select
 
         End Select
@@ -1474,7 +1474,7 @@ Module accesAdr
         ' the same method.
         methode = parametresAdr.callbackSpecifique
 
-        vbcartevitale.vitpresente = parametresAdr.useVitale
+        Teleservices.Vitale_declaration.vitpresente = parametresAdr.useVitale
 
         ' Any run still in progress is aborted before a new request file is written.
         killAdrProcess()
@@ -1533,7 +1533,7 @@ Module accesAdr
             PrintLine(98, "<requests>")
             PrintLine(98, "    <request>")
             PrintLine(98, "        <donnes_Session>")
-            PrintLine(98, "            <useVitale>" & vitpresente & "</useVitale>")
+            PrintLine(98, "            <useVitale>" & Teleservices.Vitale_declaration.vitpresente & "</useVitale>")
             PrintLine(98, "            <compteur>" & VB6.Format(CVcompteur, "####0") & "</compteur>")
             PrintLine(98, "            <resCPS>" & G_resCPS & "</resCPS>")
             PrintLine(98, "            <resvitale>" & G_resVitale & "</resvitale>")

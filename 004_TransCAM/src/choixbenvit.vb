@@ -28,7 +28,7 @@ Friend Class choixbenvit
 
 	Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click, Listebenef.DoubleClick
 		If Listebenef.SelectedIndex < 0 Then Exit Sub
-		vitpresente = True
+		Teleservices.Vitale_declaration.vitpresente = True
 		vitale_presente = True
 		benec = Listebenef.SelectedIndex + 1
 		charger_donnees_vitale(benec)
@@ -83,5 +83,94 @@ Friend Class choixbenvit
                 f.Frame2.Visible = False
             End If
         End If
+    End Sub
+
+    ''' <summary>
+    ''' The tooltip shows texteErreurADR, so that text must be set before this is called.
+    ''' </summary>
+    Public Sub afficherErreur(ByRef parentForm As choixbenvit)
+        If erreurAdr = adrErreurType.ValeurInconnueRetournée Then
+            parentForm.Label_ADR.Text = "Valeur Inconnue retournée par ADR"
+        Else
+            parentForm.Label_ADR.Text = "Erreur ADR"
+        End If
+        parentForm.adrErreurToolTip.SetToolTip(parentForm.Label_ADR, texteErreurADR)
+        parentForm.Label_ADR.ForeColor = System.Drawing.Color.Red
+        parentForm.Label_ADR.Visible = True
+        parentForm.PictureBox_ADR.Visible = True
+        parentForm.PictureBox_ADR.ImageLocation = "Images/adri - ombrelle_small_Erreur_adr2.png"
+    End Sub
+
+    ''' <summary>
+    ''' The window whose beneficiary ADR is being asked about; retour_adr reports the answer there.
+    ''' </summary>
+    Private formulaireAdr As choixbenvit
+
+    ''' <summary>
+    ''' Called on the window's thread when the ADR call ends: the wait bar goes, and a call that
+    ''' did not succeed is shown on the window.
+    ''' </summary>
+    Sub retour_adr()
+        formulaireAdr.ProgressADR.Visible = False
+        If statutAdr <> statutAdrType.Succès Then afficherErreur(formulaireAdr)
+    End Sub
+
+    ''' <summary>
+    ''' Appel ADR
+    ''' </summary>
+    ''' <param name="parentForm">la forme qui a lancé l'appel</param>
+    ''' <param name="benec">indice du bénéficiaire dans la Vitale</param>
+    Public Sub appel_adr(ByRef parentForm As choixbenvit, ByVal benec As Integer, dateReference As Date)
+        Dim adrAppel As AppelTeleserviceStructure
+
+        ' Selecting the beneficiary already queried does not call the service again.
+        ' currentAdrBeneficiaire is set below, before the call, so a repeat click during a pending
+        ' call is also ignored.
+        If currentAdrBeneficiaire = benec Then
+            Exit Sub
+        End If
+
+        ' While the call is pending, the error label is hidden and the progress bar is shown on
+        ' top.
+        parentForm.adrErreurToolTip.SetToolTip(parentForm.Label_ADR, "Attente du service ADR")
+        parentForm.Label_ADR.Visible = False
+        parentForm.ProgressADR.Visible = True
+        parentForm.ProgressADR.BringToFront()
+
+        currentAdrBeneficiaire = benec
+        formulaireAdr = parentForm
+
+        ' Snapshots the card values into the ADR_VITALE_* copies before the call, so
+        ' mettreAJourAvecAdr(False) can restore the card data afterwards.
+        initializeADRMutuelleFromVitale(False)
+
+        initializeADRStructuresFromVitale(False)
+
+        adrAppel = New AppelTeleserviceStructure
+        adrAppel.nirAssure = VITALE.assure.Fields(VITALE_NUMERO_IMMAT)
+        adrAppel.cle_nir_assure = VITALE.assure.Fields(VITALE_CLE_MATRICULE)
+        adrAppel.dateNaissance = VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE)
+        adrAppel.dateReference = dateReference
+        adrAppel.regime = VITALE.assure.Fields(VITALE_CODE_REGIME)
+        adrAppel.code_caisse = VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE)
+        adrAppel.code_centre = VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE)
+        adrAppel.rang = VITALE.benef(benec).Fields(VITALE_RANG_GEMELLAIRE)
+        ' utilisons la vitale, cela sera une indication pour ADR d'utiliser le contrat de la vitale
+        adrAppel.useVitale = True
+        adrAppel.numserie_vitale = VITALE.assure.Fields(VITALE_NUMERO_SERIE)
+        adrAppel.nir_beneficiaire = VITALE.benef(benec).Fields(VITALE_NIR_CERTIFIE)
+        adrAppel.cle_nir_beneficiaire = VITALE.benef(benec).Fields(VITALE_CLE_NIR_CERTIFIE)
+        adrAppel.date_certification = VITALE.benef(benec).Fields(VITALE_DATE_NIR_CERTIFIE)
+        adrAppel.synchronizingObject = parentForm
+        'ce rappel sera appellé de manière synchrone lorsque l'appel à ADR sera interrompu 
+        adrAppel.callbackSpecifique = AddressOf retour_adr
+        ' The call is asynchronous: this sub returns before any answer, and the result arrives
+        ' through retour_adr.
+        adrAppel.synchrone = False
+        adrAppel.forcerAppelDuService = True
+        ' The rights query of the teleservices (the answer in ADR_infos, its state in statutAdr).
+        Teleservices.accesAdr.AppelerAdr(adrAppel)
+
+        Return
     End Sub
 End Class

@@ -243,7 +243,7 @@ EventExitSub:
         End If
         ' The Vitale label combo is reloaded only when a regime was returned.
         If Len(ADR_infos.regime) > 0 Then
-            vbcartevitale.chargercombolibellesvitale(Me, ADR_infos.regime)
+            Interface_pour_library_transCAM_sortie.chargercombolibellesvitale(Me, ADR_infos.regime)
         End If
 
 
@@ -847,5 +847,79 @@ EventExitSub:
                 Formsoin.FormSoin_Instance.chdonfds()
             End If
         End If
+    End Sub
+
+     ''' <summary>
+     ''' Needs benec non-zero and a current patient row. The periods are appended to the beneficiary
+     ''' slot through tla_ajout_per_cc.
+     ''' </summary>
+     Public Sub charger_donnees_patient_tla()
+        Dim cleurg As Integer
+
+
+        Dim periodes_tla As DAO.Recordset
+
+        'effectuer l'analyse des données patient pour voir d'ou proviennent les codes
+        'et verifier la cohence de la possibilité de recharger les données patient
+
+
+        If benec = 0 Then Exit Sub
+        If Vitale_declaration.dyna_patient.EOF And Vitale_declaration.dyna_patient.BOF Then Exit Sub
+
+        cleurg = Vitale_declaration.dyna_patient.Fields("identifiant").Value
+        ' Refuses to build a TLA bill when the stored patient data is no longer the copy
+        ' downloaded from the TLA, unless a card code is already known for the patient.
+        If Not Vitale_declaration.dyna_patient.Fields("tla_recup").Value And vitpresente = False Then
+            MsgBox("Les données patient ont été modifiées depuis leur déchargement du TLA." & vbCrLf & "Il est impossible de les utiliser pour faire une facture TLA.", MsgBoxStyle.Exclamation, "TransCAM")
+            Exit Sub
+        End If
+
+
+        ' The context code picks which single accident or maternity block is copied into the form.
+        ' Any other code fills nothing.
+        Select Case fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("tla_typecontexte"))
+
+            Case "ML"
+                If fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("tla_accidentdc")) = "O" Then
+                    If IsDate(Vitale_declaration.dyna_patient.Fields("tla_dateaccdc").Value) Then
+                        'date AC/couplée à date AT !!!!, il faut compléter tous les champs avec les mêmes valeurs!
+                        Formsoin.Check1(0).CheckState = CheckState.Checked
+                        Formsoin.dateacc.Text = VB6.Format(Vitale_declaration.dyna_patient.Fields("tla_dateaccdc").Value, "dd/mm/yyyy")
+                    End If
+                End If
+            Case "MT"
+                If IsDate(Vitale_declaration.dyna_patient.Fields("tla_datemater").Value) Then
+                    Formsoin.mater.CheckState = CheckState.Checked
+                    Formsoin.datmat.Text = VB6.Format(Vitale_declaration.dyna_patient.Fields("tla_datemater").Value, "dd/mm/yyyy")
+                End If
+            Case "AT"
+                If IsDate(Vitale_declaration.dyna_patient.Fields("tla_dateacctrav").Value) Then
+                    Formsoin.Check1(1).CheckState = CheckState.Checked
+                    Formsoin.dateacc.Text = VB6.Format(Vitale_declaration.dyna_patient.Fields("tla_dateacctrav").Value, "dd/mm/yyyy")
+                Else
+                    If Not IsDBNull(Vitale_declaration.dyna_patient.Fields("tla_noacctrav").Value) Then
+                        Formsoin.Check1(1).CheckState = CheckState.Checked
+                        ' The stored number ends with its key character. The rest is zero-padded
+                        ' to eight digits, e.g. "12345" gives number "00001234" and key "5".
+                        Formsoin.noacc.Text = VB6.Format(Val(Microsoft.VisualBasic.Left(Vitale_declaration.dyna_patient.Fields("tla_noacctrav").Value, Len(Vitale_declaration.dyna_patient.Fields("tla_noacctrav").Value) - 1)), "00000000")
+                        Formsoin.cleacc.Text = Microsoft.VisualBasic.Right(Vitale_declaration.dyna_patient.Fields("tla_noacctrav").Value, 1)
+                    End If
+                End If
+        End Select
+
+        ' effectuer la lecture des périodes de couverture à droits continus
+        VITALE.cbenef(Vitale_declaration.indbvit).nbpercc = 0
+
+        ' Ordering by start date stores the periods chronologically. getIndexSituationActuelle
+        ' returns the first period that matches, so this order decides which one wins.
+        Vitale_declaration.sqlstr = "select * from periodecodecouv where idpatient=" & Trim(Str(Vitale_declaration.dyna_patient.Fields("identifiant").Value)) & " order by datedebut"
+        periodes_tla = base_patient.OpenRecordset(Vitale_declaration.sqlstr)
+
+        If periodes_tla.EOF And periodes_tla.EOF Then Exit Sub
+        While Not periodes_tla.EOF
+            tla_ajout_per_cc(periodes_tla.Fields("datedebut"), periodes_tla.Fields("datefin"), periodes_tla.Fields("codeald"), periodes_tla.Fields("codesitu"))
+            periodes_tla.MoveNext()
+        End While
+
     End Sub
 End Class

@@ -154,7 +154,7 @@ Partial Module trfsexml
         indbvit = indbvit + 1
         If indbvit = 0 Then
             If ok_lire_vitale_xml(0) Then
-                vitpresente = True
+                Teleservices.Vitale_declaration.vitpresente = True
                 benec = 1
                 charger_donnees_vitale(benec)
             Else
@@ -165,7 +165,7 @@ Partial Module trfsexml
             ' beneficiary read is tried in order and the first match is used.
             If patientxml.rangsv <> 0 And indbvit >= patientxml.rangsv Then
                 If ok_lire_vitale_xml(patientxml.rangsv) Then
-                    vitpresente = True
+                    Teleservices.Vitale_declaration.vitpresente = True
                     benec = patientxml.rangsv
                     charger_donnees_vitale(patientxml.rangsv)
                     'gestion automatique des demande des tp des caisses qui le permettent
@@ -192,7 +192,7 @@ Partial Module trfsexml
             Else
                 For ind = 1 To indbvit - 1
                     If ok_lire_vitale_xml(ind) Then
-                        vitpresente = True
+                        Teleservices.Vitale_declaration.vitpresente = True
                         benec = ind
                         charger_donnees_vitale(benec)
                         patient_base.rechercher_patient_vitale(benec)

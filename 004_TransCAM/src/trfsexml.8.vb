@@ -43,7 +43,7 @@ Partial Module trfsexml
                 VITALE.cbenef(indicebenef).nbmutuelle = 0
             End If
             ' An index of 0 means no entry was selected for the reference date.
-            inddroits = inddroitscomp140(indicebenef, VITALE.benef(indicebenef).Fields(VITALE_COMPL_OUVERTURE_DROITS), structures_publiques_librairie.date_de_reference_AMC)
+            inddroits = interface_entree_vitale.inddroitscomp140(indicebenef, structures_publiques_librairie.date_de_reference_AMC)
 
             l = inddroits
             ' When no entry was selected but some exist, entry 1 is overwritten rather than a new

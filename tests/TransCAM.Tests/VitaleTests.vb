@@ -44,7 +44,7 @@ Public Class VitaleTests
                 Assert.True(LireCarteVitale(base, hote))
                 Assert.Equal(0S, Teleservices.Vitale_declaration.oklirevitale)
 
-                TransCAM.vbcartevitale.charger_donnees_vitale(1)
+                TransCAM_Library.vbcartevitale.charger_donnees_vitale(1)
                 Assert.Equal("2900613055012", TransCAM_Library.vbcartevitale.identvit)
             Finally
                 Environment.SetEnvironmentVariable("TRANSCAM_CARTES", Nothing)
