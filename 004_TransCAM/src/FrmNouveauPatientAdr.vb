@@ -40,13 +40,13 @@ Public Class FrmNouveauPatientAdr
         ' open.
         useAdr = True
         'On vérifie le NIR et la clé de l'assuré
-        If isNirEtCleValide(NumAssureTextBox.Text, cleTextBox.Text) = False Then
+        If Teleservices.fonctionsCommunes.isNirEtCleValide(NumAssureTextBox.Text, cleTextBox.Text) = False Then
             MsgBox("Attention : numéro d'assuré ou clé non valide!")
             Exit Sub
         End If
         'On vérifie le NIR et la clé du NIR de bénéficiaire certifié
         If NirCertifieTextBox.Text.Length > 0 Then
-            If isNirEtCleValide(NirCertifieTextBox.Text, CleNirCertifieTextBox.Text) = False Then
+            If Teleservices.fonctionsCommunes.isNirEtCleValide(NirCertifieTextBox.Text, CleNirCertifieTextBox.Text) = False Then
                 MsgBox("Attention : nir certifié ou clé de nir certifié non valide!")
                 Exit Sub
             End If
@@ -58,7 +58,7 @@ Public Class FrmNouveauPatientAdr
         numBeneficiaire = NirCertifieTextBox.Text
         numBeneficiaire = numBeneficiaire.Replace(" ", "")
         'La date de naissance est au format XML : AAAA-MM-JJ
-        dateNaissance = getXMLDateFromText(DateNaissanceTextBox.Text, True)
+        dateNaissance = Teleservices.accesAdr.getXMLDateFromText(DateNaissanceTextBox.Text, True)
         ' An empty result means the date could not be converted. The dialog stays open.
         If dateNaissance.Length = 0 Then Exit Sub
         'On vérifie la validité du code régime
@@ -149,7 +149,7 @@ Public Class FrmNouveauPatientAdr
         ' While the key is empty, the colour is left alone so that a number still being typed is
         ' not shown in red.
         If cleTextBox.Text.Length > 0 Then
-            If isNirEtCleValide(NumAssureTextBox.Text, cleTextBox.Text) Then
+            If Teleservices.fonctionsCommunes.isNirEtCleValide(NumAssureTextBox.Text, cleTextBox.Text) Then
                 NumAssureTextBox.ForeColor = ColorTranslator.FromOle(vbWindowText)
                 cleTextBox.ForeColor = ColorTranslator.FromOle(vbWindowText)
             Else
@@ -223,7 +223,7 @@ Public Class FrmNouveauPatientAdr
     Private Sub cleTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cleTextBox.TextChanged
         ' The check runs on every change, including an empty key, so clearing the key turns both
         ' boxes red.
-        If isNirEtCleValide(NumAssureTextBox.Text, cleTextBox.Text) Then
+        If Teleservices.fonctionsCommunes.isNirEtCleValide(NumAssureTextBox.Text, cleTextBox.Text) Then
             cleTextBox.ForeColor = ColorTranslator.FromOle(vbWindowText)
             NumAssureTextBox.ForeColor = ColorTranslator.FromOle(vbWindowText)
         Else
@@ -246,7 +246,7 @@ Public Class FrmNouveauPatientAdr
         NirCertifieTextBox.Text = trtNIRChange(NirCertifieTextBox.Text)
         NirCertifieTextBox.SelectionStart = NirCertifieTextBox.Text.Length
         If CleNirCertifieTextBox.Text.Length > 0 Then
-            If isNirEtCleValide(NirCertifieTextBox.Text, CleNirCertifieTextBox.Text) Then
+            If Teleservices.fonctionsCommunes.isNirEtCleValide(NirCertifieTextBox.Text, CleNirCertifieTextBox.Text) Then
                 NirCertifieTextBox.ForeColor = ColorTranslator.FromOle(vbWindowText)
                 CleNirCertifieTextBox.ForeColor = ColorTranslator.FromOle(vbWindowText)
             Else
@@ -257,7 +257,7 @@ Public Class FrmNouveauPatientAdr
     End Sub
 
     Private Sub CleNirCertifieTextBox_TextChanged(ByVal sender As System.Object, ByVal e As EventArgs) Handles CleNirCertifieTextBox.TextChanged
-        If isNirEtCleValide(NirCertifieTextBox.Text, CleNirCertifieTextBox.Text) Then
+        If Teleservices.fonctionsCommunes.isNirEtCleValide(NirCertifieTextBox.Text, CleNirCertifieTextBox.Text) Then
             CleNirCertifieTextBox.ForeColor = ColorTranslator.FromOle(vbWindowText)
             NirCertifieTextBox.ForeColor = ColorTranslator.FromOle(vbWindowText)
         Else
