@@ -28,6 +28,19 @@ Public Module Mmain
     Public Configuration2 As SSVBloc
     Public psnormeretour As String
 
+    ''' <summary>
+    ''' The payment terminal link that the program's mnuCB drives (iModeCB, set from the ini's
+    ''' general/lienascomcb): none, or the TC_AscCB program; mnuCB does nothing for modeCBSes.
+    ''' </summary>
+    Public Enum CtModeCB
+        modeCBAucun = 0
+        modeCBAsc = 1
+        modeCBSes = 2
+    End Enum
+
+    ' The program's folder (App.Path), where its working files go (the draft list's repdbk.tmp).
+    Public ReadOnly Net_Path As String = My.Application.Info.DirectoryPath
+
     '***************************************************************
     '                       declarations hors visual-basic
     '***************************************************************
@@ -1959,5 +1972,20 @@ ERREUR_PROGRAMME:
         ''' </summary>
         <VBFixedString(260), System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.ByValArray, SizeConst:=260)> Public szexeFile() As Char
     End Structure
+
+    ''' <summary>
+    ''' The prices (prixprest) of an act valid at a date, for the specialty, zone and convention of
+    ''' the current practitioner's situation (any specialty with toutesSpecialites); newest first.
+    ''' </summary>
+    Public Function getRecordsetTarifSecu(ByVal dateReference As Date, ByVal acte As String, ByVal toutesSpecialites As Boolean) As DAO.Recordset
+        Dim qdf As DAO.QueryDef = bdd.CreateQueryDef("", "PARAMETERS pprest Text ( 255 ), pspecia Long, pzone Long, pconv Long, pdate DateTime; select * from prixprest" & posteuro &
+            " where prestation=[pprest] and zonetarif=[pzone] and convention=[pconv] and debutvalid<=[pdate] and finvalid>=[pdate]" & IIf(toutesSpecialites, "", " and specia=[pspecia]") & " order by debutvalid desc")
+        qdf.Parameters("pprest").Value = acte
+        qdf.Parameters("pspecia").Value = Val(situcps(situec).Fields(13))
+        qdf.Parameters("pzone").Value = Val(situcps(situec).Fields(14))
+        qdf.Parameters("pconv").Value = Val(situcps(situec).Fields(12))
+        qdf.Parameters("pdate").Value = dateReference
+        Return qdf.OpenRecordset(DAO.RecordsetTypeEnum.dbOpenSnapshot)
+    End Function
 
 End Module

@@ -355,21 +355,21 @@ Partial Friend Class Formsoin
                 If CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mtdu) > 0.009 Or CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mtdu) < -0.009 Then
                     Me.regpar.Enabled = True
                     Me.enregreg.Enabled = False
-                    fMainForm.enregregseul.Enabled = False
+                    frmMain.fMainForm.enregregseul.Enabled = False
                 Else
                     Me.regpar.Enabled = False
                     Me.enregreg.Enabled = True
-                    fMainForm.enregregseul.Enabled = True
+                    frmMain.fMainForm.enregregseul.Enabled = True
                 End If
             Else
                 If CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mttotal) > 0.009 Or CDbl(entree) + mpaiements.conversiondevisepaiement(facfse.ident.montanttotalregle - facfse.ident.mttotal) < -0.009 Then
                     Me.regpar.Enabled = True
                     Me.enregreg.Enabled = False
-                    fMainForm.enregregseul.Enabled = False
+                    frmMain.fMainForm.enregregseul.Enabled = False
                 Else
                     Me.regpar.Enabled = False
                     Me.enregreg.Enabled = True
-                    fMainForm.enregregseul.Enabled = True
+                    frmMain.fMainForm.enregregseul.Enabled = True
                 End If
             End If
         End If

@@ -41,11 +41,11 @@ Partial Friend Class Formsoin
 	Private Sub BTA_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BTA.Click
 		Select Case GetPrivateProfileInt("options", "actionboutonacte", 0, tcecini)
 			Case 0
-				fMainForm.reclen_Click(fMainForm.reclen, eventArgs)
+				frmMain.fMainForm.reclen_Click(frmMain.fMainForm.reclen, eventArgs)
 			Case 1
-				fMainForm.mnuActesPersos_Click(fMainForm.mnuActesPersos, eventArgs)
+				frmMain.fMainForm.mnuActesPersos_Click(frmMain.fMainForm.mnuActesPersos, eventArgs)
 			Case 2
-				fMainForm.saidetail_Click(fMainForm.saidetail, eventArgs)
+				frmMain.fMainForm.saidetail_Click(frmMain.fMainForm.saidetail, eventArgs)
 		End Select
 	End Sub
 
@@ -58,11 +58,11 @@ Partial Friend Class Formsoin
 
 	' The buttons of the bar: print the sheet, print the acts.
 	Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
-		fMainForm.printnou_Click(fMainForm.printnou, eventArgs)
+		frmMain.fMainForm.printnou_Click(frmMain.fMainForm.printnou, eventArgs)
 	End Sub
 
 	Private Sub Command2_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command2.Click
-		fMainForm.printact_Click(fMainForm.printact, eventArgs)
+		frmMain.fMainForm.printact_Click(frmMain.fMainForm.printact, eventArgs)
 	End Sub
 
 	' A right click on the bar shows or hides the buttons it does not show by default (print the
@@ -419,7 +419,7 @@ Partial Friend Class Formsoin
 
 	' The patient's panel: a click chooses the patient.
 	Private Sub SSPanel14_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles SSPanel14.Click
-		fMainForm.choipat_Click(fMainForm.choipat, eventArgs)
+		frmMain.fMainForm.choipat_Click(frmMain.fMainForm.choipat, eventArgs)
 	End Sub
 
 	' The acts of the specialty with their price: a click puts the act in the current line.

@@ -85,7 +85,7 @@ Partial Friend Class Formsoin
         If pfds.oligec < 0 Then Exit Sub
 
         enregreg.Enabled = False
-        fMainForm.enregregseul.Enabled = False
+        frmMain.fMainForm.enregregseul.Enabled = False
 
         wprestasaisie = saisiefse(pfds.oligec).prestasaisie
         wdatesaisie = saisiefse(pfds.oligec).datesaisie
@@ -412,8 +412,8 @@ Partial Friend Class Formsoin
             End If
 
             'positionnement de la liste des actes
-            fListeActes.Left = Teleservices.ImprimanteUtil._TwipsToPixelsX(Teleservices.ImprimanteUtil._PixelsToTwipsX(fMainForm.Left) + Teleservices.ImprimanteUtil._PixelsToTwipsX(tableaucp(eventSender.tag).Left) + 200)
-            fListeActes.Top = Teleservices.ImprimanteUtil._TwipsToPixelsY(Teleservices.ImprimanteUtil._PixelsToTwipsY(fMainForm.Top) + Teleservices.ImprimanteUtil._PixelsToTwipsY(tableaucp(eventSender.tag).Top) + 1000)
+            fListeActes.Left = Teleservices.ImprimanteUtil._TwipsToPixelsX(Teleservices.ImprimanteUtil._PixelsToTwipsX(frmMain.fMainForm.Left) + Teleservices.ImprimanteUtil._PixelsToTwipsX(tableaucp(eventSender.tag).Left) + 200)
+            fListeActes.Top = Teleservices.ImprimanteUtil._TwipsToPixelsY(Teleservices.ImprimanteUtil._PixelsToTwipsY(frmMain.fMainForm.Top) + Teleservices.ImprimanteUtil._PixelsToTwipsY(tableaucp(eventSender.tag).Top) + 1000)
 
             enSaisieActe = False
             fListeActes.TopMost = True

@@ -41,7 +41,7 @@ Partial Friend Class Formsoin
         ' Payment parameters are read from the form before the save, because a successful save
         ' resets the recto, verso and amount fields.
         Dim parametresReglement As TransCAM_Library.structures_publiques_librairie.parametresSauvegardeReglement = getParametresSauvegardeReglement()
-        If TransCAM_Library.Interface_entree_librairie.enregistrement_fse(numRc, pfds.oligec, mtpaye.Text, Mmain.fMainForm.timervitale) Then
+        If TransCAM_Library.Interface_entree_librairie.enregistrement_fse(numRc, pfds.oligec, mtpaye.Text, frmMain.fMainForm.timervitale) Then
             If TransCAM_Library.Interface_entree_cps.ps_concerne_parcours() Then
                 ' The patient is recorded as followed by this doctor only when the 140_2 signature
                 ' option is not ticked.
@@ -54,7 +54,7 @@ Partial Friend Class Formsoin
             End If
             If modifcomboprescripteur = True Then
                 TransCAM_Library.Interface_entree_cps.miseAJourPrescripteur(_combosaiprescripteur_1.Text, Val(_saiprescripteur_2.Text))
-                Mmain.chargerComboPrescripteurs()
+                chargerComboPrescripteurs()
             End If
             ' With the AG2035 link on, the payment carries the AG2035 box state. Mode 10 with
             ' "reglementapresvitale" set first asks for the actual mode.
@@ -72,7 +72,7 @@ Partial Friend Class Formsoin
                 TransCAM_Library.interface_entree_reglement.enregistrerReglement(parametresReglement, False, False)
                 If Vitale_declaration.modifcombobanques Then
                     TransCAM_Library.interface_entree_reglement.miseAJourBanque(Combobanque.Text)
-                    Mmain.chargercombobanques()
+                    chargementbanques()
                 End If
             End If
             ' A Clinadent patient is removed only after the sheet has been saved successfully.
@@ -131,6 +131,27 @@ Partial Friend Class Formsoin
         Vitale_declaration.oklirecps = -1
         On Error Resume Next
     End Sub
+    ''' <summary>
+    ''' Fills the prescriber list with the prescribers of the base, in the library's order, so that
+    ''' an index of the list is an index of the library's prescriber identifiers.
+    ''' </summary>
+    Public Sub chargerComboPrescripteurs()
+        _combosaiprescripteur_1.Items.Clear()
+        For Each nom As String In TransCAM_Library.Interface_entree_cps.getListePrescripteurs()
+            _combosaiprescripteur_1.Items.Add(nom)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Fills the prescriber specialty list (SNCF/RATP sheets) with the specialties' labels.
+    ''' </summary>
+    Public Sub chargerComboSpecialitePrescripteursSNCF()
+        speciaprescrip.Items.Clear()
+        For Each libelle As String In TransCAM_Library.Interface_entree_cps.getListeSpecialitePrescripteursSNCF()
+            speciaprescrip.Items.Add(libelle)
+        Next
+    End Sub
+
     Public Sub chargementbanques()   'chargement des banques
         Combobanque.Items.Clear()
         Dim rs As DAO.Recordset
@@ -290,8 +311,8 @@ Partial Friend Class Formsoin
         structures_publiques_librairie.inload = True
         datefds.Text = Now.ToString("dd/MM/yyyy")
         modifcomboprescripteur = False
-        Mmain.chargerComboSpecialitePrescripteursSNCF()
-        Mmain.chargerComboPrescripteurs()
+        chargerComboSpecialitePrescripteursSNCF()
+        chargerComboPrescripteurs()
         chargementreglements()
         chgfds = True    'on force la mise a jour des coordonnees patients
         Dim TmpNouvellefds As Object
@@ -498,7 +519,7 @@ Partial Friend Class Formsoin
     Private Sub gereFseSansVitale(ByVal gereXML As Boolean)
         If Not cpspresente Or benec = 0 Then
             TransCAM_Library.Strfse.facfse.ident.fsevalid = "N"
-            Mmain.fMainForm.meffse.Enabled = False
+            frmMain.fMainForm.meffse.Enabled = False
             fsevalid.CheckState = System.Windows.Forms.CheckState.Unchecked
         Else
             '-------on regarde si le titulaire de la cps actuelle est interlocuteur ou pas-----
@@ -517,7 +538,7 @@ Partial Friend Class Formsoin
                     TransCAM_Library.Strfse.facfse.ident.fsesansvitale = True
                     fsessvitale.Visible = True
                     fsessvitale.BringToFront()
-                    Mmain.fMainForm.meffse.Enabled = False
+                    frmMain.fMainForm.meffse.Enabled = False
                     fsessvitale.CheckState = System.Windows.Forms.CheckState.Checked
                     fsevalid.CheckState = System.Windows.Forms.CheckState.Unchecked
                     Exit Sub
@@ -533,16 +554,16 @@ Partial Friend Class Formsoin
                     TransCAM_Library.Strfse.facfse.ident.fsesansvitale = True
                     fsessvitale.Visible = True
                     fsessvitale.BringToFront()
-                    Mmain.fMainForm.meffse.Enabled = False
+                    frmMain.fMainForm.meffse.Enabled = False
                     fsessvitale.CheckState = System.Windows.Forms.CheckState.Checked
                     fsevalid.CheckState = System.Windows.Forms.CheckState.Unchecked
                 Case 7
                     TransCAM_Library.Strfse.facfse.ident.fsevalid = "N"
-                    Mmain.fMainForm.meffse.Enabled = False
+                    frmMain.fMainForm.meffse.Enabled = False
                     fsevalid.CheckState = System.Windows.Forms.CheckState.Unchecked
                 Case Else
                     TransCAM_Library.Strfse.facfse.ident.fsevalid = "N"
-                    Mmain.fMainForm.meffse.Enabled = False
+                    frmMain.fMainForm.meffse.Enabled = False
                     fsevalid.CheckState = System.Windows.Forms.CheckState.Unchecked
             End Select
         End If
@@ -559,7 +580,7 @@ Partial Friend Class Formsoin
             End If
         Else
             TransCAM_Library.Strfse.facfse.ident.fsevalid = "N"
-            Mmain.fMainForm.meffse.Enabled = False
+            frmMain.fMainForm.meffse.Enabled = False
             ' Unticking keeps the no-Vitale flag while the no-Vitale box is still ticked.
             If fsessvitale.CheckState = System.Windows.Forms.CheckState.Unchecked Then
                 TransCAM_Library.Strfse.facfse.ident.fsesansvitale = False

@@ -94,7 +94,7 @@ Public Class Interface_pour_library_transCAM_entree
         ' Brings the application window to the front and maximises it before the modal dialog.
         ' DoEvents lets the resize paint first.
         AppActivate(My.Application.Info.Title)
-        Mmain.fMainForm.WindowState = FormWindowState.Maximized
+        frmMain.fMainForm.WindowState = FormWindowState.Maximized
         System.Windows.Forms.Application.DoEvents()
 
         fEnvoiAuto.ShowDialog()
@@ -376,7 +376,7 @@ Public Class Interface_pour_library_transCAM_entree
 
         Dim code_retour_carte_ps_inconnue As Integer = 0
 
-        Dim ret As Boolean = Interface_entree_cps.lire_carte_ps(Mmain.fMainForm.timercps, carte_inconnue_erreur, carte_non_programmee, code_retour_carte_ps_inconnue)
+        Dim ret As Boolean = Interface_entree_cps.lire_carte_ps(frmMain.fMainForm.timercps, carte_inconnue_erreur, carte_non_programmee, code_retour_carte_ps_inconnue)
 
         If ret Then
 
@@ -427,7 +427,7 @@ Public Class Interface_pour_library_transCAM_entree
                     End If
                     ajoute_acte_saisie_et_prix_liste()
                     If carte_non_programmee = False Then
-                        chargercombobanques()
+                        Formsoin.FormSoin_Instance.chargementbanques()
                     End If
 
                     If TransCAM_Library.Declarat.modeTLA Then
@@ -449,7 +449,7 @@ Public Class Interface_pour_library_transCAM_entree
         ' This runs after both branches. On the situation-choice path the banks list may therefore
         ' be loaded twice.
         If carte_non_programmee = False Then
-            chargercombobanques()
+            Formsoin.FormSoin_Instance.chargementbanques()
         End If
 
         If carte_inconnue_erreur Then
@@ -986,7 +986,7 @@ Public Class Interface_pour_library_transCAM_entree
         coderetourne = False
         frmalerte.navigate(True)  'avec affichage
         If coderetourne Then
-            Mmain.fMainForm.Close()
+            frmMain.fMainForm.Close()
             Return True
         End If
 
@@ -1015,7 +1015,7 @@ Public Class Interface_pour_library_transCAM_entree
         System.Windows.Forms.Application.DoEvents()
 
         'arrêter les timers
-        With Mmain.fMainForm
+        With frmMain.fMainForm
             .timervitale.Enabled = False
             .timercps.Enabled = False
             .TimerEnvoiAuto.Enabled = False
@@ -1416,7 +1416,7 @@ Public Class Interface_pour_library_transCAM_entree
 
             If Not IsWindowObscured(Formsoin.FormSoin_Instance) Then
 
-                Mmain.fMainForm.Invoke(Sub() Mmain.fMainForm.entvitale.PerformClick())
+                frmMain.fMainForm.Invoke(Sub() frmMain.fMainForm.entvitale.PerformClick())
             Else
                 'ne rien faire si l'ecran est caché
             End If

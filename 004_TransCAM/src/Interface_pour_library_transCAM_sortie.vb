@@ -98,7 +98,7 @@ Module Interface_pour_library_transCAM_sortie
         TransCAM_Library.Strfse.facfse.ident.fseTLA = Formsoin.FormSoin_Instance.mdfse(4).Checked
         TransCAM_Library.Strfse.facfse.ident.fsesansvitale = Formsoin.FormSoin_Instance.fsessvitale.Checked
         If Formsoin.FormSoin_Instance.fsevalid.Checked Then TransCAM_Library.Strfse.facfse.ident.fsevalid = "O" Else TransCAM_Library.Strfse.facfse.ident.fsevalid = "N"
-        TransCAM_Library.Strfse.facfse.ident.timerLectureVitale = fMainForm.timervitale
+        TransCAM_Library.Strfse.facfse.ident.timerLectureVitale = frmMain.fMainForm.timervitale
 
         TransCAM_Library.Strfse.facfse.ident.actes_en_serie = Formsoin.FormSoin_Instance.actserie.Checked
         TransCAM_Library.Strfse.facfse.ident.mode_desynchro = Formsoin.FormSoin_Instance.signature140(2).Checked
@@ -387,14 +387,14 @@ Module Interface_pour_library_transCAM_sortie
     Public Sub apres_chargement_praticien()
         Select Case CType(situcps(situec).Fields(13), String)
             Case "50" 'NDH
-                fMainForm.tnatb.Visible = False
+                frmMain.fMainForm.tnatb.Visible = False
             ' Select on a String compares text, not numbers: any code sorting between "37" and
             ' "40", such as "4" or "395", also keeps tnatb visible. "50" and every other code hide
             ' it.
             Case "37" To "40"
                 'infirmier : on reste en natb
             Case Else
-                fMainForm.tnatb.Visible = False
+                frmMain.fMainForm.tnatb.Visible = False
         End Select
 
     End Sub
@@ -615,7 +615,7 @@ Module Interface_pour_library_transCAM_sortie
             Call New fcodepin2().ShowDialog()
         End If
 
-        Interface_entree_cps.lire_carte_ps2(Mmain.fMainForm.Timercps2, emiss)
+        Interface_entree_cps.lire_carte_ps2(frmMain.fMainForm.Timercps2, emiss)
         ' The library leaves indbcps one past the last situation it read from the card.
         ncps = TransCAM_Library.structures_publiques_cps.indbcps - 1
         ' The choice dialog appears only when the read sets emiss and reports at least two; with a

@@ -378,7 +378,7 @@ againe:
                         enlecturevit = False
                         Teleservices.Vitale_declaration.oklirevitale = -1
                         enleve_vitale()
-                        fMainForm.timervitale.Enabled = False
+                        frmMain.fMainForm.timervitale.Enabled = False
                         i = MsgBox(Chr(32) & Chr(32) & Chr(32) & "ATTENTION ! " & Chr(10) & Chr(13) _
                             & "Cette carte VITALE est déclarée en OPPOSITION !" & Chr(10) & Chr(13) _
                              & "Elle ne peut être utilisée !", MsgBoxStyle.Exclamation + MsgBoxStyle.OkCancel, "Lire carte VITALE")

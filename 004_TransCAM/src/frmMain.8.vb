@@ -15,6 +15,12 @@ Partial Friend Class frmMain
 
 #Region "Démarrage et fermeture"
 
+    ''' <summary>
+    ''' The MDI main window. Load sets it before the library is initialised, so that the library's
+    ''' callbacks and the other screens find it.
+    ''' </summary>
+    Public Shared fMainForm As frmMain
+
     Private Sub frmMain_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Load
         ' fMainForm is set first: the library's callbacks reach the main window through it while
         ' it starts.

@@ -13,8 +13,8 @@ Module mMiniCal
 		f.D_Control = D_Control
 		f.StartPosition = System.Windows.Forms.FormStartPosition.Manual
 		If haut <> 0 Or gauche <> 0 Then
-			f.Top = fMainForm.Top + CInt(_TwipsToPixelsY(haut))
-			f.Left = fMainForm.Left + CInt(_TwipsToPixelsX(gauche))
+			f.Top = frmMain.fMainForm.Top + CInt(_TwipsToPixelsY(haut))
+			f.Left = frmMain.fMainForm.Left + CInt(_TwipsToPixelsX(gauche))
 		Else
 			f.Top = CInt(_TwipsToPixelsY(hautEcran))
 			f.Left = CInt(_TwipsToPixelsX(gaucheEcran))

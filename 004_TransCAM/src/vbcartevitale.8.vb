@@ -345,7 +345,7 @@ Partial Module vbcartevitale
                         enleve_vitale()
                         ' The card timer is stopped before the warning, so the card is not read
                         ' again while the message is open.
-                        fMainForm.timervitale.Enabled = False
+                        frmMain.fMainForm.timervitale.Enabled = False
                         longret = MsgBox("   ATTENTION   " & vbLf & vbCr & "Cette carte VITALE est déclarée en OPPOSITION !" & vbLf & vbCr & "Elle ne peut être utilisée !", 48 + 1, "Lire carte VITALE")
                         Exit Sub
                     End If
