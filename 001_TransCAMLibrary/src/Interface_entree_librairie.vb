@@ -1,5 +1,5 @@
 Imports Microsoft.VisualBasic.Compatibility
-Imports TransCAM_Library.structures_publiques_cps
+Imports structures_publiques_cps
 Imports structures_publiques_cartevitale
 Imports TransCAM_Library.structures_publiques_librairie
 Imports TransCAM_Library.structures_publiques_fse

@@ -2,7 +2,7 @@ Imports DAO
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 Imports TransCAM_Library.structures_publiques_librairie
 Imports TransCAM_Library.structures_publiques_fse
-Imports TransCAM_Library.structures_publiques_cps
+Imports structures_publiques_cps
 Imports TransCAM_Library.interface_entree_generale_librairie
 Imports TransCAM_Library.majcsv
 Imports TransCAM_Library.declare32

@@ -11,7 +11,7 @@ Imports Teleservices.StringUtil
 Imports Teleservices.ImprimanteUtil
 Imports Teleservices
 Imports TransCAM_Library.structures_publiques_generales
-Imports TransCAM_Library.structures_publiques_cps
+Imports structures_publiques_cps
 
 Public Class frmPJScor
     ''' <summary>

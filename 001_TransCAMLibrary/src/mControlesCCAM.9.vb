@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports Microsoft.VisualBasic.Compatibility
 Imports structures_publiques_cartevitale
-Imports TransCAM_Library.structures_publiques_cps
+Imports structures_publiques_cps
 Imports TransCAM_Library.structures_publiques_librairie
 Partial Module mControlesCCAM
 

@@ -4,7 +4,7 @@ Imports TransCAM_Library.mdpdrtss
 Imports TransCAM_Library.mfseacr
 Imports TransCAM_Library.mparcoursdesoins
 Imports TransCAM_Library.structures_de_base
-Imports TransCAM_Library.structures_publiques_cps
+Imports structures_publiques_cps
 Imports TransCAM_Library.fonctionshprim32
 Imports TransCAM_Library.Public_TLSI
 Imports TransCAM_Library.vbcartecps

@@ -455,6 +455,8 @@ Public Module structures_publiques_librairie
     Public coderetourne As Boolean
     Public codepinlecteur As Integer
     Public iModeCB As Short
+    ' The practitioners of the base, as the lot screen and the TLA list them.
+    Public rsPraticien As DAO.Recordset
     Public pMontantEnregistreCB As String
 
     ''' <summary>

@@ -1,6 +1,6 @@
 Imports TransCAM_Library.structures_publiques_xml
 Imports structures_publiques_cartevitale
-Imports TransCAM_Library.structures_publiques_cps
+Imports structures_publiques_cps
 Imports TransCAM_Library.structures_publiques_librairie
 Imports TransCAM_Library.interface_entree_generale_librairie
 Imports TransCAM_Library.mdetailCCAM

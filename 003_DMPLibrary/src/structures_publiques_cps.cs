@@ -52,6 +52,11 @@ public static class structures_publiques_cps
 
     public static short ecccps;
 
+    /// <summary>
+    /// The situation the card's reading is at: it ends one past the last situation read.
+    /// </summary>
+    public static int indbcps;
+
     public class optionsPraticienStr
     {
         
@@ -201,6 +206,12 @@ public static class structures_publiques_cps
         Biologiste,
         
         Pharmacien,
+        
+        cps_titulaire_accessoire,
+        
+        HORLIGNE_1,
+        
+        CPS_SERVICE,
     }
     
     public static bool estCarteCentreDeSante(short situation)

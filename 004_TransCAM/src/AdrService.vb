@@ -280,7 +280,7 @@ Module AdrService
                             ' An id_National starting with "99" marks a test card, and that
                             ' selects the first IDAM in ADR_Service_Private.
                             If Left(id_National, 2) = "99" Then
-                                TransCAM_Library.structures_publiques_cps.carte_de_test = True
+                                structures_publiques_cps.carte_de_test = True
                             End If
 
                         ElseIf nc.LocalName = "cle_Id_National" Then
@@ -406,7 +406,7 @@ Module AdrService
 
             Dim tcp As Teleservices.ServiceAUTH_APCV.ContexteLPS
             ' The IDAM sent in the LPS context depends on encoursagrement or a test card.
-            If encoursagrement = 1 Or TransCAM_Library.structures_publiques_cps.carte_de_test = True Then
+            If encoursagrement = 1 Or structures_publiques_cps.carte_de_test = True Then
                 tcp = createContexteLPS(type_Id_National & id_National, "TRANSCAM", "TRN00NF12AW0", versiontc)
             Else
                 tcp = createContexteLPS(type_Id_National & id_National, "TRANSCAM", "TRN00NF12CW1", versiontc)

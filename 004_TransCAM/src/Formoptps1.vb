@@ -12,10 +12,10 @@ Friend Class Formoptps1
 
 	' The coordination option of each line of Combo1, as stored in the praticien row.
 	Private ReadOnly codesOption() As String = {"N", "O", "C"}
-	Private ReadOnly typesOption() As TransCAM_Library.structures_publiques_cps.etypeOptionCoordination = { _
-		TransCAM_Library.structures_publiques_cps.etypeOptionCoordination.Aucun, _
-		TransCAM_Library.structures_publiques_cps.etypeOptionCoordination.Optam, _
-		TransCAM_Library.structures_publiques_cps.etypeOptionCoordination.OptamCo}
+	Private ReadOnly typesOption() As structures_publiques_cps.etypeOptionCoordination = { _
+		structures_publiques_cps.etypeOptionCoordination.Aucun, _
+		structures_publiques_cps.etypeOptionCoordination.Optam, _
+		structures_publiques_cps.etypeOptionCoordination.OptamCo}
 
 	Private Sub Formoptps1_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		Combo1.Items.Clear()

@@ -523,7 +523,7 @@ Partial Friend Class Formsoin
             fsevalid.CheckState = System.Windows.Forms.CheckState.Unchecked
         Else
             '-------on regarde si le titulaire de la cps actuelle est interlocuteur ou pas-----
-            If Interface_entree_cps.getTypeCpsActuelle() = TransCAM_Library.structures_publiques_cps.typeCps.cps_titulaire_accessoire Then
+            If Interface_entree_cps.getTypeCpsActuelle() = structures_publiques_cps.typeCps.cps_titulaire_accessoire Then
                 ' repssvitale is preset from the CPS type and read back after frmchoixssvitale
                 ' closes.
                 repssvitale = 1    ' le chef de cabinet est présent

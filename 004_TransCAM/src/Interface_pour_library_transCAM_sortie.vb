@@ -617,7 +617,7 @@ Module Interface_pour_library_transCAM_sortie
 
         Interface_entree_cps.lire_carte_ps2(frmMain.fMainForm.Timercps2, emiss)
         ' The library leaves indbcps one past the last situation it read from the card.
-        ncps = TransCAM_Library.structures_publiques_cps.indbcps - 1
+        ncps = structures_publiques_cps.indbcps - 1
         ' The choice dialog appears only when the read sets emiss and reports at least two; with a
         ' single one nothing is asked.
         If emiss And ncps >= 2 Then

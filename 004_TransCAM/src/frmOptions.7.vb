@@ -10,7 +10,7 @@ Partial Friend Class frmOptions
 	' printing options of the library. charge_options shows them when the window is shown,
 	' sauver_options writes them back (OK, Apply).
 
-	Private optionsPraticien As TransCAM_Library.structures_publiques_cps.optionsPraticienStr
+	Private optionsPraticien As structures_publiques_cps.optionsPraticienStr
 
 	Private Function lireOption(ByVal section As String, ByVal cle As String, ByVal defaut As Integer) As Integer
 		Return GetPrivateProfileInt(section, cle, defaut, tcecini)

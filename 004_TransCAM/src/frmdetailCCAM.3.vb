@@ -414,7 +414,7 @@ Partial Friend Class frmdetailCCAM
         typeCps = Interface_entree_cps.getTypeCpsActuelle()
 
         'IF le paramètre Gestion praticien exécutant ET Cps en cours est de type 1 (Professionnel Sante) ou 3 (CPS de service)
-        If gestionExecutant And (typeCps = TransCAM_Library.structures_publiques_cps.typeCps.HORLIGNE_1 Or typeCps = TransCAM_Library.structures_publiques_cps.typeCps.CPS_SERVICE) Then
+        If gestionExecutant And (typeCps = structures_publiques_cps.typeCps.HORLIGNE_1 Or typeCps = structures_publiques_cps.typeCps.CPS_SERVICE) Then
             bExecutant = True
         Else
             bExecutant = False

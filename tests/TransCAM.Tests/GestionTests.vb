@@ -3,7 +3,7 @@ Imports System.Threading
 Imports System.Windows.Forms
 Imports TransCAM
 Imports Xunit
-Imports cps = TransCAM_Library.structures_publiques_cps
+Imports cps = structures_publiques_cps
 
 ' Gestion's deposit at the bank, acts' statistics and third-party payments to come, chosen from the
 ' main window's menu on a fresh base where the current practitioner is number 1.

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports TransCAM_Library
-Imports cps = TransCAM_Library.structures_publiques_cps
+Imports cps = structures_publiques_cps
 Imports lib_ = TransCAM_Library.structures_publiques_librairie
 
 ''' <summary>The insurer's stand-in (stubs/Assureur), started on free ports with its mailboxes in the test's folder.</summary>

@@ -1,6 +1,6 @@
 Imports System.IO
 Imports TransCAM_Library
-Imports cps = TransCAM_Library.structures_publiques_cps
+Imports cps = structures_publiques_cps
 Imports cv = structures_publiques_cartevitale
 Imports lib_ = TransCAM_Library.structures_publiques_librairie
 

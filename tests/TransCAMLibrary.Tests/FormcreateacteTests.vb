@@ -16,11 +16,11 @@ Public Class FormcreateacteTests
             Using base As New BaseDeTest()
                 structures_publiques_librairie.tcecini = IO.Path.Combine(base.Dossier, "tcsoin.ini")
                 ' The CPS's situation: convention 1, specialty 01, zone 10.
-                TransCAM_Library.structures_publiques_cps.situec = 1
-                TransCAM_Library.structures_publiques_cps.situcps(1).Fields = New String(20) {}
-                TransCAM_Library.structures_publiques_cps.situcps(1).Fields(12) = "1"
-                TransCAM_Library.structures_publiques_cps.situcps(1).Fields(13) = "01"
-                TransCAM_Library.structures_publiques_cps.situcps(1).Fields(14) = "10"
+                structures_publiques_cps.situec = 1
+                structures_publiques_cps.situcps(1).Fields = New String(20) {}
+                structures_publiques_cps.situcps(1).Fields(12) = "1"
+                structures_publiques_cps.situcps(1).Fields(13) = "01"
+                structures_publiques_cps.situcps(1).Fields(14) = "10"
                 SPrestLib.SP_Rs = bdd.OpenRecordset("select * from prestations", DAO.RecordsetTypeEnum.dbOpenSnapshot)
                 ' The euro price tables, as the library's start chooses them by default (devisetrans 2).
                 declare32.posteuro = "e"

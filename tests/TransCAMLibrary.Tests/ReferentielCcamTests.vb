@@ -1,6 +1,6 @@
 Imports TransCAM_Library
 Imports Xunit
-Imports cps = TransCAM_Library.structures_publiques_cps
+Imports cps = structures_publiques_cps
 
 ' The CCAM referential the reader's library consults is the shipped one
 ' (stubs/native/cartes/referentiel.txt).

@@ -2,7 +2,7 @@ Imports System.Globalization
 Imports System.Threading
 Imports TransCAM_Library
 Imports Xunit
-Imports cps = TransCAM_Library.structures_publiques_cps
+Imports cps = structures_publiques_cps
 
 <Collection("bibliotheque")>
 Public Class TarifsTests

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports TransCAM_Library
 Imports Xunit
-Imports cps = TransCAM_Library.structures_publiques_cps
+Imports cps = structures_publiques_cps
 Imports lib_ = TransCAM_Library.structures_publiques_librairie
 
 ' A stored care sheet goes the way of a lot through the library's own calls: signed with the CPS
