@@ -7,8 +7,8 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "CCAMmod", "CCAMreindex", "Mmain", "mparcoursdesoins", "Mutuelles", "Requete",
-        "Resultat", "SMTPUtil", "structures_publiques_cps", "trfsexml"}
+        "CCAMmod", "CCAMreindex", "mparcoursdesoins", "Mutuelles", "Requete",
+        "Resultat", "SMTPUtil", "trfsexml"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
