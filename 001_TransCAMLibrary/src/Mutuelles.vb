@@ -1,6 +1,6 @@
 Imports DAO
 
-Module Mutuelles
+Public Module Mutuelles
 
     ''' <summary>
     ''' Per-contract strategy and rate pairs. liremutuelle fills only nocontrat and typecontrat from

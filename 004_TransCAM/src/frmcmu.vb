@@ -40,13 +40,11 @@ Friend Class frmcmu
 		End If
 		If lettre >= 0 Then ACStypechoix = lettre * 10 + IIf(Check1.Checked, 1, 2)
 		Interface_entree_vitale.setTypeCMU_ACS(typeComplementaire, lettre >= 0 And Check1.Checked, Check2.Checked)
-		Mutuelles.cmuabandon = False
 		Global.structures_publiques_cartevitale.cmuabandon = False
 		Me.Close()
 	End Sub
 
 	Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
-		Mutuelles.cmuabandon = True
 		Global.structures_publiques_cartevitale.cmuabandon = True
 		Me.Close()
 	End Sub

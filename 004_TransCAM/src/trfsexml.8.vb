@@ -289,7 +289,7 @@ Partial Module trfsexml
                 TransCAM_Library.Strfse.facfse.ident.cc.indictrt = traiteindictrt(TransCAM_Library.Strfse.facfse.ident.cc.modegestion, _
                                                                False, _
                                                                benec, _
-                                                               -1, _
+                                                               True, False, _
                                                                facxml.ident.traitementcomp, _
                                                                rstemutuelle.Fields("attestationpapier"), _
                                                                rstemutuelle.Fields("typeaccord"))

@@ -7,7 +7,7 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "CCAMmod", "CCAMreindex", "mparcoursdesoins", "Mutuelles", "Requete",
+        "CCAMmod", "CCAMreindex", "mparcoursdesoins", "Requete",
         "Resultat", "SMTPUtil", "trfsexml"}
 
     ''' <summary>
