@@ -133,6 +133,11 @@ Public Module SMTPUtil
         End If
     End Sub
 
+    ' la section et le fichier des paramètres d'envoi de la situation de la carte CPS lue
+    Public Sub retrieveConnectionIniInfos(ByRef pcode As String, ByRef iniFile As String)
+        If situec > 0 Then retrieveConnectionIniInfos(pcode, iniFile, situcps(situec).Fields(8), situcps(situec).Fields(9))
+    End Sub
+
     Public Sub initialiserClientSMTPDeFISISV32_Ini()
 
         If situcps(situec).Fields IsNot Nothing Then
@@ -336,6 +341,9 @@ Public Module SMTPUtil
         Public certificatPEM_local As Boolean = False
         Public certificatSesamVitale As Boolean = False
         Public nomDuFichierCompresse As String = ""
+        ' le fichier joint donné par son flux (les lots, les rapports de réclamation)
+        Public fluxATransmettre As Stream = Nothing
+        Public nomFichierJoint As String = ""
         ' en-têtes ajoutés au message (réponse, priorité) et demande d'accusé de lecture
         Public enTetes As New Dictionary(Of String, String)
         Public accuseDeReception As Boolean = False
@@ -383,7 +391,7 @@ Public Module SMTPUtil
             Dim piecejointeMail As New System.Net.Mail.Attachment(ms, attachment.nomPiece)
             message.Attachments.Add(piecejointeMail)
         Else
-            Dim alternativeMessageToDisplay As New System.Net.Mail.AlternateView(ms, "Application/EDI-consent; name=" & attachment.nomPiece)
+            Dim alternativeMessageToDisplay As New System.Net.Mail.AlternateView(ms, New System.Net.Mime.ContentType("Application/EDI-consent; name=" & attachment.nomPiece))
             message.AlternateViews.Add(alternativeMessageToDisplay)
         End If
         Return True
@@ -410,6 +418,12 @@ Public Module SMTPUtil
                         Return False
                     End If
                 Next
+            End If
+            If parametresSmtp.fluxATransmettre IsNot Nothing Then
+                parametresSmtp.fluxATransmettre.Position = 0
+                Dim fichierJoint As New accesMSSante.pieceJointe With {.nomPiece = parametresSmtp.nomFichierJoint,
+                    .contenu = StreamUtil.GetBytesFromStream(parametresSmtp.fluxATransmettre)}
+                If Not addAttachment(m, fichierJoint, parametresSmtp, compresseRequis) Then Return False
             End If
 
             m.Subject = parametresSmtp.sujetMessage

@@ -8,7 +8,7 @@ Public Class UneCopieTests
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
         "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "Mmain", "mparcoursdesoins", "Mutuelles", "Requete",
-        "Resultat", "SMTPUtil", "structures_publiques_cps", "trfsexml", "vbcartevitale"}
+        "Resultat", "structures_publiques_cps", "trfsexml", "vbcartevitale"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names

@@ -53,6 +53,9 @@ Public Class AssureurDeTest
         lib_.interface_librairie = CType(New HoteDeTest().GetTransparentProxy(), Formsoin_interface)
         lib_.tcecini = Path.Combine(d, "tcsoin.ini")
         lib_.iprotocole = 2
+        ' The teleservices' mail (the sending protocol, the mail settings) reads them as the program's start hands them on.
+        structures_publiques_generales.tcecini = lib_.tcecini
+        structures_publiques_generales.fisisv32ini = Path.Combine(d, "fisisv32.ini")
         TransCAM_Library.ssvfse.domainedefaut = "rss.fr"
         Transmit.iDelaiRetransSiPasARL = 2
         Transmit.iNbMaxTransLot = 2
