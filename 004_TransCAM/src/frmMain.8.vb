@@ -33,6 +33,8 @@ Partial Friend Class frmMain
         Teleservices.interface_entree_TLSI.initialiser_acces_dmp(interface_librairie)
         ' The program's screens read the same ini through the shared settings.
         structures_publiques_generales.tcecini = structures_publiques_librairie.tcecini
+        ' and the qualification mode, under which the teleservices' mail seeks the insurer's test certificates.
+        structures_publiques_generales.encoursagrement = structures_publiques_librairie.encoursagrement
         ' and the CCAM base, where the care sheet looks up the acts typed on its lines.
         If TransCAM_Library.CCAMmod.CCAM_Init(structures_publiques_librairie.tcecini, "general", "baseccam") Then CCAM_db = TransCAM_Library.CCAMmod.CCAM_db
         ' The patients' base, which the care sheet, the patient screens and the library's patient file read.
