@@ -7,8 +7,8 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "Mmain", "mparcoursdesoins", "Mutuelles", "Requete",
-        "Resultat", "structures_publiques_cps", "trfsexml", "vbcartevitale"}
+        "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "mparcoursdesoins", "Mutuelles", "Requete",
+        "Resultat", "trfsexml", "vbcartevitale"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
