@@ -2,86 +2,67 @@ Option Compare Text
 Option Strict Off
 Option Explicit On
 ''' <summary>
-''' The CCAM act search. Its settings are the CCAMmod ones that CCAM_Recherche sets (they are
-''' read and written here under the CCAM_ names the callers use). An act chosen with
+''' The CCAM act search. Its settings are the ones that CCAM_Recherche sets (moved here from the
+''' program's CCAMmod, the library's CCAMmod being the one built). An act chosen with
 ''' Sélectionner becomes oCCAM_ActeSelect; Détail opens CCAMdetail on it.
 ''' </summary>
 Friend Class CCAMrecherche
 	Inherits System.Windows.Forms.Form
 	Private actes As List(Of TransCAM_Library.structures_publiques_librairie.CCAM_ActeSelect)
 
-	Public Shared Property CCAM_TcsoinIni() As String
-		Get
-			Return CCAMmod.CCAM_TcsoinIni
-		End Get
-		Set(ByVal Value As String)
-			CCAMmod.CCAM_TcsoinIni = Value
-		End Set
-	End Property
-	Public Shared Property CCAM_bAvecSelection() As Boolean
-		Get
-			Return CCAMmod.CCAM_bAvecSelection
-		End Get
-		Set(ByVal Value As Boolean)
-			CCAMmod.CCAM_bAvecSelection = Value
-		End Set
-	End Property
-	Public Shared Property CCAM_bAvecModification() As Boolean
-		Get
-			Return CCAMmod.CCAM_bAvecModification
-		End Get
-		Set(ByVal Value As Boolean)
-			CCAMmod.CCAM_bAvecModification = Value
-		End Set
-	End Property
-	Public Shared Property CCAM_bAvecAutresDonnees() As Boolean
-		Get
-			Return CCAMmod.CCAM_bAvecAutresDonnees
-		End Get
-		Set(ByVal Value As Boolean)
-			CCAMmod.CCAM_bAvecAutresDonnees = Value
-		End Set
-	End Property
-	Public Shared Property CCAM_DefautCodeActivite() As String
-		Get
-			Return CCAMmod.CCAM_DefautCodeActivite
-		End Get
-		Set(ByVal Value As String)
-			CCAMmod.CCAM_DefautCodeActivite = Value
-		End Set
-	End Property
-	Public Shared Property CCAM_DefautCodePhase() As String
-		Get
-			Return CCAMmod.CCAM_DefautCodePhase
-		End Get
-		Set(ByVal Value As String)
-			CCAMmod.CCAM_DefautCodePhase = Value
-		End Set
-	End Property
-	Public Shared Property CCAM_DefautNoCaisseExecutant() As String
-		Get
-			Return CCAMmod.CCAM_DefautNoCaisseExecutant
-		End Get
-		Set(ByVal Value As String)
-			CCAMmod.CCAM_DefautNoCaisseExecutant = Value
-		End Set
-	End Property
-	Public Shared Property CCAM_DateReference() As Date
-		Get
-			Return CCAMmod.CCAM_DateReference
-		End Get
-		Set(ByVal Value As Date)
-			CCAMmod.CCAM_DateReference = Value
-		End Set
-	End Property
-	Public Shared Property CCAM_DefautSpecialite() As String
-		Get
-			Return CCAMmod.CCAM_DefautSpecialite
-		End Get
-		Set(ByVal Value As String)
-			CCAMmod.CCAM_DefautSpecialite = Value
-		End Set
-	End Property
+	' These settings are set by CCAM_Recherche, or by the caller before ShowDialog, so only one search
+	' and the data form it opens can use them at a time.
+	Public Shared CCAM_TcsoinIni As String
+	Public Shared CCAM_bAvecSelection As Boolean
+	Public Shared CCAM_bAvecModification As Boolean
+	Public Shared CCAM_bAvecAutresDonnees As Boolean
+	Public Shared CCAM_DefautCodeActivite As String
+	Public Shared CCAM_DefautCodePhase As String
+	Public Shared CCAM_DefautNoCaisseExecutant As String
+	Public Shared CCAM_DateReference As Date
+	Public Shared CCAM_DefautSpecialite As String
+	Public Shared oCCAM_ActeSelect As TransCAM_Library.structures_publiques_librairie.CCAM_ActeSelect
+
+	''' <summary>
+	''' Stores the arguments in the settings above for the search form, then opens the database and brings
+	''' the index up to date. It then shows the form modally. The result of CCAM_Indexation is ignored,
+	''' so the form opens even if indexing failed.
+	''' </summary>
+	Public Shared Function CCAM_Recherche(ByRef TCsoinIni As String, ByRef bAvecSelection As Boolean, _
+	                                ByRef bAvecModification As Boolean, ByRef bAvecAutresDonnees As Boolean, _
+	                                ByRef DefautCodeActivite As String, ByRef DefautCodePhase As String, _
+	                                ByRef DefautNoCaisseExecutant As String, ByRef DateReference As Date, ByRef specialite As String, ByRef bAvecFenetreReindex As Boolean, Optional ByRef PremieresLettresActe As String = "") As TransCAM_Library.structures_publiques_librairie.CCAM_ActeSelect
+
+	    CCAM_TcsoinIni = TCsoinIni
+	    CCAM_bAvecSelection = bAvecSelection
+	    CCAM_bAvecModification = bAvecModification
+	    CCAM_bAvecAutresDonnees = bAvecAutresDonnees
+	    CCAM_DefautCodeActivite = DefautCodeActivite
+	    CCAM_DefautCodePhase = DefautCodePhase
+	    CCAM_DefautNoCaisseExecutant = DefautNoCaisseExecutant
+	    CCAM_DateReference = DateReference
+	    CCAM_DefautSpecialite = specialite
+
+	    If CCAM_Init(TCsoinIni, "general", "baseccam") Then
+
+	        Call CCAM_Indexation(False, bAvecFenetreReindex)
+
+	        Dim f As New CCAMrecherche
+	        If Len(Trim$(PremieresLettresActe)) > 0 Then
+
+	            f.rcodeacte.Text = Trim$(PremieresLettresActe)
+
+	        End If
+
+	        f.ShowDialog()
+
+	    End If
+
+	    ' oCCAM_ActeSelect is never reset. When CCAM_Init fails, or the form does not set it,
+	    ' the value from an earlier call is returned.
+	    CCAM_Recherche = oCCAM_ActeSelect
+
+	End Function
 
 	Private Sub CCAMrecherche_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		cmdSelection.Visible = CCAM_bAvecSelection

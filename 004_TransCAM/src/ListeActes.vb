@@ -500,7 +500,7 @@ L0:
         Defaut_Phase = "0"
 
         ' On failure the form is hidden, but loading continues.
-        If Not initialiserCCAM() Then
+        If Not interface_entree_CCAM.initialiserCCAM() Then
             MsgBox("Erreur d'ouverture de la base CCAM.", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "TransCAM")
             Me.Visible = False
         End If

@@ -240,7 +240,7 @@ Partial Friend Class frmMain
 		rsTmp.Close()
 		rsTmp = Nothing
 		' When initialisation fails, the lookup window is not shown and no message appears.
-		If initialiserCCAM() Then
+		If interface_entree_CCAM.initialiserCCAM() Then
 			indexerCCAM(True, False)
 			Dim frmCCAM As New CCAMrecherche
 			frmCCAM.rcodeacte.Text = ""
@@ -266,7 +266,7 @@ Partial Friend Class frmMain
 		Cursor.Current = Cursors.WaitCursor
 		' Indexing runs in both branches. A failed initialisation only adds the error message.
 		' Reindexing passes True as the second argument, while the CCAM lookup passes False.
-		If Not initialiserCCAM() Then
+		If Not interface_entree_CCAM.initialiserCCAM() Then
 			indexerCCAM(True, True)
 			MsgBox("Erreur d'ouverture de la base CCAM.", MsgBoxStyle.Critical, "TransCAM")
 		Else

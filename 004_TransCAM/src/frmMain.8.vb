@@ -34,7 +34,7 @@ Partial Friend Class frmMain
         ' The program's screens read the same ini through the shared settings.
         structures_publiques_generales.tcecini = structures_publiques_librairie.tcecini
         ' and the CCAM base, where the care sheet looks up the acts typed on its lines.
-        If TransCAM_Library.CCAMmod.CCAM_Init(structures_publiques_librairie.tcecini, "general", "baseccam") Then CCAM_db = TransCAM_Library.CCAMmod.CCAM_db
+        TransCAM_Library.CCAMmod.CCAM_Init(structures_publiques_librairie.tcecini, "general", "baseccam")
         ' The patients' base, which the care sheet, the patient screens and the library's patient file read.
         Dim chaine As String = Space(255)
         Dim lon As Integer = GetPrivateProfileString("general", "basepatient", "", chaine, 250, tcecini)

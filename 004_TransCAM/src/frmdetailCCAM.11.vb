@@ -331,7 +331,7 @@ Partial Friend Class frmdetailCCAM
 
     Private Sub Command5_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command5.Click
         ' Opens the reference search on the act of the current line.
-        CCAM_Recherche(structures_publiques_generales.tcecini, True, False, True, Defaut_Activite, Defaut_Phase, Interface_entree_cps.getCaisseExecutant(), CDate(datprest(0).Text), "", False, Trim(ccam(0).Text))
+        CCAMrecherche.CCAM_Recherche(structures_publiques_generales.tcecini, True, False, True, Defaut_Activite, Defaut_Phase, Interface_entree_cps.getCaisseExecutant(), CDate(datprest(0).Text), "", False, Trim(ccam(0).Text))
     End Sub
 
     Private Sub Command6_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command6.Click

@@ -122,7 +122,11 @@ Public Class FeuilleDeSoinsTests
         Assert.True(Teleservices.ServiceCommon.lireCartePS_CodePin("1234"))
         structures_publiques_cps.cpspresente = 0
         Assert.True(Interface_entree_cps.lire_carte_ps(Nothing, False, False, 0))
-        If CCAMmod.CCAM_Init(lib_.tcecini, "general", "baseccam") Then TransCAM.CCAMmod.CCAM_db = CCAMmod.CCAM_db
+        ' The CCAM base as the start opens it: the library reads the tcsoin.ini of the Windows folder first,
+        ' which for the program is the ini it was given (setup/), here the test's own.
+        Environment.SetEnvironmentVariable("TRANSCAM_WINDOWS", base.Dossier)
+        CCAMmod.CCAM_Init(lib_.tcecini, "general", "baseccam")
+        Environment.SetEnvironmentVariable("TRANSCAM_WINDOWS", Nothing)
         TransCAM.SPrest.SP_Init()
         ' Paramètres > Création/Mise à jour express d'actes NGAP, twice.
         Assert.True(interface_entree_vitale.initialiserListeSaisieActes())
