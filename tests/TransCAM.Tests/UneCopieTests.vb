@@ -7,8 +7,7 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "CCAMmod", "CCAMreindex", "mparcoursdesoins", "Requete",
-        "Resultat", "SMTPUtil", "trfsexml"}
+        "mparcoursdesoins", "Requete", "Resultat", "trfsexml"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
