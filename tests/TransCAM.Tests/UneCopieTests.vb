@@ -7,7 +7,7 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "mparcoursdesoins", "Requete", "Resultat", "trfsexml"}
+        "mparcoursdesoins", "Requete", "Resultat"}
 
     ''' <summary>
     ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
