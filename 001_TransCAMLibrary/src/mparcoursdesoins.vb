@@ -2,7 +2,7 @@ Imports DAO
 Imports LordeRia
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Module mparcoursdesoins
+Public Module mparcoursdesoins
 
     ''' <summary>
     ''' get_parcours_de_soins maps these captions back to the enum, and T14's parcours column stores

@@ -458,27 +458,584 @@ Partial Friend Class Formsoin
 		Return modimp.choix_imprimante()
 	End Function
 
-	Public Function reinitparcours() As Integer
-		Return mparcoursdesoins.reinitparcours()
-	End Function
+    ''' <summary>
+    ''' Text of the item selected before the last rebuild, which gereaffichageparcours passes back
+    ''' to restore the choice.
+    ''' </summary>
+    Public valactuelle As String
+    Public Function reinitparcours() As Integer
 
-	Public Sub rechargelistemt()
-		mparcoursdesoins.rechargelistemt()
-	End Sub
+        reinitparcours = -1
 
-	''' <summary>
-	''' reInitValeurParcours forgets the situation chosen, so the list starts again from its first
-	''' item.
-	''' </summary>
-	Public Function gereaffichageparcours(ByRef reinit As Integer, Optional ByVal reInitValeurParcours As Boolean = False) As Integer
-		If reInitValeurParcours Then
-			mparcoursdesoins.valactuelle = ""
-			listmt.SelectedIndex = -1
-		End If
-		Return mparcoursdesoins.gereaffichageparcours(reinit)
-	End Function
+        Checkjemt.CheckState = 0
+        Checkdeclmt.CheckState = 0
 
-	Public Function geretopparcours() As Integer
-		Return mparcoursdesoins.geretopparcours()
-	End Function
+        nomoriente.Text = ""
+        prenomoriente.Text = ""
+
+    End Function
+    ''' <summary>
+    ''' Appends at the next 1-based index, growing the array by one each call.
+    ''' </summary>
+    Public Sub ajoutedanslalistemt(ByRef Texte As Object)
+        nbnouvelleliste = nbnouvelleliste + 1
+        ReDim Preserve nouvelleliste(nbnouvelleliste)
+        nouvelleliste(nbnouvelleliste) = Texte
+
+    End Sub
+    ''' <summary>
+    ''' Reloads the listbox only when the new list differs from the snapshot in count or in any
+    ''' item. An unchanged list keeps the user's current selection.
+    ''' </summary>
+    Public Sub listemtancienne(ByRef anciennevaleur As Object, ByRef reinit As Object)
+        Dim i As Integer
+        Dim okmodif As Boolean
+        Dim indice As Integer
+        If nbancienneliste <> nbnouvelleliste Then
+            rechargelistemt()
+
+
+            ' Selecting index 0 in an empty list would fail, so an empty rebuild leaves nothing
+            ' selected.
+            If listmt.Items.Count > 0 Then
+
+                If anciennevaleur = "" Then
+                    listmt.SelectedIndex = 0
+                Else
+                    remettreliste(anciennevaleur, reinit)
+                End If
+
+            End If
+
+        Else
+            For i = 1 To nbancienneliste
+                If ancienneliste(i) <> nouvelleliste(i) Then
+                    rechargelistemt()
+                    If anciennevaleur = "" Then
+                        listmt.SelectedIndex = 0
+                    Else
+                        remettreliste(anciennevaleur, reinit)
+                    End If
+                    Exit Sub
+                End If
+            Next
+        End If
+    End Sub
+    Public Sub rechargelistemt()
+        'on commence par décharger le control
+        Dim i As Integer
+        listmt.Visible = False
+        listmt.Items.Clear()
+
+        For i = 1 To nbnouvelleliste
+            listmt.Items.Add(nouvelleliste(i))
+        Next
+        listmt.Visible = True
+
+    End Sub
+    ''' <summary>
+    ''' Builds the situation list in a fixed order from the patient, act and doctor conditions, then
+    ''' restores the previous choice where allowed. Returns -1 when "gestionparcours" is 0 in the
+    ''' ini file.
+    ''' reInitValeurParcours forgets the situation chosen, so the list starts again from its first
+    ''' item.
+    ''' </summary>
+    Public Function gereaffichageparcours(ByRef reinit As Integer, Optional ByVal reInitValeurParcours As Boolean = False) As Integer
+        If reInitValeurParcours Then
+            valactuelle = ""
+            listmt.SelectedIndex = -1
+        End If
+        Dim i As Integer
+        Dim nombre As Short
+        Dim anciennevaleur As Object
+        Dim reinit1 As Object
+        Dim recharge As Object
+
+
+        If GetPrivateProfileint("general", "gestionparcours", 1, tcecini) = 0 Then
+            gereaffichageparcours = -1
+            Exit Function
+        End If
+
+        ' The selection is read before the snapshot, because the rebuild may clear it.
+        If listmt.SelectedIndex > -1 Then
+            valactuelle = Compatibility.VB6.Support.GetItemString(listmt, listmt.SelectedIndex)
+        End If
+
+        ' Snapshot of the current items, 1-based, for listemtancienne to compare with.
+        ReDim ancienneliste(listmt.Items.Count)
+        nbancienneliste = listmt.Items.Count
+        For i = 0 To listmt.Items.Count - 1
+            ancienneliste(i + 1) = Compatibility.VB6.Support.GetItemString(listmt, i)
+        Next
+
+        nbnouvelleliste = 0
+        ReDim nouvelleliste(0)
+
+        ' With no beneficiary the list is emptied, and the snapshot is left as it was.
+        If benec = 0 Then
+            listmt.Items.Clear()
+            Exit Function
+
+        End If
+
+        For i = 0 To 201
+            If saisiefse(i).prestasaisie <> "" Then
+                If saisiefse(i).prestfac(0) <> 0 Then Exit For
+            End If
+        Next
+
+        ' i reaches 202 when no entered line has a billed prestation. The empty new list then
+        ' clears the listbox.
+        If i = 202 Then
+            listemtancienne("", reinit)
+            Exit Function
+        End If
+        ' These cases offer only the "non concerné" item and drop the earlier choice.
+        If patientconcerne(CASAME.CheckState = 1) = False Then
+
+            ajoutedanslalistemt(PCS_NON_CONCERNE)
+            listemtancienne("", reinit)
+            Exit Function
+        End If
+        If acteconcerne() = False Then
+            ajoutedanslalistemt(PCS_NON_CONCERNE)
+            listemtancienne("", reinit)
+            Exit Function
+        End If
+
+
+        If psconcerneparcours = False Then
+            ajoutedanslalistemt(PCS_NON_CONCERNE)
+            listemtancienne("", reinit)
+            Exit Function
+        End If
+
+
+        ' When emergency conditions hold, only Urgence and Hors parcours are offered. An empty
+        ' previous value selects the first item.
+        If conditionurgence() = True Then
+            ajoutedanslalistemt(PCS_URGENCE)
+            ajoutedanslalistemt(PCS_HORS_PARCOURS)
+            listemtancienne("", reinit)
+            Exit Function
+        End If
+
+        If Checkjemt.Checked Then
+            ajoutedanslalistemt(PCS_TRAITANT)
+            ajoutedanslalistemt(PCS_NOUVEAU)
+            ajoutedanslalistemt(PCS_URGENCE)
+
+            listemtancienne(valactuelle, reinit)
+            Exit Function
+        End If
+        ' 1 means the patient's age is in the direct-access band of the doctor's specialty, 2
+        ' means the other band, and 0 means neither.
+        nombre = condaccesdirect()
+
+        If nombre > 0 Then
+
+            ' In band 2, direct access itself is not offered, only "hors accès".
+            If nombre = 2 Then
+
+                ajoutedanslalistemt(PCS_ACHOISIR)
+                If Checkdeclmt.CheckState = 1 Then
+                    ajoutedanslalistemt(PCS_ORIENTE_MT)
+                    ajoutedanslalistemt(PCS_HORS_RESIDENCE)
+                    ajoutedanslalistemt(PCS_ARMEE)
+                End If
+                ajoutedanslalistemt(PCS_HORS_ACCES)
+                ajoutedanslalistemt(PCS_URGENCE)
+                ajoutedanslalistemt(PCS_HORS_PARCOURS)
+                listemtancienne(valactuelle, reinit)
+            Else
+                If Checkdeclmt.CheckState = 1 Then
+                    ajoutedanslalistemt(PCS_ACHOISIR)
+                    ajoutedanslalistemt(PCS_ACCES_DIRECT)
+                    ajoutedanslalistemt(PCS_HORS_ACCES)
+                    ajoutedanslalistemt(PCS_ORIENTE_MT)
+                    ajoutedanslalistemt(PCS_HORS_PARCOURS)
+                    ajoutedanslalistemt(PCS_HORS_RESIDENCE)
+                    ajoutedanslalistemt(PCS_URGENCE)
+                    ajoutedanslalistemt(PCS_ARMEE)
+                    listemtancienne(valactuelle, reinit)
+                Else
+
+                    ajoutedanslalistemt(PCS_ACHOISIR)
+                    ajoutedanslalistemt(PCS_HORS_ACCES)
+                    ajoutedanslalistemt(PCS_HORS_PARCOURS)
+                    ajoutedanslalistemt(PCS_HORS_RESIDENCE)
+                    ajoutedanslalistemt(PCS_URGENCE)
+                    ajoutedanslalistemt(PCS_ARMEE)
+                    listemtancienne(valactuelle, reinit)
+
+                End If
+            End If
+
+
+        Else
+
+            ' The recently installed and under-medicalised items are added before the "choose"
+            ' item. When eligible, one of them becomes index 0 and is selected when there is no
+            ' earlier choice.
+            If Checkdeclmt.CheckState = 1 Then
+                If recemmentinstalle(datefds.Text) Then
+                    ajoutedanslalistemt(PCS_GENE_NOUVEAU)
+                End If
+                If sousmedicalisee(datefds.Text) Then
+                    ajoutedanslalistemt(PCS_SOUS_MEDICALISEE)
+                End If
+
+                ajoutedanslalistemt(PCS_ACHOISIR)
+                ajoutedanslalistemt(PCS_ORIENTE_MT)
+                ajoutedanslalistemt(PCS_ORIENTE_AUTRE)
+                ajoutedanslalistemt(PCS_HORS_PARCOURS)
+                ajoutedanslalistemt(PCS_HORS_RESIDENCE)
+                ajoutedanslalistemt(PCS_URGENCE)
+                ajoutedanslalistemt(PCS_REMPLACE)
+                ajoutedanslalistemt(PCS_ARMEE)
+
+
+                listemtancienne(valactuelle, reinit)
+
+
+            Else
+
+                ajoutedanslalistemt(PCS_ACHOISIR)
+                ajoutedanslalistemt(PCS_HORS_PARCOURS)
+                ajoutedanslalistemt(PCS_HORS_RESIDENCE)
+                ajoutedanslalistemt(PCS_ARMEE)
+                ajoutedanslalistemt(PCS_URGENCE)
+                listemtancienne(valactuelle, reinit)
+            End If
+        End If
+
+    End Function
+    ''' <summary>
+    ''' Sets topMT, IPS, majorationok, depassementok and modulationtaux from the selected item. The
+    ''' tests run in order and the first that matches returns, so moving a block changes which code
+    ''' wins.
+    ''' </summary>
+    Public Function geretopparcours() As Integer
+
+        If conditionurgence() And choixurgence() Then
+
+
+            facfse.ident.topMT = " "
+            facfse.ident.IPS = "U"
+
+            facfse.ident.majorationok = determinemajorationok()
+
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+
+            Exit Function
+        End If
+
+
+        ' An emergency choice without emergency conditions sets only topMT and IPS. The three
+        ' flags keep whatever the previous call left in them.
+        If choixurgence() Then
+            If Checkjemt.CheckState = 1 Then
+                facfse.ident.topMT = "O"
+
+            Else
+                facfse.ident.topMT = " "
+
+            End If
+            facfse.ident.IPS = "U"
+            Exit Function
+        End If
+
+
+        If patientconcerne(CASAME.CheckState = 1) = False Then
+
+            facfse.ident.topMT = " "
+            facfse.ident.IPS = " "
+            facfse.ident.majorationok = determinemajorationok()
+
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+        End If
+
+        If acteconcerne() = False Then
+            facfse.ident.topMT = " "
+            facfse.ident.IPS = " "
+            facfse.ident.majorationok = determinemajorationok()
+
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+        End If
+
+        If psconcerneparcours = False Then
+
+            facfse.ident.topMT = " "
+            facfse.ident.IPS = " "
+            facfse.ident.majorationok = determinemajorationok()
+
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+
+            Exit Function
+        End If
+
+        ' Hors résidence (H) and médecin des armées (M) are tested before the attending-doctor
+        ' box, so they win over it. Their topMT follows the declaration box.
+        If horsresidence() Then
+            facfse.ident.IPS = "H"
+            If Checkdeclmt.CheckState = 1 Then
+                facfse.ident.topMT = "O"
+            Else
+                facfse.ident.topMT = "N"
+            End If
+            facfse.ident.majorationok = determinemajorationok()
+
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+        End If
+
+        If medecindesarmees() Then
+            facfse.ident.IPS = "M"
+            If Checkdeclmt.CheckState = 1 Then
+                facfse.ident.topMT = "O"
+            Else
+                facfse.ident.topMT = "N"
+            End If
+            facfse.ident.majorationok = determinemajorationok()
+
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            ' The army case needs the orienting doctor's name, which controleparcours checks.
+            nomoriente.Enabled = True
+            prenomoriente.Enabled = True
+            Exit Function
+        End If
+
+        ' When the card holder is the attending doctor, IPS is N for a new attending doctor and T
+        ' otherwise. No supplement, overrun or reduced refund applies.
+        If Checkjemt.CheckState = 1 Then
+
+            facfse.ident.topMT = "O"
+
+            If nouveautraitant() Then
+                facfse.ident.IPS = "N"
+            Else
+                facfse.ident.IPS = "T"
+            End If
+            facfse.ident.majorationok = False
+            facfse.ident.depassementok = False
+            facfse.ident.modulationtaux = False
+            Exit Function
+
+        End If
+
+        ' Both choices give IPS "S" with overrun allowed. modulationtaux, which switches on the
+        ' reduced refund, is False only for hors accès with a declaration.
+        If horsparcours() Or horsaccesdirect() Then
+            facfse.ident.IPS = "S"
+            If horsaccesdirect() Then
+                If Checkdeclmt.CheckState = 1 Then
+                    facfse.ident.topMT = "O"
+                    facfse.ident.majorationok = determinemajorationok()
+                    facfse.ident.depassementok = True
+                    facfse.ident.modulationtaux = False
+                Else
+                    facfse.ident.majorationok = determinemajorationok()
+                    facfse.ident.topMT = "N"
+                    facfse.ident.depassementok = True
+                    facfse.ident.modulationtaux = True
+                End If
+
+
+            Else
+                If Checkdeclmt.CheckState = 1 Then
+                    facfse.ident.topMT = "O"
+                Else
+                    ' Without a declaration, Checkpasmt gives topMT "N". Otherwise topMT is left
+                    ' blank.
+                    If Checkpasmt.CheckState = 1 Then
+                        facfse.ident.topMT = "N"
+                    Else
+                        facfse.ident.topMT = " "
+                    End If
+                End If
+                facfse.ident.majorationok = determinemajorationok()
+                facfse.ident.depassementok = True
+                facfse.ident.modulationtaux = True
+            End If
+
+            Exit Function
+        End If
+
+        If medecintraitantsubstitution() Then
+            facfse.ident.topMT = "O"
+            facfse.ident.IPS = "R"
+            facfse.ident.majorationok = False
+            facfse.ident.depassementok = False
+            facfse.ident.modulationtaux = False
+            Exit Function
+        End If
+
+        If accesdirect() Then
+            facfse.ident.topMT = "O"
+            facfse.ident.IPS = "D"
+            facfse.ident.majorationok = determinemajorationok()
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+
+        End If
+
+        If orienteparmt() Then
+
+            facfse.ident.topMT = "O"
+            facfse.ident.IPS = "O"
+            facfse.ident.majorationok = determinemajorationok()
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+
+        End If
+
+        If orienteautre() Then
+
+            facfse.ident.topMT = "O"
+            facfse.ident.IPS = "M"
+            facfse.ident.majorationok = determinemajorationok()
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+
+        End If
+
+        ' J and B need both the current eligibility and the matching selected item.
+        If Checkdeclmt.CheckState = 1 And recemmentinstalle(datefds.Text) And Compatibility.VB6.Support.GetItemString(listmt, listmt.SelectedIndex) = PCS_GENE_NOUVEAU Then
+            facfse.ident.topMT = "O"
+            facfse.ident.IPS = "J"
+            facfse.ident.majorationok = determinemajorationok()
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+        End If
+
+        If Checkdeclmt.CheckState = 1 And sousmedicalisee(datefds.Text) And Compatibility.VB6.Support.GetItemString(listmt, listmt.SelectedIndex) = PCS_SOUS_MEDICALISEE Then
+            facfse.ident.topMT = "O"
+            facfse.ident.IPS = "B"
+            facfse.ident.majorationok = determinemajorationok()
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+        End If
+
+
+        ' A selection still on "choose" leaves every code as it was. controleparcours warns about
+        ' it.
+        If Compatibility.VB6.Support.GetItemString(listmt, listmt.SelectedIndex) = PCS_ACHOISIR Then
+            Exit Function
+        End If
+
+        If listmt.Items.Count = 0 Then Exit Function
+
+        Dim keynom As String
+        Dim controleerreur As Integer
+        keynom = "general"
+        Dim keyval As String = "afficheerreurparcours"
+        ' A non-zero "afficheerreurparcours" in the ini file shows a message when no rule matched.
+        ' topMT becomes "O", IPS becomes blank, and the flags are unchanged.
+        controleerreur = GetPrivateProfileint(keynom, keyval, 0, tcecini)
+        If controleerreur <> 0 Then
+            MsgBox("Cas d'erreur de gestion du parcours de soins")
+        End If
+
+        facfse.ident.topMT = "O"
+        facfse.ident.IPS = " "
+        Exit Function
+
+    End Function
+    Public Function medecintraitantsubstitution() As Boolean
+        medecintraitantsubstitution = False
+
+        If listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(listmt, listmt.SelectedIndex) = PCS_REMPLACE Then
+                medecintraitantsubstitution = True
+            End If
+        End If
+
+    End Function
+    Public Function orienteparmt() As Boolean
+        orienteparmt = False
+        If listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(listmt, listmt.SelectedIndex) = PCS_ORIENTE_MT Then
+                orienteparmt = True
+            End If
+        End If
+    End Function
+    Public Function orienteautre() As Boolean
+        orienteautre = False
+        If listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(listmt, listmt.SelectedIndex) = PCS_ORIENTE_AUTRE Then
+                orienteautre = True
+            End If
+        End If
+    End Function
+    Public Function accesdirect() As Boolean
+        accesdirect = False
+        If listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(listmt, listmt.SelectedIndex) = PCS_ACCES_DIRECT Then
+                accesdirect = True
+            End If
+        End If
+    End Function
+    Public Function horsaccesdirect() As Boolean
+        horsaccesdirect = False
+        If listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(listmt, listmt.SelectedIndex) = PCS_HORS_ACCES Then
+                horsaccesdirect = True
+            End If
+        End If
+    End Function
+    Public Function horsparcours() As Boolean
+        horsparcours = False
+        If listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(listmt, listmt.SelectedIndex) = PCS_HORS_PARCOURS Then
+                horsparcours = True
+            End If
+        End If
+    End Function
+    Public Function nouveautraitant() As Boolean
+        nouveautraitant = False
+        If listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(listmt, listmt.SelectedIndex) = PCS_NOUVEAU Then
+                nouveautraitant = True
+            End If
+        End If
+    End Function
+    Public Function medecindesarmees() As Boolean
+        medecindesarmees = False
+        If listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(listmt, listmt.SelectedIndex) = PCS_ARMEE Then
+                medecindesarmees = True
+            End If
+        End If
+    End Function
+    Public Function horsresidence() As Boolean
+        horsresidence = False
+        If listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(listmt, listmt.SelectedIndex) = PCS_HORS_RESIDENCE Then
+                horsresidence = True
+            End If
+        End If
+    End Function
+    Public Function choixurgence() As Boolean
+        choixurgence = False
+        If listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(listmt, listmt.SelectedIndex) = PCS_URGENCE Then
+                choixurgence = True
+            End If
+        End If
+
+    End Function
 End Class

@@ -262,7 +262,7 @@ Partial Friend Class Formsoin
 	End Sub
 
 	Private Sub listmt_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles listmt.SelectedIndexChanged
-		If encoursgp Or mparcoursdesoins.encoursgp Then Exit Sub
+		If encoursgp Then Exit Sub
 		geretopparcours()
 		recalculFeuille()
 	End Sub

@@ -40,7 +40,7 @@ Module Interface_pour_library_transCAM_sortie
         ' With nothing selected the care pathway is computed from an empty string.
         If Formsoin.FormSoin_Instance.listmt.SelectedIndex > -1 Then selectedmt = Formsoin.FormSoin_Instance.listmt.GetItemText(Formsoin.FormSoin_Instance.listmt.SelectedItem)
 
-        TransCAM_Library.Strfse.facfse.ident.parcours_de_soins = get_parcours_de_soins(selectedmt)
+        TransCAM_Library.Strfse.facfse.ident.parcours_de_soins = Interface_entree_librairie.get_parcours_de_soins(selectedmt)
     End Sub
 
     Public Sub set_parametres_ligne_presta()
@@ -632,14 +632,14 @@ Module Interface_pour_library_transCAM_sortie
         ' Without a treating doctor only the library pathway is reset; the three treating-doctor
         ' boxes are left as they are.
         If possedeUnMedecinTraitant Then
-            If mparcoursdesoins.jesuismedecintraitantdanslabase() Then
+            If TransCAM_Library.patient_base.jesuismedecintraitantdanslabase() Then
                 Formsoin.FormSoin_Instance.Checkjemt.CheckState = CheckState.Checked
             Else
                 noma = ""
                 prena = ""
                 ' The names are filled only when a doctor is found, but the declared-doctor box is
                 ' checked either way.
-                If mparcoursdesoins.autremedecintraitant(noma, prena) Then
+                If TransCAM_Library.patient_base.autremedecintraitant(noma, prena) Then
                     Formsoin.FormSoin_Instance.nomoriente.Text = noma
                     Formsoin.FormSoin_Instance.prenomoriente.Text = prena
                 End If

@@ -173,7 +173,7 @@ Friend Class frmps
             dateinstallsm.Value = ""
         End If
 
-        If Not reinitparcours() Then
+        If Not Formsoin.FormSoin_Instance.reinitparcours() Then
         End If
 
         recpr.Update()

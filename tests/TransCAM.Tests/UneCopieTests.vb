@@ -7,7 +7,7 @@ Public Class UneCopieTests
     ''' shrinks: a name made one leaves it.
     ''' </summary>
     Private Shared ReadOnly encoreEnDouble As String() = {
-        "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "Mmain", "mparcoursdesoins", "Mutuelles", "Requete",
+        "accesAdr", "AdrService", "CCAMmod", "CCAMreindex", "Mmain", "Mutuelles", "Requete",
         "Resultat", "SMTPUtil", "structures_publiques_cps", "trfsexml", "vbcartevitale"}
 
     ''' <summary>
