@@ -3,29 +3,21 @@ Imports Xunit
 
 Public Class UneCopieTests
     ''' <summary>
-    ''' The type names still compiled in two parts, each to become one copy (issue 22). This list only
-    ''' shrinks: a name made one leaves it.
-    ''' </summary>
-    Private Shared ReadOnly encoreEnDouble As String() = {
-        "Requete", "Resultat"}
-
-    ''' <summary>
-    ''' Each class is compiled once: no top-level type name stands in two of the four parts (the names
-    ''' above excepted, until they are one; each of them must still stand twice, else it leaves the list).
+    ''' Each class is compiled once (issue 22): no top-level type stands in two of the four parts under
+    ''' one name, the name read below the part's root namespace (001's TransCAM_Library.X and 004's
+    ''' TransCAM.X are one name; 001's fr.annuaireamc.ws.Requete and 002's ServiceIDIR.Requete, two
+    ''' services' messages, are two).
     ''' </summary>
     <Fact>
     Public Sub EachClassIsCompiledOnce()
         Dim parts = {"TransCAM", "TransCAM_Library", "Teleservices", "DMPLibrary"}
-        Dim noms = parts.SelectMany(Function(p) TypesDe(Assembly.Load(p)).
+        Dim enDouble = parts.SelectMany(Function(p) TypesDe(Assembly.Load(p)).
             Where(Function(t) Not t.IsNested AndAlso Not t.Name.StartsWith("<") AndAlso Not EstDeMy(t)).
-            Select(Function(t) New With {.Nom = t.Name, .Part = p})).
+            Select(Function(t) New With {.Nom = If(t.FullName.StartsWith(p & "."), t.FullName.Substring(p.Length + 1), t.FullName), .Part = p})).
             GroupBy(Function(x) x.Nom, StringComparer.OrdinalIgnoreCase).
             Where(Function(g) g.Select(Function(x) x.Part).Distinct().Count() > 1).
-            ToDictionary(Function(g) g.Key, Function(g) String.Join(",", g.Select(Function(x) x.Part).Distinct()), StringComparer.OrdinalIgnoreCase)
-        Dim enTrop = noms.Keys.Where(Function(n) Not encoreEnDouble.Contains(n, StringComparer.OrdinalIgnoreCase)).Select(Function(n) n & " (" & noms(n) & ")")
-        Dim faits = encoreEnDouble.Where(Function(n) Not noms.ContainsKey(n))
-        Assert.True(Not enTrop.Any(), "compiled in two parts: " & String.Join(", ", enTrop))
-        Assert.True(Not faits.Any(), "compiled once now, to leave the list: " & String.Join(", ", faits))
+            Select(Function(g) g.Key & " (" & String.Join(",", g.Select(Function(x) x.Part).Distinct()) & ")")
+        Assert.True(Not enDouble.Any(), "compiled in two parts: " & String.Join(", ", enDouble))
     End Sub
 
     Private Shared Function TypesDe(asm As Assembly) As IEnumerable(Of Type)
