@@ -161,9 +161,8 @@ Public Class FrmNouveauPatientAdr
 
     Private Sub FrmNouveauPatientAdr_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.BackColor = Formsoin.Panelpresc2.BackColor
-        ' 273 is the narrow width. FenetreEtendueBt toggles it to 453 to show the extra fields.
-        Me.Width = 273
-        Me.Height = 200
+        ' The narrow width is the designer's, scaled to the font (AutoScaleMode Font: 273 wide on
+        ' Windows' font, wider under Mono's). FenetreEtendueBt widens it to show the extra fields.
         useAdr = False
         NumAssureTextBox.ForeColor = ColorTranslator.FromOle(vbWindowText)
         cleTextBox.ForeColor = ColorTranslator.FromOle(vbWindowText)
@@ -233,12 +232,13 @@ Public Class FrmNouveauPatientAdr
     End Sub
 
     Private Sub FenetreEtendueBt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FenetreEtendueBt.Click
-        ' The threshold of 350 lies between 273 and 453, so each click switches between the two
-        ' widths.
+        ' The threshold of 350 lies between the narrow and the wide widths, so each click switches
+        ' between the two. The step is the extra fields' width, from the key box's right edge to the
+        ' certified NIR's (180 on Windows' font, scaled with the form's font).
         If Me.Width < 350 Then
-            Me.Width = Me.Width + 180
+            Me.Width = Me.Width + (NirCertifieTextBox.Right - cleTextBox.Right)
         Else
-            Me.Width = Me.Width - 180
+            Me.Width = Me.Width - (NirCertifieTextBox.Right - cleTextBox.Right)
         End If
     End Sub
 
