@@ -15,6 +15,12 @@ Partial Friend Class frmMain
 
 #Region "Démarrage et fermeture"
 
+    ''' <summary>
+    ''' The MDI main window. Load sets it before the library is initialised, so that the library's
+    ''' callbacks and the other screens find it.
+    ''' </summary>
+    Public Shared fMainForm As frmMain
+
     Private Sub frmMain_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Load
         ' fMainForm is set first: the library's callbacks reach the main window through it while
         ' it starts.
@@ -33,8 +39,10 @@ Partial Friend Class frmMain
         Teleservices.interface_entree_TLSI.initialiser_acces_dmp(interface_librairie)
         ' The program's screens read the same ini through the shared settings.
         structures_publiques_generales.tcecini = structures_publiques_librairie.tcecini
+        ' and the qualification mode, under which the teleservices' mail seeks the insurer's test certificates.
+        structures_publiques_generales.encoursagrement = structures_publiques_librairie.encoursagrement
         ' and the CCAM base, where the care sheet looks up the acts typed on its lines.
-        If TransCAM_Library.CCAMmod.CCAM_Init(structures_publiques_librairie.tcecini, "general", "baseccam") Then CCAM_db = TransCAM_Library.CCAMmod.CCAM_db
+        TransCAM_Library.CCAMmod.CCAM_Init(structures_publiques_librairie.tcecini, "general", "baseccam")
         ' The patients' base, which the care sheet, the patient screens and the library's patient file read.
         Dim chaine As String = Space(255)
         Dim lon As Integer = GetPrivateProfileString("general", "basepatient", "", chaine, 250, tcecini)
