@@ -75,22 +75,7 @@ Public Class FeuilleDeSoinsTests
             "104|MARTIN||CLAIRE|12 RUE DES LILAS||||75011 PARIS||||20120904|1|6||||",
             "105|20240101|20301231", "106|20240101|20301231|0|0100"})
         Environment.SetEnvironmentVariable("TRANSCAM_CARTES", base.Dossier)
-        ' The card's practitioner, known to the base, with its card's situation.
-        Dim praticien = TransCAM_Library.accesbd32.bdd.OpenRecordset("praticien")
-        praticien.AddNew()
-        For Each champ As String In ("nomps=DUPONT;prenomps=JEANNE;noidentnat=99900012345;typidentnat=8;cleidentnat=6;typcarteps=0;" &
-                                     "numerosituation=48;modeexercice=0;statutexercice=1;secteuractivite=31;typidentstruc=4;noidentstruc=999000123;" &
-                                     "cleidentstruc=4;raisonsocstruc=CABINET DUPONT;noidentfac=991234567;cleidentfac=8;codconventionnel=1;specialite=01;" &
-                                     "zonetarifaire=24;zoneik=00;agrement1=0;agrement2=0;agrement3=0;habfse=1;hablot=1;caisseexecutant=991;optioncoordination=N;Password=secret").Split(";"c)
-            praticien.Fields(champ.Split("="c)(0)).Value = champ.Split("="c)(1)
-        Next
-        praticien.Fields("datepreminstall").Value = Date.FromOADate(0)
-        praticien.Fields("dateinstallsm").Value = Date.FromOADate(0)
-        praticien.Update()
-        Dim mutuelle = TransCAM_Library.accesbd32.bdd.OpenRecordset("mutuelles4")
-        mutuelle.AddNew()
-        mutuelle.Fields("specialite").Value = 1
-        mutuelle.Update()
+        BaseDeTest.AjouterPraticien(TransCAM_Library.accesbd32.bdd)
         AddHandler minuterie.Tick, Sub()
                                        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
                                            If f.GetType().Name = "Formcreateacte" And acteAFaire IsNot Nothing Then

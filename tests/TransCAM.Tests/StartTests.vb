@@ -40,22 +40,7 @@ Public Class StartTests
             p.WaitForExit()
         End Using
         Dim bd = New DAO.DBEngineClass().OpenDatabase(Path.Combine(dossier, "sesam32.mdb"))
-        Dim praticien = bd.OpenRecordset("praticien")
-        praticien.AddNew()
-        ' The card's holder and situation as cps.txt gives them, so that the card matches its record.
-        For Each champ As String In ("nomps=DUPONT;prenomps=JEANNE;noidentnat=99900012345;typidentnat=8;cleidentnat=6;typcarteps=0;" &
-                                     "numerosituation=48;modeexercice=0;statutexercice=1;secteuractivite=31;typidentstruc=4;noidentstruc=999000123;" &
-                                     "cleidentstruc=4;raisonsocstruc=CABINET DUPONT;noidentfac=991234567;cleidentfac=8;codconventionnel=1;specialite=01;" &
-                                     "zonetarifaire=24;zoneik=00;agrement1=0;agrement2=0;agrement3=0;habfse=1;hablot=1;caisseexecutant=991;optioncoordination=N;Password=secret").Split(";"c)
-            praticien.Fields(champ.Split("="c)(0)).Value = champ.Split("="c)(1)
-        Next
-        praticien.Fields("datepreminstall").Value = Date.FromOADate(0)
-        praticien.Fields("dateinstallsm").Value = Date.FromOADate(0)
-        praticien.Update()
-        Dim mutuelle = bd.OpenRecordset("mutuelles4")
-        mutuelle.AddNew()
-        mutuelle.Fields("specialite").Value = 1
-        mutuelle.Update()
+        BaseDeTest.AjouterPraticien(bd)
         bd.Close()
         Dim ini = Path.Combine(dossier, "tcsoin.ini")
         File.WriteAllText(ini, File.ReadAllText(Path.Combine(racine, "004_TransCAM/src/setup/tcsoin.ini")).Replace("004_TransCAM\src\setup\bd", dossier).Replace("[general]", "[general]" & vbLf & "codepinlecteur=1"))

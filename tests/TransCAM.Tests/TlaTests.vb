@@ -48,7 +48,7 @@ Public Class TlaTests
                 Next
 
                 Choisir(Sub(f) f.MettreAJourTLAToolStripMenuItem.PerformClick(), Bouton("Yes"))
-                Assert.Equal({"TLA0000001", "1"}, {CStr(Lire("select numeroSerie from TLA")(0)), CStr(Lire("select enteteNumeroFse from TLA")(0))})
+                Assert.Equal({"TLA0000001", "1"}, {CStr(BaseDeTest.Lire("select numeroSerie from TLA")(0)), CStr(BaseDeTest.Lire("select enteteNumeroFse from TLA")(0))})
 
                 ' The PIN asked when the CPS is not active, the visit return confirmed, its summary read.
                 Dim bilan = ""
@@ -78,7 +78,7 @@ Public Class TlaTests
                         repondre, repondre, repondre)
                 Assert.Contains("FSE TLA signées : 1", bilan)
                 Assert.Contains("Données bénéficiaires : 2", bilan)
-                Assert.Equal({"E", "B2991234567011310002"}, Lire("select SDES_TYPE_FSE, SDES_REGROUP_LOT from stockage_DES where SDES_NO_FACT_TLA = 1000001").Select(Function(v) CStr(v)).ToArray())
+                Assert.Equal({"E", "B2991234567011310002"}, BaseDeTest.Lire("select SDES_TYPE_FSE, SDES_REGROUP_LOT from stockage_DES where SDES_NO_FACT_TLA = 1000001").Select(Function(v) CStr(v)).ToArray())
                 Assert.DoesNotContain(File.ReadAllLines(Path.Combine(base.Dossier, "tla.txt")), Function(l) l.StartsWith("72|"))
             End Using
         Finally
@@ -86,9 +86,4 @@ Public Class TlaTests
             Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
-
-    Private Shared Function Lire(sql As String) As Object()
-        Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset(sql)
-        Return Enumerable.Range(0, rs.Fields.Count).Select(Function(i) rs.Fields(i).Value).ToArray()
-    End Function
 End Class

@@ -48,20 +48,15 @@ Public Class TransmissionTests
                 assureur.AttendreRetours()
                 Choisir(Sub(f) f.mnuTransfert.PerformClick(), Bouton("Yes"))
 
-                Dim lot = Lire("select ENV_ETAT, ENV_ACCEPTE from ENVOI_LOT")
+                Dim lot = BaseDeTest.Lire("select ENV_ETAT, ENV_ACCEPTE from ENVOI_LOT")
                 Assert.Equal({CInt(structures_publiques_fse.EtatLot.ETATLOT_ARLRECU), True}, {CInt(lot(0)), CBool(lot(1))})
-                Dim paiement = Lire("select fsecreation, montantact, retourtraite from retourpaiements")
+                Dim paiement = BaseDeTest.Lire("select fsecreation, montantact, retourtraite from retourpaiements")
                 Assert.Equal({No, 17.5, "P"}, {paiement(0), paiement(1), paiement(2)})
             End Using
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
-
-    Private Shared Function Lire(sql As String) As Object()
-        Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset(sql)
-        Return Enumerable.Range(0, rs.Fields.Count).Select(Function(i) rs.Fields(i).Value).ToArray()
-    End Function
 
     ''' <summary>The user's press of the mouse on the grid's cell.</summary>
     Private Shared Sub Cliquer(grille As DataGridView, ligne As Integer, colonne As Integer)

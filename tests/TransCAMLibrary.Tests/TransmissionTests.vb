@@ -35,18 +35,18 @@ Public Class TransmissionTests
         Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier)
             assureur.Preparer(No)
             Assert.Equal(-1S, Stockage.SignerFSEStockee(accesbd32.bdd, "stockage", No))
-            Assert.True(Lire("select SDES_FSE_SIGNEE from stockage_DES")(0))
+            Assert.True(BaseDeTest.Lire("select SDES_FSE_SIGNEE from stockage_DES")(0))
             Assert.True(MettreEnLot())
             Transmit.Transmission(0)
-            Assert.Equal(CInt(structures_publiques_fse.EtatLot.ETATLOT_ENVOYE), Lire("select ENV_ETAT from ENVOI_LOT")(0))
+            Assert.Equal(CInt(structures_publiques_fse.EtatLot.ETATLOT_ENVOYE), BaseDeTest.Lire("select ENV_ETAT from ENVOI_LOT")(0))
             assureur.AttendreRetours()
             Transmit.Transmission(0)
 
-            Dim lot = Lire("select ENV_ETAT, ENV_ACCEPTE from ENVOI_LOT")
+            Dim lot = BaseDeTest.Lire("select ENV_ETAT, ENV_ACCEPTE from ENVOI_LOT")
             Assert.Equal(CInt(structures_publiques_fse.EtatLot.ETATLOT_ARLRECU), lot(0))
             Assert.True(lot(1))
-            Assert.True(Lire("select SDES_ACCEPTEE from stockage_DES")(0))
-            Dim paiement = Lire("select fsecreation, montantact, retourtraite from retourpaiements")
+            Assert.True(BaseDeTest.Lire("select SDES_ACCEPTEE from stockage_DES")(0))
+            Dim paiement = BaseDeTest.Lire("select fsecreation, montantact, retourtraite from retourpaiements")
             Assert.Equal({No, 17.5, "P"}, {paiement(0), paiement(1), paiement(2)})
         End Using
     End Sub
@@ -62,18 +62,12 @@ Public Class TransmissionTests
             assureur.AttendreRetours()
             Transmit.Transmission(0)
 
-            Assert.False(Lire("select ENV_ACCEPTE from ENVOI_LOT")(0))
-            Assert.Equal({"3002", "000000042 CPS en opposition"}, Lire("select ARL_CODE_TRAIT, ARL_LIBELLE_TRAIT from ARL").Cast(Of String))
-            Assert.True(Lire("select SDES_ANNULEE from stockage_DES")(0))
-            Assert.Empty(Lire("select fsecreation from retourpaiements"))
+            Assert.False(BaseDeTest.Lire("select ENV_ACCEPTE from ENVOI_LOT")(0))
+            Assert.Equal({"3002", "000000042 CPS en opposition"}, BaseDeTest.Lire("select ARL_CODE_TRAIT, ARL_LIBELLE_TRAIT from ARL").Cast(Of String))
+            Assert.True(BaseDeTest.Lire("select SDES_ANNULEE from stockage_DES")(0))
+            Assert.Empty(BaseDeTest.Lire("select fsecreation from retourpaiements"))
         End Using
     End Sub
-
-    Private Shared Function Lire(sql As String) As Object()
-        Dim rs = accesbd32.bdd.OpenRecordset(sql)
-        If rs.EOF Then Return {}
-        Return Enumerable.Range(0, rs.Fields.Count).Select(Function(i) rs.Fields(i).Value).ToArray()
-    End Function
 
     ''' <summary>The FSE waiting for its lot, as the signing screen marks it, goes in a lot.</summary>
     Private Shared Function MettreEnLot() As Boolean
