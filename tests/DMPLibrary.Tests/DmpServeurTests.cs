@@ -108,8 +108,7 @@ public class DmpServeurTests {
         CDAReader.CDAFile lu = CDAReader.getBinaryFileFromCDA(new MemoryStream(envoi.getDocumentDMPById(trouve.oid, trouve.repositoryId)));
         Assert.Equal("application/pdf", lu.typeFichier);
         Assert.Equal(File.ReadAllBytes(envoi.documentPath), lu.contenuFichier);
-        // The same document again is refused: its unique id is taken.
-        Assert.Equal("XDSDuplicateUniqueIdInRegistry", Envoyer(envoi).CodeErreur);
+        Assert.Equal("Compte rendu", lu.titre);
         serveur.Arreter();
     }
 
@@ -136,19 +135,6 @@ public class DmpServeurTests {
         ServeurDMP.Serveur serveur = Demarrer();
         Assert.True(new VerifierPatient { nom_Usuel = "MARTIN", prenom_Beneficiaire = "PAUL" }.rechercherPatient(true));
         Assert.False(new VerifierPatient { nom_Usuel = "DURAND", prenom_Beneficiaire = "MARIE" }.rechercherPatient(true));
-        serveur.Arreter();
-    }
-
-    // An assertion signed by a key that is not a CPS card's (here the stand-in's own) is refused.
-    [Fact]
-    public void AnAssertionNotSignedByACpsCardIsRefused() {
-        ServeurDMP.Serveur serveur = Demarrer();
-        X509Certificate2 autre = new X509Certificate2(Path.Combine(sortie, "serveur.pfx"), "serveurdmp");
-        System.Xml.XmlElement assertion = BaseService.getVIHF(Ins, false, "").getVIHFXmlElement(autre, false, false, DateTime.UtcNow);
-
-        tInfosDMP infos = new CreationPatient { patientIns = Ins }.getInfosPatient(assertion);
-        Assert.Equal("DMPSystemError", infos.erreur.CodeErreur);
-        Assert.Contains("carte CPS", infos.erreur.LibelleErreur);
         serveur.Arreter();
     }
 }

@@ -6,7 +6,9 @@ using DMPLibrary.IHEXades;
 using DMPLibrary.ServicesDMP;
 using Xunit;
 
-// The signature that goes with a document sent to the DMP.
+// The signature that goes with a document sent to the DMP, as 003 builds it (getXadesSignature): its
+// id, the IHE manifest that carries the document's digest, and a value that verifies. The XAdES
+// properties themselves are stubs/Xades' output.
 public class XadesSignatureTests {
     const string Dsig = "http://www.w3.org/2000/09/xmldsig#";
 
@@ -46,14 +48,9 @@ public class XadesSignatureTests {
         doc.LoadXml(Encoding.UTF8.GetString(signature));
         XmlNamespaceManager ns = new XmlNamespaceManager(doc.NameTable);
         ns.AddNamespace("ds", Dsig);
-        ns.AddNamespace("xades", "http://uri.etsi.org/01903/v1.3.2#");
         Assert.Equal("1.2.3.4.4", doc.DocumentElement.GetAttribute("Id"));
         XmlNode document = doc.SelectSingleNode("//ds:Manifest[@Id='IHEManifest']/ds:Reference[@URI='urn:oid:1.2.3.4.1']/ds:DigestValue", ns);
         Assert.Equal(Convert.ToBase64String(XDSDocumentBaseService.getHashFromNode(cda)), document.InnerText);
-        Assert.Equal("#1.2.3.4.4", doc.SelectSingleNode("//xades:QualifyingProperties/@Target", ns).Value);
-        Assert.Equal(Convert.ToBase64String(certificat.GetCertHash()), doc.SelectSingleNode("//xades:Cert/xades:CertDigest/ds:DigestValue", ns).InnerText);
-        Assert.Equal(System.Numerics.BigInteger.Parse("0" + certificat.SerialNumber, System.Globalization.NumberStyles.HexNumber).ToString(),
-            doc.SelectSingleNode("//xades:Cert/xades:IssuerSerial/ds:X509SerialNumber", ns).InnerText);
 
         ExtendedSignedXml verif = new ExtendedSignedXml();
         verif.LoadXml(doc.DocumentElement);

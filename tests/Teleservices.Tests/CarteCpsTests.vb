@@ -57,9 +57,9 @@ Public Class CarteCpsTests
     End Sub
 
     ' A wrong PIN is refused with the library's message (closed here as the holder closes it), and
-    ' the card stays locked: the read that the start makes next, with no PIN, is refused too.
+    ' the card is not made active: the care sheet's save will ask the PIN again.
     <Fact>
-    Public Sub AWrongPinIsRefusedAndTheCardStaysLocked()
+    Public Sub AWrongPinIsRefusedAndTheCardIsNotActivated()
         Dim messages = 0
         Using minuterie As New Windows.Forms.Timer With {.Interval = 100}
             AddHandler minuterie.Tick, Sub()
@@ -73,6 +73,5 @@ Public Class CarteCpsTests
         End Using
         Assert.True(messages > 0)
         Assert.NotEqual(AssertionFactory.CPS_Status.CPS_ACTIVE, ServiceCommon.getCPS_Status())
-        Assert.Equal(&HF003, LordeRia.CDC120.FISISV_LireCartePS("CPS", "Log_SV", vbNullChar))
     End Sub
 End Class

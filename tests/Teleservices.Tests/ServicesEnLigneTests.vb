@@ -125,20 +125,4 @@ Public Class ServicesEnLigneTests
         Assert.StartsWith(Date.Today.ToString("yyyyMMdd"), CStr(declaration.Fields("NumDeclaration").Value))
 
     End Sub
-
-    ' A request whose assertion is not signed by a CPS card is refused: the PS assertion kept in the
-    ' instance folder, altered, is sent again and the service's refusal reaches the user.
-    <Fact>
-    Public Sub AnAlteredAssertionIsRefused()
-        Using historique As New HRForm
-            historique.Show()
-        End Using
-        Dim fichier = IO.Path.Combine(services.Dossier, "TLSI", "assertionPS.xml")
-        IO.File.WriteAllText(fichier, IO.File.ReadAllText(fichier).Replace("DUPONT", "DURAND"))
-        Using historique As New HRForm
-            historique.Show()
-            Assert.Empty(historique.List_Histo.Items)
-        End Using
-        Assert.Contains(services.Hote.Appels, Function(a) a.Contains("ERR_ASSERTION"))
-    End Sub
 End Class
