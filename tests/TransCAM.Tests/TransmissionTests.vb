@@ -15,7 +15,8 @@ Public Class TransmissionTests
     ''' <summary>
     ''' The sheet's row clicked once enables Signer la facture; signed, marked for sending and
     ''' prepared (the CPS PIN asked), it goes in a lot that Transmettre maintenant sends; the next
-    ''' one reads its ARL (the lot accepted) and its RSP (the AMO part paid, the invoice reconciled).
+    ''' one reads its ARL (the lot and its invoice accepted) and its RSP (the AMO part paid, the invoice
+    ''' reconciled).
     ''' </summary>
     <Fact>
     Public Sub TheMenusSignSendAndReadTheReturnsOfAStoredFse()
@@ -50,6 +51,7 @@ Public Class TransmissionTests
 
                 Dim lot = BaseDeTest.Lire("select ENV_ETAT, ENV_ACCEPTE from ENVOI_LOT")
                 Assert.Equal({CInt(structures_publiques_fse.EtatLot.ETATLOT_ARLRECU), True}, {CInt(lot(0)), CBool(lot(1))})
+                Assert.True(BaseDeTest.Lire("select SDES_ACCEPTEE from stockage_DES")(0))
                 Dim paiement = BaseDeTest.Lire("select fsecreation, montantact, retourtraite from retourpaiements")
                 Assert.Equal({No, 17.5, "P"}, {paiement(0), paiement(1), paiement(2)})
             End Using

@@ -6,7 +6,8 @@ Imports lib_ = TransCAM_Library.structures_publiques_librairie
 
 ' A stored care sheet goes the way of a lot through the library's own calls: signed with the CPS
 ' (Stockage.SignerFSEStockee), put in a lot (EnvoyerFSE), sent to the insurer's stand-in
-' (stubs/Assureur, started on free ports) by a transmission, whose next run reads its returns.
+' (stubs/Assureur, started on free ports) by a transmission, whose next run reads its returns. The
+' accepted lot's way is the program's menus' (TransCAM.Tests' TransmissionTests); here, a refused one.
 <Collection("bibliotheque")>
 Public Class TransmissionTests
     Implements IDisposable
@@ -28,27 +29,6 @@ Public Class TransmissionTests
     Public Sub Dispose() Implements IDisposable.Dispose
         reponse.Dispose()
         Threading.Thread.CurrentThread.CurrentCulture = culture
-    End Sub
-
-    <Fact>
-    Public Sub FseIsSignedSentAndItsReturnsRead()
-        Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier)
-            assureur.Preparer(No)
-            Assert.Equal(-1S, Stockage.SignerFSEStockee(accesbd32.bdd, "stockage", No))
-            Assert.True(BaseDeTest.Lire("select SDES_FSE_SIGNEE from stockage_DES")(0))
-            Assert.True(MettreEnLot())
-            Transmit.Transmission(0)
-            Assert.Equal(CInt(structures_publiques_fse.EtatLot.ETATLOT_ENVOYE), BaseDeTest.Lire("select ENV_ETAT from ENVOI_LOT")(0))
-            assureur.AttendreRetours()
-            Transmit.Transmission(0)
-
-            Dim lot = BaseDeTest.Lire("select ENV_ETAT, ENV_ACCEPTE from ENVOI_LOT")
-            Assert.Equal(CInt(structures_publiques_fse.EtatLot.ETATLOT_ARLRECU), lot(0))
-            Assert.True(lot(1))
-            Assert.True(BaseDeTest.Lire("select SDES_ACCEPTEE from stockage_DES")(0))
-            Dim paiement = BaseDeTest.Lire("select fsecreation, montantact, retourtraite from retourpaiements")
-            Assert.Equal({No, 17.5, "P"}, {paiement(0), paiement(1), paiement(2)})
-        End Using
     End Sub
 
     ''' <summary>A lot from a practitioner in opposition comes back refused (3002): its invoice is cancelled.</summary>
