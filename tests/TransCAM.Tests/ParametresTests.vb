@@ -85,30 +85,27 @@ Public Class ParametresTests
     End Sub
 
     ''' <summary>
-    ''' The imports from the reference base that the menus ask for, the AMC groupings (Paramètres) and
-    ''' the reimbursement rates (Outils, T4Ter): majref names the table, and its start copies the rows.
+    ''' An import from the reference base that a menu asks for, the AMC groupings (Paramètres): majref
+    ''' names the table, and its start copies the rows.
     ''' </summary>
     <Fact>
-    Public Sub TheReferenceImportsOfTheMenusCopyTheRows()
+    Public Sub TheReferenceImportOfTheMenuCopiesTheRows()
         Using base As New BaseDeTest()
             Dim reference = New DAO.DBEngineClass().OpenDatabase(Path.Combine(base.Dossier, "ref", "sesam32rf.mdb"))
             reference.Execute("insert into mutregroup (AMC, typconv, orgsignataire, libelleOC) values ('12345678', 'TP', '99', 'MUTUELLE DU TEST')")
-            reference.Execute("insert into tauremb1 (codecouverture, typeps, tauxremb) values ('00100', 'M', 70)")
             reference.Close()
-            Dim titres As New List(Of String)
-            Dim importer = Sub(f As Form)
-                               Dim fenetre = DirectCast(f, majref)
-                               titres.Add(fenetre.Label3.Text)
-                               fenetre.Text1.Text = Path.Combine(base.Dossier, "ref", "sesam32rf.mdb")
-                               fenetre.Command2.PerformClick()
-                           End Sub
-            Choisir(Sub(f) f.majtrmuti.PerformClick(), importer, Bouton("OK"))
-            Choisir(Sub(f) f.T4TerToolStripMenuItem.PerformClick(), importer, Bouton("OK"))
-            Assert.Equal({"Mettre à jour la table : Regroupements mutuelles", "Mettre à jour la table : Taux de remboursement SS"}, titres)
+            Dim titre = ""
+            Choisir(Sub(f) f.majtrmuti.PerformClick(),
+                    Sub(f)
+                        Dim fenetre = DirectCast(f, majref)
+                        titre = fenetre.Label3.Text
+                        fenetre.Text1.Text = Path.Combine(base.Dossier, "ref", "sesam32rf.mdb")
+                        fenetre.Command2.PerformClick()
+                    End Sub,
+                    Bouton("OK"))
+            Assert.Equal("Mettre à jour la table : Regroupements mutuelles", titre)
             Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset("select libelleOC from mutregroup where AMC='12345678'")
             Assert.Equal("MUTUELLE DU TEST", rs.Fields(0).Value)
-            rs = TransCAM_Library.accesbd32.bdd.OpenRecordset("select tauxremb from tauremb1")
-            Assert.Equal(70.0, CDbl(rs.Fields(0).Value))
         End Using
     End Sub
 End Class

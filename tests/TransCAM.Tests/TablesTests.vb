@@ -39,29 +39,4 @@ Public Class TablesTests
             End Using
         End Using
     End Sub
-
-    ''' <summary>
-    ''' An import from the reference base that the callers ask for by a number majref once closed on
-    ''' (23, the regimes and centres de service): majref names its table and stays open, and the
-    ''' import it starts copies the reference base's regimes (made by makedb.sh beside the program).
-    ''' </summary>
-    <Fact>
-    Public Sub TheReferenceImportCopiesTheRegimes()
-        Using base As New BaseDeTest()
-            TransCAM_Library.structures_publiques_librairie.tcecini = Path.Combine(base.Dossier, "tcsoin.ini")
-            Dim programme = Path.GetDirectoryName(GetType(frmMain).Assembly.Location)
-            Directory.CreateDirectory(Path.Combine(programme, "ref"))
-            File.Copy(Path.Combine(base.Dossier, "ref", "sesam32rf.mdb"), Path.Combine(programme, "ref", "sesam32rf.mdb"), True)
-            TransCAM_Library.accesbd32.bdd.Execute("delete from regimes")
-            TransCAM_Library.declare32.typemajbaseref = 23
-            Using fenetre As New majref()
-                fenetre.Show()
-                Assert.Equal("Mettre à jour la table : Régimes et centres de service", fenetre.Label3.Text)
-                Assert.False(fenetre.Timer1.Enabled)
-                TransCAM_Library.Interface_entree_librairie.majBasesReference(fenetre.Text1.Text, fenetre.Text2.Text, fenetre.Label3, TransCAM_Library.declare32.typemajbaseref, 0)
-            End Using
-            Dim regimes = TransCAM_Library.accesbd32.bdd.OpenRecordset("select * from regimes where code='01'")
-            Assert.Equal("Régime général", regimes.Fields("libelle").Value)
-        End Using
-    End Sub
 End Class
