@@ -182,6 +182,7 @@ Public Class FeuilleDeSoinsTests
         Assert.Empty(messages)
         Dim fse = TransCAM_Library.accesbd32.bdd.OpenRecordset("stockage_DES")
         Assert.Equal({"MARTIN", "CLAIRE"}, {fse.Fields("sdes_nompatient").Value, fse.Fields("sdes_prenompatient").Value})
+        Assert.Equal(Today, CDate(fse.Fields("sdes_datfse").Value))
         Assert.True(CInt(TransCAM_Library.accesbd32.bdd.OpenRecordset("select count(*) as n from stockage_FSE where SFSE_CODE_STOCK=" & fse.Fields("SDES_CODE").Value).Fields("n").Value) > 0)
         Dim paiement = TransCAM_Library.accesbd32.bdd.OpenRecordset("paiements")
         Assert.Equal({51.5, 0.0}, {CDbl(paiement.Fields("montantpaye").Value), CDbl(paiement.Fields("modereglement").Value)})
