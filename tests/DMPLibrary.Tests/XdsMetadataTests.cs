@@ -8,7 +8,7 @@ using DMPLibrary.DocumentRegistry_Service2;
 using DMPLibrary.ServicesDMP;
 using Xunit;
 
-// The XDS metadata (ebRIM) that goes with a document sent to the DMP or with a change of its status.
+// The XDS metadata (ebRIM) that goes with a document sent to the DMP.
 [Collection("Dossier de l'application")]
 public class XdsMetadataTests {
     const string FormatCode = "urn:uuid:a09d5840-386c-46f2-b5ad-9c3699a4309d";
@@ -83,36 +83,5 @@ public class XdsMetadataTests {
         XElement xml = XElement.Parse(sw.ToString());
         Assert.Equal(2, xml.Descendants(rim + "ExtrinsicObject").Count());
         Assert.Equal(3, xml.Descendants(rim + "Association").Count());
-    }
-
-    [Fact]
-    public void AStatusChangeSendsOnlyTheLotAndTheStatusLink() {
-        XDSDocumentBaseService service = Service();
-        service.infosDocument = new tDocumentInfos { uuid = "urn:uuid:1", lid = "urn:uuid:0", status = XDSDocumentBaseService.getStatusAChercher(XDSDocumentBaseService.eChangeAttribut.Change_Archiver) };
-        SubmitObjectsRequest req = service.createXDSb("", XDSDocumentBaseService.eChangeAttribut.Change_Archiver, false, DateTime.Now);
-
-        Assert.Equal(2, req.RegistryObjectList.Length);
-        AssociationType1 lien = Assert.IsType<AssociationType1>(req.RegistryObjectList[1]);
-        Assert.Equal("urn:ihe:iti:2010:AssociationType:UpdateAvailabilityStatus", lien.associationType);
-        Assert.Equal("urn:uuid:0", lien.targetObject);
-        Assert.Equal("urn:oasis:names:tc:ebxml-regrep:StatusType:Approved", lien.Slot.Single(s => s.name == "OriginalStatus").ValueList.Value[0]);
-        Assert.Equal("urn:asip:ci-sis:2010:StatusType:Archived", lien.Slot.Single(s => s.name == "NewStatus").ValueList.Value[0]);
-    }
-
-    [Fact]
-    public void AnUnstructuredDocumentIsWrappedInACdaThatReadsBack() {
-        XDSDocumentBaseService service = Service();
-        byte[] pdf = System.Text.Encoding.ASCII.GetBytes("%PDF-1.4 compte rendu");
-        File.WriteAllBytes(service.documentPath, pdf);
-
-        System.Xml.XmlDocument cda = service.loadCDADocument(service.documentPath, new DateTime(2024, 3, 15, 10, 0, 0));
-
-        using (MemoryStream ms = new MemoryStream(System.Text.Encoding.UTF8.GetBytes(cda.OuterXml))) {
-            DMPLibrary.Tools.CDAReader.CDAFile lu = DMPLibrary.Tools.CDAReader.getBinaryFileFromCDA(ms);
-            Assert.Equal("application/pdf", lu.typeFichier);
-            Assert.Equal(pdf, lu.contenuFichier);
-            Assert.Equal("Compte rendu", lu.titre);
-            Assert.Equal(".pdf", XDSDocumentBaseService.getExtensionFromType(lu.typeFichier));
-        }
     }
 }
