@@ -9,7 +9,7 @@ Imports System.ServiceModel.Description
 Imports System.Xml.Serialization
 Imports System.Threading
 Imports System.Globalization
-Imports TLSi_AssertionLibrary
+Imports MeldeRen_AssertionLibrary
 Imports TransCAM_Library.interface_entree_generale_librairie
 Imports TransCAM_Library.structures_publiques_librairie
 Imports System.Text
@@ -64,8 +64,8 @@ Module AdrService
     ''' Creates the unique id message.
     ''' </summary>
     ''' <returns></returns>
-    Public Function createMessageID() As ServiceAUTH_APCV.AttributedURIType
-        Dim attributedURIType As New ServiceAUTH_APCV.AttributedURIType
+    Public Function createMessageID() As ServiceADR.AttributedURIType
+        Dim attributedURIType As New ServiceADR.AttributedURIType
         ' Each call gets a new message id with the "uuid:" prefix.
         attributedURIType.Value = "uuid:" & Guid.NewGuid().ToString
         Return attributedURIType
@@ -79,8 +79,8 @@ Module AdrService
     ''' <param name="IDAM">The idam.</param>
     ''' <param name="Version">The version.</param>
     ''' <returns></returns>
-    Public Function createContexteLPS(ByVal Emetteur As String, ByVal Nom As String, ByVal IDAM As String, ByVal Version As String) As ServiceAUTH_APCV.ContexteLPS
-        Dim contexteLPS As New ServiceAUTH_APCV.ContexteLPS
+    Public Function createContexteLPS(ByVal Emetteur As String, ByVal Nom As String, ByVal IDAM As String, ByVal Version As String) As ServiceADR.ContexteLPS
+        Dim contexteLPS As New ServiceADR.ContexteLPS
         contexteLPS.Emetteur = Emetteur
         Dim time = AssertionFactory.tempsGenerationAdrUTC
         ' The value is normalized through this round trip and then converted to UTC before it is
@@ -90,8 +90,8 @@ Module AdrService
         contexteLPS.Id = Guid.NewGuid().ToString
         contexteLPS.Version = "01_00"
         contexteLPS.Nature = "CTXLPS"
-        contexteLPS.LPS = New ServiceAUTH_APCV.LOGICIEL
-        contexteLPS.LPS.IDAM = New ServiceAUTH_APCV.IdentiteStringRef
+        contexteLPS.LPS = New ServiceADR.LOGICIEL
+        contexteLPS.LPS.IDAM = New ServiceADR.IdentiteStringRef
         contexteLPS.LPS.IDAM.R = "4"
         contexteLPS.LPS.IDAM.Value = IDAM
         contexteLPS.LPS.Version = Version
@@ -104,13 +104,13 @@ Module AdrService
     ''' Creates the bam.
     ''' </summary>
     ''' <returns></returns>
-    Public Function Create_Bam(ByVal cps_id As String) As ServiceAUTH_APCV.ContexteBAM
-        Dim bam As New ServiceAUTH_APCV.ContexteBAM
+    Public Function Create_Bam(ByVal cps_id As String) As ServiceADR.ContexteBAM
+        Dim bam As New ServiceADR.ContexteBAM
         bam.Version = "01_02"
         bam.Id = Guid.NewGuid.ToString
         bam.Temps = AssertionFactory.tempsGenerationAdr
         bam.Emetteur = cps_id
-        bam.COUVERTURE = New ServiceAUTH_APCV.Couverture
+        bam.COUVERTURE = New ServiceADR.Couverture
         bam.COUVERTURE.GrandRegime = code_Regime
         Try
             ' Organisme is set only when the code is numeric and greater than zero. A zero, empty
@@ -131,16 +131,16 @@ Module AdrService
             End If
         Catch
         End Try
-        bam.COUVERTURE.ASSURE = New ServiceAUTH_APCV.Assure
-        bam.COUVERTURE.ASSURE.Id = New ServiceAUTH_APCV.NIR
+        bam.COUVERTURE.ASSURE = New ServiceADR.Assure
+        bam.COUVERTURE.ASSURE.Id = New ServiceADR.NIR
         bam.COUVERTURE.ASSURE.Id.Num = NIR_Assure
         bam.COUVERTURE.ASSURE.Id.Cle = cle_NIR_Assure
-        bam.COUVERTURE.BENEFICIAIRE = New ServiceAUTH_APCV.Beneficiaire
+        bam.COUVERTURE.BENEFICIAIRE = New ServiceADR.Beneficiaire
         bam.COUVERTURE.BENEFICIAIRE.DateNai = getDateText_YYYY_MM_DD_FromXMLDate(date_Naissance)
         bam.COUVERTURE.BENEFICIAIRE.Rang = rang
         ' The beneficiary NIR block is sent only when a beneficiary NIR is present.
         If NIR_Beneficiaire <> "" Then
-            bam.COUVERTURE.BENEFICIAIRE.Nir = New ServiceAUTH_APCV.NIRCertifie
+            bam.COUVERTURE.BENEFICIAIRE.Nir = New ServiceADR.NIRCertifie
             bam.COUVERTURE.BENEFICIAIRE.Nir.Num = NIR_Beneficiaire
             bam.COUVERTURE.BENEFICIAIRE.Nir.Cle = cle_NIR_Beneficiaire
             If date_Certification_NIR = Nothing Then
@@ -161,24 +161,24 @@ Module AdrService
     ''' Creates the bam.
     ''' </summary>
     ''' <returns></returns>
-    Public Function Create_Adr_Request() As Requete_SE_REQ_ADR
-		Dim demande As New Requete_SE_REQ_ADR
+    Public Function Create_Adr_Request() As ServiceADR.Requete_SE_REQ_ADR
+		Dim demande As New ServiceADR.Requete_SE_REQ_ADR
 
 		demande.DatedeReference = getDateText_YYYY_MM_DD_From_DD_MM_YYYY(dateReference)
 
-		demande.BeneficiaireDeSoins = New BeneficiaireDeSoins_SE_REQ_ADR
+		demande.BeneficiaireDeSoins = New ServiceADR.BeneficiaireDeSoins_SE_REQ_ADR
 		demande.BeneficiaireDeSoins.DatedeNaissance = getDateText_YYYY_MM_DD_FromXMLDate(date_Naissance)
-		demande.BeneficiaireDeSoins.SituationAdministrativeAMO = New SituationAdministrativeAMO_SE_REQ_ADR
+		demande.BeneficiaireDeSoins.SituationAdministrativeAMO = New ServiceADR.SituationAdministrativeAMO_SE_REQ_ADR
 		demande.BeneficiaireDeSoins.SituationAdministrativeAMO.RangdeNaissance = rang
 		' NIRcertifie is added only when a beneficiary NIR is given. The insured NIR is always
 		' sent.
 		If NIR_Beneficiaire.Length > 0 Then
-			demande.BeneficiaireDeSoins.NIRcertifie = New Matricule_SE_REQ_ADR
+			demande.BeneficiaireDeSoins.NIRcertifie = New ServiceADR.Matricule_SE_REQ_ADR
 			demande.BeneficiaireDeSoins.NIRcertifie.Num = NIR_Beneficiaire
 			demande.BeneficiaireDeSoins.NIRcertifie.Cle = cle_NIR_Beneficiaire
 		End If
-		demande.BeneficiaireDeSoins.Assure = New Assure_SE_REQ_ADR
-		demande.BeneficiaireDeSoins.Assure.NIRassure = New Matricule_SE_REQ_ADR
+		demande.BeneficiaireDeSoins.Assure = New ServiceADR.Assure_SE_REQ_ADR
+		demande.BeneficiaireDeSoins.Assure.NIRassure = New ServiceADR.Matricule_SE_REQ_ADR
 		demande.BeneficiaireDeSoins.Assure.NIRassure.Num = NIR_Assure
 		demande.BeneficiaireDeSoins.Assure.NIRassure.Cle = cle_NIR_Assure
 		Return demande
@@ -292,8 +292,8 @@ Module AdrService
 
             ' create webservice
             Dim service As ADRServicePortTypeClient = New ADRServicePortTypeClient()
-            Dim securityHeaderType As ServiceAUTH_APCV.SecurityHeaderType = New ServiceAUTH_APCV.SecurityHeaderType
-            Dim contexteLPS As ServiceAUTH_APCV.ContexteLPS
+            Dim securityHeaderType As ServiceADR.SecurityHeaderType = New ServiceADR.SecurityHeaderType
+            Dim contexteLPS As ServiceADR.ContexteLPS
 
             ' A start line is written to the log before any card or service work is done.
             messagelog = Format(Now, "dd/MM/yyyy;HH:mm:ss:ff") & ";REQUETE;" & "DEB" & ";" & Format(noreq, "00000000") & vbCrLf
@@ -322,14 +322,14 @@ Module AdrService
 
             Try
                 'We create BAM
-                Dim bam As ServiceAUTH_APCV.ContexteBAM = Create_Bam(type_Id_National & id_National)
-                Dim demande As Requete_SE_REQ_ADR = Create_Adr_Request()
+                Dim bam As ServiceADR.ContexteBAM = Create_Bam(type_Id_National & id_National)
+                Dim demande As ServiceADR.Requete_SE_REQ_ADR = Create_Adr_Request()
                 'TEMP : affichage du contenu de la requete
                 serializeToFile(Windows.Forms.Application.StartupPath & "/MELDEREN/testAdr.xml", demande, "http://www.InterRegimes.fr/HR5")
 
                 ' appel du web service
-                Dim requeteAdr As New acquerirLesDroitsRequest(securityHeaderType, contexteLPS, createMessageID(), bam, demande)
-                Dim reponseServiceAdr As acquerirLesDroitsResponse = service.acquerirLesDroits(requeteAdr)
+                Dim requeteAdr As New ServiceADR.acquerirLesDroitsRequest(securityHeaderType, contexteLPS, createMessageID(), bam, demande)
+                Dim reponseServiceAdr As ServiceADR.acquerirLesDroitsResponse = service.acquerirLesDroits(requeteAdr)
 
                 ' The response is written twice: to ADRResponse.xml for the caller and to the
                 ' dated cache file that later calls read.

@@ -66,10 +66,9 @@ Module CertificateUtil
 
 
         ' connexion à l'annuaire
-        Dim conn As LdapConnection = Nothing
+        Dim conn = New LdapConnection(New LdapDirectoryIdentifier(annuaire))
 
         Try
-            conn = New LdapConnection(New LdapDirectoryIdentifier(annuaire))
             conn.AuthType = AuthType.Anonymous
             conn.SessionOptions.ProtocolVersion = 3
             Dim certAttrs(1) As String
@@ -95,7 +94,7 @@ Module CertificateUtil
 
         Finally
             ' fermeture de la connexion
-            If conn IsNot Nothing Then conn.Dispose()
+            conn.Dispose()
         End Try
 
         Return Nothing

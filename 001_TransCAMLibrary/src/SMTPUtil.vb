@@ -285,7 +285,7 @@ Module SMTPUtil
 
             Dim data_stream As MemoryStream = New MemoryStream(data)
 
-            Dim alt_view As System.Net.Mail.AlternateView = New System.Net.Mail.AlternateView(data_stream, New System.Net.Mime.ContentType("Application/EDI-consent; name=" + parametresSmtp.nomFichierJoint))
+            Dim alt_view As System.Net.Mail.AlternateView = New System.Net.Mail.AlternateView(data_stream, "Application/EDI-consent; name=" + parametresSmtp.nomFichierJoint)
             message.AlternateViews.Add(alt_view)
             message.Subject = parametresSmtp.sujetMessage
             message.Headers.Add("Mime-Version", "1.0")

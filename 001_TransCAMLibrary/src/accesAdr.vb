@@ -6,7 +6,7 @@ Imports System.IO
 Imports System.Windows.Forms
 Imports System.Threading
 Imports System.Xml
-Imports structures_publiques_cartevitale
+Imports TransCAM_Library.structures_publiques_cartevitale
 Imports TransCAM_Library.structures_publiques_fse
 Imports TransCAM_Library.structures_publiques_librairie
 
@@ -290,7 +290,7 @@ Public Module accesAdr
         ADR_rufcomp = Nothing
 
         'chargerconst réinitialise les infos CV de structures_publiques_cartevitale et vbCartevitale
-        vbcartevitale.chargerconstcommedroitsvitaleunquarante()
+        chargerconstcommedroitsvitaleunquarante()
 
 
         ' New String(18) allocates indexes 0 to 18, while FieldsCount says 18. Only indexes 0 to
@@ -781,8 +781,8 @@ Public Module accesAdr
                             ReDim Preserve ADR_infosComplementaires.mutuelles(searchedIndex)
                             ReDim Preserve ADR_infosComplementaires.permuts(searchedIndex)
 
-                            Dim ssvPerMut As New SSVBloc
-                            Dim ssvMut As New SSVBloc
+                            Dim ssvPerMut As New structures_publiques_fse.SSVBloc
+                            Dim ssvMut As New structures_publiques_fse.SSVBloc
 
                             ssvPerMut.Fields = New String(2) {}
                             ssvPerMut.FieldsCount = 2
@@ -1141,7 +1141,7 @@ Public Module accesAdr
 
         If parametresAdr.useVitale = True Then
             Try
-                If Not (Teleservices.ServiceCommon.initialiser_carte_vitale(G_resVitale, CVcompteur)) Then
+                If Not (ServiceCommon.initialiser_carte_vitale(G_resVitale, CVcompteur)) Then
                     ' When the card cannot be initialised the call stops here, and statutAdr keeps
                     ' its previous value. An exception from the card reader is only kept in
                     ' catchError, and the call goes on.
@@ -1314,7 +1314,7 @@ Public Module accesAdr
         If code_porteur.Length <> 4 Or Not IsNumeric(code_porteur) Then Return
 
         Try
-            Teleservices.ServiceCommon.lireCartePS_Internal(g_cps, g_resVitale, code_porteur)
+            ServiceCommon.lireCartePS_Internal(g_cps, g_resVitale, code_porteur)
         Catch e As Exception
             If e.InnerException Is Nothing Then
                 Call TransCAM_Library.interface_entree_generale_librairie.Log("exception dans lireCartePS: " & e.Message & " " & e.StackTrace)
@@ -1347,24 +1347,24 @@ Public Module accesAdr
 
         Dim parametresAdr As New TransCAM_Library.structures_publiques_librairie.appelAdrStructure
 
-        parametresAdr.nirAssure = Global.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_NUMERO_IMMAT)
-        parametresAdr.cle_nir_assure = Global.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CLE_MATRICULE)
+        parametresAdr.nirAssure = TransCAM_Library.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_NUMERO_IMMAT)
+        parametresAdr.cle_nir_assure = TransCAM_Library.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CLE_MATRICULE)
         ' benec must be a valid index into VITALE.benef.
-        parametresAdr.dateNaissance = Global.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE)
+        parametresAdr.dateNaissance = TransCAM_Library.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE)
         parametresAdr.dateReference = (dateReference)
-        parametresAdr.regime = Global.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CODE_REGIME)
-        parametresAdr.code_caisse = Global.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE)
-        parametresAdr.code_centre = Global.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE)
-        parametresAdr.rang = Global.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_RANG_GEMELLAIRE)
+        parametresAdr.regime = TransCAM_Library.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CODE_REGIME)
+        parametresAdr.code_caisse = TransCAM_Library.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE)
+        parametresAdr.code_centre = TransCAM_Library.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE)
+        parametresAdr.rang = TransCAM_Library.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_RANG_GEMELLAIRE)
         parametresAdr.useVitale = useVitale
-        parametresAdr.numserie_vitale = Global.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_NUMERO_SERIE)
+        parametresAdr.numserie_vitale = TransCAM_Library.structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_NUMERO_SERIE)
         'BT147016 : ce qui est retourné par la Vitale lecture physique
-        parametresAdr.nir_beneficiaire = Global.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_NIR_CERTIFIE)
+        parametresAdr.nir_beneficiaire = TransCAM_Library.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_NIR_CERTIFIE)
         ' An absent certified NIR is sent as an empty string, not Nothing.
         If parametresAdr.nir_beneficiaire Is Nothing Then
             parametresAdr.nir_beneficiaire = ""
         End If
-        parametresAdr.cle_nir_beneficiaire = Global.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_CLE_NIR_CERTIFIE)
+        parametresAdr.cle_nir_beneficiaire = TransCAM_Library.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_CLE_NIR_CERTIFIE)
 
 
         If useVitale Then
@@ -1374,7 +1374,7 @@ Public Module accesAdr
             parametresAdr.date_certification = ""
 
         Else
-            parametresAdr.date_certification = Global.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_DATE_NIR_CERTIFIE)
+            parametresAdr.date_certification = TransCAM_Library.structures_publiques_cartevitale.VITALE.benef(benec).Fields(VITALE_DATE_NIR_CERTIFIE)
             If IsNumeric(parametresAdr.date_certification) Then
                 Try
                     ' An all-zero certification date is sent as empty; so is a numeric value too

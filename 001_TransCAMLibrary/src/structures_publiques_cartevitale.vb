@@ -311,7 +311,6 @@ Public Module structures_publiques_cartevitale
     Public Class donnpatass
         Public identPatient As Integer
         Public nom As String
-        Public nomNaissance As String
         Public prenom As String
         Public nomass As String
         Public prenomass As String

@@ -21,16 +21,13 @@ Public Module structures_publiques_cps
 
     Public Enum typeCps
         ''' <summary>
-        ''' NonDefini is fixed at 0, and the other members follow as 1 to 7.
+        ''' NonDefini is fixed at 0, and the other members follow as 1 to 4.
         ''' </summary>
         NonDefini = 0
         Prescripteur
         Auxiliaire
         Biologiste
         Pharmacien
-        cps_titulaire_accessoire
-        HORLIGNE_1
-        CPS_SERVICE
     End Enum
 
     ''' <summary>
@@ -90,86 +87,28 @@ Public Module structures_publiques_cps
     End Enum
 
 ' structure dans un premier temps utilisé pour la signature
-    ' The card's blocks and situations are those of the services' library (DMPLibrary), which
-    ' the teleservices and the program read too.
-    Public Property situcps As SSVBloc()
-        Get
-            Return Global.structures_publiques_cps.situcps
-        End Get
-        Set(value As SSVBloc())
-            Global.structures_publiques_cps.situcps = value
-        End Set
-    End Property
+    Public situcps(0 To 10) As SSVBloc
     ''' <summary>
     ''' situcps and situcps2 each hold 11 blocs, indexes 0 to 10, and every bloc has Fields set to
     ''' Nothing until filled.
     ''' </summary>
-    Public Property situcps2 As SSVBloc()
-        Get
-            Return Global.structures_publiques_cps.situcps2
-        End Get
-        Set(value As SSVBloc())
-            Global.structures_publiques_cps.situcps2 = value
-        End Set
-    End Property
+    Public situcps2(0 To 10) As SSVBloc
 
-    Public Property bloc1cps As SSVBloc
-        Get
-            Return Global.structures_publiques_cps.bloc1cps
-        End Get
-        Set(value As SSVBloc)
-            Global.structures_publiques_cps.bloc1cps = value
-        End Set
-    End Property
-    Public Property bloc1cps2 As SSVBloc
-        Get
-            Return Global.structures_publiques_cps.bloc1cps2
-        End Get
-        Set(value As SSVBloc)
-            Global.structures_publiques_cps.bloc1cps2 = value
-        End Set
-    End Property
+    Public bloc1cps As SSVBloc
+    Public bloc1cps2 As SSVBloc
 
     Public indbcps As Integer
 
-    Public Property situec As Short  'test cpa a la transmission
-        Get
-            Return Global.structures_publiques_cps.situec
-        End Get
-        Set(value As Short)
-            Global.structures_publiques_cps.situec = value
-        End Set
-    End Property
+    Public situec As Short  'test cpa a la transmission
 
-    Public Property situec2 As Short  'secretaire
-        Get
-            Return Global.structures_publiques_cps.situec2
-        End Get
-        Set(value As Short)
-            Global.structures_publiques_cps.situec2 = value
-        End Set
-    End Property
+    Public situec2 As Short  'secretaire
     ''' <summary>
     ''' A Short, not a Boolean.
     ''' </summary>
-    Public Property cpspresente As Short
-        Get
-            Return CShort(If(Global.structures_publiques_cps.cpspresente, -1, 0))
-        End Get
-        Set(value As Short)
-            Global.structures_publiques_cps.cpspresente = value <> 0
-        End Set
-    End Property
+    Public cpspresente As Short
     Public enlecturecps As Short
     Public enlecturecps2 As Short
-    Public Property identtableprat As Integer
-        Get
-            Return Global.structures_publiques_cps.identtableprat
-        End Get
-        Set(value As Integer)
-            Global.structures_publiques_cps.identtableprat = value
-        End Set
-    End Property
+    Public identtableprat As Integer
 
     Public moderemplacement As Short
     ''' <summary>
@@ -183,32 +122,9 @@ Public Module structures_publiques_cps
     '          CCAM                                     #
     ' ################################################ #
     'au niveau de l'onglet outil information
-    ' The practitioner's CCAM, NGAP and performer options are those of the services' library too,
-    ' which the program's screens (the detailed entry) read.
-    Public Property gestionCCAM As Boolean
-        Get
-            Return Global.structures_publiques_cps.gestionCCAM
-        End Get
-        Set(value As Boolean)
-            Global.structures_publiques_cps.gestionCCAM = value
-        End Set
-    End Property
-    Public Property gestionNGAP As Boolean
-        Get
-            Return Global.structures_publiques_cps.gestionNGAP
-        End Get
-        Set(value As Boolean)
-            Global.structures_publiques_cps.gestionNGAP = value
-        End Set
-    End Property
-    Public Property gestionExecutant As Boolean
-        Get
-            Return Global.structures_publiques_cps.gestionExecutant
-        End Get
-        Set(value As Boolean)
-            Global.structures_publiques_cps.gestionExecutant = value
-        End Set
-    End Property
+    Public gestionCCAM As Boolean
+    Public gestionNGAP As Boolean
+    Public gestionExecutant As Boolean
 
 
     Public rsPraticien As DAO.Recordset
