@@ -64,16 +64,16 @@ Module AdrService
 
     Private forcerAppelDuService As Boolean = False
 
-    Public Function createMessageID() As Teleservices.ServiceAUTH_APCV.AttributedURIType
-        Dim z As New Teleservices.ServiceAUTH_APCV.AttributedURIType
+    Public Function createMessageID() As ServiceADR.AttributedURIType
+        Dim z As New ServiceADR.AttributedURIType
         ' The message ID uses the "uuid:" URN form, with a new GUID for every request.
         z.Value = "uuid:" & Guid.NewGuid.ToString
         Return z
     End Function
 
 
-    Public Function createContexteLPS(ByVal Emetteur As String, ByVal Nom As String, ByVal IDAM As String, ByVal Version As String) As Teleservices.ServiceAUTH_APCV.ContexteLPS
-        Dim z As New Teleservices.ServiceAUTH_APCV.ContexteLPS
+    Public Function createContexteLPS(ByVal Emetteur As String, ByVal Nom As String, ByVal IDAM As String, ByVal Version As String) As ServiceADR.ContexteLPS
+        Dim z As New ServiceADR.ContexteLPS
         z.Emetteur = Emetteur
 
         Dim temps As Date = Date.UtcNow
@@ -84,8 +84,8 @@ Module AdrService
         z.Id = Guid.NewGuid.ToString
         z.Version = "01_00"
         z.Nature = "CTXLPS"    'serviceADR.NatureType.CTXLPS
-        z.LPS = New Teleservices.ServiceAUTH_APCV.LOGICIEL
-        z.LPS.IDAM = New Teleservices.ServiceAUTH_APCV.IdentiteStringRef
+        z.LPS = New ServiceADR.LOGICIEL
+        z.LPS.IDAM = New ServiceADR.IdentiteStringRef
         z.LPS.IDAM.R = "4"
         z.LPS.IDAM.Value = IDAM
         z.LPS.Version = Version
@@ -95,14 +95,14 @@ Module AdrService
         Return z
     End Function
 
-    Public Function Create_Bam(ByVal cps_id As String) As Teleservices.ServiceAUTH_APCV.ContexteBAM
-        Dim bam As New Teleservices.ServiceAUTH_APCV.ContexteBAM
+    Public Function Create_Bam(ByVal cps_id As String) As ServiceADR.ContexteBAM
+        Dim bam As New ServiceADR.ContexteBAM
         bam.Version = "01_02"
         bam.Id = Guid.NewGuid.ToString
         ' This timestamp is local time, while the LPS context time is UTC.
         bam.Temps = Date.Now
         bam.Emetteur = cps_id
-        bam.COUVERTURE = New Teleservices.ServiceAUTH_APCV.Couverture
+        bam.COUVERTURE = New ServiceADR.Couverture
 
         bam.COUVERTURE.GrandRegime = code_Regime
         Try
@@ -120,12 +120,12 @@ Module AdrService
             End If
         Catch
         End Try
-        bam.COUVERTURE.ASSURE = New Teleservices.ServiceAUTH_APCV.Assure
-        bam.COUVERTURE.ASSURE.Id = New Teleservices.ServiceAUTH_APCV.NIR
+        bam.COUVERTURE.ASSURE = New ServiceADR.Assure
+        bam.COUVERTURE.ASSURE.Id = New ServiceADR.NIR
         bam.COUVERTURE.ASSURE.Id.Num = NIR_Assure
         bam.COUVERTURE.ASSURE.Id.Cle = cle_NIR_Assure
 
-        bam.COUVERTURE.BENEFICIAIRE = New Teleservices.ServiceAUTH_APCV.Beneficiaire
+        bam.COUVERTURE.BENEFICIAIRE = New ServiceADR.Beneficiaire
 
 
         bam.COUVERTURE.BENEFICIAIRE.DateNai = getDateText_YYYY_MM_DD_FromXMLDate(date_Naissance)
@@ -134,7 +134,7 @@ Module AdrService
         bam.COUVERTURE.BENEFICIAIRE.Rang = rang
         ' The certified beneficiary NIR block is sent only when a beneficiary NIR was read.
         If NIR_Beneficiaire <> "" Then
-            bam.COUVERTURE.BENEFICIAIRE.Nir = New Teleservices.ServiceAUTH_APCV.NIRCertifie
+            bam.COUVERTURE.BENEFICIAIRE.Nir = New ServiceADR.NIRCertifie
             bam.COUVERTURE.BENEFICIAIRE.Nir.Num = NIR_Beneficiaire
             bam.COUVERTURE.BENEFICIAIRE.Nir.Cle = cle_NIR_Beneficiaire
             ' DateCertificationSpecified decides whether the optional certification date is
@@ -149,21 +149,21 @@ Module AdrService
         Return bam
     End Function
 
-    Public Function Create_Adr_Request() As Teleservices.Requete_SE_REQ_ADR
-        Dim adrr As New Teleservices.Requete_SE_REQ_ADR
+    Public Function Create_Adr_Request() As ServiceADR.Requete_SE_REQ_ADR
+        Dim adrr As New ServiceADR.Requete_SE_REQ_ADR
         adrr.DatedeReference = CDate(getDateText_YYYY_MM_DD_From_DD_MM_YYYY(dateReference))
-        adrr.BeneficiaireDeSoins = New Teleservices.BeneficiaireDeSoins_SE_REQ_ADR
+        adrr.BeneficiaireDeSoins = New ServiceADR.BeneficiaireDeSoins_SE_REQ_ADR
         adrr.BeneficiaireDeSoins.DatedeNaissance = getDateText_YYYY_MM_DD_FromXMLDate(date_Naissance)
-        adrr.BeneficiaireDeSoins.SituationAdministrativeAMO = New Teleservices.SituationAdministrativeAMO_SE_REQ_ADR
+        adrr.BeneficiaireDeSoins.SituationAdministrativeAMO = New ServiceADR.SituationAdministrativeAMO_SE_REQ_ADR
         adrr.BeneficiaireDeSoins.SituationAdministrativeAMO.RangdeNaissance = rang
         If NIR_Beneficiaire.Length > 0 Then
-            adrr.BeneficiaireDeSoins.NIRcertifie = New Teleservices.Matricule_SE_REQ_ADR
+            adrr.BeneficiaireDeSoins.NIRcertifie = New ServiceADR.Matricule_SE_REQ_ADR
             adrr.BeneficiaireDeSoins.NIRcertifie.Num = NIR_Beneficiaire
             adrr.BeneficiaireDeSoins.NIRcertifie.Cle = cle_NIR_Beneficiaire
         End If
 
-        adrr.BeneficiaireDeSoins.Assure = New Teleservices.Assure_SE_REQ_ADR
-        adrr.BeneficiaireDeSoins.Assure.NIRassure = New Teleservices.Matricule_SE_REQ_ADR
+        adrr.BeneficiaireDeSoins.Assure = New ServiceADR.Assure_SE_REQ_ADR
+        adrr.BeneficiaireDeSoins.Assure.NIRassure = New ServiceADR.Matricule_SE_REQ_ADR
         adrr.BeneficiaireDeSoins.Assure.NIRassure.Num = NIR_Assure
         adrr.BeneficiaireDeSoins.Assure.NIRassure.Cle = cle_NIR_Assure
         Return (adrr)
@@ -280,7 +280,7 @@ Module AdrService
                             ' An id_National starting with "99" marks a test card, and that
                             ' selects the first IDAM in ADR_Service_Private.
                             If Left(id_National, 2) = "99" Then
-                                structures_publiques_cps.carte_de_test = True
+                                ServiceCommon.carte_de_test = True
                             End If
 
                         ElseIf nc.LocalName = "cle_Id_National" Then
@@ -400,27 +400,27 @@ Module AdrService
                     'ne rien faire
                 End Try
             End If
-            Dim serviceAdr As New Teleservices.ADRServicePortTypeClient
-            Dim security As New Teleservices.ServiceAUTH_APCV.SecurityHeaderType
+            Dim serviceAdr As New ServiceADR.ADRServicePortTypeClient
+            Dim security As New ServiceADR.SecurityHeaderType
 
 
-            Dim tcp As Teleservices.ServiceAUTH_APCV.ContexteLPS
+            Dim tcp As ServiceADR.ContexteLPS
             ' The IDAM sent in the LPS context depends on encoursagrement or a test card.
-            If encoursagrement = 1 Or structures_publiques_cps.carte_de_test = True Then
+            If encoursagrement = 1 Or ServiceCommon.carte_de_test = True Then
                 tcp = createContexteLPS(type_Id_National & id_National, "TRANSCAM", "TRN00NF12AW0", versiontc)
             Else
                 tcp = createContexteLPS(type_Id_National & id_National, "TRANSCAM", "TRN00NF12CW1", versiontc)
             End If
 
-            Dim bam As Teleservices.ServiceAUTH_APCV.ContexteBAM
+            Dim bam As ServiceADR.ContexteBAM
             bam = Create_Bam(type_Id_National & id_National)
-            Dim adrrq As Teleservices.Requete_SE_REQ_ADR
+            Dim adrrq As ServiceADR.Requete_SE_REQ_ADR
             adrrq = Create_Adr_Request()
             'debug
 
-            Teleservices.ServiceCommon.serializeToFile(Application.StartupPath & "/TLSI/testAdr.xml", adrrq, "http://www.InterRegimes.fr/HR5")
+            ServiceCommon.serializeToFile(Application.StartupPath & "/TLSI/testAdr.xml", adrrq, "http://www.InterRegimes.fr/HR5")
 
-            Dim request As New Teleservices.acquerirLesDroitsRequest(security, tcp, createMessageID(), bam, adrrq)
+            Dim request As New ServiceADR.acquerirLesDroitsRequest(security, tcp, createMessageID(), bam, adrrq)
 
 
             ' Log line format: date;time;REQUETE;DEB; followed by the request number padded to 8
@@ -439,7 +439,7 @@ Module AdrService
             Dim b As Boolean
             ' If initialization fails, the method returns before any call, with no log entry and
             ' no error file.
-            b = Teleservices.ServiceCommon.common_service_initialization(serviceAdr.Endpoint, useVitale, identifiant_Type + cle_Identifiant_Type, code_specialite, type_Id_National + id_National, numserie.PadLeft(12, "0"c), compteur, TransCAM_Library.Mmain.G_resCPS, TransCAM_Library.Mmain.G_resVitale)
+            b = ServiceCommon.common_service_initialization(serviceAdr.Endpoint, useVitale, identifiant_Type + cle_Identifiant_Type, code_specialite, type_Id_National + id_National, numserie.PadLeft(12, "0"c), compteur, Mmain.G_resCPS, Mmain.G_resVitale)
 
             If Not b Then
                 Return
@@ -450,14 +450,14 @@ Module AdrService
                 Dim adrResponseContent = serviceAdr.acquerirLesDroits(request)
                 ' The reply is written twice: once to ADRResponse.xml for the caller, and once
                 ' under the cache key for same-day reuse.
-                Teleservices.ServiceCommon.serializeToFile(Application.StartupPath & "/TLSI/ADRResponse.xml", adrResponseContent, "http://www.InterRegimes.fr/HR5")
+                ServiceCommon.serializeToFile(Application.StartupPath & "/TLSI/ADRResponse.xml", adrResponseContent, "http://www.InterRegimes.fr/HR5")
 
-                Teleservices.ServiceCommon.serializeToFile(fileAdr, adrResponseContent, "http://www.InterRegimes.fr/HR5")
+                ServiceCommon.serializeToFile(fileAdr, adrResponseContent, "http://www.InterRegimes.fr/HR5")
 
             Catch ex As ServiceModel.FaultException
 
                 Dim stringCode As String = ""
-                messageErreur = Teleservices.ServiceCommon.GetMessageFault(ex, stringCode)
+                messageErreur = ServiceCommon.GetMessageFault(ex, stringCode)
 
                 messagelog = DateTime.Now.ToLongDateString() & ": message id = " & tcp.Id & ": cps = " & id_National & ": lpsInst = " & tcp.LPS.Instance & " : erreur = " & messageErreur
                 My.Computer.FileSystem.WriteAllText(Application.StartupPath & "/TLSI/FisiADR.log", messagelog, True)

@@ -59,6 +59,7 @@ Public CCAM_db As Database
 Public CCAM_ini As String
 Public CCAM_acte As Recordset
 Public CCAM_arbo As Recordset
+Public CCAM_ReferentielAsauver As Boolean
 
 ''' <summary>
 ''' These globals are set by the entry points before a form is shown, so only one search, detail or
@@ -527,7 +528,7 @@ Private Function CCAM_RecupererPremiereLigne(ByRef p As String) As String
 
         If ok Then
 
-            res = res & Chr(c)
+            res = res & Chr$(c)
 
         End If
 
@@ -559,7 +560,7 @@ Private Function CCAM_Compress(ByRef p As String) As String
         If (c >= 65 And c <= 90) Or (c >= 97 And c <= 122) _
             Or (c >= 48 And c <= 57) Then
 
-            CCAM_Compress = CCAM_Compress & Chr(c)
+            CCAM_Compress = CCAM_Compress & Chr$(c)
 
         End If
 
@@ -2373,14 +2374,6 @@ Public Function CCAM_Rembourse(ByRef acte As String) As String
     End If
 
 
-End Function
-
-Public Function initialiserCCAM() As Boolean
-    If CCAM_Init(tcecini, "general", "baseccam") Then
-        Return True
-    Else
-        Return False
-    End If
 End Function
 
 End Module

@@ -20,12 +20,6 @@ Friend Class ErreursTrans
 	''' lot number typed by the user also matches ERSP_NO_LOT_TRANS.
 	''' </summary>
 	Public NoLotInterneUniquement As Boolean
-	''' <summary>
-	''' The list of errors, which the correction window reads and updates.
-	''' </summary>
-	Public Function getListeErreur() As Fisigrille.Fisigrille
-		getListeErreur = Listeerreur
-	End Function
 	
 	Private Sub cDate_Change()
 		bSelectChange = - 1

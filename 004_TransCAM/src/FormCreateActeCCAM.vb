@@ -59,7 +59,7 @@ Partial Friend Class FormCreateActeCCAM
             Else
                 rs_ccam.Edit()
             End If
-            rs_ccam.Fields("idps").Value = structures_publiques_cps.identtableprat
+            rs_ccam.Fields("idps").Value = vbcartecps.identtableprat
             rs_ccam.Fields("code_acte").Value = cbCodeActe.Text
             rs_ccam.Fields("activite").Value = "1"
             rs_ccam.Fields("phase").Value = "0"

@@ -710,7 +710,7 @@ Friend Class FormDiag
 		Dim lVER As Integer
 		Dim Frame1 As String
 		Dim res As Integer
-		Dim ssvbloc As SSVBloc
+		Dim ssvbloc As InterfaceSSV.SSVBloc
 		Dim Fields() As String
         Dim sTemp3 As New VB6.FixedLengthString(32000)
         Dim NomLeci As New VB6.FixedLengthString(255)
@@ -1066,7 +1066,7 @@ Friend Class FormDiag
         End If
         GetTempPath(1000, tcepini.Value)
         DiagLog(False, " ", True)
-        DiagLog(False, VB6.Format(Now, "dd/mm/yyyy hh:MM:ss  ") & "Répertoire temporaire " & TransCAM_Library.Mmain.StringFromBuffer(tcepini.Value), True)
+        DiagLog(False, VB6.Format(Now, "dd/mm/yyyy hh:MM:ss  ") & "Répertoire temporaire " & Mmain.StringFromBuffer(tcepini.Value), True)
         nret = CalculerEspaceLibre(VB.Left(tcepini.Value, 1), EspLibreBrut, EspLibre, EspLibreGo, EspTotalBrut, EspTotal, EspTotalGo)
         If EspTotalGo = 2 Then
             If EspLibreGo = 2 Then

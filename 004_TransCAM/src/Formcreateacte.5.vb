@@ -14,14 +14,14 @@ Partial Friend Class Formcreateacte
     Private Sub Text11_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Text11.KeyPress
         ' conv_keyascii runs first so trtpmdate sees the key as that call left it. Writing the
         ' result back to Text raises TextChanged, which sets modifie when not loading.
-        Interface_entree_librairie.conv_keyascii(eventArgs)
+        SPrest.conv_keyascii(eventArgs)
         eventSender.text = Strfse.trtpmdate(eventSender, eventArgs)
     End Sub
     Private Sub Text12_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Text12.TextChanged
         If enchargement = False Then modifie = True
     End Sub
     Private Sub Text12_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Text12.KeyPress
-        Interface_entree_librairie.conv_keyascii(eventArgs)
+        SPrest.conv_keyascii(eventArgs)
         eventSender.text = Strfse.trtpmdate(eventSender, eventArgs)
     End Sub
 
@@ -29,14 +29,14 @@ Partial Friend Class Formcreateacte
         If enchargement = False Then modifie = True
     End Sub
     Private Sub Text13_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Text13.KeyPress
-        Interface_entree_librairie.conv_keyascii(eventArgs)
+        SPrest.conv_keyascii(eventArgs)
         eventSender.text = Strfse.trtpmdate(eventSender, eventArgs)
     End Sub
     Private Sub Text14_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Text14.TextChanged
         If enchargement = False Then modifie = True
     End Sub
     Private Sub Text14_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Text14.KeyPress
-        Interface_entree_librairie.conv_keyascii(eventArgs)
+        SPrest.conv_keyascii(eventArgs)
         eventSender.text = Strfse.trtpmdate(eventSender, eventArgs)
     End Sub
 
@@ -46,28 +46,28 @@ Partial Friend Class Formcreateacte
         If enchargement = False Then modifien = True
     End Sub
     Private Sub Text3_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Text3.KeyPress
-        Interface_entree_librairie.conv_keyascii(eventArgs)
+        SPrest.conv_keyascii(eventArgs)
         eventSender.text = Strfse.trtpmdate(eventSender, eventArgs)
     End Sub
     Private Sub Text4_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Text4.TextChanged
         If enchargement = False Then modifie = True
     End Sub
     Private Sub Text4_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Text4.KeyPress
-        Interface_entree_librairie.conv_keyascii(eventArgs)
+        SPrest.conv_keyascii(eventArgs)
         eventSender.text = Strfse.trtpmdate(eventSender, eventArgs)
     End Sub
     Private Sub Text5_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Text5.TextChanged
         If enchargement = False Then modifie = True
     End Sub
     Private Sub Text5_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Text5.KeyPress
-        Interface_entree_librairie.conv_keyascii(eventArgs)
+        SPrest.conv_keyascii(eventArgs)
         eventSender.text = Strfse.trtpmdate(eventSender, eventArgs)
     End Sub
     Private Sub Text6_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Text6.TextChanged
         ' Assigning Text here raises TextChanged again, so this handler re-enters until
         ' trtdatechange returns the text unchanged. Unlike the other fields, it never sets
         ' modifie.
-        Text6.Text = interface_entree_generale_librairie.trtdatechange(Text6)
+        Text6.Text = Mmain.trtdatechange(Text6)
         ' IsDate follows the current culture's date settings, so the same text can count as valid
         ' on one machine and turn red on another.
         If IsDate(Text6.Text) Then
@@ -81,21 +81,21 @@ Partial Friend Class Formcreateacte
     End Sub
 
     Private Sub Text6_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Text6.KeyPress
-        Interface_entree_librairie.conv_keyascii(eventArgs)
+        SPrest.conv_keyascii(eventArgs)
         eventSender.text = Strfse.trtpmdate(eventSender, eventArgs)
     End Sub
     Private Sub Text7_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Text7.TextChanged
         If enchargement = False Then modifie = True
     End Sub
     Private Sub Text7_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Text7.KeyPress
-        Interface_entree_librairie.conv_keyascii(eventArgs)
+        SPrest.conv_keyascii(eventArgs)
         eventSender.text = Strfse.trtpmdate(eventSender, eventArgs)
     End Sub
     Private Sub Text8_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Text8.TextChanged
         If enchargement = False Then modifie = True
     End Sub
     Private Sub Text8_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Text8.KeyPress
-        Interface_entree_librairie.conv_keyascii(eventArgs)
+        SPrest.conv_keyascii(eventArgs)
         eventSender.text = Strfse.trtpmdate(eventSender, eventArgs)
     End Sub
     Private Sub Text9_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Text9.TextChanged

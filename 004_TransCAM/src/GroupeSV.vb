@@ -128,7 +128,7 @@ Friend Class GroupeSV
             Buffer = Tampon
         End Get
         Set(ByVal Value As String)
-            Dim Bloc As SSVBloc
+            Dim Bloc As InterfaceSSV.SSVBloc
             Dim Scan As Integer
 
             ' The value is trimmed before parsing. The type and every field are then replaced by
@@ -217,7 +217,7 @@ Friend Class GroupeSV
             If (numeroGlobalPremierChamp) > 0 Then
                 ' The global number is written only when the ini key reads 0. With the key absent
                 ' it defaults to 1 and the number is left out.
-                If declare32.GetPrivateProfileint("FORCAGE_DEBUG", "export_pasdenum", 1, tcecini) = 0 Then
+                If declare32.GetPrivateProfileint("FORCAGE_DEBUG", "export_pasdenum", 1, donfds.tcecini) = 0 Then
                     PrintLine(69, vbTab & VB6.Format(tc + 1, "000") & " / " & VB6.Format(numeroGlobalPremierChamp, "00000") & " > " & Me.m_Fields(tc) & " [" & Len(Me.m_Fields(tc)) & "]")
                 Else
                     PrintLine(69, vbTab & VB6.Format(tc + 1, "000") & " > " & Me.m_Fields(tc) & " [" & Len(Me.m_Fields(tc)) & "]")

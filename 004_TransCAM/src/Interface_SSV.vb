@@ -21,6 +21,14 @@ Public Const MIF_VERSION = "02.00"
 Public Const MIF_OS = "07"
 Public Const MIF_QUANTITE1 = "00000001"
 '=== Structures SSV
+Public Structure SSVBloc
+   Dim Type As Integer
+   Dim Fields() As String
+   ''' <summary>
+   ''' Counts the decoded fields. It is 0 when the buffer holds fewer than two separators.
+   ''' </summary>
+   Dim FieldsCount As Integer
+End Structure
 '=== Constante pour l'indentation
 Public Const TABUL = "    " 'D'Où les 4 espaces
 

@@ -30,7 +30,7 @@ Module Internet
         ' A non-zero situationcourante limits the run to the practitioner of the current card.
         ' Otherwise every practitioner with a billing identifier is processed.
         If GetPrivateProfileint("ParamEnv", "situationcourante", 1, tcecini) Then
-            rs_cps = bdd.OpenRecordset("select * from praticien where idps = " & structures_publiques_cps.identtableprat & " and noidentfac <> null and cleidentfac <> null")
+            rs_cps = bdd.OpenRecordset("select * from praticien where idps = " & vbcartecps.identtableprat & " and noidentfac <> null and cleidentfac <> null")
         Else
             rs_cps = bdd.OpenRecordset("select * from praticien where noidentfac <> null and cleidentfac <> null")
             'ASV 1.30 on traite tous les cabinets si gestion des centre de factu
@@ -74,7 +74,7 @@ Module Internet
                         ' DoEvents repaints the label, and the wait cursor is set again because
                         ' WinForms resets Cursor.Current when messages are processed.
                         If GetPrivateProfileint("options", "logfenetre", 0, tcecini) = 0 Then
-                            interface_entree_generale_librairie.Log("TransCAM .... Transferts Internet Initialisation ....")
+                            Mmain.Log("TransCAM .... Transferts Internet Initialisation ....")
                             Formattente.Labattente.Text = "TransCAM .... Transferts Internet Initialisation ...."
                             Application.DoEvents()
                             Cursor.Current = Cursors.WaitCursor
@@ -89,7 +89,7 @@ Module Internet
                                 If bJeCause Then
                                     Cursor.Current = Cursors.Default
                                     MsgBox("Impossible d'ouvrir une session internet. Vérifiez votre configuration.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "TransCAM")
-                                    interface_entree_generale_librairie.Log("Impossible d'ouvrir une session internet. Vérifiez votre configuration.")
+                                    Mmain.Log("Impossible d'ouvrir une session internet. Vérifiez votre configuration.")
                                 End If
                                 ResultatTransec = "Impossible d'ouvrir une session internet. Vérifiez votre configuration."
                                 ResultatTransecInt = 0
@@ -99,7 +99,7 @@ Module Internet
                                 Exit Function
                             Case Else
                                 ResultatTransec = "Erreur rencontrée dans INTERNET_init : " & retour
-                                interface_entree_generale_librairie.Log("Erreur rencontrée dans INTERNET_init : " & retour)
+                                Mmain.Log("Erreur rencontrée dans INTERNET_init : " & retour)
                                 ResultatTransecInt = 0
                                 Cursor.Current = Cursors.Default
                                 TransEcrireResultat()
@@ -109,7 +109,7 @@ Module Internet
 
                     End If
                     If GetPrivateProfileint("options", "logfenetre", 0, tcecini) = 0 Then
-                        interface_entree_generale_librairie.Log("TransCAM .... Transferts Internet login pop ....")
+                        Mmain.Log("TransCAM .... Transferts Internet login pop ....")
                         Formattente.Labattente.Text = "TransCAM .... Transferts Internet login pop ...."
                         Application.DoEvents()
                         Cursor.Current = Cursors.WaitCursor
@@ -125,7 +125,7 @@ Module Internet
                         ResultatTransecInt = 0
                         Cursor.Current = Cursors.Default
                         TransEcrireResultat()
-                        interface_entree_generale_librairie.Log("Erreur de connexion POP, login=" & RecupRSSid(nocps))
+                        Mmain.Log("Erreur de connexion POP, login=" & RecupRSSid(nocps))
                         INTERNETTransferts = 0
                         Exit Function
                     End If
@@ -136,7 +136,7 @@ Module Internet
                         Cursor.Current = Cursors.WaitCursor
                     End If
 
-                    interface_entree_generale_librairie.Log("Réception des fichiers : no de cps = " & nocps)
+                    Mmain.Log("Réception des fichiers : no de cps = " & nocps)
                     ' The POP session is closed before the received ARL, RSP, ANR and service
                     ' messages are processed. All of this happens before the SMTP login, so
                     ' responses are handled before new batches go out.
@@ -150,10 +150,10 @@ Module Internet
                         End If
 
 
-                        interface_entree_generale_librairie.Log("Traitement des ARL et RSP : no de cps = " & nocps)
+                        Mmain.Log("Traitement des ARL et RSP : no de cps = " & nocps)
                         Transmit.TransTraiterTousARLetRSP_BALin(True)
 
-                        interface_entree_generale_librairie.Log("Traitement des messages de service et des ANR : no de cps = " & nocps)
+                        Mmain.Log("Traitement des messages de service et des ANR : no de cps = " & nocps)
                         '24/08/2007 Les ANR et Rss n'envoient plus d'ARs, il s'agit
                         'donc de récupérer systématiquement les messages dans la BALERR, quelque soit le RSS utilisé
 
@@ -170,7 +170,7 @@ Module Internet
                                 Cursor.Current = Cursors.Default
                                 TransEcrireResultat()
 
-                                interface_entree_generale_librairie.Log("Erreur de connexion SMTP, login=" & RecupRSSid(nocps))
+                                Mmain.Log("Erreur de connexion SMTP, login=" & RecupRSSid(nocps))
                                 INTERNETTransferts = 0
                                 Exit Function
                             End If
@@ -183,7 +183,7 @@ Module Internet
                                 Cursor.Current = Cursors.Default
                                 TransEcrireResultat()
 
-                                interface_entree_generale_librairie.Log("Erreur de connexion SMTP, login=" & RecupRSSid(nocps))
+                                Mmain.Log("Erreur de connexion SMTP, login=" & RecupRSSid(nocps))
                                 INTERNETTransferts = 0
                                 Exit Function
                             End If
@@ -195,7 +195,7 @@ Module Internet
                             Cursor.Current = Cursors.WaitCursor
                         End If
 
-                        interface_entree_generale_librairie.Log("Envoi des fichiers : no de cps = " & nocps)
+                        Mmain.Log("Envoi des fichiers : no de cps = " & nocps)
 
                         ' Both INTERNETrecevoir and INTERNETEnvoyerFichiers return -1 for success
                         ' and 0 for failure, so any other value counts as failure here.
@@ -205,7 +205,7 @@ Module Internet
                             Cursor.Current = Cursors.Default
                             TransEcrireResultat()
 
-                            interface_entree_generale_librairie.Log("Erreur d'envoi des fichiers : no de cps = " & nocps)
+                            Mmain.Log("Erreur d'envoi des fichiers : no de cps = " & nocps)
                             INTERNETTransferts = 0
                             If GetPrivateProfileint("options", "utiliserCDO", 0, tcecini) = 1 Then
                                 retour = CDOinternetlogoutsmtp()
@@ -217,7 +217,7 @@ Module Internet
                         End If
 
 
-                        interface_entree_generale_librairie.Log("Traitement des lots sans ARL " & nocps)
+                        Mmain.Log("Traitement des lots sans ARL " & nocps)
 
                         ' Only reached after every pending file of this practitioner was sent.
                         retour = Transmit.TransTraiterLotsPraticienSansARL(nocps)
@@ -228,7 +228,7 @@ Module Internet
                         Cursor.Current = Cursors.Default
                         TransEcrireResultat()
 
-                        interface_entree_generale_librairie.Log("Erreur de réception des fichiers : no de cps = " & nocps)
+                        Mmain.Log("Erreur de réception des fichiers : no de cps = " & nocps)
                         INTERNETTransferts = 0
                         retour = FISISV_INTERNETlogoutPOP()
                         If Not bOuvertInternet Then retour = FISISV_INTERNETclose()
@@ -242,7 +242,7 @@ Module Internet
                         retour = FISISV_INTERNETlogoutSMTP()
                     End If
 
-                    interface_entree_generale_librairie.Log("Voir fichiers à mettre à jour " & nocps)
+                    Mmain.Log("Voir fichiers à mettre à jour " & nocps)
 
                     Transmit.transvoirfichiersamettreajour()
 
@@ -256,7 +256,7 @@ Module Internet
         End While
 
         ' nocps holds only the last practitioner read.
-        interface_entree_generale_librairie.Log("Déconnection Internet " & nocps)
+        Mmain.Log("Déconnection Internet " & nocps)
 
         If bOuvertInternet Then retour = FISISV_INTERNETclose()
 
@@ -317,10 +317,10 @@ Module Internet
         ' those of nocps.
         If moderemplacement = 1 Then
             IdentCps = identremplace & cleidentremplace
-            interface_entree_generale_librairie.Log("Réception des fichier du PS : " & IdentCps & " (Mode remplacement)")
+            Mmain.Log("Réception des fichier du PS : " & IdentCps & " (Mode remplacement)")
         Else
             IdentCps = nocps
-            interface_entree_generale_librairie.Log("Réception des fichier du PS : " & IdentCps & " BAL : " & rep_boitearreception & " BALERR : " & rep_boitearreceptionerreur)
+            Mmain.Log("Réception des fichier du PS : " & IdentCps & " BAL : " & rep_boitearreception & " BALERR : " & rep_boitearreceptionerreur)
         End If
 
         ' 13.45.1 récupération sur la BAL erreur et la partie RSP du message
@@ -336,12 +336,12 @@ Module Internet
                 Cursor.Current = Cursors.Default
                 TransEcrireResultat()
 
-                interface_entree_generale_librairie.Log("Erreur de récupération des ARL et RSP")
+                Mmain.Log("Erreur de récupération des ARL et RSP")
                 INTERNETrecevoir = 0
                 Exit Function
             End If
         Catch ex As Exception
-            interface_entree_generale_librairie.Log("Erreur de récupération des ARL et RSP " & ex.Message & vbCrLf & "Retour : " & retour)
+            Mmain.Log("Erreur de récupération des ARL et RSP " & ex.Message & vbCrLf & "Retour : " & retour)
             retour = FISISV_INTERNETlogoutPOP()
             retour = FISISV_INTERNETclose()
             ResultatTransec = "Erreur de récupération des ARL et RSP"
@@ -405,7 +405,7 @@ Module Internet
             ' RecordCount gives the full total, and MoveFirst then rewinds for the loop. The EOF
             ' guard matters because MoveLast fails on an empty recordset.
             rs_lot.MoveLast()
-            interface_entree_generale_librairie.Log("Nombre théorique de fichiers à envoyer : " & rs_lot.RecordCount)
+            Mmain.Log("Nombre théorique de fichiers à envoyer : " & rs_lot.RecordCount)
             rs_lot.MoveFirst()
         End If
         While Not rs_lot.EOF
@@ -417,7 +417,7 @@ Module Internet
             If rs_lot.Fields("ENV_BAL").Value <> fichierlu Or rs_lot.Fields("ENV_FICHIER").Value <> nomfichier Then
                 fichierlu = rs_lot.Fields("ENV_BAL").Value
                 nomfichier = rs_lot.Fields("ENV_FICHIER").Value
-                interface_entree_generale_librairie.Log("envoi du fichier " & nomfichier & " de la bal " & fichierlu)
+                Mmain.Log("envoi du fichier " & nomfichier & " de la bal " & fichierlu)
                 ' Type 1 or Null is an FSE batch, whose address is looked up from characters 17-18
                 ' and 21-23 of ENV_REGROUP_FIC. Any other type is a DRE batch sent to
                 ' ENV_DRE_ADRESSE@ENV_DRE_DOMAINE.
@@ -550,7 +550,7 @@ Module Internet
                     retour = CDOinternetsend(RecupRSSid(nocps), Trim(ToD), sujetMessage, Sujet & suffixe_compression, rs_lot.Fields("ENV_BAL").Value & rs_lot.Fields("ENV_FICHIER").Value)
                     If retour Then
                         ResultatTransec = "Erreur rencontrée pendant l'envoi internet : " & retour
-                        interface_entree_generale_librairie.Log("Erreur rencontrée pendant l'envoi internet : " & retour)
+                        Mmain.Log("Erreur rencontrée pendant l'envoi internet : " & retour)
                         ResultatTransecInt = 0
                         retour = CDOinternetlogoutsmtp()
                         retour = FISISV_INTERNETclose()
@@ -568,7 +568,7 @@ Module Internet
                     If retour Then
                         If retour <> 12345678 Then     ' 12345678 : fichier déjà envoyé
                             ResultatTransec = "Erreur rencontrée pendant l'envoi internet : " & retour
-                            interface_entree_generale_librairie.Log("Erreur rencontrée pendant l'envoi internet : " & retour)
+                            Mmain.Log("Erreur rencontrée pendant l'envoi internet : " & retour)
                         End If
                         ResultatTransecInt = 0
                         retour = FISISV_INTERNETlogoutSMTP()
@@ -600,7 +600,7 @@ Module Internet
                     rs_lot2.Update()
 
 
-                    interface_entree_generale_librairie.Log("Envoi " & IIf(icompression = 1, "compressé ", "") & "internet lot=" & rs_lot2.Fields("ENV_CODE").Value & " Numéro envoi=" & rs_lot2.Fields("NB_TRANS").Value & " Praticien=" & nocps & " from=" & GetBALSesamVitale(structures_publiques_cps.identtableprat) & " Message=" & sujetMessage & " Destinataire=" & ToD & " Contenu=" & Sujet & suffixe_compression)
+                    Mmain.Log("Envoi " & IIf(icompression = 1, "compressé ", "") & "internet lot=" & rs_lot2.Fields("ENV_CODE").Value & " Numéro envoi=" & rs_lot2.Fields("NB_TRANS").Value & " Praticien=" & nocps & " from=" & GetBALSesamVitale(vbcartecps.identtableprat) & " Message=" & sujetMessage & " Destinataire=" & ToD & " Contenu=" & Sujet & suffixe_compression)
 
                     rs_lot2.MoveNext()
                 End While
@@ -623,7 +623,7 @@ Erreur:
         ResultatTransecInt = 0
         TransEcrireResultat()
 
-        interface_entree_generale_librairie.Log("ERREUR programme : " & ErrorToString())
+        Mmain.Log("ERREUR programme : " & ErrorToString())
         Cursor.Current = Cursors.Default
         DAODBEngine_definst.Rollback()
         INTERNETEnvoyerFichiers = 0

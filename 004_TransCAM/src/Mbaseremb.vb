@@ -539,7 +539,7 @@ trait1:
         snap = Nothing
     End Function
 
-    Public Function traitB11(ByRef datebase11 As Date, ByRef speciaB11 As Object, ByRef conventB11 As Object, ByRef prestaB11 As Object, ByRef zontarifB11 As Object, ByRef MajoB11 As Object) As Short
+    Public Function traitB11(ByRef datebase11 As Date, ByRef speciaB11, ByRef conventB11, ByRef prestaB11, ByRef zontarifB11, ByRef MajoB11) As Short
         Dim resulB11 As Short
         Dim datebase2 As Date
         Dim speciab As Integer

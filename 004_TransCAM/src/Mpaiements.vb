@@ -380,7 +380,7 @@ Dim rdf As DAO.Recordset
 Dim rdp As DAO.Recordset
 Dim xx As Integer
     '
-    sqlstr = "select * from praticien where idps=" & Trim(structures_publiques_cps.identtableprat) & ""
+    sqlstr = "select * from praticien where idps=" & Trim(vbcartecps.identtableprat) & ""
     rdf = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
     If rdf.EOF And rdf.BOF Then Exit Sub
     rdf.MoveFirst()

@@ -85,7 +85,7 @@ Module Mutuelles
     ''' default is "01". In mode 2, a used paper attestation gives "32" and an unused one gives the
     ''' typed value or "00". An empty result in mode 2 is reported to the user and returned as "".
     ''' </summary>
-    Function traiteindictrt(ByRef modegestion As Integer, ByRef presencevitale As Boolean, ByRef beneficiairevitale As Integer, ByRef presenceattestation As Integer, ByRef valeursaisie As String, ByRef usageattestation As Object, ByRef tphtp As Object) As String
+    Function traiteindictrt(ByRef modegestion As Integer, ByRef presencevitale As Boolean, ByRef beneficiairevitale As Integer, ByRef presenceattestation As Integer, ByRef valeursaisie As String, ByRef usageattestation, ByRef tphtp) As String
 
         Dim wtrtvitale As String
         traiteindictrt = ""
@@ -95,9 +95,9 @@ Module Mutuelles
         If presencevitale Then
             If modegestion = 2 Then
 
-                windcomp = interface_entree_vitale.inddroitscomp140(beneficiairevitale, date_de_reference_AMC)
+                windcomp = inddroitscomp140(beneficiairevitale, VITALE.benef(beneficiairevitale).Fields(VITALE_COMPL_OUVERTURE_DROITS), date_de_reference_AMC)
             Else
-                windcomp = interface_entree_vitale.inddroitscomp140(beneficiairevitale, date_de_reference_AMO)
+                windcomp = inddroitscomp140(beneficiairevitale, VITALE.benef(beneficiairevitale).Fields(VITALE_COMPL_OUVERTURE_DROITS), date_de_reference_AMO)
             End If
             If windcomp > 0 Then
 
@@ -334,7 +334,7 @@ Module Mutuelles
     ''' attestation 1, also only when the agreement's attestationpapier is not "1". In every other
     ''' case the agreement's own field is used.
     ''' </summary>
-    Function traiteroutage(ByRef ws As DAO.Recordset, Routage As Object, echote As Object, ecdomaine As String, attestation As Integer) As String
+    Function traiteroutage(ByRef ws As DAO.Recordset, Routage, echote, ecdomaine As String, attestation As Integer) As String
         If videsinull(ws.Fields!typeconvention) = "RO" Then
             traiteroutage = "RO"
         Else
@@ -527,7 +527,7 @@ Module Mutuelles
     ''' reads the stmalpres/malpres pair. When nothing matches, the arguments keep their incoming
     ''' values, except that an empty result with tauxsecu 0 zeroes them.
     ''' </summary>
-    Function voirtauxmut(ByRef contp As contratmutuelle, ByRef tauxsecu As Object, ByRef typresta As Object, ByRef presta As Object, ByRef stratmut As Object, ByRef tauxmut As Object, ByRef stratlim As Object, ByRef tauxlim As Object, ByRef lim1 As Object, ByRef lim2 As Object) As Integer
+    Function voirtauxmut(ByRef contp As contratmutuelle, ByRef tauxsecu, ByRef typresta, ByRef presta, ByRef stratmut, ByRef tauxmut, ByRef stratlim, ByRef tauxlim, ByRef lim1, ByRef lim2) As Integer
         Dim dynsoc, dynsoc2 As DAO.Recordset
         Dim ls1, ls2 As String
         Select Case tauxsecu
@@ -613,7 +613,7 @@ Module Mutuelles
     ''' and 36 use prestation type "D" and all others use "M". tauxremb is passed as the rate, so a
     ''' rate of 0 selects the other set of strategies in voirtauxmut.
     ''' </summary>
-    Function rembcomp(ByRef contrat As contratmutuelle, ByRef montantfac As Object, ByRef baseremb As Object, ByRef tauxremb As Object, ByRef prestacomp As Object, ByRef coefcomp As Object, ByRef qtecomp As Object, ByRef assucomp As Object) As Short
+    Function rembcomp(ByRef contrat As contratmutuelle, ByRef montantfac, ByRef baseremb, ByRef tauxremb, ByRef prestacomp, ByRef coefcomp, ByRef qtecomp, ByRef assucomp) As Short
         Dim lim1, lim2, limiremb As Double
         Dim stratmut, stratlim As Short
         Dim tauxmut, tauxlim As Double
@@ -665,7 +665,7 @@ Module Mutuelles
         Dim datdep As Date
         Dim indrsmut As Integer
         ' With no beneficiary selected on the card, complementary payment cannot apply.
-        If structures_publiques_cartevitale.benec = 0 Then
+        If vbcartevitale.benec = 0 Then
             Formsoin.tpcomp.CheckState = CheckState.Unchecked
             facfse.Ident.tpcomp = "N"
             facfse.Ident.mutuelleforcee = False
@@ -680,15 +680,15 @@ Module Mutuelles
             facfse.Ident.tpcomp = "N"
             initSTSfds()
             calculbasetauxremb()
-            calcultotfds(Formsoin.tpamo.Checked, Formsoin.tpcomp.Checked, Formsoin.regacc.Text = "08")
+            calcultotfds()
             Exit Sub
         End If
         If Not gestiontopm Then
             If Formsoin.tpcomp.CheckState = CheckState.Checked Then
                 ' AMC rights must be open ("O" or "S") at the AMC reference date, and AMO
                 ' third-party payment must be checked.
-                If interface_entree_vitale.voirdroitscomp(benec, date_de_reference_AMC, Formsoin.FormSoin_Instance.CASAME.CheckState = CheckState.Checked) <> "O" And
-                    interface_entree_vitale.voirdroitscomp(benec, date_de_reference_AMC, Formsoin.FormSoin_Instance.CASAME.CheckState = CheckState.Checked) <> "S" Or
+                If voirdroitscomp(benec, VITALE.benef(benec).Fields(VITALE_COMPL_OUVERTURE_DROITS), date_de_reference_AMC) <> "O" And
+                    voirdroitscomp(benec, VITALE.benef(benec).Fields(VITALE_COMPL_OUVERTURE_DROITS), date_de_reference_AMC) <> "S" Or
                     Formsoin.tpamo.CheckState <> CheckState.Checked Then
                     Formsoin.tpcomp.CheckState = CheckState.Unchecked
                     facfse.Ident.tpcomp = "N"
@@ -714,7 +714,7 @@ Module Mutuelles
                         Else
                             provmoda = True
                         End If
-                        indrsmut = rech_date_AMO(date_de_reference_AMO, facfse.Ident.datpres, facfse.Ident.datfse, typps, situcps(situec).Fields(13), provmoda, date_de_reference_AMO, datdep, structures_publiques_cartevitale.VITALE.assure.Fields(VITALE_CODE_REGIME))
+                        indrsmut = rech_date_AMO(date_de_reference_AMO, facfse.Ident.datpres, facfse.Ident.datfse, typps, situcps(situec).Fields(13), provmoda, date_de_reference_AMO, datdep, vbcartevitale.VITALE.assure.Fields(VITALE_CODE_REGIME))
                         ' When rech_date_AMO does not return 1, rights are checked at the AMO
                         ' reference date instead of the date it found.
                         If indrsmut <> 1 Then
@@ -728,8 +728,8 @@ Module Mutuelles
                         ' A contract is chosen by hand only when rights are not open or no
                         ' agreement ident is known, and none of the following holds: a coordinated
                         ' ACS contract, CMU, a contract already forced, or piecejustif "2".
-                        If (interface_entree_vitale.voirdroitscomp(benec, datdep, Formsoin.FormSoin_Instance.CASAME.CheckState = CheckState.Checked) <> "O" Or widentct = 0) And
-                           Not (TPACS.estcontratcompACS(benec, False) <> "" And facfse.Ident.tpcoordonne) And
+                        If (voirdroitscomp(benec, VITALE.benef(benec).Fields(VITALE_COMPL_OUVERTURE_DROITS), datdep) <> "O" Or widentct = 0) And
+                           Not (TPACS.estcontratcompACS(benec) <> "" And facfse.Ident.tpcoordonne) And
                            facfse.Ident.topcmu = 0 And
                            facfse.Ident.mutuelleforcee = False And
                            facfse.Ident.cc.piecejustif <> "2" Then
@@ -815,12 +815,12 @@ Module Mutuelles
         ' which depend on both.
         calculbasetauxremb()
         'Pour les cas ou l'on revient dans cette procèdure via génération d'une nouvelle FSE car TOTM 150 (Li Table atos, non seulement en J1K , mais en J0)
-        If STS.STS_ErreurRencontree = True And vbcartecps.STSassistanceAuto = True And structures_publiques_sts.utilisationSTS Then
+        If STS.STS_ErreurRencontree = True And vbcartecps.STSassistanceAuto = True And vbcartecps.utilisationSTS Then
             STS_Tarification(True, STS_DernierMotifAppel, STS_DernierNoPresta, True)
         End If
-        calcultotfds(Formsoin.tpamo.Checked, Formsoin.tpcomp.Checked, Formsoin.regacc.Text = "08")
-        Formsoin.voirenregpartiel()
-        Formsoin.chdonfds()
+        calcultotfds()
+        voirenregpartiel()
+        chdonfds()
 
     End Sub
 
@@ -845,7 +845,7 @@ Module Mutuelles
                 recherche_OC = True
             End If
         Else
-            If interface_entree_vitale.contratCMU140(benef, 0, modegestion, "", "", dateref, contrat) Then
+            If contratCMU140(benef, 0, modegestion, "", "", dateref, contrat) Then
                 sqlstr = "select * from mutuelles4 where numcontrat='" & quotesql(contrat) & "' and presta is null"
                 dynsoc = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
                 If dynsoc.EOF And dynsoc.BOF Then
@@ -862,7 +862,7 @@ Module Mutuelles
             Else
                 ' An ACS contract uses its direct row only for coordinated third-party payment.
                 ' Otherwise it goes through the general searches like any other contract.
-                If TPACS.estcontratcompACS(benef, False) <> "" Or contrat = NO_CONTRAT_ACS_A Or contrat = NO_CONTRAT_ACS_B Or contrat = NO_CONTRAT_ACS_C Then
+                If TPACS.estcontratcompACS(benef) <> "" Or contrat = NO_CONTRAT_ACS_A Or contrat = NO_CONTRAT_ACS_B Or contrat = NO_CONTRAT_ACS_C Then
                     sqlstr = "select * from mutuelles4 where numcontrat='" & quotesql(contrat) & "'"
                     dynsoc = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
                     If dynsoc.EOF And dynsoc.BOF Or Not facfse.Ident.tpcoordonne Then
@@ -1051,7 +1051,6 @@ Module Mutuelles
             If Not identtrouve And (dynsoc.RecordCount > 1 Or GetPrivateProfileint("general", "afficheconventionunique", 1, tcecini) = 1) Then
                 windicechoixcomp = 0
                 wcontchoixcomp = ""
-                Dim choixconvention As New TransCAM_Library.choixconvention
                 nbchoix = choixconvention.remplirlistecomp(dynsoc, choixconvention, choixconvention.lv1, regime & caisse & centre)
                 If nbchoix = 0 Then
                     ident = 0
@@ -1061,11 +1060,11 @@ Module Mutuelles
                     ' without showing the dialog. ident comes from windicechoixcomp, which was
                     ' reset to 0 before filling.
                     If nbchoix = 1 And GetPrivateProfileint("general", "afficheconventionunique", 1, tcecini) = 0 Then
-                        ident = choixconvention.windicechoixcomp
+                        ident = windicechoixcomp
                         choixconvention.Close()
                     Else
                         choixconvention.ShowDialog()
-                        windicechoixcomp = choixconvention.windicechoixcomp
+                        My.Forms.choixconvention = Nothing
                         ident = windicechoixcomp
                         If ident = 0 Then numOC = ""
                     End If
@@ -1226,7 +1225,6 @@ Module Mutuelles
                     ' more than one row or afficheconventionunique is 1 (its default), even for a
                     ' single row.
                     If (dynsoc.RecordCount > 1 Or GetPrivateProfileint("general", "afficheconventionunique", 1, tcecini) = 1) And Not identtrouve Then
-                        Dim choixconvention As New TransCAM_Library.choixconvention
                         choixconvention.Show()
                         windicechoixcomp = 0
                         wcontchoixcomp = ""
@@ -1235,7 +1233,7 @@ Module Mutuelles
                         ' filling must be hidden first.
                         choixconvention.Visible = False
                         choixconvention.ShowDialog()
-                        windicechoixcomp = choixconvention.windicechoixcomp : wcontchoixcomp = choixconvention.wcontchoixcomp
+                        My.Forms.choixconvention = Nothing
                         ident = windicechoixcomp
                         ' If no convention number was chosen on a grouped search, the contract
                         ' number stands as numOC.

@@ -139,13 +139,13 @@ Module NotesTLB
         '-------------- FSE --------------------------
         res = res & "facfse {facture}" & vbCrLf
         res = res & vbTab & "facfse.ident {identfse}" & vbCrLf
-        res = res & vbTab & vbTab & "fsevalid:" & TransCAM_Library.Strfse.facfse.ident.datfse & vbCrLf
+        res = res & vbTab & vbTab & "fsevalid:" & Strfse.facfse.ident.datfse & vbCrLf
         ' posmax is left at 0, so the array is shown from index 1 up to UBound.
         res = res & vbTab & vbTab & "nofse():" & DumpTableauLong(facfse.ident.nofse, 1) & vbCrLf
         res = res & vbTab & vbTab & "couvfse() {couverturefse}" & vbCrLf
         For i = 1 To 10
-            res = res & vbTab & vbTab & vbTab & "couvfse(" & i & ").ald:" & TransCAM_Library.Strfse.facfse.ident.couvfse(i).ald & vbCrLf
-            res = res & vbTab & vbTab & vbTab & "couvfse(" & i & ").situation:" & TransCAM_Library.Strfse.facfse.ident.couvfse(i).situation & vbCrLf
+            res = res & vbTab & vbTab & vbTab & "couvfse(" & i & ").ald:" & Strfse.facfse.ident.couvfse(i).ald & vbCrLf
+            res = res & vbTab & vbTab & vbTab & "couvfse(" & i & ").situation:" & Strfse.facfse.ident.couvfse(i).situation & vbCrLf
         Next
         res = res & vbTab & vbTab & "nofseann:" & facfse.ident.nofseann & vbCrLf
         res = res & vbTab & vbTab & "datefseann:" & facfse.ident.datefseann & vbCrLf
@@ -219,9 +219,9 @@ Module NotesTLB
 
         res = res & vbTab & vbTab & "justifcomp:" & CStr(facfse.ident.justifcomp) & vbCrLf
 
-        res = res & vbTab & vbTab & "FormuleSTSfacture:" & DumpSSVbloc(TransCAM_Library.Strfse.facfse.ident.FormuleSTSfacture) & vbCrLf
-        res = res & vbTab & vbTab & "DescFormuleSTSfacture:" & DumpSSVbloc(TransCAM_Library.Strfse.facfse.ident.DescFormuleSTSfacture) & vbCrLf
-        res = res & vbTab & vbTab & "LibFormuleSTSfacture:" & DumpSSVbloc(TransCAM_Library.Strfse.facfse.ident.LibFormuleSTSfacture) & vbCrLf
+        res = res & vbTab & vbTab & "FormuleSTSfacture:" & DumpSSVbloc(Strfse.facfse.ident.FormuleSTSfacture) & vbCrLf
+        res = res & vbTab & vbTab & "DescFormuleSTSfacture:" & DumpSSVbloc(Strfse.facfse.ident.DescFormuleSTSfacture) & vbCrLf
+        res = res & vbTab & vbTab & "LibFormuleSTSfacture:" & DumpSSVbloc(Strfse.facfse.ident.LibFormuleSTSfacture) & vbCrLf
         res = res & vbTab & vbTab & "ChoixFormuleSTSacte() {SSVbloc}" & vbCrLf
         ' Choices are counted from 1. A count of zero skips the loop, but the header line above is
         ' still written.
@@ -468,7 +468,7 @@ L1:
     End Function
 
     '-------------SSV---------------------------------------------------------------
-    Private Function DumpSSVbloc(ByRef S As SSVBloc) As String
+    Private Function DumpSSVbloc(ByRef S As InterfaceSSV.SSVBloc) As String
         ' Writes the Type, then each field, each followed by "<#F>": Type T with fields a and b
         ' gives "T<#F>a<#F>b<#F>". With no fields the result ends in two markers, "T<#F><#F>". Any
         ' error while reading the block returns "null".

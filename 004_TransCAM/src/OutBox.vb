@@ -16,11 +16,6 @@ Friend Class OutBox
 	' - Modifications :
 	'   xx/xx/2007  ---   Prise en charge du regroupement de feuilles de soins (RSS + LGO)
 	Private bSelectChange As Short
-	''' <summary>
-	''' Set when the box is opened from the Scor departure menu (MnuDepartScor_Click); the box shows
-	''' and sends the same lots either way.
-	''' </summary>
-	Public pourScor As Boolean
 
 	
 	' Liste des lots à envoyer
@@ -81,13 +76,13 @@ noaction:
 			' turned back on below on every path.
 			Timer1.Enabled = False
 			If MsgBox("Voulez-vous commencer maintenant la télétransmission des feuilles de soins et la récupération des accusés de réception ?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.DefaultButton2, "TransCAM") = MsgBoxResult.Yes Then
-				Interface_entree_cps.RASconnexion(Timerconnexion)
+				RASconnexion(Me)
 				' A logfenetre of 1 hides this form for the whole transmission. A value of 0 shows
 				' the waiting form and lets it paint with DoEvents before the blocking call. Any
 				' other value runs the transmission with neither.
 				If GetPrivateProfileint("options", "logfenetre", 0, tcecini) = 1 Then 
                     Me.Hide()
-                    interface_entree_Transmission.Transmission(-1)
+                    Transmission(-1, Me)
                     Me.Show()
                 Else
                     If GetPrivateProfileint("options", "logfenetre", 0, tcecini) = 0 Then
@@ -96,7 +91,7 @@ noaction:
                         System.Windows.Forms.Application.DoEvents()
                         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
                     End If
-                    interface_entree_Transmission.Transmission(-1)
+                    Transmission(-1, Me)
                 End If
 				bSelectChange = -1
 				LoadLot()
@@ -1315,7 +1310,7 @@ ERR_PositionnerBoutons:
             rsListeLot.MoveFirst()
             rsListeLot.Move(Codelot)
             rsListeLot.Edit()
-            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_AENVOYER
+            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.AENVOYER_1
             rsListeLot.Fields("ENV_ARL_PROV").Value = False
             rsListeLot.Update()
         End If
@@ -1324,7 +1319,7 @@ ERR_PositionnerBoutons:
             rsListeLot.MoveFirst()
             rsListeLot.Move(Codelot)
             rsListeLot.Edit()
-            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ATRAITERMANUELLEMENT
+            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ATRAITERMAN_6
             rsListeLot.Fields("ENV_ARL_PROV").Value = False
             rsListeLot.Update()
         End If
@@ -1334,7 +1329,7 @@ ERR_PositionnerBoutons:
             rsListeLot.MoveFirst()
             rsListeLot.Move(Codelot)
             rsListeLot.Edit()
-            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ARLRECU
+            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ARLRECU_4
             rsListeLot.Fields("ENV_ACCEPTE").Value = False
             rsListeLot.Fields("ENV_ARL_PROV").Value = False
             rsListeLot.Update()
@@ -1344,7 +1339,7 @@ ERR_PositionnerBoutons:
             rsListeLot.MoveFirst()
             rsListeLot.Move(Codelot)
             rsListeLot.Edit()
-            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ARLRECU
+            rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ARLRECU_4
             rsListeLot.Fields("ENV_ACCEPTE").Value = True
             rsListeLot.Fields("ENV_ARL_PROV").Value = False
             rsListeLot.Update()

@@ -6,7 +6,7 @@ Module RSP
     'Creation : 04/02/2005
     'Modif : 21/02/2005
     Public rsListeErreur As DAO.Recordset
-    Public Buffer As SSVBloc
+    Public Buffer As InterfaceSSV.SSVBloc
     Public Resultat, desti, NoLot, nofact As String
     Public bderr As DAO.Database
     Public dynerr, snaperr As DAO.Recordset
@@ -62,8 +62,8 @@ Module RSP
             rs.Fields("dernieredate").Value = VB6.Format(datefic, "dd/mm/yyyy")
         End If
         rs.Fields("fsecreation").Value = nofacture
-        rs.Fields("nompatient").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPnompatient))
-        rs.Fields("prenompatient").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPprenompatient))
+        rs.Fields("nompatient").Value = Trim(Mmain.PrepareForSQL(RSPnompatient))
+        rs.Fields("prenompatient").Value = Trim(Mmain.PrepareForSQL(RSPprenompatient))
         rs.Fields("facture").Value = Trim(NoLot)  'Facture en cours
         rs.Fields("remarques").Value = ""
         rs.Fields("identRSP").Value = Trim(Str(ident_rsp)) ' Num Rsp
@@ -81,7 +81,7 @@ Module RSP
         If IsDate(RSPdatecomptable) Then rs.Fields("datecomptable").Value = RSPdatecomptable
         rs.Fields("libellevir1").Value = RSPlibellevir1
         rs.Fields("libellevir2").Value = RSPlibellevir2
-        rs.Fields("payeur").Value = TransCAM_Library.Mmain.videsinothing(RSPpayeur)
+        rs.Fields("payeur").Value = Mmain.videsinothing(RSPpayeur)
         rs.Fields("typeretour").Value = RSPtyperetour
         rs.Fields("lieuexecution").Value = RSPlieuexecution
         rs.Fields("complementfacture").Value = RSPcomplementfacture
@@ -95,17 +95,17 @@ Module RSP
         rs.Fields("Natureass").Value = RSPNatureass
         rs.Fields("immatass").Value = RSPimmatass
         rs.Fields("cleimmatass").Value = RSPcleimmatass
-        rs.Fields("nomass").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPnomass))
-        rs.Fields("nomusageass").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPnomusageass))
-        rs.Fields("prenomass").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPprenomass))
+        rs.Fields("nomass").Value = Trim(Mmain.PrepareForSQL(RSPnomass))
+        rs.Fields("nomusageass").Value = Trim(Mmain.PrepareForSQL(RSPnomusageass))
+        rs.Fields("prenomass").Value = Trim(Mmain.PrepareForSQL(RSPprenomass))
         rs.Fields("NIRindiv").Value = RSPNIRindiv
         rs.Fields("cleNIRindiv").Value = RSPcleNIRindiv
         ' The six characters are reversed in pairs before formatting. For example, "123456"
         ' becomes "56/34/12".
         rs.Fields("bendnaiss").Value = VB6.Format(Microsoft.VisualBasic.Right(RSPbendnaiss, 2) & "/" & Mid(RSPbendnaiss, 3, 2) & "/" & Microsoft.VisualBasic.Left(RSPbendnaiss, 2), "dd/mm/yyyy")
         rs.Fields("benrnaiss").Value = RSPbenrnaiss
-        rs.Fields("bennom").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPbennom))
-        rs.Fields("benprenom").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPbenprenom))
+        rs.Fields("bennom").Value = Trim(Mmain.PrepareForSQL(RSPbennom))
+        rs.Fields("benprenom").Value = Trim(Mmain.PrepareForSQL(RSPbenprenom))
         rs.Fields("benunitegest").Value = RSPbenunitegest
     End Sub
 
@@ -360,8 +360,8 @@ L0:     datefic = Now
 
             'modif le 21/02/2010, oblig de rajuster la longueur du Nolot : incohérence
             rs.Fields("fsecreation").Value = nofacture
-            rs.Fields("nompatient").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPnompatient))
-            rs.Fields("prenompatient").Value = Trim(interface_entree_generale_librairie.PrepareForSQL(RSPprenompatient))
+            rs.Fields("nompatient").Value = Trim(Mmain.PrepareForSQL(RSPnompatient))
+            rs.Fields("prenompatient").Value = Trim(Mmain.PrepareForSQL(RSPprenompatient))
 
             rs.Fields("facture").Value = Trim(NoLot) 'Facture en cours
             rs.Fields("remarques").Value = ""
@@ -380,16 +380,16 @@ L0:     datefic = Now
             If IsDate(RSPdatecomptable) Then rs.Fields("datecomptable").Value = RSPdatecomptable
             rs.Fields("libellevir1").Value = RSPlibellevir1
             rs.Fields("libellevir2").Value = RSPlibellevir2
-            rs.Fields("payeur").Value = TransCAM_Library.Mmain.videsinothing(RSPpayeur)
+            rs.Fields("payeur").Value = Mmain.videsinothing(RSPpayeur)
             rs.Fields("typeretour").Value = RSPtyperetour
-            rs.Fields("lieuexecution").Value = TransCAM_Library.Mmain.videsinothing(RSPlieuexecution)
+            rs.Fields("lieuexecution").Value = Mmain.videsinothing(RSPlieuexecution)
             rs.Fields("complementfacture").Value = RSPcomplementfacture
             rs.Fields("lot").Value = RSPlot
             If RSPdatecreationlot <> "" Then rs.Fields("datecreationlot").Value = RSPdatecreationlot
             rs.Fields("typefacturePS").Value = RSPtypefacturePS
             If Trim(RSPdatefacturation) <> "" Then rs.Fields("datefacturation").Value = RSPdatefacturation
             If RSPtraitementAMC <> "" Then rs.Fields("traitementAMC").Value = RSPtraitementAMC
-            rs.Fields("Natureass").Value = TransCAM_Library.Mmain.videsinothing(RSPNatureass)
+            rs.Fields("Natureass").Value = Mmain.videsinothing(RSPNatureass)
 
             ' tpcomp comes from columns 99 to 101. mtcomp (columns 102 to 109) and basecomp
             ' (columns 110 to 117) are in cents and signed by column 61, like the main amount.
@@ -467,7 +467,7 @@ L0:     datefic = Now
         Dim longueur As Integer
 
         'Lecture du mandataire depuis le fichier de configuration
-        longueur = GetPrivateProfileString("RSP", structures_publiques_cps.bloc1cps.Fields(2) & "mandataire01", "", buf.Value, 250, tcecini)
+        longueur = GetPrivateProfileString("RSP", vbcartecps.bloc1cps.Fields(2) & "mandataire01", "", buf.Value, 250, donfds.tcecini)
         ' GetPrivateProfileString returns the number of characters it copied, and Left keeps only
         ' those. When the key is missing, wmandataire is empty and every mandataire filter below
         ' lets all lines through.
@@ -575,7 +575,7 @@ L0:     RSPTraiteRSP = 0
                     Case "576", "578", "580", "603", "613", "900"
                     Case Else
                         sig = "RSP " & Trim(Str(identRSP)) & " Norme : " & Mid(wstr, 62, 3)
-                        interface_entree_generale_librairie.Log(sig)
+                        Mmain.Log(sig)
                 End Select
 
             Case Is = "010"   'Blocs simples :  txt clé
@@ -659,7 +659,7 @@ L0:     RSPTraiteRSP = 0
                 ' Lines are stored only when no mandataire is configured, or when it matches the
                 ' 020 record or the card field. Lines for other mandataires are skipped, but they
                 ' still count in the 990 total.
-                If wmandataire = "" Or wmandataire = RSPmandataire Or wmandataire = structures_publiques_cps.bloc1cps.Fields(2) Then
+                If wmandataire = "" Or wmandataire = RSPmandataire Or wmandataire = vbcartecps.bloc1cps.Fields(2) Then
                     ' Column 86 is passed as sup. "S" sends the amount to montantsup instead of
                     ' montantact. Amounts are in cents in columns 53 to 60, signed by column 61.
                     ' For example, "00001250" with "N" gives -12.50.
@@ -675,7 +675,7 @@ L0:     RSPTraiteRSP = 0
             Case "250" ' Mvt financier		supplément sans detail
 
                 retour = retour & "Mouv Financier: " & Microsoft.VisualBasic.Right(wstr, Len(wstr) - 5) & vbCrLf
-                If wmandataire = "" Or wmandataire = RSPmandataire Or wmandataire = structures_publiques_cps.bloc1cps.Fields(2) Then
+                If wmandataire = "" Or wmandataire = RSPmandataire Or wmandataire = vbcartecps.bloc1cps.Fields(2) Then
                     If Mid(wstr, 38, 1) = "P" Then 'positif
                         updbdm250("", Val(Mid(wstr, 30, 8)) / 100, Val(nofact), wstr, Val(identRSP))
                     Else
@@ -686,7 +686,7 @@ L0:     RSPTraiteRSP = 0
             Case "261"
 
                 retour = retour & "Paiements ponctuels ou forfait: " & Microsoft.VisualBasic.Right(wstr, Len(wstr) - 5) & vbCrLf
-                If wmandataire = "" Or wmandataire = RSPmandataire Or wmandataire = structures_publiques_cps.bloc1cps.Fields(2) Then
+                If wmandataire = "" Or wmandataire = RSPmandataire Or wmandataire = vbcartecps.bloc1cps.Fields(2) Then
                     updbdm261("", Val(Mid(wstr, 11, 8)) / 100, Val(nofact), wstr, Val(identRSP))
                 End If
 
@@ -943,11 +943,11 @@ L1:
         ' Both sides are compared as Single, which has about seven significant digits.
         If montantdetermine = CSng(montant) Then
             sig = "RSP : " & norsp & " montants unitaires et total identiques "
-            interface_entree_generale_librairie.Log(sig)
+            Mmain.Log(sig)
         Else
 
             sig = "RSP : " & norsp & " montants unitaires et total différents on corrige de " & Format((montantdetermine - CSng(montant)), "######0.00")
-            interface_entree_generale_librairie.Log(sig)
+            Mmain.Log(sig)
 
             rs = base_envoi.OpenRecordset("select * from retourpaiements where identrsp=" & norsp, DAO.RecordsetTypeEnum.dbOpenDynaset, DAO.RecordsetOptionEnum.dbAppendOnly)
             rs.AddNew()
@@ -1071,7 +1071,7 @@ L1:
         Else
             'sortie
             sig = "FSE " & Trim(Str(nofacture)) & " non trouvée en réception RSP"
-            Call interface_entree_generale_librairie.Log(sig)
+            Call Mmain.Log(sig)
         End If
         rs.Close()
         rs = Nothing

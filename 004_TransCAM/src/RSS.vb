@@ -89,7 +89,7 @@ Module RSS
         Dim nocpsrecherche As String
         ' In replacement mode the batches are looked up under the replaced identifier plus its
         ' key, not under nocps.
-        If structures_publiques_cps.moderemplacement = 1 Then
+        If vbcartecps.moderemplacement = 1 Then
             nocpsrecherche = vbcartecps.identremplace & vbcartecps.cleidentremplace
         Else
             nocpsrecherche = nocps
@@ -195,7 +195,7 @@ Module RSS
                     End If
                 End If
 
-                If structures_publiques_cps.moderemplacement = 1 Then
+                If vbcartecps.moderemplacement = 1 Then
                     NomFichier = "00000" & vbcartecps.identremplace & vbcartecps.cleidentremplace
                 Else
                     NomFichier = Rs.Fields("ENV_ARL_EMETTEUR").Value
@@ -257,7 +257,7 @@ Module RSS
                     ResultatTransecInt = 0
                     reponse = FISISV_RSSlogout()
                     reponse = FISISV_RSSclose()
-                    System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                    System.Windows.Forms.Cursor.Current = vbnormal
                     TransEcrireResultat()
                     Return 0
                 End If
@@ -295,7 +295,7 @@ Module RSS
 
         Loop
 
-        System.Windows.Forms.Cursor.Current = declare32.vbnormal
+        System.Windows.Forms.Cursor.Current = vbnormal
         ResultatTransec = "Transmission effectuée correctement"
         ResultatTransecInt = -1
         TransEcrireResultat()
@@ -308,7 +308,7 @@ erreur:
         ResultatTransecInt = 0
         TransEcrireResultat()
         Log("ERREUR programme : " & ErrorToString)
-        System.Windows.Forms.Cursor.Current = declare32.vbnormal
+        System.Windows.Forms.Cursor.Current = vbnormal
         DAODBEngine_definst.Rollback()
         Return (0)
     End Function
@@ -361,7 +361,7 @@ erreur:
                     "Télétransmission IMPOSSIBLE" & Chr(13) & Chr(10) & "Contactez le support technique TransCAM", MsgBoxStyle.Critical, "TransCAM")
                 ResultatTransec = "Enregistrement PRATICIEN non valide (Champ noidentnat invalide), télétransmission IMPOSSIBLE : contactez le support technique TransCAM"
                 ResultatTransecInt = 0
-                System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                System.Windows.Forms.Cursor.Current = vbnormal
                 TransEcrireResultat()
                 Return 0
             End If
@@ -402,7 +402,7 @@ erreur:
                                 ResultatTransec = "Erreur rencontrée dans RSS_init : " & Lfonction
                                 Log("Erreur rencontrée dans RSS_init : " & Lfonction)
                                 ResultatTransecInt = 0
-                                System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                                System.Windows.Forms.Cursor.Current = vbnormal
                                 TransEcrireResultat()
                                 Return 0
                         End Select
@@ -417,7 +417,7 @@ erreur:
                         Lfonction = FISISV_RSSclose()
                         ResultatTransec = "Erreur de connexion, login=" & RecupRSSid(nocpsdest)
                         ResultatTransecInt = 0
-                        System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                        System.Windows.Forms.Cursor.Current = vbnormal
                         TransEcrireResultat()
                         Log("Erreur de connexion, login=" & RecupRSSid(nocpsdest))
                         Return 0
@@ -436,7 +436,7 @@ erreur:
                         If RSSEnvoyerFichiers(nocpsdest, typeident, -1) <> -1 Then
                             ResultatTransec = "Erreur d'envoi des fichiers : no de cps = " & nocpsdest
                             ResultatTransecInt = 0
-                            System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                            System.Windows.Forms.Cursor.Current = vbnormal
                             TransEcrireResultat()
                             Log("Erreur d'envoi des fichiers : no de cps = " & nocpsdest)
                             RSSTransferts = 0
@@ -448,7 +448,7 @@ erreur:
                     Else
                         ResultatTransec = "Erreur de réception des fichiers : no de cps = " & nocpsdest
                         ResultatTransecInt = 0
-                        System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                        System.Windows.Forms.Cursor.Current = vbnormal
                         TransEcrireResultat()
                         Log("Erreur de réception des fichiers : no de cps = " & nocpsdest)
                         RSSTransferts = 0
@@ -474,7 +474,7 @@ erreur:
         rstvar = Nothing
 
         If icconnexion Then Lfonction = FISISV_RSSclose()
-        System.Windows.Forms.Cursor.Current = declare32.vbnormal
+        System.Windows.Forms.Cursor.Current = vbnormal
 
         ' The setup warning appears only when the caller asks for messages and no practitioner had
         ' credentials.
@@ -538,7 +538,7 @@ erreur:
         RepINBOX = RepOUTBOXCPSId & RepINBOX
         RepERR = RepOUTBOXCPSId & RepERR
         Dim nocpsrecherche As String
-        If structures_publiques_cps.moderemplacement = 1 Then
+        If vbcartecps.moderemplacement = 1 Then
             nocpsrecherche = vbcartecps.identremplace & vbcartecps.cleidentremplace
             Log("Réception des fichier du PS : " & nocpsrecherche & " (Mode remplacement)")
         Else
@@ -553,13 +553,13 @@ erreur:
             LongueurRetour = FISISV_RSSclose()
             ResultatTransec = "Erreur de récupération des ARL et RSP"
             ResultatTransecInt = 0
-            System.Windows.Forms.Cursor.Current = declare32.vbnormal
+            System.Windows.Forms.Cursor.Current = vbnormal
             TransEcrireResultat()
             Log("Erreur de récupération des ARL et RSP")
             Return 0
         End If
 
-        System.Windows.Forms.Cursor.Current = declare32.vbnormal
+        System.Windows.Forms.Cursor.Current = vbnormal
         ResultatTransec = "Transmission effectuée correctement"
         ResultatTransecInt = -1
         TransEcrireResultat()

@@ -352,12 +352,8 @@ Module STS
 
                 ' Ajout du paramètre "Cabinet en AC ou non" (dans le cadre de l'AC&CO)
                 If Configuration1.Type = 60 Then
-                    ' The library's configuration block, copied field by field into the group.
                     gr.SupprimerChamps()
-                    gr.TypeDeGroupe = Configuration1.Type
-                    For c As Integer = 0 To Configuration1.FieldsCount - 1
-                        gr.AjouterChamp(Configuration1.Fields(c))
-                    Next c
+                    gr.Buffer = SSVBloc2Buffer(Configuration1)
                     cr = FISISV_STS_CompleterZoneEntree(gr.Buffer, gr.Taillebuffer)
                     STS_ConserverEntree(gr)
                 End If
@@ -396,7 +392,7 @@ Module STS
 
                 ' Unlike the other parameters, PMSS is read with an empty default and replaced by
                 ' DEFAUT_PMSS afterwards, so an empty stored value also falls back.
-                tmp = interface_entree_generale_librairie.LireParametre(bdd, "PMSS", "")
+                tmp = Mmain.LireParametre(bdd, "PMSS", "")
                 If Len(tmp) = 0 Then tmp = DEFAUT_PMSS
                 gr.AjouterChamp(tmp)
                 cr = FISISV_STS_CompleterZoneEntree(gr.Buffer, gr.Taillebuffer)
@@ -405,37 +401,37 @@ Module STS
                 gr.SupprimerChamps()
                 gr.TypeDeGroupe = 3740
                 ' Format pads without truncating: "75" becomes "075" and "1750" stays "1750".
-                tmp = interface_entree_generale_librairie.LireParametre(bdd, "TAUX_DA", DEFAUT_DA)
+                tmp = Mmain.LireParametre(bdd, "TAUX_DA", DEFAUT_DA)
                 If tmp <> "" Then tmp = VB6.Format(tmp, "000")
                 gr.AjouterChamp(tmp)
-                tmp = interface_entree_generale_librairie.LireParametre(bdd, "TAUX_DM", DEFAUT_DM)
+                tmp = Mmain.LireParametre(bdd, "TAUX_DM", DEFAUT_DM)
                 If tmp <> "" Then tmp = VB6.Format(tmp, "000")
                 gr.AjouterChamp(tmp)
 
                 ' Fallback order is the stored parameter, then the standard tariff, then the
                 ' constant. "2300" is sent as "0002300". MCC has no standard-tariff step.
-                tmp = interface_entree_generale_librairie.LireParametre(bdd, "VAL_CS", TransCAM_Library.Mmain.LireTarifStandard("CS", DEFAUT_CS))
+                tmp = Mmain.LireParametre(bdd, "VAL_CS", Mmain.LireTarifStandard("CS", DEFAUT_CS))
                 If tmp <> "" Then tmp = VB6.Format(tmp, "0000000")
                 gr.AjouterChamp(tmp)
-                tmp = interface_entree_generale_librairie.LireParametre(bdd, "VAL_MPC", TransCAM_Library.Mmain.LireTarifStandard("MPC", DEFAUT_MPC))
+                tmp = Mmain.LireParametre(bdd, "VAL_MPC", Mmain.LireTarifStandard("MPC", DEFAUT_MPC))
                 If tmp <> "" Then tmp = VB6.Format(tmp, "0000000")
                 gr.AjouterChamp(tmp)
-                tmp = interface_entree_generale_librairie.LireParametre(bdd, "VAL_MCS", TransCAM_Library.Mmain.LireTarifStandard("MCS", DEFAUT_MCS))
+                tmp = Mmain.LireParametre(bdd, "VAL_MCS", Mmain.LireTarifStandard("MCS", DEFAUT_MCS))
                 If tmp <> "" Then tmp = VB6.Format(tmp, "0000000")
                 gr.AjouterChamp(tmp)
-                tmp = interface_entree_generale_librairie.LireParametre(bdd, "VAL_MCC", DEFAUT_MCC)
+                tmp = Mmain.LireParametre(bdd, "VAL_MCC", DEFAUT_MCC)
                 If tmp <> "" Then tmp = VB6.Format(tmp, "0000000")
                 gr.AjouterChamp(tmp)
 
                 ' The HM values are added even when empty, so group 3740 always carries nine
                 ' fields in fixed positions.
-                tmp = interface_entree_generale_librairie.LireParametre(bdd, "VAL_MPC_HM", "")
+                tmp = Mmain.LireParametre(bdd, "VAL_MPC_HM", "")
                 If tmp <> "" Then tmp = VB6.Format(tmp, "0000000")
                 gr.AjouterChamp(tmp)
-                tmp = interface_entree_generale_librairie.LireParametre(bdd, "VAL_MCS_HM", "")
+                tmp = Mmain.LireParametre(bdd, "VAL_MCS_HM", "")
                 If tmp <> "" Then tmp = VB6.Format(tmp, "0000000")
                 gr.AjouterChamp(tmp)
-                tmp = interface_entree_generale_librairie.LireParametre(bdd, "VAL_MCC_HM", "")
+                tmp = Mmain.LireParametre(bdd, "VAL_MCC_HM", "")
                 If tmp <> "" Then tmp = VB6.Format(tmp, "0000000")
                 gr.AjouterChamp(tmp)
                 cr = FISISV_STS_CompleterZoneEntree(gr.Buffer, gr.Taillebuffer)

@@ -35,8 +35,8 @@ Partial Friend Class SignFSE
         Dim tabstk() As Integer
         Dim rtn As Integer
         Dim Grp As GroupeSV
-        Dim st2 As SSVBloc, st3 As SSVBloc, st4 As SSVBloc, st6 As SSVBloc, st7 As SSVBloc
-        Dim st8 As SSVBloc, st9 As SSVBloc, st10 As SSVBloc, st11 As SSVBloc, st12 As SSVBloc
+        Dim st2 As InterfaceSSV.SSVBloc, st3 As InterfaceSSV.SSVBloc, st4 As InterfaceSSV.SSVBloc, st6 As InterfaceSSV.SSVBloc, st7 As InterfaceSSV.SSVBloc
+        Dim st8 As InterfaceSSV.SSVBloc, st9 As InterfaceSSV.SSVBloc, st10 As InterfaceSSV.SSVBloc, st11 As InterfaceSSV.SSVBloc, st12 As InterfaceSSV.SSVBloc
         Dim bloc As String, vtraces As String, xvt As String, Saisie As String
         Dim RSIdent As String, TypeDeFluxAJouer As String
         Dim LGBlocEtablissement As Short
@@ -120,7 +120,6 @@ Partial Friend Class SignFSE
         Rs = Nothing
         Try
             ErrContexte = "AVANT CODE PIN 2"
-            Dim fcodepinFSE As New fcodepinFSE
             fcodepinFSE.ShowDialog()
             fcodepinFSE = Nothing
             ' A null-character PIN means the dialog was cancelled. Leaving here, before anything
@@ -779,7 +778,7 @@ Partial Friend Class SignFSE
                             End If
                         End If
                         ErrContexte = "APRES TEST DATE LOT AVANT COMPLETERLOT"
-                        bloc = SSVBloc2Buffer(st2)
+                        bloc = InterfaceSSV.SSVBloc2Buffer(st2)
                         rtn = FISISV_CompleterLot(bloc, Len(bloc))
                         If TrapSSVError(rtn, -1, "") <> 0 Then
                             EnvoyerFSESelection = 0
@@ -790,7 +789,7 @@ Partial Friend Class SignFSE
                             Exit Function
                         End If
                         ErrContexte = "APRES COMPLETERLOT AVANT COMPLETERLOT BLOC 8"
-                        bloc = SSVBloc2Buffer(st8)
+                        bloc = InterfaceSSV.SSVBloc2Buffer(st8)
                         rtn = FISISV_CompleterLot(bloc, Len(bloc))
                         If TrapSSVError(rtn, -1, "") <> 0 Then
                             EnvoyerFSESelection = 0
@@ -802,7 +801,7 @@ Partial Friend Class SignFSE
                         End If
                         ErrContexte = "APRES COMPLETERLOT AVANT COMPLETERLOT REGROUP LOT"
                         st6.Fields(0) = UCase$(NullDonneVide(Rs2.Fields("SDES_REGROUP_LOT")))
-                        bloc = SSVBloc2Buffer(st6)
+                        bloc = InterfaceSSV.SSVBloc2Buffer(st6)
                         rtn = FISISV_CompleterLot(bloc, Len(bloc))
                         If TrapSSVError(rtn, -1, "") <> 0 Then
                             EnvoyerFSESelection = 0
@@ -885,7 +884,7 @@ Partial Friend Class SignFSE
                             Exit Function
                         End If
                         ErrContexte = "APRES TEST DATE AVANT COMPLETERLOT"
-                        bloc = SSVBloc2Buffer(st10)
+                        bloc = InterfaceSSV.SSVBloc2Buffer(st10)
                         rtn = FISISV_CompleterLot(bloc, Len(bloc))
                         If TrapSSVError(rtn, -1, "") <> 0 Then
                             EnvoyerFSESelection = 0
@@ -895,7 +894,7 @@ Partial Friend Class SignFSE
                             Me.Cursor = System.Windows.Forms.Cursors.Default
                             Exit Function
                         End If
-                        bloc = SSVBloc2Buffer(st11)
+                        bloc = InterfaceSSV.SSVBloc2Buffer(st11)
                         rtn = FISISV_CompleterLot(bloc, Len(bloc))
                         If TrapSSVError(rtn, -1, "") <> 0 Then
                             EnvoyerFSESelection = 0
@@ -906,7 +905,7 @@ Partial Friend Class SignFSE
                             Exit Function
                         End If
                         st7.Fields(0) = UCase$(NullDonneVide(Rs2.Fields("SDES_REGROUP_LOT")))
-                        bloc = SSVBloc2Buffer(st7)
+                        bloc = InterfaceSSV.SSVBloc2Buffer(st7)
                         rtn = FISISV_CompleterLot(bloc, Len(bloc))
                         If TrapSSVError(rtn, -1, "") <> 0 Then
                             EnvoyerFSESelection = 0

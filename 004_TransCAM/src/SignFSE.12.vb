@@ -196,7 +196,7 @@ Partial Friend Class SignFSE
             PrintLine(1, "          " & strlibelle_traitement)
             ' The sent file is dumped only when a path is stored and the file still exists on
             ' disk.
-            If Len(NullDonneVide(rs2.Fields("ENV_BAL")) & NullDonneVide(rs2.Fields("ENV_FICHIER"))) > 0 And Dir(NullDonneVide(rs2.Fields("ENV_BAL")) & NullDonneVide(rs2.Fields("ENV_FICHIER")), FileAttribute.Normal) <> "" Then
+            If Len(NullDonneVide(rs2.Fields("ENV_BAL")) & NullDonneVide(rs2.Fields("ENV_FICHIER"))) > 0 And Dir(NullDonneVide(rs2.Fields("ENV_BAL")) & NullDonneVide(rs2.Fields("ENV_FICHIER")), vbNormal) <> "" Then
                 PrintLine(1, vbNewLine & "Détail du fichier envoyé")
                 FileOpen(2, NullDonneVide(rs2.Fields("ENV_BAL")) & NullDonneVide(rs2.Fields("ENV_FICHIER")), OpenMode.Input)
                 Do
@@ -211,7 +211,7 @@ Partial Friend Class SignFSE
                 ' File number 2 is closed here so the received ARL can reuse it below.
                 FileClose(2)
             End If
-            If Len(NullDonneVide(rs2.Fields("REC_CHEMIN_FICHIER"))) > 0 And Dir(NullDonneVide(rs2.Fields("REC_CHEMIN_FICHIER")), FileAttribute.Normal) <> "" Then
+            If Len(NullDonneVide(rs2.Fields("REC_CHEMIN_FICHIER"))) > 0 And Dir(NullDonneVide(rs2.Fields("REC_CHEMIN_FICHIER")), vbNormal) <> "" Then
                 PrintLine(1, vbNewLine & "Détail de l'ARL reçu")
                 FileOpen(2, NullDonneVide(rs2.Fields("REC_CHEMIN_FICHIER")), OpenMode.Input)
                 Do
@@ -227,15 +227,15 @@ Partial Friend Class SignFSE
             FileClose(1)
             ' FISIpad.exe in the application folder takes precedence over Notepad. Window style 3
             ' opens the editor maximized with focus.
-            If Dir(My.Application.Info.DirectoryPath & "\" & "FISIpad.exe", FileAttribute.Normal) <> "" Then
+            If Dir(My.Application.Info.DirectoryPath & "\" & "FISIpad.exe", vbNormal) <> "" Then
                 Call Shell(My.Application.Info.DirectoryPath & "\" & "FISIpad.exe " & strrep & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", 3)
             Else
                 Call Shell("notepad.exe " & strrep & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", 3)
             End If
         Else
             ' With no matching row, a report left by an earlier run is still shown if it exists.
-            If Dir(strrep & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", FileAttribute.Normal) <> "" Then
-                If Dir(My.Application.Info.DirectoryPath & "\" & "FISIpad.exe", FileAttribute.Normal) <> "" Then
+            If Dir(strrep & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", vbNormal) <> "" Then
+                If Dir(My.Application.Info.DirectoryPath & "\" & "FISIpad.exe", vbNormal) <> "" Then
                     Call Shell(My.Application.Info.DirectoryPath & "\" & "FISIpad.exe " & strrep & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", 3)
                 Else
                     Call Shell("notepad.exe " & strrep & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", 3)

@@ -187,36 +187,36 @@ Partial Friend Class SignFSE
             Dim lanctrans As Short
             ' A station with posteenvoi = 0, or with no such key, only gets the warning. The
             ' selection has already been processed by EnvoyerFSESelection at this point.
-            lanctrans = GetPrivateProfileint("ParamEnv", "posteenvoi", 0, tcecini)
+            lanctrans = GetPrivateProfileint("ParamEnv", "posteenvoi", 0, donfds.tcecini)
 
             If lanctrans = 0 Then
                 MsgBox("Ce poste n'est pas configuré pour le transfert vers les caisses. La mise à jour de votre corbeille arrivée est assurée par un autre poste du réseau.", MsgBoxStyle.Exclamation, "TransCAM")
             Else
-                If GetPrivateProfileint("options", "logfenetre", 0, tcecini) = 0 Then
+                If GetPrivateProfileint("options", "logfenetre", 0, donfds.tcecini) = 0 Then
                     Formattente.Show()
                     Formattente.Labattente.Text = "TransCAM .... connexion en cours ...."
                     System.Windows.Forms.Application.DoEvents()
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
                 End If
-                Interface_entree_cps.RASconnexion(Timerconnexion)
+                RASconnexion(Me)
 
                 ' The form is hidden during transmission when logfenetre is 1 or when the news
                 ' check is not turned off. Only logfenetre = 0 together with aucune = 1 keeps the
                 ' form shown and reuses Formattente.
-                If GetPrivateProfileint("options", "logfenetre", 0, tcecini) = 1 Or GetPrivateProfileint("actualites", "aucune", 0, tcecini) <> 1 Then
+                If GetPrivateProfileint("options", "logfenetre", 0, donfds.tcecini) = 1 Or GetPrivateProfileint("actualites", "aucune", 0, donfds.tcecini) <> 1 Then
                     Call Me.Hide()
                     ' Transmission always receives -1, whatever value was read from the ini file.
                     lanctrans = -1
-                    interface_entree_Transmission.Transmission(lanctrans)
+                    Transmission(lanctrans, Me)
                     Call Me.Show()
                 Else
-                    If GetPrivateProfileint("options", "logfenetre", 0, tcecini) = 0 Then
+                    If GetPrivateProfileint("options", "logfenetre", 0, donfds.tcecini) = 0 Then
                         Formattente.Labattente.Text = "TransCAM .... Transmission en cours ...."
                         System.Windows.Forms.Application.DoEvents()
                         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
                     End If
                     lanctrans = -1
-                    interface_entree_Transmission.Transmission(lanctrans)
+                    Transmission(lanctrans, Me)
                 End If
             End If
         End If
@@ -226,10 +226,10 @@ Partial Friend Class SignFSE
         LoadFS()
         Me.ListeFS.ClearSelection()
         Call PositionnerBoutons(False)
-        If GetPrivateProfileint("actualites", "aucune", 0, tcecini) = 1 Then Exit Sub ' si pas de verif site
+        If GetPrivateProfileint("actualites", "aucune", 0, donfds.tcecini) = 1 Then Exit Sub ' si pas de verif site
         ' The stamp is the four-digit year followed by the week number, read as a number. The news
         ' is skipped while the stored dejavu value is at least the current stamp.
-        If GetPrivateProfileint("actualites", "dejavu", 0, tcecini) >= Val(VB6.Format(Now, "yyyyww")) Then Exit Sub 'pas plus d'une fois par semaine
+        If GetPrivateProfileint("actualites", "dejavu", 0, donfds.tcecini) >= Val(VB6.Format(Now, "yyyyww")) Then Exit Sub 'pas plus d'une fois par semaine
 
 
         ' Chargement des news
@@ -489,11 +489,11 @@ Partial Friend Class SignFSE
         If Check1.CheckState = System.Windows.Forms.CheckState.Checked Then
             ' Stores the current week stamp so the check in bTrans_Click skips the news until the
             ' stamp grows.
-            X = WritePrivateProfileString("actualites", "dejavu", VB6.Format(Now, "yyyyww"), tcecini)
+            X = WritePrivateProfileString("actualites", "dejavu", VB6.Format(Now, "yyyyww"), donfds.tcecini)
         End If
         If Check2.CheckState = System.Windows.Forms.CheckState.Checked Then
             ' aucune = 1 turns off the news check in bTrans_Click until the ini value changes.
-            X = WritePrivateProfileString("actualites", "aucune", "1", tcecini)
+            X = WritePrivateProfileString("actualites", "aucune", "1", donfds.tcecini)
         End If
         Frameactualites.Visible = False
     End Sub

@@ -34,7 +34,7 @@ Partial Class SignFSE
                 ' 12.0 gives "SDES_CODE = 12".
                 rsfse.FindFirst("SDES_CODE = " & Format(Val(ListeFS.Rows(i).Cells(0).Value), "0"))
 
-                If interface_entree_generale_librairie.NullDonneZero(rsfse.Fields("SDES_ETAT_TLA")) = 0 Then
+                If Mmain.NullDonneZero(rsfse.Fields("SDES_ETAT_TLA")) = 0 Then
                     bTLA8.Enabled = True
                 Else
                     bTLA8.Enabled = False
@@ -147,8 +147,8 @@ Partial Class SignFSE
                 Else
                     If rsfse.Fields("SDES_FSE_SIGNEE").Value Then
                         ' A signed invoice whose ARL was received without acceptance, in a batch
-                        ' at ETATLOT_ARLRECU, can only go to manual handling.
-                        If rsfse.Fields("SDES_ARL").Value And Not rsfse.Fields("SDES_ACCEPTEE").Value And RecupEtatLot(bdd, rsfse.Fields("sdes_no_lot").Value) = EtatLot.ETATLOT_ARLRECU Then
+                        ' at ARLRECU_4, can only go to manual handling.
+                        If rsfse.Fields("SDES_ARL").Value And Not rsfse.Fields("SDES_ACCEPTEE").Value And RecupEtatLot(bdd, rsfse.Fields("sdes_no_lot").Value) = EtatLot.ARLRECU_4 Then
                             bDelete.Text = "Traitement manuel de la facture"
                             bDelete.Enabled = True
                         Else

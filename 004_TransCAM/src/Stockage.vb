@@ -193,7 +193,7 @@ L0:
     End Function
 
     '--------------------------------------------------------------------------------------------------------------
-    Function Stocker(ByVal db As DAO.Database, ByVal racine_table As String, ByVal no_stockage As Integer, ByVal tabssv() As SSVBloc) As Short
+    Function Stocker(ByVal db As DAO.Database, ByVal racine_table As String, ByVal no_stockage As Integer, ByVal tabssv() As InterfaceSSV.SSVBloc) As Short
         On Error GoTo L0
         Dim i As Short
         Dim tdet As DAO.Recordset
@@ -207,7 +207,7 @@ L0:
             tdet.AddNew()
             tdet.Fields("sfse_code_stock").Value = no_stockage
             tdet.Fields("SFSE_SIGNEE").Value = False
-            tdet.Fields("sfse_ssvbloc").Value = SSVBloc2Buffer(tabssv(i))
+            tdet.Fields("sfse_ssvbloc").Value = InterfaceSSV.SSVBloc2Buffer(tabssv(i))
             tdet.Update()
             i = i + 1
         Loop
@@ -221,7 +221,7 @@ L0:
     End Function
 
     '--------------------------------------------------------------------------------------------------------------
-    Function RecupererStockage(ByVal db As DAO.Database, ByVal racine_table As String, ByVal no_stockage As Integer, ByRef tabssv() As SSVBloc) As Short
+    Function RecupererStockage(ByVal db As DAO.Database, ByVal racine_table As String, ByVal no_stockage As Integer, ByRef tabssv() As InterfaceSSV.SSVBloc) As Short
 
         '   FONCTION DE RECUPERATION D'UN STOCKAGE
         '   RECOIT : la table reseau, la table des stockages et le no de stockage.
@@ -643,7 +643,7 @@ SignerFacture1:
         End If
 
         ' Field 0 of the retrieved structure is written, uppercased, to SDES_REGROUP_LOT.
-        Dim ceriSTRUCT As SSVBloc
+        Dim ceriSTRUCT As InterfaceSSV.SSVBloc
         ceriSTRUCT = InterfaceSSV.SSVBuffer2Bloc(resstr.Value)
         recsfse2 = db.OpenRecordset("select * from " & racine_table & "_FSE where (SFSE_SIGNEE = False AND SFSE_CODE_STOCK = " & no & ") order by SFSE_CODE", DAO.RecordsetTypeEnum.dbOpenDynaset)
 

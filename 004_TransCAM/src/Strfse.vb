@@ -43,8 +43,6 @@ Module Strfse
         Dim rembcomp As Double
         Dim rembcompforce As Boolean
         Dim denombrement As Short
-        ' Abatement of a travel allowance (IK), in percent: 0, 50 or 100 (frmInfosCompPresta).
-        Dim tauxabat As Integer
         Dim rmo As String
         <VBFixedString(1)> Dim ep As String
         <VBFixedString(10)> Dim datep As String
@@ -83,10 +81,10 @@ Module Strfse
         Dim nbforcageacteNGAP As Short
         Dim forcageacteNGAP() As String
 
-        Dim FormuleSTSacte As SSVBloc
-        Dim DescFormuleSTSacte As SSVBloc
-        Dim LibFormuleSTSacte As SSVBloc
-        Dim ChoixFormuleSTSacte() As SSVBloc
+        Dim FormuleSTSacte As InterfaceSSV.SSVBloc
+        Dim DescFormuleSTSacte As InterfaceSSV.SSVBloc
+        Dim LibFormuleSTSacte As InterfaceSSV.SSVBloc
+        Dim ChoixFormuleSTSacte() As InterfaceSSV.SSVBloc
         Dim nbChoixFormuleSTSacte As Short
 
         ''' <summary>
@@ -133,8 +131,6 @@ Module Strfse
 
         Dim preventioncommune As Boolean
         Dim cpreventionc As String
-        ' True while the line's PAV was added by the program rather than typed.
-        Dim pavGenere As Boolean
 
         Public Sub Initialize()
             ReDim prestfac(201)
@@ -186,10 +182,10 @@ Module Strfse
         Dim acteexoneranthorsfact As Boolean
         Dim cc As complementairemutuelle
         <VBFixedString(1)> Dim justifcomp As String
-        Dim FormuleSTSfacture As SSVBloc
-        Dim DescFormuleSTSfacture As SSVBloc
-        Dim LibFormuleSTSfacture As SSVBloc
-        Dim ChoixFormuleSTSfacture() As SSVBloc
+        Dim FormuleSTSfacture As InterfaceSSV.SSVBloc
+        Dim DescFormuleSTSfacture As InterfaceSSV.SSVBloc
+        Dim LibFormuleSTSfacture As InterfaceSSV.SSVBloc
+        Dim ChoixFormuleSTSfacture() As InterfaceSSV.SSVBloc
         Dim nbChoixFormuleSTSfacture As Short
         Dim STSidentModule As String
         Dim STSversionModule As String
@@ -226,36 +222,7 @@ Module Strfse
         Dim ACScontratTPI As String
         Dim avecAdr As Boolean
         Dim avecAdrMutuelle As Boolean
-        ' The sheet is made with the context of the Vitale application (APCV) retrieved from the
-        ' menu, and the teleservices then use that context.
-        Dim avecAPCV As Boolean
-        Dim avecAPCVTeleservice As Boolean
         Dim naturePieceJointeAdr As Short
-        Dim tpAmc_b As Boolean ' Idem pour AMC
-        Dim en_dreSsFse As Boolean
-        ' medecin traitant declare par un autre medecin et qui ne veut pas etre cree par ce dernier
-        Dim autreMedecinTraitant As Boolean
-        ' le medecin trt du patient veut voir a travers CustomFse
-        Dim jeSuisMedecinTraitant As Boolean
-        Dim situationssvitaleXML As String
-        Dim victimeAttentat As Boolean
-        ' -1 for a sheet with the patient's own number, else the index of the fictitious number
-        ' chosen in frmpatient (cbNirFictif).
-        Dim fseAnonyme As Integer
-        Dim montanttotalregle As Double
-        Dim nomOriente As String
-        Dim prenomOriente As String
-        Dim dateDeReferencePartComplementaire As typeDateReferenceComplementaire
-
-        ''' <summary>
-        ''' The date the complementary part is computed at: standard, the latest act date (cTrim0)
-        ''' or the sheet date (cDFSE).
-        ''' </summary>
-        Public Enum typeDateReferenceComplementaire
-            standard
-            cTrim0
-            cDFSE
-        End Enum
 
         Public Sub Initialize()
             ReDim nofse(10)
@@ -451,12 +418,7 @@ Module Strfse
     'Declaration des variables publiques
     'saisiefse etant la variable contenant les prestas saisis a l'ecran
 
-    ' The library's own lines: its pricing and its save read them.
-    Public ReadOnly Property saisiefse As TransCAM_Library.Strfse.lignesaisie()
-        Get
-            Return TransCAM_Library.Strfse.saisiefse
-        End Get
-    End Property
+    Public saisiefse(maxlign) As lignesaisie
 
     Public apparmt As appareil
     Public messagenofse As String 'd'ASS_LEC
@@ -464,8 +426,12 @@ Module Strfse
     ''' Set by VisualiserActes to True when the first error row is not marked corrected.
     ''' </summary>
     Public messagetraitefse As Boolean
+    ''' <summary>
+    ''' Its arrays stay Nothing until facfse.Initialize is called.
+    ''' </summary>
+    Public facfse As facture
     Public indpfse As Short
-    Public fsessv() As SSVBloc
+    Public fsessv() As InterfaceSSV.SSVBloc
 
      ''' <summary>
      ''' Record layouts made of fixed-width Char arrays. The number in each name matches the group
@@ -742,9 +708,9 @@ Module Strfse
             avertir = ret = MsgBoxResult.Cancel
             If avertir Then Return 0
         End If
-        Formsoin.btversoclick()
+        btversoclick()
         initnoufds()
-        Formsoin.loadrecto()
+        loadrecto()
         CasParticuliers.victimeAttentat = False
         CasParticuliers.OriginePrescription = ""
         Formsoin.Montantregle.Text = ""
@@ -757,7 +723,7 @@ Module Strfse
         For i = 1 To 100
             System.Windows.Forms.Application.DoEvents()
         Next i
-        Teleservices.Vitale_declaration.oklirevitale = True
+        oklirevitale = True
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         modifcomboprescripteur = False
         Return True
@@ -913,7 +879,7 @@ Module Strfse
                     Case 1120 'Informations du praticien
                         ' The practitioner line is written only when the claim's identifier
                         ' differs from field 8 of the current CPS situation.
-                        If Trim(Montantfac(0)) <> structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(8) Then lesActesFacture = lesActesFacture & "Praticien " & Trim(Montantfac(0)) & " " & Trim(Montantfac(1)) & vbCrLf
+                        If Trim(Montantfac(0)) <> vbcartecps.situcps(vbcartecps.situec).Fields(8) Then lesActesFacture = lesActesFacture & "Praticien " & Trim(Montantfac(0)) & " " & Trim(Montantfac(1)) & vbCrLf
                     Case 1130 'Informations de l'assure
                         lesActesFacture = lesActesFacture & "Assuré " & Trim(Montantfac(1)) & "/" & Trim(Montantfac(2)) & vbCrLf
                     Case 1150

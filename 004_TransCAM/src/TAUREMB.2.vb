@@ -15,16 +15,16 @@ Partial Module Tauremb
     ''' -6 for a nurse whose specialty is not 50 and -2 for an unknown practitioner type. Otherwise
     ''' it returns the rule's own code.
     ''' </summary>
-    Public Function tauxindiv(ByRef indregimepat As Object,
-               ByRef indtypeprofs As Object,
-               ByRef indcc As Object,
-               ByRef indALD As Object,
-               ByRef indacc As Object,
-               ByRef inddate As Object,
-               ByRef indpresta As Object,
-               ByRef indspecia As Object,
+    Public Function tauxindiv(ByRef indregimepat,
+               ByRef indtypeprofs,
+               ByRef indcc,
+               ByRef indALD,
+               ByRef indacc,
+               ByRef inddate,
+               ByRef indpresta,
+               ByRef indspecia,
                ByRef tauxindividus As Single,
-               ByRef tauxcomindividus As Object,
+               ByRef tauxcomindividus,
                ByRef justindividus As Short) As Short
 
         'tarification et taux de remboursement insoin 3495 exoneration des fonds CMUC

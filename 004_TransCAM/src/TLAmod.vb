@@ -158,7 +158,7 @@ Module TLAmod
             Else
                 ' dettypps gives a rule letter: A gives 2, R gives 1, and H, B or any other letter
                 ' gives 0.
-                regles = vbcartecps.dettypps(rs.Fields("specialite").Value)
+                regles = dettypps(rs.Fields("specialite").Value)
 
                 Select Case regles
                     Case "H"
@@ -647,7 +647,6 @@ Module TLAmod
             End If
         Next
 
-        Dim frmInfo As New frmInfo
         frmInfo.Text = "Informations sur le TLA connecté"
         frmInfo.Texte.Text = infos
         frmInfo.ShowDialog()
@@ -1054,14 +1053,14 @@ Bug:
                                 ' Beneficiary blocks with 10 fields or fewer are skipped. The same
                                 ' donneesCompTLA blocks are written for every beneficiary kept.
                                 If VITALE.benef(i_nfds).FieldsCount > 10 Then
-                                    patient_base.rechercher_patient_vitale(i_nfds)
+                                    rechercher_patient_vitale(i_nfds)
                                     VITALE_MODE_TLA = True
                                     If dyna_patient.EOF Then
                                         Log("Déchargement bénéficiaire : " & VITALE.benef(i_nfds).Fields(VITALE_NOM_PATRO) & " " & VITALE.benef(i_nfds).Fields(VITALE_PRENOM) & " (Création)")
-                                        TransCAM_Library.patient_base.db_dyna_add_patient(i_nfds)
+                                        creer_patient(i_nfds)
                                     Else
                                         Log("Déchargement bénéficiaire : " & dyna_patient.Fields("nomassu").Value & " " & dyna_patient.Fields("prenomassu").Value & " (Mise à jour)")
-                                        TransCAM_Library.patient_base.db_dyna_upd_patient(i_nfds)
+                                        misajour_patient(i_nfds)
                                     End If
                                     VITALE_MODE_TLA = False
 
@@ -1930,7 +1929,7 @@ Bug:
                 Next
                 If GetPrivateProfileint("general", "enregregfsetla", 0, tcecini) Then
                     For k = 1 To UBound(nostocks)
-                        interface_entree_reglement.enregregfsetla(nostocks(k))
+                        enregregfsetla(nostocks(k))
                     Next k
                 End If
 
@@ -2301,7 +2300,7 @@ Bug:
                 Next
                 If GetPrivateProfileint("general", "enregregfsetla", 0, tcecini) Then
                     For k = 1 To UBound(nostocks)
-                        interface_entree_reglement.enregregfsetla(nostocks(k))
+                        enregregfsetla(nostocks(k))
                     Next k
                 End If
 
@@ -2582,7 +2581,8 @@ Bug:
             Case 0
                 Wait(tempsattentelongapreslecteur)
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-                Call New Teleservices.fcodepin2().ShowDialog()
+                fcodepin2.ShowDialog()
+                fcodepin2 = Nothing
                 If Not codepin2OK Then EchangeCPSok = ECHANGE_CPS_ANNULE Else EchangeCPSok = ECHANGE_CPS_OUI
 
             Case Else

@@ -28,10 +28,10 @@ Partial Module trfsexml
                     ' A detail that fails the CCAM check is cleared rather than kept, and the user
                     ' is told it was dropped.
                     If controleprestadetCCAM(saisiexml(indice + 1).detail(indprest + 1)) Then
-                        TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).detaildent = saisiexml(indice + 1).detail(indprest + 1)
+                        Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).detaildent = saisiexml(indice + 1).detail(indprest + 1)
                     Else
                         MsgBox("Prestation Détaillée invalide : " & saisiexml(indice + 1).detail(indprest + 1) & " ... supprimée ...")
-                        TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).detaildent = ""
+                        Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).detaildent = ""
                     End If
                 End If
             End If
@@ -40,7 +40,7 @@ Partial Module trfsexml
             '***********************************************************
             If indqdxml(indice + 1) > 0 Then
                 If indprest < indqdxml(indice + 1) Then
-                    TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).qualifdep = saisiexml(indice + 1).qd(indprest + 1)
+                    Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).qualifdep = saisiexml(indice + 1).qd(indprest + 1)
                 End If
             End If
             '***********************************************************
@@ -48,7 +48,7 @@ Partial Module trfsexml
             '***********************************************************
             If indcpxml(indice + 1) > 0 Then
                 If indprest < indcpxml(indice + 1) Then
-                    TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).complementp = saisiexml(indice + 1).cp(indprest + 1)
+                    Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).complementp = saisiexml(indice + 1).cp(indprest + 1)
                 End If
             End If
             '***********************************************************
@@ -59,7 +59,7 @@ Partial Module trfsexml
                     ' A price of zero or below is ignored, so the amount already on the procedure
                     ' stays.
                     If saisiexml(indice + 1).prix(indprest + 1) > 0 Then
-                        TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).montantpaye = saisiexml(indice + 1).prix(indprest + 1)
+                        Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).montantpaye = saisiexml(indice + 1).prix(indprest + 1)
                     End If
                 End If
             End If
@@ -68,7 +68,7 @@ Partial Module trfsexml
             '***********************************************************
             If indepxml(indice + 1) > 0 Then
                 If indprest < indepxml(indice + 1) Then
-                    TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).ep = saisiexml(indice + 1).ep(indprest + 1)
+                    Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).ep = saisiexml(indice + 1).ep(indprest + 1)
                 End If
             End If
             '***********************************************************
@@ -76,7 +76,7 @@ Partial Module trfsexml
             '***********************************************************
             If inddatepxml(indice + 1) > 0 Then
                 If indprest < inddatepxml(indice + 1) Then
-                    TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).datep = saisiexml(indice + 1).datep(indprest + 1)
+                    Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).datep = saisiexml(indice + 1).datep(indprest + 1)
                 End If
             End If
             '***********************************************************
@@ -84,7 +84,7 @@ Partial Module trfsexml
             '***********************************************************
             If indqtexml(indice + 1) > 0 Then
                 If indprest < indqtexml(indice + 1) Then
-                    TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).quantite = saisiexml(indice + 1).qte(indprest + 1)
+                    Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).quantite = saisiexml(indice + 1).qte(indprest + 1)
                 End If
             End If
             '***********************************************************
@@ -95,11 +95,11 @@ Partial Module trfsexml
                     ' An empty justification leaves the existing code untouched. Otherwise CCAM
                     ' procedures take it in codjustifCCAM and the rest in codjustif.
                     If saisiexml(indice + 1).just(indprest + 1) <> "" Then
-                        If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).prestaCCAM Then
+                        If Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).prestaCCAM Then
                             'on doit mettre le justifcaticf
-                            TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).codjustifCCAM = saisiexml(indice + 1).just(indprest + 1)
+                            Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).codjustifCCAM = saisiexml(indice + 1).just(indprest + 1)
                         Else
-                            TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).codjustif = saisiexml(indice + 1).just(indprest + 1)
+                            Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).codjustif = saisiexml(indice + 1).just(indprest + 1)
                         End If
                     End If
                 End If
@@ -113,9 +113,9 @@ Partial Module trfsexml
                 ' procedures ignore them.
                 If indprest < indactccamxml(indice + 1) Then
                     'gestion activite ccam
-                    If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).prestaCCAM Then
+                    If Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).prestaCCAM Then
                         'nouvelle activite ccam
-                        TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).activiteCCAM = saisiexml(indice + 1).actccam(indprest + 1)
+                        Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).activiteCCAM = saisiexml(indice + 1).actccam(indprest + 1)
                     End If
                 End If
             End If
@@ -125,8 +125,8 @@ Partial Module trfsexml
             If indptccamxml(indice + 1) > 0 Then
                 If indprest < indptccamxml(indice + 1) Then
                     'gestion phase de traitement ccam
-                    If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).prestaCCAM Then
-                        TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).phasetraitementCCAM = saisiexml(indice + 1).ptccam(indprest + 1)
+                    If Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).prestaCCAM Then
+                        Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).phasetraitementCCAM = saisiexml(indice + 1).ptccam(indprest + 1)
                     End If
                 End If
             End If
@@ -136,8 +136,8 @@ Partial Module trfsexml
             If indassccamxml(indice + 1) > 0 Then
                 If indprest < indassccamxml(indice + 1) Then
                     'gestion association ccam
-                    If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).prestaCCAM Then
-                        TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).associationCCAM = saisiexml(indice + 1).assccam(indprest + 1)
+                    If Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).prestaCCAM Then
+                        Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).associationCCAM = saisiexml(indice + 1).assccam(indprest + 1)
                     End If
                 End If
             End If
@@ -147,8 +147,8 @@ Partial Module trfsexml
             If indreccamxml(indice + 1) > 0 Then
                 If indprest < indreccamxml(indice + 1) Then
                     'gestion remboursement exceptionnel
-                    If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).prestaCCAM Then
-                        TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).remboursementexceptionnelCCAM = saisiexml(indice + 1).reccam(indprest + 1)
+                    If Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).prestaCCAM Then
+                        Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).remboursementexceptionnelCCAM = saisiexml(indice + 1).reccam(indprest + 1)
                     End If
                 End If
             End If
@@ -158,9 +158,9 @@ Partial Module trfsexml
             If indmodccamxml(indice + 1) > 0 Then
                 If indprest < indmodccamxml(indice + 1) Then
                     'gestion modificateur
-                    If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).prestaCCAM Then
+                    If Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).prestaCCAM Then
                         'il y a un modificateur a traiter
-                        With TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest))
+                        With Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest))
 
                             ' Each character of the modifier string fills one modAMO slot from 1
                             ' upward. With "FU", slot 1 gets "F" and slot 2 gets "U". Slots beyond
@@ -184,8 +184,8 @@ Partial Module trfsexml
             BC99_XML(indice, situcps(situec).Fields(12), CDate(Strfse.saisiefse(indice).datesaisie))
             ' The amount paid is never left below the reimbursement base. A price of 20 against a
             ' base of 23 becomes 23.
-            If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).montantpaye < TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).baseremb Then
-                TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).montantpaye = TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).baseremb
+            If Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).montantpaye < Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).baseremb Then
+                Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).montantpaye = Strfse.facfse.prest(Strfse.saisiefse(indice).prestfac(indprest)).baseremb
             End If
             ' Advances to the next procedure of the same line.
             indprest = indprest + 1
@@ -201,7 +201,7 @@ Partial Module trfsexml
         If patientxml.situationssvitale <> "" Then
             ' A non-numeric situation is refused rather than stored.
             If IsNumeric(patientxml.situationssvitale) Then
-                facfse.ident.situationsansvitale = patientxml.situationssvitale
+                ssvfse.situationsansvitale = patientxml.situationssvitale
             Else
                 MsgBox("Situation invalide en mode sans VITALE")
                 Return -1
@@ -227,10 +227,10 @@ Partial Module trfsexml
             ' With no equivalent coverage, the fixed situation "00100" is used.
             If videsinull(libellevitalerec.Fields("couvertequiv")) = "" Then
                 'pas de couverture ald
-                facfse.ident.situationsansvitale = "00100"
+                ssvfse.situationsansvitale = "00100"
             Else
                 'couverture amo du regime de la vitale
-                facfse.ident.situationsansvitale = Left(Support.Format(libellevitalerec.Fields("couvertequiv").Value, "00000"), 1) _
+                ssvfse.situationsansvitale = Left(Support.Format(libellevitalerec.Fields("couvertequiv").Value, "00000"), 1) _
                                         & Support.Format(VITALE.assure.Fields(VITALE_CODE_REGIME), "00") _
                                         & Right(Support.Format(libellevitalerec.Fields("couvertequiv").Value, "00000"), 2)
             End If

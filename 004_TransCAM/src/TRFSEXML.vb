@@ -55,6 +55,30 @@ Partial Module trfsexml
     Public indmodccamxml() As Short 'mod
     Public indformulexml() As Short 'indicateur de formule forfaitaire ccam
 
+    Public Structure patientcartexml ' patient
+        Dim beneficiairecarte As String 'N° d'identification' 
+        Dim beneficiairenom As String  ' Nom du bénéficiaire, en majuscules' 
+        Dim beneficiaireprenom As String  ' Prénom du bénéficiaire'
+        Dim assuresecu As String  ' Numéro (de sécurité sociale) de l'assuré, de 13 caractères'
+        Dim assurecarte As String   ' Numéro de carte (délivrée par la CPAM), de 9 caractères' 
+        ''' <summary>
+        ''' Dates in this structure are kept as yyyymmdd strings.
+        ''' </summary>
+        Dim assuredatedebdroits As String  ' Date (format YYYYMMDD) de début d'ouverture des droits '
+        Dim assuredatefindroits As String  '  Date (format YYYYMMDD) de fin d'ouverture des droits '
+        Dim assureregime As String  ' Le n°de régime '
+        Dim assurecaisse As String  ' Le n°de caisse'
+        Dim assurecentre As String  ' Le n°de centre'
+        Dim assuregestion As String  ' Le n°de gestion'
+        Dim assuremutuelle As String ' Identifiant mutuelle 
+        Dim assureadherent As String   ' Le n° d'adhérent pour la mutuelle'
+        ''' <summary>
+        ''' 1 means opposition, 2 means vigilance.
+        ''' </summary>
+        Dim assureopposition As String  ' Indicateur d'opposition : 1 => opposition; 2 => vigilance'
+        Dim assurecouvcmu As String
+        Dim beneficiairecleassu As String
+    End Structure
     Public patientxml As patientcartexml
 
 
@@ -97,6 +121,26 @@ Partial Module trfsexml
        End Structure
     Public patientnvxml As patientcreationxml
 
+    Public Structure facturexml 'facture'
+        Dim identfactursse As String  ' n° fact sécu
+        Dim identfacturmut As String
+        Dim identfacturprec As String
+        Dim datefacture As String  ' Date (format YYYYMMDD) de la facture'
+        Dim datdernpc As String ' date de la dernière prise en charge de l'assuré'
+        Dim datedernpcclinique As String
+        Dim datepremierjour As String
+        Dim montantttc As String  ' Montant total facturé'
+        Dim accident As Boolean  ' O ou N'
+        Dim acctdate As String
+        Dim acctlieu As String  'ou Libellé LIBRE s'il n'at pas de donnée externe'
+        Dim acctase As String
+        Dim organisme As String  ' organisme emetteur
+        Dim adherent As String
+        'liste des variables créées'
+        '(source fichier xml. On conservera les infos de la fsexml dans le fichier et la struct fse)'
+        Dim prescripteur As String 'identifiant du prescripteur'
+        Dim ident As identification
+    End Structure
     Public facxml As facturexml
 
     Public saisiexml() As lignexml
@@ -345,10 +389,10 @@ againe:
         Cursor.Current = Cursors.Default
         TrapError(retlec)
 
-        Select Case controle_erreur_lecture_vitale(retlec, False)
+        Select Case controle_erreur_lecture_vitale(retlec)
             Case 1
                 enlecturevit = False
-                Teleservices.Vitale_declaration.oklirevitale = 0
+                oklirevitale = 0
                 enleve_vitale()
                 Exit Sub
             Case 2
@@ -376,9 +420,9 @@ againe:
                     ' -1.
                     If carte_en_opposition() Then
                         enlecturevit = False
-                        Teleservices.Vitale_declaration.oklirevitale = -1
+                        oklirevitale = -1
                         enleve_vitale()
-                        frmMain.fMainForm.timervitale.Enabled = False
+                        fMainForm.timervitale.Enabled = False
                         i = MsgBox(Chr(32) & Chr(32) & Chr(32) & "ATTENTION ! " & Chr(10) & Chr(13) _
                             & "Cette carte VITALE est déclarée en OPPOSITION !" & Chr(10) & Chr(13) _
                              & "Elle ne peut être utilisée !", MsgBoxStyle.Exclamation + MsgBoxStyle.OkCancel, "Lire carte VITALE")
@@ -386,9 +430,9 @@ againe:
                     End If
                     ' A different card, or no card present before, triggers a full reload.
                     ' Otherwise only the selected beneficiary is refreshed.
-                    If VITALE.assure.Fields(VITALE_NUMERO_IMMAT) <> identvit Or Not Teleservices.Vitale_declaration.vitpresente Then
+                    If VITALE.assure.Fields(VITALE_NUMERO_IMMAT) <> identvit Or Not vitpresente Then
                         charger_carte_vitale_xml()
-                        Teleservices.Vitale_declaration.oklirevitale = 0
+                        oklirevitale = 0
                     ElseIf benec > 0 Then
 
                         tbv = New String(" "c, 64000)
@@ -406,10 +450,10 @@ againe:
                         ' Called even when the block could not be read, so data from the earlier
                         ' read is loaded.
                         charger_donnees_vitale(benec)
-                        Teleservices.Vitale_declaration.oklirevitale = 0
+                        oklirevitale = 0
                     Else
                         charger_carte_vitale()
-                        Teleservices.Vitale_declaration.oklirevitale = 0
+                        oklirevitale = 0
                     End If
                 Else
                     MsgBox("carte bizarre ")
@@ -422,7 +466,7 @@ againe:
             enleve_vitale()
             contrtim.Interval = timercourtvit
             ' -1 marks a failed read. Case 1 above also removes the card but leaves 0.
-            Teleservices.Vitale_declaration.oklirevitale = -1
+            oklirevitale = -1
         End If
         Cursor.Current = Cursors.Default
         enlecturevit = False

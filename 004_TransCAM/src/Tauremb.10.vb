@@ -1,7 +1,12 @@
 Option Compare Text
 
 Imports TransCAM
+Namespace Global.TalroTia
 Partial Module Tauremb
+    Public snapspec As DAO.Recordset
+    Public res As Short
+    Public wregimpat As Short
+    Public wcodcouv As String
 
     ''' <summary>
     ''' Returns 1 once taux and codjustif are set, or a negative code: -4 bad regime, -2 bad
@@ -137,7 +142,7 @@ Partial Module Tauremb
         End If
         ' When matfse or acctfse is "O", a 100 individual rate is not final and goes to the
         ' comparison below.
-        If codres = 100 And TransCAM_Library.Strfse.facfse.ident.matfse <> "O" And TransCAM_Library.Strfse.facfse.ident.acctfse <> "O" Then
+        If codres = 100 And Strfse.facfse.ident.matfse <> "O" And Strfse.facfse.ident.acctfse <> "O" Then
             taux = codres
             codjustif = codclimesu
             tauxremb = 1
@@ -197,7 +202,7 @@ Partial Module Tauremb
 
         ' taux2 wins ties only for matfse or acctfse; taux3 must be strictly higher. Example:
         ' codres 70, taux2 70 with matfse "O", taux3 70 gives taux2 with codind.
-        If taux2 > taux Or (taux2 = taux And (TransCAM_Library.Strfse.facfse.ident.matfse = "O" Or TransCAM_Library.Strfse.facfse.ident.acctfse = "O")) Then
+        If taux2 > taux Or (taux2 = taux And (Strfse.facfse.ident.matfse = "O" Or Strfse.facfse.ident.acctfse = "O")) Then
             taux = taux2
             codjustif = codind
         End If
@@ -205,11 +210,11 @@ Partial Module Tauremb
             taux = taux3
             codjustif = codass
         End If
-        If taux4 > taux Or (taux4 = taux And TransCAM_Library.Strfse.facfse.ident.fsevalid <> "O" And TransCAM_Library.Strfse.facfse.ident.fsesansvitale = False And Not (Formsoin.mdfse(2).Checked And Not vbcartevitale.vitpresente)) Then
+        If taux4 > taux Or (taux4 = taux And Strfse.facfse.ident.fsevalid <> "O" And Strfse.facfse.ident.fsesansvitale = False And Not (Formsoin.mdfse(2).Checked And Not vbcartevitale.vitpresente)) Then
             taux = taux4
-            If TransCAM_Library.Strfse.facfse.ident.fsevalid <> "O" Then         'SI FSE PAPIER TAUX4>=TAUX
+            If Strfse.facfse.ident.fsevalid <> "O" Then         'SI FSE PAPIER TAUX4>=TAUX
                 'cas du fse papier avec taux4>taux comme pour fse servis en TP
-                If TransCAM_Library.Strfse.facfse.ident.fsesansvitale = True Then
+                If Strfse.facfse.ident.fsesansvitale = True Then
                 Else
                     ' With codcom 0 and an accepted incoming code, that code is kept: 1, 3, 5, 6,
                     ' 7, or 4 with ALD, force 100, and 9 forces 80.
@@ -231,3 +236,4 @@ Partial Module Tauremb
 
 
 End Module
+End Namespace

@@ -155,9 +155,9 @@ Partial Module Tauremb
                 ' A 100% complementary rate is taken at once only outside maternity and accident.
                 ' Otherwise the tie rule at the first comparison below can let the maternity or
                 ' accident rate win.
-                If tauxt03 = 100 And TransCAM_Library.Strfse.facfse.ident.matfse <> "O" And TransCAM_Library.Strfse.facfse.ident.acctfse <> "O" Then
+                If tauxt03 = 100 And Strfse.facfse.ident.matfse <> "O" And Strfse.facfse.ident.acctfse <> "O" Then
                     taux = tauxt03 : codjustifCCAM = justift03 : tauxrembCCAM = 1 : GoTo sortie
-                ElseIf mControlesCCAM.TC2TC3(rangacte, structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(12), remdatexec, prestaremb, prestaCCAM, baseremb_CCAM, baserembhorsforfait_CCAM, baserembthAMO_CCAM, tauxTC2TC3, rcod_65) Then
+                ElseIf mControlesCCAM.TC2TC3(rangacte, vbcartecps.situcps(vbcartecps.situec).Fields(12), remdatexec, prestaremb, prestaCCAM, baseremb_CCAM, baserembhorsforfait_CCAM, baserembthAMO_CCAM, tauxTC2TC3, rcod_65) Then
                     taux = tauxTC2TC3 : codjustifCCAM = rcod_65 : tauxrembCCAM = 1 : GoTo sortie
                 Else
                     Select Case typresc
@@ -198,16 +198,16 @@ Partial Module Tauremb
                     ' The highest rate wins. On a tie, taux_fse1043 wins only for maternity or
                     ' accident. taux_Prestaprec must be strictly higher. tauxt02 wins a tie only
                     ' when the FSE is neither validated nor without Vitale card.
-                    If taux_fse1043 > taux Or (taux_fse1043 = taux And (TransCAM_Library.Strfse.facfse.ident.matfse = "O" Or TransCAM_Library.Strfse.facfse.ident.acctfse = "O")) Then
+                    If taux_fse1043 > taux Or (taux_fse1043 = taux And (Strfse.facfse.ident.matfse = "O" Or Strfse.facfse.ident.acctfse = "O")) Then
                         taux = taux_fse1043 : codjustifCCAM = justif_fse1043
                     End If
                     If taux_Prestaprec > taux Then
                         taux = taux_Prestaprec : codjustifCCAM = code_justifprec
                     End If
-                    If tauxt02 > taux Or (tauxt02 = taux And TransCAM_Library.Strfse.facfse.ident.fsevalid <> "O" And TransCAM_Library.Strfse.facfse.ident.fsesansvitale = False) Then
+                    If tauxt02 > taux Or (tauxt02 = taux And Strfse.facfse.ident.fsevalid <> "O" And Strfse.facfse.ident.fsesansvitale = False) Then
                         taux = tauxt02
-                        If TransCAM_Library.Strfse.facfse.ident.fsevalid <> "O" Then 'renseigner le droit n'a pas été renseigné par l'agent
-                            If TransCAM_Library.Strfse.facfse.ident.fsesansvitale Then
+                        If Strfse.facfse.ident.fsevalid <> "O" Then 'renseigner le droit n'a pas été renseigné par l'agent
+                            If Strfse.facfse.ident.fsesansvitale Then
                             Else
                                 ' With no justification from tauxt02, an incoming code of 1, 3, 4,
                                 ' 5, 6, 7 or 9 is kept. Codes 1, 3, 4, 5, 6 and 7 force 100% and

@@ -206,7 +206,7 @@ Partial Module Tauremb
     Public Function traitt3(ByRef t3regimpat As Object, ByRef t3typs As Object, ByRef t3cc As Object, ByRef t3dateremb As Object, ByRef t3presta As Object, ByRef tauxt3 As Object, ByRef justt3 As Object) As Short
         ' If neither flag is "O", nothing is assigned, so the function returns 0 and the outputs
         ' keep their incoming values.
-        If TransCAM_Library.Strfse.facfse.ident.matfse = "O" Or TransCAM_Library.Strfse.facfse.ident.acctfse = "O" Then
+        If Strfse.facfse.ident.matfse = "O" Or Strfse.facfse.ident.acctfse = "O" Then
             tauxt3 = 100
             justt3 = CShort(0)  ' 0 = pas de justif
             traitt3 = 1

@@ -5,10 +5,6 @@ Option Explicit On
 Imports ADODB
 Imports Microsoft.VisualBasic.Compatibility
 Partial Module Tauremb
-    ''' <summary>
-    ''' -1 when the prescriber is an OBLAZA doctor (code 0401 then gives 100%); 0 otherwise.
-    ''' </summary>
-    Public medecin_oblaza As Short
 
     '--------------------------------------------------------------------
     '   TraiT42bis : Calcul du taux des AM à 42BIS

@@ -22,8 +22,8 @@ Module accesAdr
     Public ADR_ville As String = ""
     Public ADR_dateDeNaissance As String = ""
 
-    Public ADR_beneficiaire As SSVBloc = Nothing
-    Public ADR_assure As SSVBloc = Nothing
+    Public ADR_beneficiaire As InterfaceSSV.SSVBloc = Nothing
+    Public ADR_assure As InterfaceSSV.SSVBloc = Nothing
 
     Public ADR_rang As String = ""
     Public ADR_qualite As String = ""
@@ -38,14 +38,14 @@ Module accesAdr
     Public ADR_debutCouverture As String = ""
     Public ADR_finCouverture As String = ""
     Public ADR_nbPerCc As Integer = 0
-    Public ADR_percc As SSVBloc()
+    Public ADR_percc As InterfaceSSV.SSVBloc()
     Public ADR_codeSituationParticuliere As String = ""
     Public ADR_DroitsAMO As Boolean = False
-    Public ADR_amoFamille As SSVBloc
+    Public ADR_amoFamille As InterfaceSSV.SSVBloc
     Public ADR_nbPerAmo As Integer = 0
-    Public ADR_perdAmo As SSVBloc()
+    Public ADR_perdAmo As InterfaceSSV.SSVBloc()
     Public ADR_nbrufcomp As Integer = 0
-    Public ADR_rufcomp As SSVBloc
+    Public ADR_rufcomp As InterfaceSSV.SSVBloc
     Public ADR_AMC_OrganismeComplementaire As String = ""
     Public ADR_AMC_ServiceSTS As String = ""
     Public ADR_AMC_Mode As String = ""
@@ -58,30 +58,30 @@ Module accesAdr
     Public ADR_AMC_Fin As String = ""
 
     Public ADR_nbPerMutuelle As Integer = 0
-    Public ADR_mutuelles() As SSVBloc
-    Public ADR_permuts() As SSVBloc
+    Public ADR_mutuelles() As InterfaceSSV.SSVBloc
+    Public ADR_permuts() As InterfaceSSV.SSVBloc
 
     Public ADR_organismeAT As String = ""
-    Public ADR_accidentTravail As SSVBloc = Nothing
+    Public ADR_accidentTravail As InterfaceSSV.SSVBloc = Nothing
     ''' <summary>
     ''' Slot 0 is the default accident. Slots 1 and 2 are the first two declared accidents.
     ''' </summary>
     Public ADR_codePresentationSupportAmoAT(3) As String
     Public ADR_nbAt As Integer = 0
 
-    Public ADR_VITALE_assure As SSVBloc
-    Public ADR_VITALE_beneficiaire As SSVBloc
-    Public ADR_VITALE_amoFamille As SSVBloc
+    Public ADR_VITALE_assure As InterfaceSSV.SSVBloc
+    Public ADR_VITALE_beneficiaire As InterfaceSSV.SSVBloc
+    Public ADR_VITALE_amoFamille As InterfaceSSV.SSVBloc
     Public ADR_VITALE_nbPerAmo As Integer = 0
-    Public ADR_VITALE_perdAmo As SSVBloc()
-    Public ADR_VITALE_accidentTravail As SSVBloc
+    Public ADR_VITALE_perdAmo As InterfaceSSV.SSVBloc()
+    Public ADR_VITALE_accidentTravail As InterfaceSSV.SSVBloc
     Public ADR_VITALE_nbPerCc As Integer = 0
-    Public ADR_VITALE_percc As SSVBloc()
+    Public ADR_VITALE_percc As InterfaceSSV.SSVBloc()
     Public ADR_VITALE_nbPerMutuelle As Integer = 0
-    Public ADR_VITALE_mutuelles() As SSVBloc
-    Public ADR_VITALE_permuts() As SSVBloc
+    Public ADR_VITALE_mutuelles() As InterfaceSSV.SSVBloc
+    Public ADR_VITALE_permuts() As InterfaceSSV.SSVBloc
     Public ADR_VITALE_nbrufcomp As Integer = 0
-    Public ADR_VITALE_rufcomp As SSVBloc
+    Public ADR_VITALE_rufcomp As InterfaceSSV.SSVBloc
     Public ADR_AME_CHECKING As Boolean = False
 
 
@@ -132,32 +132,9 @@ Module accesAdr
         Succès
     End Enum
 
-    ' The state of the last rights query (ADRi) stands once, in 003's Structures_publiques_services,
-    ' which the teleservices' query (Teleservices.accesAdr) sets.
-    Public Property statutAdr As statutAdrType
-        Get
-            Return CType(Global.Structures_publiques_services.statutAdr, statutAdrType)
-        End Get
-        Set(value As statutAdrType)
-            Global.Structures_publiques_services.statutAdr = CType(value, Global.Structures_publiques_services.statutAdrType)
-        End Set
-    End Property
-    Public Property erreurAdr As adrErreurType
-        Get
-            Return CType(Global.Structures_publiques_services.erreurAdr, adrErreurType)
-        End Get
-        Set(value As adrErreurType)
-            Global.Structures_publiques_services.erreurAdr = CType(value, Global.Structures_publiques_services.adrErreurType)
-        End Set
-    End Property
-    Public Property texteErreurADR As String
-        Get
-            Return Global.Structures_publiques_services.texteErreurADR
-        End Get
-        Set(value As String)
-            Global.Structures_publiques_services.texteErreurADR = value
-        End Set
-    End Property
+    Public statutAdr As statutAdrType
+    Public erreurAdr As adrErreurType
+    Public texteErreurADR As String
     Private adr_thread As System.Threading.Thread = Nothing
     Private adr_thread_exited_on_form_thread_callback As CallbackMethode
 
@@ -214,7 +191,7 @@ Module accesAdr
         If codeSituationCourant = "" Then
             Exit Sub
         End If
-        Teleservices.Vitale_declaration.alsacemoselle = "N"
+        alsacemoselle = "N"
 
         Select Case ADR_regime
             Case "01"
@@ -223,7 +200,7 @@ Module accesAdr
                 Select Case codeSituationCourant
                     Case "0105", "0106", "0107", "0108", "0109"
                     Case "0110"
-                        Teleservices.Vitale_declaration.alsacemoselle = "O"
+                        alsacemoselle = "O"
                 End Select
 
             Case "02"
@@ -232,7 +209,7 @@ Module accesAdr
                     Case "0205", "0206", "0207"
                     Case "0225", "0226"
                     Case "0227"
-                        Teleservices.Vitale_declaration.alsacemoselle = "O"
+                        alsacemoselle = "O"
                 End Select
 
         End Select
@@ -489,9 +466,9 @@ Module accesAdr
         ' Otherwise the reply alone fills the fields. currentAdrBeneficiaire selects which card
         ' beneficiary is copied.
         If VITALE.benef IsNot Nothing Then
-            If VITALE.benef(structures_publiques_cartevitale.currentAdrBeneficiaire).FieldsCount = BENEFICIAIRE_FIELDS_COUNT Then
+            If VITALE.benef(vbcartevitale.currentAdrBeneficiaire).FieldsCount = BENEFICIAIRE_FIELDS_COUNT Then
                 For i As Int16 = 0 To ADR_beneficiaire.FieldsCount - 1
-                    ADR_beneficiaire.Fields(i) = VITALE.benef(structures_publiques_cartevitale.currentAdrBeneficiaire).Fields(i)
+                    ADR_beneficiaire.Fields(i) = VITALE.benef(vbcartevitale.currentAdrBeneficiaire).Fields(i)
                 Next
             End If
         End If
@@ -501,7 +478,7 @@ Module accesAdr
         ADR_assure.Type = ASSURE_TYPE
         ' The copy loop below can overwrite this slot when the card's insured block has
         ' ASSURE_FIELDS_COUNT fields.
-        ADR_assure.Fields(structures_publiques_cartevitale.VITALE_TYPE_IDENTIFICATION) = "A"
+        ADR_assure.Fields(vbcartevitale.VITALE_TYPE_IDENTIFICATION) = "A"
 
         If VITALE.assure.FieldsCount = ASSURE_FIELDS_COUNT Then
             For i As Int16 = 0 To ADR_assure.FieldsCount - 1
@@ -578,35 +555,35 @@ Module accesAdr
 
                         Case "NOMDEFAMILLE"
                             ADR_nomFamille = Trim(xml_node.InnerText)
-                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_NOM_PATRO) = Trim(xml_node.InnerText)
+                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_NOM_PATRO) = Trim(xml_node.InnerText)
 
                         Case "NOMUSUEL"
                             ADR_nomUsuel = Trim(xml_node.InnerText)
-                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_NOM_USUEL) = Trim(xml_node.InnerText)
+                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_NOM_USUEL) = Trim(xml_node.InnerText)
 
                         Case "PRENOM"
                             ADR_prenom = Trim(xml_node.InnerText)
-                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_PRENOM) = Trim(xml_node.InnerText)
+                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_PRENOM) = Trim(xml_node.InnerText)
 
                         Case "ADRESSELIGNE2"
                             ADR_adresse_ligne1 = xml_node.InnerText
-                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_ADRESSE) = xml_node.InnerText
+                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_ADRESSE) = xml_node.InnerText
 
                         Case "ADRESSELIGNE3"
                             ADR_intituleAdresse = xml_node.InnerText
-                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_ADRESSE2) = xml_node.InnerText
+                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_ADRESSE2) = xml_node.InnerText
 
                         Case "ADRESSELIGNE4"
                             ADR_rue = xml_node.InnerText
-                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_ADRESSE3) = xml_node.InnerText
+                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_ADRESSE3) = xml_node.InnerText
 
                         Case "ADRESSELIGNE5"
                             ADR_adresse_ligne4 = xml_node.InnerText
-                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_ADRESSE4) = xml_node.InnerText
+                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_ADRESSE4) = xml_node.InnerText
 
                         Case "ADRESSELIGNE6"
                             ADR_adresse_ligne5 = xml_node.InnerText
-                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_ADRESSE5) = xml_node.InnerText
+                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_ADRESSE5) = xml_node.InnerText
                             ADR_ville = xml_node.InnerText
                             Dim firstNb As Integer = -1
                             Dim endNb As Integer = -1
@@ -625,21 +602,21 @@ Module accesAdr
                             ' Dates are stored as yyyyMMdd followed by "0000", twelve characters
                             ' in all.
                             ADR_dateDeNaissance = dateNaiss.ToString("yyyyMMdd0000")
-                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_DATE_NAISSANCE) = ADR_dateDeNaissance
+                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_DATE_NAISSANCE) = ADR_dateDeNaissance
 
                         Case "NIRCERTIFIE"
                             For Each nirNode As Xml.XmlNode In xml_node.ChildNodes
                                 Dim nirNodeName As String = nirNode.LocalName.ToUpper
                                 Select Case nirNodeName
                                     Case "NUM"
-                                        ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_NIR_CERTIFIE) = nirNode.InnerText
+                                        ADR_beneficiaire.Fields(vbcartevitale.VITALE_NIR_CERTIFIE) = nirNode.InnerText
                                     Case "CLE"
-                                        ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_CLE_NIR_CERTIFIE) = nirNode.InnerText
+                                        ADR_beneficiaire.Fields(vbcartevitale.VITALE_CLE_NIR_CERTIFIE) = nirNode.InnerText
                                 End Select
                             Next
 
                         Case "DATEDECERTIFICATIONDUNIR"
-                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_DATE_NIR_CERTIFIE) = xml_node.InnerText
+                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_DATE_NIR_CERTIFIE) = xml_node.InnerText
 
                         Case "SITUATIONADMINISTRATIVEAMO"
                             For Each xml_subnode As Xml.XmlNode In xml_node.ChildNodes
@@ -647,11 +624,11 @@ Module accesAdr
                                 Select Case subNodeName
                                     Case "RANGDENAISSANCE"
                                         ADR_rang = xml_subnode.InnerText
-                                        ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_RANG_GEMELLAIRE) = xml_subnode.InnerText
+                                        ADR_beneficiaire.Fields(vbcartevitale.VITALE_RANG_GEMELLAIRE) = xml_subnode.InnerText
 
                                     Case "CODEQUALITE"
                                         ADR_qualite = xml_subnode.InnerText
-                                        ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_QUALITE) = xml_subnode.InnerText
+                                        ADR_beneficiaire.Fields(vbcartevitale.VITALE_QUALITE) = xml_subnode.InnerText
 
                                     Case "CODEEXISTENCEDECLARATIONDEMTT"
                                         ' "1" maps to False. Any other value, including an empty
@@ -662,7 +639,7 @@ Module accesAdr
                                         Else
                                             ADR_existenceDeclarationMedecinTraitant = True
                                         End If
-                                        ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_RUF_AMO) = xml_subnode.InnerText
+                                        ADR_beneficiaire.Fields(vbcartevitale.VITALE_RUF_AMO) = xml_subnode.InnerText
                                 End Select
                             Next
 
@@ -675,16 +652,16 @@ Module accesAdr
                                             Dim subsubNodeName As String = xml_subsubnode.LocalName.ToUpper
                                             Select Case subsubNodeName
                                                 Case "NUM"
-                                                    ADR_assure.Fields(structures_publiques_cartevitale.VITALE_NUMERO_IMMAT) = xml_subsubnode.InnerText
+                                                    ADR_assure.Fields(vbcartevitale.VITALE_NUMERO_IMMAT) = xml_subsubnode.InnerText
 
                                                 Case "CLE"
-                                                    ADR_assure.Fields(structures_publiques_cartevitale.VITALE_CLE_MATRICULE) = xml_subsubnode.InnerText
+                                                    ADR_assure.Fields(vbcartevitale.VITALE_CLE_MATRICULE) = xml_subsubnode.InnerText
                                             End Select
                                         Next
 
                                     Case "CODEGESTIONAMASSURE"
                                         ADR_code_gestion = xml_subnode.InnerText
-                                        ADR_assure.Fields(structures_publiques_cartevitale.VITALE_CODE_GESTION) = xml_subnode.InnerText
+                                        ADR_assure.Fields(vbcartevitale.VITALE_CODE_GESTION) = xml_subnode.InnerText
 
                                     Case "SERVICEAMOFAMILLE"
 
@@ -719,15 +696,15 @@ Module accesAdr
                                             Select Case subsubNodeName
                                                 Case "CODEREGIME"
                                                     ADR_regime = xml_subsubnode.InnerText
-                                                    ADR_assure.Fields(structures_publiques_cartevitale.VITALE_CODE_REGIME) = xml_subsubnode.InnerText
+                                                    ADR_assure.Fields(vbcartevitale.VITALE_CODE_REGIME) = xml_subsubnode.InnerText
 
                                                 Case "CODECAISSEGESTIONNAIRE"
                                                     ADR_caisse = xml_subsubnode.InnerText
-                                                    ADR_assure.Fields(structures_publiques_cartevitale.VITALE_CAISSE_GESTIONNAIRE) = xml_subsubnode.InnerText
+                                                    ADR_assure.Fields(vbcartevitale.VITALE_CAISSE_GESTIONNAIRE) = xml_subsubnode.InnerText
 
                                                 Case "CODECENTREGESTIONNAIRE"
                                                     ADR_centre = xml_subsubnode.InnerText
-                                                    ADR_assure.Fields(structures_publiques_cartevitale.VITALE_CENTRE_GESTIONNAIRE) = xml_subsubnode.InnerText
+                                                    ADR_assure.Fields(vbcartevitale.VITALE_CENTRE_GESTIONNAIRE) = xml_subsubnode.InnerText
 
                                                 Case "CODEPRESENTATIONSUPPORTAMO"
                                                     ADR_codePresentationSupportAmo = xml_subsubnode.InnerText
@@ -763,9 +740,9 @@ Module accesAdr
                                 End Select
                             Next
 
-                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_SERVICE_AMO) = codeSituationParticuliere
-                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_DEBUT_SERVICE_AMO) = debut.ToString("yyyyMMdd0000")
-                            ADR_beneficiaire.Fields(structures_publiques_cartevitale.VITALE_FIN_SERVICE_AMO) = fin.ToString("yyyyMMdd0000")
+                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_SERVICE_AMO) = codeSituationParticuliere
+                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_DEBUT_SERVICE_AMO) = debut.ToString("yyyyMMdd0000")
+                            ADR_beneficiaire.Fields(vbcartevitale.VITALE_FIN_SERVICE_AMO) = fin.ToString("yyyyMMdd0000")
 
                             ' Counting in days makes the test inclusive at both ends: the
                             ' situation counts when debut <= ADR_refDate <= fin. When several
@@ -785,7 +762,7 @@ Module accesAdr
                             ' must go from 1 to ADR_nbPerAmo. ADR_percc, ADR_mutuelles and
                             ' ADR_permuts follow the same rule.
                             ReDim Preserve ADR_perdAmo(ADR_nbPerAmo)
-                            Dim per_amo As New SSVBloc
+                            Dim per_amo As New InterfaceSSV.SSVBloc
                             ReDim per_amo.Fields(2)
                             per_amo.FieldsCount = 2
                             per_amo.Type = PER_AMO_TYPE
@@ -820,7 +797,7 @@ Module accesAdr
 
                             ADR_nbPerCc += 1
                             ReDim Preserve ADR_percc(ADR_nbPerCc)
-                            Dim per_cc As New SSVBloc
+                            Dim per_cc As New InterfaceSSV.SSVBloc
                             ReDim per_cc.Fields(4)
                             per_cc.FieldsCount = PERCC_FIELDS_COUNT
                             per_cc.Type = PER_CC_TYPE
@@ -1010,8 +987,8 @@ Module accesAdr
                             Dim k As Integer = ADR_nbPerMutuelle
                             ReDim Preserve ADR_mutuelles(k)
                             ReDim Preserve ADR_permuts(k)
-                            Dim per_mut As New SSVBloc
-                            Dim mut As New SSVBloc
+                            Dim per_mut As New InterfaceSSV.SSVBloc
+                            Dim mut As New InterfaceSSV.SSVBloc
                             ReDim per_mut.Fields(2)
                             per_mut.FieldsCount = 2
                             per_mut.Type = PERIODE_MUTUELLE_TYPE
@@ -1035,32 +1012,32 @@ Module accesAdr
                                             Select Case subsubNodeName
                                                 Case "IDENTIFIANTDEORGANISMECOMPLEMENTAIREGU"
                                                     ident_amc = xml_subsubnode.InnerText
-                                                    mut.Fields(structures_publiques_cartevitale.VITALE_MUT_IDENT) = xml_subsubnode.InnerText
+                                                    mut.Fields(vbcartevitale.VITALE_MUT_IDENT) = xml_subsubnode.InnerText
 
                                                 Case "CODEGARANTIESEFFECTIVES"
                                                     ' The received guarantee text is not kept. The
                                                     ' effective guarantees are always stored as eight
                                                     ' "O".
                                                     garantie = "OOOOOOOO"
-                                                    mut.Fields(structures_publiques_cartevitale.VITALE_MUT_GARANTIES) = "OOOOOOOO"
+                                                    mut.Fields(vbcartevitale.VITALE_MUT_GARANTIES) = "OOOOOOOO"
 
                                                 Case "CODEINDICATEURDETRAITEMENTENGU"
                                                     ' The value is padded to two characters, so "5"
                                                     ' becomes "05".
                                                     indic_tiers_payant = xml_subsubnode.InnerText.PadLeft(2, "0"c) '2 caractéres'
-                                                    mut.Fields(structures_publiques_cartevitale.VITALE_MUT_INDICTRT) = xml_subsubnode.InnerText.PadLeft(2, "0"c) '2 caractéres'
+                                                    mut.Fields(vbcartevitale.VITALE_MUT_INDICTRT) = xml_subsubnode.InnerText.PadLeft(2, "0"c) '2 caractéres'
 
                                                 Case "TYPEDESERVICEASSOCIECONTRATENGU"
                                                     type_service = xml_subsubnode.InnerText
-                                                    mut.Fields(structures_publiques_cartevitale.VITALE_MUT_TYPSERVSTS) = xml_subsubnode.InnerText
+                                                    mut.Fields(vbcartevitale.VITALE_MUT_TYPSERVSTS) = xml_subsubnode.InnerText
 
                                                 Case "IDENTIFIANTDEORGANISMECOMPLEMENTAIRE"
                                                     service_payant = xml_subsubnode.InnerText
-                                                    mut.Fields(structures_publiques_cartevitale.VITALE_MUT_SERVICESSTS) = xml_subsubnode.InnerText
+                                                    mut.Fields(vbcartevitale.VITALE_MUT_SERVICESSTS) = xml_subsubnode.InnerText
 
                                                 Case "CODEAIGUILLAGESTSENGU"
                                                     type_traitement = xml_subsubnode.InnerText
-                                                    mut.Fields(structures_publiques_cartevitale.VITALE_MUT_AIGUILLAGESTS) = xml_subsubnode.InnerText
+                                                    mut.Fields(vbcartevitale.VITALE_MUT_AIGUILLAGESTS) = xml_subsubnode.InnerText
 
                                                 Case "PERIODESDEDROITSENGU"
                                                     For Each xml_subsubsubnode As Xml.XmlNode In xml_subsubnode.ChildNodes
@@ -1068,10 +1045,10 @@ Module accesAdr
                                                         Select Case subsubsubNodeName
                                                             Case "DATEDEDEBUTDESDROITSGU"
                                                                 debut_droit = CDate(xml_subsubsubnode.InnerText)
-                                                                per_mut.Fields(structures_publiques_cartevitale.VITALE_MUT_DEBUTDROITS) = debut_droit.ToString("yyyyMMdd0000")
+                                                                per_mut.Fields(vbcartevitale.VITALE_MUT_DEBUTDROITS) = debut_droit.ToString("yyyyMMdd0000")
                                                             Case "DATEDEFINDESDROITSGU"
                                                                 fin_droit = CDate(xml_subsubsubnode.InnerText)
-                                                                per_mut.Fields(structures_publiques_cartevitale.VITALE_MUT_FINDROITS) = fin_droit.ToString("yyyyMMdd0000")
+                                                                per_mut.Fields(vbcartevitale.VITALE_MUT_FINDROITS) = fin_droit.ToString("yyyyMMdd0000")
                                                         End Select
                                                     Next
 
@@ -1085,7 +1062,7 @@ Module accesAdr
                                                                 ' ADR_rufcomp is replaced each time, so only the
                                                                 ' last code read is kept.
                                                                 ADR_nbrufcomp = ADR_nbrufcomp + 1
-                                                                ADR_rufcomp = New SSVBloc
+                                                                ADR_rufcomp = New InterfaceSSV.SSVBloc
                                                                 ADR_rufcomp.FieldsCount = 1
                                                                 ADR_rufcomp.Type = RUF_TYPE
                                                                 ADR_rufcomp.Fields = New String(1) {}
@@ -1355,7 +1332,7 @@ Module accesAdr
         End If
 
         Try
-            Teleservices.ServiceCommon.lireCartePS_Internal(g_cps, g_resVitale, code_porteur)
+            lireCartePS_Internal(g_cps, g_resVitale, code_porteur)
         Catch e As Exception
 
         End Try
@@ -1433,7 +1410,7 @@ Module accesAdr
 
         ' Text that IsDate accepts under the current culture is converted directly. Otherwise only
         ' ten-character dd/MM/yyyy text is rearranged to yyyyMMdd and passed to
-        ' interface_entree_generale_librairie.isdatelunaire; for example, day 31 of month 02 becomes yyyy0231. "" is
+        ' donnpatient.isdatelunaire; for example, day 31 of month 02 becomes yyyy0231. "" is
         ' returned on rejection or when the user cancels. A non-empty result always ends with
         ' "0000".
         If IsDate(dateText) Then
@@ -1444,7 +1421,7 @@ Module accesAdr
             xmlDate &= Mid(dateText, 7, 4)
             xmlDate &= Mid(dateText, 4, 2)
             xmlDate &= Mid(dateText, 1, 2)
-            If Not interface_entree_generale_librairie.isdatelunaire(xmlDate) Then
+            If Not donnpatient.isdatelunaire(xmlDate) Then
                 If avecConfirmation Then
                     MsgBox("Attention : format de date de naissance non valide!", MsgBoxStyle.OkOnly)
                 End If
@@ -1474,7 +1451,7 @@ Module accesAdr
         ' the same method.
         methode = parametresAdr.callbackSpecifique
 
-        Teleservices.Vitale_declaration.vitpresente = parametresAdr.useVitale
+        vbcartevitale.vitpresente = parametresAdr.useVitale
 
         ' Any run still in progress is aborted before a new request file is written.
         killAdrProcess()
@@ -1483,7 +1460,7 @@ Module accesAdr
             Try
                 ' A failed card initialisation stops the call. An exception raised by it is
                 ' swallowed and the call continues.
-                If Not Teleservices.ServiceCommon.initialiser_carte_vitale(TransCAM_Library.Mmain.G_resVitale, CVcompteur) Then
+                If Not initialiser_carte_vitale(Mmain.G_resVitale, CVcompteur) Then
                     Exit Sub
                 End If
             Catch e As Exception
@@ -1533,7 +1510,7 @@ Module accesAdr
             PrintLine(98, "<requests>")
             PrintLine(98, "    <request>")
             PrintLine(98, "        <donnes_Session>")
-            PrintLine(98, "            <useVitale>" & Teleservices.Vitale_declaration.vitpresente & "</useVitale>")
+            PrintLine(98, "            <useVitale>" & vitpresente & "</useVitale>")
             PrintLine(98, "            <compteur>" & VB6.Format(CVcompteur, "####0") & "</compteur>")
             PrintLine(98, "            <resCPS>" & G_resCPS & "</resCPS>")
             PrintLine(98, "            <resvitale>" & G_resVitale & "</resvitale>")

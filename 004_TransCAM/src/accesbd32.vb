@@ -17,15 +17,7 @@ Module accesbd32
     Public bdd As Database
     Public base_envoi As Database
     Public base_brouillon As Database
-    ' The patient on the sheet: the teleservices' record, which the library and its host read too.
-    Public Property dyna_patient As Recordset
-        Get
-            Return Teleservices.Vitale_declaration.dyna_patient
-        End Get
-        Set(value As Recordset)
-            Teleservices.Vitale_declaration.dyna_patient = value
-        End Set
-    End Property
+    Public dyna_patient As Recordset
     Public snap_patient As Recordset
     Public snap_orgadest As Recordset
     Public snap_jc As Recordset
@@ -195,7 +187,7 @@ Module accesbd32
         dyna_patient.Fields("fcville").Value = &H80000008
         dyna_patient.Fields("fccp").Value = &H80000008
         dyna_patient.Fields("fcsecu").Value = &H80000008
-        donnpatient.mise_a_jour_champs_patient(indpati)
+        mise_a_jour_champs_patient(indpati)
         dyna_patient.Fields("datecre").Value = Now.ToString("dd/MM/yyyy")
         dyna_patient.Update(1)
         dyna_patient.MoveFirst()
@@ -235,7 +227,7 @@ Module accesbd32
     Public Sub db_dyna_upd_patient(ByRef indpati)
         dyna_patient.MoveFirst()
         dyna_patient.Edit()
-        donnpatient.mise_a_jour_champs_patient(indpati)
+        mise_a_jour_champs_patient(indpati)
         dyna_patient.Update(1)
 
     End Sub
@@ -248,7 +240,7 @@ Module accesbd32
 
         sqlstr = "PARAMETERS pnom Text ( 255 ), pfac Text ( 255 ); select * from praticien where nomps=[pnom] and noidentfac=[pfac]"
         Dim qdps As QueryDef = bdd.CreateQueryDef("", sqlstr)
-        qdps.Parameters("pnom").Value = Trim(structures_publiques_cps.bloc1cps.Fields(5))
+        qdps.Parameters("pnom").Value = Trim(vbcartecps.bloc1cps.Fields(5))
         qdps.Parameters("pfac").Value = Trim(situcps(situ).Fields(8))
         snappass = qdps.OpenRecordset(RecordsetTypeEnum.dbOpenDynaset)
 
@@ -271,37 +263,37 @@ Module accesbd32
 
             identtableprat = snappass.Fields("IdPS").Value
             snappass.Fields("Password").Value = pass
-            snappass.Fields("nomps").Value = structures_publiques_cps.bloc1cps.Fields(5)
-            snappass.Fields("codecivilite").Value = structures_publiques_cps.bloc1cps.Fields(4)
+            snappass.Fields("nomps").Value = vbcartecps.bloc1cps.Fields(5)
+            snappass.Fields("codecivilite").Value = vbcartecps.bloc1cps.Fields(4)
 
 
-            snappass.Fields("noidentnat").Value = structures_publiques_cps.bloc1cps.Fields(2)
-            snappass.Fields("typidentnat").Value = structures_publiques_cps.bloc1cps.Fields(1)
-            snappass.Fields("prenomps").Value = structures_publiques_cps.bloc1cps.Fields(6)
-            snappass.Fields("typcarteps").Value = structures_publiques_cps.bloc1cps.Fields(0)
-            snappass.Fields("cleidentnat").Value = structures_publiques_cps.bloc1cps.Fields(3)
-            snappass.Fields("modeexercice").Value = structures_publiques_cps.situcps(situ).Fields(1)
-            snappass.Fields("secteuractivite").Value = structures_publiques_cps.situcps(situ).Fields(3)
-            snappass.Fields("numerosituation").Value = Asc(structures_publiques_cps.situcps(situ).Fields(0))
-            snappass.Fields("statutexercice").Value = structures_publiques_cps.situcps(situ).Fields(2)
-            snappass.Fields("typidentstruc").Value = structures_publiques_cps.situcps(situ).Fields(4)
-            snappass.Fields("noidentstruc").Value = structures_publiques_cps.situcps(situ).Fields(5)
-            snappass.Fields("cleidentstruc").Value = structures_publiques_cps.situcps(situ).Fields(6)
-            snappass.Fields("raisonsocstruc").Value = structures_publiques_cps.situcps(situ).Fields(7)
+            snappass.Fields("noidentnat").Value = vbcartecps.bloc1cps.Fields(2)
+            snappass.Fields("typidentnat").Value = vbcartecps.bloc1cps.Fields(1)
+            snappass.Fields("prenomps").Value = vbcartecps.bloc1cps.Fields(6)
+            snappass.Fields("typcarteps").Value = vbcartecps.bloc1cps.Fields(0)
+            snappass.Fields("cleidentnat").Value = vbcartecps.bloc1cps.Fields(3)
+            snappass.Fields("modeexercice").Value = vbcartecps.situcps(situ).Fields(1)
+            snappass.Fields("secteuractivite").Value = vbcartecps.situcps(situ).Fields(3)
+            snappass.Fields("numerosituation").Value = Asc(vbcartecps.situcps(situ).Fields(0))
+            snappass.Fields("statutexercice").Value = vbcartecps.situcps(situ).Fields(2)
+            snappass.Fields("typidentstruc").Value = vbcartecps.situcps(situ).Fields(4)
+            snappass.Fields("noidentstruc").Value = vbcartecps.situcps(situ).Fields(5)
+            snappass.Fields("cleidentstruc").Value = vbcartecps.situcps(situ).Fields(6)
+            snappass.Fields("raisonsocstruc").Value = vbcartecps.situcps(situ).Fields(7)
             snappass.Fields("typidentfacps").Value = 0
-            snappass.Fields("noidentfac").Value = structures_publiques_cps.situcps(situ).Fields(8)
-            snappass.Fields("cleidentfac").Value = structures_publiques_cps.situcps(situ).Fields(9)
-            snappass.Fields("noidentremplace").Value = structures_publiques_cps.situcps(situ).Fields(10)
-            snappass.Fields("cleidentremplace").Value = structures_publiques_cps.situcps(situ).Fields(11)
-            snappass.Fields("codconventionnel").Value = structures_publiques_cps.situcps(situ).Fields(12)
-            snappass.Fields("specialite").Value = structures_publiques_cps.situcps(situ).Fields(13)
-            snappass.Fields("zonetarifaire").Value = structures_publiques_cps.situcps(situ).Fields(14)
-            snappass.Fields("zoneik").Value = structures_publiques_cps.situcps(situ).Fields(15)
-            snappass.Fields("agrement1").Value = structures_publiques_cps.situcps(situ).Fields(16)
-            snappass.Fields("agrement2").Value = structures_publiques_cps.situcps(situ).Fields(17)
-            snappass.Fields("agrement3").Value = structures_publiques_cps.situcps(situ).Fields(18)
-            snappass.Fields("habfse").Value = structures_publiques_cps.situcps(situ).Fields(19)
-            snappass.Fields("hablot").Value = structures_publiques_cps.situcps(situ).Fields(20)
+            snappass.Fields("noidentfac").Value = vbcartecps.situcps(situ).Fields(8)
+            snappass.Fields("cleidentfac").Value = vbcartecps.situcps(situ).Fields(9)
+            snappass.Fields("noidentremplace").Value = vbcartecps.situcps(situ).Fields(10)
+            snappass.Fields("cleidentremplace").Value = vbcartecps.situcps(situ).Fields(11)
+            snappass.Fields("codconventionnel").Value = vbcartecps.situcps(situ).Fields(12)
+            snappass.Fields("specialite").Value = vbcartecps.situcps(situ).Fields(13)
+            snappass.Fields("zonetarifaire").Value = vbcartecps.situcps(situ).Fields(14)
+            snappass.Fields("zoneik").Value = vbcartecps.situcps(situ).Fields(15)
+            snappass.Fields("agrement1").Value = vbcartecps.situcps(situ).Fields(16)
+            snappass.Fields("agrement2").Value = vbcartecps.situcps(situ).Fields(17)
+            snappass.Fields("agrement3").Value = vbcartecps.situcps(situ).Fields(18)
+            snappass.Fields("habfse").Value = vbcartecps.situcps(situ).Fields(19)
+            snappass.Fields("hablot").Value = vbcartecps.situcps(situ).Fields(20)
 
             snappass.Update(1)
             DAODBEngine_definst.CommitTrans()
@@ -352,72 +344,72 @@ Module accesbd32
             End If
         Else
             Dim changedassitpro As Boolean = False
-            If snappass.Fields("noidentnat").Value <> structures_publiques_cps.bloc1cps.Fields(2) _
-                Or snappass.Fields("typidentnat").Value <> structures_publiques_cps.bloc1cps.Fields(1) _
-                Or snappass.Fields("prenomps").Value <> structures_publiques_cps.bloc1cps.Fields(6) _
-                Or snappass.Fields("typcarteps").Value <> structures_publiques_cps.bloc1cps.Fields(0) _
-                Or snappass.Fields("cleidentnat").Value <> structures_publiques_cps.bloc1cps.Fields(3) _
-                Or videsinull(snappass.Fields("modeexercice")) <> structures_publiques_cps.situcps(situ).Fields(1) _
-                Or snappass.Fields("numerosituation").Value <> Asc(structures_publiques_cps.situcps(situ).Fields(0)) _
-                Or snappass.Fields("cleidentfac").Value <> structures_publiques_cps.situcps(situ).Fields(9) _
-                Or videsinull(snappass.Fields("noidentremplace")) <> structures_publiques_cps.situcps(situ).Fields(10) _
-                Or videsinull(snappass.Fields("cleidentremplace")) <> structures_publiques_cps.situcps(situ).Fields(11) _
-                Or videsinull(snappass.Fields("codconventionnel")) <> structures_publiques_cps.situcps(situ).Fields(12) _
-                Or snappass.Fields("specialite").Value <> structures_publiques_cps.situcps(situ).Fields(13) _
-                Or snappass.Fields("zonetarifaire").Value <> structures_publiques_cps.situcps(situ).Fields(14) _
-                Or snappass.Fields("zoneik").Value <> structures_publiques_cps.situcps(situ).Fields(15) _
-                Or videsinull(snappass.Fields("agrement1")) <> structures_publiques_cps.situcps(situ).Fields(16) _
-                Or videsinull(snappass.Fields("agrement2")) <> structures_publiques_cps.situcps(situ).Fields(17) _
-                Or videsinull(snappass.Fields("agrement3")) <> structures_publiques_cps.situcps(situ).Fields(18) _
-                Or videsinull(snappass.Fields("habfse")) <> structures_publiques_cps.situcps(situ).Fields(19) _
-                Or videsinull(snappass.Fields("hablot")) <> structures_publiques_cps.situcps(situ).Fields(20) _
+            If snappass.Fields("noidentnat").Value <> vbcartecps.bloc1cps.Fields(2) _
+                Or snappass.Fields("typidentnat").Value <> vbcartecps.bloc1cps.Fields(1) _
+                Or snappass.Fields("prenomps").Value <> vbcartecps.bloc1cps.Fields(6) _
+                Or snappass.Fields("typcarteps").Value <> vbcartecps.bloc1cps.Fields(0) _
+                Or snappass.Fields("cleidentnat").Value <> vbcartecps.bloc1cps.Fields(3) _
+                Or videsinull(snappass.Fields("modeexercice")) <> vbcartecps.situcps(situ).Fields(1) _
+                Or snappass.Fields("numerosituation").Value <> Asc(vbcartecps.situcps(situ).Fields(0)) _
+                Or snappass.Fields("cleidentfac").Value <> vbcartecps.situcps(situ).Fields(9) _
+                Or videsinull(snappass.Fields("noidentremplace")) <> vbcartecps.situcps(situ).Fields(10) _
+                Or videsinull(snappass.Fields("cleidentremplace")) <> vbcartecps.situcps(situ).Fields(11) _
+                Or videsinull(snappass.Fields("codconventionnel")) <> vbcartecps.situcps(situ).Fields(12) _
+                Or snappass.Fields("specialite").Value <> vbcartecps.situcps(situ).Fields(13) _
+                Or snappass.Fields("zonetarifaire").Value <> vbcartecps.situcps(situ).Fields(14) _
+                Or snappass.Fields("zoneik").Value <> vbcartecps.situcps(situ).Fields(15) _
+                Or videsinull(snappass.Fields("agrement1")) <> vbcartecps.situcps(situ).Fields(16) _
+                Or videsinull(snappass.Fields("agrement2")) <> vbcartecps.situcps(situ).Fields(17) _
+                Or videsinull(snappass.Fields("agrement3")) <> vbcartecps.situcps(situ).Fields(18) _
+                Or videsinull(snappass.Fields("habfse")) <> vbcartecps.situcps(situ).Fields(19) _
+                Or videsinull(snappass.Fields("hablot")) <> vbcartecps.situcps(situ).Fields(20) _
                 Then changedassitpro = True
 
-            If videsinull(snappass.Fields("statutexercice")) <> structures_publiques_cps.situcps(situ).Fields(2) _
-                Or videsinull(snappass.Fields("typidentstruc")) <> structures_publiques_cps.situcps(situ).Fields(4) _
-                Or videsinull(snappass.Fields("noidentstruc")) <> structures_publiques_cps.situcps(situ).Fields(5) _
-                Or videsinull(snappass.Fields("cleidentstruc")) <> structures_publiques_cps.situcps(situ).Fields(6) _
-                Or videsinull(snappass.Fields("raisonsocstruc")) <> structures_publiques_cps.situcps(situ).Fields(7) _
-                Or videsinull(snappass.Fields("secteuractivite")) <> structures_publiques_cps.situcps(situ).Fields(3) Then changedassitpro = True
+            If videsinull(snappass.Fields("statutexercice")) <> vbcartecps.situcps(situ).Fields(2) _
+                Or videsinull(snappass.Fields("typidentstruc")) <> vbcartecps.situcps(situ).Fields(4) _
+                Or videsinull(snappass.Fields("noidentstruc")) <> vbcartecps.situcps(situ).Fields(5) _
+                Or videsinull(snappass.Fields("cleidentstruc")) <> vbcartecps.situcps(situ).Fields(6) _
+                Or videsinull(snappass.Fields("raisonsocstruc")) <> vbcartecps.situcps(situ).Fields(7) _
+                Or videsinull(snappass.Fields("secteuractivite")) <> vbcartecps.situcps(situ).Fields(3) Then changedassitpro = True
 
             If changedassitpro Then
-                If UCase(My.Computer.Info.OSPlatform) = "WIN32NT" And Mid(My.Computer.Info.OSVersion, 1, 1) = "5" Then majspecialrss(snappass.Fields("noidentnat"), structures_publiques_cps.bloc1cps.Fields(2), structures_publiques_cps.bloc1cps.Fields(1))
+                If UCase(My.Computer.Info.OSPlatform) = "WIN32NT" And Mid(My.Computer.Info.OSVersion, 1, 1) = "5" Then majspecialrss(snappass.Fields("noidentnat"), vbcartecps.bloc1cps.Fields(2), vbcartecps.bloc1cps.Fields(1))
                 If Not moderemplacement Then
                     MsgBox("Certaines caractéristiques de votre carte CPS ont changé ou de nouvelles données sont prises en compte. Mise à jour des données")
                 End If
 
                 snappass.Edit()
 
-                snappass.Fields("noidentnat").Value = structures_publiques_cps.bloc1cps.Fields(2)
-                snappass.Fields("typidentnat").Value = structures_publiques_cps.bloc1cps.Fields(1)
-                snappass.Fields("prenomps").Value = structures_publiques_cps.bloc1cps.Fields(6)
-                snappass.Fields("typcarteps").Value = structures_publiques_cps.bloc1cps.Fields(0)
-                snappass.Fields("cleidentnat").Value = structures_publiques_cps.bloc1cps.Fields(3)
+                snappass.Fields("noidentnat").Value = vbcartecps.bloc1cps.Fields(2)
+                snappass.Fields("typidentnat").Value = vbcartecps.bloc1cps.Fields(1)
+                snappass.Fields("prenomps").Value = vbcartecps.bloc1cps.Fields(6)
+                snappass.Fields("typcarteps").Value = vbcartecps.bloc1cps.Fields(0)
+                snappass.Fields("cleidentnat").Value = vbcartecps.bloc1cps.Fields(3)
 
 
-                snappass.Fields("modeexercice").Value = structures_publiques_cps.situcps(situ).Fields(1)
-                snappass.Fields("numerosituation").Value = Asc(structures_publiques_cps.situcps(situ).Fields(0))
-                snappass.Fields("secteuractivite").Value = structures_publiques_cps.situcps(situ).Fields(3)
-                snappass.Fields("cleidentfac").Value = structures_publiques_cps.situcps(situ).Fields(9)
-                snappass.Fields("noidentremplace").Value = structures_publiques_cps.situcps(situ).Fields(10)
-                snappass.Fields("cleidentremplace").Value = structures_publiques_cps.situcps(situ).Fields(11)
-                snappass.Fields("codconventionnel").Value = structures_publiques_cps.situcps(situ).Fields(12)
-                snappass.Fields("specialite").Value = structures_publiques_cps.situcps(situ).Fields(13)
-                snappass.Fields("zonetarifaire").Value = structures_publiques_cps.situcps(situ).Fields(14)
-                snappass.Fields("zoneik").Value = structures_publiques_cps.situcps(situ).Fields(15)
-                snappass.Fields("agrement1").Value = structures_publiques_cps.situcps(situ).Fields(16)
-                snappass.Fields("agrement2").Value = structures_publiques_cps.situcps(situ).Fields(17)
-                snappass.Fields("agrement3").Value = structures_publiques_cps.situcps(situ).Fields(18)
-                snappass.Fields("habfse").Value = structures_publiques_cps.situcps(situ).Fields(19)
-                snappass.Fields("hablot").Value = structures_publiques_cps.situcps(situ).Fields(20)
+                snappass.Fields("modeexercice").Value = vbcartecps.situcps(situ).Fields(1)
+                snappass.Fields("numerosituation").Value = Asc(vbcartecps.situcps(situ).Fields(0))
+                snappass.Fields("secteuractivite").Value = vbcartecps.situcps(situ).Fields(3)
+                snappass.Fields("cleidentfac").Value = vbcartecps.situcps(situ).Fields(9)
+                snappass.Fields("noidentremplace").Value = vbcartecps.situcps(situ).Fields(10)
+                snappass.Fields("cleidentremplace").Value = vbcartecps.situcps(situ).Fields(11)
+                snappass.Fields("codconventionnel").Value = vbcartecps.situcps(situ).Fields(12)
+                snappass.Fields("specialite").Value = vbcartecps.situcps(situ).Fields(13)
+                snappass.Fields("zonetarifaire").Value = vbcartecps.situcps(situ).Fields(14)
+                snappass.Fields("zoneik").Value = vbcartecps.situcps(situ).Fields(15)
+                snappass.Fields("agrement1").Value = vbcartecps.situcps(situ).Fields(16)
+                snappass.Fields("agrement2").Value = vbcartecps.situcps(situ).Fields(17)
+                snappass.Fields("agrement3").Value = vbcartecps.situcps(situ).Fields(18)
+                snappass.Fields("habfse").Value = vbcartecps.situcps(situ).Fields(19)
+                snappass.Fields("hablot").Value = vbcartecps.situcps(situ).Fields(20)
 
 
-                snappass.Fields("numerosituation").Value = Asc(structures_publiques_cps.situcps(situ).Fields(0))
-                snappass.Fields("statutexercice").Value = structures_publiques_cps.situcps(situ).Fields(2)
-                snappass.Fields("typidentstruc").Value = structures_publiques_cps.situcps(situ).Fields(4)
-                snappass.Fields("noidentstruc").Value = structures_publiques_cps.situcps(situ).Fields(5)
-                snappass.Fields("cleidentstruc").Value = structures_publiques_cps.situcps(situ).Fields(6)
-                snappass.Fields("raisonsocstruc").Value = structures_publiques_cps.situcps(situ).Fields(7)
+                snappass.Fields("numerosituation").Value = Asc(vbcartecps.situcps(situ).Fields(0))
+                snappass.Fields("statutexercice").Value = vbcartecps.situcps(situ).Fields(2)
+                snappass.Fields("typidentstruc").Value = vbcartecps.situcps(situ).Fields(4)
+                snappass.Fields("noidentstruc").Value = vbcartecps.situcps(situ).Fields(5)
+                snappass.Fields("cleidentstruc").Value = vbcartecps.situcps(situ).Fields(6)
+                snappass.Fields("raisonsocstruc").Value = vbcartecps.situcps(situ).Fields(7)
 
 
                 snappass.Update(1)
@@ -425,7 +417,7 @@ Module accesbd32
             identtableprat = snappass.Fields("IdPS").Value
             mag2035.varag2035b = videsinull(snappass.Fields("chelien"))
             mag2035.varag2035c = videsinull(snappass.Fields("cherecettes"))
-            structures_publiques_librairie.varag2035n = videsinull(snappass.Fields("chenoemie"))
+            mag2035.varag2035n = videsinull(snappass.Fields("chenoemie"))
             mag2035.ag_comptee2035 = videsinull(snappass.Fields("cpterecettese"))
             mag2035.ag_tiers2035 = videsinull(snappass.Fields("cptetiersamo"))
             mag2035.ag_mut2035 = videsinull(snappass.Fields("cptetiersmut"))
@@ -493,7 +485,7 @@ Module accesbd32
         If snapexec.EOF And snapexec.BOF Then
             snapexec.AddNew()
 
-            snapexec.Fields("nomexecutant").Value = structures_publiques_cps.bloc1cps2.Fields(5)
+            snapexec.Fields("nomexecutant").Value = vbcartecps.bloc1cps2.Fields(5)
             snapexec.Fields("identfac").Value = VB6.Format(Val(situcps2(situ).Fields(8)), "00000000")
             snapexec.Fields("cleidentfac").Value = VB6.Format(Val(situcps2(situ).Fields(9)), "0")
             snapexec.Fields("specialite").Value = VB6.Format(Val(situcps2(situ).Fields(13)), "00")
@@ -517,12 +509,4 @@ Module accesbd32
             Return sortie
         End If
     End Function
-    ''' <summary>
-    ''' Closes the program's own bases that are open, before the library is closed.
-    ''' </summary>
-    Public Sub fermerBasesTransCAM()
-        For Each base As Database In New Database() {base_patient, base_medic, base_tnbio, bdd, base_envoi, base_brouillon}
-            If base IsNot Nothing Then base.Close()
-        Next
-    End Sub
 End Module

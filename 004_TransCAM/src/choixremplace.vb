@@ -56,7 +56,7 @@ Friend Class choixremplace
                     ItmX.SubItems.Insert(1, New ListViewItem.ListViewSubItem(Nothing, rs.Fields("situationremplace").Value))
                 End If
                 'Recherche du praticien
-                sql = "select * from praticien where noidentfac = '" & Replace(Strings.Left(rs.Fields("identremplace").Value, 8), "'", "''") & "' and idps=" & Trim(Str(rs.Fields("IdPS").Value))
+                sql = "select * from praticien where noidentfac = '" & Replace(Left(rs.Fields("identremplace").Value, 8), "'", "''") & "' and idps=" & Trim(Str(rs.Fields("IdPS").Value))
                 ' Only the first 8 characters of identremplace are matched; with no matching
                 ' practitioner, the name columns stay empty.
                 rs2 = bdd.OpenRecordset(sql, DAO.RecordsetTypeEnum.dbOpenSnapshot)

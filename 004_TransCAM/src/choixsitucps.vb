@@ -42,11 +42,11 @@ Friend Class choixsitucps
 		nomcps = bloc1cps.Fields(5)
         ' CShort raises an exception if the specialty field is not numeric.
         typps = dettypps(CShort(situcps(situec).Fields(13)))
-        Call SPrest.SP_Init() 'Initialisation de la libétothèque.
+        Call SPrest.SP_Init(bdd, Val(situcps(situec).Fields(13)), 3, 3) 'Initialisation de la libétothèque.
 		ecccps = 0 'chargement de la table horaire des prestations
 		chargementprestanuitferie()
 		detlibspe()
-		Formsoin.chdonfds() 'chargement des param par defaut
+		chdonfds() 'chargement des param par defaut
 		cpspresente = 0
 		Call enregcps(situec)
 		cpspresente = - 1
@@ -56,7 +56,7 @@ Friend Class choixsitucps
 		Me.Close()
         ' Close does not end this handler, so the resets below still run.
         initparfds() 'remises à 0 de variables
-        initnoufds() 'init des variables fds
+        initfds() 'init des variables fds
 		oklirecps = 0
 		Me.Close()
 	End Sub

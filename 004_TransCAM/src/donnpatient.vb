@@ -197,10 +197,10 @@ Module donnpatient
         End Select
     End Function
     Sub creer_patient(ByVal indp As Integer)
-        TransCAM_Library.patient_base.db_dyna_add_patient(indp)
+        db_dyna_add_patient(indp)
     End Sub
     Sub misajour_patient(ByVal indp)
-        TransCAM_Library.patient_base.db_dyna_upd_patient(indp)
+        db_dyna_upd_patient(indp)
     End Sub
     ''' <summary>
     ''' Doubles every apostrophe so the result can sit inside a single-quoted SQL literal, e.g.
@@ -351,19 +351,19 @@ Module donnpatient
 
                 ' The adherent number is updated only when a contract is present and
                 ' voirdroitscomp returns O. Otherwise the stored number is left as it was.
-                If Not TransCAM_Library.Strfse.facfse.ident.cc.contrat = "" And _
+                If Not Strfse.facfse.ident.cc.contrat = "" And _
                     voirdroitscomp(indpati, VITALE.benef(indpati).Fields(VITALE_COMPL_OUVERTURE_DROITS), date_de_reference_AMC) = "O" Then
-                    .Fields("noadhermut").Value = TransCAM_Library.Strfse.facfse.ident.cc.noadherent
+                    .Fields("noadhermut").Value = Strfse.facfse.ident.cc.noadherent
                 End If
-                .Fields("identmutuelle").Value = RTrim(TransCAM_Library.Strfse.facfse.ident.cc.contrat)
+                .Fields("identmutuelle").Value = RTrim(Strfse.facfse.ident.cc.contrat)
 
-                .Fields("hotegestionnaireAMC").Value = TransCAM_Library.Strfse.facfse.ident.cc.hote
-                .Fields("traitementAMC").Value = TransCAM_Library.Strfse.facfse.ident.cc.indictrt
-                .Fields("domaineAMC").Value = Trim(TransCAM_Library.Strfse.facfse.ident.cc.domaine)
-                .Fields("routagefluxAMC").Value = TransCAM_Library.Strfse.facfse.ident.cc.Routage
-                .Fields("aiguillageSTS").Value = TransCAM_Library.Strfse.facfse.ident.cc.aiguillage
-                .Fields("noamc").Value = TransCAM_Library.Strfse.facfse.ident.cc.numeroAMC
-                .Fields("noassureAMC").Value = TransCAM_Library.Strfse.facfse.ident.cc.identifiantassureAMC
+                .Fields("hotegestionnaireAMC").Value = Strfse.facfse.ident.cc.hote
+                .Fields("traitementAMC").Value = Strfse.facfse.ident.cc.indictrt
+                .Fields("domaineAMC").Value = Trim(Strfse.facfse.ident.cc.domaine)
+                .Fields("routagefluxAMC").Value = Strfse.facfse.ident.cc.Routage
+                .Fields("aiguillageSTS").Value = Strfse.facfse.ident.cc.aiguillage
+                .Fields("noamc").Value = Strfse.facfse.ident.cc.numeroAMC
+                .Fields("noassureAMC").Value = Strfse.facfse.ident.cc.identifiantassureAMC
             Else
                 .Fields("identmutuelle").Value = VITALE.benef(indpati).Fields(VITALE_COMPL_MUTUELLE)
                 .Fields("droitsmutuelle").Value = voirdroitscomp(indpati, VITALE.benef(indpati).Fields(VITALE_COMPL_OUVERTURE_DROITS), date_de_reference_AMC)
@@ -447,7 +447,7 @@ Module donnpatient
         End If
 
 
-        If TransCAM_Library.Strfse.facfse.ident.patientmedecinreferent Then
+        If Strfse.facfse.ident.patientmedecinreferent Then
             dyna_patient.Fields("conventionreferent").Value = bloc1cps.Fields(2)
         End If
         If Not UCase(videsinull(dyna_patient.Fields("nom"))) = UCase(patient(indpati).nom) Then

@@ -7,7 +7,7 @@ Friend Class ErreurCorrection
     Inherits System.Windows.Forms.Form
     Private jcnofse As Integer
     Private PDateCorr As Date
-    Public erreurstrans As ErreursTrans
+    Public erreurstrans As TransCAM_Library.ErreursTrans
 	Private Sub cCorr_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cCorr.CheckStateChanged
 		' Any non-zero state counts as checked, so Indeterminate also stamps a date.
 		If cCorr.CheckState Then
@@ -77,7 +77,7 @@ Friend Class ErreurCorrection
                     Else
                         ' The patient row comes from the patient database, not from accesbd32.bdd.
                         sql = "select * from patient where identifiant=" & Rs.Fields("sdes_nopatient").Value
-                        Dim Rsdos As DAO.Recordset = TransCAM_Library.patient_base.base_patient.OpenRecordset(sql, DAO.RecordsetTypeEnum.dbOpenSnapshot, structures_publiques_generales.dbOptions)
+                        Dim Rsdos As DAO.Recordset = patient_base.base_patient.OpenRecordset(sql, DAO.RecordsetTypeEnum.dbOpenSnapshot, structures_publiques_generales.dbOptions)
                         If (Rsdos.EOF And Rsdos.BOF) Then
                             Label6.Text = "Regime patient inconnu"
                         Else

@@ -99,30 +99,30 @@ Partial Friend Class ftableausuivitierspayants
         ' "DUPONT JEAN" matches surname "DUPONT JEAN*", or surname "DUPONT*" with first name
         ' "JEAN*". The * wildcard is Jet's Like syntax.
         If Len(cPatient.Text) > 0 Then
-            If InStrRev(interface_entree_generale_librairie.PrepareForSQL(cPatient.Text), " ") = 0 _
-            Or InStrRev(interface_entree_generale_librairie.PrepareForSQL(cPatient.Text), " ") = Len(interface_entree_generale_librairie.PrepareForSQL(cPatient.Text)) Then
-                whereclause = AddWhereClause(whereclause, "AND", "(stockage_DES.SDES_NOMPATIENT like '" & interface_entree_generale_librairie.PrepareForSQL(cPatient.Text) & "*')")
+            If InStrRev(Mmain.PrepareForSQL(cPatient.Text), " ") = 0 _
+            Or InStrRev(Mmain.PrepareForSQL(cPatient.Text), " ") = Len(Mmain.PrepareForSQL(cPatient.Text)) Then
+                whereclause = AddWhereClause(whereclause, "AND", "(stockage_DES.SDES_NOMPATIENT like '" & Mmain.PrepareForSQL(cPatient.Text) & "*')")
             Else
-                whereclause = AddWhereClause(whereclause, "AND", "((stockage_DES.SDES_NOMPATIENT like '" & interface_entree_generale_librairie.PrepareForSQL(cPatient.Text) & "*') OR (stockage_DES.SDES_NOMPATIENT like '" & Mid(interface_entree_generale_librairie.PrepareForSQL(cPatient.Text), 1, InStrRev(interface_entree_generale_librairie.PrepareForSQL(cPatient.Text), " ") - 1) & "*' and stockage_DES.SDES_PRENOMPATIENT like '" & Mid(interface_entree_generale_librairie.PrepareForSQL(cPatient.Text), InStrRev(interface_entree_generale_librairie.PrepareForSQL(cPatient.Text), " ") + 1, Len(interface_entree_generale_librairie.PrepareForSQL(cPatient.Text))) & "*'))")
+                whereclause = AddWhereClause(whereclause, "AND", "((stockage_DES.SDES_NOMPATIENT like '" & Mmain.PrepareForSQL(cPatient.Text) & "*') OR (stockage_DES.SDES_NOMPATIENT like '" & Mid(Mmain.PrepareForSQL(cPatient.Text), 1, InStrRev(Mmain.PrepareForSQL(cPatient.Text), " ") - 1) & "*' and stockage_DES.SDES_PRENOMPATIENT like '" & Mid(Mmain.PrepareForSQL(cPatient.Text), InStrRev(Mmain.PrepareForSQL(cPatient.Text), " ") + 1, Len(Mmain.PrepareForSQL(cPatient.Text))) & "*'))")
             End If
         End If
 
         If Len(cNoSS.Text) > 0 Then
-            whereclause = AddWhereClause(whereclause, "AND", "(stockage_DES.SDES_NOSECU like '" & interface_entree_generale_librairie.PrepareForSQL(cNoSS.Text) & "*')")
+            whereclause = AddWhereClause(whereclause, "AND", "(stockage_DES.SDES_NOSECU like '" & Mmain.PrepareForSQL(cNoSS.Text) & "*')")
         End If
 
         ' One number is matched against the invoice code, the TLA number and the associated FSE
         ' number. A text that Val reads as 0 adds no filter.
-        If Len(cNoFSE.Text) > 0 And VB.Val(interface_entree_generale_librairie.PrepareForSQL(cNoFSE.Text)) > 0 Then
-            whereclause = AddWhereClause(whereclause, "AND", "(stockage_DES.SDES_CODE =" & VB.Val(interface_entree_generale_librairie.PrepareForSQL(cNoFSE.Text)) & " or stockage_DES.SDES_NO_FACT_TLA =" & VB.Val(interface_entree_generale_librairie.PrepareForSQL(cNoFSE.Text)) & " or stockage_DES.SDES_NO_FSE_ASSOCIEE =" & VB.Val(interface_entree_generale_librairie.PrepareForSQL(cNoFSE.Text)) & ")")
+        If Len(cNoFSE.Text) > 0 And VB.Val(Mmain.PrepareForSQL(cNoFSE.Text)) > 0 Then
+            whereclause = AddWhereClause(whereclause, "AND", "(stockage_DES.SDES_CODE =" & VB.Val(Mmain.PrepareForSQL(cNoFSE.Text)) & " or stockage_DES.SDES_NO_FACT_TLA =" & VB.Val(Mmain.PrepareForSQL(cNoFSE.Text)) & " or stockage_DES.SDES_NO_FSE_ASSOCIEE =" & VB.Val(Mmain.PrepareForSQL(cNoFSE.Text)) & ")")
         End If
         If Len(cNoLot.Text) > 0 Then
             ' Text that does not start with a number (Val = 0) is compared, uppercased, with the
             ' DRE lot label. A numeric text is compared with both lot numbers.
-            If VB.Val(interface_entree_generale_librairie.PrepareForSQL(cNoLot.Text)) = 0 Then
-                whereclause = AddWhereClause(whereclause, "AND", "(ENVOI_LOT.ENV_ARL_NO_LOT_DRE = '" & UCase(interface_entree_generale_librairie.PrepareForSQL(cNoLot.Text)) & "')")
+            If VB.Val(Mmain.PrepareForSQL(cNoLot.Text)) = 0 Then
+                whereclause = AddWhereClause(whereclause, "AND", "(ENVOI_LOT.ENV_ARL_NO_LOT_DRE = '" & UCase(Mmain.PrepareForSQL(cNoLot.Text)) & "')")
             Else
-                whereclause = AddWhereClause(whereclause, "AND", "(stockage_DES.SDES_NO_LOT = " & VB.Val(interface_entree_generale_librairie.PrepareForSQL(cNoLot.Text)) & " or ENVOI_LOT.ENV_ARL_NO_LOT = " & VB.Val(interface_entree_generale_librairie.PrepareForSQL(cNoLot.Text)) & ")")
+                whereclause = AddWhereClause(whereclause, "AND", "(stockage_DES.SDES_NO_LOT = " & VB.Val(Mmain.PrepareForSQL(cNoLot.Text)) & " or ENVOI_LOT.ENV_ARL_NO_LOT = " & VB.Val(Mmain.PrepareForSQL(cNoLot.Text)) & ")")
             End If
 
         End If

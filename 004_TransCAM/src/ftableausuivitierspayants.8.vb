@@ -392,7 +392,7 @@ Partial Class ftableausuivitierspayants
             While rdo.EOF = False
                 RapportsDeReclamation.Rows.Add()
 
-                RapportsDeReclamation.Rows(ref).Cells(0).Value = interface_entree_generale_librairie.NullDonneVide(rdo.Fields("ENV_DATE_ENVOI"))
+                RapportsDeReclamation.Rows(ref).Cells(0).Value = Mmain.NullDonneVide(rdo.Fields("ENV_DATE_ENVOI"))
                 RapportsDeReclamation.Rows(ref).Cells(1).Value = videsinull(rdo.Fields("ENV_RSS_SUJET"))
                 ' Only states 3, 4 and 5 have a label; any other state leaves column 2 empty.
                 If rdo.Fields("ENV_ETAT").Value = 3 Then
@@ -402,7 +402,7 @@ Partial Class ftableausuivitierspayants
                 ElseIf rdo.Fields("ENV_ETAT").Value = 5 Then
                     RapportsDeReclamation.Rows(ref).Cells(2).Value = "Refusé"
                 End If
-                RapportsDeReclamation.Rows(ref).Cells(3).Value = interface_entree_generale_librairie.NullDonneVide(rdo.Fields("ENV_DATE_ARL"))
+                RapportsDeReclamation.Rows(ref).Cells(3).Value = Mmain.NullDonneVide(rdo.Fields("ENV_DATE_ARL"))
                 RapportsDeReclamation.Rows(ref).Cells(4).Value = videsinull(rdo.Fields("ENV_ACCEPTE"))
                 ' The error text is appended only when an error code exists, so a text with no
                 ' code is not shown.

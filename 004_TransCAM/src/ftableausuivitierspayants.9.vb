@@ -261,7 +261,7 @@ Partial Class ftableausuivitierspayants
         Dim resultat As Integer, foncrendu As Integer, Laterre As String
         Dim nofse As Integer, objetrs As DAO.Recordset, prat As DAO.Recordset
         Dim listeoperation As String, Premierenregistrement As Integer
-        prat = bdd.OpenRecordset("select * from praticien where idps =" & structures_publiques_cps.identtableprat, 2)
+        prat = bdd.OpenRecordset("select * from praticien where idps =" & vbcartecps.identtableprat, 2)
         listeoperation = ""
         initnoufds()
         certifie = False
@@ -270,8 +270,8 @@ Partial Class ftableausuivitierspayants
         If objetrs.EOF Then
             MsgBox("ERREUR : La DRE numéro " & Val(Laterre) & " n'a pas été trouvée.", MsgBoxStyle.Exclamation, "TransCAM")
         Else
-            If interface_entree_generale_librairie.NullDonneZero(objetrs.Fields("SDES_NO_FSE_ASSOCIEE")) <> 0 Then
-                nofse = interface_entree_generale_librairie.NullDonneZero(objetrs.Fields("SDES_NO_FSE_ASSOCIEE"))
+            If Mmain.NullDonneZero(objetrs.Fields("SDES_NO_FSE_ASSOCIEE")) <> 0 Then
+                nofse = Mmain.NullDonneZero(objetrs.Fields("SDES_NO_FSE_ASSOCIEE"))
             Else
                 ' With no associated FSE, the DRE number itself is used.
                 nofse = Laterre

@@ -82,7 +82,7 @@ Friend Class gestionFSE
             End If
 
             donfds.initnoufds()
-            Formsoin.loadrecto()
+            donfds.loadrecto()
 
             Formsoin.Montantregle.Text = ""
             Formsoin.mtpaye.Text = ""
@@ -384,8 +384,8 @@ Friend Class gestionFSE
         bordereauiris = True
         fgr = Listefs
 
-        Dim adbordereau As String = structures_publiques_cps.bloc1cps.Fields(5) & " " & structures_publiques_cps.bloc1cps.Fields(6) & _
-            " (" & structures_publiques_cps.situcps(situec).Fields(8) & structures_publiques_cps.situcps(situec).Fields(9) & ")"
+        Dim adbordereau As String = vbcartecps.bloc1cps.Fields(5) & " " & vbcartecps.bloc1cps.Fields(6) & _
+            " (" & vbcartecps.situcps(situec).Fields(8) & vbcartecps.situcps(situec).Fields(9) & ")"
 
         imprimerbordereauiris(PrintDialogfisigrille, PrintDocumentfisigrille, {"%date     Bordereau d'accompagnement    titre   %page / %totalpages", _
                 adbordereau, "REGLEMENT : AU PRATICIEN", "", ""}, 60, 60, "Arial", 10, mimpgrid.typeselectionexport.selectionsurtableau, seliris)
@@ -833,7 +833,7 @@ Friend Class gestionFSE
                 Listefs.Rows(Indiceligne).Cells(0).Value = rsfse.Fields(("SDES_CODE")).Value & TypeFlux & "/" & libelleTypefacture & rsfse.Fields(("SDES_NO_FACT_TLA")).Value
 
             Else
-                If interface_entree_generale_librairie.NullDonneZero(rsfse.Fields("SDES_TYPE_FACTURE")) = 2 Then
+                If Mmain.NullDonneZero(rsfse.Fields("SDES_TYPE_FACTURE")) = 2 Then
                     If NullDonneZero(rsfse.Fields("SDES_NO_FSE_ASSOCIEE")) <> 0 Then
                         Listefs.Rows(Indiceligne).Cells(0).Value = rsfse.Fields(("SDES_CODE")).Value & TypeFlux & "/" & libelleTypefacture & rsfse.Fields(("SDES_NO_FSE_ASSOCIEE")).Value
                     Else
@@ -848,7 +848,7 @@ Friend Class gestionFSE
             ' else the DRE lot letter. Lot 12 with ARL lot 7 gives "12/7". Sheets without a lot
             ' show an empty cell.
             If NullDonneZero(rsfse.Fields("SDES_NO_LOT")) <> 0 Then
-                If interface_entree_generale_librairie.NullDonneZero(rsfse.Fields("ENV_ARL_NO_LOT")) > 0 Then
+                If Mmain.NullDonneZero(rsfse.Fields("ENV_ARL_NO_LOT")) > 0 Then
                     Listefs.Rows(Indiceligne).Cells(1).Value = NullDonneZero(rsfse.Fields("SDES_NO_LOT")) & TypeFlux & "/" & NullDonneVide(rsfse.Fields("ENV_ARL_NO_LOT"))
                 Else
                     Listefs.Rows(Indiceligne).Cells(1).Value = NullDonneZero(rsfse.Fields("SDES_NO_LOT")) & TypeFlux & "/" & NullDonneVide(rsfse.Fields("ENV_ARL_NO_LOT_DRE"))
@@ -898,7 +898,7 @@ Friend Class gestionFSE
                     ' State 0 reads "to load", or "to reload" when SDES_NB_CHARG_TLA is nonzero.
                     ' State 1 reads "loaded" only when the count is exactly 1, and "reloaded"
                     ' otherwise. Other values show "To do".
-                    Select Case interface_entree_generale_librairie.NullDonneZero(rsfse.Fields(("SDES_ETAT_TLA")))
+                    Select Case Mmain.NullDonneZero(rsfse.Fields(("SDES_ETAT_TLA")))
                         Case 0
                             If NullDonneZero(rsfse.Fields(("SDES_NB_CHARG_TLA"))) = 0 Then
                                 Listefs.Rows(Indiceligne).Cells(6).Value = "TLA / A Charger"

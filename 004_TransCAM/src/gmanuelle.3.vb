@@ -325,9 +325,9 @@ Partial Module gmanuelle
                                 carrentcode = carrentcode & Trim(voirsitu(benec, VITALE.benef(benec).Fields(VITALE_SITUATION), date_de_reference_AMO, date_de_reference_AMO))
 
                             Case "NOMASSURE", "NOMASSU"
-                                carrentcode = structures_publiques_cartevitale.patient(indpat).nomass
+                                carrentcode = donnpatient.patient(indpat).nomass
                             Case "PRENOMASSURE", "PRENOMASSU"
-                                carrentcode = structures_publiques_cartevitale.patient(indpat).prenomass
+                                carrentcode = donnpatient.patient(indpat).prenomass
 
                             Case "CONTRATMUTUELLE"
                                 carrentcode = Formsoin.idmut.Text
@@ -389,7 +389,7 @@ Partial Module gmanuelle
                             Case "TOTALAMC2"
                                 carrentcode = VB6.Format(montantc1910, "#######0.00")
                             Case "MTRECU"
-                                carrentcode = VB6.Format(facfse.ident.montanttotalregle, "#######0.00")
+                                carrentcode = VB6.Format(donfds.montanttotalregle, "#######0.00")
                             ' Unknown codes are written back with their "%" so the template text
                             ' survives. A lone "%" followed by a space gives "% ".
                             Case Else

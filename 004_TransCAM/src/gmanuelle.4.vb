@@ -257,7 +257,7 @@ Partial Module gmanuelle
             End If
         End If
         cle = frmps.noidentfac.Text & frmps.cleidentfac.Text
-        If donnps.controlecle(cle) < 0 Then
+        If controlecle(cle) < 0 Then
             Dim qdremp As DAO.QueryDef = bdd.CreateQueryDef("", "PARAMETERS pident Text; select * from remplacant where identremplacant=pident")
             qdremp.Parameters("pident").Value = frmps.noidentfac.Text & frmps.cleidentfac.Text
             recprat = qdremp.OpenRecordset()

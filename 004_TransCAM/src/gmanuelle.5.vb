@@ -9,46 +9,46 @@ Partial Module gmanuelle
 	Public Sub charger_cps_manuelle(ByRef indfsem As Integer)
 		' Sizes are upper bounds: 7 slots (0 to 6) for bloc1cps and 21 slots (0 to 20) for the
 		' situation, matching the highest indexes written below.
-		structures_publiques_cps.bloc1cps.Fields = New String(6) {}
-		structures_publiques_cps.situcps(indfsem).Fields = New String(20) {}
+		vbcartecps.bloc1cps.Fields = New String(6) {}
+		vbcartecps.situcps(indfsem).Fields = New String(20) {}
 		
-		structures_publiques_cps.identtableprat = snappass.Fields("IdPS").Value
-		structures_publiques_cps.bloc1cps.Fields(5) = videsinull(snappass.Fields("nomps")) 'nomps
-		structures_publiques_cps.bloc1cps.Fields(4) = videsinull(snappass.Fields("codecivilite")) 'typecivilite
-		structures_publiques_cps.bloc1cps.Fields(2) = videsinull(snappass.Fields("noidentnat")) 'noidentnat
-		structures_publiques_cps.bloc1cps.Fields(1) = videsinull(snappass.Fields("typidentnat")) 'typidentnat
-		structures_publiques_cps.bloc1cps.Fields(6) = videsinull(snappass.Fields("prenomps")) 'prenomsup
-		structures_publiques_cps.bloc1cps.Fields(0) = videsinull(snappass.Fields("typcarteps")) 'typcarteps
-		structures_publiques_cps.bloc1cps.Fields(3) = videsinull(snappass.Fields("cleidentnat")) 'cleidentnat
-		structures_publiques_cps.situcps(indfsem).Fields(1) = videsinull(snappass.Fields("modeexercice")) 'modeexercice
-		structures_publiques_cps.situcps(indfsem).Fields(3) = videsinull(snappass.Fields("secteuractivite")) 'secteuractivite
+		vbcartecps.identtableprat = snappass.Fields("IdPS").Value
+		vbcartecps.bloc1cps.Fields(5) = videsinull(snappass.Fields("nomps")) 'nomps
+		vbcartecps.bloc1cps.Fields(4) = videsinull(snappass.Fields("codecivilite")) 'typecivilite
+		vbcartecps.bloc1cps.Fields(2) = videsinull(snappass.Fields("noidentnat")) 'noidentnat
+		vbcartecps.bloc1cps.Fields(1) = videsinull(snappass.Fields("typidentnat")) 'typidentnat
+		vbcartecps.bloc1cps.Fields(6) = videsinull(snappass.Fields("prenomps")) 'prenomsup
+		vbcartecps.bloc1cps.Fields(0) = videsinull(snappass.Fields("typcarteps")) 'typcarteps
+		vbcartecps.bloc1cps.Fields(3) = videsinull(snappass.Fields("cleidentnat")) 'cleidentnat
+		vbcartecps.situcps(indfsem).Fields(1) = videsinull(snappass.Fields("modeexercice")) 'modeexercice
+		vbcartecps.situcps(indfsem).Fields(3) = videsinull(snappass.Fields("secteuractivite")) 'secteuractivite
 		If NullDonneZero(snappass.Fields("numerosituation")) <> 0 Then
 			' The situation number is stored as the character whose code equals the number, so 2
 			' becomes Chr(2); a null or zero value falls back to Chr(1).
-			structures_publiques_cps.situcps(indfsem).Fields(0) = VB.Chr(snappass.Fields("numerosituation").Value) 'numerosituation
+			vbcartecps.situcps(indfsem).Fields(0) = VB.Chr(snappass.Fields("numerosituation").Value) 'numerosituation
 		Else
-			structures_publiques_cps.situcps(indfsem).Fields(0) = Chr(1) 'numerosituation
+			vbcartecps.situcps(indfsem).Fields(0) = Chr(1) 'numerosituation
 		End If
-		structures_publiques_cps.situcps(indfsem).Fields(2) = videsinull(snappass.Fields("statutexercice")) 'statutexercice
-		structures_publiques_cps.situcps(indfsem).Fields(4) = videsinull(snappass.Fields("typidentstruc")) 'typidentstruc
-		structures_publiques_cps.situcps(indfsem).Fields(5) = videsinull(snappass.Fields("noidentstruc")) 'noidentstruc
-		structures_publiques_cps.situcps(indfsem).Fields(6) = videsinull(snappass.Fields("cleidentstruc")) 'cleidentstruc
-		structures_publiques_cps.situcps(indfsem).Fields(7) = videsinull(snappass.Fields("raisonsocstruc")) 'raisonsocstruc
-		structures_publiques_cps.situcps(indfsem).Fields(8) = videsinull(snappass.Fields("noidentfac")) 'noidentfac
-		structures_publiques_cps.situcps(indfsem).Fields(9) = videsinull(snappass.Fields("cleidentfac")) 'cleidentfac
-		structures_publiques_cps.situcps(indfsem).Fields(10) = videsinull(snappass.Fields("noidentremplace")) 'noidentremplace
-		structures_publiques_cps.situcps(indfsem).Fields(11) = videsinull(snappass.Fields("cleidentremplace")) 'cleidentremplace
-		structures_publiques_cps.situcps(indfsem).Fields(12) = videsinull(snappass.Fields("codconventionnel")) 'codconventionnel
+		vbcartecps.situcps(indfsem).Fields(2) = videsinull(snappass.Fields("statutexercice")) 'statutexercice
+		vbcartecps.situcps(indfsem).Fields(4) = videsinull(snappass.Fields("typidentstruc")) 'typidentstruc
+		vbcartecps.situcps(indfsem).Fields(5) = videsinull(snappass.Fields("noidentstruc")) 'noidentstruc
+		vbcartecps.situcps(indfsem).Fields(6) = videsinull(snappass.Fields("cleidentstruc")) 'cleidentstruc
+		vbcartecps.situcps(indfsem).Fields(7) = videsinull(snappass.Fields("raisonsocstruc")) 'raisonsocstruc
+		vbcartecps.situcps(indfsem).Fields(8) = videsinull(snappass.Fields("noidentfac")) 'noidentfac
+		vbcartecps.situcps(indfsem).Fields(9) = videsinull(snappass.Fields("cleidentfac")) 'cleidentfac
+		vbcartecps.situcps(indfsem).Fields(10) = videsinull(snappass.Fields("noidentremplace")) 'noidentremplace
+		vbcartecps.situcps(indfsem).Fields(11) = videsinull(snappass.Fields("cleidentremplace")) 'cleidentremplace
+		vbcartecps.situcps(indfsem).Fields(12) = videsinull(snappass.Fields("codconventionnel")) 'codconventionnel
 		
-		structures_publiques_cps.situcps(indfsem).Fields(13) = videsinull(snappass.Fields("specialite")) 'specialite
-		structures_publiques_cps.situcps(indfsem).Fields(14) = videsinull(snappass.Fields("zonetarifaire")) 'zonetarifaire
-		structures_publiques_cps.situcps(indfsem).Fields(15) = videsinull(snappass.Fields("zoneik")) 'zoneik
-		structures_publiques_cps.situcps(indfsem).Fields(16) = videsinull(snappass.Fields("agrement1")) 'agrement1
-		structures_publiques_cps.situcps(indfsem).Fields(17) = videsinull(snappass.Fields("agrement2")) 'agrement2
-		structures_publiques_cps.situcps(indfsem).Fields(18) = videsinull(snappass.Fields("agrement2")) 'agrement3
+		vbcartecps.situcps(indfsem).Fields(13) = videsinull(snappass.Fields("specialite")) 'specialite
+		vbcartecps.situcps(indfsem).Fields(14) = videsinull(snappass.Fields("zonetarifaire")) 'zonetarifaire
+		vbcartecps.situcps(indfsem).Fields(15) = videsinull(snappass.Fields("zoneik")) 'zoneik
+		vbcartecps.situcps(indfsem).Fields(16) = videsinull(snappass.Fields("agrement1")) 'agrement1
+		vbcartecps.situcps(indfsem).Fields(17) = videsinull(snappass.Fields("agrement2")) 'agrement2
+		vbcartecps.situcps(indfsem).Fields(18) = videsinull(snappass.Fields("agrement2")) 'agrement3
 		
-		structures_publiques_cps.situcps(indfsem).Fields(19) = videsinull(snappass.Fields("habfse")) 'habfse
-		structures_publiques_cps.situcps(indfsem).Fields(20) = videsinull(snappass.Fields("hablot")) 'hablot
+		vbcartecps.situcps(indfsem).Fields(19) = videsinull(snappass.Fields("habfse")) 'habfse
+		vbcartecps.situcps(indfsem).Fields(20) = videsinull(snappass.Fields("hablot")) 'hablot
 		
 		varag2035b = videsinull(snappass.Fields("chelien"))
 		varag2035c = videsinull(snappass.Fields("cherecettes"))
@@ -80,7 +80,7 @@ Partial Module gmanuelle
         chargercombobanques()
         ' This uses the specialty written into field 13 above, so it must run after that
         ' assignment.
-        voirbaseselonspecialite(structures_publiques_cps.situcps(indfsem).Fields(13))
+        voirbaseselonspecialite(vbcartecps.situcps(indfsem).Fields(13))
     End Sub
 	
 	Public Sub charger_vitale_manuel(ByVal indch As Integer)
@@ -126,7 +126,7 @@ Partial Module gmanuelle
 		If IsDBNull(dyna_patient.Fields("datelunaire").Value) Then
 			' The OLE Automation date becomes yyyymmdd followed by "0000", so 15 March 1980 gives
 			' "198003150000".
-			VITALE.benef(indch).Fields(VITALE_DATE_NAISSANCE) = VB6.Format(Year(Date.FromOADate(zerosinull(dyna_patient.Fields("dnaiss")))), "0000") & VB6.Format(Month(Date.FromOADate(zerosinull(dyna_patient.Fields("dnaiss")))), "00") & VB6.Format(DateAndTime.Day(Date.FromOADate(zerosinull(dyna_patient.Fields("dnaiss")))), "00") & "0000" ' date de naissance
+			VITALE.benef(indch).Fields(VITALE_DATE_NAISSANCE) = VB6.Format(Year(Date.FromOADate(zerosinull(dyna_patient.Fields("dnaiss")))), "0000") & VB6.Format(Month(Date.FromOADate(zerosinull(dyna_patient.Fields("dnaiss")))), "00") & VB6.Format(Day(Date.FromOADate(zerosinull(dyna_patient.Fields("dnaiss")))), "00") & "0000" ' date de naissance
 		Else
 			' The stored value is used as it is and only gets the "0000" suffix, so it must
 			' already be in yyyymmdd form.

@@ -11,7 +11,7 @@ Imports System.Reflection
 Partial Module gmanuelle
     '1. Le m١dulo "gmanuelle" est associ٩ ~ l'objet "accesbd32.dyna_patient" (~ la table "patient") tout le long du programme.
     '2. L'objet "dyna_patient" s'ouvre au d٩but de l'ex٩cution par :
-    '"TransCAM_Library.patient_base.db_dyna_patient(Teleservices.Vitale_declaration.sqlstr)"
+    '"accesbd32.db_dyna_patient(donnpatient.sqlstr)"
     '3. Le module "accesbd32" contient toutes les fonctions qui interviennent avec 
     '"dyna_patient" (choix des listes : "accesbd32.chargements" par exemple, etc...)
     '4. Le module "donnpatient" est lui aussi associ٩ ~ l'objet "accesbd32.dyna_patient",
@@ -35,7 +35,7 @@ Partial Module gmanuelle
             suppatient = 0
             noupatient = 0
             a = "select * from patient where identifiant=" & vb6.GetItemData(frmpatient.lispat, frmpatient.lispat.SelectedIndex) & ""
-            TransCAM_Library.patient_base.db_dyna_patient(a)
+            accesbd32.db_dyna_patient(a)
             ' EOF and BOF both True means the query returned no row.
             If Not (accesbd32.dyna_patient.EOF And accesbd32.dyna_patient.BOF) Then
                 ' The file number is shown when present. Otherwise the internal identifier stands
@@ -144,7 +144,7 @@ Partial Module gmanuelle
                 ' Check2 is ticked only when the stored referent convention equals field 2 of the
                 ' current CPS card block and medecinreferent is True; either condition failing
                 ' leaves it unticked.
-                If accesbd32.videsinull(dyna_patient.Fields("conventionreferent")) = structures_publiques_cps.bloc1cps.Fields(2) And medecinreferent = True Then
+                If accesbd32.videsinull(dyna_patient.Fields("conventionreferent")) = vbcartecps.bloc1cps.Fields(2) And medecinreferent = True Then
                     frmpatient.Check2.CheckState = System.Windows.Forms.CheckState.Checked
                 Else
                     frmpatient.Check2.CheckState = System.Windows.Forms.CheckState.Unchecked
@@ -191,8 +191,8 @@ Partial Module gmanuelle
             modpatient = -1
             suppatient = 0
             noupatient = 0
-            Teleservices.Vitale_declaration.sqlstr = "select * from patient where identifiant=" & vb6.GetItemData(frmpatient.lispat, frmpatient.lispat.SelectedIndex) & ""
-            TransCAM_Library.patient_base.db_dyna_patient(Teleservices.Vitale_declaration.sqlstr)
+            donnpatient.sqlstr = "select * from patient where identifiant=" & vb6.GetItemData(frmpatient.lispat, frmpatient.lispat.SelectedIndex) & ""
+            accesbd32.db_dyna_patient(donnpatient.sqlstr)
             If Not (accesbd32.dyna_patient.EOF And accesbd32.dyna_patient.BOF) Then
                 accesbd32.dyna_patient.MoveFirst()
                 frmpatient.Text_Renamed(2).Text = dyna_patient.Fields("nom").Value
@@ -212,8 +212,8 @@ Partial Module gmanuelle
             ' cancels.
             rep = MsgBox("Voulez-vous vraiment supprimer ce patient ?", MsgBoxStyle.OKCancel, "Suppression patient")
             If rep = MsgBoxResult.Ok Then
-                Teleservices.Vitale_declaration.sqlstr = "select * from patient where identifiant=" & vb6.GetItemData(frmpatient.lispat, frmpatient.lispat.SelectedIndex) & ""
-                TransCAM_Library.patient_base.db_dyna_patient(Teleservices.Vitale_declaration.sqlstr)
+                donnpatient.sqlstr = "select * from patient where identifiant=" & vb6.GetItemData(frmpatient.lispat, frmpatient.lispat.SelectedIndex) & ""
+                accesbd32.db_dyna_patient(donnpatient.sqlstr)
                 If Not (accesbd32.dyna_patient.EOF And accesbd32.dyna_patient.BOF) Then
                     accesbd32.dyna_patient.MoveFirst()
                     DAODBEngine_definst.BeginTrans()
@@ -232,8 +232,8 @@ Partial Module gmanuelle
         Dim valcmax As Object
         If frmpatient.lispat.SelectedIndex > -1 Then '*******  MODIFICAT3ION PATIENT
             If modpatient <> 0 Then
-                Teleservices.Vitale_declaration.sqlstr = "select * from patient where identifiant=" & vb6.GetItemData(frmpatient.lispat, frmpatient.lispat.SelectedIndex) & ""
-                TransCAM_Library.patient_base.db_dyna_patient(Teleservices.Vitale_declaration.sqlstr)
+                donnpatient.sqlstr = "select * from patient where identifiant=" & vb6.GetItemData(frmpatient.lispat, frmpatient.lispat.SelectedIndex) & ""
+                accesbd32.db_dyna_patient(donnpatient.sqlstr)
                 If Not (accesbd32.dyna_patient.EOF And accesbd32.dyna_patient.BOF) Then
                     accesbd32.dyna_patient.MoveFirst()
                     accesbd32.dyna_patient.Edit()
@@ -255,8 +255,8 @@ Partial Module gmanuelle
         'FIN ENREGISTREMENT******************************************
         '********************************************
         If noupatient <> 0 Then
-            Teleservices.Vitale_declaration.sqlstr = "select max (identifiant) as [maxid] from patient"
-            valcmax = TransCAM_Library.patient_base.base_patient.OpenRecordset(Teleservices.Vitale_declaration.sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
+            donnpatient.sqlstr = "select max (identifiant) as [maxid] from patient"
+            valcmax = accesbd32.base_patient.OpenRecordset(donnpatient.sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
             ' MAX over an empty table returns Null, so the first patient gets 0. Otherwise the
             ' next identifier is max + 1, e.g. 41 gives 42.
             If IsDBNull(valcmax.fields("maxid").value) Then
@@ -267,8 +267,8 @@ Partial Module gmanuelle
             End If
             ' Str puts a leading space before positive numbers (Str(42) = " 42"), which Trim
             ' removes before building the query.
-            Teleservices.Vitale_declaration.sqlstr = "select * from patient where identifiant=" & VB.Trim(Str(id_serveur)) & ""
-            db_dyna_patient(Teleservices.Vitale_declaration.sqlstr)
+            donnpatient.sqlstr = "select * from patient where identifiant=" & VB.Trim(Str(id_serveur)) & ""
+            db_dyna_patient(donnpatient.sqlstr)
             ' The row is inserted only if no patient already has this identifier. If one does,
             ' nothing is saved.
             If dyna_patient.EOF And dyna_patient.BOF Then
@@ -291,8 +291,8 @@ Partial Module gmanuelle
                 DAODBEngine_definst.CommitTrans()
                 ' The recordset is reopened on the new row so dyna_patient points at the patient
                 ' just created.
-                Teleservices.Vitale_declaration.sqlstr = "select * from patient where identifiant=" & Trim(Str(id_serveur)) & ""
-                db_dyna_patient(Teleservices.Vitale_declaration.sqlstr)
+                donnpatient.sqlstr = "select * from patient where identifiant=" & Trim(Str(id_serveur)) & ""
+                db_dyna_patient(donnpatient.sqlstr)
             End If
         End If
     End Sub

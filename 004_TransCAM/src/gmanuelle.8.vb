@@ -182,7 +182,7 @@ Partial Module gmanuelle
                 ' The extra parentheses pass a copy of benec, so the call cannot reset it through
                 ' this argument. Only a direct assignment to benec inside the call can make the
                 ' test below true.
-                gmanuelle.charger_vitale_manuel((benec))
+                charger_vitale_manuel((benec))
                 If benec = 0 Then
                     Exit Sub
                 End If
@@ -190,7 +190,7 @@ Partial Module gmanuelle
                 If Formsoin.mdfse(4).Checked = True Then
                     charger_donnees_patient_tla()
                 End If
-                Formsoin.FormSoin_Instance.chdonfds()
+                chdonfds()
             End If
         End If
     End Sub

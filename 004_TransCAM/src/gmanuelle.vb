@@ -319,7 +319,7 @@ Partial Module gmanuelle
 
         Dim titrefen, lpapp As String
 
-        Dim dyn As DAO.Recordset = bdd.OpenRecordset("select * from praticien where idps = " & structures_publiques_cps.identtableprat & " and noidentfac is not null and cleidentfac is not null")
+        Dim dyn As DAO.Recordset = bdd.OpenRecordset("select * from praticien where idps = " & vbcartecps.identtableprat & " and noidentfac is not null and cleidentfac is not null")
         If Not dyn.EOF Then
             idfac = (dyn.Fields("noidentfac").Value & dyn.Fields("cleidentfac").Value)
         Else

@@ -29,7 +29,7 @@ Partial Module mControlesCCAM
 
         BC99_Work = False
         ' Without a valid CPS situation nothing is sent and the function returns False.
-        If (structures_publiques_cps.situec > 0) Then       'carte CPS valide
+        If (vbcartecps.situec > 0) Then       'carte CPS valide
             erreurcaisse = Fisisv32.FISISV_SRT_CommencerZoneEntree
             TrapSSVError(erreurcaisse)
 
@@ -69,8 +69,8 @@ Partial Module mControlesCCAM
                 ' A blank executant on the line falls back to fields 8 and 9 of the current CPS
                 ' situation.
                 If Trim(saisiefse(indc).executantligne.numident) = "" Then
-                    gsvmotcle.AjouterChamp(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(8))     'le numero identifiant
-                    gsvmotcle.AjouterChamp(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(9))     'clé du numéro identifiant
+                    gsvmotcle.AjouterChamp(vbcartecps.situcps(vbcartecps.situec).Fields(8))     'le numero identifiant
+                    gsvmotcle.AjouterChamp(vbcartecps.situcps(vbcartecps.situec).Fields(9))     'clé du numéro identifiant
                 Else
                     gsvmotcle.AjouterChamp(Trim(saisiefse(indc).executantligne.numident))     'le numero identifiant
                     gsvmotcle.AjouterChamp(Trim(saisiefse(indc).executantligne.cleident))     'clé du numéro identifiant
@@ -172,7 +172,7 @@ Partial Module mControlesCCAM
                 For ipr = 0 To 201
                     ' Without a valid beneficiary and CPS situation nothing is sent and wnbr stays
                     ' 0.
-                    If (structures_publiques_cartevitale.benec >= 1 And structures_publiques_cps.situec >= 1) Then   'porteur valide
+                    If (vbcartevitale.benec >= 1 And vbcartecps.situec >= 1) Then   'porteur valide
                         If saisiefse(indc).prestfac(ipr) = 0 Then
                             Exit For
                         End If
@@ -201,8 +201,8 @@ Partial Module mControlesCCAM
                             ' A blank executant on the line falls back to fields 8 and 9 of the
                             ' current CPS situation.
                             If Trim(saisiefse(indc).executantligne.numident) = "" Then
-                                gsvmotcle.AjouterChamp(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(8))     'le numero identifiant
-                                gsvmotcle.AjouterChamp(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(9))     'clé du numéro identifiant
+                                gsvmotcle.AjouterChamp(vbcartecps.situcps(vbcartecps.situec).Fields(8))     'le numero identifiant
+                                gsvmotcle.AjouterChamp(vbcartecps.situcps(vbcartecps.situec).Fields(9))     'clé du numéro identifiant
                             Else
                                 gsvmotcle.AjouterChamp(Trim(saisiefse(indc).executantligne.numident))     'le numero identifiant
                                 gsvmotcle.AjouterChamp(Trim(saisiefse(indc).executantligne.cleident))     'clé du numéro identifiant

@@ -284,7 +284,7 @@ Partial Module mControlesCCAM
                             gsvmotcle.AjouterChamp(VB6.Format(saisiefse(cpt).prestfac(m), "0000")) 'r1 cle 0000
                             ' CRPCEN -> on envoie le taux sans la part CRPCEN
 
-                            If Val(structures_publiques_cartevitale.VITALE.assure.Fields(structures_publiques_cartevitale.VITALE_CODE_REGIME)) = 10 Then '10 = sans org cpam
+                            If Val(vbcartevitale.VITALE.assure.Fields(vbcartevitale.VITALE_CODE_REGIME)) = 10 Then '10 = sans org cpam
 
                                 ' The rate is formatted "##0", so values up to 100 go out as plain
                                 ' integers.
@@ -356,7 +356,7 @@ Partial Module mControlesCCAM
                                 facfse.prest(CInt(Val(gsvmotcle(0)))).codjustifCCAM = gsvmotcle(2)
                                 facfse.prest(CInt(Val(gsvmotcle(0)))).tauxremb = gsvmotcle(1)
                                 ' CRPCEN -> remettre le taux
-                                If Val(structures_publiques_cartevitale.VITALE.assure.Fields(structures_publiques_cartevitale.VITALE_CODE_REGIME)) = 10 Then '10 = sans org cpam
+                                If Val(vbcartevitale.VITALE.assure.Fields(vbcartevitale.VITALE_CODE_REGIME)) = 10 Then '10 = sans org cpam
 
                                     facfse.prest(CInt(Val(gsvmotcle(0)))).tauxremb = ajoutetauxCRPCEN(facfse.prest(CInt(Val(gsvmotcle(0)))).tauxremb, Trim(facfse.prest(CInt(Val(gsvmotcle(0)))).regroupementCCAM))
 

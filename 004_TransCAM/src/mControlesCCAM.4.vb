@@ -44,7 +44,7 @@ Partial Module mControlesCCAM
 
       ' The beneficiary and the practitioner situation must both be positive before any line is
       ' sent.
-      If structures_publiques_cartevitale.benec > 0 And structures_publiques_cps.situec > 0 Then
+      If vbcartevitale.benec > 0 And vbcartecps.situec > 0 Then
          nbactes = nbactes + 1
          gsvmotcle.SupprimerChamps()
          gsvmotcle.TypeDeGroupe = 3450
@@ -118,7 +118,7 @@ Partial Module mControlesCCAM
                Select Case CInt(gsvmotcle.TypeDeGroupe)
                   Case 3461
                      'provisoire
-                     Constantechr = gsvmotcle.Champ(0)
+                     Constantechr = gsvmotcle.IdentifiantDuChamp(0)
                      Select Case Constantechr
                         Case "1"
 
@@ -137,12 +137,12 @@ Partial Module mControlesCCAM
                   Case 3431
                      ' Field 0 carries the line number. A line whose data was forced by hand keeps
                      ' its own rate and justification code.
-                     If facfse.wprestCCAM(Val(gsvmotcle.Champ(0))).wdonneeforcee(0) = False Then
+                     If facfse.wprestCCAM(Val(gsvmotcle.IdentifiantDuChamp(0))).wdonneeforcee(0) = False Then
 
-                        facfse.wprestCCAM(Val(gsvmotcle.Champ(0))).wcodjustifccam = gsvmotcle.Champ(2)
-                        facfse.wprestCCAM(Val(gsvmotcle.Champ(0))).wtauxremb = CShort(gsvmotcle.Champ(1))
+                        facfse.wprestCCAM(Val(gsvmotcle.IdentifiantDuChamp(0))).wcodjustifccam = gsvmotcle.IdentifiantDuChamp(2)
+                        facfse.wprestCCAM(Val(gsvmotcle.IdentifiantDuChamp(0))).wtauxremb = CShort(gsvmotcle.IdentifiantDuChamp(1))
                         If Val(VITALE.assure.Fields(CInt(VITALE_CODE_REGIME))) = 10 Then ' CRP i.e commerçant artisan
-                           facfse.wprestCCAM(Val(gsvmotcle.Champ(0))).wtauxremb = ajoutetauxCRPCEN(facfse.wprestCCAM(Val(gsvmotcle.Champ(0))).wtauxremb, Trim(facfse.wprestCCAM(Val(gsvmotcle.Champ(0))).wregroupementCCAM))
+                           facfse.wprestCCAM(Val(gsvmotcle.IdentifiantDuChamp(0))).wtauxremb = ajoutetauxCRPCEN(facfse.wprestCCAM(Val(gsvmotcle.IdentifiantDuChamp(0))).wtauxremb, Trim(facfse.wprestCCAM(Val(gsvmotcle.IdentifiantDuChamp(0))).wregroupementCCAM))
                         End If
                      End If
 
@@ -223,8 +223,8 @@ Partial Module mControlesCCAM
             For az = 0 To gsvmotcle.NombreDeChamps - 1 Step 2
                'Etude du buffer resultat pour determiner la position 
 
-               If codeactivite = gsvmotcle.Champ(az) Then
-                  libelle = gsvmotcle.Champ(az + 1)
+               If codeactivite = gsvmotcle.IdentifiantDuChamp(az) Then
+                  libelle = gsvmotcle.IdentifiantDuChamp(az + 1)
 
                   Return True
 
@@ -272,7 +272,7 @@ Partial Module mControlesCCAM
       i = Fisisv32.FISISV_RecupStruct(0, bufresultat.Value, 10000)
       gsvmotcle.Buffer = bufresultat.Value
       If gsvmotcle.TypeDeGroupe = 3111 Then
-         RC2 = CInt(gsvmotcle.Champ(0))
+         RC2 = CInt(gsvmotcle.IdentifiantDuChamp(0))
 
          ' Returns the first field minus one: a returned "3" gives 2.
          Return Val(CStr(RC2)) - 1
@@ -344,9 +344,9 @@ Partial Module mControlesCCAM
             For z = 0 To gsvmotcle.NombreDeChamps - 1 Step 2
                'Etude du buffer resultat pour determiner la position 
 
-               If modificateur = gsvmotcle.Champ(z) Then
+               If modificateur = gsvmotcle.IdentifiantDuChamp(z) Then
 
-                  libelle = gsvmotcle.Champ(z + 1)
+                  libelle = gsvmotcle.IdentifiantDuChamp(z + 1)
 
 
                   RC3 = True

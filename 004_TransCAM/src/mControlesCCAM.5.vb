@@ -43,7 +43,7 @@ Partial Module mControlesCCAM
 
 
 		If gsvmotcle.TypeDeGroupe = 3118 Then
-			Select Case gsvmotcle.Champ(Incr)
+			Select Case gsvmotcle.Item(Incr)
 				Case "N" : Return False
 				Case "A" : Return True
 				Case "B"
@@ -97,7 +97,7 @@ Partial Module mControlesCCAM
 		' True only when the reply is group 3116 and its first field is "O". Any other reply means
 		' False.
 		If gsvmotcle.TypeDeGroupe = 3116 Then
-			If gsvmotcle.Champ(Incr) = "O" Then
+			If gsvmotcle.Item(Incr) = "O" Then
 				Return True
 			Else
 			End If
@@ -179,7 +179,7 @@ Partial Module mControlesCCAM
 		gsvmotcle.Buffer = chaine.Value
 
 		If gsvmotcle.TypeDeGroupe = 3116 Then
-			If gsvmotcle.Champ(Incr) = "O" Then
+			If gsvmotcle.Item(Incr) = "O" Then
 				Return True
 			Else
 			End If
@@ -231,7 +231,7 @@ Partial Module mControlesCCAM
 		gsvmotcle.Buffer = chaine.Value
 
 		If gsvmotcle.TypeDeGroupe = 3116 Then
-			If gsvmotcle.Champ(Incr) = "O" Then
+			If gsvmotcle.Item(Incr) = "O" Then
 				Return True
 			Else
 			End If
@@ -329,8 +329,8 @@ Partial Module mControlesCCAM
 			CodeRetour2 = FISISV32.FISISV_RecupStruct(0, chaine.Value, 10000)
 			[Structure].Buffer = chaine.Value
 			For Icr = 1 To 16
-				If [Structure].Champ(Icr) = "N" Then
-					AjouterForcage("", ligneWork, 22, "Le numéro de dent " & gsvmotcle.Champ(Icr) & " n'est pas compatible avec l'acte " & facfse.wprestCCAM(ligneWork).wacteCCAM)
+				If [Structure].Item(Icr) = "N" Then
+					AjouterForcage("", ligneWork, 22, "Le numéro de dent " & gsvmotcle.Item(Icr) & " n'est pas compatible avec l'acte " & facfse.wprestCCAM(ligneWork).wacteCCAM)
 				End If
 			Next Icr
 			RC14 = True
@@ -360,14 +360,14 @@ Partial Module mControlesCCAM
 			[Structure].AjouterChamp(Compatibility.VB6.Format(Incr, "###0"))
 			[Structure].AjouterChamp(Compatibility.VB6.Format(DatePrestas, "yyyymmdd0000"))
 			[Structure].AjouterChamp(facfse.wprestCCAM(Incr).wacteCCAM) : [Structure].AjouterChamp(facfse.wprestCCAM(Incr).wactiviteCCAM)
-			' The executant comes from entry structures_publiques_librairie.indc, which is the same for every line. If it
+			' The executant comes from entry MDetail.Indc, which is the same for every line. If it
 			' has no identifier, fields 8 and 9 of the current CPS situation are used instead.
-			If Trim(saisiefse(structures_publiques_librairie.indc).executantligne.numident) = "" Then
-				[Structure].AjouterChamp(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(8))
-				[Structure].AjouterChamp(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(9))
+			If Trim(saisiefse(MDetail.Indc).executantligne.numident) = "" Then
+				[Structure].AjouterChamp(vbcartecps.situcps(vbcartecps.situec).Fields(8))
+				[Structure].AjouterChamp(vbcartecps.situcps(vbcartecps.situec).Fields(9))
 			Else
-				[Structure].AjouterChamp(Trim(saisiefse(structures_publiques_librairie.indc).executantligne.numident))
-				[Structure].AjouterChamp(Trim(saisiefse(structures_publiques_librairie.indc).executantligne.cleident))
+				[Structure].AjouterChamp(Trim(saisiefse(MDetail.Indc).executantligne.numident))
+				[Structure].AjouterChamp(Trim(saisiefse(MDetail.Indc).executantligne.cleident))
 			End If
 			CodeRetour = FISISV32.FISISV_SRT_CompleterZoneEntree([Structure].Buffer, [Structure].Taillebuffer)
 
@@ -403,16 +403,16 @@ Partial Module mControlesCCAM
 					' Field 2 gives the outcome for a line, and field 0 holds the line number.
 					' Outcomes 1 and 2 record nothing. Outcomes 3 and 4 record override 36 or 37
 					' with the message in field 3, and make the whole result False.
-					Select Case [Structure].Champ(2)
+					Select Case [Structure].Item(2)
 						Case 1
 
 						Case 2
 							GoTo suite_boucle
 						Case 3 'neutralise
-							AjouterForcage("", Val([Structure].Champ(0)), 36, [Structure].Champ(3))
+							AjouterForcage("", Val([Structure].Item(0)), 36, [Structure].Item(3))
 							Resultat = False
 						Case 4 ' forcage
-							AjouterForcage("", Val([Structure].Champ(0)), 37, [Structure].Champ(3))
+							AjouterForcage("", Val([Structure].Item(0)), 37, [Structure].Item(3))
 							Resultat = False
 					End Select
 suite_boucle:
@@ -459,7 +459,7 @@ suite_boucle:
 		gsvmotcle.Buffer = chaine.Value
 
 		If gsvmotcle.TypeDeGroupe = 3116 Then
-			If gsvmotcle.Champ(Incr) = "O" Then
+			If gsvmotcle.Item(Incr) = "O" Then
 				Return True
 			Else
 			End If

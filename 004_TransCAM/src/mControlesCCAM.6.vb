@@ -354,7 +354,7 @@ Partial Module mControlesCCAM
     End Function
 
 
-    Public Function CC13(ByRef DateReference As String, ByRef tableaudemodificateurs As TransCAM_Library.Strfse.tableaumodificateursCCAM, ByRef nombreAMC As Integer) As Boolean
+    Public Function CC13(ByRef DateReference As String, ByRef tableaudemodificateurs As Strfse.tableaumodificateursCCAM, ByRef nombreAMC As Integer) As Boolean
         Dim retour As Integer
         Dim star As Short
         Dim ltreponse As New VB6.FixedLengthString(10000)

@@ -3,10 +3,6 @@ Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
 Partial Module mControlesCCAM
     ''' <summary>
-    ''' The result of controle_detailCCAM on a blocking error or a refused deviation.
-    ''' </summary>
-    Const moins_1 As Short = -1
-    ''' <summary>
     ''' Runs the numbered controls on each CCAM line in two passes, checks the performing
     ''' practitioner and the fields of each line, then has the user confirm the collected
     ''' deviations. Returns 1 when all checks pass and moins_1 on a blocking error or a refused
@@ -711,7 +707,7 @@ saut13:
                     MsgBox("Entente préalable avec date invalide")
                     controle_detailCCAM = moins_1
                     Exit Function
-                ElseIf facfse.wprest(wic).wep = "1" And DateDiff(DateInterval.Day, CDate(facfse.wprest(wic).wdatep), facfse.ident.datfse) < 10 Then
+                ElseIf facfse.wprest(wic).wep = "1" And DateDiff(DateInterval.Day, facfse.wprest(wic).wdatep, facfse.ident.datfse) < 10 Then
                     qstepourfse = MsgBox("Entente préalable avec date invalide", MsgBoxStyle.OkCancel)
                     controle_detailCCAM = moins_1
                     Exit Function

@@ -276,12 +276,12 @@ Partial Module mControlesCCAM
 			resu.AjouterChamp(facfse.wprestCCAM(i).wactiviteCCAM)
 			' The executant entered on the line takes priority. When its number is blank, fields 8
 			' and 9 of the current situcps entry are sent instead.
-			If Trim(saisiefse(structures_publiques_librairie.indc).executantligne.numident) = "" Then
+			If Trim(saisiefse(MDetail.indc).executantligne.numident) = "" Then
 				resu.AjouterChamp(situcps(situec).Fields(8))
 				resu.AjouterChamp(situcps(situec).Fields(9))
 			Else
-				resu.AjouterChamp(Trim(saisiefse(structures_publiques_librairie.indc).executantligne.numident))
-				resu.AjouterChamp(Trim(saisiefse(structures_publiques_librairie.indc).executantligne.cleident))
+				resu.AjouterChamp(Trim(saisiefse(MDetail.indc).executantligne.numident))
+				resu.AjouterChamp(Trim(saisiefse(MDetail.indc).executantligne.cleident))
 			End If
 			t = FISISV_SRT_CompleterZoneEntree(resu.Buffer, resu.Taillebuffer)
 			

@@ -2,7 +2,7 @@ Option Compare Text
 
 Imports VB6 = Microsoft.VisualBasic.Compatibility.VB6
 
-Partial Module mControlesCCAM
+Module mControlesCCAM
     Public Structure tForcages
         Dim Wligne As Integer
         Dim controle As Integer
@@ -49,7 +49,7 @@ Partial Module mControlesCCAM
 
             ' Only a group 3116 reply whose first field is "O" triggers the approval check.
             If gsvmotcle.TypeDeGroupe = 3116 Then
-                If gsvmotcle.Champ(0) = "O" Then
+                If gsvmotcle.Item(0) = "O" Then
                     RC9 = True
                 Else
                     RC9 = False

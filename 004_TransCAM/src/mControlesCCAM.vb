@@ -181,7 +181,7 @@ Partial Module mControlesCCAM
         TrapSSVError(erreur)
 
         ' Without a situation on the card, no price is requested and the function returns False.
-        If structures_publiques_cps.situec > 0 Then
+        If vbcartecps.situec > 0 Then
 
             gsvmotcle.SupprimerChamps()
             gsvmotcle.TypeDeGroupe = 3410
@@ -250,7 +250,7 @@ Partial Module mControlesCCAM
                 Do While i <= 199
                     ' If the beneficiary or situation is zero, no act is sent. mesure1 then stays
                     ' at 0.
-                    If structures_publiques_cartevitale.benec > 0 And structures_publiques_cps.situec > 0 Then
+                    If vbcartevitale.benec > 0 And vbcartecps.situec > 0 Then
                         If saisiefse(j).prestfac(i) = 0 Then Exit Do
                         If facfse.prest(saisiefse(j).prestfac(i)).prestaCCAM Then
                             mesure1 = mesure1 + 1

@@ -239,13 +239,13 @@ Partial Module mag2035
                     ' Text fields are quoted, amounts are not, and each value is cut with Left to
                     ' its field width. The empty field before the last one is the slot that n13
                     ' fills on settlement lines.
-                    PrintLine(1, Chr(34) & Left(d9, 8) & Chr(34) & "," & Chr(34) & Left(d11, 2) & Chr(34) & "," & Chr(34) & _
-                              Left(d6, 1) & Chr(34) & "," & Left(montantacte, 10) & "," & Left(auto3, 3) & "," _
-                              & Chr(34) & Left(d3, 36) & Chr(34) & "," & Chr(34) & Left(d10, 8) & Chr(34) & "," & Chr(34) _
-                              & Left(aliassoc, 1) & Chr(34) & "," & Chr(34) & Left(d, 8) & Chr(34) & "," & Left(d2, 10) & "," & Chr(34) & Left(usager, 4) _
-                              & Chr(34) & "," & Chr(34) & Left(Trim(ra), 8) & Chr(34) & "," & Left(deviseur, 8) & "," & Chr(34) & Left(affecta, 1) & Chr(34) & "," & Chr(34) _
-                              & Left(observation, 8) & Chr(34) & "," & Chr(34) _
-                              & Left(asupasser, 1) & Chr(34) & "," & Chr(34) & Left(affectas, 1) & Chr(34) & ",,""" & Left(d13, 1) & """")
+                    PrintLine(1, Chr$(34) & Left(d9, 8) & Chr$(34) & "," & Chr$(34) & Left(d11, 2) & Chr$(34) & "," & Chr$(34) & _
+                              Left(d6, 1) & Chr$(34) & "," & Left(montantacte, 10) & "," & Left(auto3, 3) & "," _
+                              & Chr$(34) & Left(d3, 36) & Chr$(34) & "," & Chr$(34) & Left(d10, 8) & Chr$(34) & "," & Chr$(34) _
+                              & Left(aliassoc, 1) & Chr$(34) & "," & Chr$(34) & Left(d, 8) & Chr$(34) & "," & Left(d2, 10) & "," & Chr$(34) & Left(usager, 4) _
+                              & Chr$(34) & "," & Chr$(34) & Left(Trim(ra), 8) & Chr$(34) & "," & Left(deviseur, 8) & "," & Chr$(34) & Left(affecta, 1) & Chr$(34) & "," & Chr$(34) _
+                              & Left(observation, 8) & Chr$(34) & "," & Chr$(34) _
+                              & Left(asupasser, 1) & Chr$(34) & "," & Chr$(34) & Left(affectas, 1) & Chr$(34) & ",,""" & Left(d13, 1) & """")
 
                 Else
                     For t = 0 To 201
@@ -316,13 +316,13 @@ Partial Module mag2035
                                 End If
                                 asupasser = "T"
                                 'Pas de modif pour existant 
-                                PrintLine(1, Chr(34) & Left(d9, 8) & Chr(34) & "," & Chr(34) & Left(d11, 2) & Chr(34) & "," & Chr(34) & _
-                                          Left(d6, 1) & Chr(34) & "," & Left(montantacte, 10) & "," & Left(auto3, 3) & "," _
-                                          & Chr(34) & Left(d3, 36) & Chr(34) & "," & Chr(34) & Left(d10, 8) & Chr(34) & "," & Chr(34) _
-                                          & Left(aliassoc, 1) & Chr(34) & "," & Chr(34) & Left(d, 8) & Chr(34) & "," & Left(d2, 10) _
-                                          & "," & Chr(34) & Left(usager, 4) & Chr(34) & "," & Chr(34) & Left(Trim(ra), 8) & Chr(34) & "," & Left(deviseur, 8) & "," & Chr(34) & Left(affecta, 1) & Chr(34) & "," & Chr(34) _
-                                          & Left(observation, 8) & Chr(34) & "," & Left(asupasser, 1) & "," _
-                                          & Chr(34) & Left(affectas, 1) & Chr(34) & ",,""" & Left(d13, 1) & """")
+                                PrintLine(1, Chr$(34) & Left(d9, 8) & Chr$(34) & "," & Chr$(34) & Left(d11, 2) & Chr$(34) & "," & Chr$(34) & _
+                                          Left(d6, 1) & Chr$(34) & "," & Left(montantacte, 10) & "," & Left(auto3, 3) & "," _
+                                          & Chr$(34) & Left(d3, 36) & Chr$(34) & "," & Chr$(34) & Left(d10, 8) & Chr$(34) & "," & Chr$(34) _
+                                          & Left(aliassoc, 1) & Chr$(34) & "," & Chr$(34) & Left(d, 8) & Chr$(34) & "," & Left(d2, 10) _
+                                          & "," & Chr$(34) & Left(usager, 4) & Chr$(34) & "," & Chr$(34) & Left(Trim(ra), 8) & Chr$(34) & "," & Left(deviseur, 8) & "," & Chr$(34) & Left(affecta, 1) & Chr$(34) & "," & Chr$(34) _
+                                          & Left(observation, 8) & Chr$(34) & "," & Left(asupasser, 1) & "," _
+                                          & Chr$(34) & Left(affectas, 1) & Chr$(34) & ",,""" & Left(d13, 1) & """")
 
                             End If
                         End If
@@ -349,14 +349,14 @@ Partial Module mag2035
                 auto3 = "100"
                 deviseur = "1.0"
                 d6 = "9"
-                PrintLine(1, Chr(34) & Left(d9, 8) & Chr(34) & "," & Chr(34) & Left(d11, 2) & Chr(34) & "," & Chr(34) & _
-                    Left(d6, 1) & Chr(34) & "," & Left(d5, 10) & "," & Left(auto3, 3) & "," _
-                    & Chr(34) & Left(d3, 36) & Chr(34) & "," & Chr(34) & Left(d10, 8) & Chr(34) & "," & Chr(34) _
-                    & Left(aliassoc, 1) & Chr(34) & "," & Chr(34) & Left(d, 8) & Chr(34) & "," & Left(d2, 10) & "," & Chr(34) & Left(usager, 4) _
-                    & Chr(34) & "," & Chr(34) & Left(Trim(ra), 8) & Chr(34) & "," & Left(deviseur, 8) & "," & Chr(34) & Left(affecta, 1) & Chr(34) & "," & Chr(34) _
-                    & Left(observation, 8) & Chr(34) & "," & Chr(34) & Left(asupasser, 1) & Chr(34) & "," _
-                    & Chr(34) & Left(affectas, 1) & Chr(34) & "," & Chr(34) & Trim(n13) & Chr(34) _
-                    & "," & Chr(34) & Left(d13, 1) & Chr(34))
+                PrintLine(1, Chr$(34) & Left(d9, 8) & Chr$(34) & "," & Chr$(34) & Left(d11, 2) & Chr$(34) & "," & Chr$(34) & _
+                    Left(d6, 1) & Chr$(34) & "," & Left(d5, 10) & "," & Left(auto3, 3) & "," _
+                    & Chr$(34) & Left(d3, 36) & Chr$(34) & "," & Chr$(34) & Left(d10, 8) & Chr$(34) & "," & Chr$(34) _
+                    & Left(aliassoc, 1) & Chr$(34) & "," & Chr$(34) & Left(d, 8) & Chr$(34) & "," & Left(d2, 10) & "," & Chr$(34) & Left(usager, 4) _
+                    & Chr$(34) & "," & Chr$(34) & Left(Trim(ra), 8) & Chr$(34) & "," & Left(deviseur, 8) & "," & Chr$(34) & Left(affecta, 1) & Chr$(34) & "," & Chr$(34) _
+                    & Left(observation, 8) & Chr$(34) & "," & Chr$(34) & Left(asupasser, 1) & Chr$(34) & "," _
+                    & Chr$(34) & Left(affectas, 1) & Chr$(34) & "," & Chr$(34) & Trim(n13) & Chr$(34) _
+                    & "," & Chr$(34) & Left(d13, 1) & Chr$(34))
             Else
                 For i = 1 To mreglement.ereglement.nbpai
                     ' Type 99 payments, the fee advance, produce no settlement line. They only
@@ -455,15 +455,15 @@ Partial Module mag2035
 
                         asupasser = "T"
                         'Pas de modif pour existant 
-                        PrintLine(1, Chr(34) & Left(d9, 8) & Chr(34) & "," & Chr(34) & Left(d11, 2) & Chr(34) & "," & Chr(34) _
-                                  & Left(d6, 1) & Chr(34) & "," & Left(d5, 10) & "," & Left(auto3, 3) & "," _
-                                  & Chr(34) & Left(d3, 36) & Chr(34) & "," & Chr(34) & Left(d10, 8) & Chr(34) & "," & Chr(34) _
-                                  & Left(aliassoc, 1) & Chr(34) & "," & Chr(34) & Left(d, 8) & Chr(34) & "," & Left(d2, 10) & "," & Chr(34) & Left(usager, 4) & Chr(34) & "," & _
-                                  Chr(34) & Left(Trim(ra), 8) & Chr(34) & "," & Left(deviseur, 8) & "," _
-                                  & Chr(34) & Left(affecta, 1) & Chr(34) & "," & Chr(34) _
-                                  & Left(observation, 8) & Chr(34) & "," & Left(asupasser, 1) & "," _
-                                  & Chr(34) & Left(affectas, 1) & Chr(34) & "," & Chr(34) _
-                                  & Trim(n13) & Chr(34) & "," & Chr(34) & Left(d13, 1) & Chr(34))
+                        PrintLine(1, Chr$(34) & Left(d9, 8) & Chr$(34) & "," & Chr$(34) & Left(d11, 2) & Chr$(34) & "," & Chr$(34) _
+                                  & Left(d6, 1) & Chr$(34) & "," & Left(d5, 10) & "," & Left(auto3, 3) & "," _
+                                  & Chr$(34) & Left(d3, 36) & Chr$(34) & "," & Chr$(34) & Left(d10, 8) & Chr$(34) & "," & Chr$(34) _
+                                  & Left(aliassoc, 1) & Chr$(34) & "," & Chr$(34) & Left(d, 8) & Chr$(34) & "," & Left(d2, 10) & "," & Chr$(34) & Left(usager, 4) & Chr$(34) & "," & _
+                                  Chr$(34) & Left(Trim(ra), 8) & Chr$(34) & "," & Left(deviseur, 8) & "," _
+                                  & Chr$(34) & Left(affecta, 1) & Chr$(34) & "," & Chr$(34) _
+                                  & Left(observation, 8) & Chr$(34) & "," & Left(asupasser, 1) & "," _
+                                  & Chr$(34) & Left(affectas, 1) & Chr$(34) & "," & Chr$(34) _
+                                  & Trim(n13) & Chr$(34) & "," & Chr$(34) & Left(d13, 1) & Chr$(34))
                     End If
                 Next i
             End If
@@ -502,14 +502,14 @@ Partial Module mag2035
                 End If
                 FileOpen(1, varag2035c, OpenMode.Append) 'Ouverture des fichier a enregistrer
                 asupasser = "T"
-                PrintLine(1, Chr(34) & Left(d9, 8) & Chr(34) & "," & Chr(34) & Left(d11, 2) & Chr(34) & "," & Chr(34) _
-                          & Left(d6, 1) & Chr(34) & "," & Left(d5, 10) & "," & Left(auto3, 3) & "," _
-                          & Chr(34) & Left(d3, 36) & Chr(34) & "," & Chr(34) & Left(d10, 8) & Chr(34) & "," & Chr(34) _
-                          & Left(aliassoc, 1) & Chr(34) & "," & Chr(34) & Left(d, 8) & Chr(34) & "," & Left(d2, 10) & "," _
-                          & Chr(34) & Left(usager, 4) & Chr(34) & "," & Chr(34) & Left(Trim(ra), 8) & Chr(34) & "," _
-                          & Left(deviseur, 8) & "," & Chr(34) & Left(affecta, 1) & Chr(34) & "," & Chr(34) _
-                          & Left(observation, 8) & Chr(34) & "," & Left(asupasser, 1) & "," _
-                          & Chr(34) & Left(affectas, 1) & Chr(34) & ",," & Chr(34) & Left(d13, 1) & Chr(34))
+                PrintLine(1, Chr$(34) & Left(d9, 8) & Chr$(34) & "," & Chr$(34) & Left(d11, 2) & Chr$(34) & "," & Chr$(34) _
+                          & Left(d6, 1) & Chr$(34) & "," & Left(d5, 10) & "," & Left(auto3, 3) & "," _
+                          & Chr$(34) & Left(d3, 36) & Chr$(34) & "," & Chr$(34) & Left(d10, 8) & Chr$(34) & "," & Chr$(34) _
+                          & Left(aliassoc, 1) & Chr$(34) & "," & Chr$(34) & Left(d, 8) & Chr$(34) & "," & Left(d2, 10) & "," _
+                          & Chr$(34) & Left(usager, 4) & Chr$(34) & "," & Chr$(34) & Left(Trim(ra), 8) & Chr$(34) & "," _
+                          & Left(deviseur, 8) & "," & Chr$(34) & Left(affecta, 1) & Chr$(34) & "," & Chr$(34) _
+                          & Left(observation, 8) & Chr$(34) & "," & Left(asupasser, 1) & "," _
+                          & Chr$(34) & Left(affectas, 1) & Chr$(34) & ",," & Chr$(34) & Left(d13, 1) & Chr$(34))
                 FileClose(1)
             End If
             ' A nonzero complementary part becomes its own settlement line on the ag_mut2035
@@ -533,16 +533,16 @@ Partial Module mag2035
                 deviseur = "1.0"
                 FileOpen(1, varag2035c, OpenMode.Append) 'Ouverture des fichier a enregistrer
                 asupasser = "T"
-                PrintLine(1, Chr(34) & Left(d9, 8) & Chr(34) & "," & Chr(34) _
-                          & Left(d11, 2) & Chr(34) & "," & Chr(34) & Left(d6, 1) & Chr(34) & "," _
-                          & Left(d5, 10) & "," & Left(auto3, 3) & "," & Chr(34) & Left(d3, 36) & Chr(34) & "," _
-                          & Chr(34) & Left(d10, 8) & Chr(34) & "," & Chr(34) & Left(aliassoc, 1) _
-                          & Chr(34) & "," & Chr(34) & Left(d, 8) & Chr(34) & "," & Left(d2, 10) & "," _
-                          & Chr(34) & Left(usager, 4) & Chr(34) & "," & Chr(34) & Left(Trim(ra), 8) & Chr(34) _
+                PrintLine(1, Chr$(34) & Left(d9, 8) & Chr$(34) & "," & Chr$(34) _
+                          & Left(d11, 2) & Chr$(34) & "," & Chr$(34) & Left(d6, 1) & Chr$(34) & "," _
+                          & Left(d5, 10) & "," & Left(auto3, 3) & "," & Chr$(34) & Left(d3, 36) & Chr$(34) & "," _
+                          & Chr$(34) & Left(d10, 8) & Chr$(34) & "," & Chr$(34) & Left(aliassoc, 1) _
+                          & Chr$(34) & "," & Chr$(34) & Left(d, 8) & Chr$(34) & "," & Left(d2, 10) & "," _
+                          & Chr$(34) & Left(usager, 4) & Chr$(34) & "," & Chr$(34) & Left(Trim(ra), 8) & Chr$(34) _
                           & "," & Left(deviseur, 8) _
-                          & "," & Chr(34) & Left(affecta, 1) & Chr(34) & "," & Chr(34) & Left(observation, 8) & Chr(34) _
-                          & "," & Left(asupasser, 1) & "," & Chr(34) & Left(affectas, 1) & Chr(34) _
-                          & ",," & Chr(34) & Left(d13, 1) & Chr(34))
+                          & "," & Chr$(34) & Left(affecta, 1) & Chr$(34) & "," & Chr$(34) & Left(observation, 8) & Chr$(34) _
+                          & "," & Left(asupasser, 1) & "," & Chr$(34) & Left(affectas, 1) & Chr$(34) _
+                          & ",," & Chr$(34) & Left(d13, 1) & Chr$(34))
                 FileClose(1)
             End If
         Else
@@ -679,7 +679,7 @@ Partial Module mag2035
             Dim ecart As Double
             If GetPrivateProfileint("options", "agaut", 0, tcecini) = 1 And facfse.prest(saisiefse(e).prestfac(t)).montantpaye <> 0 Then
                 'cas 1 et operations egales
-                If (mreglement.ereglement.pai(1).monnaie = "E" And UCase(posteuro) = "E") Or (mreglement.ereglement.pai(1).monnaie <> "E" And UCase(posteuro) <> "E") Then
+                If reglement_egal(mreglement.ereglement.pai(1).monnaie, posteuro) Then
                     d2 = VB6.Format(CDbl(facfse.prest(saisiefse(e).prestfac(t)).montantpaye - CDbl(facfse.prest(saisiefse(e).prestfac(t)).baseremb)), "######0.00")
                 Else
                     'cas 2 - conversion 6.55957 uniq
@@ -725,15 +725,15 @@ Partial Module mag2035
                 End If
 
             End If
-            PrintLine(1, Chr(34) & Left(d9, 8) & Chr(34) & "," & Chr(34) & Left(d11, 2) & Chr(34) & "," & Chr(34) _
-                      & Left(d6, 1) & Chr(34) & "," & Left(d5, 10) & "," & Left(auto3, 3) & "," _
-                      & Chr(34) & Left(d3, 36) & Chr(34) & "," & Chr(34) & Left(d10, 8) & Chr(34) & "," & Chr(34) _
-                      & Left(aliassoc, 1) & Chr(34) & "," & Chr(34) & Left(d, 8) & Chr(34) & "," & Left(d2, 10) _
-                      & "," & Chr(34) & Left(usager, 4) & Chr(34) & "," & Chr(34) & Left(Trim(ra), 8) & Chr(34) & "," _
-                      & Left(deviseur, 8) & "," & Chr(34) & Left(affecta, 1) & Chr(34) & "," & Chr(34) _
-                      & Left(observation, 8) & Chr(34) & "," & Left(asupasser, 1) & "," _
-                      & Chr(34) & Left(affectas, 1) & Chr(34) _
-                      & "," & Chr(34) & Trim(n13) & Chr(34) & "," & Chr(34) & Left(d13, 1) & Chr(34))
+            PrintLine(1, Chr$(34) & Left(d9, 8) & Chr$(34) & "," & Chr$(34) & Left(d11, 2) & Chr$(34) & "," & Chr$(34) _
+                      & Left(d6, 1) & Chr$(34) & "," & Left(d5, 10) & "," & Left(auto3, 3) & "," _
+                      & Chr$(34) & Left(d3, 36) & Chr$(34) & "," & Chr$(34) & Left(d10, 8) & Chr$(34) & "," & Chr$(34) _
+                      & Left(aliassoc, 1) & Chr$(34) & "," & Chr$(34) & Left(d, 8) & Chr$(34) & "," & Left(d2, 10) _
+                      & "," & Chr$(34) & Left(usager, 4) & Chr$(34) & "," & Chr$(34) & Left(Trim(ra), 8) & Chr$(34) & "," _
+                      & Left(deviseur, 8) & "," & Chr$(34) & Left(affecta, 1) & Chr$(34) & "," & Chr$(34) _
+                      & Left(observation, 8) & Chr$(34) & "," & Left(asupasser, 1) & "," _
+                      & Chr$(34) & Left(affectas, 1) & Chr$(34) _
+                      & "," & Chr$(34) & Trim(n13) & Chr$(34) & "," & Chr$(34) & Left(d13, 1) & Chr$(34))
             FileClose(1)
 
         End If

@@ -20,7 +20,7 @@ Partial Module mag2035
         Dim msg As String
         Dim jcp, ibloc, nbslot, longueur As Integer
         Dim scpamo As String = ""
-        Dim typeblocs() As SSVBloc
+        Dim typeblocs() As InterfaceSSV.SSVBloc
 
         'variables  Ag2035
         Dim datesoin As String = ""
@@ -160,14 +160,14 @@ Partial Module mag2035
             nbslot = typeblocs(jcp).Type
             nbslot = typeblocs(jcp).FieldsCount
             Select Case typeblocs(jcp).Type
-                Case 1110
+                Case InterfaceSSV.SSVBloc.Codes.TELE1110_ENREG_LOT
                     ' A YYYYMMDD field becomes DD/MM/YY.
                     datelot = Mid(typeblocs(jcp).Fields(2), 7, 2) & "/" & Mid(typeblocs(jcp).Fields(2), 5, 2) & "/" & Mid(typeblocs(jcp).Fields(2), 3, 2)
 
-                Case 1410
+                Case InterfaceSSV.SSVBloc.Codes.TELE1410_REF_LOT_PAIEMENT
                     scpamo = typeblocs(jcp).Fields(0)
 
-                Case 1910
+                Case InterfaceSSV.SSVBloc.Codes.TELE1910_ECRITURE
                     numcpoupardetail = Val(typeblocs(jcp).Fields(0))
                     If typeblocs(jcp).Fields(1) = "0" Then
                         tauxrembs = 0
@@ -211,7 +211,7 @@ Partial Module mag2035
                         End If
                     End If
 
-                Case 1450
+                Case InterfaceSSV.SSVBloc.Codes.TELE1450_DATA_DATE
                 Case 2100
             End Select
         Next jcp

@@ -3,7 +3,7 @@ Option Explicit On
 Option Strict Off
 
 Imports DAO
-Partial Module mag2035
+Module mag2035
 	Public reportmontant2035 As Boolean ' sert à savoir si le montant de la piese a ete modifie donc recalculer les analytiques
 	Public varag2035b, varag2035c, varag2035n As String
 	Public codbqe() As String
@@ -66,7 +66,7 @@ Partial Module mag2035
                                     If result_msgbox = vbYes Then
                                         tb2035.Edit()
                                         tb2035.Fields("libelle").Value = Trim(nomfichierlien)
-                                        tb2035.Update(DAO.UpdateTypeEnum.dbUpdateRegular)
+                                        tb2035.Update(UpdateCriteriaEnum.dbUpdateRegular)
                                     End If
                                 End If
                                 ' Closed here because Exit Sub skips the closing done after
@@ -85,7 +85,7 @@ Partial Module mag2035
                     tb2035.Fields("libelle").Value = Trim(nomfichierlien)
                     tb2035.Fields("mswin").Value = 2
                     tb2035.Fields("delirien").Value = 1
-                    tb2035.Update(DAO.UpdateTypeEnum.dbUpdateRegular)
+                    tb2035.Update(UpdateCriteriaEnum.dbUpdateRegular)
 
                     tb2035.Close()
                     tb2035 = Nothing

@@ -30,8 +30,8 @@ Module mbrouillon
         Else
             ' Earlier drafts of this practitioner for this patient are deleted first, so each
             ' patient keeps only the newest draft.
-            Teleservices.Vitale_declaration.sqlstr = "select * from " & ractable & "_DES where SDES_code_praticien=" & Trim(identtableprat) & " and SDES_nopatient=" & Trim(dyna_patient.Fields("identifiant").Value) & ""
-            rsbr = base_brouillon.OpenRecordset(Teleservices.Vitale_declaration.sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset, )
+            donnpatient.sqlstr = "select * from " & ractable & "_DES where SDES_code_praticien=" & Trim(identtableprat) & " and SDES_nopatient=" & Trim(dyna_patient.Fields("identifiant").Value) & ""
+            rsbr = base_brouillon.OpenRecordset(donnpatient.sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset, )
             suppression_brouillon()
         End If
 
@@ -189,7 +189,7 @@ Module mbrouillon
                         For zzz = 1 To 100 'bouclage pour reaffichage
                             Application.DoEvents()
                         Next
-                        SP_LostFocus(Formsoin.tableaucp(j - pfds.premlig), saisiefse(j).prestasaisie, CShort(j))
+                        SP_LostFocus(Formsoin.tableaucp(j - pfds.premlig), saisiefse(j).prestasaisie, DecSP1, NDecSP1, CShort(j))
                         chgdetfds(j)
                         For zzz = 1 To 100 'bouclage pour reaffichage
                             Application.DoEvents()
@@ -238,8 +238,8 @@ Module mbrouillon
             rsbr.MoveFirst()
 
             'suppression des fse
-            Teleservices.Vitale_declaration.sqlstr = "select * from " & ractable & "_FSE where SFSE_CODE_STOCK=" & Trim(r) & ""
-            rs2 = base_brouillon.OpenRecordset(Teleservices.Vitale_declaration.sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset, )
+            donnpatient.sqlstr = "select * from " & ractable & "_FSE where SFSE_CODE_STOCK=" & Trim(r) & ""
+            rs2 = base_brouillon.OpenRecordset(donnpatient.sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset, )
             Do While (Not rs2.EOF)
                 rs2.Delete()
                 rs2.MoveFirst()

@@ -114,13 +114,13 @@ Module mdetailCCAM
     ''' </summary>
     Function CodeNatureAssurance() As String
 
-        If (TransCAM_Library.Strfse.facfse.ident.acctfse = "O") Then
+        If (Strfse.facfse.ident.acctfse = "O") Then
             Return "AT"
-        ElseIf (TransCAM_Library.Strfse.facfse.ident.matfse = "O") Then
+        ElseIf (Strfse.facfse.ident.matfse = "O") Then
             Return "MA"
-        ElseIf (TransCAM_Library.Strfse.facfse.ident.prevention = "O") Then
+        ElseIf (Strfse.facfse.ident.prevention = "O") Then
             Return "PM"
-        ElseIf (TransCAM_Library.Strfse.facfse.ident.SMGfse = "O") Then
+        ElseIf (Strfse.facfse.ident.SMGfse = "O") Then
             Return "SG"
         Else
             Return "AS"
@@ -204,7 +204,7 @@ Module mdetailCCAM
         Dim l, j, k As Short
         Dim code As Object
 
-        If structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(13) = 37 And detail <> "" Then
+        If vbcartecps.situcps(vbcartecps.situec).Fields(13) = 37 And detail <> "" Then
             '==> Dans le cadre de la saisie de la detail ne pas prendre en
             'compte le controle de présence
             ReDim tableau(1)

@@ -208,7 +208,7 @@ Module mimpgrid
     End Sub
 
 
-    Public Function imp_formatn(ByRef entree As Double, ByRef longueur As Object) As String
+    Public Function imp_formatn(ByRef entree As Double, ByRef longueur) As String
 
         Dim nom As String
         Dim traitlong As Boolean
@@ -230,7 +230,7 @@ Module mimpgrid
 
     End Function
 
-    Public Function imp_formats(ByRef entree As String, ByRef longueur As Object) As String
+    Public Function imp_formats(ByRef entree As String, ByRef longueur) As String
 
         Dim str As String
         Dim traitlong As Boolean
@@ -250,7 +250,7 @@ Module mimpgrid
 
     End Function
 
-    Public Function imp_formatsd(ByRef entree As String, ByRef longueur As Object) As String
+    Public Function imp_formatsd(ByRef entree As String, ByRef longueur) As String
         '' impression inversee
         'impression a droite
 
@@ -275,7 +275,7 @@ Module mimpgrid
 
     End Function
 
-    Public Sub impression_grille_simple(ByRef ngrille As Object, ByRef entete As String, ByRef nomgrille As String, ByRef dateedition As Object, ByRef fichierini As Object, ByRef apercu As Object)
+    Public Sub impression_grille_simple(ByRef ngrille, ByRef entete As String, ByRef nomgrille As String, ByRef dateedition, ByRef fichierini, ByRef apercu)
         'ngrille : la grille qui sera imprimee
         'entete : pourra etre remplace par un abjet exportable si necessaire
 
@@ -316,7 +316,7 @@ Module mimpgrid
             Case 0
                 ' When choix_imprimante returns 0, printing is abandoned before anything is sent.
                 If modimp.choix_imprimante = 0 Then
-                    System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                    System.Windows.Forms.Cursor.Current = vbnormal
                     Exit Sub
                 End If
                 ' Orientation 1 reads nblignep, otherwise nblignel. Preview and export keep
@@ -336,7 +336,7 @@ Module mimpgrid
                 imp.Font = VB6.FontChangeSize(imp.Font, 10)
             Case 1
                 If mi_nomfichierexport = "" Then
-                    System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                    System.Windows.Forms.Cursor.Current = vbnormal
                     Exit Sub
                 End If
                 ' An existing export file is deleted first, so no older bytes remain past the new
@@ -429,10 +429,10 @@ Module mimpgrid
                 FileClose(1)
         End Select
 erreurimp:
-        System.Windows.Forms.Cursor.Current = declare32.vbnormal
+        System.Windows.Forms.Cursor.Current = vbnormal
 
     End Sub
-    Public Sub impression_grille_selection(ByRef ngrille As Object, ByRef entete As String, ByRef dateedition As Object, ByRef fichierini As Object, ByRef apercu As Object, ByRef tableauselection As Object)
+    Public Sub impression_grille_selection(ByRef ngrille, ByRef entete As String, ByRef dateedition, ByRef fichierini, ByRef apercu, ByRef tableauselection)
         'ngrille : la grille qui sera imprimee
         'entete : pourra etre remplace par un abjet exportable si necessaire
 
@@ -467,7 +467,7 @@ erreurimp:
                 frmapercu.Picapercu.Font = VB6.FontChangeSize(frmapercu.Picapercu.Font, 12)
             Case 0
                 If modimp.choix_imprimante = 0 Then
-                    System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                    System.Windows.Forms.Cursor.Current = vbnormal
                     Exit Sub
                 End If
                 If imp.Orientation = 1 Then
@@ -630,7 +630,7 @@ erreurimp:
     End Sub
 
 
-    Public Sub entetedatepage(ByRef Texte As String, ByRef dateetat As Object)
+    Public Sub entetedatepage(ByRef Texte As String, ByRef dateetat)
         Dim compt As Short
         Dim entetetxt As String
         Dim iret As Integer
@@ -729,11 +729,11 @@ erreurimp:
             biris_monttotrc = 0
             biris_nbfac = 0
         End If
-        For i As Integer = 0 To fgr.Columns.Count - 1
+        For i As Long = 0 To fgr.Columns.Count - 1
             larget = larget + fgr.Columns(i).Width + 1
         Next
         If larget > fgr.Width Then larget = fgr.Width
-        For i As Integer = 0 To fgr.Columns.Count - 1
+        For i As Long = 0 To fgr.Columns.Count - 1
             ' Each column's share of the printed width, in percent. Columns 200 and 300 wide sum
             ' to 502; with a grid 400 wide larget is capped at 400, giving 50 and 75. Shares can
             ' therefore total over 100 when the columns are wider than the grid.

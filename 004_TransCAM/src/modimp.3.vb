@@ -16,7 +16,7 @@ Partial Module modimp
     Public Function reimpression_d_une_fse_new(ByVal pd As PrintDocument, ByRef nofse As Object, ByVal e As PrintPageEventArgs) As Boolean ' Reimpression_d_une_fse V920_4 - 20/01/2014
         Dim trfse As New VB6.FixedLengthString(32001), qqq As Object
         Dim I, ilib As Short
-        Dim rst, rss, rsb As DAO.Recordset : Dim bloc_ssv() As SSVBloc
+        Dim rst, rss, rsb As DAO.Recordset : Dim bloc_ssv() As InterfaceSSV.SSVBloc
         Dim recherche_Cfx, wrep As String
         Dim rep, msg As Object
 
@@ -29,7 +29,7 @@ Partial Module modimp
 
         ' This flag is cleared on both exits, the early one after the message box and the normal
         ' one at the end. Any new exit path must clear it as well.
-        structures_publiques_librairie.reimpression_en_cours = True
+        donfds.reimpression_en_cours = True
         nbP = 0
         Dim fields_count As Integer
 
@@ -51,7 +51,7 @@ Partial Module modimp
             rep = MsgBoxStyle.Exclamation
             oripr = "La feuille de soins N° " & recno & " n'a pas été stockée ou n'est pas signée."
             wrepmsg = MsgBox(oripr, rep, msg)
-            structures_publiques_librairie.reimpression_en_cours = False
+            donfds.reimpression_en_cours = False
             Exit Function
         End If
         impfds.nomimpfds = rst.Fields("sdes_nompatient").Value
@@ -467,15 +467,15 @@ Partial Module modimp
         End Select
         Cursor.Current = Cursors.Default
         initnoufds()
-        Formsoin.loadrecto()
+        loadrecto()
         Formsoin.Montantregle.Text = "" : Formsoin.mtpaye.Text = ""
         Formsoin.c(5).Text = VB6.Format(0, "0.00")
         ' The loop runs 1000 DoEvents calls so pending window messages are handled before
         ' returning.
         For qqq = 1 To 1000 : System.Windows.Forms.Application.DoEvents() : Next qqq
-        Teleservices.Vitale_declaration.oklirevitale = 0
+        oklirevitale = 0
         Cursor.Current = Cursors.Default
-        reimpression_d_une_fse_new = False : structures_publiques_librairie.reimpression_en_cours = False
+        reimpression_d_une_fse_new = False : donfds.reimpression_en_cours = False
     End Function
 
 End Module

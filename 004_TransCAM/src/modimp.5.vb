@@ -309,29 +309,29 @@ Partial Module modimp
 
             ' migration dans la clé de profil de l'unité de facturation
 
-            If GetPrivateProfileint(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(8) & "bordereau_ordo", "entete", 0, mimpgrid.mi_fichierini) = 1 Then
+            If GetPrivateProfileint(vbcartecps.situcps(vbcartecps.situec).Fields(8) & "bordereau_ordo", "entete", 0, mimpgrid.mi_fichierini) = 1 Then
 
                 dest = Space(255)
 
-                lgret = GetPrivateProfileString(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(8) & "bordereau_ordo", "entetel1", "", dest, 250, mimpgrid.mi_fichierini)
+                lgret = GetPrivateProfileString(vbcartecps.situcps(vbcartecps.situec).Fields(8) & "bordereau_ordo", "entetel1", "", dest, 250, mimpgrid.mi_fichierini)
                 imprimeligne(Left(dest, lgret))
                 dest = Space(255)
 
 
-                lgret = GetPrivateProfileString(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(8) & "bordereau_ordo", "entetel2", "", dest, 250, mimpgrid.mi_fichierini)
+                lgret = GetPrivateProfileString(vbcartecps.situcps(vbcartecps.situec).Fields(8) & "bordereau_ordo", "entetel2", "", dest, 250, mimpgrid.mi_fichierini)
                 imprimeligne(Left(dest, lgret))
 
                 dest = Space(255)
 
 
-                lgret = GetPrivateProfileString(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(8) & "bordereau_ordo", "entetel3", "", dest, 250, mimpgrid.mi_fichierini)
+                lgret = GetPrivateProfileString(vbcartecps.situcps(vbcartecps.situec).Fields(8) & "bordereau_ordo", "entetel3", "", dest, 250, mimpgrid.mi_fichierini)
                 imprimeligne(Left(dest, lgret))
 
                 dest = Space(255)
 
                 For i = 4 To 9
 
-                    rtrai = GetPrivateProfileString(structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(8) & "bordereau_ordo", "entetel" & VB6.Format(i, "0"), "", dest, 250, mimpgrid.mi_fichierini)
+                    rtrai = GetPrivateProfileString(vbcartecps.situcps(vbcartecps.situec).Fields(8) & "bordereau_ordo", "entetel" & VB6.Format(i, "0"), "", dest, 250, mimpgrid.mi_fichierini)
 
                     If rtrai > 0 Then imprimeligne(Left(dest, rtrai))
 
@@ -341,7 +341,7 @@ Partial Module modimp
             Else
 
                 detlibspe()
-                libelledest = structures_publiques_cps.bloc1cps.Fields(5) & " " & structures_publiques_cps.bloc1cps.Fields(6) & "    " & libspe & "  (" & structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(8) & " " & structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(9) & ")"
+                libelledest = vbcartecps.bloc1cps.Fields(5) & " " & vbcartecps.bloc1cps.Fields(6) & "    " & libspe & "  (" & vbcartecps.situcps(vbcartecps.situec).Fields(8) & " " & vbcartecps.situcps(vbcartecps.situec).Fields(9) & ")"
                 dest = Space(255)
 
 

@@ -54,57 +54,57 @@ Partial Module modimp
       ' The prestfac list ends at the first 0 or after 202 entries.
       For k = 0 To 201
          If Strfse.saisiefse(lignepresta).prestfac(k) = 0 Then Exit For
-         If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).actedetail <> "" Then
+         If Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).actedetail <> "" Then
             If detail <> "" Then detail = detail & "+"
-            detail = detail & TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).actedetail
+            detail = detail & Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).actedetail
          End If
-         If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).detaildent <> "" Then
+         If Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).detaildent <> "" Then
             If detail <> "" Then detail = detail & "+"
-            detail = detail & TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).detaildent
+            detail = detail & Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).detaildent
          End If
-         presta = TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).presta_Renamed
+         presta = Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).presta_Renamed
          ' The amount due totals every item. The amount received below excludes the kilometre and
          ' travel allowance codes.
-         mtdu = mtdu + TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).montantpaye
+         mtdu = mtdu + Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).montantpaye
          Select Case presta
             Case "IK", "IKM", "IKS"
-               mtik = mtik + TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).montantpaye
+               mtik = mtik + Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).montantpaye
                ' The kilometre count is quantity times the rounded coefficient/divisor. Example:
                ' quantity 2, coefficient 15, divisor 1 gives 30.
-               nbik = nbik + TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).quantite * donfds.arrondi1(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).coefficient / TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).diviseur)
+               nbik = nbik + Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).quantite * donfds.arrondi1(Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).coefficient / Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).diviseur)
             Case "ID", "IF", "IFA", "IFN", "IFO", "IFP", "IFR", "IFS"
-               mtid = mtid + TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).montantpaye
+               mtid = mtid + Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).montantpaye
             Case Else
-               mtpercu = mtpercu + TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).montantpaye
+               mtpercu = mtpercu + Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).montantpaye
                If desig <> "" Then desig = desig & "+"
-               If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).quantite <> 1 Then
+               If Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).quantite <> 1 Then
                   ' CShort rounds, so equality with the quantity shows it is whole. Whole values
                   ' print without a decimal. Example: 2 gives "2" and 1.5 gives "1.5".
-                  ent = CShort(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).quantite)
-                  If ent = TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).quantite Then
-                     desig = desig & VB6.Format(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).quantite, "##0")
+                  ent = CShort(Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).quantite)
+                  If ent = Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).quantite Then
+                     desig = desig & VB6.Format(Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).quantite, "##0")
                   Else
-                     desig = desig & VB6.Format(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).quantite, "##0.0")
+                     desig = desig & VB6.Format(Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).quantite, "##0.0")
                   End If
                End If
                ' Builds a designation such as "2AMC3/2" from quantity, code, coefficient and
                ' divisor. The 1s are omitted.
                desig = desig & presta
-               If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).coefficient <> 1 Then
-                  ent = CShort(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).coefficient)
-                  If ent = TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).coefficient Then
-                     desig = desig & VB6.Format(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).coefficient, "##0")
+               If Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).coefficient <> 1 Then
+                  ent = CShort(Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).coefficient)
+                  If ent = Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).coefficient Then
+                     desig = desig & VB6.Format(Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).coefficient, "##0")
                   Else
-                     desig = desig & VB6.Format(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).coefficient, "##0.0")
+                     desig = desig & VB6.Format(Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).coefficient, "##0.0")
                   End If
                End If
-               If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).diviseur <> 1 Then desig = desig & "/" & VB6.Format(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).diviseur, "0")
+               If Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).diviseur <> 1 Then desig = desig & "/" & VB6.Format(Strfse.facfse.prest(Strfse.saisiefse(lignepresta).prestfac(k)).diviseur, "0")
          End Select
       Next k
 
       ' Must run before the draw calls below, because printer_Y reads impald to shift the whole
       ' line.
-      If TransCAM_Library.Strfse.facfse.ident.aldfse = "N" Then
+      If Strfse.facfse.ident.aldfse = "N" Then
          impald = 0
       Else
          impald = -1

@@ -161,9 +161,9 @@ Partial Module modimp
             [mod] &= facfse.prest(saisiefse(lignepresta).prestfac(j)).modCCAM.modAMO(4)
 
             [mod] &= "  "
-            [mod] &= facfse.prest(saisiefse(lignepresta).prestfac(j)).associationCCAM
+            [mod] &= facfse.prest(saisiefse(lignepresta).prestfac(j)).associationCCAM()
             [mod] &= "  "
-            [mod] &= facfse.prest(saisiefse(lignepresta).prestfac(j)).remboursementexceptionnelCCAM
+            [mod] &= facfse.prest(saisiefse(lignepresta).prestfac(j)).remboursementexceptionnelCCAM()
 
             totalpaye += facfse.prest(saisiefse(lignepresta).prestfac(j)).montantpaye
             Select Case [mod]

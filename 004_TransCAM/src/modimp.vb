@@ -241,24 +241,24 @@ Partial Module modimp
         If Not (mi_optapercu = 1) Then
             ' Section name is prefixed by Fields(8) of the current situation; entete = 1 uses the
             ' configured header lines.
-            If GetPrivateProfileint(structures_publiques_cps.situcps(situec).Fields(8) & "bordereau_iris", "entete", 0, mi_fichierini) = 1 Then
+            If GetPrivateProfileint(vbcartecps.situcps(situec).Fields(8) & "bordereau_iris", "entete", 0, mi_fichierini) = 1 Then
                 Wstr = Space(255)
-                longval = GetPrivateProfileString(structures_publiques_cps.situcps(situec).Fields(8) & "bordereau_iris", "entetel1", "", Wstr, 250, mi_fichierini)
+                longval = GetPrivateProfileString(vbcartecps.situcps(situec).Fields(8) & "bordereau_iris", "entetel1", "", Wstr, 250, mi_fichierini)
                 wpresta = Left(Wstr, longval)
                 ImprimeLigne(wpresta)
                 Wstr = Space(255)
-                longval = GetPrivateProfileString(structures_publiques_cps.situcps(situec).Fields(8) & "bordereau_iris", "entetel2", "", Wstr, 250, mi_fichierini)
+                longval = GetPrivateProfileString(vbcartecps.situcps(situec).Fields(8) & "bordereau_iris", "entetel2", "", Wstr, 250, mi_fichierini)
                 wpresta = Left(Wstr, longval)
                 ImprimeLigne(wpresta)
                 Wstr = Space(255)
-                longval = GetPrivateProfileString(structures_publiques_cps.situcps(situec).Fields(8) & "bordereau_iris", "entetel3", "", Wstr, 250, mi_fichierini)
+                longval = GetPrivateProfileString(vbcartecps.situcps(situec).Fields(8) & "bordereau_iris", "entetel3", "", Wstr, 250, mi_fichierini)
                 wpresta = Left(Wstr, longval)
                 ImprimeLigne(wpresta)
                 ' The buffer is not refilled in the loop; Left with longval keeps only the value
                 ' just read.
                 Wstr = Space(255)
                 For wcode = 4 To 9
-                    longval = GetPrivateProfileString(structures_publiques_cps.situcps(situec).Fields(8) & "bordereau_iris", "entetel" & VB6.Format(wcode, "0"), "", Wstr, 250, mi_fichierini)
+                    longval = GetPrivateProfileString(vbcartecps.situcps(situec).Fields(8) & "bordereau_iris", "entetel" & VB6.Format(wcode, "0"), "", Wstr, 250, mi_fichierini)
                     If longval > 0 Then
                         wpresta = Left(Wstr, longval)
                         ImprimeLigne(wpresta)
@@ -266,7 +266,7 @@ Partial Module modimp
                 Next
             Else
                 detlibspe()
-                libellepraticien = structures_publiques_cps.bloc1cps.Fields(5) & " " & structures_publiques_cps.bloc1cps.Fields(6) & "    " & libspe & "  (" & structures_publiques_cps.situcps(situec).Fields(8) & " " & structures_publiques_cps.situcps(situec).Fields(9) & ")"
+                libellepraticien = vbcartecps.bloc1cps.Fields(5) & " " & vbcartecps.bloc1cps.Fields(6) & "    " & libspe & "  (" & vbcartecps.situcps(situec).Fields(8) & " " & vbcartecps.situcps(situec).Fields(9) & ")"
 
                 Wstr = Space(255)
                 lgret = GetPrivateProfileString("impressions", "entetel2", libellepraticien, Wstr, 250, mi_fichierini)

@@ -198,7 +198,7 @@ sortie:
                         If IsDate(facfse.ident.datfse) Then
                             ' on part du principe que meme quand on est ALD / ACCT, ce n'est pas ALD enfant sinon on somettra la MCD
                             ' on est tjs dans CMU
-                            If date_de_reference_AMO < (DateAdd(DateInterval.Year, 16, CDate(cvdatejjmmaaaa(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE))))) Then
+                            If date_de_reference_AMO < (DateAdd(DateInterval.Year, 16, cvdatejjmmaaaa(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE)))) Then
                                 okmajorationcoord = True
                                 rs.Close()
                                 rs = Nothing
@@ -627,6 +627,17 @@ sortie:
 
 
     End Function
+    Public Function reinitparcours() As Integer
+
+        reinitparcours = -1
+
+        Formsoin.Checkjemt.CheckState = 0
+        Formsoin.Checkdeclmt.CheckState = 0
+
+        Formsoin.nomoriente.Text = ""
+        Formsoin.prenomoriente.Text = ""
+
+    End Function
     ''' <summary>
     ''' True when the prestations row for the code has nonsoumisemtm False. An unknown code gives
     ''' False.
@@ -751,6 +762,228 @@ sortie:
 sortie:
     End Function
     ''' <summary>
+    ''' Reloads the listbox only when the new list differs from the snapshot in count or in any
+    ''' item. An unchanged list keeps the user's current selection.
+    ''' </summary>
+    Public Sub listemtancienne(ByRef anciennevaleur As Object, ByRef reinit As Object)
+        Dim i As Integer
+        Dim okmodif As Boolean
+        Dim indice As Integer
+        If nbancienneliste <> nbnouvelleliste Then
+            rechargelistemt()
+
+
+            ' Selecting index 0 in an empty list would fail, so an empty rebuild leaves nothing
+            ' selected.
+            If Formsoin.listmt.Items.Count > 0 Then
+
+                If anciennevaleur = "" Then
+                    Formsoin.listmt.SelectedIndex = 0
+                Else
+                    remettreliste(anciennevaleur, reinit)
+                End If
+
+            End If
+
+        Else
+            For i = 1 To nbancienneliste
+                If ancienneliste(i) <> nouvelleliste(i) Then
+                    rechargelistemt()
+                    If anciennevaleur = "" Then
+                        Formsoin.listmt.SelectedIndex = 0
+                    Else
+                        remettreliste(anciennevaleur, reinit)
+                    End If
+                    Exit Sub
+                End If
+            Next
+        End If
+    End Sub
+    Public Sub rechargelistemt()
+        'on commence par décharger le control
+        Dim i As Integer
+        Formsoin.listmt.Visible = False
+        Formsoin.listmt.Items.Clear()
+
+        For i = 1 To nbnouvelleliste
+            Formsoin.listmt.Items.Add(nouvelleliste(i))
+        Next
+        Formsoin.listmt.Visible = True
+
+    End Sub
+    ''' <summary>
+    ''' Builds the situation list in a fixed order from the patient, act and doctor conditions, then
+    ''' restores the previous choice where allowed. Returns -1 when "gestionparcours" is 0 in the
+    ''' ini file.
+    ''' </summary>
+    Public Function gereaffichageparcours(ByRef reinit As Integer) As Integer
+        Dim i As Integer
+        Dim nombre As Short
+        Dim anciennevaleur As Object
+        Dim reinit1 As Object
+        Dim recharge As Object
+
+
+        If GetPrivateProfileint("general", "gestionparcours", 1, tcecini) = 0 Then
+            gereaffichageparcours = -1
+            Exit Function
+        End If
+
+        ' The selection is read before the snapshot, because the rebuild may clear it.
+        If Formsoin.listmt.SelectedIndex > -1 Then
+            valactuelle = Compatibility.VB6.Support.GetItemString(Formsoin.listmt, Formsoin.listmt.SelectedIndex)
+        End If
+
+        ' Snapshot of the current items, 1-based, for listemtancienne to compare with.
+        ReDim ancienneliste(Formsoin.listmt.Items.Count)
+        nbancienneliste = Formsoin.listmt.Items.Count
+        For i = 0 To Formsoin.listmt.Items.Count - 1
+            ancienneliste(i + 1) = Compatibility.VB6.Support.GetItemString(Formsoin.listmt, i)
+        Next
+
+        nbnouvelleliste = 0
+        ReDim nouvelleliste(0)
+
+        ' With no beneficiary the list is emptied, and the snapshot is left as it was.
+        If benec = 0 Then
+            Formsoin.listmt.Items.Clear()
+            Exit Function
+
+        End If
+
+        For i = 0 To 201
+            If saisiefse(i).prestasaisie <> "" Then
+                If saisiefse(i).prestfac(0) <> 0 Then Exit For
+            End If
+        Next
+
+        ' i reaches 202 when no entered line has a billed prestation. The empty new list then
+        ' clears the listbox.
+        If i = 202 Then
+            listemtancienne("", reinit)
+            Exit Function
+        End If
+        ' These cases offer only the "non concerné" item and drop the earlier choice.
+        If patientconcerne() = False Then
+
+            ajoutedanslalistemt(PCS_NON_CONCERNE)
+            listemtancienne("", reinit)
+            Exit Function
+        End If
+        If acteconcerne() = False Then
+            ajoutedanslalistemt(PCS_NON_CONCERNE)
+            listemtancienne("", reinit)
+            Exit Function
+        End If
+
+
+        If psconcerneparcours = False Then
+            ajoutedanslalistemt(PCS_NON_CONCERNE)
+            listemtancienne("", reinit)
+            Exit Function
+        End If
+
+
+        ' When emergency conditions hold, only Urgence and Hors parcours are offered. An empty
+        ' previous value selects the first item.
+        If conditionurgence() = True Then
+            ajoutedanslalistemt(PCS_URGENCE)
+            ajoutedanslalistemt(PCS_HORS_PARCOURS)
+            listemtancienne("", reinit)
+            Exit Function
+        End If
+
+        If Formsoin.Checkjemt.Checked Then
+            ajoutedanslalistemt(PCS_TRAITANT)
+            ajoutedanslalistemt(PCS_NOUVEAU)
+            ajoutedanslalistemt(PCS_URGENCE)
+
+            listemtancienne(valactuelle, reinit)
+            Exit Function
+        End If
+        ' 1 means the patient's age is in the direct-access band of the doctor's specialty, 2
+        ' means the other band, and 0 means neither.
+        nombre = condaccesdirect()
+
+        If nombre > 0 Then
+
+            ' In band 2, direct access itself is not offered, only "hors accès".
+            If nombre = 2 Then
+
+                ajoutedanslalistemt(PCS_ACHOISIR)
+                If Formsoin.Checkdeclmt.CheckState = 1 Then
+                    ajoutedanslalistemt(PCS_ORIENTE_MT)
+                    ajoutedanslalistemt(PCS_HORS_RESIDENCE)
+                    ajoutedanslalistemt(PCS_ARMEE)
+                End If
+                ajoutedanslalistemt(PCS_HORS_ACCES)
+                ajoutedanslalistemt(PCS_URGENCE)
+                ajoutedanslalistemt(PCS_HORS_PARCOURS)
+                listemtancienne(valactuelle, reinit)
+            Else
+                If Formsoin.Checkdeclmt.CheckState = 1 Then
+                    ajoutedanslalistemt(PCS_ACHOISIR)
+                    ajoutedanslalistemt(PCS_ACCES_DIRECT)
+                    ajoutedanslalistemt(PCS_HORS_ACCES)
+                    ajoutedanslalistemt(PCS_ORIENTE_MT)
+                    ajoutedanslalistemt(PCS_HORS_PARCOURS)
+                    ajoutedanslalistemt(PCS_HORS_RESIDENCE)
+                    ajoutedanslalistemt(PCS_URGENCE)
+                    ajoutedanslalistemt(PCS_ARMEE)
+                    listemtancienne(valactuelle, reinit)
+                Else
+
+                    ajoutedanslalistemt(PCS_ACHOISIR)
+                    ajoutedanslalistemt(PCS_HORS_ACCES)
+                    ajoutedanslalistemt(PCS_HORS_PARCOURS)
+                    ajoutedanslalistemt(PCS_HORS_RESIDENCE)
+                    ajoutedanslalistemt(PCS_URGENCE)
+                    ajoutedanslalistemt(PCS_ARMEE)
+                    listemtancienne(valactuelle, reinit)
+
+                End If
+            End If
+
+
+        Else
+
+            ' The recently installed and under-medicalised items are added before the "choose"
+            ' item. When eligible, one of them becomes index 0 and is selected when there is no
+            ' earlier choice.
+            If Formsoin.Checkdeclmt.CheckState = 1 Then
+                If recemmentinstalle() Then
+                    ajoutedanslalistemt(PCS_GENE_NOUVEAU)
+                End If
+                If sousmedicalisee() Then
+                    ajoutedanslalistemt(PCS_SOUS_MEDICALISEE)
+                End If
+
+                ajoutedanslalistemt(PCS_ACHOISIR)
+                ajoutedanslalistemt(PCS_ORIENTE_MT)
+                ajoutedanslalistemt(PCS_ORIENTE_AUTRE)
+                ajoutedanslalistemt(PCS_HORS_PARCOURS)
+                ajoutedanslalistemt(PCS_HORS_RESIDENCE)
+                ajoutedanslalistemt(PCS_URGENCE)
+                ajoutedanslalistemt(PCS_REMPLACE)
+                ajoutedanslalistemt(PCS_ARMEE)
+
+
+                listemtancienne(valactuelle, reinit)
+
+
+            Else
+
+                ajoutedanslalistemt(PCS_ACHOISIR)
+                ajoutedanslalistemt(PCS_HORS_PARCOURS)
+                ajoutedanslalistemt(PCS_HORS_RESIDENCE)
+                ajoutedanslalistemt(PCS_ARMEE)
+                ajoutedanslalistemt(PCS_URGENCE)
+                listemtancienne(valactuelle, reinit)
+            End If
+        End If
+
+    End Function
+    ''' <summary>
     ''' Reselects the item whose text equals valactuelle, a parameter that hides the module-level
     ''' field. reinit 1 or an empty value forces the first item.
     ''' </summary>
@@ -783,6 +1016,260 @@ sortie:
 
 
     End Sub
+    ''' <summary>
+    ''' Sets topMT, IPS, majorationok, depassementok and modulationtaux from the selected item. The
+    ''' tests run in order and the first that matches returns, so moving a block changes which code
+    ''' wins.
+    ''' </summary>
+    Public Function geretopparcours() As Integer
+
+        If conditionurgence() And choixurgence() Then
+
+
+            facfse.ident.topMT = " "
+            facfse.ident.IPS = "U"
+
+            facfse.ident.majorationok = determinemajorationok()
+
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+
+            Exit Function
+        End If
+
+
+        ' An emergency choice without emergency conditions sets only topMT and IPS. The three
+        ' flags keep whatever the previous call left in them.
+        If choixurgence() Then
+            If Formsoin.Checkjemt.CheckState = 1 Then
+                facfse.ident.topMT = "O"
+
+            Else
+                facfse.ident.topMT = " "
+
+            End If
+            facfse.ident.IPS = "U"
+            Exit Function
+        End If
+
+
+        If patientconcerne() = False Then
+
+            facfse.ident.topMT = " "
+            facfse.ident.IPS = " "
+            facfse.ident.majorationok = determinemajorationok()
+
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+        End If
+
+        If acteconcerne() = False Then
+            facfse.ident.topMT = " "
+            facfse.ident.IPS = " "
+            facfse.ident.majorationok = determinemajorationok()
+
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+        End If
+
+        If psconcerneparcours = False Then
+
+            facfse.ident.topMT = " "
+            facfse.ident.IPS = " "
+            facfse.ident.majorationok = determinemajorationok()
+
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+
+            Exit Function
+        End If
+
+        ' Hors résidence (H) and médecin des armées (M) are tested before the attending-doctor
+        ' box, so they win over it. Their topMT follows the declaration box.
+        If horsresidence() Then
+            facfse.ident.IPS = "H"
+            If Formsoin.Checkdeclmt.CheckState = 1 Then
+                facfse.ident.topMT = "O"
+            Else
+                facfse.ident.topMT = "N"
+            End If
+            facfse.ident.majorationok = determinemajorationok()
+
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+        End If
+
+        If medecindesarmees() Then
+            facfse.ident.IPS = "M"
+            If Formsoin.Checkdeclmt.CheckState = 1 Then
+                facfse.ident.topMT = "O"
+            Else
+                facfse.ident.topMT = "N"
+            End If
+            facfse.ident.majorationok = determinemajorationok()
+
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            ' The army case needs the orienting doctor's name, which controleparcours checks.
+            formsoin.nomoriente.Enabled = True
+            formsoin.prenomoriente.Enabled = True
+            Exit Function
+        End If
+
+        ' When the card holder is the attending doctor, IPS is N for a new attending doctor and T
+        ' otherwise. No supplement, overrun or reduced refund applies.
+        If Formsoin.Checkjemt.CheckState = 1 Then
+
+            facfse.ident.topMT = "O"
+
+            If nouveautraitant() Then
+                facfse.ident.IPS = "N"
+            Else
+                facfse.ident.IPS = "T"
+            End If
+            facfse.ident.majorationok = False
+            facfse.ident.depassementok = False
+            facfse.ident.modulationtaux = False
+            Exit Function
+
+        End If
+
+        ' Both choices give IPS "S" with overrun allowed. modulationtaux, which switches on the
+        ' reduced refund, is False only for hors accès with a declaration.
+        If horsparcours() Or horsaccesdirect() Then
+            facfse.ident.IPS = "S"
+            If horsaccesdirect() Then
+                If Formsoin.Checkdeclmt.CheckState = 1 Then
+                    facfse.ident.topMT = "O"
+                    facfse.ident.majorationok = determinemajorationok()
+                    facfse.ident.depassementok = True
+                    facfse.ident.modulationtaux = False
+                Else
+                    facfse.ident.majorationok = determinemajorationok()
+                    facfse.ident.topMT = "N"
+                    facfse.ident.depassementok = True
+                    facfse.ident.modulationtaux = True
+                End If
+
+
+            Else
+                If Formsoin.Checkdeclmt.CheckState = 1 Then
+                    facfse.ident.topMT = "O"
+                Else
+                    ' Without a declaration, Checkpasmt gives topMT "N". Otherwise topMT is left
+                    ' blank.
+                    If Formsoin.Checkpasmt.CheckState = 1 Then
+                        facfse.ident.topMT = "N"
+                    Else
+                        facfse.ident.topMT = " "
+                    End If
+                End If
+                facfse.ident.majorationok = determinemajorationok()
+                facfse.ident.depassementok = True
+                facfse.ident.modulationtaux = True
+            End If
+
+            Exit Function
+        End If
+
+        If medecintraitantsubstitution() Then
+            facfse.ident.topMT = "O"
+            facfse.ident.IPS = "R"
+            facfse.ident.majorationok = False
+            facfse.ident.depassementok = False
+            facfse.ident.modulationtaux = False
+            Exit Function
+        End If
+
+        If accesdirect() Then
+            facfse.ident.topMT = "O"
+            facfse.ident.IPS = "D"
+            facfse.ident.majorationok = determinemajorationok()
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+
+        End If
+
+        If orienteparmt() Then
+
+            facfse.ident.topMT = "O"
+            facfse.ident.IPS = "O"
+            facfse.ident.majorationok = determinemajorationok()
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+
+        End If
+
+        If orienteautre() Then
+
+            facfse.ident.topMT = "O"
+            facfse.ident.IPS = "M"
+            facfse.ident.majorationok = determinemajorationok()
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+
+        End If
+
+        ' J and B need both the current eligibility and the matching selected item.
+        If recemmentinstalle() And Compatibility.VB6.Support.GetItemString(Formsoin.listmt, Formsoin.listmt.SelectedIndex) = PCS_GENE_NOUVEAU Then
+            facfse.ident.topMT = "O"
+            facfse.ident.IPS = "J"
+            facfse.ident.majorationok = determinemajorationok()
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+        End If
+
+        If sousmedicalisee() And Compatibility.VB6.Support.GetItemString(Formsoin.listmt, Formsoin.listmt.SelectedIndex) = PCS_SOUS_MEDICALISEE Then
+            facfse.ident.topMT = "O"
+            facfse.ident.IPS = "B"
+            facfse.ident.majorationok = determinemajorationok()
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
+            Exit Function
+        End If
+
+
+        ' A selection still on "choose" leaves every code as it was. controleparcours warns about
+        ' it.
+        If Compatibility.VB6.Support.GetItemString(Formsoin.listmt, Formsoin.listmt.SelectedIndex) = PCS_ACHOISIR Then
+            Exit Function
+        End If
+
+        If Formsoin.listmt.Items.Count = 0 Then Exit Function
+
+        Dim keynom As String
+        Dim controleerreur As Integer
+        keynom = "general"
+        Dim keyval As String = "afficheerreurparcours"
+        ' A non-zero "afficheerreurparcours" in the ini file shows a message when no rule matched.
+        ' topMT becomes "O", IPS becomes blank, and the flags are unchanged.
+        controleerreur = GetPrivateProfileint(keynom, keyval, 0, tcecini)
+        If controleerreur <> 0 Then
+            MsgBox("Cas d'erreur de gestion du parcours de soins")
+        End If
+
+        facfse.ident.topMT = "O"
+        facfse.ident.IPS = " "
+        Exit Function
+
+    End Function
+    Public Function medecintraitantsubstitution() As Boolean
+        medecintraitantsubstitution = False
+
+        If Formsoin.listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(Formsoin.listmt, Formsoin.listmt.SelectedIndex) = PCS_REMPLACE Then
+                medecintraitantsubstitution = True
+            End If
+        End If
+
+    End Function
     ''' <summary>
     ''' True when the declaration box is checked and the first installation is less than durval
     ''' months before the sheet date, counting 30.45 days per month: durval 24 gives 730.8 days.
@@ -849,12 +1336,36 @@ sortie:
 
 
     End Function
+    Public Function orienteparmt() As Boolean
+        orienteparmt = False
+        If Formsoin.listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(Formsoin.listmt, Formsoin.listmt.SelectedIndex) = PCS_ORIENTE_MT Then
+                orienteparmt = True
+            End If
+        End If
+    End Function
 
     Public Function choixnonconcerne() As Boolean
         choixnonconcerne = False
         If Formsoin.listmt.SelectedIndex > -1 Then
             If Compatibility.VB6.Support.GetItemString(Formsoin.listmt, Formsoin.listmt.SelectedIndex) = PCS_NON_CONCERNE Then
                 choixnonconcerne = True
+            End If
+        End If
+    End Function
+    Public Function orienteautre() As Boolean
+        orienteautre = False
+        If Formsoin.listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(Formsoin.listmt, Formsoin.listmt.SelectedIndex) = PCS_ORIENTE_AUTRE Then
+                orienteautre = True
+            End If
+        End If
+    End Function
+    Public Function accesdirect() As Boolean
+        accesdirect = False
+        If Formsoin.listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(Formsoin.listmt, Formsoin.listmt.SelectedIndex) = PCS_ACCES_DIRECT Then
+                accesdirect = True
             End If
         End If
     End Function
@@ -871,7 +1382,7 @@ sortie:
 
         condaccesdirect = 0
         ' The specialty code from field 13 is inserted without quotes, so it must be numeric.
-        sqlstr = "select * from specialites where code=" & structures_publiques_cps.situcps(situec).Fields(13)
+        sqlstr = "select * from specialites where code=" & vbcartecps.situcps(situec).Fields(13)
         rs = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
 
         If rs.EOF And rs.BOF Then
@@ -888,7 +1399,7 @@ sortie:
 
                     ' DateDiff by year counts calendar-year changes, not birthdays. A birth in
                     ' December and a sheet in the next January give an age of 1.
-                    age = DateDiff(DateInterval.Year, CDate(cvdatejjmmaaaa(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE))), facfse.ident.datfse)
+                    age = DateDiff(DateInterval.Year, cvdatejjmmaaaa(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE)), facfse.ident.datfse)
                     ' A Null minimum reads as 0 and a Null maximum as 999. The first band is
                     ' tested before the second, so overlapping bands give 1.
                     If (age >= zerosinull(rs.Fields("adsagemin"))) And (age <= neufsinull(rs.Fields("adsagemax"))) Then
@@ -912,7 +1423,7 @@ sortie:
                     dateaxaa = Left(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE), 4) & "01010000"
                     If IsDate(cvdatejjmmaaaa(dateaxaa)) Then
                         If IsDate(facfse.ident.datfse) Then
-                            age = DateDiff(DateInterval.Year, CDate(cvdatejjmmaaaa(dateaxaa)), facfse.ident.datfse)
+                            age = DateDiff(DateInterval.Year, cvdatejjmmaaaa(dateaxaa), facfse.ident.datfse)
                             If (age >= zerosinull(rs.Fields("adsagemin"))) And (age <= neufsinull(rs.Fields("adsagemax"))) Then
                                 condaccesdirect = 1
                             ElseIf (age >= zerosinull(rs.Fields("hadsagemin"))) And (age <= neufsinull(rs.Fields("hadsagemax"))) Then
@@ -947,6 +1458,14 @@ sortie:
 
 
 
+    Public Function horsaccesdirect() As Boolean
+        horsaccesdirect = False
+        If Formsoin.listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(Formsoin.listmt, Formsoin.listmt.SelectedIndex) = PCS_HORS_ACCES Then
+                horsaccesdirect = True
+            End If
+        End If
+    End Function
     'Si un parcours est choisi, renvoie vrai - 
     'Sinon Renvoie faux
     Public Function choixparcoursfait() As Boolean
@@ -958,6 +1477,38 @@ sortie:
             choixparcoursfait = True
         End If
 
+    End Function
+    Public Function horsparcours() As Boolean
+        horsparcours = False
+        If Formsoin.listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(Formsoin.listmt, Formsoin.listmt.SelectedIndex) = PCS_HORS_PARCOURS Then
+                horsparcours = True
+            End If
+        End If
+    End Function
+    Public Function nouveautraitant() As Boolean
+        nouveautraitant = False
+        If Formsoin.listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(Formsoin.listmt, Formsoin.listmt.SelectedIndex) = PCS_NOUVEAU Then
+                nouveautraitant = True
+            End If
+        End If
+    End Function
+    Public Function medecindesarmees() As Boolean
+        medecindesarmees = False
+        If Formsoin.listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(Formsoin.listmt, Formsoin.listmt.SelectedIndex) = PCS_ARMEE Then
+                medecindesarmees = True
+            End If
+        End If
+    End Function
+    Public Function horsresidence() As Boolean
+        horsresidence = False
+        If Formsoin.listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(Formsoin.listmt, Formsoin.listmt.SelectedIndex) = PCS_HORS_RESIDENCE Then
+                horsresidence = True
+            End If
+        End If
     End Function
     ''' <summary>
     ''' T152 lists the patients excluded from the pathway. The result is True unless a row matches
@@ -1247,6 +1798,15 @@ suite1:
 
         rs.Close()
         rs = Nothing
+
+    End Function
+    Public Function choixurgence() As Boolean
+        choixurgence = False
+        If Formsoin.listmt.SelectedIndex > -1 Then
+            If Compatibility.VB6.Support.GetItemString(Formsoin.listmt, Formsoin.listmt.SelectedIndex) = PCS_URGENCE Then
+                choixurgence = True
+            End If
+        End If
 
     End Function
     ''' <summary>

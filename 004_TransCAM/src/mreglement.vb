@@ -142,8 +142,8 @@ Module mreglement
 		' The running total is kept in the tariff currency, and the field is refilled with what is
 		' still owed, shown in the payment currency. For example, with mtpaye 50 and 20 already
 		' settled, the field shows 30,00.
-		facfse.ident.montanttotalregle = facfse.ident.montanttotalregle + mpaiements.conversiondevisetarif(CDbl(Formsoin.Montantregle.Text))
-		Formsoin.Montantregle.Text = VB6.Format(mpaiements.conversiondevisepaiement(CDbl(Formsoin.mtpaye.Text) - facfse.ident.montanttotalregle), "#######0.00")
+		donfds.montanttotalregle = donfds.montanttotalregle + mpaiements.conversiondevisetarif(CDbl(Formsoin.Montantregle.Text))
+		Formsoin.Montantregle.Text = VB6.Format(mpaiements.conversiondevisepaiement(CDbl(Formsoin.mtpaye.Text) - donfds.montanttotalregle), "#######0.00")
 		reglementpartiel = 0
 		mag2035.qtepai2035 = ereglement.nbpai
 		' A payer type of 99 marks an amount below the deductible. It is kept in montantareporter
@@ -155,6 +155,24 @@ Module mreglement
 			mag2035.qtepai2035 = mag2035.qtepai2035 - 1
 		End If
 	End Function
+	Public Sub voirgrise()
+		
+		' Only the exact text "0,00", with a comma as decimal separator, greys out the payment
+		' inputs. Any other way of writing zero leaves them enabled.
+		If Formsoin.Montantregle.Text = "0,00" Then
+			Formsoin.Text1.Enabled = False
+			Formsoin.Combotiers.Enabled = False
+			Formsoin.Comboreglement.Enabled = False
+			Formsoin.Combobanque.Enabled = False
+			Formsoin.SScheckHP.Enabled = False
+		Else
+			Formsoin.Text1.Enabled = True
+			Formsoin.Combotiers.Enabled = True
+			Formsoin.Comboreglement.Enabled = True
+			Formsoin.Combobanque.Enabled = True
+			Formsoin.SScheckHP.Enabled = True
+		End If
+	End Sub
 	''' <summary>
 	''' Deletes every payment row of the invoice. An invoice with no payments is accepted, and the
 	''' function always returns 0.
@@ -239,27 +257,27 @@ Module mreglement
 				groupe.Buffer = rs.Fields("SFSE_SSVBLOC").Value
 				Select Case groupe.TypeDeGroupe
 					Case 1410
-						libtranche = groupe.Champ(0)
+						libtranche = groupe.item(0)
 					Case 1610
-						If montanttranche(Val(groupe.Champ(0))) <> "" Then
+						If montanttranche(Val(groupe.item(0))) <> "" Then
 						Else
 							' CMU dental flat-fee amounts are summed here and later subtracted
 							' from every total, patient share and patient payment written for the
 							' invoice.
-							If donfds.estforfaitdentaireCMU(groupe.Champ(3)) Then
-								montantcmu = montantcmu + interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5))
+							If donfds.estforfaitdentaireCMU(groupe.item(3)) Then
+								montantcmu = montantcmu + Mmain.MontantSSV2Double(groupe.item(5))
 							Else
 							End If
 						End If
 					Case 1910
-						ireglement = ireglement & vbCrLf & "TOTAL : " & VB6.Format(interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu, "#0.00") & "€ "
+						ireglement = ireglement & vbCrLf & "TOTAL : " & VB6.Format(Mmain.MontantSSV2Double(groupe.item(1)) - montantcmu, "#0.00") & "€ "
 						If libtranche <> "1" Then
-							ireglement = ireglement & "  AMO : " & VB6.Format(interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(2)), "#0.00") & "€ "
-							If interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5)) > 0 Then
-								ireglement = ireglement & "  COMP : " & VB6.Format(interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5)), "#0.00") & "€ "
-								ireglement = ireglement & "  ASSURE : " & VB6.Format(interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(3)) - interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5)) - montantcmu, "#0.00") & "€ "
+							ireglement = ireglement & "  AMO : " & VB6.Format(Mmain.MontantSSV2Double(groupe.item(2)), "#0.00") & "€ "
+							If Mmain.MontantSSV2Double(groupe.item(5)) > 0 Then
+								ireglement = ireglement & "  COMP : " & VB6.Format(Mmain.MontantSSV2Double(groupe.item(5)), "#0.00") & "€ "
+								ireglement = ireglement & "  ASSURE : " & VB6.Format(Mmain.MontantSSV2Double(groupe.item(3)) - Mmain.MontantSSV2Double(groupe.item(5)) - montantcmu, "#0.00") & "€ "
 							Else
-								ireglement = ireglement & "  ASSURE : " & VB6.Format(interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(3)) - montantcmu, "#0.00") & "€ "
+								ireglement = ireglement & "  ASSURE : " & VB6.Format(Mmain.MontantSSV2Double(groupe.item(3)) - montantcmu, "#0.00") & "€ "
 							End If
 						Else
 							ireglement = ireglement & " -  PAS DE TIERS PAYANT"
@@ -299,13 +317,13 @@ Module mreglement
 							identcounter = identcounter + 1
 							rs2.AddNew()
 							rs2.Fields("nofse").Value = nofact
-							rs2.Fields("montantpaye").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
-							rs2.Fields("montantdu").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
-							rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
+							rs2.Fields("montantpaye").Value = Mmain.MontantSSV2Double(groupe.item(1)) - montantcmu
+							rs2.Fields("montantdu").Value = Mmain.MontantSSV2Double(groupe.item(1)) - montantcmu
+							rs2.Fields("montanttotal").Value = Mmain.MontantSSV2Double(groupe.item(1)) - montantcmu
 							rs2.Fields("novisite").Value = nofact
 							rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 							rs2.Fields("hp").Value = "1"
-							rs2.Fields("identps").Value = structures_publiques_cps.identtableprat
+							rs2.Fields("identps").Value = vbcartecps.identtableprat
 							rs2.Fields("identpatient").Value = rsdes.Fields("SDES_NOPATIENT").Value
 							rs2.Fields("devise").Value = "E"
 							rs2.Fields("datefds").Value = rsdes.Fields("sdes_datfse").Value
@@ -323,18 +341,18 @@ Module mreglement
 							' patient share minus that share and CMU is positive. For example,
 							' with total 100, AMO 70, patient share 30, complementary 20 and no
 							' CMU, the patient paid 10, CPAM owes 70 and COMP owes 20.
-							If interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5)) > 0 Then
-								If interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(3)) - interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5)) - montantcmu > 0 Then
+							If Mmain.MontantSSV2Double(groupe.item(5)) > 0 Then
+								If Mmain.MontantSSV2Double(groupe.item(3)) - Mmain.MontantSSV2Double(groupe.item(5)) - montantcmu > 0 Then
 									identcounter = identcounter + 1
 									rs2.AddNew()
 									rs2.Fields("nofse").Value = nofact
-									rs2.Fields("montantpaye").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(3)) - interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5)) - montantcmu
+									rs2.Fields("montantpaye").Value = Mmain.MontantSSV2Double(groupe.item(3)) - Mmain.MontantSSV2Double(groupe.item(5)) - montantcmu
 									rs2.Fields("montantdu").Value = 0
-									rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
+									rs2.Fields("montanttotal").Value = Mmain.MontantSSV2Double(groupe.item(1)) - montantcmu
 									rs2.Fields("novisite").Value = nofact
 									rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 									rs2.Fields("hp").Value = "1"
-									rs2.Fields("identps").Value = structures_publiques_cps.identtableprat
+									rs2.Fields("identps").Value = vbcartecps.identtableprat
 									rs2.Fields("identpatient").Value = rsdes.Fields("SDES_NOPATIENT").Value
 									rs2.Fields("devise").Value = "E"
 									rs2.Fields("datefds").Value = rsdes.Fields("sdes_datfse").Value
@@ -354,12 +372,12 @@ Module mreglement
 								rs2.AddNew()
 								rs2.Fields("nofse").Value = nofact
 								rs2.Fields("montantpaye").Value = 0
-								rs2.Fields("montantdu").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(2))
-								rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
+								rs2.Fields("montantdu").Value = Mmain.MontantSSV2Double(groupe.item(2))
+								rs2.Fields("montanttotal").Value = Mmain.MontantSSV2Double(groupe.item(1)) - montantcmu
 								rs2.Fields("novisite").Value = nofact
 								rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 								rs2.Fields("hp").Value = "1"
-								rs2.Fields("identps").Value = structures_publiques_cps.identtableprat
+								rs2.Fields("identps").Value = vbcartecps.identtableprat
 								rs2.Fields("identpatient").Value = rsdes.Fields("SDES_NOPATIENT").Value
 								rs2.Fields("devise").Value = "E"
 								rs2.Fields("datefds").Value = rsdes.Fields("sdes_datfse").Value
@@ -376,12 +394,12 @@ Module mreglement
 								rs2.AddNew()
 								rs2.Fields("nofse").Value = nofact
 								rs2.Fields("montantpaye").Value = 0
-								rs2.Fields("montantdu").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(5))
-								rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
+								rs2.Fields("montantdu").Value = Mmain.MontantSSV2Double(groupe.item(5))
+								rs2.Fields("montanttotal").Value = Mmain.MontantSSV2Double(groupe.item(1)) - montantcmu
 								rs2.Fields("novisite").Value = nofact
 								rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 								rs2.Fields("hp").Value = "1"
-								rs2.Fields("identps").Value = structures_publiques_cps.identtableprat
+								rs2.Fields("identps").Value = vbcartecps.identtableprat
 								rs2.Fields("identpatient").Value = rsdes.Fields("SDES_NOPATIENT").Value
 								rs2.Fields("devise").Value = "E"
 								rs2.Fields("datefds").Value = rsdes.Fields("sdes_datfse").Value
@@ -397,17 +415,17 @@ Module mreglement
 							Else
 								' Without a complementary share, the whole patient share less CMU
 								' counts as paid, followed by one row owed by CPAM.
-								If interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(3)) - montantcmu > 0 Then
+								If Mmain.MontantSSV2Double(groupe.item(3)) - montantcmu > 0 Then
 									identcounter = identcounter + 1
 									rs2.AddNew()
 									rs2.Fields("nofse").Value = nofact
-									rs2.Fields("montantpaye").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(3)) - montantcmu
+									rs2.Fields("montantpaye").Value = Mmain.MontantSSV2Double(groupe.item(3)) - montantcmu
 									rs2.Fields("montantdu").Value = 0
-									rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
+									rs2.Fields("montanttotal").Value = Mmain.MontantSSV2Double(groupe.item(1)) - montantcmu
 									rs2.Fields("novisite").Value = nofact
 									rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 									rs2.Fields("hp").Value = "1"
-									rs2.Fields("identps").Value = structures_publiques_cps.identtableprat
+									rs2.Fields("identps").Value = vbcartecps.identtableprat
 									rs2.Fields("identpatient").Value = rsdes.Fields("SDES_NOPATIENT").Value
 									rs2.Fields("devise").Value = "E"
 									rs2.Fields("datefds").Value = rsdes.Fields("sdes_datfse").Value
@@ -425,12 +443,12 @@ Module mreglement
 								rs2.AddNew()
 								rs2.Fields("nofse").Value = nofact
 								rs2.Fields("montantpaye").Value = 0
-								rs2.Fields("montantdu").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(2))
-								rs2.Fields("montanttotal").Value = interface_entree_generale_librairie.MontantSSV2Double(groupe.Champ(1)) - montantcmu
+								rs2.Fields("montantdu").Value = Mmain.MontantSSV2Double(groupe.item(2))
+								rs2.Fields("montanttotal").Value = Mmain.MontantSSV2Double(groupe.item(1)) - montantcmu
 								rs2.Fields("novisite").Value = nofact
 								rs2.Fields("patient").Value = Trim(videsinull(rsdes.Fields("sdes_nompatient"))) & " " & Trim(videsinull(rsdes.Fields("sdes_prenompatient")))
 								rs2.Fields("hp").Value = "1"
-								rs2.Fields("identps").Value = structures_publiques_cps.identtableprat
+								rs2.Fields("identps").Value = vbcartecps.identtableprat
 								rs2.Fields("identpatient").Value = rsdes.Fields("SDES_NOPATIENT").Value
 								rs2.Fields("devise").Value = "E"
 								rs2.Fields("datefds").Value = rsdes.Fields("sdes_datfse").Value

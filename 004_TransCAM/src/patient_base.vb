@@ -9,9 +9,19 @@ Imports TransCAM_Library.interface_entree_generale_librairie
 Imports TransCAM_Library.Strfse
 Imports TransCAM_Library.structures_publiques_librairie
 Imports TransCAM_Library.UpgradeSupport
-Imports cps = TransCAM_Library.structures_publiques_cps
+Imports cps = Teleservices.structures_publiques_cps
 
 Public Module patient_base
+    ''' <summary>
+    ''' Opened by open_base_patient; every query and update in this module goes through it.
+    ''' </summary>
+    Public base_patient As DAO.Database
+    ''' <summary>
+    ''' The current patient set. Most members read or write its current row and test EOF And BOF for
+    ''' an empty set. It is replaced through db_dyna_patient or the selection methods.
+    ''' </summary>
+    Public dyna_patient As DAO.Recordset
+
     ''' <summary>
     ''' Parallel to the list returned by getListePatients: entry i is the identifiant of line i.
     ''' </summary>
@@ -22,6 +32,18 @@ Public Module patient_base
     Public listeIdentifiantsOriente As New List(Of Integer)
 
     ''' <summary>
+    ''' A failure only shows the message. base_patient keeps its previous value, which is Nothing on
+    ''' first use.
+    ''' </summary>
+    Public Sub open_base_patient()
+        Try
+            base_patient = DAODBEngine_definst.OpenDatabase(accesbd32.basepatient)
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Charge les données patient depuis la carte vitale
     ''' sur une base de recherche strictement localisée
     ''' </summary>
@@ -30,181 +52,181 @@ Public Module patient_base
         ' The accident and family blocks are emptied before Initialize, and the counters of
         ' cbenef(1) are zeroed after it. This keeps values from a previously read card out of
         ' these parts.
-        Global.structures_publiques_cartevitale.VITALE.accidenttravail.Type = 0
-        Global.structures_publiques_cartevitale.VITALE.accidenttravail.Fields = New String(0) {}
-        Global.structures_publiques_cartevitale.VITALE.accidenttravail.FieldsCount = 0
-        Global.structures_publiques_cartevitale.VITALE.amofamille.Type = 0
-        Global.structures_publiques_cartevitale.VITALE.amofamille.Fields = New String(0) {}
-        Global.structures_publiques_cartevitale.VITALE.amofamille.FieldsCount = 0
+        Teleservices.structures_publiques_cartevitale.VITALE.accidenttravail.Type = 0
+        Teleservices.structures_publiques_cartevitale.VITALE.accidenttravail.Fields = New String(0) {}
+        Teleservices.structures_publiques_cartevitale.VITALE.accidenttravail.FieldsCount = 0
+        Teleservices.structures_publiques_cartevitale.VITALE.amofamille.Type = 0
+        Teleservices.structures_publiques_cartevitale.VITALE.amofamille.Fields = New String(0) {}
+        Teleservices.structures_publiques_cartevitale.VITALE.amofamille.FieldsCount = 0
 
-        Global.structures_publiques_cartevitale.VITALE.Initialize()
-        Global.structures_publiques_cartevitale.VITALE.cbenef(1).nbdonneescomp = 0
-        Global.structures_publiques_cartevitale.VITALE.cbenef(1).nbmutuelle = 0
-        Global.structures_publiques_cartevitale.VITALE.cbenef(1).nbpercc = 0
-        Global.structures_publiques_cartevitale.VITALE.cbenef(1).nbperdamo = 0
-        Global.structures_publiques_cartevitale.VITALE.cbenef(1).nbpermutuelle = 0
+        Teleservices.structures_publiques_cartevitale.VITALE.Initialize()
+        Teleservices.structures_publiques_cartevitale.VITALE.cbenef(1).nbdonneescomp = 0
+        Teleservices.structures_publiques_cartevitale.VITALE.cbenef(1).nbmutuelle = 0
+        Teleservices.structures_publiques_cartevitale.VITALE.cbenef(1).nbpercc = 0
+        Teleservices.structures_publiques_cartevitale.VITALE.cbenef(1).nbperdamo = 0
+        Teleservices.structures_publiques_cartevitale.VITALE.cbenef(1).nbpermutuelle = 0
         ' New String(17) has indices 0 to 17, which are the 18 entries declared in FieldsCount
         ' below. Any index constant used on benef must stay under 18.
-        Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+        Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).Fields = New String(17) {}
-        Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+        Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).FieldsCount = 18
-        Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+        Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).Type = 104
         ' New String(14) gives 15 entries, indices 0 to 14; the assure index constants used below
         ' must fall in that range.
-        Global.structures_publiques_cartevitale.VITALE.assure.Fields = New String(14) {}
-        Global.structures_publiques_cartevitale.VITALE.assure.Type = 101
-        Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-            Global.structures_publiques_cartevitale.VITALE_NUMERO_IMMAT
+        Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields = New String(14) {}
+        Teleservices.structures_publiques_cartevitale.VITALE.assure.Type = 101
+        Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+            Teleservices.structures_publiques_cartevitale.VITALE_NUMERO_IMMAT
         ) = accesbd32.videsinull(dyna_patient.Fields("secuassu"))
-        Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-            Global.structures_publiques_cartevitale.VITALE_CLE_MATRICULE
+        Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+            Teleservices.structures_publiques_cartevitale.VITALE_CLE_MATRICULE
         ) = accesbd32.videsinull(dyna_patient.Fields("clesecuassu"))
-        Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-            Global.structures_publiques_cartevitale.VITALE_TYPE_IDENTIFICATION
+        Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+            Teleservices.structures_publiques_cartevitale.VITALE_TYPE_IDENTIFICATION
         ) = accesbd32.videsinull(dyna_patient.Fields("typeimmat"))
         ' Numeric codes are zero-padded to a fixed width: regime "1" becomes "01", centre "12"
         ' becomes "0012", caisse "5" becomes "005".
-        Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-            Global.structures_publiques_cartevitale.VITALE_CODE_REGIME
+        Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+            Teleservices.structures_publiques_cartevitale.VITALE_CODE_REGIME
         ) = Format(accesbd32.videsinull(dyna_patient.Fields("regime")), "00")
-        Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-            Global.structures_publiques_cartevitale.VITALE_CENTRE_GESTIONNAIRE
+        Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+            Teleservices.structures_publiques_cartevitale.VITALE_CENTRE_GESTIONNAIRE
         ) = Format(accesbd32.videsinull(dyna_patient.Fields("centregest")), "0000")
-        Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-            Global.structures_publiques_cartevitale.VITALE_CAISSE_GESTIONNAIRE
+        Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+            Teleservices.structures_publiques_cartevitale.VITALE_CAISSE_GESTIONNAIRE
         ) = Format(accesbd32.videsinull(dyna_patient.Fields("caissegest")), "000")
-        Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-            Global.structures_publiques_cartevitale.VITALE_CODE_GESTION
+        Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+            Teleservices.structures_publiques_cartevitale.VITALE_CODE_GESTION
         ) = Format(accesbd32.videsinull(dyna_patient.Fields("codegestion")), "00")
-        Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+        Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).Fields(11) = ""
-        Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+        Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).Fields(13) = ""
-        Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+        Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).Fields(14) = ""
         ' With no maiden name, the stored nom is the patronymic name and the usual name stays
         ' empty. With one, nomjf becomes the patronymic name and nom the usual name. Only nom goes
         ' through ucasejc here; nomjf is copied as stored.
         If accesbd32.videsinull(dyna_patient.Fields("nomjf")).Length = 0 Then
-            Global.structures_publiques_cartevitale.VITALE.benef(
-                Global.structures_publiques_cartevitale.benec
+            Teleservices.structures_publiques_cartevitale.VITALE.benef(
+                Teleservices.structures_publiques_cartevitale.benec
                 ).Fields(
-                Global.structures_publiques_cartevitale.VITALE_NOM_PATRO
+                Teleservices.structures_publiques_cartevitale.VITALE_NOM_PATRO
                 ) = ucasejc(accesbd32.videsinull(dyna_patient.Fields("nom")))
-            Global.structures_publiques_cartevitale.VITALE.benef(
-                Global.structures_publiques_cartevitale.benec
+            Teleservices.structures_publiques_cartevitale.VITALE.benef(
+                Teleservices.structures_publiques_cartevitale.benec
                 ).Fields(
-                Global.structures_publiques_cartevitale.VITALE_NOM_USUEL
+                Teleservices.structures_publiques_cartevitale.VITALE_NOM_USUEL
                 ) = ""
         Else
-            Global.structures_publiques_cartevitale.VITALE.benef(
-                Global.structures_publiques_cartevitale.benec
+            Teleservices.structures_publiques_cartevitale.VITALE.benef(
+                Teleservices.structures_publiques_cartevitale.benec
                 ).Fields(
-                Global.structures_publiques_cartevitale.VITALE_NOM_PATRO
+                Teleservices.structures_publiques_cartevitale.VITALE_NOM_PATRO
                 ) = accesbd32.videsinull(dyna_patient.Fields("nomjf"))
-            Global.structures_publiques_cartevitale.VITALE.benef(
-                Global.structures_publiques_cartevitale.benec
+            Teleservices.structures_publiques_cartevitale.VITALE.benef(
+                Teleservices.structures_publiques_cartevitale.benec
                 ).Fields(
-                Global.structures_publiques_cartevitale.VITALE_NOM_USUEL
+                Teleservices.structures_publiques_cartevitale.VITALE_NOM_USUEL
                 ) = ucasejc(accesbd32.videsinull(dyna_patient.Fields("nom")))
         End If
-        Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+        Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).Fields(
-            Global.structures_publiques_cartevitale.VITALE_PRENOM
+            Teleservices.structures_publiques_cartevitale.VITALE_PRENOM
             ) = ucasejc(accesbd32.videsinull(dyna_patient.Fields("prenom")))
         ' Without datelunaire, the card birth date is rebuilt from dnaiss as yyyymmdd followed by
         ' "0000", which is 12 characters. Otherwise the stored datelunaire text gets the same
         ' suffix, so it is expected to hold eight yyyymmdd digits.
         If IsDBNull(dyna_patient.Fields("datelunaire").Value) Then
-            Global.structures_publiques_cartevitale.VITALE.benef(
-                Global.structures_publiques_cartevitale.benec
+            Teleservices.structures_publiques_cartevitale.VITALE.benef(
+                Teleservices.structures_publiques_cartevitale.benec
                 ).Fields(
-                Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE
+                Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE
                 ) = Format(Year(Date.FromOADate(accesbd32.zerosinull(dyna_patient.Fields("dnaiss")))), "0000") &
                 Format(Month(Date.FromOADate(accesbd32.zerosinull(dyna_patient.Fields("dnaiss")))), "00") &
                 Format(Microsoft.VisualBasic.DateAndTime.Day(Date.FromOADate(accesbd32.zerosinull(dyna_patient.Fields("dnaiss")))), "00") &
                 "0000"
         Else
-            Global.structures_publiques_cartevitale.VITALE.benef(
-                Global.structures_publiques_cartevitale.benec
+            Teleservices.structures_publiques_cartevitale.VITALE.benef(
+                Teleservices.structures_publiques_cartevitale.benec
                 ).Fields(
-                Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE
+                Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE
                 ) = (dyna_patient.Fields("datelunaire").Value & "0000")
         End If
-        Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+        Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).Fields(
-            Global.structures_publiques_cartevitale.VITALE_ADRESSE
+            Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE
             ) = ""
-        Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+        Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).Fields(
-            Global.structures_publiques_cartevitale.VITALE_ADRESSE2
+            Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE2
             ) = ucasejc(accesbd32.videsinull(dyna_patient.Fields("adresse")))
-        Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+        Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).Fields(
-            Global.structures_publiques_cartevitale.VITALE_ADRESSE3
+            Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE3
             ) = ""
-        Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+        Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).Fields(
-            Global.structures_publiques_cartevitale.VITALE_ADRESSE4
+            Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE4
             ) = ""
         ' Postal code and town are joined with one space and cut to 32 characters.
         ' mise_a_jour_champs_patient splits this same line back at position 5.
-        Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+        Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).Fields(
-            Global.structures_publiques_cartevitale.VITALE_ADRESSE5
+            Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE5
             ) = Left(ucasejc(accesbd32.videsinull(dyna_patient.Fields("cp"))) & " " & ucasejc(accesbd32.videsinull(dyna_patient.Fields("ville"))), 32)
-        Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+        Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).Fields(
-            Global.structures_publiques_cartevitale.VITALE_RANG_GEMELLAIRE
+            Teleservices.structures_publiques_cartevitale.VITALE_RANG_GEMELLAIRE
             ) = accesbd32.videsinull(dyna_patient.Fields("ranggem"))
-        Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+        Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).Fields(
-            Global.structures_publiques_cartevitale.VITALE_QUALITE
+            Teleservices.structures_publiques_cartevitale.VITALE_QUALITE
             ) = Format(accesbd32.videsinull(dyna_patient.Fields("qualite")), "00")
 
         ' This path fills only slot 1 of patient, while the card fields go to benef(benec); benec
         ' is not set here.
-        Global.structures_publiques_cartevitale.indpat = 1
+        Teleservices.structures_publiques_cartevitale.indpat = 1
         ' patient(1).nom is taken from the patronymic field, so for a patient with a maiden name
         ' it holds nomjf, not nom.
-        Global.structures_publiques_cartevitale.patient(
-            Global.structures_publiques_cartevitale.indpat
+        Teleservices.structures_publiques_cartevitale.patient(
+            Teleservices.structures_publiques_cartevitale.indpat
             ).nom =
-            Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+            Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).Fields(
-            Global.structures_publiques_cartevitale.VITALE_NOM_PATRO
+            Teleservices.structures_publiques_cartevitale.VITALE_NOM_PATRO
             )
-        Global.structures_publiques_cartevitale.patient(
-            Global.structures_publiques_cartevitale.indpat
+        Teleservices.structures_publiques_cartevitale.patient(
+            Teleservices.structures_publiques_cartevitale.indpat
             ).prenom =
-            Global.structures_publiques_cartevitale.VITALE.benef(
-            Global.structures_publiques_cartevitale.benec
+            Teleservices.structures_publiques_cartevitale.VITALE.benef(
+            Teleservices.structures_publiques_cartevitale.benec
             ).Fields(
-            Global.structures_publiques_cartevitale.VITALE_PRENOM
+            Teleservices.structures_publiques_cartevitale.VITALE_PRENOM
             )
-        Global.structures_publiques_cartevitale.patient(
-            Global.structures_publiques_cartevitale.indpat
+        Teleservices.structures_publiques_cartevitale.patient(
+            Teleservices.structures_publiques_cartevitale.indpat
             ).nomass =
             ucasejc(accesbd32.videsinull(dyna_patient.Fields("nomassu")))
-        Global.structures_publiques_cartevitale.patient(
-            Global.structures_publiques_cartevitale.indpat
+        Teleservices.structures_publiques_cartevitale.patient(
+            Teleservices.structures_publiques_cartevitale.indpat
             ).prenomass =
             ucasejc(accesbd32.videsinull(dyna_patient.Fields("prenomassu")))
         ' The display date comes from dnaiss only when datelunaire is not numeric. A numeric
@@ -212,14 +234,14 @@ Public Module patient_base
         ' and dnaiss is not a date, datenais is not assigned here.
         If Not IsNumeric(dyna_patient.Fields("datelunaire").Value) Then
             If IsDate(dyna_patient.Fields("dnaiss").Value) Then
-                Global.structures_publiques_cartevitale.patient(
-                    Global.structures_publiques_cartevitale.indpat
+                Teleservices.structures_publiques_cartevitale.patient(
+                    Teleservices.structures_publiques_cartevitale.indpat
                     ).datenais = Format(dyna_patient.Fields("dnaiss").Value, "dd/mm/yyyy")
             Else
             End If
         Else
-            Global.structures_publiques_cartevitale.patient(
-                Global.structures_publiques_cartevitale.indpat
+            Teleservices.structures_publiques_cartevitale.patient(
+                Teleservices.structures_publiques_cartevitale.indpat
                 ).datenais =
                 Microsoft.VisualBasic.Right(dyna_patient.Fields("datelunaire").Value, 2) & "/" &
                 Mid(dyna_patient.Fields("datelunaire").Value, 5, 2) & "/" &
@@ -227,28 +249,28 @@ Public Module patient_base
         End If
         ' A null end date becomes an empty string rather than a date.
         If IsDBNull(dyna_patient.Fields("datefincentpcent").Value) Then
-            Global.structures_publiques_cartevitale.patient(
-                Global.structures_publiques_cartevitale.indpat
+            Teleservices.structures_publiques_cartevitale.patient(
+                Teleservices.structures_publiques_cartevitale.indpat
                 ).datefincentpcent = ""
         Else
-            Global.structures_publiques_cartevitale.patient(
-                Global.structures_publiques_cartevitale.indpat
+            Teleservices.structures_publiques_cartevitale.patient(
+                Teleservices.structures_publiques_cartevitale.indpat
                 ).datefincentpcent = Format(dyna_patient.Fields("datefincentpcent").Value, "dd/mm/yyyy")
         End If
         If IsDBNull(dyna_patient.Fields("datefindroits").Value) Then
-            Global.structures_publiques_cartevitale.patient(
-                Global.structures_publiques_cartevitale.indpat
+            Teleservices.structures_publiques_cartevitale.patient(
+                Teleservices.structures_publiques_cartevitale.indpat
                 ).datefindroits = ""
         Else
-            Global.structures_publiques_cartevitale.patient(
-                Global.structures_publiques_cartevitale.indpat
+            Teleservices.structures_publiques_cartevitale.patient(
+                Teleservices.structures_publiques_cartevitale.indpat
                 ).datefindroits = Format(dyna_patient.Fields("datefindroits").Value, "dd/mm/yyyy")
         End If
         ' A failed check resets benec to 0 but keeps the filled structures. ok_dechargement_tla
         ' and getInfoRtfDeBasePatient treat benec 0 as no usable beneficiary. The two loading
         ' calls below run in both cases.
         If controle_patient_base() < 0 Then
-            Global.structures_publiques_cartevitale.benec = 0
+            Teleservices.structures_publiques_cartevitale.benec = 0
         End If
         Interface_entree_librairie.charge_orgadest(en_smg)
         Interface_entree_librairie.initSTSfse()
@@ -348,19 +370,19 @@ Public Module patient_base
     ''' <param name="indpati"></param>
     Public Sub mise_a_jour_champs_patient(indpati As Integer)
         dyna_patient.Fields("secuassu").Value =
-            Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-                    Global.structures_publiques_cartevitale.VITALE_NUMERO_IMMAT
+            Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+                    Teleservices.structures_publiques_cartevitale.VITALE_NUMERO_IMMAT
                     )
-        dyna_patient.Fields("serievitale").Value = Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-                    Global.structures_publiques_cartevitale.VITALE_NUMERO_SERIE
+        dyna_patient.Fields("serievitale").Value = Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+                    Teleservices.structures_publiques_cartevitale.VITALE_NUMERO_SERIE
                     )
         ' Sex is set only when the column is null. A first digit "1" in the insured number gives
         ' "H"; anything else, including an empty number, gives "F". An existing value is never
         ' replaced.
         If IsDBNull(dyna_patient.Fields("sEXE").Value) Then
             If Microsoft.VisualBasic.Left(
-                            Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-                                    Global.structures_publiques_cartevitale.VITALE_NUMERO_IMMAT
+                            Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+                                    Teleservices.structures_publiques_cartevitale.VITALE_NUMERO_IMMAT
                                     ), 1) = "1" Then
                 dyna_patient.Fields("sEXE").Value = "H"
             Else
@@ -368,72 +390,72 @@ Public Module patient_base
             End If
         End If
         ' The key is stored on two digits: "7" becomes "07", and a non-numeric key gives "00".
-        dyna_patient.Fields("clesecuassu").Value = Format(Val(Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-                    Global.structures_publiques_cartevitale.VITALE_CLE_MATRICULE
+        dyna_patient.Fields("clesecuassu").Value = Format(Val(Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+                    Teleservices.structures_publiques_cartevitale.VITALE_CLE_MATRICULE
                     )), "00")
-        dyna_patient.Fields("typeimmat").Value = Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-                    Global.structures_publiques_cartevitale.VITALE_TYPE_IDENTIFICATION
+        dyna_patient.Fields("typeimmat").Value = Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+                    Teleservices.structures_publiques_cartevitale.VITALE_TYPE_IDENTIFICATION
                     )
-        dyna_patient.Fields("regime").Value = Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-                    Global.structures_publiques_cartevitale.VITALE_CODE_REGIME
+        dyna_patient.Fields("regime").Value = Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+                    Teleservices.structures_publiques_cartevitale.VITALE_CODE_REGIME
                     )
-        dyna_patient.Fields("centregest").Value = Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-                    Global.structures_publiques_cartevitale.VITALE_CENTRE_GESTIONNAIRE
+        dyna_patient.Fields("centregest").Value = Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+                    Teleservices.structures_publiques_cartevitale.VITALE_CENTRE_GESTIONNAIRE
                     )
-        dyna_patient.Fields("caissegest").Value = Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-                    Global.structures_publiques_cartevitale.VITALE_CAISSE_GESTIONNAIRE
+        dyna_patient.Fields("caissegest").Value = Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+                    Teleservices.structures_publiques_cartevitale.VITALE_CAISSE_GESTIONNAIRE
                     )
-        dyna_patient.Fields("codegestion").Value = Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-                    Global.structures_publiques_cartevitale.VITALE_CODE_GESTION
+        dyna_patient.Fields("codegestion").Value = Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+                    Teleservices.structures_publiques_cartevitale.VITALE_CODE_GESTION
                     )
         ' nomassu always comes from beneficiary 1, whatever indpati is.
-        dyna_patient.Fields("nomassu").Value = Global.structures_publiques_cartevitale.VITALE.benef(1).Fields(
-                    Global.structures_publiques_cartevitale.VITALE_NOM_PATRO
+        dyna_patient.Fields("nomassu").Value = Teleservices.structures_publiques_cartevitale.VITALE.benef(1).Fields(
+                    Teleservices.structures_publiques_cartevitale.VITALE_NOM_PATRO
                     )
         ' prenomassu is rewritten only when it differs ignoring case, so a stored value that
         ' differs only in case keeps its casing.
-        If UCase(accesbd32.videsinull(dyna_patient.Fields("prenomassu"))) <> UCase(Global.structures_publiques_cartevitale.VITALE.benef(
+        If UCase(accesbd32.videsinull(dyna_patient.Fields("prenomassu"))) <> UCase(Teleservices.structures_publiques_cartevitale.VITALE.benef(
             1
             ).Fields(
-                    Global.structures_publiques_cartevitale.VITALE_PRENOM
+                    Teleservices.structures_publiques_cartevitale.VITALE_PRENOM
                     )) Then
-            dyna_patient.Fields("prenomassu").Value = Global.structures_publiques_cartevitale.VITALE.benef(1).Fields(
-                        Global.structures_publiques_cartevitale.VITALE_PRENOM
+            dyna_patient.Fields("prenomassu").Value = Teleservices.structures_publiques_cartevitale.VITALE.benef(1).Fields(
+                        Teleservices.structures_publiques_cartevitale.VITALE_PRENOM
                         )
         End If
         ' The same AMO reference date is passed for both date arguments.
         dyna_patient.Fields("codald").Value = Interface_entree_vitale.voirald_maj(
                     indpati,
-                    Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
-                            Global.structures_publiques_cartevitale.VITALE_ALD
+                    Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
+                            Teleservices.structures_publiques_cartevitale.VITALE_ALD
                             ),
                     date_de_reference_AMO,
                     date_de_reference_AMO
                 )
-        dyna_patient.Fields("ranggem").Value = Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
-                    Global.structures_publiques_cartevitale.VITALE_RANG_GEMELLAIRE
+        dyna_patient.Fields("ranggem").Value = Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
+                    Teleservices.structures_publiques_cartevitale.VITALE_RANG_GEMELLAIRE
                     )
         ' The combined number (13 characters plus key) is written to secu only for qualité "00".
         ' getListePatients matches secu against the search text.
-        If Global.structures_publiques_cartevitale.VITALE.benef(
+        If Teleservices.structures_publiques_cartevitale.VITALE.benef(
                         indpati).Fields(
-                        Global.structures_publiques_cartevitale.VITALE_QUALITE
+                        Teleservices.structures_publiques_cartevitale.VITALE_QUALITE
                         ) = "00" Then
             dyna_patient.Fields("secu").Value =
-                        Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-                            Global.structures_publiques_cartevitale.VITALE_NUMERO_IMMAT
+                        Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+                            Teleservices.structures_publiques_cartevitale.VITALE_NUMERO_IMMAT
                             ) &
-                        Global.structures_publiques_cartevitale.VITALE.assure.Fields(
-                            Global.structures_publiques_cartevitale.VITALE_CLE_MATRICULE
+                        Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(
+                            Teleservices.structures_publiques_cartevitale.VITALE_CLE_MATRICULE
                             )
         End If
-        dyna_patient.Fields("qualite").Value = Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
-                    Global.structures_publiques_cartevitale.VITALE_QUALITE
+        dyna_patient.Fields("qualite").Value = Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
+                    Teleservices.structures_publiques_cartevitale.VITALE_QUALITE
                     )
         dyna_patient.Fields("situationfactu").Value = Interface_entree_vitale.getCodeSituation(
                     indpati,
-                    Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
-                            Global.structures_publiques_cartevitale.VITALE_SITUATION
+                    Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
+                            Teleservices.structures_publiques_cartevitale.VITALE_SITUATION
                             )
                     )
         dyna_patient.Fields("tla_typecontexte").Value = accesbd32.videsinull(dyna_patient.Fields("tla_typecontexte"))
@@ -442,12 +464,12 @@ Public Module patient_base
         dyna_patient.Fields("tla_zoneamc").Value = accesbd32.videsinull(dyna_patient.Fields("tla_zoneamc"))
         ' In TLA mode the row is flagged tla_recup, and any other update clears the flag.
         ' ok_dechargement_tla then refuses a TLA invoice unless a card is present.
-        If Global.structures_publiques_cartevitale.VITALE_MODE_TLA Then
+        If Teleservices.structures_publiques_cartevitale.VITALE_MODE_TLA Then
             dyna_patient.Fields("tla_recup").Value = True
             ' Coverage periods are replaced only for read type 2 with at least one period. With
             ' zero periods, the rows already stored stay.
-            If Global.structures_publiques_cartevitale.VITALE_TYPE_LECTURE = 2 Then
-                If Global.structures_publiques_cartevitale.VITALE.cbenef(indpati).nbpercc > 0 Then
+            If Teleservices.structures_publiques_cartevitale.VITALE_TYPE_LECTURE = 2 Then
+                If Teleservices.structures_publiques_cartevitale.VITALE.cbenef(indpati).nbpercc > 0 Then
                     Dim strSelect As String = "select * from periodecodecouv where idpatient=" & Trim(dyna_patient.Fields("identifiant").Value)
                     Dim rs As DAO.Recordset = base_patient.OpenRecordset(strSelect, DAO.RecordsetTypeEnum.dbOpenDynaset)
                     While Not rs.EOF
@@ -456,21 +478,21 @@ Public Module patient_base
                     End While
                     ' percc is 1-based. Fields 0 to 3 are start date, end date, ALD code and
                     ' situation code, and an empty date is stored as Null.
-                    For i As Integer = 1 To Global.structures_publiques_cartevitale.VITALE.cbenef(indpati).nbpercc
+                    For i As Integer = 1 To Teleservices.structures_publiques_cartevitale.VITALE.cbenef(indpati).nbpercc
                         rs.AddNew()
                         rs.Fields("idpatient").Value = dyna_patient.Fields("identifiant").Value
-                        If Global.structures_publiques_cartevitale.VITALE.cbenef(indpati).percc(i).Fields(0) = "" Then
+                        If Teleservices.structures_publiques_cartevitale.VITALE.cbenef(indpati).percc(i).Fields(0) = "" Then
                             rs.Fields("datedebut").Value = DBNull.Value
                         Else
-                            rs.Fields("datedebut").Value = Interface_entree_vitale.cvdatejjmmaaaa(Global.structures_publiques_cartevitale.VITALE.cbenef(indpati).percc(i).Fields(0))
+                            rs.Fields("datedebut").Value = Interface_entree_vitale.cvdatejjmmaaaa(Teleservices.structures_publiques_cartevitale.VITALE.cbenef(indpati).percc(i).Fields(0))
                         End If
-                        If Global.structures_publiques_cartevitale.VITALE.cbenef(indpati).percc(i).Fields(1) = "" Then
+                        If Teleservices.structures_publiques_cartevitale.VITALE.cbenef(indpati).percc(i).Fields(1) = "" Then
                             rs.Fields("datefin").Value = DBNull.Value
                         Else
-                            rs.Fields("datefin").Value = Interface_entree_vitale.cvdatejjmmaaaa(Global.structures_publiques_cartevitale.VITALE.cbenef(indpati).percc(i).Fields(1))
+                            rs.Fields("datefin").Value = Interface_entree_vitale.cvdatejjmmaaaa(Teleservices.structures_publiques_cartevitale.VITALE.cbenef(indpati).percc(i).Fields(1))
                         End If
-                        rs.Fields("codeald").Value = Global.structures_publiques_cartevitale.VITALE.cbenef(indpati).percc(i).Fields(2)
-                        rs.Fields("codesitu").Value = Global.structures_publiques_cartevitale.VITALE.cbenef(indpati).percc(i).Fields(3)
+                        rs.Fields("codeald").Value = Teleservices.structures_publiques_cartevitale.VITALE.cbenef(indpati).percc(i).Fields(2)
+                        rs.Fields("codesitu").Value = Teleservices.structures_publiques_cartevitale.VITALE.cbenef(indpati).percc(i).Fields(3)
                         rs.Update(1)
                     Next i
                 End If
@@ -480,95 +502,95 @@ Public Module patient_base
         End If
         ' For read type 2 the complementary cover comes from facfse.ident.cc; otherwise it comes
         ' from the card's beneficiary fields.
-        If Global.structures_publiques_cartevitale.VITALE_TYPE_LECTURE = 2 Then
+        If Teleservices.structures_publiques_cartevitale.VITALE_TYPE_LECTURE = 2 Then
             ' The adherent number is written only when a contract is present and voirdroitscomp
             ' answers "O" at the AMC reference date. Otherwise the stored number is kept.
-            If TransCAM_Library.Strfse.facfse.ident.cc.contrat <> "" And Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, TransCAM_Library.Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
-                dyna_patient.Fields("noadhermut").Value = TransCAM_Library.Strfse.facfse.ident.cc.noadherent
+            If Strfse.facfse.ident.cc.contrat <> "" And Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
+                dyna_patient.Fields("noadhermut").Value = Strfse.facfse.ident.cc.noadherent
             End If
-            dyna_patient.Fields("identmutuelle").Value = Rtrim(TransCAM_Library.Strfse.facfse.ident.cc.contrat)
-            dyna_patient.Fields("hotegestionnaireAMC").Value = TransCAM_Library.Strfse.facfse.ident.cc.hote
-            dyna_patient.Fields("traitementAMC").Value = TransCAM_Library.Strfse.facfse.ident.cc.indictrt
-            dyna_patient.Fields("domaineAMC").Value = Trim(TransCAM_Library.Strfse.facfse.ident.cc.domaine)
-            dyna_patient.Fields("routagefluxAMC").Value = TransCAM_Library.Strfse.facfse.ident.cc.Routage
-            dyna_patient.Fields("aiguillageSTS").Value = TransCAM_Library.Strfse.facfse.ident.cc.aiguillage
-            dyna_patient.Fields("noamc").Value = TransCAM_Library.Strfse.facfse.ident.cc.numeroAMC
-            dyna_patient.Fields("noassureAMC").Value = TransCAM_Library.Strfse.facfse.ident.cc.identifiantassureAMC
+            dyna_patient.Fields("identmutuelle").Value = Rtrim(Strfse.facfse.ident.cc.contrat)
+            dyna_patient.Fields("hotegestionnaireAMC").Value = Strfse.facfse.ident.cc.hote
+            dyna_patient.Fields("traitementAMC").Value = Strfse.facfse.ident.cc.indictrt
+            dyna_patient.Fields("domaineAMC").Value = Trim(Strfse.facfse.ident.cc.domaine)
+            dyna_patient.Fields("routagefluxAMC").Value = Strfse.facfse.ident.cc.Routage
+            dyna_patient.Fields("aiguillageSTS").Value = Strfse.facfse.ident.cc.aiguillage
+            dyna_patient.Fields("noamc").Value = Strfse.facfse.ident.cc.numeroAMC
+            dyna_patient.Fields("noassureAMC").Value = Strfse.facfse.ident.cc.identifiantassureAMC
         Else
-            dyna_patient.Fields("identmutuelle").Value = Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
-                        Global.structures_publiques_cartevitale.VITALE_COMPL_MUTUELLE
+            dyna_patient.Fields("identmutuelle").Value = Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
+                        Teleservices.structures_publiques_cartevitale.VITALE_COMPL_MUTUELLE
                         )
             ' droitsmutuelle stores the raw answer of voirdroitscomp at the AMC reference date.
-            dyna_patient.Fields("droitsmutuelle").Value = Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, TransCAM_Library.Strfse.facfse.ident.en_AME, Date.MinValue)
-            dyna_patient.Fields("garantiesmutuelle").Value = Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
-                        Global.structures_publiques_cartevitale.VITALE_COMPL_GARANTIES
+            dyna_patient.Fields("droitsmutuelle").Value = Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, Strfse.facfse.ident.en_AME, Date.MinValue)
+            dyna_patient.Fields("garantiesmutuelle").Value = Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
+                        Teleservices.structures_publiques_cartevitale.VITALE_COMPL_GARANTIES
                         )
             ' Outside TLA mode the adherent number follows the same rule, but the test is on the
             ' adherent number itself rather than on the contract.
-            If Not Global.structures_publiques_cartevitale.VITALE_MODE_TLA Then
-                If TransCAM_Library.Strfse.facfse.ident.cc.noadherent <> "" And Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, TransCAM_Library.Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
-                    dyna_patient.Fields("noadhermut").Value = TransCAM_Library.Strfse.facfse.ident.cc.noadherent
+            If Not Teleservices.structures_publiques_cartevitale.VITALE_MODE_TLA Then
+                If Strfse.facfse.ident.cc.noadherent <> "" And Interface_entree_vitale.voirdroitscomp(indpati, date_de_reference_AMC, Strfse.facfse.ident.en_AME, Date.MinValue) = "O" Then
+                    dyna_patient.Fields("noadhermut").Value = Strfse.facfse.ident.cc.noadherent
                 End If
             End If
-            dyna_patient.Fields("garantiesmutuelle").Value = Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
-                        Global.structures_publiques_cartevitale.VITALE_COMPL_GARANTIES
+            dyna_patient.Fields("garantiesmutuelle").Value = Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
+                        Teleservices.structures_publiques_cartevitale.VITALE_COMPL_GARANTIES
                         )
         End If
-        Global.structures_publiques_cartevitale.patient(indpati).nom = Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
-                    Global.structures_publiques_cartevitale.VITALE_NOM_PATRO
+        Teleservices.structures_publiques_cartevitale.patient(indpati).nom = Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
+                    Teleservices.structures_publiques_cartevitale.VITALE_NOM_PATRO
                     )
-        Global.structures_publiques_cartevitale.patient(indpati).prenom = Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
-                    Global.structures_publiques_cartevitale.VITALE_PRENOM
+        Teleservices.structures_publiques_cartevitale.patient(indpati).prenom = Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
+                    Teleservices.structures_publiques_cartevitale.VITALE_PRENOM
                     )
         ' Address lines are joined with CRLF in card order. The first line is always taken as is;
         ' the next three are added only when not blank.
-        Global.structures_publiques_cartevitale.patient(indpati).adresse = Global.structures_publiques_cartevitale.VITALE.benef(
+        Teleservices.structures_publiques_cartevitale.patient(indpati).adresse = Teleservices.structures_publiques_cartevitale.VITALE.benef(
             indpati
             ).Fields(
-                    Global.structures_publiques_cartevitale.VITALE_ADRESSE
+                    Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE
                     )
-        If Trim(Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
-                Global.structures_publiques_cartevitale.VITALE_ADRESSE2)) <> "" Then
-            Global.structures_publiques_cartevitale.patient(
+        If Trim(Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
+                Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE2)) <> "" Then
+            Teleservices.structures_publiques_cartevitale.patient(
                 indpati
-                ).adresse = Global.structures_publiques_cartevitale.patient(
+                ).adresse = Teleservices.structures_publiques_cartevitale.patient(
                     indpati
-                    ).adresse & vbCrLf & Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
-                    Global.structures_publiques_cartevitale.VITALE_ADRESSE2
+                    ).adresse & vbCrLf & Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
+                    Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE2
                     )
         End If
-        If Trim(Global.structures_publiques_cartevitale.VITALE.benef(
+        If Trim(Teleservices.structures_publiques_cartevitale.VITALE.benef(
                     indpati).Fields(
-                    Global.structures_publiques_cartevitale.VITALE_ADRESSE3
+                    Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE3
                     )) <> "" Then
-            Global.structures_publiques_cartevitale.patient(
+            Teleservices.structures_publiques_cartevitale.patient(
                     indpati
-                    ).adresse = Global.structures_publiques_cartevitale.patient(
+                    ).adresse = Teleservices.structures_publiques_cartevitale.patient(
                         indpati
-                        ).adresse & vbCrLf & Global.structures_publiques_cartevitale.VITALE.benef(
+                        ).adresse & vbCrLf & Teleservices.structures_publiques_cartevitale.VITALE.benef(
                         indpati
                         ).Fields(
-                        Global.structures_publiques_cartevitale.VITALE_ADRESSE3)
+                        Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE3)
         End If
-        If Trim(Global.structures_publiques_cartevitale.VITALE.benef(
+        If Trim(Teleservices.structures_publiques_cartevitale.VITALE.benef(
                         indpati
                         ).Fields(
-                        Global.structures_publiques_cartevitale.VITALE_ADRESSE4
+                        Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE4
                         )) <> "" Then
-            Global.structures_publiques_cartevitale.patient(
+            Teleservices.structures_publiques_cartevitale.patient(
                     indpati
-                    ).adresse = Global.structures_publiques_cartevitale.patient(
+                    ).adresse = Teleservices.structures_publiques_cartevitale.patient(
                         indpati
-                        ).adresse & vbCrLf & Global.structures_publiques_cartevitale.VITALE.benef(
+                        ).adresse & vbCrLf & Teleservices.structures_publiques_cartevitale.VITALE.benef(
                         indpati
                     ).Fields(
-                        Global.structures_publiques_cartevitale.VITALE_ADRESSE4
+                        Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE4
                     )
         End If
-        If Trim(Global.structures_publiques_cartevitale.VITALE.benef(
+        If Trim(Teleservices.structures_publiques_cartevitale.VITALE.benef(
                         indpati
                     ).Fields(
-                        Global.structures_publiques_cartevitale.VITALE_ADRESSE5
+                        Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE5
                     )) <> "" Then
             ' The last address line is split into postal code and town only when its first five
             ' characters are numeric and above 1000. Example: "12345 VILLE" gives cp "12345" and
@@ -576,97 +598,97 @@ Public Module patient_base
             ' "AB CDE" is appended to the address instead.
             If IsNumeric(
                     Left(
-                        Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
-                            Global.structures_publiques_cartevitale.VITALE_ADRESSE5
+                        Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
+                            Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE5
                             ), 5)) Then
                 ' Left returns text, and the comparison with 1000 converts it to a number. So
                 ' "01000" counts as 1000 and is not taken as a postal code.
                 If Left(
-                        Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
-                            Global.structures_publiques_cartevitale.VITALE_ADRESSE5
+                        Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
+                            Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE5
                             ), 5) > 1000 Then
-                    Global.structures_publiques_cartevitale.patient(
+                    Teleservices.structures_publiques_cartevitale.patient(
                         indpati
-                        ).cp = Left(Global.structures_publiques_cartevitale.VITALE.benef(
+                        ).cp = Left(Teleservices.structures_publiques_cartevitale.VITALE.benef(
                         indpati
                     ).Fields(
-                        Global.structures_publiques_cartevitale.VITALE_ADRESSE5
+                        Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE5
                     ), 5)
-                    Global.structures_publiques_cartevitale.patient(
+                    Teleservices.structures_publiques_cartevitale.patient(
                         indpati
-                        ).ville = Right(Global.structures_publiques_cartevitale.VITALE.benef(
+                        ).ville = Right(Teleservices.structures_publiques_cartevitale.VITALE.benef(
                         indpati
                     ).Fields(
-                        Global.structures_publiques_cartevitale.VITALE_ADRESSE5
-                    ), Len(Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
-                        Global.structures_publiques_cartevitale.VITALE_ADRESSE5
+                        Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE5
+                    ), Len(Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(
+                        Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE5
                     )) - 5)
                 Else
-                    Global.structures_publiques_cartevitale.patient(
+                    Teleservices.structures_publiques_cartevitale.patient(
                     indpati
-                ).adresse = Global.structures_publiques_cartevitale.patient(
+                ).adresse = Teleservices.structures_publiques_cartevitale.patient(
                     indpati
-                ).adresse & vbCrLf & Global.structures_publiques_cartevitale.VITALE.benef(
+                ).adresse & vbCrLf & Teleservices.structures_publiques_cartevitale.VITALE.benef(
                     indpati
                 ).Fields(
-                    Global.structures_publiques_cartevitale.VITALE_ADRESSE5
+                    Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE5
                 )
                 End If
             Else
-                Global.structures_publiques_cartevitale.patient(
+                Teleservices.structures_publiques_cartevitale.patient(
                 indpati
-            ).adresse = Global.structures_publiques_cartevitale.patient(
+            ).adresse = Teleservices.structures_publiques_cartevitale.patient(
                 indpati
-            ).adresse & vbCrLf & Global.structures_publiques_cartevitale.VITALE.benef(
+            ).adresse & vbCrLf & Teleservices.structures_publiques_cartevitale.VITALE.benef(
                 indpati
             ).Fields(
-                Global.structures_publiques_cartevitale.VITALE_ADRESSE5
+                Teleservices.structures_publiques_cartevitale.VITALE_ADRESSE5
             )
             End If
         End If
         ' The first 8 card-date characters YYYYMMDD become DD/MM/YYYY by position. An empty card
         ' date gives "//", which is shorter than 8, so datelunaire is then left alone.
-        Global.structures_publiques_cartevitale.patient(
+        Teleservices.structures_publiques_cartevitale.patient(
             indpati
         ).datenais =
-            Mid(Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 7, 2) & "/" &
-            Mid(Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 5, 2) & "/" &
-            Mid(Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 1, 4)
+            Mid(Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 7, 2) & "/" &
+            Mid(Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 5, 2) & "/" &
+            Mid(Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 1, 4)
         ' Assured-person address columns are written only when patient(indpati).qualite is "00"
         ' and an address was built. qualite is read from the patient structure, which this method
         ' does not set.
-        If Global.structures_publiques_cartevitale.patient(indpati).qualite = "00" Then
-            If Global.structures_publiques_cartevitale.patient(indpati).adresse <> "" Then
-                dyna_patient.Fields("adresseassu").Value = Global.structures_publiques_cartevitale.patient(indpati).adresse
-                dyna_patient.Fields("cpassu").Value = Global.structures_publiques_cartevitale.patient(indpati).cp
-                dyna_patient.Fields("villeassu").Value = Global.structures_publiques_cartevitale.patient(indpati).ville
+        If Teleservices.structures_publiques_cartevitale.patient(indpati).qualite = "00" Then
+            If Teleservices.structures_publiques_cartevitale.patient(indpati).adresse <> "" Then
+                dyna_patient.Fields("adresseassu").Value = Teleservices.structures_publiques_cartevitale.patient(indpati).adresse
+                dyna_patient.Fields("cpassu").Value = Teleservices.structures_publiques_cartevitale.patient(indpati).cp
+                dyna_patient.Fields("villeassu").Value = Teleservices.structures_publiques_cartevitale.patient(indpati).ville
             End If
         End If
-        If TransCAM_Library.Strfse.facfse.ident.patientmedecinreferent Then
+        If Strfse.facfse.ident.patientmedecinreferent Then
             ' conventionreferent takes field 2 of the CPS block only when the invoice marks the
             ' patient as having a referring doctor.
-            dyna_patient.Fields("conventionreferent").Value = Global.structures_publiques_cps.bloc1cps.Fields(2)
+            dyna_patient.Fields("conventionreferent").Value = Teleservices.structures_publiques_cps.bloc1cps.Fields(2)
         End If
-        If UCase(accesbd32.videsinull(dyna_patient.Fields("nom"))) <> UCase(Global.structures_publiques_cartevitale.patient(indpati).nom) Then
-            dyna_patient.Fields("nom").Value = Global.structures_publiques_cartevitale.patient(indpati).nom
+        If UCase(accesbd32.videsinull(dyna_patient.Fields("nom"))) <> UCase(Teleservices.structures_publiques_cartevitale.patient(indpati).nom) Then
+            dyna_patient.Fields("nom").Value = Teleservices.structures_publiques_cartevitale.patient(indpati).nom
         End If
-        If UCase(accesbd32.videsinull(dyna_patient.Fields("prenom"))) <> UCase(Global.structures_publiques_cartevitale.patient(indpati).prenom) Then
+        If UCase(accesbd32.videsinull(dyna_patient.Fields("prenom"))) <> UCase(Teleservices.structures_publiques_cartevitale.patient(indpati).prenom) Then
             ' The first name is stored with only its first letter in upper case: "JEAN-PIERRE"
             ' becomes "Jean-pierre".
-            dyna_patient.Fields("prenom").Value = Microsoft.VisualBasic.Left(Global.structures_publiques_cartevitale.patient(indpati).prenom, 1).ToUpper() & Microsoft.VisualBasic.Right(Global.structures_publiques_cartevitale.patient(indpati).prenom, Global.structures_publiques_cartevitale.patient(indpati).prenom.Length - 1).ToLower()
+            dyna_patient.Fields("prenom").Value = Microsoft.VisualBasic.Left(Teleservices.structures_publiques_cartevitale.patient(indpati).prenom, 1).ToUpper() & Microsoft.VisualBasic.Right(Teleservices.structures_publiques_cartevitale.patient(indpati).prenom, Teleservices.structures_publiques_cartevitale.patient(indpati).prenom.Length - 1).ToLower()
         End If
         ' datelunaire keeps the first 8 characters of the card date even when they are not a
         ' calendar date. dnaiss on the next line is written only when the date parses.
-        If Not Len(Global.structures_publiques_cartevitale.patient(indpati).datenais) < 8 Then dyna_patient.Fields("datelunaire").Value = Microsoft.VisualBasic.Left(Global.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 8)
-        If IsDate(Global.structures_publiques_cartevitale.patient(indpati).datenais) Then dyna_patient.Fields("dnaiss").Value = Format(Global.structures_publiques_cartevitale.patient(indpati).datenais, "dd/mm/yyyy")
+        If Not Len(Teleservices.structures_publiques_cartevitale.patient(indpati).datenais) < 8 Then dyna_patient.Fields("datelunaire").Value = Microsoft.VisualBasic.Left(Teleservices.structures_publiques_cartevitale.VITALE.benef(indpati).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 8)
+        If IsDate(Teleservices.structures_publiques_cartevitale.patient(indpati).datenais) Then dyna_patient.Fields("dnaiss").Value = Format(Teleservices.structures_publiques_cartevitale.patient(indpati).datenais, "dd/mm/yyyy")
         ' The patient's own address is filled only when the stored one is empty, so a manually
         ' entered address is not overwritten. cp and ville follow only when a postal code was
         ' extracted.
         If accesbd32.videsinull(dyna_patient.Fields("adresse")) = "" Then
-            If Global.structures_publiques_cartevitale.patient(indpati).adresse <> "" Then
-                dyna_patient.Fields("adresse").Value = Global.structures_publiques_cartevitale.patient(indpati).adresse
-                If Trim(Global.structures_publiques_cartevitale.patient(indpati).cp) <> "" Then
-                    dyna_patient.Fields("cp").Value = Global.structures_publiques_cartevitale.patient(indpati).cp : dyna_patient.Fields("ville").Value = Global.structures_publiques_cartevitale.patient(indpati).ville
+            If Teleservices.structures_publiques_cartevitale.patient(indpati).adresse <> "" Then
+                dyna_patient.Fields("adresse").Value = Teleservices.structures_publiques_cartevitale.patient(indpati).adresse
+                If Trim(Teleservices.structures_publiques_cartevitale.patient(indpati).cp) <> "" Then
+                    dyna_patient.Fields("cp").Value = Teleservices.structures_publiques_cartevitale.patient(indpati).cp : dyna_patient.Fields("ville").Value = Teleservices.structures_publiques_cartevitale.patient(indpati).ville
                 End If
             End If
         End If
@@ -674,7 +696,7 @@ Public Module patient_base
         dyna_patient.Fields("datemaj").Value = Format(Now, "dd/mm/yyyy")
         ' Qualité codes map to lienassu: "04" gives 2; "02", "03", "05" and "08" give 0; "00"
         ' gives empty; "09" gives 3. Any other code leaves lienassu unchanged.
-        Select Case Global.structures_publiques_cartevitale.patient(indpati).qualite
+        Select Case Teleservices.structures_publiques_cartevitale.patient(indpati).qualite
             Case "04"
                 dyna_patient.Fields("lienassu").Value = 2
             Case "02"
@@ -760,9 +782,9 @@ Public Module patient_base
     ''' Returns Nothing when dyna_patient has no row. Values come from the current row, and only
     ''' some fields are trimmed.
     ''' </summary>
-    Public Function get_donnees_complementaire_base_patient() As Global.structures_publiques_cartevitale.infosComplementairesBase
+    Public Function get_donnees_complementaire_base_patient() As Teleservices.structures_publiques_cartevitale.infosComplementairesBase
         If dyna_patient.EOF And dyna_patient.BOF Then Return Nothing
-        Return New Global.structures_publiques_cartevitale.infosComplementairesBase() With {
+        Return New Teleservices.structures_publiques_cartevitale.infosComplementairesBase() With {
             .Num_OrganismeComplementaire = accesbd32.videsinull(dyna_patient.Fields("identmutuelle")),
             .Debut = accesbd32.videsinull(dyna_patient.Fields("datedebutcomp")),
             .Fin = accesbd32.videsinull(dyna_patient.Fields("datefinmutuelle")),
@@ -780,6 +802,14 @@ Public Module patient_base
     ''' The previous recordset is closed before the new one is opened, so any other reference to it
     ''' can no longer be used.
     ''' </summary>
+    Public Sub db_dyna_patient(ByRef dbsqlstr As String)
+        If Not dyna_patient Is Nothing Then
+            dyna_patient.Close()
+            dyna_patient = Nothing
+        End If
+        dyna_patient = base_patient.OpenRecordset(dbsqlstr)
+    End Sub
+
     ''' <summary>
     ''' Returns display lines "date, four spaces, nom, padding, tab, prénom". It refills
     ''' listeIdentifiantsPatients in the same order, so the index of a line gives its identifiant.
@@ -1250,10 +1280,10 @@ Public Module patient_base
     ''' when the row lost its tla_recup flag and no card is present.
     ''' </summary>
     Public Function ok_dechargement_tla() As Boolean
-        If Global.structures_publiques_cartevitale.benec = 0 Then Return False
+        If Teleservices.structures_publiques_cartevitale.benec = 0 Then Return False
         If dyna_patient.EOF And dyna_patient.BOF Then Return False
         Dim identifBase As Integer = dyna_patient.Fields("identifiant").Value
-        If (Not dyna_patient.Fields("tla_recup").Value) And Not Global.structures_publiques_cartevitale.vitale_presente Then
+        If (Not dyna_patient.Fields("tla_recup").Value) And Not Teleservices.structures_publiques_cartevitale.vitale_presente Then
             MsgBox("Les données patient ont été modifiées depuis leur déchargement du TLA." & vbCrLf & "Il est impossible de les utiliser pour faire une facture TLA.",
                        MsgBoxStyle.Exclamation, "TransCAM")
             Return False
@@ -1373,11 +1403,11 @@ Fin27:
     ''' </summary>
     Public Function existenceMedecinTraitant() As Boolean
         ' vérifie existence d'une déclaration ou d'un médecin traitant.
-        If Global.Structures_publiques_services.statutAdr = 6 And Global.structures_publiques_cartevitale.ADR_existenceDeclarationMedecinTraitant Then
+        If Teleservices.Structures_publiques_services.statutAdr = 6 And Teleservices.structures_publiques_cartevitale.ADR_existenceDeclarationMedecinTraitant Then
             Return True
         End If
 
-        If Global.Structures_publiques_services.statutAdr <> 6 Then
+        If Teleservices.Structures_publiques_services.statutAdr <> 6 Then
             'S'il n'y a pas déclaration, controle si je ne suis pas moi même médecin traitant
             If jesuismedecintraitantdanslabase() <> False Then
                 Return True
@@ -1429,37 +1459,37 @@ Fin27:
     Public Function faitMiseAJourPatient(ByVal index_beneficiaire As Int16) As Boolean
         dyna_patient.MoveFirst()
         If dyna_patient.RecordCount = 1 Then
-            If accesbd32.videsinull(dyna_patient.Fields("serievitale")) <> Global.structures_publiques_cartevitale.VITALE.assure.Fields(Global.structures_publiques_cartevitale.VITALE_NUMERO_SERIE) Then Return True
+            If accesbd32.videsinull(dyna_patient.Fields("serievitale")) <> Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(Teleservices.structures_publiques_cartevitale.VITALE_NUMERO_SERIE) Then Return True
             ' Numeric fields are compared by value, so "05" equals "5". When either side is not
             ' numeric, the field is not compared.
-            If IsNumeric(Global.structures_publiques_cartevitale.VITALE.benef(index_beneficiaire).Fields(Global.structures_publiques_cartevitale.VITALE_QUALITE)) And IsNumeric(accesbd32.videsinull(dyna_patient.Fields("qualite"))) Then
-                If Val(Global.structures_publiques_cartevitale.VITALE.benef(index_beneficiaire).Fields(Global.structures_publiques_cartevitale.VITALE_QUALITE)) = Val(accesbd32.videsinull(dyna_patient.Fields("qualite"))) Then
+            If IsNumeric(Teleservices.structures_publiques_cartevitale.VITALE.benef(index_beneficiaire).Fields(Teleservices.structures_publiques_cartevitale.VITALE_QUALITE)) And IsNumeric(accesbd32.videsinull(dyna_patient.Fields("qualite"))) Then
+                If Val(Teleservices.structures_publiques_cartevitale.VITALE.benef(index_beneficiaire).Fields(Teleservices.structures_publiques_cartevitale.VITALE_QUALITE)) = Val(accesbd32.videsinull(dyna_patient.Fields("qualite"))) Then
                 Else
                     Return True
                 End If
             End If
             ' Code gestion, régime and insured number are compared as exact strings, so "1" and
             ' "01" differ.
-            If Global.structures_publiques_cartevitale.VITALE.assure.Fields(Global.structures_publiques_cartevitale.VITALE_CODE_GESTION) <> accesbd32.videsinull(dyna_patient.Fields("codegestion")) Then Return True
-            If Global.structures_publiques_cartevitale.VITALE.assure.Fields(Global.structures_publiques_cartevitale.VITALE_CODE_REGIME) <> accesbd32.videsinull(dyna_patient.Fields("regime")) Then Return True
-            If IsNumeric(accesbd32.videsinull(dyna_patient.Fields("caissegest"))) And IsNumeric(Global.structures_publiques_cartevitale.VITALE.assure.Fields(Global.structures_publiques_cartevitale.VITALE_CAISSE_GESTIONNAIRE)) Then
-                If Val(Global.structures_publiques_cartevitale.VITALE.assure.Fields(Global.structures_publiques_cartevitale.VITALE_CAISSE_GESTIONNAIRE)) = Val(accesbd32.videsinull(dyna_patient.Fields("caissegest"))) Then
+            If Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(Teleservices.structures_publiques_cartevitale.VITALE_CODE_GESTION) <> accesbd32.videsinull(dyna_patient.Fields("codegestion")) Then Return True
+            If Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(Teleservices.structures_publiques_cartevitale.VITALE_CODE_REGIME) <> accesbd32.videsinull(dyna_patient.Fields("regime")) Then Return True
+            If IsNumeric(accesbd32.videsinull(dyna_patient.Fields("caissegest"))) And IsNumeric(Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(Teleservices.structures_publiques_cartevitale.VITALE_CAISSE_GESTIONNAIRE)) Then
+                If Val(Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(Teleservices.structures_publiques_cartevitale.VITALE_CAISSE_GESTIONNAIRE)) = Val(accesbd32.videsinull(dyna_patient.Fields("caissegest"))) Then
                 Else
                     Return True
                 End If
             End If
-            If IsNumeric(accesbd32.videsinull(dyna_patient.Fields("centregest"))) And IsNumeric(Global.structures_publiques_cartevitale.VITALE.assure.Fields(Global.structures_publiques_cartevitale.VITALE_CENTRE_GESTIONNAIRE)) Then
-                If Val(Global.structures_publiques_cartevitale.VITALE.assure.Fields(Global.structures_publiques_cartevitale.VITALE_CENTRE_GESTIONNAIRE)) = Val(accesbd32.videsinull(dyna_patient.Fields("centregest"))) Then
+            If IsNumeric(accesbd32.videsinull(dyna_patient.Fields("centregest"))) And IsNumeric(Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(Teleservices.structures_publiques_cartevitale.VITALE_CENTRE_GESTIONNAIRE)) Then
+                If Val(Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(Teleservices.structures_publiques_cartevitale.VITALE_CENTRE_GESTIONNAIRE)) = Val(accesbd32.videsinull(dyna_patient.Fields("centregest"))) Then
                 Else
                     Return True
                 End If
             End If
-            If Global.structures_publiques_cartevitale.VITALE.assure.Fields(Global.structures_publiques_cartevitale.VITALE_NUMERO_IMMAT) <> accesbd32.videsinull(dyna_patient.Fields("secuassu")) Then Return True
+            If Teleservices.structures_publiques_cartevitale.VITALE.assure.Fields(Teleservices.structures_publiques_cartevitale.VITALE_NUMERO_IMMAT) <> accesbd32.videsinull(dyna_patient.Fields("secuassu")) Then Return True
         End If
         Return False
     End Function
 
-    Public Sub ajout_patient_xml(patientnvxml As Global.structures_publiques_cartevitale.patientcreationxml)
+    Public Sub ajout_patient_xml(patientnvxml As Teleservices.structures_publiques_cartevitale.patientcreationxml)
         Dim noidpat As Integer
         'Trouve le nouveau identifiant
         Dim dbsqlstr As String = "select max (identifiant) as [maxid] from patient"
@@ -1497,7 +1527,7 @@ Fin27:
         End If
     End Sub
 
-    Public Sub maj_donnees_patient_xml(patientnvxml As Global.structures_publiques_cartevitale.patientcreationxml)
+    Public Sub maj_donnees_patient_xml(patientnvxml As Teleservices.structures_publiques_cartevitale.patientcreationxml)
         dyna_patient.Fields("nom").Value = patientnvxml.beneficiairenom
         dyna_patient.Fields("prenom").Value = patientnvxml.beneficiaireprenom
         dyna_patient.Fields("adresse").Value = patientnvxml.beneficiaireadresse
@@ -1612,72 +1642,72 @@ fincrtxml:
     ''' </summary>
     Public Function rechercher_patient_vitale(indvitale As Short) As Boolean
         Dim modesql As String
-        If interface_entree_generale_librairie.isdatelunaire(
+        If isdatelunaire(
             Mid(
-                Global.structures_publiques_cartevitale.VITALE.benef(indvitale).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 1, 8
+                Teleservices.structures_publiques_cartevitale.VITALE.benef(indvitale).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 1, 8
                 )
             ) Then
-            modesql = "select * from patient where nom like '" & trtaccentforlike(Replace(normalizenomprenom(Global.structures_publiques_cartevitale.VITALE.benef(
+            modesql = "select * from patient where nom like '" & trtaccentforlike(Replace(normalizenomprenom(Teleservices.structures_publiques_cartevitale.VITALE.benef(
                                     indvitale
                                     ).Fields(
-                                Global.structures_publiques_cartevitale.VITALE_NOM_PATRO
-                                )), "'", "''")) & "' and prenom like '" & trtaccentforlike(Replace(normalizenomprenom(Global.structures_publiques_cartevitale.VITALE.benef(
+                                Teleservices.structures_publiques_cartevitale.VITALE_NOM_PATRO
+                                )), "'", "''")) & "' and prenom like '" & trtaccentforlike(Replace(normalizenomprenom(Teleservices.structures_publiques_cartevitale.VITALE.benef(
                                     indvitale
                                     ).Fields(
-                                Global.structures_publiques_cartevitale.VITALE_PRENOM
-                                )), "'", "''")) & "' and datelunaire='" & Replace(Mid(Global.structures_publiques_cartevitale.VITALE.benef(indvitale).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 1, 8), "'", "''") & "'"
+                                Teleservices.structures_publiques_cartevitale.VITALE_PRENOM
+                                )), "'", "''")) & "' and datelunaire='" & Replace(Mid(Teleservices.structures_publiques_cartevitale.VITALE.benef(indvitale).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 1, 8), "'", "''") & "'"
         Else
             If IsDate(
                     Mid(
-                        Global.structures_publiques_cartevitale.VITALE.benef(indvitale).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 7, 2
+                        Teleservices.structures_publiques_cartevitale.VITALE.benef(indvitale).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 7, 2
                         ) & "/" & Mid(
-                                Global.structures_publiques_cartevitale.VITALE.benef(
+                                Teleservices.structures_publiques_cartevitale.VITALE.benef(
                                     indvitale
                                     ).Fields(
-                                    Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE
+                                    Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE
                                     ), 5, 2
                                     ) & "/" & Mid(
-                                            Global.structures_publiques_cartevitale.VITALE.benef(
+                                            Teleservices.structures_publiques_cartevitale.VITALE.benef(
                                                 indvitale
                                                 ).Fields(
-                                                Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE
+                                                Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE
                                                 ), 1, 4)) Then
                 ' The card date YYYYMMDD is written as #MM/DD/YYYY# for Access.
-                modesql = "select * from patient where nom like '" & trtaccentforlike(Replace(normalizenomprenom(Global.structures_publiques_cartevitale.VITALE.benef(
+                modesql = "select * from patient where nom like '" & trtaccentforlike(Replace(normalizenomprenom(Teleservices.structures_publiques_cartevitale.VITALE.benef(
                                     indvitale
                                     ).Fields(
-                                Global.structures_publiques_cartevitale.VITALE_NOM_PATRO
-                                )), "'", "''")) & "' and prenom like '" & trtaccentforlike(Replace(normalizenomprenom(Global.structures_publiques_cartevitale.VITALE.benef(
+                                Teleservices.structures_publiques_cartevitale.VITALE_NOM_PATRO
+                                )), "'", "''")) & "' and prenom like '" & trtaccentforlike(Replace(normalizenomprenom(Teleservices.structures_publiques_cartevitale.VITALE.benef(
                                     indvitale
                                     ).Fields(
-                                Global.structures_publiques_cartevitale.VITALE_PRENOM
+                                Teleservices.structures_publiques_cartevitale.VITALE_PRENOM
                                 )), "'", "''")) & "' and dnaiss=#" & Mid(
-                                        Global.structures_publiques_cartevitale.VITALE.benef(
+                                        Teleservices.structures_publiques_cartevitale.VITALE.benef(
                                             indvitale
                                             ).Fields(
-                                            Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE
+                                            Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE
                                             ), 5, 2
                                             ) & "/" & Mid(
-                                                    Global.structures_publiques_cartevitale.VITALE.benef(
+                                                    Teleservices.structures_publiques_cartevitale.VITALE.benef(
                                                         indvitale
                                                         ).Fields(
-                                                        Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE
+                                                        Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE
                                                         ), 7, 2
                                                         ) & "/" & Mid(
-                                                            Global.structures_publiques_cartevitale.VITALE.benef(
+                                                            Teleservices.structures_publiques_cartevitale.VITALE.benef(
                                                                 indvitale
                                                                 ).Fields(
-                                                                Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE
+                                                                Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE
                                                                 ), 1, 4) & "#"
             Else
-                modesql = "select * from patient where nom like '" & trtaccentforlike(Replace(normalizenomprenom(Global.structures_publiques_cartevitale.VITALE.benef(
+                modesql = "select * from patient where nom like '" & trtaccentforlike(Replace(normalizenomprenom(Teleservices.structures_publiques_cartevitale.VITALE.benef(
                                     indvitale
                                     ).Fields(
-                                Global.structures_publiques_cartevitale.VITALE_NOM_PATRO
-                                )), "'", "''")) & "' and prenom like '" & trtaccentforlike(Replace(normalizenomprenom(Global.structures_publiques_cartevitale.VITALE.benef(
+                                Teleservices.structures_publiques_cartevitale.VITALE_NOM_PATRO
+                                )), "'", "''")) & "' and prenom like '" & trtaccentforlike(Replace(normalizenomprenom(Teleservices.structures_publiques_cartevitale.VITALE.benef(
                                     indvitale
                                     ).Fields(
-                                Global.structures_publiques_cartevitale.VITALE_PRENOM
+                                Teleservices.structures_publiques_cartevitale.VITALE_PRENOM
                                 )), "'", "''")) & "'"
             End If
         End If
@@ -1689,7 +1719,7 @@ fincrtxml:
         End If
     End Function
 
-    Public Sub TLA_MAJ_DonneesComp(donneesCompTLA As Global.Structures_publiques_services.SSVBloc(),
+    Public Sub TLA_MAJ_DonneesComp(donneesCompTLA As Teleservices.Structures_publiques_services.SSVBloc(),
                                    nbdonneesCompTLA As Short)
         Dim i As Short,
             ii As Short, j As Short
@@ -1785,43 +1815,43 @@ fincrtxml:
     Public Function getInfoRtfDeBasePatient(typeInfoAChercher As String, ByRef infoRetournee As String) As Boolean
         Select Case typeInfoAChercher
             Case "ADRESSEASSU"
-                If Global.structures_publiques_cartevitale.benec > 0 Then
+                If Teleservices.structures_publiques_cartevitale.benec > 0 Then
                     If Not dyna_patient.EOF And Not dyna_patient.BOF Then
                         infoRetournee = accesbd32.videsinull(dyna_patient.Fields("adresseassu"))
                     End If
                 End If
             Case "CPASSU"
-                If Global.structures_publiques_cartevitale.benec > 0 Then
+                If Teleservices.structures_publiques_cartevitale.benec > 0 Then
                     If Not dyna_patient.EOF And Not dyna_patient.BOF Then
                         infoRetournee = accesbd32.videsinull(dyna_patient.Fields("cpassu"))
                     End If
                 End If
             Case "VILLEASSU"
-                If Global.structures_publiques_cartevitale.benec > 0 Then
+                If Teleservices.structures_publiques_cartevitale.benec > 0 Then
                     If Not dyna_patient.EOF And Not dyna_patient.BOF Then
                         infoRetournee = accesbd32.videsinull(dyna_patient.Fields("villeassu"))
                     End If
                 End If
             Case "CPPATIENT", "CP"
-                If Global.structures_publiques_cartevitale.benec > 0 Then
+                If Teleservices.structures_publiques_cartevitale.benec > 0 Then
                     If Not dyna_patient.EOF And Not dyna_patient.BOF Then
                         infoRetournee = accesbd32.videsinull(dyna_patient.Fields("cp"))
                     End If
                 End If
             Case "VILLEPATIENT", "VILLE"
-                If Global.structures_publiques_cartevitale.benec > 0 Then
+                If Teleservices.structures_publiques_cartevitale.benec > 0 Then
                     If Not dyna_patient.EOF And Not dyna_patient.BOF Then
                         infoRetournee = accesbd32.videsinull(dyna_patient.Fields("ville"))
                     End If
                 End If
             Case "ADRESSEPATIENT", "ADRESSE"
-                If Global.structures_publiques_cartevitale.benec > 0 Then
+                If Teleservices.structures_publiques_cartevitale.benec > 0 Then
                     If Not dyna_patient.EOF And Not dyna_patient.BOF Then
                         infoRetournee = accesbd32.videsinull(dyna_patient.Fields("adresse"))
                     End If
                 End If
             Case "LIBELLECV"
-                If Global.structures_publiques_cartevitale.benec > 0 Then
+                If Teleservices.structures_publiques_cartevitale.benec > 0 Then
                     If Not dyna_patient.EOF And Not dyna_patient.BOF Then
                     End If
                 End If
@@ -1907,16 +1937,16 @@ fincrtxml:
         dbprixfisi = DAODBEngine_definst.OpenDatabase(Left(str, lgrt), False, False)
         ' verif patient
         modesql = ""
-        If IsDate(Mid(Global.structures_publiques_cartevitale.VITALE.benef(Global.structures_publiques_cartevitale.benec).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 7, 2) & "/" &
-                  Mid(Global.structures_publiques_cartevitale.VITALE.benef(Global.structures_publiques_cartevitale.benec).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 5, 2) &
-                  "/" & Mid(Global.structures_publiques_cartevitale.VITALE.benef(Global.structures_publiques_cartevitale.benec).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 1, 4)) Then
+        If IsDate(Mid(Teleservices.structures_publiques_cartevitale.VITALE.benef(Teleservices.structures_publiques_cartevitale.benec).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 7, 2) & "/" &
+                  Mid(Teleservices.structures_publiques_cartevitale.VITALE.benef(Teleservices.structures_publiques_cartevitale.benec).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 5, 2) &
+                  "/" & Mid(Teleservices.structures_publiques_cartevitale.VITALE.benef(Teleservices.structures_publiques_cartevitale.benec).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 1, 4)) Then
 
 
-            modesql = "select count(*) as nomb from patient where nom like '" & accesbd32.trtaccentforlike(gmanuelle.epuresql(Global.structures_publiques_cartevitale.VITALE.benef(Global.structures_publiques_cartevitale.benec).Fields(Global.structures_publiques_cartevitale.VITALE_NOM_PATRO))) &
-            "' and prenom like '" & accesbd32.trtaccentforlike(gmanuelle.epuresql(Global.structures_publiques_cartevitale.VITALE.benef(Global.structures_publiques_cartevitale.benec).Fields(Global.structures_publiques_cartevitale.VITALE_PRENOM))) &
-            "' and dnaiss=#" & Mid(Global.structures_publiques_cartevitale.VITALE.benef(Global.structures_publiques_cartevitale.benec).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 5, 2) & "/" &
-            Mid(Global.structures_publiques_cartevitale.VITALE.benef(Global.structures_publiques_cartevitale.benec).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 7, 2) & "/" &
-            Mid(Global.structures_publiques_cartevitale.VITALE.benef(Global.structures_publiques_cartevitale.benec).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 1, 4) & "#"
+            modesql = "select count(*) as nomb from patient where nom like '" & accesbd32.trtaccentforlike(gmanuelle.epuresql(Teleservices.structures_publiques_cartevitale.VITALE.benef(Teleservices.structures_publiques_cartevitale.benec).Fields(Teleservices.structures_publiques_cartevitale.VITALE_NOM_PATRO))) &
+            "' and prenom like '" & accesbd32.trtaccentforlike(gmanuelle.epuresql(Teleservices.structures_publiques_cartevitale.VITALE.benef(Teleservices.structures_publiques_cartevitale.benec).Fields(Teleservices.structures_publiques_cartevitale.VITALE_PRENOM))) &
+            "' and dnaiss=#" & Mid(Teleservices.structures_publiques_cartevitale.VITALE.benef(Teleservices.structures_publiques_cartevitale.benec).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 5, 2) & "/" &
+            Mid(Teleservices.structures_publiques_cartevitale.VITALE.benef(Teleservices.structures_publiques_cartevitale.benec).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 7, 2) & "/" &
+            Mid(Teleservices.structures_publiques_cartevitale.VITALE.benef(Teleservices.structures_publiques_cartevitale.benec).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 1, 4) & "#"
             If modesql = "" Then
                 psprat.Close()
                 psprat = Nothing
@@ -1944,11 +1974,11 @@ fincrtxml:
             End If
             psprixfisi.Close()
             psprixfisi = Nothing
-            modesql = "select identifiant from patient where nom like '" & accesbd32.trtaccentforlike(gmanuelle.epuresql(Global.structures_publiques_cartevitale.VITALE.benef(Global.structures_publiques_cartevitale.benec).Fields(Global.structures_publiques_cartevitale.VITALE_NOM_PATRO))) &
-                    "' and prenom like '" & accesbd32.trtaccentforlike(gmanuelle.epuresql(Global.structures_publiques_cartevitale.VITALE.benef(Global.structures_publiques_cartevitale.benec).Fields(Global.structures_publiques_cartevitale.VITALE_PRENOM))) &
-                    "' and dnaiss=#" & Mid(Global.structures_publiques_cartevitale.VITALE.benef(Global.structures_publiques_cartevitale.benec).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 5, 2) & "/" &
-                    Mid(Global.structures_publiques_cartevitale.VITALE.benef(Global.structures_publiques_cartevitale.benec).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 7, 2) & "/" &
-                    Mid(Global.structures_publiques_cartevitale.VITALE.benef(Global.structures_publiques_cartevitale.benec).Fields(Global.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 1, 4) & "#"
+            modesql = "select identifiant from patient where nom like '" & accesbd32.trtaccentforlike(gmanuelle.epuresql(Teleservices.structures_publiques_cartevitale.VITALE.benef(Teleservices.structures_publiques_cartevitale.benec).Fields(Teleservices.structures_publiques_cartevitale.VITALE_NOM_PATRO))) &
+                    "' and prenom like '" & accesbd32.trtaccentforlike(gmanuelle.epuresql(Teleservices.structures_publiques_cartevitale.VITALE.benef(Teleservices.structures_publiques_cartevitale.benec).Fields(Teleservices.structures_publiques_cartevitale.VITALE_PRENOM))) &
+                    "' and dnaiss=#" & Mid(Teleservices.structures_publiques_cartevitale.VITALE.benef(Teleservices.structures_publiques_cartevitale.benec).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 5, 2) & "/" &
+                    Mid(Teleservices.structures_publiques_cartevitale.VITALE.benef(Teleservices.structures_publiques_cartevitale.benec).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 7, 2) & "/" &
+                    Mid(Teleservices.structures_publiques_cartevitale.VITALE.benef(Teleservices.structures_publiques_cartevitale.benec).Fields(Teleservices.structures_publiques_cartevitale.VITALE_DATE_NAISSANCE), 1, 4) & "#"
             psprixfisi = dbprixfisi.OpenRecordset(modesql, DAO.RecordsetTypeEnum.dbOpenSnapshot)
             If psprixfisi.BOF Or psprixfisi.EOF Then
                 psprat.Close()
@@ -1968,8 +1998,8 @@ fincrtxml:
             ' An absent ini key yields 0, which ends the method at the identpati check further
             ' down.
             If identpati > 0 Then
-                modesql = "select count(*) as nomb from patient where nom like '" & accesbd32.trtaccentforlike(gmanuelle.epuresql(Global.structures_publiques_cartevitale.VITALE.benef(Global.structures_publiques_cartevitale.benec).Fields(Global.structures_publiques_cartevitale.VITALE_NOM_PATRO))) &
-                        "' and prenom like '" & accesbd32.trtaccentforlike(gmanuelle.epuresql(Global.structures_publiques_cartevitale.VITALE.benef(Global.structures_publiques_cartevitale.benec).Fields(Global.structures_publiques_cartevitale.VITALE_PRENOM))) &
+                modesql = "select count(*) as nomb from patient where nom like '" & accesbd32.trtaccentforlike(gmanuelle.epuresql(Teleservices.structures_publiques_cartevitale.VITALE.benef(Teleservices.structures_publiques_cartevitale.benec).Fields(Teleservices.structures_publiques_cartevitale.VITALE_NOM_PATRO))) &
+                        "' and prenom like '" & accesbd32.trtaccentforlike(gmanuelle.epuresql(Teleservices.structures_publiques_cartevitale.VITALE.benef(Teleservices.structures_publiques_cartevitale.benec).Fields(Teleservices.structures_publiques_cartevitale.VITALE_PRENOM))) &
                         "' and identifiant=" & Format(identpati, "#######0")
                 If modesql = "" Then
                     psprat.Close()
@@ -2065,12 +2095,12 @@ suite2:
     Public Sub SetPeriodesMutuelleDeBasePatient(index_beneficiaire As Int32, contrat_vitale_sans_date_de_validite As Boolean)
         ' fin date validité contrat
         If Not IsDate(accesbd32.videsinull(dyna_patient.Fields("datefinmutuelle"))) Then
-            Global.structures_publiques_cartevitale.VITALE.cbenef(
+            Teleservices.structures_publiques_cartevitale.VITALE.cbenef(
                     index_beneficiaire
                     ).perdmut(
-                        Global.structures_publiques_cartevitale.VITALE.cbenef(index_beneficiaire).nbpermutuelle
+                        Teleservices.structures_publiques_cartevitale.VITALE.cbenef(index_beneficiaire).nbpermutuelle
                         ).Fields(
-                    Global.structures_publiques_cartevitale.VITALE_MUT_FINDROITS
+                    Teleservices.structures_publiques_cartevitale.VITALE_MUT_FINDROITS
                 ) = Format(date_de_reference_AMC, "yyyymmdd0000")
         Else
             ' The stored end date is replaced by the AMC reference date when it is not a date. It
@@ -2078,18 +2108,18 @@ suite2:
             ' before the reference date.
             If Not contrat_vitale_sans_date_de_validite And
                     (DateDiff(DateInterval.Day, date_de_reference_AMC, dyna_patient.Fields("datefinmutuelle").Value) < 0) Then
-                Global.structures_publiques_cartevitale.VITALE.cbenef(
+                Teleservices.structures_publiques_cartevitale.VITALE.cbenef(
                         index_beneficiaire
                         ).perdmut(
-                            Global.structures_publiques_cartevitale.VITALE.cbenef(index_beneficiaire).nbpermutuelle).Fields(
-                        Global.structures_publiques_cartevitale.VITALE_MUT_FINDROITS
+                            Teleservices.structures_publiques_cartevitale.VITALE.cbenef(index_beneficiaire).nbpermutuelle).Fields(
+                        Teleservices.structures_publiques_cartevitale.VITALE_MUT_FINDROITS
                     ) = Format(date_de_reference_AMC, "yyyymmdd0000")
             Else
-                Global.structures_publiques_cartevitale.VITALE.cbenef(
+                Teleservices.structures_publiques_cartevitale.VITALE.cbenef(
                         index_beneficiaire
                         ).perdmut(
-                            Global.structures_publiques_cartevitale.VITALE.cbenef(index_beneficiaire).nbpermutuelle).Fields(
-                        Global.structures_publiques_cartevitale.VITALE_MUT_FINDROITS
+                            Teleservices.structures_publiques_cartevitale.VITALE.cbenef(index_beneficiaire).nbpermutuelle).Fields(
+                        Teleservices.structures_publiques_cartevitale.VITALE_MUT_FINDROITS
                         ) = Format(dyna_patient.Fields("datefinmutuelle").Value, "yyyymmdd0000")
             End If
         End If
@@ -2097,21 +2127,21 @@ suite2:
         ' start is used only when it is a date, and the card value is left in place when it is
         ' not.
         If contrat_vitale_sans_date_de_validite Then
-            Global.structures_publiques_cartevitale.VITALE.cbenef(
+            Teleservices.structures_publiques_cartevitale.VITALE.cbenef(
                     index_beneficiaire
                     ).perdmut(
-                        Global.structures_publiques_cartevitale.VITALE.cbenef(index_beneficiaire).nbpermutuelle
+                        Teleservices.structures_publiques_cartevitale.VITALE.cbenef(index_beneficiaire).nbpermutuelle
                         ).Fields(
-                        Global.structures_publiques_cartevitale.VITALE_MUT_DEBUTDROITS
+                        Teleservices.structures_publiques_cartevitale.VITALE_MUT_DEBUTDROITS
                         ) = Format(date_de_reference_AMC, "yyyymmdd0000")
         Else
             If Not IsDate(accesbd32.videsinull(dyna_patient.Fields("datedebutcomp"))) Then
             Else
-                Global.structures_publiques_cartevitale.VITALE.cbenef(
+                Teleservices.structures_publiques_cartevitale.VITALE.cbenef(
                         index_beneficiaire
                         ).perdmut(
-                            Global.structures_publiques_cartevitale.VITALE.cbenef(index_beneficiaire).nbpermutuelle
-                            ).Fields(Global.structures_publiques_cartevitale.VITALE_MUT_DEBUTDROITS
+                            Teleservices.structures_publiques_cartevitale.VITALE.cbenef(index_beneficiaire).nbpermutuelle
+                            ).Fields(Teleservices.structures_publiques_cartevitale.VITALE_MUT_DEBUTDROITS
                                 ) = Format(dyna_patient.Fields("datedebutcomp").Value, "yyyymmdd0000")
             End If
         End If
@@ -2120,10 +2150,10 @@ suite2:
     ''' <summary>
     ''' Returns Nothing for an empty recordset; values are read from the current row of rs.
     ''' </summary>
-    Public Function getInfosPatientBase(ByRef rs As DAO.Recordset) As Global.structures_publiques_cartevitale.donnpatass
+    Public Function getInfosPatientBase(ByRef rs As DAO.Recordset) As Teleservices.structures_publiques_cartevitale.donnpatass
         If rs.EOF And rs.BOF Then Return Nothing
 
-        Return New Global.structures_publiques_cartevitale.donnpatass() With {
+        Return New Teleservices.structures_publiques_cartevitale.donnpatass() With {
             .identPatient = rs.Fields("identifiant").Value,
             .nom = accesbd32.videsinull(rs.Fields("nom")),
             .prenom = accesbd32.videsinull(rs.Fields("prenom")),

@@ -29,8 +29,8 @@ Partial Friend Class SignFSE
         If Not (rsfse.EOF And rsfse.BOF) Then NoFact = CInt(rsfse.Fields("SDES_CODE").Value)
 
         'Si ce n'est pas déjà annulée, la feuille est annulée
-        If rsfse.Fields("SDES_ARL").Value And Not rsfse.Fields("SDES_ANNULEE").Value And Not rsfse.Fields("SDES_ACCEPTEE").Value And Not rsfse.Fields("SDES_ATRAITERMAN").Value And Not rsfse.Fields("SDES_TRAITEMAN").Value And Transmit.RecupEtatLot(bdd, rsfse.Fields("sdes_no_lot").Value) = EtatLot.ETATLOT_ARLRECU Then
-            ' A sheet whose ARL arrived in a lot in state ETATLOT_ARLRECU, and which is not yet
+        If rsfse.Fields("SDES_ARL").Value And Not rsfse.Fields("SDES_ANNULEE").Value And Not rsfse.Fields("SDES_ACCEPTEE").Value And Not rsfse.Fields("SDES_ATRAITERMAN").Value And Not rsfse.Fields("SDES_TRAITEMAN").Value And Transmit.RecupEtatLot(bdd, rsfse.Fields("sdes_no_lot").Value) = Transmit.EtatLot.ARLRECU_4 Then
+            ' A sheet whose ARL arrived in a lot in state ARLRECU_4, and which is not yet
             ' cancelled, accepted or under manual treatment, is cancelled and flagged for manual
             ' treatment. This must run before the check below so that the sheet then takes the
             ' manual-treatment path instead of a plain cancellation.
@@ -45,11 +45,11 @@ Partial Friend Class SignFSE
             '- SI FACTURE ANNULEE
             If rsfse.Fields("SDES_TRAITEMAN").Value Then
                 ' A sheet already treated manually is only reprinted, and its state is left as is.
-                TransCAM_Library.Transmit.TransImpressionTraitementManuel(rsfse.Fields("SDES_CODE").Value, 0)
+                TransCAM.Transmit.TransImpressionTraitementManuel(rsfse.Fields("SDES_CODE").Value, 0)
             Else
                 If rsfse.Fields("SDES_ATRAITERMAN").Value Then
                     ' - si à traiter manuellement
-                    TransCAM_Library.Transmit.TransImpressionTraitementManuel(rsfse.Fields("SDES_CODE").Value, 0)
+                    TransCAM.Transmit.TransImpressionTraitementManuel(rsfse.Fields("SDES_CODE").Value, 0)
                     'Confirmer Suppression
                     titre = "TransCAM"
                     ' 292 is vbYesNo (4) + vbQuestion (32) + vbDefaultButton2 (256), so No is the

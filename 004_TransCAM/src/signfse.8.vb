@@ -27,7 +27,7 @@ Partial Friend Class SignFSE
                     comboPrat.SelectedIndex = nbPrat
                 End If
             Else
-                If rsPraticien.Fields("idps").Value = structures_publiques_cps.identtableprat Then
+                If rsPraticien.Fields("idps").Value = vbcartecps.identtableprat Then
                     comboPrat.SelectedIndex = nbPrat
                 End If
             End If

@@ -29,7 +29,7 @@ Partial Module ssvfse
                 If VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE) = "0300" Then
                     ' Option Compare Text makes the "O" test case-insensitive; either an unchecked
                     ' box or a non-"O" flag triggers the warning.
-                    If Formsoin.CheckSMG.CheckState <> CheckState.Checked Or TransCAM_Library.Strfse.facfse.ident.SMGfse <> "O" Then
+                    If Formsoin.CheckSMG.CheckState <> CheckState.Checked Or Strfse.facfse.ident.SMGfse <> "O" Then
                         msg = "Le patient entre dans le cadre des soins médicaux gratuits" & vbCrLf & "Vous ne pouvez le désactiver dans la facture"
                         t = MsgBoxStyle.OkCancel
                         Rep = msgboxe(msg, t)
@@ -59,8 +59,8 @@ Partial Module ssvfse
             If Formsoin.Combonpj.SelectedIndex <> 1 Then Formsoin.Combonpj.SelectedIndex = 1
             ' A zero amount means none was entered, so the minimum against the AMO share is
             ' checked only for a positive value.
-            If TransCAM_Library.Strfse.facfse.ident.mttotsmg > 0 Then
-                If TransCAM_Library.Strfse.facfse.ident.mttotsmg < montamosmg Then
+            If Strfse.facfse.ident.mttotsmg > 0 Then
+                If Strfse.facfse.ident.mttotsmg < montamosmg Then
                     debutcontrolechampfse = True
                     msg = "Montant PEC SMG invalide (inférieure à la prise en charge AMO)"
                     t = MsgBoxStyle.OkCancel
@@ -143,20 +143,20 @@ Partial Module ssvfse
             StrRes = ""
             ' Rights dates matter only for AMO third-party payment outside free care, so both
             ' conditions must hold.
-            If Formsoin.tpamo.CheckState = CheckState.Checked And TransCAM_Library.Strfse.facfse.ident.SMGfse <> "O" Then
+            If Formsoin.tpamo.CheckState = CheckState.Checked And Strfse.facfse.ident.SMGfse <> "O" Then
                 '
                 '   controle dates de reference AMO et Prestation SANTE
                 '
                 If declare32.GetPrivateProfileint("options", "cartevirtuelle", 0, tcecini) = 0 Then
 
-                    dtRes = determinedatelecturevitale(typps, situcps(situec).Fields(13), date_de_reference_AMO, TransCAM_Library.Strfse.facfse.ident.datpres, Strfse.saisiefse(0).datesaisie, StrRes)
+                    dtRes = determinedatelecturevitale(typps, situcps(situec).Fields(13), date_de_reference_AMO, Strfse.facfse.ident.datpres, Strfse.saisiefse(0).datesaisie, StrRes)
                     ddref = dtRes
                     If referencehorsdroitsAMO(ddref, vitpresente, -1) Then
                         ' questionTPAMOFINDROITS is module-level, so the answer persists across
                         ' calls: 1 (kept third-party payment) suppresses this prompt, while 0 or 2
                         ' asks again.
                         If questionTPAMOFINDROITS = 0 Or questionTPAMOFINDROITS = 2 Then
-                            If TransCAM_Library.Strfse.facfse.ident.avecAdr Then
+                            If Strfse.facfse.ident.avecAdr Then
                                 ' With ADR the dialog is OkCancel and Ok means give up AMO
                                 ' third-party payment; otherwise it is YesNoCancel, so Rep is
                                 ' tested against both sets of answers below.
@@ -166,7 +166,7 @@ Partial Module ssvfse
 
                             Else
                                 '
-                                If TransCAM_Library.Strfse.facfse.ident.datpres = "" Then
+                                If Strfse.facfse.ident.datpres = "" Then
                                     Rep = MsgBox("La date de fin des droits de la Carte Vitale est dépassée, la carte doit être mise à jour" + vbCrLf + vbCrLf + _
                                             "Voulez-vous quand même pratiquer le tiers payant sur la part Assurance Maladie Obligatoire ?", MsgBoxStyle.YesNoCancel)
                                 Else
@@ -190,7 +190,7 @@ Partial Module ssvfse
                                 ajouteforcageAMO("Y")
                             End If
                             '
-                            If Rep = MsgBoxResult.No Or (TransCAM_Library.Strfse.facfse.ident.avecAdr And Rep = MsgBoxResult.Ok) Then
+                            If Rep = MsgBoxResult.No Or (Strfse.facfse.ident.avecAdr And Rep = MsgBoxResult.Ok) Then
                                 debutcontrolechampfse = True
                                 questionTPAMOFINDROITS = 2
                                 ' Unchecking tpamo makes the condition guarding this block false

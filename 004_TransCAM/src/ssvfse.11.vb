@@ -173,7 +173,7 @@ Partial Module ssvfse
     ''' Simplified group: coefficient 100, quantity and count 01, and the whole base put in the
     ''' compulsory share regardless of the rate. The complementary share is always empty.
     ''' </summary>
-    Function mef_1610_SMG(ByRef datesaisie As Object, ByRef lieuexec As Object, ByRef lignefacture As TransCAM_Library.Strfse.prestation_facturee)
+    Function mef_1610_SMG(ByRef datesaisie As Object, ByRef lieuexec As Object, ByRef lignefacture As prestation_facturee)
         ' +++ Groupe 1610
 
         indfsessv = ajouteindfsessv(indfsessv)

@@ -91,7 +91,7 @@ Partial Module ssvfse
 			
 			' denombrement takes wdenombrement only for these card values. Otherwise it keeps its
 			' own value.
-			If vbcartecps.typps = "B" Or structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(13) = "37" Then
+			If vbcartecps.typps = "B" Or vbcartecps.situcps(vbcartecps.situec).Fields(13) = "37" Then
 				facfse.prest(saisiefse(indfse1).prestfac(indfse2)).denombrement = wdenombrement
 			End If
 			' Derives the unit price when none is set, e.g. montantpaye 60, coefficient 2,
@@ -159,7 +159,7 @@ Partial Module ssvfse
 			End If
 		End If
 		
-		If facfse.ident.tpamo = "O" And (Formsoin.CMU.CheckState = CheckState.Checked Or structures_publiques_cartevitale.VITALE.benef(structures_publiques_cartevitale.benec).Fields(structures_publiques_cartevitale.VITALE_COMPL_MUTUELLE) = NO_CONTRAT_CMU Or structures_publiques_cartevitale.VITALE.benef(structures_publiques_cartevitale.benec).Fields(structures_publiques_cartevitale.VITALE_COMPL_MUTUELLE) = NO_CONTRAT_CMU_BIS) Then
+		If facfse.ident.tpamo = "O" And (Formsoin.CMU.CheckState = CheckState.Checked Or vbcartevitale.VITALE.benef(vbcartevitale.benec).Fields(vbcartevitale.VITALE_COMPL_MUTUELLE) = NO_CONTRAT_CMU Or vbcartevitale.VITALE.benef(vbcartevitale.benec).Fields(vbcartevitale.VITALE_COMPL_MUTUELLE) = NO_CONTRAT_CMU_BIS) Then
 		End If
 		' A zero amount yields an empty field here.
 		fsessv(indfsessv).Fields(15) = VB6.Format(facfse.prest(saisiefse(indfse1).prestfac(indfse2)).mtm * 100, "#######")

@@ -19,16 +19,16 @@ Partial Module ssvfse
         strfse.fsessv(indfsessv).type = 1620
         strfse.fsessv(indfsessv).fields(0) = VB6.Format(noprest, "0000")
         strfse.fsessv(indfsessv).fields(1) = VB6.Format(strfse.saisiefse(indfse1).datesaisie, "yyyymmddhhnn")
-        strfse.fsessv(indfsessv).fields(2) = TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed
+        strfse.fsessv(indfsessv).fields(2) = strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed
         ' Euro amounts become whole cents with no decimal point, e.g. 23.50 gives "2350" and 0
         ' gives "0".
-        strfse.fsessv(indfsessv).fields(3) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).montantpaye * 100, "######0")
-        strfse.fsessv(indfsessv).fields(4) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).quantite, "#0")
-        strfse.fsessv(indfsessv).fields(5) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).prixunitaire * 100, "######0")
-        strfse.fsessv(indfsessv).fields(6) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).baseremb * 100, "######0")
+        strfse.fsessv(indfsessv).fields(3) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).montantpaye * 100, "######0")
+        strfse.fsessv(indfsessv).fields(4) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).quantite, "#0")
+        strfse.fsessv(indfsessv).fields(5) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).prixunitaire * 100, "######0")
+        strfse.fsessv(indfsessv).fields(6) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).baseremb * 100, "######0")
         ' The refund rate is sent as a whole number, e.g. 70 gives "70".
-        strfse.fsessv(indfsessv).fields(7) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).tauxremb, "##0")
-        strfse.fsessv(indfsessv).fields(8) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).rembamo * 100, "######0")
+        strfse.fsessv(indfsessv).fields(7) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).tauxremb, "##0")
+        strfse.fsessv(indfsessv).fields(8) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).rembamo * 100, "######0")
         ' Under STS, and before the final formatting pass, the "#######" mask turns a zero
         ' complementary refund into an empty field rather than "0". Otherwise "######0" always
         ' writes at least one digit.
@@ -36,20 +36,20 @@ Partial Module ssvfse
             ' The complementary refund is sent only when tpcomp is "O" or either checkbox on
             ' Formsoin is ticked, so Formsoin must be loaded when this runs. In every other case
             ' field 9 stays empty.
-            If TransCAM_Library.Strfse.facfse.ident.tpcomp = "O" Or Formsoin.DRE.CheckState = CheckState.Checked Or Formsoin.dressfse.CheckState = CheckState.Checked Then
-                strfse.fsessv(indfsessv).fields(9) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).rembcomp * 100, "#######")
+            If strfse.facfse.ident.tpcomp = "O" Or Formsoin.DRE.CheckState = CheckState.Checked Or Formsoin.dressfse.CheckState = CheckState.Checked Then
+                strfse.fsessv(indfsessv).fields(9) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).rembcomp * 100, "#######")
             Else
                 strfse.fsessv(indfsessv).fields(9) = ""
             End If
         Else
-            If TransCAM_Library.Strfse.facfse.ident.tpcomp = "O" Or Formsoin.DRE.CheckState = CheckState.Checked Or Formsoin.dressfse.CheckState = CheckState.Checked Then
-                strfse.fsessv(indfsessv).fields(9) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).rembcomp * 100, "######0")
+            If strfse.facfse.ident.tpcomp = "O" Or Formsoin.DRE.CheckState = CheckState.Checked Or Formsoin.dressfse.CheckState = CheckState.Checked Then
+                strfse.fsessv(indfsessv).fields(9) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).rembcomp * 100, "######0")
             Else
                 strfse.fsessv(indfsessv).fields(9) = ""
             End If
         End If
-        strfse.fsessv(indfsessv).fields(10) = Trim(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).qualifdep)
-        strfse.fsessv(indfsessv).fields(11) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).mtm * 100, "#######")
+        strfse.fsessv(indfsessv).fields(10) = Trim(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).qualifdep)
+        strfse.fsessv(indfsessv).fields(11) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).mtm * 100, "#######")
         mef_1620 = 1S
     End Function
     ''' <summary>
@@ -64,22 +64,22 @@ Partial Module ssvfse
         strfse.fsessv(indfsessv).type = 1630
         strfse.fsessv(indfsessv).fields(0) = VB6.Format(noprest, "0000")
         strfse.fsessv(indfsessv).fields(1) = VB6.Format(strfse.saisiefse(indfse1).datesaisie, "yyyymmddnnss")
-        strfse.fsessv(indfsessv).fields(2) = Trim(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed)
-        strfse.fsessv(indfsessv).fields(3) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).quantite, "##0")
-        strfse.fsessv(indfsessv).fields(4) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).montantpaye * 100, "######0")
-        strfse.fsessv(indfsessv).fields(5) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).prixunitaire * 100, "######0")
-        strfse.fsessv(indfsessv).fields(6) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).baseremb * 100, "######0")
-        strfse.fsessv(indfsessv).fields(7) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).tauxremb, "##0")
-        strfse.fsessv(indfsessv).fields(8) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).rembamo * 100, "######0")
+        strfse.fsessv(indfsessv).fields(2) = Trim(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed)
+        strfse.fsessv(indfsessv).fields(3) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).quantite, "##0")
+        strfse.fsessv(indfsessv).fields(4) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).montantpaye * 100, "######0")
+        strfse.fsessv(indfsessv).fields(5) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).prixunitaire * 100, "######0")
+        strfse.fsessv(indfsessv).fields(6) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).baseremb * 100, "######0")
+        strfse.fsessv(indfsessv).fields(7) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).tauxremb, "##0")
+        strfse.fsessv(indfsessv).fields(8) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).rembamo * 100, "######0")
         ' Both branches write the same amount. With tpcomp "O", a zero refund prints as "0".
         ' Otherwise "#######" leaves a zero refund empty.
-        If TransCAM_Library.Strfse.facfse.ident.tpcomp = "O" Then
-            strfse.fsessv(indfsessv).fields(9) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).rembcomp * 100, "######0")
+        If strfse.facfse.ident.tpcomp = "O" Then
+            strfse.fsessv(indfsessv).fields(9) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).rembcomp * 100, "######0")
         Else
-            strfse.fsessv(indfsessv).fields(9) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).rembcomp * 100, "#######")
+            strfse.fsessv(indfsessv).fields(9) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).rembcomp * 100, "#######")
         End If
-        strfse.fsessv(indfsessv).fields(10) = Trim(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).qualifdep)
-        strfse.fsessv(indfsessv).fields(11) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).mtm * 100, "#######")
+        strfse.fsessv(indfsessv).fields(10) = Trim(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).qualifdep)
+        strfse.fsessv(indfsessv).fields(11) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).mtm * 100, "#######")
         mef_1630 = 1S
     End Function
     Function mef_1710(ByRef prestadetail As Object) As Object
@@ -119,18 +119,18 @@ Partial Module ssvfse
         strfse.fsessv(indfsessv).type = 1730
         strfse.fsessv(indfsessv).fields(0) = VB6.Format(noprest, "0000")
         ' The tooth detail is left-padded to seven digits.
-        strfse.fsessv(indfsessv).fields(1) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).detaildent, "0000000")
+        strfse.fsessv(indfsessv).fields(1) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).detaildent, "0000000")
         strfse.fsessv(indfsessv).fields(2) = "A"
         strfse.fsessv(indfsessv).fields(3) = ""
         strfse.fsessv(indfsessv).fields(4) = VB6.Format(strfse.saisiefse(indfse1).datesaisie, "yyyymmddnnss")
         strfse.fsessv(indfsessv).fields(5) = ""
-        strfse.fsessv(indfsessv).fields(6) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).prixunitaire * 100, "######0")
+        strfse.fsessv(indfsessv).fields(6) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).prixunitaire * 100, "######0")
         ' The quantity is fixed at 1, so fields 9 and 10 repeat the unit price and the paid amount
         ' as line totals.
         strfse.fsessv(indfsessv).fields(7) = VB6.Format(1, "######0")
-        strfse.fsessv(indfsessv).fields(8) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).montantpaye * 100, "######0")
-        strfse.fsessv(indfsessv).fields(9) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).prixunitaire * 100, "######0")
-        strfse.fsessv(indfsessv).fields(10) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).montantpaye * 100, "######0")
+        strfse.fsessv(indfsessv).fields(8) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).montantpaye * 100, "######0")
+        strfse.fsessv(indfsessv).fields(9) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).prixunitaire * 100, "######0")
+        strfse.fsessv(indfsessv).fields(10) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).montantpaye * 100, "######0")
         mef_1730 = 1S
     End Function
     Function mef_1810() As Object
@@ -143,8 +143,8 @@ Partial Module ssvfse
         strfse.fsessv(indfsessv).fieldscount = 2
         strfse.fsessv(indfsessv).type = 1810
         strfse.fsessv(indfsessv).fields(0) = VB6.Format(noprest, "0000")
-        If TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).rmo <> "" Then
-            strfse.fsessv(indfsessv).fields(1) = TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).rmo
+        If strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).rmo <> "" Then
+            strfse.fsessv(indfsessv).fields(1) = strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).rmo
         Else
             ' An empty rmo is sent as "HR", so field 1 is never empty.
             strfse.fsessv(indfsessv).fields(1) = "HR"
@@ -160,8 +160,8 @@ Partial Module ssvfse
         strfse.fsessv(indfsessv).type = 1820
         strfse.fsessv(indfsessv).fields(0) = VB6.Format(noprest, "0000")
         ' The code 999 is never sent as such; it is replaced by "R".
-        If TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).codjustif <> 999 Then
-            strfse.fsessv(indfsessv).fields(1) = TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).codjustif
+        If strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).codjustif <> 999 Then
+            strfse.fsessv(indfsessv).fields(1) = strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).codjustif
         Else
             strfse.fsessv(indfsessv).fields(1) = "R"
         End If
@@ -179,7 +179,7 @@ Partial Module ssvfse
         strfse.fsessv(indfsessv).fieldscount = 2
         strfse.fsessv(indfsessv).type = 1820
         strfse.fsessv(indfsessv).fields(0) = VB6.Format(noprest, "0000")
-        strfse.fsessv(indfsessv).fields(1) = TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).codjustifCCAM
+        strfse.fsessv(indfsessv).fields(1) = strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).codjustifCCAM
         mef_1820CCAM = 1S
     End Function
 
@@ -251,8 +251,8 @@ Partial Module ssvfse
         strfse.fsessv(indfsessv).fieldscount = 4
         strfse.fsessv(indfsessv).type = 1840
         strfse.fsessv(indfsessv).fields(0) = VB6.Format(noprest, "0000")
-        strfse.fsessv(indfsessv).fields(1) = TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).ep
-        strfse.fsessv(indfsessv).fields(2) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).datep, "yyyymmddnnss")
+        strfse.fsessv(indfsessv).fields(1) = strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).ep
+        strfse.fsessv(indfsessv).fields(2) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).datep, "yyyymmddnnss")
         strfse.fsessv(indfsessv).fields(3) = ""
         mef_1840 = 1S
     End Function
@@ -277,7 +277,7 @@ Partial Module ssvfse
         strfse.fsessv(indfsessv).fields(0) = VB6.Format(noprest, "0000")
         ' Val reads the leading digits and the result is padded to two, e.g. "7" gives "07". Text
         ' that does not start with a number gives "00".
-        strfse.fsessv(indfsessv).fields(1) = VB6.Format(Val(TransCAM_Library.Strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).detaildent), "00")
+        strfse.fsessv(indfsessv).fields(1) = VB6.Format(Val(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).detaildent), "00")
         mef_1860 = 1S
     End Function
 

@@ -112,7 +112,7 @@ Partial Module ssvfse
             Strfse.fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
             ' This reads baseremb of the current billed line, whereas mef_2020 and mef_2020SMG
             ' read baserembthAMO. The base is written in hundredths.
-            Strfse.fsessv(indfsessv).Fields(1) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).baseremb * 100, "######0")
+            Strfse.fsessv(indfsessv).Fields(1) = VB6.Format(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).baseremb * 100, "######0")
             mef_2020_NGAP_SPECIALBUG = CShort(1)
         End If
     End Function
@@ -141,11 +141,11 @@ Partial Module ssvfse
         
         Strfse.fsessv(indfsessv).Type = 2020
         Strfse.fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
-        Strfse.fsessv(indfsessv).Fields(1) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(i1).prestfac(i2)).baserembthAMO * 100, "######0")
+        Strfse.fsessv(indfsessv).Fields(1) = VB6.Format(Strfse.facfse.prest(Strfse.saisiefse(i1).prestfac(i2)).baserembthAMO * 100, "######0")
         
         Return 1
     End Function
-    Public Function mef_2020SMG(ByRef lignefacture As TransCAM_Library.Strfse.prestation_facturee) As Short
+    Public Function mef_2020SMG(ByRef lignefacture As Strfse.prestation_facturee) As Short
         
         indfsessv = ajouteindfsessv(indfsessv)
         Strfse.fsessv(indfsessv).Fields = New String(1) {}
@@ -165,7 +165,7 @@ Partial Module ssvfse
         Strfse.fsessv(indfsessv).Type = 2030
         Strfse.fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
         Strfse.fsessv(indfsessv).Fields(1) = "O"
-        Strfse.fsessv(indfsessv).Fields(2) = ucasejc(Strfse.saisiefse(indfse1).cpreventionc)
+        Strfse.fsessv(indfsessv).Fields(2) = mmajus.ucasejc(Strfse.saisiefse(indfse1).cpreventionc)
         
         Return 1
     End Function
@@ -181,25 +181,25 @@ Partial Module ssvfse
         
         Strfse.fsessv(indfsessv).Type = 2100
         Strfse.fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
-        Strfse.fsessv(indfsessv).Fields(1) = Trim(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed)
-        Strfse.fsessv(indfsessv).Fields(2) = Trim(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).extensionCCAM)
-        Strfse.fsessv(indfsessv).Fields(3) = Trim(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).activiteCCAM)
-        Strfse.fsessv(indfsessv).Fields(4) = Trim(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).phasetraitementCCAM)
+        Strfse.fsessv(indfsessv).Fields(1) = Trim(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed)
+        Strfse.fsessv(indfsessv).Fields(2) = Trim(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).extensionCCAM)
+        Strfse.fsessv(indfsessv).Fields(3) = Trim(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).activiteCCAM)
+        Strfse.fsessv(indfsessv).Fields(4) = Trim(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).phasetraitementCCAM)
         ' il y a maintenant 4 modificateurs 21/03/18
-        Strfse.fsessv(indfsessv).Fields(5) = TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).modCCAM.modAMO(1)
+        Strfse.fsessv(indfsessv).Fields(5) = Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).modCCAM.modAMO(1)
         ' The AMO modifiers are copied untrimmed, while most other CCAM fields are trimmed.
-        Strfse.fsessv(indfsessv).Fields(6) = TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).modCCAM.modAMO(2)
-        Strfse.fsessv(indfsessv).Fields(7) = TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).modCCAM.modAMO(3)
-        Strfse.fsessv(indfsessv).Fields(8) = TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).modCCAM.modAMO(4)
+        Strfse.fsessv(indfsessv).Fields(6) = Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).modCCAM.modAMO(2)
+        Strfse.fsessv(indfsessv).Fields(7) = Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).modCCAM.modAMO(3)
+        Strfse.fsessv(indfsessv).Fields(8) = Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).modCCAM.modAMO(4)
         '------------------------------------------------------
-        Strfse.fsessv(indfsessv).Fields(9) = Trim(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).associationCCAM)
-        Strfse.fsessv(indfsessv).Fields(10) = TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).remboursementexceptionnelCCAM
-        Strfse.fsessv(indfsessv).Fields(11) = Trim(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).supplementchargeCCAM)
+        Strfse.fsessv(indfsessv).Fields(9) = Trim(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).associationCCAM)
+        Strfse.fsessv(indfsessv).Fields(10) = Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).remboursementexceptionnelCCAM
+        Strfse.fsessv(indfsessv).Fields(11) = Trim(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).supplementchargeCCAM)
         ' Non-blank AMC modifiers are concatenated in order and blanks are skipped, so "A", "",
         ' "B", "" gives "AB". If all four are blank, field 12 is never assigned.
         For nb = 1 To 4
-            If Trim(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).modCCAM.modAMC(nb)) <> "" Then
-                Strfse.fsessv(indfsessv).Fields(12) = Strfse.fsessv(indfsessv).Fields(12) & Trim(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).modCCAM.modAMC(nb))
+            If Trim(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).modCCAM.modAMC(nb)) <> "" Then
+                Strfse.fsessv(indfsessv).Fields(12) = Strfse.fsessv(indfsessv).Fields(12) & Trim(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).modCCAM.modAMC(nb))
             End If
         Next nb
         
@@ -210,7 +210,7 @@ Partial Module ssvfse
         Dim nb As Integer
         ' If no tooth detail is present, no 2200 group is written, but the function still returns
         ' 1.
-        If Trim(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).detaildent) <> "" Then
+        If Trim(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).detaildent) <> "" Then
             indfsessv = ajouteindfsessv(indfsessv)
             Strfse.fsessv(indfsessv).Fields = New String(16) {}
             Strfse.fsessv(indfsessv).FieldsCount = 17
@@ -221,8 +221,8 @@ Partial Module ssvfse
             For nb = 1 To 16
                 ' A slot that is blank, non-numeric or zero becomes "00" after Val, so it is sent
                 ' as an empty field.
-                If VB6.Format(Val(Mid(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).detaildent, (nb - 1) * 3 + 1, 2)), "00") <> "00" Then
-                    Strfse.fsessv(indfsessv).Fields(nb) = VB6.Format(Val(Mid(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).detaildent, (nb - 1) * 3 + 1, 2)), "00")
+                If VB6.Format(Val(Mid(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).detaildent, (nb - 1) * 3 + 1, 2)), "00") <> "00" Then
+                    Strfse.fsessv(indfsessv).Fields(nb) = VB6.Format(Val(Mid(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).detaildent, (nb - 1) * 3 + 1, 2)), "00")
                 Else
                     Strfse.fsessv(indfsessv).Fields(nb) = ""
                 End If
@@ -241,7 +241,7 @@ Partial Module ssvfse
         Strfse.fsessv(indfsessv).Type = 3530
         Strfse.fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
         ' Num selects which entry of forcageCCAM is sent for the current billed line.
-        Strfse.fsessv(indfsessv).Fields(1) = TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).forcageCCAM(Num)
+        Strfse.fsessv(indfsessv).Fields(1) = Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).forcageCCAM(Num)
         Return 1
     End Function
 End Module

@@ -21,11 +21,11 @@ Partial Module ssvfse
 		
 		' This is true only when modeCalculSTS is set and the claim is CMU or the STS module is
 		' "U". Otherwise the Else branch uses the imported, invoice or act formulas.
-		definitif = (TransCAM_Library.Strfse.facfse.ident.topcmu Or TransCAM_Library.Strfse.facfse.ident.STSidentModule = "U") And modeCalculSTS
+		definitif = (Strfse.facfse.ident.topcmu Or Strfse.facfse.ident.STSidentModule = "U") And modeCalculSTS
 		If definitif Then
 			
-			'UPGRADE_WARNING: Couldn't resolve default property of object TransCAM_Library.Strfse.facfse.prest().presta_Renamed. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-			c = Trim(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed)
+			'UPGRADE_WARNING: Couldn't resolve default property of object Strfse.facfse.prest().presta_Renamed. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+			c = Trim(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed)
 			' The CMU dental flat rate is tested first, so it takes precedence over "HN" and
 			' coordinated third-party cover.
 			If donfds.estforfaitdentaireCMU(c) Then
@@ -41,27 +41,27 @@ Partial Module ssvfse
 				Strfse.fsessv(indfsessv).Fields(1) = "011"
 				Strfse.fsessv(indfsessv).Fields(2) = "1"
 				Strfse.fsessv(indfsessv).Fields(3) = "1"
-				'UPGRADE_WARNING: Couldn't resolve default property of object TransCAM_Library.Strfse.facfse.prest().montantpaye. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-				Strfse.fsessv(indfsessv).Fields(4) = VB6.Format(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).montantpaye * 100, "#####000")
-			ElseIf Trim(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed) = "HN" Then 
+				'UPGRADE_WARNING: Couldn't resolve default property of object Strfse.facfse.prest().montantpaye. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+				Strfse.fsessv(indfsessv).Fields(4) = VB6.Format(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).montantpaye * 100, "#####000")
+			ElseIf Trim(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed) = "HN" Then 
 				If modeCalculSTS Then
-					'UPGRADE_WARNING: Couldn't resolve default property of object TransCAM_Library.Strfse.facfse.prest(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-					If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte.Type Then
+					'UPGRADE_WARNING: Couldn't resolve default property of object Strfse.facfse.prest(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+					If Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte.Type Then
 						'Cette ligne a été copiée en bas de mef_3480
                         indfsessv = ajouteindfsessv(indfsessv)
-						'UPGRADE_WARNING: Couldn't resolve default property of object TransCAM_Library.Strfse.facfse.prest(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="2EED02CB-5C0E-4DC1-AE94-4FAA3A30F51A"'
-						Strfse.fsessv(indfsessv) = TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte
+						'UPGRADE_WARNING: Couldn't resolve default property of object Strfse.facfse.prest(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="2EED02CB-5C0E-4DC1-AE94-4FAA3A30F51A"'
+						Strfse.fsessv(indfsessv) = Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte
 						' The act's stored formula is copied whole. Field 0 is then padded to 4
 						' digits and field 1 to 3 digits.
 						Strfse.fsessv(indfsessv).Fields(0) = VB6.Format(Strfse.fsessv(indfsessv).Fields(0), "0000")
 						Strfse.fsessv(indfsessv).Fields(1) = VB6.Format(Strfse.fsessv(indfsessv).Fields(1), "000")
 					End If
 				End If
-			ElseIf TransCAM_Library.Strfse.facfse.ident.tpcoordonne Then 
+			ElseIf Strfse.facfse.ident.tpcoordonne Then 
                 ' And binds tighter than Or, so this reads: ACS contract set And ((non-CCAM act
                 ' whose code is dental) Or (CCAM act whose grouping is dental)). Regrouping the Or
                 ' would change which acts get the 02A block.
-                If (TransCAM_Library.Strfse.facfse.ident.ACScontratTPI <> "") And ((Not TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM) And estsoinsdentaires(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed) Or TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM And estsoinsdentaires(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).regroupementCCAM)) Then
+                If (Strfse.facfse.ident.ACScontratTPI <> "") And ((Not Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM) And estsoinsdentaires(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed) Or Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM And estsoinsdentaires(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).regroupementCCAM)) Then
                     ' CARTE ACS
                     'Cette ligne a été copiée en bas de mef_3480
                     indfsessv = ajouteindfsessv(indfsessv)
@@ -74,7 +74,7 @@ Partial Module ssvfse
                     Strfse.fsessv(indfsessv).Fields(2) = "1"
                     Strfse.fsessv(indfsessv).Fields(3) = "3"
                     ' The contract level alone picks field 4. Only A, B and C assign it.
-                    Select Case TransCAM_Library.Strfse.facfse.ident.ACScontratTPI
+                    Select Case Strfse.facfse.ident.ACScontratTPI
                         Case "A"
                             Strfse.fsessv(indfsessv).Fields(4) = "12500"
                         Case "B"
@@ -99,7 +99,7 @@ Partial Module ssvfse
 			If encoursxml And modeCalculSTS Then
 				'UPGRADE_WARNING: Couldn't resolve default property of object trfsexml.facxml.ident.stsformule. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                 'UPGRADE_WARNING: Couldn't resolve default property of object trfsexml.facxml.prest().FormuleSTSacte. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                If (trfsexml.facxml.ident.stsformule <> "") And TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte.Type = 0 Then
+                If (trfsexml.facxml.ident.stsformule <> "") And Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte.Type = 0 Then
                     'Cette ligne a été copiée en bas de mef_3480
                     indfsessv = ajouteindfsessv(indfsessv)
                     ReDim Strfse.fsessv(indfsessv).Fields(2)
@@ -116,7 +116,7 @@ Partial Module ssvfse
                 ' this entry.
                 If trfsexml.indformulexml(indfse1 + 1) > indfse2 Then
                     ' Formatting before comparing makes "52" and "052" match alike.
-                    If (VB6.Format(trfsexml.saisiexml(indfse1 + 1).formule(indfse2 + 1), "000") = "052") And (TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte.Type = 0) Then
+                    If (VB6.Format(trfsexml.saisiexml(indfse1 + 1).formule(indfse2 + 1), "000") = "052") And (Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte.Type = 0) Then
                         'Cette ligne a été copiée en bas de mef_3480
                         indfsessv = ajouteindfsessv(indfsessv)
                         ReDim Strfse.fsessv(indfsessv).Fields(2)
@@ -135,8 +135,8 @@ Partial Module ssvfse
             If modeCalculSTS Then
                 ' The order of the branches sets priority. A dental ACS contract wins. The invoice
                 ' formula is used only when the act has none. The act's own formula comes last.
-                If (TransCAM_Library.Strfse.facfse.ident.ACScontratTPI <> "") And TransCAM_Library.Strfse.facfse.ident.tpcoordonne Then
-                    If ((Not TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM) And estsoinsdentaires(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed) Or TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM And estsoinsdentaires(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).regroupementCCAM)) Then
+                If (Strfse.facfse.ident.ACScontratTPI <> "") And Strfse.facfse.ident.tpcoordonne Then
+                    If ((Not Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM) And estsoinsdentaires(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed) Or Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM And estsoinsdentaires(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).regroupementCCAM)) Then
                         ' CARTE ACS
                         'Cette ligne a été copiée en bas de mef_3480
                         indfsessv = ajouteindfsessv(indfsessv)
@@ -148,7 +148,7 @@ Partial Module ssvfse
                         Strfse.fsessv(indfsessv).Fields(1) = "02A"
                         Strfse.fsessv(indfsessv).Fields(2) = "1"
                         Strfse.fsessv(indfsessv).Fields(3) = "3"
-                        Select Case TransCAM_Library.Strfse.facfse.ident.ACScontratTPI
+                        Select Case Strfse.facfse.ident.ACScontratTPI
                             Case "A"
                                 Strfse.fsessv(indfsessv).Fields(4) = "12500"
                             Case "B"
@@ -169,7 +169,7 @@ Partial Module ssvfse
                         Strfse.fsessv(indfsessv).Fields(2) = "0"
                     End If
 
-                ElseIf (TransCAM_Library.Strfse.facfse.ident.FormuleSTSfacture.Type > 0) And (TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte.Type = 0) Then
+                ElseIf (Strfse.facfse.ident.FormuleSTSfacture.Type > 0) And (Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte.Type = 0) Then
                     'on prend la formule de la Facture si elle existe et si la formule de l'acte n'existe pas
                     'Cette ligne a été copiée en bas de mef_3480
                     indfsessv = ajouteindfsessv(indfsessv)
@@ -178,23 +178,23 @@ Partial Module ssvfse
                     ' formula with 3 fields (0..2) becomes 4 slots: 0 = noprest, 1 = formula field
                     ' 0 padded to 3 digits, and 2..3 = formula fields 1..2. If FieldsCount is 1,
                     ' the loop is empty.
-                    ReDim Strfse.fsessv(indfsessv).Fields(TransCAM_Library.Strfse.facfse.ident.FormuleSTSfacture.FieldsCount)
+                    ReDim Strfse.fsessv(indfsessv).Fields(Strfse.facfse.ident.FormuleSTSfacture.FieldsCount)
                     Strfse.fsessv(indfsessv).Type = 3710
-                    Strfse.fsessv(indfsessv).FieldsCount = TransCAM_Library.Strfse.facfse.ident.FormuleSTSfacture.FieldsCount + 1
+                    Strfse.fsessv(indfsessv).FieldsCount = Strfse.facfse.ident.FormuleSTSfacture.FieldsCount + 1
                     'UPGRADE_WARNING: Couldn't resolve default property of object noprest. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
                     Strfse.fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
-                    'UPGRADE_WARNING: Couldn't resolve default property of object TransCAM_Library.Strfse.facfse.ident.FormuleSTSfacture.Fields(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                    Strfse.fsessv(indfsessv).Fields(1) = VB6.Format(TransCAM_Library.Strfse.facfse.ident.FormuleSTSfacture.Fields(0), "000")
-                    For i = 1 To TransCAM_Library.Strfse.facfse.ident.FormuleSTSfacture.FieldsCount - 1
-                        'UPGRADE_WARNING: Couldn't resolve default property of object TransCAM_Library.Strfse.facfse.ident.FormuleSTSfacture.Fields(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-                        Strfse.fsessv(indfsessv).Fields(i + 1) = TransCAM_Library.Strfse.facfse.ident.FormuleSTSfacture.Fields(i)
+                    'UPGRADE_WARNING: Couldn't resolve default property of object Strfse.facfse.ident.FormuleSTSfacture.Fields(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+                    Strfse.fsessv(indfsessv).Fields(1) = VB6.Format(Strfse.facfse.ident.FormuleSTSfacture.Fields(0), "000")
+                    For i = 1 To Strfse.facfse.ident.FormuleSTSfacture.FieldsCount - 1
+                        'UPGRADE_WARNING: Couldn't resolve default property of object Strfse.facfse.ident.FormuleSTSfacture.Fields(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+                        Strfse.fsessv(indfsessv).Fields(i + 1) = Strfse.facfse.ident.FormuleSTSfacture.Fields(i)
                     Next i
-                ElseIf TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte.Type Then
+                ElseIf Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte.Type Then
                     ' cas actes présents sur la facture
                     'Cette ligne a été copiée en bas de mef_3480
                     indfsessv = ajouteindfsessv(indfsessv)
-                    'UPGRADE_WARNING: Couldn't resolve default property of object TransCAM_Library.Strfse.facfse.prest(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="2EED02CB-5C0E-4DC1-AE94-4FAA3A30F51A"'
-                    Strfse.fsessv(indfsessv) = TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte
+                    'UPGRADE_WARNING: Couldn't resolve default property of object Strfse.facfse.prest(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="2EED02CB-5C0E-4DC1-AE94-4FAA3A30F51A"'
+                    Strfse.fsessv(indfsessv) = Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte
                     ' Only field 0 is re-padded here. Field 1 keeps the form stored on the act.
                     Strfse.fsessv(indfsessv).Fields(0) = VB6.Format(Strfse.fsessv(indfsessv).Fields(0), "0000")
                 End If

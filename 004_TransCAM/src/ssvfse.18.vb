@@ -47,7 +47,7 @@ Partial Module ssvfse
 
         ' Nothing is computed without a selected beneficiary and a selected practitioner
         ' situation. In that case, the line's base and rate are zeroed instead.
-        If structures_publiques_cartevitale.benec > 0 And structures_publiques_cps.situec > 0 Then
+        If vbcartevitale.benec > 0 And vbcartecps.situec > 0 Then
             'saisie de la nature de l'acte
             If facfse.wprest(indicework).wnoprestfac = 0 Then
                 ' The method leaves the line untouched when no prest entry is attached.
@@ -60,8 +60,8 @@ Partial Module ssvfse
                 ' When no executant is entered, the specialty and tariff zone come from the
                 ' practitioner situation, fields 13 and 14.
                 If Trim(saisiefse(wwindfse1).executantligne.numident) = "" Then
-                    wtyperand = structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(13)
-                    wcodesejour = structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(14)
+                    wtyperand = vbcartecps.situcps(vbcartecps.situec).Fields(13)
+                    wcodesejour = vbcartecps.situcps(vbcartecps.situec).Fields(14)
                 Else
                     wtyperand = saisiefse(wwindfse1).executantligne.specia
                     wcodesejour = saisiefse(wwindfse1).executantligne.zonetarif
@@ -77,7 +77,7 @@ Partial Module ssvfse
                 Select Case varpresta
                     'signifie qu'il s'agit des regles de calcul "helicoptere ou kilometres parcourus"
                     Case "IK", "IKM", "IKS"
-                        e903 = Rembkilo.rembkilom1(facfse.ident.datfse, typps, structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(12), wtyperand, facfse.prest(facfse.wprest(indicework).wnoprestfac).presta_Renamed, wcodesejour, facfse.prest(facfse.wprest(indicework).wnoprestfac).presta_Renamed, facfse.prest(facfse.wprest(indicework).wnoprestfac).quantite, facfse.wprest(indicework).wmontantpaye, facfse.prest(facfse.wprest(indicework).wnoprestfac).baseremb, facfse.wprest(indicework).wdenombrement)
+                        e903 = Rembkilo.rembkilom1(facfse.ident.datfse, typps, vbcartecps.situcps(vbcartecps.situec).Fields(12), wtyperand, facfse.prest(facfse.wprest(indicework).wnoprestfac).presta_Renamed, wcodesejour, facfse.prest(facfse.wprest(indicework).wnoprestfac).presta_Renamed, facfse.prest(facfse.wprest(indicework).wnoprestfac).quantite, facfse.wprest(indicework).wmontantpaye, facfse.prest(facfse.wprest(indicework).wnoprestfac).baseremb, facfse.wprest(indicework).wdenombrement)
 
                         If e903 < 0 Then
                         Else
@@ -95,7 +95,7 @@ Partial Module ssvfse
                     ' Travel-fee codes do not set a rate here. The amount uses whatever rate the
                     ' line already holds.
                     Case "ID", "IF", "IFA", "IFN", "IFO", "IFP", "IFR", "IFS"
-                        e903 = Rembkilo.rembkilom1(facfse.ident.datfse, typps, structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(12), wtyperand, facfse.prest(facfse.wprest(indicework).wnoprestfac).presta_Renamed, wcodesejour, facfse.prest(facfse.wprest(indicework).wnoprestfac).presta_Renamed, facfse.prest(facfse.wprest(indicework).wnoprestfac).quantite, facfse.wprest(indicework).wmontantpaye, facfse.prest(facfse.wprest(indicework).wnoprestfac).baseremb, facfse.wprest(indicework).wdenombrement)
+                        e903 = Rembkilo.rembkilom1(facfse.ident.datfse, typps, vbcartecps.situcps(vbcartecps.situec).Fields(12), wtyperand, facfse.prest(facfse.wprest(indicework).wnoprestfac).presta_Renamed, wcodesejour, facfse.prest(facfse.wprest(indicework).wnoprestfac).presta_Renamed, facfse.prest(facfse.wprest(indicework).wnoprestfac).quantite, facfse.wprest(indicework).wmontantpaye, facfse.prest(facfse.wprest(indicework).wnoprestfac).baseremb, facfse.wprest(indicework).wdenombrement)
                         If e903 < 0 Then
                         Else
                         End If
@@ -131,7 +131,7 @@ Partial Module ssvfse
 
                             ' The fixed coefficient is coefficient / diviseur, rounded by arrondi1
                             ' before it is passed.
-                            e903 = Mbaseremb.baseremb(CDate(saisiefse(wwindfse1).datesaisie), CDate(saisiefse(wwindfse1).datesaisie), Now, "01/01/1997", typps, wtyperand, structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(12), facfse.prest(facfse.wprest(indicework).wnoprestfac).presta_Renamed, arrondi1(facfse.prest(facfse.wprest(indicework).wnoprestfac).coefficient / facfse.prest(facfse.wprest(indicework).wnoprestfac).diviseur), Trim(facfse.wprest(indicework).wcomplementp), "", wcodesejour, "", "", facfse.prest(facfse.wprest(indicework).wnoprestfac).prixunitaire, facfse.prest(facfse.wprest(indicework).wnoprestfac).quantite, facfse.wprest(indicework).wmontantpaye, facfse.prest(facfse.wprest(indicework).wnoprestfac).naturemajo, varwmajornuitferie, facfse.prest(facfse.wprest(indicework).wnoprestfac).baseremb, facfse.wprest(indicework).wdenombrement)
+                            e903 = Mbaseremb.baseremb(CDate(saisiefse(wwindfse1).datesaisie), CDate(saisiefse(wwindfse1).datesaisie), Now, "01/01/1997", typps, wtyperand, vbcartecps.situcps(vbcartecps.situec).Fields(12), facfse.prest(facfse.wprest(indicework).wnoprestfac).presta_Renamed, arrondi1(facfse.prest(facfse.wprest(indicework).wnoprestfac).coefficient / facfse.prest(facfse.wprest(indicework).wnoprestfac).diviseur), Trim(facfse.wprest(indicework).wcomplementp), "", wcodesejour, "", "", facfse.prest(facfse.wprest(indicework).wnoprestfac).prixunitaire, facfse.prest(facfse.wprest(indicework).wnoprestfac).quantite, facfse.wprest(indicework).wmontantpaye, facfse.prest(facfse.wprest(indicework).wnoprestfac).naturemajo, varwmajornuitferie, facfse.prest(facfse.wprest(indicework).wnoprestfac).baseremb, facfse.wprest(indicework).wdenombrement)
                             If e903 < 0 Then
                             Else
                             End If

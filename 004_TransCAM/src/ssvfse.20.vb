@@ -35,13 +35,13 @@ Partial Module ssvfse
 
         ' Totals are taken before any reread or recalculation so that the check after the
         ' confirmation dialog can tell whether the amounts moved.
-        mtotremb = TransCAM_Library.Strfse.facfse.ident.mttotal
-        mduremb = TransCAM_Library.Strfse.facfse.ident.mtdu
+        mtotremb = Strfse.facfse.ident.mttotal
+        mduremb = Strfse.facfse.ident.mtdu
         ' forclost stays at -1 while the acts and signing-terminal checks run and is set to 0 only
         ' once they pass. An early exit leaves it at -1.
-        Teleservices.Vitale_declaration.forclost = -1
+        forclost = -1
 
-        lsup = SP_LostFocus(Formsoin.tableaucp(pfds.oligec - pfds.premlig), Strfse.saisiefse(pfds.oligec).prestasaisie, pfds.oligec)
+        lsup = SP_LostFocus(Formsoin.tableaucp(pfds.oligec - pfds.premlig), Strfse.saisiefse(pfds.oligec).prestasaisie, DecSP1, NDecSP1, pfds.oligec)
         If lsup <> 0 Then
             Cursor.Current = System.Windows.Forms.Cursors.Default
             MsgBox("Pas d'enregistrement possible : saisie actes incorrecte")
@@ -74,7 +74,7 @@ Partial Module ssvfse
             End If
         End If
 
-        Teleservices.Vitale_declaration.forclost = 0
+        forclost = 0
 
         If benec = 0 Then
             meffsee = -1
@@ -248,7 +248,7 @@ Partial Module ssvfse
         chgdetfds(pfds.oligec)
         forcagelecture = True
         calculbasetauxremb()
-        calcultotfds(Formsoin.tpamo.Checked, Formsoin.tpcomp.Checked, Formsoin.regacc.Text = "08")
+        calcultotfds()
         Cursor.Current = System.Windows.Forms.Cursors.Default
 
         txachoix = ""
@@ -324,7 +324,7 @@ Partial Module ssvfse
             ' example, with mduremb at 25.00 and mtdu recalculated to 18.50, chdonfds runs and -1
             ' is returned. If only mttotal changed, OK lets the save go on.
             If mduremb <> facfse.ident.mtdu Or kquel = MsgBoxResult.Cancel Then
-                Formsoin.chdonfds()
+                chdonfds()
                 meffsee = -1
                 oldnum = 99999999
                 oldnompre = ""

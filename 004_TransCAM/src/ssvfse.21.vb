@@ -2,6 +2,61 @@ Option Compare Text
 
 Partial Module ssvfse
 
+    Public Sub voirenregpartiel()
+        Dim secret As Short
+        Dim entree As String
+        If (IsNumeric(Formsoin.Montantregle.Text) = True) Then
+            entree = Formsoin.Montantregle.Text
+        Else
+            ' A dot-decimal entry the current locale rejects is retried with a comma. Only the
+            ' first dot is replaced, and InStr returns 0 when there is no dot.
+            secret = InStr(1, Formsoin.Montantregle.Text, ".", CompareMethod.Text)
+
+            If (secret <> 0) Then
+                If secret > 1 Then
+                    entree = Trim(Left(Formsoin.Montantregle.Text, secret - 1) & "," & Right(Formsoin.Montantregle.Text, Len(Formsoin.Montantregle.Text) - secret))
+                Else
+                    ' A leading dot such as ".5" becomes "0,5".
+                    entree = Trim("0" & "," & Right(Formsoin.Montantregle.Text, Len(Formsoin.Montantregle.Text) - secret))
+                End If
+            Else
+                entree = Formsoin.Montantregle.Text
+            End If
+        End If
+        ' A failed entry only changes the text colour, and the save buttons keep their previous
+        ' state.
+        If IsNumeric(entree) = False Then
+            Formsoin.Montantregle.ForeColor = System.Drawing.ColorTranslator.FromOle(&HFF)
+        Else
+            Formsoin.Montantregle.ForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
+            ' CheckState 1 is Checked. If either tpamo or tpcomp is ticked, the payment is
+            ' measured against mtdu; otherwise it is measured against mttotal.
+            If Formsoin.tpamo.CheckState = 1 Or Formsoin.tpcomp.CheckState = 1 Then
+                ' Balances when the entry plus the converted difference between montanttotalregle
+                ' and mtdu is within 0.009 of zero, which allows for rounding. Otherwise only
+                ' partial payment (regpar) is enabled and both full-save buttons are disabled.
+                If CDbl(entree) + conversiondevisepaiement(montanttotalregle - facfse.ident.mtdu) > 0.009 Or CDbl(entree) + conversiondevisepaiement(montanttotalregle - facfse.ident.mtdu) < -0.009 Then
+                    Formsoin.regpar.Enabled = True
+                    Formsoin.enregreg.Enabled = False
+                    fMainForm.enregregseul.Enabled = False
+                Else
+                    Formsoin.regpar.Enabled = False
+                    Formsoin.enregreg.Enabled = True
+                    fMainForm.enregregseul.Enabled = True
+                End If
+            Else
+                If CDbl(entree) + conversiondevisepaiement(montanttotalregle - facfse.ident.mttotal) > 0.009 Or CDbl(entree) + conversiondevisepaiement(montanttotalregle - facfse.ident.mttotal) < -0.009 Then
+                    Formsoin.regpar.Enabled = True
+                    Formsoin.enregreg.Enabled = False
+                    fMainForm.enregregseul.Enabled = False
+                Else
+                    Formsoin.regpar.Enabled = False
+                    Formsoin.enregreg.Enabled = True
+                    fMainForm.enregregseul.Enabled = True
+                End If
+            End If
+        End If
+    End Sub
 
 #Region "Facture souple version France"
 

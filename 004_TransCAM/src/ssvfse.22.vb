@@ -2,7 +2,11 @@ Option Compare Text
 
 Imports Microsoft.VisualBasic.Compatibility
 
-Partial Module ssvfse
+Module ssvfse
+    Structure questionentente
+        Dim acte As String
+        Dim coefficient As Single
+    End Structure
 
     Public niveaupav As Short
     Public montantPAV As Double

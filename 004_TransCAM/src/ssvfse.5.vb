@@ -175,7 +175,7 @@ finfse_IDIK:
             End If
 
             wforfaitdentaire = 0
-            If structures_publiques_cps.situcps(situec).Fields(13) = "37" Then
+            If vbcartecps.situcps(situec).Fields(13).Value = "37" Then
                 i = 0
                 ' Splits detaildent on "+" into detail(1..i). For example, "11+12+21" gives three
                 ' parts and i = 3. When the text is blank, i stays 0 and no mef_1710 segment is
@@ -222,7 +222,7 @@ finfse_IDIK:
                 If wstat < 0 Then GoTo finfse_NGAP
             End If
             ' Val compares numerically, so "6", "06" and "76" all match.
-            If Val(structures_publiques_cps.situcps(situec).Fields(13)) = 6 Or Val(structures_publiques_cps.situcps(situec).Fields(13)) = 76 Then
+            If Val(vbcartecps.situcps(situec).Fields(13).Value) = 6 Or Val(vbcartecps.situcps(situec).Fields(13).Value) = 76 Then
                 If motif = "FTR" Or motif = "FTN" Then
                     If Not saisiefse(indfse1).appasaisi = 0 Then
                         wstat = mef_1830()
@@ -234,11 +234,11 @@ finfse_IDIK:
                 wstat = mef_1840()
                 If wstat < 0 Then GoTo finfse_NGAP
             End If
-            If structures_publiques_cps.situcps(situec).Fields(13) = "50" Then
+            If vbcartecps.situcps(situec).Fields(13).Value = "50" Then
                 wstat = mef_1850()
                 If wstat < 0 Then GoTo finfse_NGAP
             End If
-            If structures_publiques_cps.situcps(situec).Fields(13) = "19" Or structures_publiques_cps.situcps(situec).Fields(13) = "36" Or structures_publiques_cps.situcps(situec).Fields(13) = "45" Or structures_publiques_cps.situcps(situec).Fields(13) = "18" Or structures_publiques_cps.situcps(situec).Fields(13) = "01" And facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed = "SCM" Then
+            If vbcartecps.situcps(situec).Fields(13).Value = "19" Or vbcartecps.situcps(situec).Fields(13).Value = "36" Or vbcartecps.situcps(situec).Fields(13).Value = "45" Or vbcartecps.situcps(situec).Fields(13).Value = "18" Or vbcartecps.situcps(situec).Fields(13).Value = "01" And facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed = "SCM" Then
                 If Trim(facfse.prest(saisiefse(indfse1).prestfac(indfse2)).detaildent) <> "" Then wstat = mef_1860()
                 If wstat < 0 Then GoTo finfse_NGAP
             End If
@@ -275,14 +275,14 @@ finfse_IDIK:
                     End If
                 End If
             End If
-            If structures_publiques_cps.situcps(situec).Fields(13) = "27" Then
+            If vbcartecps.situcps(situec).Fields(13).Value = "27" Then
                 If typenomenclature(motif) = "LPP" Then
                     wstat = mef_1730
                     If wstat < 0 Then GoTo finfse_NGAP
                 End If
             End If
 
-            If Val(structures_publiques_cps.situcps(situec).Fields(13)) = "37" Then
+            If Val(vbcartecps.situcps(situec).Fields(13).Value) = "37" Then
                 ' This writes one mef_1710 segment per detail part, in entry order.
                 For k = 1 To i
                     wstat = mef_1710(detail(k))
@@ -305,7 +305,7 @@ finfse_NGAP:
     ''' Formats a line for the SMG service lignefacture. It counts the amount as both billed and
     ''' reimbursed.
     ''' </summary>
-    Public Function mise_en_forme_ligne_fse_SMG(ByRef modeCalculSTS As Boolean, ByRef datesaisie As Object, ByRef lignefacture As TransCAM_Library.Strfse.prestation_facturee) As Short
+    Public Function mise_en_forme_ligne_fse_SMG(ByRef modeCalculSTS As Boolean, ByRef datesaisie As Object, ByRef lignefacture As prestation_facturee) As Short
         Dim wstat As Short
         Dim motif As String
 

@@ -65,7 +65,7 @@ Partial Module ssvfse
                     'le tableau de saisie contient une prestation
                     'on vérifie qu'elle fait partie de la fse en cours
 
-                    If Strfse.saisiefse(indfse1).couvertureligne.ald = TransCAM_Library.Strfse.facfse.ident.couvfse(indicefse).ald And Strfse.saisiefse(indfse1).couvertureligne.situation = TransCAM_Library.Strfse.facfse.ident.couvfse(indicefse).situation Then
+                    If Strfse.saisiefse(indfse1).couvertureligne.ald = Strfse.facfse.ident.couvfse(indicefse).ald And Strfse.saisiefse(indfse1).couvertureligne.situation = Strfse.facfse.ident.couvfse(indicefse).situation Then
 
                         ' Only entry lines whose ald and situation match the current coverage
                         ' group get this far, and these per-line counters restart for each one.
@@ -80,23 +80,23 @@ Partial Module ssvfse
                             For indfse2 = 0 To 201
 
                                 ' An empty act in prestfac ends that line's list of acts.
-                                If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed = "" Then
+                                If Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed = "" Then
                                     Exit For
-                                ElseIf TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed <> "" Then
+                                ElseIf Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed <> "" Then
 
 
-                                    If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM Then
+                                    If Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM Then
 
-                                        montantf1910 = montantf1910 + donfds.arrondi1(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).montantpaye)
-                                        montantr1910 = montantr1910 + donfds.arrondi1(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).rembamo)
+                                        montantf1910 = montantf1910 + donfds.arrondi1(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).montantpaye)
+                                        montantr1910 = montantr1910 + donfds.arrondi1(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).rembamo)
                                         ' This is recomputed from the running totals rather than
                                         ' added to, so with 100 paid and 70 reimbursed it holds
                                         ' 30.
                                         montanta1910 = montantf1910 - montantr1910
                                         ' Complementary reimbursement counts only when tpcomp is
                                         ' "O" or one of the two form boxes is checked.
-                                        If TransCAM_Library.Strfse.facfse.ident.tpcomp = "O" Or formsoin.DRE.CheckState = System.Windows.Forms.CheckState.Checked Or formsoin.dressfse.CheckState = System.Windows.Forms.CheckState.Checked Then
-                                            montantc1910 = montantc1910 + donfds.arrondi1(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).rembcomp)
+                                        If Strfse.facfse.ident.tpcomp = "O" Or formsoin.DRE.CheckState = System.Windows.Forms.CheckState.Checked Or formsoin.dressfse.CheckState = System.Windows.Forms.CheckState.Checked Then
+                                            montantc1910 = montantc1910 + donfds.arrondi1(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).rembcomp)
                                         End If
                                         ' Only CCAM acts get a number. NGAP acts are formatted
                                         ' without one and cannot be named in check results.
@@ -106,11 +106,11 @@ Partial Module ssvfse
 
                                         ' AMO override indicators are cleared before each check,
                                         ' then rebuilt from the group 2000 results read below.
-                                        TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).nbforcageAMO = 0
-                                        ReDim TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).forcageAMO(0)
+                                        Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).nbforcageAMO = 0
+                                        ReDim Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).forcageAMO(0)
 
-                                        TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).nbforcageAMC = 0
-                                        ReDim TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).forcageAMC(0)
+                                        Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).nbforcageAMC = 0
+                                        ReDim Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).forcageAMC(0)
 
                                         codransv = mef_1610CCAM()
 
@@ -119,7 +119,7 @@ Partial Module ssvfse
                                         End If
                                         ' Block 1820 is skipped when the sheet is flagged matfse
                                         ' or acctfse.
-                                        If TransCAM_Library.Strfse.facfse.ident.matfse <> "O" And TransCAM_Library.Strfse.facfse.ident.acctfse <> "O" Then
+                                        If Strfse.facfse.ident.matfse <> "O" And Strfse.facfse.ident.acctfse <> "O" Then
 
                                             codransv = mef_1820CCAM()
                                             If codransv < 0 Then
@@ -131,7 +131,7 @@ Partial Module ssvfse
 
                                         End If
 
-                                        If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).ep <> "" And Trim(TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).ep) <> "" Then
+                                        If Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).ep <> "" And Trim(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).ep) <> "" Then
 
                                             codransv = mef_1840() 'date d'acte
 
@@ -197,8 +197,8 @@ Partial Module ssvfse
                                         ' Each accepted CCAM override is sent as a 3530 block, so
                                         ' rules accepted in an earlier pass are already in place
                                         ' when the check runs again.
-                                        For y = 1 To TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).nbforcageCCAM
-                                            If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).forcageCCAM(y) <> "" Then
+                                        For y = 1 To Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).nbforcageCCAM
+                                            If Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).forcageCCAM(y) <> "" Then
 
 
                                                 codransv = mef_3530(y)
@@ -314,27 +314,27 @@ Partial Module ssvfse
                                 ' the billed act.
                                 sa = Strfse.saisiefse(indicseriefse(1, Val(gsvmotcle(0)))).prestfac(indicseriefse(2, Val(gsvmotcle(0))))
                                 wForcage = False
-                                For y = 1 To TransCAM_Library.Strfse.facfse.prest(sa).nbforcageAMO
+                                For y = 1 To Strfse.facfse.prest(sa).nbforcageAMO
                                     ' Each indicator is stored once per act, and duplicates are
                                     ' skipped.
-                                    If TransCAM_Library.Strfse.facfse.prest(sa).forcageAMO(y) = gsvmotcle(1) Then
+                                    If Strfse.facfse.prest(sa).forcageAMO(y) = gsvmotcle(1) Then
                                         wForcage = True
 
                                     End If
                                 Next
 
                                 If Not wForcage Then
-                                    TransCAM_Library.Strfse.facfse.prest(sa).nbforcageAMO = TransCAM_Library.Strfse.facfse.prest(sa).nbforcageAMO + 1
+                                    Strfse.facfse.prest(sa).nbforcageAMO = Strfse.facfse.prest(sa).nbforcageAMO + 1
                                     ' The array is 1-based with slot 0 unused. The first entry
                                     ' allocates it, and later entries grow it while keeping
                                     ' existing values.
-                                    If TransCAM_Library.Strfse.facfse.prest(sa).nbforcageAMO = 1 Then
-                                        ReDim TransCAM_Library.Strfse.facfse.prest(sa).forcageAMO(TransCAM_Library.Strfse.facfse.prest(sa).nbforcageAMO)
+                                    If Strfse.facfse.prest(sa).nbforcageAMO = 1 Then
+                                        ReDim Strfse.facfse.prest(sa).forcageAMO(Strfse.facfse.prest(sa).nbforcageAMO)
                                     Else
-                                        ReDim Preserve TransCAM_Library.Strfse.facfse.prest(sa).forcageAMO(TransCAM_Library.Strfse.facfse.prest(sa).nbforcageAMO)
+                                        ReDim Preserve Strfse.facfse.prest(sa).forcageAMO(Strfse.facfse.prest(sa).nbforcageAMO)
 
                                     End If
-                                    TransCAM_Library.Strfse.facfse.prest(sa).forcageAMO(TransCAM_Library.Strfse.facfse.prest(sa).nbforcageAMO) = gsvmotcle(1)
+                                    Strfse.facfse.prest(sa).forcageAMO(Strfse.facfse.prest(sa).nbforcageAMO) = gsvmotcle(1)
                                 End If
                                 Debug.Print("Indicateur de forcage AMO niveau acte : " & gsvmotcle(1))
 
@@ -381,9 +381,9 @@ Partial Module ssvfse
                                 ' Every act concerned by a rule the user accepted gets that rule
                                 ' appended to its CCAM overrides.
                                 y2 = Strfse.saisiefse(indicseriefse(1, tForcages_Renamed(x).CC_Prestas(y1))).prestfac(indicseriefse(2, tForcages_Renamed(x).CC_Prestas(y1)))
-                                TransCAM_Library.Strfse.facfse.prest(y2).nbforcageCCAM = TransCAM_Library.Strfse.facfse.prest(y2).nbforcageCCAM + 1
-                                ReDim Preserve TransCAM_Library.Strfse.facfse.prest(y2).forcageCCAM(TransCAM_Library.Strfse.facfse.prest(y2).nbforcageCCAM)
-                                TransCAM_Library.Strfse.facfse.prest(y2).forcageCCAM(TransCAM_Library.Strfse.facfse.prest(y2).nbforcageCCAM) = tForcages_Renamed(x).Regle
+                                Strfse.facfse.prest(y2).nbforcageCCAM = Strfse.facfse.prest(y2).nbforcageCCAM + 1
+                                ReDim Preserve Strfse.facfse.prest(y2).forcageCCAM(Strfse.facfse.prest(y2).nbforcageCCAM)
+                                Strfse.facfse.prest(y2).forcageCCAM(Strfse.facfse.prest(y2).nbforcageCCAM) = tForcages_Renamed(x).Regle
 
                             Next
                         End If

@@ -12,7 +12,7 @@ Partial Module ssvfse
     Public Function mise_en_forme_fse() As Short
 
         Dim ret As Short
-        Dim stru As SSVBloc
+        Dim stru As InterfaceSSV.SSVBloc
         Dim i As Integer
         Dim retstockage As Integer
 
@@ -98,7 +98,7 @@ Partial Module ssvfse
             ret = mise_en_forme_debut_fse(False)
             If ret < 0 Then mise_en_forme_fse = ret : Exit Function
 
-            If TransCAM_Library.Strfse.facfse.ident.SMGfse = "O" Then
+            If Strfse.facfse.ident.SMGfse = "O" Then
                 ret = calcul_montants_smg(True)
             End If
 
@@ -118,7 +118,7 @@ Partial Module ssvfse
 
                 ' Only entry lines whose ALD and situation match the current coverage go into this
                 ' form. Each coverage becomes its own form.
-                If (Strfse.saisiefse(indfse1).couvertureligne.ald = TransCAM_Library.Strfse.facfse.ident.couvfse(indicefse).ald) And (Strfse.saisiefse(indfse1).couvertureligne.situation = TransCAM_Library.Strfse.facfse.ident.couvfse(indicefse).situation) Then
+                If (Strfse.saisiefse(indfse1).couvertureligne.ald = Strfse.facfse.ident.couvfse(indicefse).ald) And (Strfse.saisiefse(indfse1).couvertureligne.situation = Strfse.facfse.ident.couvfse(indicefse).situation) Then
 
                     wdenombrement = 0
                     wnombrez080 = 0
@@ -134,14 +134,14 @@ Partial Module ssvfse
 
                             ' An empty act code ends this line's act list, so the test on the next
                             ' line is always true when reached.
-                            If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed = "" Then Exit Do
+                            If Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed = "" Then Exit Do
 
-                            If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed <> "" Then
+                            If Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed <> "" Then
 
                                 Dim prestataireModuleComplementaire As Boolean
                                 prestataireModuleComplementaire = False
 
-                                If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM Then
+                                If Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM Then
 
                                     Dim GSVCriteres As New GroupeSV
                                     Dim GSVValeur As New GroupeSV
@@ -151,7 +151,7 @@ Partial Module ssvfse
                                     GSVCriteres.TypeDeGroupe = 3100
                                     GSVCriteres.NombreDeChamps = 1
 
-                                    GSVCriteres.Champ(0) = TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed
+                                    GSVCriteres.Champs(0) = Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).presta_Renamed
 
                                     ' An act counts as prestataireModuleComplementaire only when
                                     ' the lookup returns a 3118 group whose first field is "2". No
@@ -160,7 +160,7 @@ Partial Module ssvfse
 
                                     If Not gsv Is Nothing Then
                                         If gsv.TypeDeGroupe = 3118 Then
-                                            If gsv.Champ(0) = "2" Then
+                                            If gsv.Champs(0) = "2" Then
                                                 prestataireModuleComplementaire = True
                                             End If
                                         End If
@@ -171,9 +171,9 @@ Partial Module ssvfse
                                 ' Besides matching ALD and situation, the act's soumisparcours
                                 ' must match this form's coverage. An act flagged as
                                 ' prestataireModuleComplementaire skips the soumisparcours match.
-                                If (TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).soumisparcours = TransCAM_Library.Strfse.facfse.ident.couvfse(indicefse).soumisparcours Or prestataireModuleComplementaire) And (Strfse.saisiefse(indfse1).couvertureligne.ald = TransCAM_Library.Strfse.facfse.ident.couvfse(indicefse).ald) And (Strfse.saisiefse(indfse1).couvertureligne.situation = TransCAM_Library.Strfse.facfse.ident.couvfse(indicefse).situation) Then
+                                If (Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).soumisparcours = Strfse.facfse.ident.couvfse(indicefse).soumisparcours Or prestataireModuleComplementaire) And (Strfse.saisiefse(indfse1).couvertureligne.ald = Strfse.facfse.ident.couvfse(indicefse).ald) And (Strfse.saisiefse(indfse1).couvertureligne.situation = Strfse.facfse.ident.couvfse(indicefse).situation) Then
 
-                                    If TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM Then
+                                    If Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM Then
 
                                         ret = mise_en_forme_ligne_fse_CCAM(False)
                                         If ret < 0 Then mise_en_forme_fse = ret : Exit Function
@@ -214,17 +214,17 @@ Partial Module ssvfse
 
             ' SMG lines come after all act lines. Each is added only when its flag is set and its
             ' act code is non-empty.
-            If TransCAM_Library.Strfse.facfse.ident.SMGfse = "O" Then
+            If Strfse.facfse.ident.SMGfse = "O" Then
 
-                If TransCAM_Library.Strfse.facfse.ident.SMGSDR And TransCAM_Library.Strfse.facfse.prestSMGR.presta_Renamed <> "" Then
+                If Strfse.facfse.ident.SMGSDR And Strfse.facfse.prestSMGR.presta_Renamed <> "" Then
 
-                    ret = mise_en_forme_ligne_fse_SMG(False, TransCAM_Library.Strfse.facfse.ident.SMGDATR, TransCAM_Library.Strfse.facfse.prestSMGR)
+                    ret = mise_en_forme_ligne_fse_SMG(False, Strfse.facfse.ident.SMGDATR, Strfse.facfse.prestSMGR)
 
                 End If
 
-                If TransCAM_Library.Strfse.facfse.ident.SMGSDNR And TransCAM_Library.Strfse.facfse.prestSMGNR.presta_Renamed <> "" Then
+                If Strfse.facfse.ident.SMGSDNR And Strfse.facfse.prestSMGNR.presta_Renamed <> "" Then
 
-                    ret = mise_en_forme_ligne_fse_SMG(False, TransCAM_Library.Strfse.facfse.ident.SMGDATNR, TransCAM_Library.Strfse.facfse.prestSMGNR)
+                    ret = mise_en_forme_ligne_fse_SMG(False, Strfse.facfse.ident.SMGDATNR, Strfse.facfse.prestSMGNR)
 
                 End If
 
@@ -286,7 +286,7 @@ Partial Module ssvfse
             End If
 
 
-            If TransCAM_Library.Strfse.facfse.ident.SMGfse = "O" Then
+            If Strfse.facfse.ident.SMGfse = "O" Then
 
                 vbcartecps.ret = Fisisv32.FISISV_SRT_CommencerZoneEntree
 
@@ -315,7 +315,7 @@ Partial Module ssvfse
             Strfse.fsessv(indfsessv).Type = 0
 
 
-            If Not Stocker(bdd, "stockage", TransCAM_Library.Strfse.facfse.ident.nofse(indicefse), Strfse.fsessv) Then
+            If Not Stocker(bdd, "stockage", Strfse.facfse.ident.nofse(indicefse), Strfse.fsessv) Then
 
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
@@ -340,7 +340,7 @@ erreurmef:
         Log(messageErrFse)
         MsgBox(messageErrFse)
 
-        retstockage = SupprimerStockage(bdd, "stockage", TransCAM_Library.Strfse.facfse.ident.nofse(indicefse))
+        retstockage = SupprimerStockage(bdd, "stockage", Strfse.facfse.ident.nofse(indicefse))
 
         mise_en_forme_fse = -1
 
@@ -362,9 +362,9 @@ erreurmef:
 
         ' Form number is padded to nine digits (42 becomes "000000042"), and the date is written
         ' as yyyymmdd followed by "0000".
-        Strfse.fsessv(indfsessv).Fields(0) = VB6.Format(TransCAM_Library.Strfse.facfse.ident.nofse(indicefse), "000000000")
-        Strfse.fsessv(indfsessv).Fields(1) = TransCAM_Library.Strfse.facfse.ident.natop
-        Strfse.fsessv(indfsessv).Fields(2) = VB6.Format(TransCAM_Library.Strfse.facfse.ident.datfse, "yyyymmdd0000")
+        Strfse.fsessv(indfsessv).Fields(0) = VB6.Format(Strfse.facfse.ident.nofse(indicefse), "000000000")
+        Strfse.fsessv(indfsessv).Fields(1) = Strfse.facfse.ident.natop
+        Strfse.fsessv(indfsessv).Fields(2) = VB6.Format(Strfse.facfse.ident.datfse, "yyyymmdd0000")
         ' Takes the first character of the situation's field 0. An empty field raises an error.
         Strfse.fsessv(indfsessv).Fields(3) = Chr(Asc(situcps(situec).Fields(0)))
         Strfse.fsessv(indfsessv).Fields(4) = ""
@@ -452,17 +452,17 @@ erreurmef:
         ' ALD and situation are sent when mode 0 is checked without mode 4, or when avecAdr is
         ' set. Otherwise they are sent only with fsessvitale, mode 4 or signature140(2). In every
         ' other case they are left empty.
-        If (Formsoin.mdfse(0).Checked And Not Formsoin.mdfse(4).Checked) Or TransCAM_Library.Strfse.facfse.ident.avecAdr Then
+        If (Formsoin.mdfse(0).Checked And Not Formsoin.mdfse(4).Checked) Or Strfse.facfse.ident.avecAdr Then
 
-            Strfse.fsessv(indfsessv).Fields(6) = TransCAM_Library.Strfse.facfse.ident.couvfse(indicefse).ald
-            Strfse.fsessv(indfsessv).Fields(7) = VB6.Format(TransCAM_Library.Strfse.facfse.ident.couvfse(indicefse).situation, "0000")
+            Strfse.fsessv(indfsessv).Fields(6) = Strfse.facfse.ident.couvfse(indicefse).ald
+            Strfse.fsessv(indfsessv).Fields(7) = VB6.Format(Strfse.facfse.ident.couvfse(indicefse).situation, "0000")
 
         Else
 
             If Formsoin.fsessvitale.CheckState = System.Windows.Forms.CheckState.Checked Or Formsoin.mdfse(4).Checked Or Formsoin.signature140(2).Checked Then
 
-                Strfse.fsessv(indfsessv).Fields(6) = TransCAM_Library.Strfse.facfse.ident.couvfse(indicefse).ald
-                Strfse.fsessv(indfsessv).Fields(7) = VB6.Format(TransCAM_Library.Strfse.facfse.ident.couvfse(indicefse).situation, "0000")
+                Strfse.fsessv(indfsessv).Fields(6) = Strfse.facfse.ident.couvfse(indicefse).ald
+                Strfse.fsessv(indfsessv).Fields(7) = VB6.Format(Strfse.facfse.ident.couvfse(indicefse).situation, "0000")
 
             Else
 
@@ -474,8 +474,8 @@ erreurmef:
         End If
 
         ' Field 8 carries only the value "O". Anything else is sent empty.
-        If TransCAM_Library.Strfse.facfse.ident.carnetm = "O" Then
-            Strfse.fsessv(indfsessv).Fields(8) = TransCAM_Library.Strfse.facfse.ident.carnetm
+        If Strfse.facfse.ident.carnetm = "O" Then
+            Strfse.fsessv(indfsessv).Fields(8) = Strfse.facfse.ident.carnetm
         Else
             Strfse.fsessv(indfsessv).Fields(8) = ""
         End If

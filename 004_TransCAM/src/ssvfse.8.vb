@@ -275,7 +275,7 @@ Partial Module ssvfse
 	
 	Function mef_1230() As Object
 		
-		If casParticuliersFrm.OriginePrescription.Length > 0 Then
+		If CasParticuliers.OriginePrescription.Length > 0 Then
 			
 			indfsessv = ajouteindfsessv(indfsessv)
 			ReDim fsessv(indfsessv).Fields(0)
@@ -283,7 +283,7 @@ Partial Module ssvfse
 			fsessv(indfsessv).Type = 1230
 			'origine de la prescription
 			'niveau 2
-			fsessv(indfsessv).Fields(1 - 1) = Left(casParticuliersFrm.OriginePrescription, 1)
+			fsessv(indfsessv).Fields(1 - 1) = Left(CasParticuliers.OriginePrescription, 1)
 		End If
 		mef_1230 = CShort(1)
 		

@@ -198,7 +198,6 @@ Partial Module ssvfse
 		End If
 	End Sub
 
-
     ''' <summary>
     ''' Returns 0 when the act and coefficient pair is already recorded or no row needs prior
     ''' approval. Returns -1 when a row matches the coefficient exactly, and -2 when a row has
@@ -218,9 +217,9 @@ Partial Module ssvfse
             End If
         Next i
 
-        Teleservices.Vitale_declaration.sqlstr = "select * from entente where codeprestation='" & Replace(Trim(eppresta), "'", "''") & "' and specialite=" & Str(epspecia) & ""
+        donnpatient.sqlstr = "select * from entente where codeprestation='" & Replace(Trim(eppresta), "'", "''") & "' and specialite=" & Str(epspecia) & ""
 
-        snapcont = bdd.OpenRecordset(Teleservices.Vitale_declaration.sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
+        snapcont = bdd.OpenRecordset(donnpatient.sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
 
         If snapcont.EOF And snapcont.BOF Then
             controle_entente_prealable = 0
@@ -400,16 +399,16 @@ Partial Module ssvfse
             If prescont.agemaxm > 0 Then
                 ' The service fails only after birth plus the limit, so a service exactly at the
                 ' limit still passes.
-                If datepresta > VB.DateAdd(VB.DateInterval.Month, prescont.agemaxm, CDate(Datenaissance)) Then OKlimiteagepresta = False
+                If datepresta > VB.DateAdd(VB.DateInterval.Month, prescont.agemaxm, Datenaissance) Then OKlimiteagepresta = False
             End If
             If prescont.agemaxa > 0 Then
-                If datepresta > VB.DateAdd(VB.DateInterval.Year, prescont.agemaxa, CDate(Datenaissance)) Then OKlimiteagepresta = False
+                If datepresta > VB.DateAdd(VB.DateInterval.Year, prescont.agemaxa, Datenaissance) Then OKlimiteagepresta = False
             End If
             If prescont.ageminm > 0 Then
-                If datepresta < VB.DateAdd(VB.DateInterval.Month, prescont.ageminm, CDate(Datenaissance)) Then OKlimiteagepresta = False
+                If datepresta < VB.DateAdd(VB.DateInterval.Month, prescont.ageminm, Datenaissance) Then OKlimiteagepresta = False
             End If
             If prescont.agemina > 0 Then
-                If datepresta < VB.DateAdd(VB.DateInterval.Year, prescont.agemina, CDate(Datenaissance)) Then OKlimiteagepresta = False
+                If datepresta < VB.DateAdd(VB.DateInterval.Year, prescont.agemina, Datenaissance) Then OKlimiteagepresta = False
             End If
         Else
             ' When the birth date is not a valid calendar date, the lunar birth text is compared

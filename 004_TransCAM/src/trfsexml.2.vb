@@ -154,7 +154,7 @@ Partial Module trfsexml
         indbvit = indbvit + 1
         If indbvit = 0 Then
             If ok_lire_vitale_xml(0) Then
-                Teleservices.Vitale_declaration.vitpresente = True
+                vitpresente = True
                 benec = 1
                 charger_donnees_vitale(benec)
             Else
@@ -165,11 +165,11 @@ Partial Module trfsexml
             ' beneficiary read is tried in order and the first match is used.
             If patientxml.rangsv <> 0 And indbvit >= patientxml.rangsv Then
                 If ok_lire_vitale_xml(patientxml.rangsv) Then
-                    Teleservices.Vitale_declaration.vitpresente = True
+                    vitpresente = True
                     benec = patientxml.rangsv
                     charger_donnees_vitale(patientxml.rangsv)
                     'gestion automatique des demande des tp des caisses qui le permettent
-                    patient_base.rechercher_patient_vitale(patientxml.rangsv)
+                    rechercher_patient_vitale(patientxml.rangsv)
                     ' For the CMU contract numbers, third-party payment is ticked for both the
                     ' mandatory and the complementary part. Only unchecked boxes are changed, so
                     ' any other state is kept.
@@ -192,10 +192,10 @@ Partial Module trfsexml
             Else
                 For ind = 1 To indbvit - 1
                     If ok_lire_vitale_xml(ind) Then
-                        Teleservices.Vitale_declaration.vitpresente = True
+                        vitpresente = True
                         benec = ind
                         charger_donnees_vitale(benec)
-                        patient_base.rechercher_patient_vitale(benec)
+                        rechercher_patient_vitale(benec)
                         ' The accident question is asked only when the XML gave no answer. The
                         ' default button is Cancel, which leaves without setting the care sheet.
                         ' The answer goes into both facxml and facfse, and Check1(0) and optfds

@@ -10,10 +10,10 @@ Partial Module trfsexml
     Public Function chargerfsexml() As Integer
         chargerfsexml = -1
         If nblignesxml > 0 Then
-            Formsoin.btversoclick()
+            btversoclick()
             initnoufds()
-            Formsoin.chdonfds()
-            Formsoin.loadrecto()
+            chdonfds()
+            loadrecto()
             Formsoin.Montantregle.Text = ""
             Formsoin.mtpaye.Text = ""
             Formsoin.c(5).Text = VB6.Format(0, "0.00")
@@ -29,37 +29,37 @@ Partial Module trfsexml
         End If
         Formsoin.t(2).Text = patientxml.nom
         Formsoin.t(3).Text = patientxml.prenom
-        TransCAM_Library.Strfse.facfse.ident.datfse = VB6.Format(facxml.ident.DateFSE, "dd/mm/yyyy")
+        strfse.facfse.ident.datfse = VB6.Format(facxml.ident.DateFSE, "dd/mm/yyyy")
         Formsoin.datefds.Text = VB6.Format(facxml.ident.DateFSE, "dd/mm/yyyy")
-        TransCAM_Library.Strfse.facfse.ident.aldfse = facxml.ident.aldfse
+        strfse.facfse.ident.aldfse = facxml.ident.aldfse
         If facxml.ident.aldfse = "O" Then
             Formsoin.Check2.CheckState = CheckState.Checked
         Else
             Formsoin.Check2.CheckState = CheckState.Unchecked
         End If
-        TransCAM_Library.Strfse.facfse.ident.accfse = facxml.ident.accfse
+        strfse.facfse.ident.accfse = facxml.ident.accfse
         If facxml.ident.accfse = "O" Then
             Formsoin.Check1(0).CheckState = CheckState.Checked
             ' Accident, work accident and maternity share the single dateaccmat field. The last
             ' flag set decides its value.
-            TransCAM_Library.Strfse.facfse.ident.dateaccmat = VB6.Format(facxml.ident.dateaccmat, "dd/mm/yyyy")
-            Formsoin.dateacc.Text = TransCAM_Library.Strfse.facfse.ident.dateaccmat
+            strfse.facfse.ident.dateaccmat = VB6.Format(facxml.ident.dateaccmat, "dd/mm/yyyy")
+            Formsoin.dateacc.Text = strfse.facfse.ident.dateaccmat
         Else
             Formsoin.Check1(0).CheckState = CheckState.Unchecked
         End If
-        TransCAM_Library.Strfse.facfse.ident.acctfse = facxml.ident.acctfse
+        strfse.facfse.ident.acctfse = facxml.ident.acctfse
         If facxml.ident.acctfse = "O" Then
             Formsoin.Check1(1).CheckState = CheckState.Checked
-            TransCAM_Library.Strfse.facfse.ident.dateaccmat = VB6.Format(facxml.ident.dateaccmat, "dd/mm/yyyy")
-            Formsoin.dateacc.Text = TransCAM_Library.Strfse.facfse.ident.dateaccmat
+            strfse.facfse.ident.dateaccmat = VB6.Format(facxml.ident.dateaccmat, "dd/mm/yyyy")
+            Formsoin.dateacc.Text = strfse.facfse.ident.dateaccmat
         Else
             Formsoin.Check1(1).CheckState = CheckState.Unchecked
         End If
-        TransCAM_Library.Strfse.facfse.ident.matfse = facxml.ident.matfse
+        strfse.facfse.ident.matfse = facxml.ident.matfse
         If facxml.ident.matfse = "O" Then
             Formsoin.mater.CheckState = CheckState.Checked
-            TransCAM_Library.Strfse.facfse.ident.dateaccmat = VB6.Format(facxml.ident.dateaccmat, "dd/mm/yyyy")
-            Formsoin.datmat.Text = TransCAM_Library.Strfse.facfse.ident.dateaccmat
+            strfse.facfse.ident.dateaccmat = VB6.Format(facxml.ident.dateaccmat, "dd/mm/yyyy")
+            Formsoin.datmat.Text = strfse.facfse.ident.dateaccmat
         Else
             Formsoin.mater.CheckState = CheckState.Unchecked
         End If
@@ -81,7 +81,7 @@ Partial Module trfsexml
         ' The prescription date is taken only if it parses as a date. Otherwise the field is left
         ' as it was.
         If IsDate(facxml.ident.datpres) Then
-            TransCAM_Library.Strfse.facfse.ident.datpres = VB6.Format(CDate(facxml.ident.datpres), "dd/mm/yyyy")
+            strfse.facfse.ident.datpres = VB6.Format(CDate(facxml.ident.datpres), "dd/mm/yyyy")
             Formsoin._saiprescripteur_0.Text = VB6.Format(CDate(facxml.ident.datpres), "dd/mm/yyyy")
         End If
         ' The database lookup runs only when the XML gives a prescriber name but no ID.
@@ -105,7 +105,7 @@ Partial Module trfsexml
                                      "Entrez son identification", _
                                      "Identifiant prescripteur")
                     If presc <> "" Then
-                        If donnps.controlecle(presc) < 0 Then
+                        If controlecle(presc) < 0 Then
                             MsgBox("La clé du prescripteur est invalide. Le numéro n'est pas pris en compte")
                         Else
                             If controlepres(presc) < 0 Then
@@ -130,8 +130,8 @@ Partial Module trfsexml
             mrs.Close()
             mrs = Nothing
         End If
-        TransCAM_Library.Strfse.facfse.ident.idprescripteur = facxml.ident.idprescripteur
-        Formsoin._saiprescripteur_2.Text = TransCAM_Library.Strfse.facfse.ident.idprescripteur
+        strfse.facfse.ident.idprescripteur = facxml.ident.idprescripteur
+        Formsoin._saiprescripteur_2.Text = strfse.facfse.ident.idprescripteur
         Dim libpath As String
         Dim nompat As String
         Dim prenpat As String
@@ -139,11 +139,11 @@ Partial Module trfsexml
         nompat = ""
         prenpat = ""
         ' The first SP_LostFocus runs on row 0. oligec - premlig gives the visible row index.
-        Teleservices.Vitale_declaration.forclost = -1
+        forclost = -1
         pfds.premlig = 0
         pfds.oligec = 0
         With Formsoin
-            SP_LostFocus(.tableaucp(pfds.oligec - pfds.premlig), strfse.saisiefse(pfds.oligec).prestasaisie, pfds.oligec)
+            SP_LostFocus(.tableaucp(pfds.oligec - pfds.premlig), strfse.saisiefse(pfds.oligec).prestasaisie, DecSP1, NDecSP1, pfds.oligec)
         End With
         For i As Short = 1 To 10
             System.Windows.Forms.Application.DoEvents()
@@ -160,7 +160,7 @@ Partial Module trfsexml
                 strfse.saisiefse(k).ald = facxml.ident.aldfse
             End If
             If (k >= pfds.premlig And k <= pfds.premlig + pfds.nbligs1 - 1) Then
-                Teleservices.Vitale_declaration.forclost = CShort(0)
+                forclost = CShort(0)
                 With Formsoin
                     SP_Gotfocus(.tableaucp(k - pfds.premlig), strfse.saisiefse(k).prestasaisie, k, True)
                 End With
@@ -170,7 +170,7 @@ Partial Module trfsexml
                     System.Windows.Forms.Application.DoEvents()
                 Next l
                 With Formsoin
-                    SP_LostFocus(.tableaucp(pfds.oligec - pfds.premlig), strfse.saisiefse(pfds.oligec).prestasaisie, pfds.oligec)
+                    SP_LostFocus(.tableaucp(pfds.oligec - pfds.premlig), strfse.saisiefse(pfds.oligec).prestasaisie, DecSP1, NDecSP1, pfds.oligec)
                 End With
                 chgdetfds(pfds.oligec)
                 For l As Short = 1 To 100
@@ -182,14 +182,14 @@ Partial Module trfsexml
                 chargeententexml(k)
                 If saisiexml(k + 1).nuit Then ajoutenuitxml(k)
                 If saisiexml(k + 1).ferie Then
-                    Interface_entree_librairie.ajoutenuitferie(k, 0)
+                    ajoutenuitferie(k, 0)
                 End If
                 ' attention ! passage de détail à priori interdit
                 chargedetailxml(k)
             Else
-                Teleservices.Vitale_declaration.forclost = -1
+                forclost = -1
                 With Formsoin
-                    SP_LostFocus(.tableaucp(k - pfds.premlig), strfse.saisiefse(k).prestasaisie, k)
+                    SP_LostFocus(.tableaucp(k - pfds.premlig), strfse.saisiefse(k).prestasaisie, DecSP1, NDecSP1, k)
                 End With
                 For l As Short = 1 To 100
                     System.Windows.Forms.Application.DoEvents()
@@ -200,7 +200,7 @@ Partial Module trfsexml
                     ajoutenuitxml(k)
                 End If
                 If saisiexml(k + 1).ferie Then
-                    Interface_entree_librairie.ajoutenuitferie(k, 0)
+                    ajoutenuitferie(k, 0)
                     chargedetailxml(k)
                 End If
             End If
@@ -210,16 +210,16 @@ Partial Module trfsexml
         ' loaded. It stops at the first row with no service code.
         For j = 0 To pfds.nbligs1 - 1
             If strfse.saisiefse(j).prestasaisie = "" Then Exit For
-            Teleservices.Vitale_declaration.forclost = CShort(0)
+            forclost = CShort(0)
             With Formsoin
                 SP_Gotfocus(.tableaucp(j), strfse.saisiefse(j).prestasaisie, j, True)
             End With
             For l As Short = 1 To 20
                 System.Windows.Forms.Application.DoEvents()
             Next l
-            Teleservices.Vitale_declaration.forclost = CShort(0)
+            forclost = CShort(0)
             With Formsoin
-                SP_LostFocus(.tableaucp(j), strfse.saisiefse(j).prestasaisie, j)
+                SP_LostFocus(.tableaucp(j), strfse.saisiefse(j).prestasaisie, DecSP1, NDecSP1, j)
             End With
             For l As Short = 1 To 20
                 System.Windows.Forms.Application.DoEvents()
@@ -239,9 +239,9 @@ Partial Module trfsexml
             razcontratcomp()
             ' Management mode is 2 when DRE or dressfse is set, and 1 otherwise.
             If facxml.ident.DRE Or facxml.ident.dressfse Then
-                TransCAM_Library.Strfse.facfse.ident.cc.modegestion = 2
+                strfse.facfse.ident.cc.modegestion = 2
             Else
-                TransCAM_Library.Strfse.facfse.ident.cc.modegestion = 1
+                strfse.facfse.ident.cc.modegestion = 1
             End If
             forcecontratcompxml(benec, facxml.ident.contratcomp, facxml.ident.DateFSE)
             chargecontratcompxml()
@@ -254,7 +254,7 @@ Partial Module trfsexml
             Formsoin.tpcomp.CheckState = CheckState.Unchecked
         End If
         If facxml.ident.forcermode = "2" Then
-            TransCAM_Library.Strfse.facfse.ident.cc.piecejustif = "2"
+            strfse.facfse.ident.cc.piecejustif = "2"
         End If
 
         For i As Short = 1 To 10
@@ -268,8 +268,8 @@ Partial Module trfsexml
             ' If rech_date_AMO does not return 1, the complementary cover search uses
             ' date_de_reference_AMC as its date.
             If Not (Tauremb.rech_date_AMO(date_de_reference_AMO, _
-                                  TransCAM_Library.Strfse.facfse.ident.datpres, _
-                                  TransCAM_Library.Strfse.facfse.ident.datfse, _
+                                  strfse.facfse.ident.datpres, _
+                                  strfse.facfse.ident.datfse, _
                                   typps, _
                                   situcps(situec).Fields(13), _
                                   ok_part, _
@@ -321,9 +321,9 @@ Partial Module trfsexml
         End If
         ' Rates are recalculated before totals, after every line and cover option is loaded.
         calculbasetauxremb()
-        calcultotfds(Formsoin.tpamo.Checked, Formsoin.tpcomp.Checked, Formsoin.regacc.Text = "08")
+        calcultotfds()
         If facxml.ident.attcmu Then
-            TransCAM_Library.Strfse.facfse.ident.topcmu = True
+            strfse.facfse.ident.topcmu = True
             Formsoin.CMU.CheckState = CheckState.Checked
         End If
         chargerfsexml = 0

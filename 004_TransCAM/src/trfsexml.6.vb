@@ -51,7 +51,7 @@ Partial Module trfsexml
 				Formsoin.r(11).Text = CStr(dyna_patient.Fields("prenom").Value)
 				benec = 1
 				chargerconstcommelirevitale()
-				TransCAM_Library.patient_base.charger_vitale_manuel(False)
+				charger_vitale_manuel(benec)
 				VITALE.assure.FieldsCount = 9
 				conversion4_101()
 				If benec = 0 Then Exit Sub
@@ -67,7 +67,7 @@ Partial Module trfsexml
 			' The prestfac list ends at its first zero.
 			If saisiefse(indice).prestfac(aff) = 0 Then Exit Sub
 			fact = saisiefse(indice).prestfac(aff)
-			ceterrorentente = controle_entente_prealable(facfse.prest(fact).presta_Renamed, situcps(situec).Fields(13), facfse.prest(fact).coefficient)
+			ceterrorentente = controle_entente_prealable(facfse.prest(fact).presta_Renamed, situcps(situec).Fields(13), facfse.prest(fact).coefficient, "")
 			' Codes and dates are set only when controle_entente_prealable returns a negative
 			' value for the service.
 			If ceterrorentente < 0 Then

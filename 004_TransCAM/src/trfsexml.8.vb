@@ -29,7 +29,7 @@ Partial Module trfsexml
         Dim inddroits As Short
         Dim lkm As Integer
         Dim ListeBenef() As String
-        If TransCAM_Library.Strfse.facfse.ident.cc.modegestion = 2 Or Len(facxml.ident.contratcomp) > 8 Then
+        If Strfse.facfse.ident.cc.modegestion = 2 Or Len(facxml.ident.contratcomp) > 8 Then
             If VITALE_TYPE_LECTURE = 1 Then
                 '.mettre ici le renseignement des infos c2c pour reconnaitre le contrat comp dans le rang2
                 'standard rouen
@@ -43,7 +43,7 @@ Partial Module trfsexml
                 VITALE.cbenef(indicebenef).nbmutuelle = 0
             End If
             ' An index of 0 means no entry was selected for the reference date.
-            inddroits = interface_entree_vitale.inddroitscomp140(indicebenef, structures_publiques_librairie.date_de_reference_AMC)
+            inddroits = inddroitscomp140(indicebenef, VITALE.benef(indicebenef).Fields(VITALE_COMPL_OUVERTURE_DROITS), ssvfse.date_de_reference_AMC)
 
             l = inddroits
             ' When no entry was selected but some exist, entry 1 is overwritten rather than a new
@@ -166,27 +166,27 @@ Partial Module trfsexml
         Dim choix As String = ""
         Dim typecmu As String = ""
         Dim rstemutuelle As DAO.Recordset = Nothing
-        TransCAM_Library.Strfse.facfse.ident.cc.aiguillage = facxml.ident.codests
-        TransCAM_Library.Strfse.facfse.ident.cc.contrat = facxml.ident.contratcomp
-        TransCAM_Library.Strfse.facfse.ident.cc.contratEDI = ""
-        TransCAM_Library.Strfse.facfse.ident.cc.criteresecondaire = ""
-        TransCAM_Library.Strfse.facfse.ident.cc.desactivationSTS = False
-        TransCAM_Library.Strfse.facfse.ident.cc.domaine = facxml.ident.domainecomp
-        TransCAM_Library.Strfse.facfse.ident.cc.hote = ""
-        TransCAM_Library.Strfse.facfse.ident.cc.identifiantassureAMC = ""
-        TransCAM_Library.Strfse.facfse.ident.cc.indictrt = facxml.ident.traitementcomp
-        TransCAM_Library.Strfse.facfse.ident.cc.noadherent = facxml.ident.adhcomp
+        Strfse.facfse.ident.cc.aiguillage = facxml.ident.codests
+        Strfse.facfse.ident.cc.contrat = facxml.ident.contratcomp
+        Strfse.facfse.ident.cc.contratEDI = ""
+        Strfse.facfse.ident.cc.criteresecondaire = ""
+        Strfse.facfse.ident.cc.desactivationSTS = False
+        Strfse.facfse.ident.cc.domaine = facxml.ident.domainecomp
+        Strfse.facfse.ident.cc.hote = ""
+        Strfse.facfse.ident.cc.identifiantassureAMC = ""
+        Strfse.facfse.ident.cc.indictrt = facxml.ident.traitementcomp
+        Strfse.facfse.ident.cc.noadherent = facxml.ident.adhcomp
         ' A deferred agreement is coded "D", otherwise a single space.
-        If facxml.ident.entdefcomp Then TransCAM_Library.Strfse.facfse.ident.cc.nonaccordAMO = "D" Else TransCAM_Library.Strfse.facfse.ident.cc.nonaccordAMO = " "
-        TransCAM_Library.Strfse.facfse.ident.cc.normeretour = ""
-        TransCAM_Library.Strfse.facfse.ident.cc.operateurreglement = ""
-        TransCAM_Library.Strfse.facfse.ident.cc.piecejustif = ""
+        If facxml.ident.entdefcomp Then Strfse.facfse.ident.cc.nonaccordAMO = "D" Else Strfse.facfse.ident.cc.nonaccordAMO = " "
+        Strfse.facfse.ident.cc.normeretour = ""
+        Strfse.facfse.ident.cc.operateurreglement = ""
+        Strfse.facfse.ident.cc.piecejustif = ""
         ' The justification reference is 16 spaces, not an empty string.
-        TransCAM_Library.Strfse.facfse.ident.cc.referencejustif = Space(16)
-        TransCAM_Library.Strfse.facfse.ident.cc.Routage = facxml.ident.routagecomp
-        TransCAM_Library.Strfse.facfse.ident.cc.service = ""
-        TransCAM_Library.Strfse.facfse.ident.cc.typecontrat = ""
-        TransCAM_Library.Strfse.facfse.ident.cc.typeservice = ""
+        Strfse.facfse.ident.cc.referencejustif = Space(16)
+        Strfse.facfse.ident.cc.Routage = facxml.ident.routagecomp
+        Strfse.facfse.ident.cc.service = ""
+        Strfse.facfse.ident.cc.typecontrat = ""
+        Strfse.facfse.ident.cc.typeservice = ""
         ' This is reset before the lookup because every later block runs only when widentct > 0.
         widentct = 0
         If Not recherche_OC(benec, _
@@ -220,12 +220,12 @@ Partial Module trfsexml
         If widentct > 0 Then
 
             If Not (rstemutuelle.EOF And rstemutuelle.BOF) Then
-                TransCAM_Library.Strfse.facfse.ident.cc.typeconvention = videsinull(rstemutuelle.Fields("typeconvention"))
-                TransCAM_Library.Strfse.facfse.ident.cc.typecontrat = VB6.Format(zerosinull(rstemutuelle.Fields("typecontrat")), "00")
+                Strfse.facfse.ident.cc.typeconvention = videsinull(rstemutuelle.Fields("typeconvention"))
+                Strfse.facfse.ident.cc.typecontrat = VB6.Format(zerosinull(rstemutuelle.Fields("typecontrat")), "00")
                 ' Two spaces count as no convention. With RO routing the convention becomes RO.
-                If TransCAM_Library.Strfse.facfse.ident.cc.typeconvention = "  " Then
-                    If TransCAM_Library.Strfse.facfse.ident.cc.Routage = "RO" Then
-                        TransCAM_Library.Strfse.facfse.ident.cc.typeconvention = "RO"
+                If Strfse.facfse.ident.cc.typeconvention = "  " Then
+                    If Strfse.facfse.ident.cc.Routage = "RO" Then
+                        Strfse.facfse.ident.cc.typeconvention = "RO"
                     End If
                 End If
             End If
@@ -234,37 +234,37 @@ Partial Module trfsexml
             Else
                 ' With routing other than RO: paper attestation "0" gives 00, agreement type H
                 ' gives 12, T gives 22, anything else gives 32.
-                If TransCAM_Library.Strfse.facfse.ident.cc.Routage <> "RO" Then
+                If Strfse.facfse.ident.cc.Routage <> "RO" Then
                     If videsinull(rstemutuelle.Fields("attestationpapier")) = "0" Then
-                        TransCAM_Library.Strfse.facfse.ident.cc.indictrt = "00"
+                        Strfse.facfse.ident.cc.indictrt = "00"
                     ElseIf videsinull(rstemutuelle.Fields("typeaccord")) = "H" Then
-                        TransCAM_Library.Strfse.facfse.ident.cc.indictrt = "12"
+                        Strfse.facfse.ident.cc.indictrt = "12"
                     ElseIf videsinull(rstemutuelle.Fields("typeaccord")) = "T" Then
-                        TransCAM_Library.Strfse.facfse.ident.cc.indictrt = "22"
+                        Strfse.facfse.ident.cc.indictrt = "22"
                     Else
-                        TransCAM_Library.Strfse.facfse.ident.cc.indictrt = "32"
+                        Strfse.facfse.ident.cc.indictrt = "32"
                     End If
                 End If
                 ' A non-empty switching code from the database replaces the one from the XML.
                 ' Routing from the database is used only when the XML gave none.
-                If videsinull(rstemutuelle.Fields("aiguillageSTS")) <> "" Then TransCAM_Library.Strfse.facfse.ident.cc.aiguillage = videsinull(rstemutuelle.Fields("aiguillageSTS"))
+                If videsinull(rstemutuelle.Fields("aiguillageSTS")) <> "" Then Strfse.facfse.ident.cc.aiguillage = videsinull(rstemutuelle.Fields("aiguillageSTS"))
                 If videsinull(rstemutuelle.Fields("Routage")) <> "" Then
-                    If TransCAM_Library.Strfse.facfse.ident.cc.Routage = "" Then TransCAM_Library.Strfse.facfse.ident.cc.Routage = UCase(rstemutuelle.Fields("Routage").Value)
+                    If Strfse.facfse.ident.cc.Routage = "" Then Strfse.facfse.ident.cc.Routage = UCase(rstemutuelle.Fields("Routage").Value)
                 End If
                 'note 20 09 2012 pour que les attestation papier soit en télétransmission 
                 If facxml.ident.attestationcomp Then
                     ' The host is computed first because the domain call receives the new host.
                     ' The last argument is 1 when the XML has a paper attestation, otherwise 0.
-                    TransCAM_Library.Strfse.facfse.ident.cc.hote = traitehote(rstemutuelle, TransCAM_Library.Strfse.facfse.ident.cc.Routage, TransCAM_Library.Strfse.facfse.ident.cc.hote, TransCAM_Library.Strfse.facfse.ident.cc.domaine, 1)
-                    TransCAM_Library.Strfse.facfse.ident.cc.domaine = traitedomaine(rstemutuelle, TransCAM_Library.Strfse.facfse.ident.cc.Routage, TransCAM_Library.Strfse.facfse.ident.cc.hote, TransCAM_Library.Strfse.facfse.ident.cc.domaine, 1)
+                    Strfse.facfse.ident.cc.hote = traitehote(rstemutuelle, Strfse.facfse.ident.cc.Routage, Strfse.facfse.ident.cc.hote, Strfse.facfse.ident.cc.domaine, 1)
+                    Strfse.facfse.ident.cc.domaine = traitedomaine(rstemutuelle, Strfse.facfse.ident.cc.Routage, Strfse.facfse.ident.cc.hote, Strfse.facfse.ident.cc.domaine, 1)
                 Else
 
-                    TransCAM_Library.Strfse.facfse.ident.cc.hote = traitehote(rstemutuelle, TransCAM_Library.Strfse.facfse.ident.cc.Routage, TransCAM_Library.Strfse.facfse.ident.cc.hote, TransCAM_Library.Strfse.facfse.ident.cc.domaine, 0)
-                    TransCAM_Library.Strfse.facfse.ident.cc.domaine = traitedomaine(rstemutuelle, TransCAM_Library.Strfse.facfse.ident.cc.Routage, TransCAM_Library.Strfse.facfse.ident.cc.hote, TransCAM_Library.Strfse.facfse.ident.cc.domaine, 0)
+                    Strfse.facfse.ident.cc.hote = traitehote(rstemutuelle, Strfse.facfse.ident.cc.Routage, Strfse.facfse.ident.cc.hote, Strfse.facfse.ident.cc.domaine, 0)
+                    Strfse.facfse.ident.cc.domaine = traitedomaine(rstemutuelle, Strfse.facfse.ident.cc.Routage, Strfse.facfse.ident.cc.hote, Strfse.facfse.ident.cc.domaine, 0)
                 End If
                 ' The management mode is the one returned by recherche_OC, not the one read from
                 ' the XML.
-                TransCAM_Library.Strfse.facfse.ident.cc.modegestion = modegestion
+                Strfse.facfse.ident.cc.modegestion = modegestion
 
             End If
             'derniere verif
@@ -286,16 +286,16 @@ Partial Module trfsexml
                 End If
                 ' The indicator is recomputed from the management mode, the XML indicator and the
                 ' raw database fields.
-                TransCAM_Library.Strfse.facfse.ident.cc.indictrt = traiteindictrt(TransCAM_Library.Strfse.facfse.ident.cc.modegestion, _
+                Strfse.facfse.ident.cc.indictrt = traiteindictrt(Strfse.facfse.ident.cc.modegestion, _
                                                                False, _
                                                                benec, _
-                                                               True, False, _
+                                                               -1, _
                                                                facxml.ident.traitementcomp, _
                                                                rstemutuelle.Fields("attestationpapier"), _
                                                                rstemutuelle.Fields("typeaccord"))
-                TransCAM_Library.Strfse.facfse.ident.cc.criteresecondaire = videsinull(rstemutuelle.Fields("criteresecondaire"))
+                Strfse.facfse.ident.cc.criteresecondaire = videsinull(rstemutuelle.Fields("criteresecondaire"))
                 ' The convention is read again from the database here, after the RO rule above.
-                TransCAM_Library.Strfse.facfse.ident.cc.typeconvention = videsinull(rstemutuelle.Fields("typeconvention"))
+                Strfse.facfse.ident.cc.typeconvention = videsinull(rstemutuelle.Fields("typeconvention"))
             End If
 
         End If

@@ -118,9 +118,36 @@ Partial Module trfsexml
         Public sEXE As String
         Public ssassure As String 'cps.numss
         Public ssbenef As String
-        Public rangsv As Short 'structures_publiques_cps.situec
+        Public rangsv As Short 'vbcartecps.situec
         Public libellevitale As String
         Public situationssvitale As String 'vbcartecps.typesitssvitale
+    End Structure
+
+    Public Structure patientcreationxml
+        Public assurenom As String
+        Public assureprenom As String
+        Public assureadresse As String
+        Public assurecp As String
+        Public assureville As String
+        Public assuresecu As String
+        Public assureclesecu As String
+        Public assureregime As String
+        Public assurecaisse As String
+        Public assurecentre As String
+        Public assuregestion As String
+        Public assuremutuelle As String
+        Public assureadherent As String
+        Public assurefindroits As String
+        Public beneficiairenom As String
+        Public beneficiaireprenom As String
+        Public beneficiaireadresse As String
+        Public beneficiairecp As String
+        Public beneficiaireville As String
+        Public beneficiairedatenaissance As String
+        Public beneficiairequalite As String
+        Public beneficiairetypeimmat As String
+        Public beneficiaireranggem As String
+        Public beneficiairelibellevitale As String
     End Structure
 
     'Structure du parametre d'appel de la DLL (fse seulement)
@@ -170,13 +197,6 @@ Partial Module trfsexml
         Public ident As identfsexml
     End Structure
 
-    ''' <summary>
-    ''' The input groups of the rules engine that BC99_XML fills: the main group (convention code
-    ''' and fund), a care line, and the line's unit price.
-    ''' </summary>
-    Const GSV_GRP_PRINCIPAL As Integer = 3400
-    Const GSV_GRP_SOUSGRP As Integer = 3420
-    Const GSV_GRP_LIENPRESTA As Integer = 3411
 
     ''' <summary>
     ''' Sends every care line of saisiefse(indice) to the rules engine, applies the "C-Base" rule
@@ -193,7 +213,7 @@ Partial Module trfsexml
         Dim FISISV_MSG_OUTPUT As String
         ' Without a current card situation the function returns False before any input zone is
         ' opened. situec is also used below to index situcps, so it must be positive.
-        If structures_publiques_cps.situec <= 0 Then Exit Function
+        If vbcartecps.situec <= 0 Then Exit Function
 
         '25/07/2018
         Dim ip As Integer
@@ -255,11 +275,11 @@ Partial Module trfsexml
             mdetailCCAM.gsvmotcle.AjouterChamp(Trim(facfse.prest(b).remboursementexceptionnelCCAM))
             mdetailCCAM.gsvmotcle.AjouterChamp(Trim(facfse.prest(b).supplementchargeCCAM))
             '25/07/2018
-            If Trim(saisiefse(structures_publiques_librairie.indc).executantligne.numident) = "" Then
+            If Trim(saisiefse(MDetail.indc).executantligne.numident) = "" Then
                 ' When the line has no identifier of its own, fields 8 and 9 of the current card
                 ' situation stand in for the identifier and its key.
-                mdetailCCAM.gsvmotcle.AjouterChamp(structures_publiques_cps.situcps(structures_publiques_cps.situec).fields(8))
-                mdetailCCAM.gsvmotcle.AjouterChamp(structures_publiques_cps.situcps(structures_publiques_cps.situec).fields(9))
+                mdetailCCAM.gsvmotcle.AjouterChamp(vbcartecps.situcps(vbcartecps.situec).fields(8))
+                mdetailCCAM.gsvmotcle.AjouterChamp(vbcartecps.situcps(vbcartecps.situec).fields(9))
             Else
                 mdetailCCAM.gsvmotcle.AjouterChamp(Trim(saisiefse(indice).executantligne.numident))
                 mdetailCCAM.gsvmotcle.AjouterChamp(Trim(saisiefse(indice).executantligne.cleident))
@@ -314,15 +334,15 @@ Partial Module trfsexml
                         If Not facfse.prest(b).donneeforcee(2) Then
                             'traitement du group 2 -
                             'UPGRADE_WARNING: Val a ‚t‚ mis … niveau d'Utiliser Double.TryParse pour obtenir des comportements ‚quivalents. Cliquez ici pour plus d'informations : 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="042E129B-0C94-4938-BF7A-67516259BD73"'
-                            facfse.prest(b).baseremb = Val(mdetailCCAM.gsvmotcle.Champ(1)) / 100
-                            facfse.prest(b).baserembthAMO = Val(mdetailCCAM.gsvmotcle.Champ(3)) / 100
+                            facfse.prest(b).baseremb = Val(mdetailCCAM.gsvmotcle.ChampParIndice(1)) / 100
+                            facfse.prest(b).baserembthAMO = Val(mdetailCCAM.gsvmotcle.ChampParIndice(3)) / 100
                         Else
                             ' When donneeforcee(2) is set, the forced baseremb is kept and only
                             ' copied into the AMO theoretical base.
                             facfse.prest(b).baserembthAMO = facfse.prest(b).baseremb
                         End If
                         'UPGRADE_WARNING: Val a ‚t‚ mis … niveau d'Utiliser Double.TryParse pour obtenir des comportements ‚quivalents. Cliquez ici pour plus d'informations : 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="042E129B-0C94-4938-BF7A-67516259BD73"'
-                        facfse.prest(b).baserembhorsforfait = Val(mdetailCCAM.gsvmotcle.Champ(2)) / 100
+                        facfse.prest(b).baserembhorsforfait = Val(mdetailCCAM.gsvmotcle.ChampParIndice(2)) / 100
                     ' A cotation structure is only logged. The line's bases stay as they were and
                     ' the function still returns True.
                     Case 3531 'Cotation

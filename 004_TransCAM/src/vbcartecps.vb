@@ -20,17 +20,25 @@ Module vbcartecps
     Public prenomremplace As String
     Public nomremplacant As String
     Public prenomremplacant As String
+    Public gestionCCAM As Boolean
+    Public gestionNGAP As Boolean
+    Public gestionExecutant As Boolean
     Public utilisationSTS As Boolean
     Public STSassistanceAuto As Boolean
     Public STSaffichageInformation As Boolean
     Public PSutilisationSTS As Boolean
-    Public typeTLA As TLAmod.eConfigTLA
     ''' <summary>
     ''' cpspresente and enlecturecps are Short but are also assigned True, which stores -1. Test
     ''' them against 0, not against 1.
     ''' </summary>
+    Public cpspresente As Short
     Public pasdemessagecpsnonpresente As Boolean
+    Public bloc1cps2 As SSVBloc
+    Public bloc1cps As SSVBloc
     Public typps As String
+    Public situec As Short
+    Public situec2 As Short
+    Public identtableprat As Integer
     Public CaisseExecutant As Short
     Public ecccps As Short
     Public identcps As String
@@ -80,6 +88,8 @@ Module vbcartecps
     Public Const CPS_HABILITATION_FSE As Short = 19 'Habilitation "flux SESAM" : transmission en mode flux SESAM (FSE)
     Public Const CPS_HABILITATION_LOT As Short = 20 'Habilitation "Lots" en ligne: transmission en mode lot (FSE de groupe)
 
+    Public situcps(5) As SSVBloc
+    Public situcps2(5) As SSVBloc
 
     Public optioncoordination As New Compatibility.VB6.FixedLengthString(1)
     Public datepreminstall As New Compatibility.VB6.FixedLengthString(10)
@@ -347,9 +357,9 @@ Module vbcartecps
         Dim rep As MsgBoxResult
         Dim Res
         Dim i As Integer
-        If TransCAM_Library.Declarat.pasdelecteur Then Exit Sub
-        If My.Forms.Formsoin.btverso.Visible = True Then Call My.Forms.Formsoin.btversoclick()
-        If enlecturevit Or enlecturecps Or TransCAM_Library.Declarat.pasdelecteur Then Exit Sub
+        If Declarat.pasdelecteur Then Exit Sub
+        If My.Forms.Formsoin.btverso.Visible = True Then Call btversoclick()
+        If enlecturevit Or enlecturecps Or Declarat.pasdelecteur Then Exit Sub
 100:
         ' Every jump back to label 100 counts as an attempt. After ten, the card is marked absent
         ' without any message.
@@ -365,9 +375,9 @@ Module vbcartecps
         moderemplacement = 0 'ne pas prendre en compte la curiosité ! (gestion des remplacements)
         tb = Space(64000)
         ' Redirection de la lecture vers la lecture carte depuis le SIS
-        retour = Fisisv32.FISISV_LireCartePS(G_resCPS, G_resVitale, TransCAM_Library.Declarat.codepin)
+        retour = Fisisv32.FISISV_LireCartePS(G_resCPS, G_resVitale, Declarat.codepin)
         If retour = 0 Then
-            lireCartePS(G_resCPS, G_resVitale, TransCAM_Library.Declarat.codepin)
+            lireCartePS(G_resCPS, G_resVitale, Declarat.codepin)
         End If
 
         ' A mute reader (1024) is logged and retried silently, and this also counts towards the
@@ -405,7 +415,7 @@ Module vbcartecps
                 GoTo 100
             Case 3
                 ' Clears the stored PIN so the next attempt does not send the same one again.
-                TransCAM_Library.Declarat.codepin = Chr(0)
+                Declarat.codepin = Chr(0)
                 GoTo 100
             Case 4
                 rep = MsgBox("Voulez-vous réessayer ?", vbYesNo)
@@ -525,7 +535,7 @@ fincoeur:
             ' praticien row selected by identtableprat. situec and identtableprat must therefore
             ' be set before these calls, and the calls keep this order.
             typps = dettypps(situcps(situec).Fields(CPS_CODE_SPECIALITE)) 'pour init sp_mod.bas
-            Call SPrest.SP_Init()
+            Call SPrest.SP_Init(bdd, Val(situcps(situec).Fields(CPS_CODE_SPECIALITE)), 3, 3)
             Call enregcps(situec)
             Call chargementprestanuitferie()
             Call chargementcaissepraticien()
@@ -536,8 +546,8 @@ fincoeur:
             ' checked.
             t = WritePrivateProfileString("general", "lastcps", bloc1cps.Fields(CPS_NOM), tcecini)
             Call donfds.initparfds()
-            donfds.initnoufds()
-            Formsoin.FormSoin_Instance.chdonfds()
+            donfds.initfds()
+            donfds.chdonfds()
         Else
             My.Forms.choixsitucps.ShowDialog()
         End If
@@ -909,7 +919,7 @@ fincoeur:
             snapidnat.Close()
             out = -1
             InsererCPS = 0
-            Dim pin As Object = TransCAM_Library.Declarat.codepin
+            Dim pin As Object = Declarat.codepin
             Do
                 ' faire un choix interactif insérer CPS numéro xxxx
                 resfunction = Fisisv32.FISISV_LireCartePS(G_resCPS, G_resVitale, CStr(pin))
@@ -973,7 +983,7 @@ fincoeur:
 
         out = -1
         InsererCPS_v2 = 0
-        Dim pin As Object = TransCAM_Library.Declarat.codepin
+        Dim pin As Object = Declarat.codepin
         Do
             ' faire un choix interactif insérer CPS numéro xxxx
             resfunction = Fisisv32.FISISV_LireCartePS(G_resCPS, G_resVitale, CStr(pin))
@@ -1035,14 +1045,15 @@ fincoeur:
         ' "####" makes the name comparison in lire_carte_ps2 differ, so the second card's
         ' situations are reloaded on every request.
         nomcps2 = "####"
-        If TransCAM_Library.Declarat.pasdelecteur Then
+        If Declarat.pasdelecteur Then
             MsgBox("Mais il n'y a pas de lecteur installé sur ce poste !")
-        ElseIf enlecturevit Or enlecturecps Or TransCAM_Library.Declarat.pasdelecteur Or enlecturecps2 Then
+        ElseIf enlecturevit Or enlecturecps Or Declarat.pasdelecteur Or enlecturecps2 Then
         Else
             ' The PIN dialog is skipped when codepinlecteur in tcecini is 1.
             codepinlecteur = GetPrivateProfileint("general", "codepinlecteur", 0, tcecini)
-            If codepinlecteur <> 1 And Not TransCAM_Library.Declarat.pasdelecteur Then
-                Call New Teleservices.fcodepin2().ShowDialog()
+            If codepinlecteur <> 1 And Not Declarat.pasdelecteur Then
+                My.Forms.fcodepin2.ShowDialog()
+                My.Forms.fcodepin2 = Nothing
             End If
             Call lire_carte_ps2(fMainForm.Timercps2)
         End If
@@ -1054,15 +1065,15 @@ fincoeur:
     Public Sub lire_carte_ps2(ByRef contrtim As Timer)
         Dim retour As Integer
         Dim Resultat
-        If TransCAM_Library.Declarat.pasdelecteur Then Exit Sub
+        If Declarat.pasdelecteur Then Exit Sub
 100:
         moderemplacement = 0 'ne pas prendre en compte la curiosité ! (gestion des remplacements)
         enlecturecps2 = True
         tb = Space(64000)
         ' Redirection de la lecture vers la lecture carte depuis le SIS
-        retour = Fisisv32.FISISV_LireCartePS(G_resCPS2, G_resVitale, CStr(TransCAM_Library.Declarat.codepin2))
+        retour = Fisisv32.FISISV_LireCartePS(G_resCPS2, G_resVitale, CStr(Declarat.codepin2))
         If retour = 0 Then
-            lireCartePS(G_resCPS, G_resVitale, CStr(TransCAM_Library.Declarat.codepin2))
+            lireCartePS(G_resCPS, G_resVitale, CStr(Declarat.codepin2))
         End If
 
         Call TrapError(retour)
@@ -1074,7 +1085,7 @@ fincoeur:
             Case 2
                 GoTo 100
             Case 3
-                TransCAM_Library.Declarat.codepin2 = Chr(0)
+                Declarat.codepin2 = Chr(0)
                 GoTo 100
             Case Else
         End Select
@@ -1125,7 +1136,7 @@ fincoeur2:
             nomcps2 = bloc1cps2.Fields(5)
             Call enregcps2(situec2)
         Else
-            Call New Teleservices.choixsitucps2().ShowDialog()
+            My.Forms.choixsitucps2.ShowDialog()
         End If
     End Sub
     ''' <summary>

@@ -279,26 +279,12 @@ Partial Module vbcartevitale
     End Sub
 
     ''' <summary>
-    ''' The window whose beneficiary ADR is being asked about; retour_adr reports the answer there.
-    ''' </summary>
-    Private formulaireAdr As choixbenvit
-
-    ''' <summary>
-    ''' Called on the window's thread when the ADR call ends: the wait bar goes, and a call that
-    ''' did not succeed is shown on the window.
-    ''' </summary>
-    Sub retour_adr()
-        formulaireAdr.ProgressADR.Visible = False
-        If statutAdr <> statutAdrType.Succès Then afficherErreur(formulaireAdr)
-    End Sub
-
-    ''' <summary>
     ''' Appel ADR
     ''' </summary>
     ''' <param name="parentForm">la forme qui a lancé l'appel</param>
     ''' <param name="benec">indice du bénéficiaire dans la Vitale</param>
     Public Sub appel_adr(ByRef parentForm As choixbenvit, ByVal benec As Integer, dateReference As Date)
-        Dim adrAppel As AppelTeleserviceStructure
+        Dim adrAppel As appelAdrStructure
 
         ' Selecting the beneficiary already queried does not call the service again.
         ' currentAdrBeneficiaire is set below, before the call, so a repeat click during a pending
@@ -315,7 +301,6 @@ Partial Module vbcartevitale
         parentForm.ProgressADR.BringToFront()
 
         currentAdrBeneficiaire = benec
-        formulaireAdr = parentForm
 
         ' Snapshots the card values into the ADR_VITALE_* copies before the call, so
         ' mettreAJourAvecAdr(False) can restore the card data afterwards.
@@ -323,7 +308,7 @@ Partial Module vbcartevitale
 
         initializeADRStructuresFromVitale(False)
 
-        adrAppel = New AppelTeleserviceStructure
+        adrAppel = New appelAdrStructure
         adrAppel.nirAssure = VITALE.assure.Fields(VITALE_NUMERO_IMMAT)
         adrAppel.cle_nir_assure = VITALE.assure.Fields(VITALE_CLE_MATRICULE)
         adrAppel.dateNaissance = VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE)
@@ -345,8 +330,7 @@ Partial Module vbcartevitale
         ' through retour_adr.
         adrAppel.synchrone = False
         adrAppel.forcerAppelDuService = True
-        ' The rights query of the teleservices (the answer in ADR_infos, its state in statutAdr).
-        Teleservices.accesAdr.AppelerAdr(adrAppel)
+        AppelerAdr(adrAppel)
 
         Return
     End Sub

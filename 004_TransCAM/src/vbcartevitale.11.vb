@@ -185,7 +185,7 @@ Partial Module vbcartevitale
             vitpresente = True
             benec = 1
             charger_donnees_vitale(benec)
-            Formsoin.chdonfds()
+            chdonfds()
         Else
             ' The choice dialog picks the beneficiary, and its reference is dropped once the
             ' dialog closes.
@@ -348,7 +348,7 @@ enle:
         Select Case controle_erreur_lecture_vitale(ret)
             Case 1
                 enlecturevit = False
-                Teleservices.Vitale_declaration.oklirevitale = 0
+                oklirevitale = 0
                 ' Zero dates make the next call's comparison fail, so a fresh read is forced after
                 ' the card is removed.
                 datelecturesiperime1 = Date.FromOADate(0)
@@ -388,10 +388,10 @@ enle:
                         ' already held.
                         charger_donnees_vitale(benec)
                         dateh = VITALE.benef(benec).Fields(VITALE_SITUATION)
-                        Teleservices.Vitale_declaration.oklirevitale = 0
+                        oklirevitale = 0
                     Else
                         charger_carte_vitale()
-                        Teleservices.Vitale_declaration.oklirevitale = 0
+                        oklirevitale = 0
                     End If
                 Else
                     MsgBox("carte bizarre ")
@@ -402,7 +402,7 @@ enle:
         Else
             enleve_vitale()
             contrtim.Interval = timercourtvit
-            Teleservices.Vitale_declaration.oklirevitale = -1
+            oklirevitale = -1
         End If
 
         Cursor.Current = Cursors.Default

@@ -289,7 +289,7 @@ Partial Module vbcartevitale
         ' identifier la période de couvertures valable à la date de référence
         If benec > 0 Then
 
-            sit = voirsitu(benec, VITALE.benef(benec).Fields(VITALE_SITUATION), structures_publiques_librairie.date_de_reference_AMO, structures_publiques_librairie.date_de_reference_AMO)
+            sit = voirsitu(benec, VITALE.benef(benec).Fields(VITALE_SITUATION), ssvfse.date_de_reference_AMO, ssvfse.date_de_reference_AMO)
             ' The situation is padded to four digits before matching, e.g. 103 becomes "0103".
             Select Case VB6.Format(sit, "0000")
                 ' 0103, 0107, 0110 : différentes conjointe
@@ -298,7 +298,7 @@ Partial Module vbcartevitale
                 ' 1003, 9003 : assuré de + 16 ans sans activité  professionnelle et sans ressources; disparition 18 ans
                 Case "0103", "0107", "0110", "0203", "0207", "0405", "1003", "9003"
                     ' Gives 0 when no period covers the reference date.
-                    situationALaDateDeReference = getIndexSituationActuelle(benec, structures_publiques_librairie.date_de_reference_AMO)
+                    situationALaDateDeReference = getIndexSituationActuelle(benec, ssvfse.date_de_reference_AMO)
 
                     If VITALE.cbenef(benec).percc(situationALaDateDeReference).Fields(0) <> "" Then
 
@@ -461,7 +461,7 @@ Partial Module vbcartevitale
                 dftest = CStr(datedefin)
                 ' rech_date_AMO receives dftest by position, and whatever it leaves there becomes
                 ' the new datedefin.
-                t = rech_date_AMO(datedefin, TransCAM_Library.Strfse.facfse.ident.datpres, TransCAM_Library.Strfse.facfse.ident.datfse, typps, situcps(situec).Fields(13), o, CStr(datedefin), dftest, VITALE.assure.Fields(VITALE_CODE_REGIME))
+                t = rech_date_AMO(datedefin, Strfse.facfse.ident.datpres, Strfse.facfse.ident.datfse, typps, situcps(situec).Fields(13), o, CStr(datedefin), dftest, VITALE.assure.Fields(VITALE_CODE_REGIME))
                 datedefin = dftest
                 If t <> 1 Then d2 = Now
                 ' The benef fields are a flat list. Each group is a count followed by its entries:

@@ -195,7 +195,7 @@ Partial Module vbcartevitale
         Dim idpresta, ddvalid As String
         Dim rep As MsgBoxResult
 
-        If voirdroitscomp(benec, VITALE.benef(index_beneficiaire).Fields(VITALE_COMPL_OUVERTURE_DROITS), structures_publiques_librairie.date_de_reference_AMC) = "O" And Formsoin.tpamo.CheckState = CheckState.Checked Then
+        If voirdroitscomp(benec, VITALE.benef(index_beneficiaire).Fields(VITALE_COMPL_OUVERTURE_DROITS), ssvfse.date_de_reference_AMC) = "O" And Formsoin.tpamo.CheckState = CheckState.Checked Then
             '#909006
             Formsoin.tpcomp.CheckState = CType(GetPrivateProfileint("options", "tpmut", 0, TCECINI), CheckState)   '#258
             voircompmutuelle140()
@@ -268,7 +268,7 @@ Partial Module vbcartevitale
             ' blank indictrt, tpcomp unticked and no ACS contract.
             If facfse.ident.cc.modegestion = 1 Then
                 If Trim(facfse.ident.cc.indictrt) = "" And complementaire_indiquee And
-                            Formsoin.tpcomp.CheckState <> CheckState.Checked And estcontratcompACS(index_beneficiaire, False) = "" Then
+                            Formsoin.tpcomp.CheckState <> CheckState.Checked And estcontratcompACS(index_beneficiaire) = "" Then
                     rep = MsgBox("Un tiers payant sur la part complémentaire est possible." & vbLf & vbCr & "Voulez-vous faire du tiers payant sur la part complémentaire ?", MsgBoxStyle.YesNo, "Choix patient")
                     If rep = MsgBoxResult.Yes Then
                         Formsoin.tpamo.Checked = True
@@ -385,6 +385,27 @@ Partial Module vbcartevitale
         assurecomp131.Fields(13) = "" 'non identifié (adresse postale non transmise dans la carte vitale 1)
     End Sub
 
+    ''' <summary>
+    ''' Call Initialize before touching benef or cbenef, because VBFixedArray does not allocate the
+    ''' arrays.
+    ''' </summary>
+    Public Structure cartevitale
+
+        Public assure As SSVBloc
+        Public amofamille As SSVBloc
+        Public accidenttravail As SSVBloc
+        <VBFixedArray(19)> Dim benef() As SSVBloc
+        <VBFixedArray(19)> Dim cbenef() As complementbeneficiaire140
+        Public orgadest As String
+        Public centreinfo As String
+
+        Public Sub Initialize()
+            ' ReDim with 19 gives 20 entries, indexes 0 to 19.
+            ReDim benef(19)
+            ReDim cbenef(19)
+        End Sub
+
+    End Structure
     Public Class parametresComplementaireStructure
 
         Public dateDeReference As Date

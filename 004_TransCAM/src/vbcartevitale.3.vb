@@ -218,7 +218,7 @@ Partial Module vbcartevitale
                 ' The card is re-read only when forcing is on and the two checkboxes allow it.
                 ' Otherwise the caller's anciensitu comes back unchanged.
                 If forcagelecture And Not (formsoin.fsessvitale.CheckState = CheckState.Checked) And Not (formsoin.fsevalid.CheckState = CheckState.Unchecked) Then
-                    lire_carte_vitale_forcee(frmMain.fMainForm.timervitale, dateexecution, date_de_reference_AMO, facfse.ident.datpres)
+                    lire_carte_vitale_forcee(Mmain.fMainForm.timervitale, dateexecution, date_de_reference_AMO, facfse.ident.datpres)
                     ' After a re-read the value comes from benec, not from indicebenef.
                     anciensitu = VITALE.benef(benec).Fields(VITALE_SITUATION)
                 End If
@@ -241,7 +241,7 @@ Partial Module vbcartevitale
                 If forcagelecture And vitpresente Then
                     ' Unlike voirsitu, this re-read passes dernieredate as the AMO reference date
                     ' and needs only a present card.
-                    lire_carte_vitale_forcee(frmMain.fMainForm.timervitale, dateexecution, dernieredate, dateexecution)
+                    lire_carte_vitale_forcee(Mmain.fMainForm.timervitale, dateexecution, dernieredate, dateexecution)
                     anciensitu = VITALE.benef(benec).Fields(VITALE_SITUATION)
                 End If
                 Return anciensitu
@@ -263,7 +263,7 @@ Partial Module vbcartevitale
                 ' Re-reads unless both checkboxes are unchecked, which is a different test from
                 ' the one in voirsitu.
                 If forcagelecture And vitpresente And Not (formsoin.fsessvitale.CheckState = CheckState.Unchecked And formsoin.fsevalid.CheckState = CheckState.Unchecked) Then
-                    lire_carte_vitale_forcee(frmMain.fMainForm.timervitale, dateexecution, date_de_reference_AMO, facfse.ident.datpres)
+                    lire_carte_vitale_forcee(Mmain.fMainForm.timervitale, dateexecution, date_de_reference_AMO, facfse.ident.datpres)
                     ancienald = VITALE.benef(benec).Fields(VITALE_ALD)
                 End If
                 Return ancienald
@@ -282,7 +282,7 @@ Partial Module vbcartevitale
         Else
             If (VITALE_TYPE_LECTURE = 0) Or testtarifs Then
                 If forcagelecture And vitpresente Then
-                    lire_carte_vitale_forcee(frmMain.fMainForm.timervitale, dateexecution, dernieredate, dateexecution)
+                    lire_carte_vitale_forcee(Mmain.fMainForm.timervitale, dateexecution, dernieredate, dateexecution)
                     ancienald = VITALE.benef(benec).Fields(VITALE_ALD)
                 End If
                 Return ancienald

@@ -33,7 +33,7 @@ Partial Module vbcartevitale
         Dim nbpercc As Short
         Dim acte As Short
 
-        acte = Tauremb.rech_date_AMO(datexec, TransCAM_Library.Strfse.facfse.ident.datpres, TransCAM_Library.Strfse.facfse.ident.datfse, vbcartecps.typps, structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(13), gestionSiserie, dernieredate, dateservice, VITALE.assure.Fields(VITALE_CODE_REGIME))
+        acte = Tauremb.rech_date_AMO(datexec, Strfse.facfse.ident.datpres, Strfse.facfse.ident.datfse, vbcartecps.typps, vbcartecps.situcps(vbcartecps.situec).Fields(13), gestionSiserie, dernieredate, dateservice, VITALE.assure.Fields(VITALE_CODE_REGIME))
 
         ' When no AMO date is returned, the current date and time is used as the service date.
         If acte <> 1 Then dateservice = Now()
@@ -164,7 +164,7 @@ Partial Module vbcartevitale
         ' Mode 2, or a contract longer than 8 characters, stores the contract as a complementary
         ' row; otherwise it is stored as a mutuelle with a period. Each branch empties the other
         ' representation, so a beneficiary never keeps both.
-        If TransCAM_Library.Strfse.facfse.ident.cc.modegestion = 2 Or Len(parametresComplementaire.contrat) > 8 Then         'en 140 et si plus de 8 caracteres en droits simplifiés
+        If Strfse.facfse.ident.cc.modegestion = 2 Or Len(parametresComplementaire.contrat) > 8 Then         'en 140 et si plus de 8 caracteres en droits simplifiés
             If VITALE_TYPE_LECTURE = 1 Then
             End If
             ' Clears both mutuelle lists together so the paired indices stay aligned.

@@ -192,9 +192,9 @@ Partial Module vbcartevitale
                             Exit Function
                         End If
                         datefinfr = CDate(datedefaux)
-                        ' This branch tests against structures_publiques_librairie.date_de_reference_AMC, not the
+                        ' This branch tests against ssvfse.date_de_reference_AMC, not the
                         ' date_reference_AMO parameter used by the per-mutuelle branch.
-                        If (DateDiff(DateInterval.Day, structures_publiques_librairie.date_de_reference_AMC, datedebutfr) <= 0 And DateDiff(DateInterval.Day, structures_publiques_librairie.date_de_reference_AMC, datefinfr) >= 0) Then
+                        If (DateDiff(DateInterval.Day, ssvfse.date_de_reference_AMC, datedebutfr) <= 0 And DateDiff(DateInterval.Day, ssvfse.date_de_reference_AMC, datefinfr) >= 0) Then
                             voirdroitscomp = "O"
                             Exit Function
                         End If
@@ -243,7 +243,7 @@ Partial Module vbcartevitale
                     If IsDate(cvdatejjmmaaaa(VITALE.benef(indicebenef).Fields(VITALE_DATE_NAISSANCE))) Then
                         ' 5844 days is 16 × 365.25, so a dependant (qualité "06") older than 16
                         ' loses the special-regime shortcut. This age is taken against Now(),
-                        ' while casspecialsansperiode uses structures_publiques_librairie.date_de_reference_AMO.
+                        ' while casspecialsansperiode uses ssvfse.date_de_reference_AMO.
                         If DateDiff(DateInterval.Day, CDate(cvdatejjmmaaaa(VITALE.benef(indicebenef).Fields(VITALE_DATE_NAISSANCE))), Now()) > 5844 Then
                             oki = False
                         End If
@@ -353,7 +353,7 @@ Partial Module vbcartevitale
             If IsDate(cvdatejjmmaaaa(VITALE.benef(indb).Fields(VITALE_DATE_NAISSANCE))) Then
 
                 'si + de 16 ans on deborde sur la gestion de deux mineurs
-                If DateDiff(DateInterval.Day, CDate(cvdatejjmmaaaa(VITALE.benef(indb).Fields(VITALE_DATE_NAISSANCE))), structures_publiques_librairie.date_de_reference_AMO) > 5844 Then
+                If DateDiff(DateInterval.Day, CDate(cvdatejjmmaaaa(VITALE.benef(indb).Fields(VITALE_DATE_NAISSANCE))), ssvfse.date_de_reference_AMO) > 5844 Then
                     Exit Function
                 End If
             End If

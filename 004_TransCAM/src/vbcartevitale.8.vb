@@ -49,7 +49,8 @@ Partial Module vbcartevitale
                 retabort = MsgBox("Code porteur carte CPS erroné" & vbLf & vbCr & "Entrez à nouveau ce code et recommencez la lecture de la carte VITALE", vbOKCancel)
                 If retabort <> vbCancel Then
                     If Not pasdelecteur Then
-                        Call New Teleservices.fcodepin().ShowDialog()
+                        fcodepin.ShowDialog()
+                        fcodepin = Nothing
                     End If
                     iret = 2
                 Else
@@ -250,7 +251,7 @@ Partial Module vbcartevitale
         ' cartest.ini. If it has a "fichier" entry, that file name goes into sesamini for the
         ' reads below. The two reset writes first ensure a card with no entry does not reuse the
         ' file set for the previous card.
-        If GetPrivateProfileint("options", "vitaleforceeentest", 0, tcecini) = 1 Then
+        If GetPrivateProfileint("options", "vitaleforceeentest", 0, donfds.tcecini) = 1 Then
             retabort = WritePrivateProfileString("testssv", "numerofichiervitale", "0", sesamini)
             retabort = WritePrivateProfileString("testssv", "nomfichiervitale1", "", sesamini)
 
@@ -319,7 +320,7 @@ Partial Module vbcartevitale
                     ' Give up: enleve_vitale runs but oklirevitale is set to 0, unlike the failure
                     ' path at the end, which sets -1.
                     enlecturevit = False
-                    Teleservices.Vitale_declaration.oklirevitale = 0
+                    oklirevitale = 0
                     enleve_vitale()
                     Exit Sub
                 ' Retry: the loop reads the card again.
@@ -341,19 +342,19 @@ Partial Module vbcartevitale
                 If VITALE.assure.FieldsCount > 2 Then
                     If carte_en_opposition() = True Then
                         enlecturevit = False
-                        Teleservices.Vitale_declaration.oklirevitale = -1
+                        oklirevitale = -1
                         enleve_vitale()
                         ' The card timer is stopped before the warning, so the card is not read
                         ' again while the message is open.
-                        frmMain.fMainForm.timervitale.Enabled = False
+                        fMainForm.timervitale.Enabled = False
                         longret = MsgBox("   ATTENTION   " & vbLf & vbCr & "Cette carte VITALE est déclarée en OPPOSITION !" & vbLf & vbCr & "Elle ne peut être utilisée !", 48 + 1, "Lire carte VITALE")
                         Exit Sub
                     End If
                     ' Si ce n'est pas le mm assure
                     If VITALE.assure.Fields(VITALE_NUMERO_IMMAT) <> identvit Or vitpresente = False Then
-                        Teleservices.Vitale_declaration.forclost = CShort(-1)
+                        forclost = CShort(-1)
                         charger_carte_vitale()
-                        Teleservices.Vitale_declaration.oklirevitale = 0
+                        oklirevitale = 0
                     Else
                         If benec > 0 Then
                             Dim i As Short = 0
@@ -381,11 +382,11 @@ Partial Module vbcartevitale
                             End If
                             ' This runs whether or not the block was found.
                             charger_donnees_vitale(benec)
-                            Teleservices.Vitale_declaration.oklirevitale = 0
+                            oklirevitale = 0
                         Else
-                            Teleservices.Vitale_declaration.forclost = CShort(-1)
+                            forclost = CShort(-1)
                             charger_carte_vitale()
-                            Teleservices.Vitale_declaration.oklirevitale = 0
+                            oklirevitale = 0
                         End If
                     End If
                 Else
@@ -400,7 +401,7 @@ Partial Module vbcartevitale
             ' the timer is shortened.
             enleve_vitale()
             contrtim.Interval = timercourtvit
-            Teleservices.Vitale_declaration.oklirevitale = -1
+            oklirevitale = -1
         End If
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         enlecturevit = False

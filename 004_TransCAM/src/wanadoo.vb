@@ -39,7 +39,7 @@ Module Wanadoo
 
         ' In replacement mode the batches are looked up under the replacing identity plus its key,
         ' not under nocps.
-        If (structures_publiques_cps.moderemplacement = 1) Then
+        If (vbcartecps.moderemplacement = 1) Then
             idfacreel = vbcartecps.identremplace & vbcartecps.cleidentremplace
         Else
             idfacreel = nocps
@@ -137,7 +137,7 @@ Module Wanadoo
                 End If
                 ' In replacement mode the sender in the subject is five zeros plus the replacing
                 ' identity and key, instead of ENV_ARL_EMETTEUR.
-                If (structures_publiques_cps.moderemplacement = 1) Then
+                If (vbcartecps.moderemplacement = 1) Then
                     ceNoCPS = "00000" & vbcartecps.identremplace & vbcartecps.cleidentremplace
                 Else
                     ceNoCPS = LOT.Fields("ENV_ARL_EMETTEUR").Value
@@ -185,7 +185,7 @@ Module Wanadoo
                     ' caller treats as failure.
                     ret = FISISV_WANADOOlogout()
                     ret = FISISV_WANADOOclose()
-                    System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                    System.Windows.Forms.Cursor.Current = vbnormal
 
                     TransEcrireResultat()
                     WANADOOEnvoyerFichiers = 0
@@ -228,7 +228,7 @@ Module Wanadoo
 
         Loop
 
-        System.Windows.Forms.Cursor.Current = declare32.vbnormal
+        System.Windows.Forms.Cursor.Current = vbnormal
 
         ResultatTransec = "Transmission effectuée correctement"
         ResultatTransecInt = vbTrue
@@ -245,7 +245,7 @@ BASE__bugNumeroLot:
 
         msg = "ERREUR programme : " & ErrorToString()
         Log(msg)
-        System.Windows.Forms.Cursor.Current = declare32.vbnormal
+        System.Windows.Forms.Cursor.Current = vbnormal
         DAODBEngine_definst.Rollback()
         WANADOOEnvoyerFichiers = vbFalse
         Exit Function
@@ -291,7 +291,7 @@ BASE__bugNumeroLot:
         repertoirebal = repertoirebal & racine & repertoirein
         repertoireout = repertoireout & racine & repertoireerr
 
-        If (structures_publiques_cps.moderemplacement = 1) Then
+        If (vbcartecps.moderemplacement = 1) Then
             idfacreel = vbcartecps.identremplace & vbcartecps.cleidentremplace
             Log("Réception des fichier du PS : " & idfacreel & " (Mode remplacement)")
         Else
@@ -306,13 +306,13 @@ BASE__bugNumeroLot:
             reponse = FISISV_WANADOOclose()
             ResultatTransec = "Erreur de récupération des ARL et RSP"
             ResultatTransecInt = vbFalse
-            System.Windows.Forms.Cursor.Current = declare32.vbnormal
+            System.Windows.Forms.Cursor.Current = vbnormal
             TransEcrireResultat()
             Log("Erreur de récupération des ARL et RSP")
             WANADOOrecevoir = vbFalse
             Exit Function
         End If
-        System.Windows.Forms.Cursor.Current = declare32.vbnormal
+        System.Windows.Forms.Cursor.Current = vbnormal
 
         ResultatTransec = "Transmission effectuée correctement"
         ResultatTransecInt = vbTrue
@@ -348,7 +348,7 @@ BASE__bugNumeroLot:
         ' A nonzero situationcourante (the default is 1) limits the run to the practitioner of the
         ' current card; 0 takes every practitioner.
         If (GetPrivateProfileint("ParamEnv", "situationcourante", 1, tcecini) <> 0) Then
-            royal_mydossier = bdd.OpenRecordset("select * from praticien where idps = " & structures_publiques_cps.identtableprat & " and noidentfac <> null and cleidentfac <> null")
+            royal_mydossier = bdd.OpenRecordset("select * from praticien where idps = " & vbcartecps.identtableprat & " and noidentfac <> null and cleidentfac <> null")
         Else
             royal_mydossier = bdd.OpenRecordset("select * from praticien where noidentfac <> null and cleidentfac <> null")
         End If
@@ -364,7 +364,7 @@ BASE__bugNumeroLot:
                 MsgBox("Enregistrement PRATICIEN non valide (Champ noidentnat invalide)" & Chr(13) & Chr(10) & "Télétransmission IMPOSSIBLE" & Chr(13) & Chr(10) & "Contactez le support technique TransCAM", MsgBoxStyle.Critical, "TransCAM")
                 ResultatTransec = "Enregistrement PRATICIEN non valide (Champ noidentnat invalide), télétransmission IMPOSSIBLE : contactez le support technique TransCAM"
                 ResultatTransecInt = vbFalse
-                System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                System.Windows.Forms.Cursor.Current = vbnormal
                 TransEcrireResultat()
                 WANADOOTransferts = vbFalse
                 Exit Function
@@ -395,12 +395,12 @@ BASE__bugNumeroLot:
                                 ' shown only when bJeCause is set.
                                 Case -1001
                                     If bJeCause Then
-                                        System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                                        System.Windows.Forms.Cursor.Current = vbnormal
                                         MsgBox("Transmission annulée par l'utilisateur.", MsgBoxStyle.Exclamation, "TransCAM")
                                     End If
                                     ResultatTransec = "Transmission annulée par l'utilisateur."
                                     ResultatTransecInt = vbFalse
-                                    System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                                    System.Windows.Forms.Cursor.Current = vbnormal
                                     TransEcrireResultat()
                                     WANADOOTransferts = vbFalse
                                     Exit Function
@@ -409,7 +409,7 @@ BASE__bugNumeroLot:
                                     ResultatTransec = "Erreur rencontrée dans WANADOOinit : " & passtossy
                                     Log("Erreur rencontrée dans WANADOOinit : " & passtossy)
                                     ResultatTransecInt = vbFalse
-                                    System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                                    System.Windows.Forms.Cursor.Current = vbnormal
                                     TransEcrireResultat()
                                     WANADOOTransferts = vbFalse
                                     Exit Function
@@ -420,7 +420,7 @@ BASE__bugNumeroLot:
                             passtossy = FISISV_WANADOOclose()
                             ResultatTransec = "Erreur de connexion, login=" & RecupRSSid(idfacreel)
                             ResultatTransecInt = vbFalse
-                            System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                            System.Windows.Forms.Cursor.Current = vbnormal
                             TransEcrireResultat()
                             Log("Erreur de connexion, login=" & RecupRSSid(idfacreel))
                             WANADOOTransferts = vbFalse
@@ -440,7 +440,7 @@ BASE__bugNumeroLot:
                             If Not (WANADOOEnvoyerFichiers(idfacreel, -1) = CShort(True)) Then
                                 ResultatTransec = "Erreur d'envoi des fichiers : no de cps = " & idfacreel
                                 ResultatTransecInt = vbFalse
-                                System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                                System.Windows.Forms.Cursor.Current = vbnormal
                                 TransEcrireResultat()
                                 Log("Erreur d'envoi des fichiers : no de cps = " & idfacreel)
 
@@ -455,11 +455,11 @@ BASE__bugNumeroLot:
                             passtossy = TransTraiterLotsPraticienSansARL(idfacreel)
 
                         Else
-                            System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                            System.Windows.Forms.Cursor.Current = vbnormal
 
                             ResultatTransec = "Erreur de réception des fichiers : no de cps = " & idfacreel
                             ResultatTransecInt = vbFalse
-                            System.Windows.Forms.Cursor.Current = declare32.vbnormal
+                            System.Windows.Forms.Cursor.Current = vbnormal
                             TransEcrireResultat()
                             Log("Erreur de réception des fichiers : no de cps = " & idfacreel)
 
@@ -496,7 +496,7 @@ BASE__bugNumeroLot:
             passtossy = FISISV_WANADOOclose()
         End If
 
-        System.Windows.Forms.Cursor.Current = declare32.vbnormal
+        System.Windows.Forms.Cursor.Current = vbnormal
 
         If (bJeCause) Then
             If Not (bal2connect) Then
