@@ -32,7 +32,7 @@ Public Module KapLink
             ' adresse et port du serveur de la tablette de signature : section [KapLink] de tcsoin.ini
             Dim adresse As String = Space(255)
             ' The call fills adresse: it is read apart, before Left takes the filled value.
-            Dim lu As Integer = GetPrivateProfileString("KapLink", "adresse", "127.0.0.1", adresse, 255, tcecini)
+            Dim lu As Integer = GetPrivateProfileString("KapLink", "adresse", "192.168.1.125", adresse, 255, tcecini)
             adresse = Left(adresse, lu)
             KapLinkServerWebSocket = New WebSocketServer(adresse, GetPrivateProfileInt("KapLink", "port", 45002, tcecini))
             KapLinkServerWebSocket.messageReceivedHandler = New Structures_publiques_services.StringCallbackMethode(AddressOf KapLink.messageReceived)

@@ -217,7 +217,7 @@ Public Module mOutils
     Public Sub sendHL7Message(message As String)
         ' adresse du serveur HL7 : section [HL7] de tcsoin.ini
         Dim adresse As String = Space(255)
-        Dim longueur As Integer = GetPrivateProfileString("HL7", "adresse", "https://127.0.0.1:10011", adresse, 255, tcecini)
+        Dim longueur As Integer = GetPrivateProfileString("HL7", "adresse", "https://203.0.113.10:10011", adresse, 255, tcecini)
         adresse = Left(adresse, longueur)
         Dim request As Net.HttpWebRequest = Net.WebRequest.Create(adresse)
         request.Method = "POST"
