@@ -4,16 +4,19 @@ Imports Xunit
 Public Class UneCopieTests
     ''' <summary>
     ''' Each class is compiled once (issue 22): no top-level type stands in two of the four parts under
-    ''' one name, the name read below the part's root namespace (001's TransCAM_Library.X and 004's
-    ''' TransCAM.X are one name; 001's fr.annuaireamc.ws.Requete and 002's ServiceIDIR.Requete, two
-    ''' services' messages, are two).
+    ''' one simple name, whatever its namespace (001's TransCAM_Library.StreamUtil and 003's
+    ''' DMPLibrary.Tools.StreamUtil would be one class twice), but for the two names that two services'
+    ''' different messages share: Requete and Resultat (001's AMC directory, fr.annuaireamc.ws, and
+    ''' 002's INSi, ServiceIDIR and ServiceICIR).
     ''' </summary>
     <Fact>
     Public Sub EachClassIsCompiledOnce()
         Dim parts = {"TransCAM", "TransCAM_Library", "Teleservices", "DMPLibrary"}
+        Dim deuxClasses = {"Requete", "Resultat"}
         Dim enDouble = parts.SelectMany(Function(p) TypesDe(Assembly.Load(p)).
             Where(Function(t) Not t.IsNested AndAlso Not t.Name.StartsWith("<") AndAlso Not EstDeMy(t)).
-            Select(Function(t) New With {.Nom = If(t.FullName.StartsWith(p & "."), t.FullName.Substring(p.Length + 1), t.FullName), .Part = p})).
+            Select(Function(t) New With {.Nom = t.Name, .Part = p})).
+            Where(Function(x) Not deuxClasses.Contains(x.Nom)).
             GroupBy(Function(x) x.Nom, StringComparer.OrdinalIgnoreCase).
             Where(Function(g) g.Select(Function(x) x.Part).Distinct().Count() > 1).
             Select(Function(g) g.Key & " (" & String.Join(",", g.Select(Function(x) x.Part).Distinct()) & ")")
