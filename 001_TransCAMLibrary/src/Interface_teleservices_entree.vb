@@ -58,7 +58,7 @@ Public Class Interface_teleservices_entree
             .datefincentpcent = p.datefincentpcent, .libellecv = p.libellecv, .regime = p.regime, .patient_tla = p.patient_tla}
     End Function
 
-    Public Function getInfosPatientBaseSelection(numSecu As String, dateNaissance As String, rang As String) As Global.structures_publiques_cartevitale.donnpatass Implements Teleservices_interface.getInfosPatientBaseSelection
+    Public Function getInfosPatientBaseSelection(numSecu As String, dateNaissance As String, rang As String) As donnpatass Implements Teleservices_interface.getInfosPatientBaseSelection
         Return versDonnpatass(interface_librairie.getInfosPatientBaseSelection(numSecu, dateNaissance, rang))
     End Function
 
@@ -288,7 +288,7 @@ Public Class Interface_teleservices_entree
         Return interface_librairie.getMessageRecu(numMess)
     End Function
 
-    Public Function getInfosPatientCourant() As Global.structures_publiques_cartevitale.donnpatass Implements Teleservices_interface.getInfosPatientCourant
+    Public Function getInfosPatientCourant() As donnpatass Implements Teleservices_interface.getInfosPatientCourant
         Return versDonnpatass(interface_librairie.getInfosPatientBase())
     End Function
 
@@ -296,7 +296,7 @@ Public Class Interface_teleservices_entree
         interface_librairie.ajouteLogApplication(message)
     End Sub
 
-    Public Function getInfosPatientBaseIdent(identPatient As Integer) As Global.structures_publiques_cartevitale.donnpatass Implements Teleservices_interface.getInfosPatientBaseIdent
+    Public Function getInfosPatientBaseIdent(identPatient As Integer) As donnpatass Implements Teleservices_interface.getInfosPatientBaseIdent
         Return versDonnpatass(interface_librairie.getInfosPatientBaseIdent(identPatient))
     End Function
 

@@ -1852,7 +1852,7 @@ erreur:
         Dim oldCursor As Cursor = Cursor.Current
         Cursor.Current = Cursors.WaitCursor
         ' The cursor is restored on every path, including the PIN prompt.
-        Dim etat As AssertionFactory.CPS_Status = Teleservices.ServiceCommon.getCPS_Status()
+        Dim etat As AssertionFactory.CPS_Status = ServiceCommon.getCPS_Status()
         Select Case etat
             Case AssertionFactory.CPS_Status.CPS_ACTIVE
                 codepin2 = codepin : EchangeCPSok = 0

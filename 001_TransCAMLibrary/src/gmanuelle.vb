@@ -774,7 +774,7 @@ erregister:
     Public Sub charger_cps_manuelle(ByRef indfsem As Integer)
 
         ' ReDim without Preserve clears any previous card data in both arrays.
-        ReDim Global.structures_publiques_cps.bloc1cps.Fields(6)
+        ReDim bloc1cps.Fields(6)
         ReDim situcps(indfsem).Fields(20)
         identtableprat = snappass!IdPS.Value
         bloc1cps.Fields(5) = videsinull(snappass!nomps)

@@ -215,7 +215,7 @@ Module mSCOR
                 If type(0) <> "PAPIER" Then
                     ' Docref is the same name written into Adresse, so the link matches the
                     ' encrypted file inside the ZIP.
-                    Teleservices.CryptoUtil.encryptFileOpenSSL(kvp.Key, currentCertificat, dirZipScor & "/" & Docref)
+                    encryptFileOpenSSL(kvp.Key, currentCertificat, dirZipScor & "/" & Docref)
                 End If
 
             End If
@@ -789,7 +789,7 @@ Module mSCOR
 
         Dim fileNameCrypted = dirZipScor + "/" + "D-" & indexScanOrdo.ToString("000") & ".pkcs7"
 
-        Teleservices.CryptoUtil.encryptFileOpenSSL(fileName, currentCertificat, fileNameCrypted)
+        encryptFileOpenSSL(fileName, currentCertificat, fileNameCrypted)
     End Sub
 
 

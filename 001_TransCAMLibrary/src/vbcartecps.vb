@@ -1174,7 +1174,7 @@ finanormale:
     ''' </summary>
     Public Function verifierStatutCps() As Boolean
         If declare32.GetPrivateProfileint("general", "passerTestCPS", 0, tcecini) <> 1 Then
-            Select Case Teleservices.ServiceCommon.getCPS_Status()
+            Select Case ServiceCommon.getCPS_Status()
                 Case TLSi_AssertionLibrary.AssertionFactory.CPS_Status.CPS_ACTIVE
                 Case TLSi_AssertionLibrary.AssertionFactory.CPS_Status.CPS_NON_PRESENTE, TLSi_AssertionLibrary.AssertionFactory.CPS_Status.CPS_CHANGED
                     MsgBox("Erreur la carte CPS n'est pas présente dans le lecteur ou la communication avec le lecteur a été perdue")

@@ -28,7 +28,7 @@ Partial Friend Class Formsoin
         ' oklirevitale is 0 while the sheet is reset and is set to -1 once it is ready.
         Vitale_declaration.oklirevitale = 0
         ' A True result from saving the draft stops the new sheet from starting.
-        If Interface_entree_librairie.stockage_saisie_brouillon() Then
+        If stockage_saisie_brouillon() Then
             Exit Sub
         End If
         initialisationNouvelleFeuilleDeSoins()

@@ -22,9 +22,9 @@ Partial Friend Class Formsoin
         ' not coordinated, not already DRE without a sheet, not enriched and has a complementary
         ' total above zero; routing "RO" keeps it off. The formatting is rerun so it reflects the
         ' newly ticked DRE box.
-        If TransCAM_Library.Strfse.facfse.ident.tpcomp = "O" And TransCAM_Library.Strfse.facfse.ident.cc.modegestion = 2 And TransCAM_Library.Strfse.facfse.ident.tpcoordonne = False And _
-               TransCAM_Library.Strfse.facfse.ident.en_dreSsFse = False And Strfse.totalcompfac > 0 And ssvfse.fseEnrichie = False Then
-            If TransCAM_Library.Strfse.facfse.ident.cc.Routage <> "RO" Then
+        If Strfse.facfse.ident.tpcomp = "O" And Strfse.facfse.ident.cc.modegestion = 2 And Strfse.facfse.ident.tpcoordonne = False And _
+               Strfse.facfse.ident.en_dreSsFse = False And Strfse.totalcompfac > 0 And ssvfse.fseEnrichie = False Then
+            If Strfse.facfse.ident.cc.Routage <> "RO" Then
                 DRE.Checked = True
                 set_parametres_mise_en_forme_fse()
             End If
@@ -45,11 +45,11 @@ Partial Friend Class Formsoin
             If TransCAM_Library.Interface_entree_cps.ps_concerne_parcours() Then
                 ' The patient is recorded as followed by this doctor only when the 140_2 signature
                 ' option is not ticked.
-                If TransCAM_Library.Strfse.facfse.ident.jeSuisMedecinTraitant And Not _signature140_2.Checked Then
+                If Strfse.facfse.ident.jeSuisMedecinTraitant And Not _signature140_2.Checked Then
                     TransCAM_Library.patient_base.majjesuismt()
                 End If
-                If TransCAM_Library.Strfse.facfse.ident.autreMedecinTraitant Then
-                    TransCAM_Library.patient_base.majautremt(TransCAM_Library.Strfse.facfse.ident.nomOriente, TransCAM_Library.Strfse.facfse.ident.prenomOriente)
+                If Strfse.facfse.ident.autreMedecinTraitant Then
+                    TransCAM_Library.patient_base.majautremt(Strfse.facfse.ident.nomOriente, Strfse.facfse.ident.prenomOriente)
                 End If
             End If
             If modifcomboprescripteur = True Then
@@ -90,10 +90,10 @@ Partial Friend Class Formsoin
             mtpaye.Text = ""
             tierspay.Text = ""
             c(5).Text = "0.00"
-            TransCAM_Library.Strfse.facfse.ident.victimeAttentat = False
+            Strfse.facfse.ident.victimeAttentat = False
             ' -1 is the reset value for the anonymous-sheet flag and for the Vitale read flag
             ' below.
-            TransCAM_Library.Strfse.facfse.ident.fseAnonyme = -1
+            Strfse.facfse.ident.fseAnonyme = -1
             UtiliseAttentatText.Visible = False
             casParticuliersFrm.victimeAttentat = False
             casParticuliersFrm.OriginePrescription = ""
@@ -106,7 +106,7 @@ Partial Friend Class Formsoin
             ' Any one of these options, an abandoned patient, or mode 2 with "noupatient" off
             ' opens the new-patient screen. fin_enregistrement_fse is told whether it was shown.
             If GetPrivateProfileInt("options", "noupatient", 0, tcecini) = 1 Or _
-            TransCAM_Library.Strfse.facfse.ident.abandonpatient Or _
+            Strfse.facfse.ident.abandonpatient Or _
             GetPrivateProfileInt("options", "tpmut", 0, tcecini) = 1 Or _
             GetPrivateProfileInt("options", "avecdre", 0, tcecini) = 1 Or _
             (mdfse(2).Checked And GetPrivateProfileInt("options", "noupatient", 0, tcecini) = 0) Then
@@ -120,7 +120,7 @@ Partial Friend Class Formsoin
             ' so the user can correct the entry and save again.
             enregreg.Enabled = True
             datact(0).Text = numRc
-            datefds.Text = TransCAM_Library.Strfse.facfse.ident.datfse.ToString("dd/MM/yyyy")
+            datefds.Text = Strfse.facfse.ident.datfse.ToString("dd/MM/yyyy")
             retourControleChampsFse()
         End If
     End Sub
@@ -323,14 +323,14 @@ Partial Friend Class Formsoin
         Me.Width = CInt(Teleservices.ImprimanteUtil._TwipsToPixelsX(largeurrfsoin))
         Me.Height = CInt(Teleservices.ImprimanteUtil._TwipsToPixelsY(hauteurrfsoin))
         Strfse.indpfse = 0
-        TransCAM_Library.Strfse.facfse.ident.montanttotalregle = 0
+        Strfse.facfse.ident.montanttotalregle = 0
         TmpNouvellefds = 0
         If Declare32Struct.gestiontopm = True Then
             TopM.Visible = True
         Else
             TopM.Visible = False
         End If
-        If TransCAM_Library.Declarat.gestionCMU Then
+        If Declarat.gestionCMU Then
             CMU.Visible = True
         Else
             CMU.Visible = False
@@ -360,7 +360,7 @@ Partial Friend Class Formsoin
         Frame18.Left = frame11.Left
         frame11.Visible = False
 
-        If TransCAM_Library.Declarat.modeTLA Then
+        If Declarat.modeTLA Then
             mdfse(4).Visible = True
         Else
             mdfse(4).Visible = False
@@ -508,7 +508,7 @@ Partial Friend Class Formsoin
         If fsessvitale.CheckState = System.Windows.Forms.CheckState.Unchecked Then
             fsessvitale.Visible = False
             fsevalid.BringToFront()
-            TransCAM_Library.Strfse.facfse.ident.fsesansvitale = False
+            Strfse.facfse.ident.fsesansvitale = False
         End If
     End Sub
 
@@ -518,12 +518,12 @@ Partial Friend Class Formsoin
     ''' </summary>
     Private Sub gereFseSansVitale(ByVal gereXML As Boolean)
         If Not cpspresente Or benec = 0 Then
-            TransCAM_Library.Strfse.facfse.ident.fsevalid = "N"
+            Strfse.facfse.ident.fsevalid = "N"
             frmMain.fMainForm.meffse.Enabled = False
             fsevalid.CheckState = System.Windows.Forms.CheckState.Unchecked
         Else
             '-------on regarde si le titulaire de la cps actuelle est interlocuteur ou pas-----
-            If Interface_entree_cps.getTypeCpsActuelle() = structures_publiques_cps.typeCps.cps_titulaire_accessoire Then
+            If Interface_entree_cps.getTypeCpsActuelle() = typeCps.cps_titulaire_accessoire Then
                 ' repssvitale is preset from the CPS type and read back after frmchoixssvitale
                 ' closes.
                 repssvitale = 1    ' le chef de cabinet est présent
@@ -533,9 +533,9 @@ Partial Friend Class Formsoin
             ' From XML, a numeric "situationssvitaleXML" sets up a sheet without Vitale directly
             ' and skips the dialog.
             If gereXML And structures_publiques_xml.encoursxml Then
-                If IsNumeric(TransCAM_Library.Strfse.facfse.ident.situationssvitaleXML) Then
-                    TransCAM_Library.Strfse.facfse.ident.fsevalid = "N"
-                    TransCAM_Library.Strfse.facfse.ident.fsesansvitale = True
+                If IsNumeric(Strfse.facfse.ident.situationssvitaleXML) Then
+                    Strfse.facfse.ident.fsevalid = "N"
+                    Strfse.facfse.ident.fsesansvitale = True
                     fsessvitale.Visible = True
                     fsessvitale.BringToFront()
                     frmMain.fMainForm.meffse.Enabled = False
@@ -550,19 +550,19 @@ Partial Friend Class Formsoin
             ' validated.
             Select Case repssvitale
                 Case 6
-                    TransCAM_Library.Strfse.facfse.ident.fsevalid = "N"
-                    TransCAM_Library.Strfse.facfse.ident.fsesansvitale = True
+                    Strfse.facfse.ident.fsevalid = "N"
+                    Strfse.facfse.ident.fsesansvitale = True
                     fsessvitale.Visible = True
                     fsessvitale.BringToFront()
                     frmMain.fMainForm.meffse.Enabled = False
                     fsessvitale.CheckState = System.Windows.Forms.CheckState.Checked
                     fsevalid.CheckState = System.Windows.Forms.CheckState.Unchecked
                 Case 7
-                    TransCAM_Library.Strfse.facfse.ident.fsevalid = "N"
+                    Strfse.facfse.ident.fsevalid = "N"
                     frmMain.fMainForm.meffse.Enabled = False
                     fsevalid.CheckState = System.Windows.Forms.CheckState.Unchecked
                 Case Else
-                    TransCAM_Library.Strfse.facfse.ident.fsevalid = "N"
+                    Strfse.facfse.ident.fsevalid = "N"
                     frmMain.fMainForm.meffse.Enabled = False
                     fsevalid.CheckState = System.Windows.Forms.CheckState.Unchecked
             End Select
@@ -579,11 +579,11 @@ Partial Friend Class Formsoin
                 gereFseSansVitale(False)
             End If
         Else
-            TransCAM_Library.Strfse.facfse.ident.fsevalid = "N"
+            Strfse.facfse.ident.fsevalid = "N"
             frmMain.fMainForm.meffse.Enabled = False
             ' Unticking keeps the no-Vitale flag while the no-Vitale box is still ticked.
             If fsessvitale.CheckState = System.Windows.Forms.CheckState.Unchecked Then
-                TransCAM_Library.Strfse.facfse.ident.fsesansvitale = False
+                Strfse.facfse.ident.fsesansvitale = False
             End If
         End If
     End Sub

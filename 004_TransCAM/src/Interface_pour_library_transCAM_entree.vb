@@ -194,7 +194,7 @@ Public Class Interface_pour_library_transCAM_entree
         ' In management mode 2 the second tab is selected. The validity dates are filled only when
         ' exactly one complementary block exists, since blocks are indexed from 1. Each date keeps
         ' its first 10 characters.
-        If TransCAM_Library.Strfse.facfse.ident.cc.modegestion = 2 Then
+        If Strfse.facfse.ident.cc.modegestion = 2 Then
             frmcompmanuel.Tabstrip1.SelectedIndex = 1
 
             If VITALE.cbenef(benec).nbdonneescomp > 0 Then
@@ -210,16 +210,16 @@ Public Class Interface_pour_library_transCAM_entree
         ' Keeps the user's input and pre-fills every complementary field from the current sheet
         ' before the dialog opens.
         frmcompmanuel.conserversaisie = True
-        frmcompmanuel.Text2.Text = TransCAM_Library.Strfse.facfse.ident.cc.contrat
-        frmcompmanuel.Text3.Text = TransCAM_Library.Strfse.facfse.ident.cc.Routage
-        frmcompmanuel.Text1.Text = TransCAM_Library.Strfse.facfse.ident.cc.noadherent
-        frmcompmanuel.Text4.Text = TransCAM_Library.Strfse.facfse.ident.cc.domaine
-        frmcompmanuel.Text5.Text = TransCAM_Library.Strfse.facfse.ident.cc.indictrt
-        frmcompmanuel.Text6.Text = TransCAM_Library.Strfse.facfse.ident.cc.hote
-        frmcompmanuel.Text10.Text = TransCAM_Library.Strfse.facfse.ident.cc.aiguillage
-        frmcompmanuel.Text7.Text = TransCAM_Library.Strfse.facfse.ident.cc.identifiantassureAMC
-        frmcompmanuel.Text12.Text = TransCAM_Library.Strfse.facfse.ident.cc.typeconvention
-        frmcompmanuel.Text13.Text = TransCAM_Library.Strfse.facfse.ident.cc.criteresecondaire
+        frmcompmanuel.Text2.Text = Strfse.facfse.ident.cc.contrat
+        frmcompmanuel.Text3.Text = Strfse.facfse.ident.cc.Routage
+        frmcompmanuel.Text1.Text = Strfse.facfse.ident.cc.noadherent
+        frmcompmanuel.Text4.Text = Strfse.facfse.ident.cc.domaine
+        frmcompmanuel.Text5.Text = Strfse.facfse.ident.cc.indictrt
+        frmcompmanuel.Text6.Text = Strfse.facfse.ident.cc.hote
+        frmcompmanuel.Text10.Text = Strfse.facfse.ident.cc.aiguillage
+        frmcompmanuel.Text7.Text = Strfse.facfse.ident.cc.identifiantassureAMC
+        frmcompmanuel.Text12.Text = Strfse.facfse.ident.cc.typeconvention
+        frmcompmanuel.Text13.Text = Strfse.facfse.ident.cc.criteresecondaire
 
         frmcompmanuel.ShowDialog()
 
@@ -410,7 +410,7 @@ Public Class Interface_pour_library_transCAM_entree
                 Formsoin.FormSoin_Instance.chdonfds()
             Else
                 'afficher la fenetre de choix du praticien
-                Dim rep As New TransCAM_Library.choixsitucps
+                Dim rep As New choixsitucps
                 rep.ShowDialog()
 
                 ' A critical error closes the library and ends the process at once, before any
@@ -422,7 +422,7 @@ Public Class Interface_pour_library_transCAM_entree
 
                 If rep.okChoixSituation Then
                     SPrest.SP_Init()
-                    If TransCAM_Library.Strfse.facfse.ident.avecOct Then
+                    If Strfse.facfse.ident.avecOct Then
                         gereAffichageMenuOct()
                     End If
                     ajoute_acte_saisie_et_prix_liste()
@@ -506,41 +506,41 @@ Public Class Interface_pour_library_transCAM_entree
         Formsoin.FormSoin_Instance.t.Item(2).Text = patientxml.nom
         Formsoin.FormSoin_Instance.t.Item(3).Text = patientxml.prenom
 
-        TransCAM_Library.Strfse.facfse.ident.datfse = facxml.ident.DateFSE
+        Strfse.facfse.ident.datfse = facxml.ident.DateFSE
         Formsoin.FormSoin_Instance.datefds.Text = facxml.ident.DateFSE.ToString("dd/MM/yyyy")
 
-        TransCAM_Library.Strfse.facfse.ident.aldfse = facxml.ident.aldfse
+        Strfse.facfse.ident.aldfse = facxml.ident.aldfse
         If facxml.ident.aldfse = "O" Then
             Formsoin.FormSoin_Instance.Check2.CheckState = System.Windows.Forms.CheckState.Checked
         Else
             Formsoin.FormSoin_Instance.Check2.CheckState = System.Windows.Forms.CheckState.Unchecked
         End If
 
-        TransCAM_Library.Strfse.facfse.ident.accfse = facxml.ident.accfse
+        Strfse.facfse.ident.accfse = facxml.ident.accfse
         If facxml.ident.accfse = "O" Then
             Formsoin.FormSoin_Instance.Check1.Item(0).CheckState = System.Windows.Forms.CheckState.Checked
             ' Accident, work accident and maternity all read the same dateaccmat field. Accident
             ' and work accident show it in dateacc, maternity in datmat.
-            TransCAM_Library.Strfse.facfse.ident.dateaccmat = CDate(facxml.ident.dateaccmat).ToString("dd/MM/yyyy")
-            Formsoin.FormSoin_Instance.dateacc.Text = TransCAM_Library.Strfse.facfse.ident.dateaccmat
+            Strfse.facfse.ident.dateaccmat = CDate(facxml.ident.dateaccmat).ToString("dd/MM/yyyy")
+            Formsoin.FormSoin_Instance.dateacc.Text = Strfse.facfse.ident.dateaccmat
         Else
             Formsoin.FormSoin_Instance.Check1.Item(0).CheckState = System.Windows.Forms.CheckState.Unchecked
         End If
 
-        TransCAM_Library.Strfse.facfse.ident.acctfse = facxml.ident.acctfse
+        Strfse.facfse.ident.acctfse = facxml.ident.acctfse
         If facxml.ident.acctfse = "O" Then
             Formsoin.FormSoin_Instance.Check1.Item(1).CheckState = System.Windows.Forms.CheckState.Checked
-            TransCAM_Library.Strfse.facfse.ident.dateaccmat = CDate(facxml.ident.dateaccmat).ToString("dd/MM/yyyy")
-            Formsoin.FormSoin_Instance.dateacc.Text = TransCAM_Library.Strfse.facfse.ident.dateaccmat
+            Strfse.facfse.ident.dateaccmat = CDate(facxml.ident.dateaccmat).ToString("dd/MM/yyyy")
+            Formsoin.FormSoin_Instance.dateacc.Text = Strfse.facfse.ident.dateaccmat
         Else
             Formsoin.FormSoin_Instance.Check1.Item(1).CheckState = System.Windows.Forms.CheckState.Unchecked
         End If
 
-        TransCAM_Library.Strfse.facfse.ident.matfse = facxml.ident.matfse
+        Strfse.facfse.ident.matfse = facxml.ident.matfse
         If facxml.ident.matfse = "O" Then
             Formsoin.FormSoin_Instance.mater.CheckState = System.Windows.Forms.CheckState.Checked
-            TransCAM_Library.Strfse.facfse.ident.dateaccmat = CDate(facxml.ident.dateaccmat).ToString("dd/MM/yyyy")
-            Formsoin.FormSoin_Instance.datmat.Text = TransCAM_Library.Strfse.facfse.ident.dateaccmat
+            Strfse.facfse.ident.dateaccmat = CDate(facxml.ident.dateaccmat).ToString("dd/MM/yyyy")
+            Formsoin.FormSoin_Instance.datmat.Text = Strfse.facfse.ident.dateaccmat
         Else
             Formsoin.FormSoin_Instance.mater.CheckState = System.Windows.Forms.CheckState.Unchecked
         End If
@@ -571,13 +571,13 @@ Public Class Interface_pour_library_transCAM_entree
         ' The prescription date is taken only if it parses as a date; otherwise the field keeps
         ' its value.
         If IsDate(facxml.ident.datpres) Then
-            TransCAM_Library.Strfse.facfse.ident.datpres = CDate(facxml.ident.datpres).ToString("dd/MM/yyyy")
+            Strfse.facfse.ident.datpres = CDate(facxml.ident.datpres).ToString("dd/MM/yyyy")
             Formsoin.FormSoin_Instance._saiprescripteur_0.Text = CDate(facxml.ident.datpres).ToString("dd/MM/yyyy")
         End If
 
         Formsoin.FormSoin_Instance._combosaiprescripteur_1.Text = facxml.ident.nomprescrip
-        TransCAM_Library.Strfse.facfse.ident.idprescripteur = facxml.ident.idprescripteur
-        Formsoin.FormSoin_Instance._saiprescripteur_2.Text = TransCAM_Library.Strfse.facfse.ident.idprescripteur
+        Strfse.facfse.ident.idprescripteur = facxml.ident.idprescripteur
+        Formsoin.FormSoin_Instance._saiprescripteur_2.Text = Strfse.facfse.ident.idprescripteur
 
 
         ' forclost is raised while lines are loaded straight as results and lowered for lines
@@ -760,7 +760,7 @@ Public Class Interface_pour_library_transCAM_entree
             'si nonassuré CMU declarer ainsi (une seule ligne de soins à zero et pas de
             'complémentaire, on coche la case CMU
             'si CMU, que ne sois pas ensuite accidentable
-            TransCAM_Library.Strfse.facfse.ident.topcmu = True
+            Strfse.facfse.ident.topcmu = True
             Formsoin.FormSoin_Instance.CMU.CheckState = System.Windows.Forms.CheckState.Checked
 
         End If
@@ -837,7 +837,7 @@ Public Class Interface_pour_library_transCAM_entree
             getContratMutuelleBasePatient = videsinull(Teleservices.Vitale_declaration.dyna_patient.Fields("identmutuelle"))
         End If
     End Function
-    Public Sub ajout_patient_xml(ByVal patientnvxml As Global.structures_publiques_cartevitale.patientcreationxml) Implements TransCAM_Library.Formsoin_interface.ajout_patient_xml
+    Public Sub ajout_patient_xml(ByVal patientnvxml As structures_publiques_cartevitale.patientcreationxml) Implements TransCAM_Library.Formsoin_interface.ajout_patient_xml
         TransCAM_Library.patient_base.ajout_patient_xml(patientnvxml)
     End Sub
     Public Sub charger_vitale_manuel(ByVal en_smg As Boolean) Implements TransCAM_Library.Formsoin_interface.charger_vitale_manuel
@@ -899,10 +899,10 @@ Public Class Interface_pour_library_transCAM_entree
                                                 contrat_vitale_sans_date_de_validite As Boolean) Implements TransCAM_Library.Formsoin_interface.SetPeriodesMutuelleDeBasePatient
         TransCAM_Library.patient_base.SetPeriodesMutuelleDeBasePatient(index_beneficiaire, contrat_vitale_sans_date_de_validite)
     End Sub
-    Public Function getInfosPatientBase() As Global.structures_publiques_cartevitale.donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBase
+    Public Function getInfosPatientBase() As donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBase
         Return TransCAM_Library.patient_base.getInfosPatientBase(dyna_patient)
     End Function
-    Public Function getInfosPatientBaseSelection(ByVal numSecu As String, ByVal dateNaissance As String, ByVal rang As String) As Global.structures_publiques_cartevitale.donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBaseSelection
+    Public Function getInfosPatientBaseSelection(ByVal numSecu As String, ByVal dateNaissance As String, ByVal rang As String) As donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBaseSelection
         ' Each value has its quotes doubled so it stays inside one SQL literal.
         Dim dyna As DAO.Recordset = TransCAM_Library.patient_base.base_patient.OpenRecordset("select * from patient where secuassu = '" & Replace(numSecu, "'", "''") & "' and datelunaire = '" & Replace(dateNaissance, "'", "''") & "' and ranggem = '" & Replace(rang, "'", "''") & "'", _
                                                                                          DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
@@ -1136,7 +1136,7 @@ Public Class Interface_pour_library_transCAM_entree
     ''' </summary>
     Public Sub miseAJourOct() Implements TransCAM_Library.Formsoin_interface.miseAJourOct
         'si l'utilisateur n'est pas OCT, ne pas afficher le menu OCT
-        If TransCAM_Library.Strfse.facfse.ident.avecOct Then
+        If Strfse.facfse.ident.avecOct Then
             If frmMain.mnuGestion.DropDownItems("octItem") Is Nothing Then
                 Dim toolStripMenuItem48 As New System.Windows.Forms.ToolStripMenuItem()
                 toolStripMenuItem48.Name = "octItem"
@@ -1147,7 +1147,7 @@ Public Class Interface_pour_library_transCAM_entree
 
             End If
         Else
-            If TransCAM_Library.Strfse.facfse.ident.avecOct = False And Not frmMain.mnuGestion.DropDownItems("octItem") Is Nothing Then
+            If Strfse.facfse.ident.avecOct = False And Not frmMain.mnuGestion.DropDownItems("octItem") Is Nothing Then
                 frmMain.mnuGestion.DropDownItems.Remove(frmMain.mnuGestion.DropDownItems("octItem"))
             End If
         End If
@@ -1302,7 +1302,7 @@ Public Class Interface_pour_library_transCAM_entree
     ''' practitioner is matched on upper-case names with quotes doubled, and the first row is used.
     ''' If no row matches, sto_fse is left as it was.
     ''' </summary>
-    Public Sub miseAJourInformationsStockageFSE(ByRef sto_fse As TransCAM_Library.Stockage.descsto) Implements Formsoin_interface.miseAJourInformationsStockageFSE
+    Public Sub miseAJourInformationsStockageFSE(ByRef sto_fse As Stockage.descsto) Implements Formsoin_interface.miseAJourInformationsStockageFSE
         'faire passer le contexte ! si clinadent en cours
 
         If GetPrivateProfileInt("General", "clinadent", 0, structures_publiques_generales.tcecini) = 1 Then
@@ -1377,14 +1377,14 @@ Public Class Interface_pour_library_transCAM_entree
             End If
         End If
     End Function
-    Public Function getInfosPatientBaseTb(ByRef tbPatientLoc As DAO.Recordset) As Global.structures_publiques_cartevitale.donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBaseTb
+    Public Function getInfosPatientBaseTb(ByRef tbPatientLoc As DAO.Recordset) As donnpatass Implements TransCAM_Library.Formsoin_interface.getInfosPatientBaseTb
 
     End Function
     ''' <summary>
     ''' With no patient recordset or no current row, both names come back empty rather than raising.
     ''' </summary>
-    Public Function getInfosPatientCourant() As Global.structures_publiques_cartevitale.infosGeneralesPatient Implements Formsoin_interface.getInfosPatientCourant
-        Dim retourInfosPatient As New Global.structures_publiques_cartevitale.infosGeneralesPatient
+    Public Function getInfosPatientCourant() As structures_publiques_cartevitale.infosGeneralesPatient Implements Formsoin_interface.getInfosPatientCourant
+        Dim retourInfosPatient As New structures_publiques_cartevitale.infosGeneralesPatient
 
         If dyna_patient Is Nothing Then
             retourInfosPatient.nomFamille = ""
@@ -1434,7 +1434,7 @@ Public Class Interface_pour_library_transCAM_entree
     Public Sub ajouteLogApplication(ByVal message As String) Implements Formsoin_interface.ajouteLogApplication
         Log(message)
     End Sub
-    Public Function getInfosPatientBaseIdent(identPatient As Integer) As Global.structures_publiques_cartevitale.donnpatass Implements Formsoin_interface.getInfosPatientBaseIdent
+    Public Function getInfosPatientBaseIdent(identPatient As Integer) As structures_publiques_cartevitale.donnpatass Implements Formsoin_interface.getInfosPatientBaseIdent
 
     End Function
     Public Overloads Sub afficherPopUp(ByVal message As String, _

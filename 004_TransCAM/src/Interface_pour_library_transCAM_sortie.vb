@@ -632,14 +632,14 @@ Module Interface_pour_library_transCAM_sortie
         ' Without a treating doctor only the library pathway is reset; the three treating-doctor
         ' boxes are left as they are.
         If possedeUnMedecinTraitant Then
-            If TransCAM_Library.patient_base.jesuismedecintraitantdanslabase() Then
+            If jesuismedecintraitantdanslabase() Then
                 Formsoin.FormSoin_Instance.Checkjemt.CheckState = CheckState.Checked
             Else
                 noma = ""
                 prena = ""
                 ' The names are filled only when a doctor is found, but the declared-doctor box is
                 ' checked either way.
-                If TransCAM_Library.patient_base.autremedecintraitant(noma, prena) Then
+                If autremedecintraitant(noma, prena) Then
                     Formsoin.FormSoin_Instance.nomoriente.Text = noma
                     Formsoin.FormSoin_Instance.prenomoriente.Text = prena
                 End If

@@ -196,7 +196,7 @@ Friend Class ListeActes
                         End If
 
                         'application des modificateurs
-                        Dim gtypmodifi As New TransCAM_Library.Strfse.tableaumodificateursCCAM
+                        Dim gtypmodifi As New Strfse.tableaumodificateursCCAM
                         ' Indices 0 to 5; the loop fills from 1, one modifier character per slot.
                         ' A sixth character raises an exception, and the Catch logs it and keeps
                         ' the sum of earlier lines.

@@ -190,7 +190,7 @@ Friend Class MtCompManuel
 		' Only slots flagged as forced are passed on to be saved.
 		For index = 1 To 201
             If mtcorresforce(index) Then
-                Interface_entree_complementaire.ajouteForcageAMC(tabcorres(index, 1), tabcorres(index, 2), mtcorres(index))
+                ajouteForcageAMC(tabcorres(index, 1), tabcorres(index, 2), mtcorres(index))
             End If
         Next
 	End Sub

@@ -58,12 +58,12 @@ Partial Friend Class frmMain
 	
 	Public Sub mgesdmt_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles mgesdmt.Click
 		
-		Teleservices.interface_entree_TLSI.declarationMedecinTraitant(TransCAM_Library.Strfse.facfse.ident.avecAPCVTeleservice)
+		Teleservices.interface_entree_TLSI.declarationMedecinTraitant(Strfse.facfse.ident.avecAPCVTeleservice)
 	End Sub
 	
 	Public Sub mgeshri_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles mgeshri.Click
 		
-		Teleservices.interface_entree_TLSI.historiqueDesRemboursements(TransCAM_Library.Strfse.facfse.ident.avecAPCVTeleservice)
+		Teleservices.interface_entree_TLSI.historiqueDesRemboursements(Strfse.facfse.ident.avecAPCVTeleservice)
 	End Sub
 	
 	Public Sub mhistofac_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles mhistofac.Click
@@ -253,7 +253,7 @@ Partial Friend Class frmMain
 			CCAMrecherche.CCAM_DefautCodeActivite = sDefautCodeActivite
 			CCAMrecherche.CCAM_DefautCodePhase = sDefautCodePhase
 			CCAMrecherche.CCAM_DefautNoCaisseExecutant = getCaisseExecutant()
-            CCAMrecherche.CCAM_DateReference = TransCAM_Library.Strfse.facfse.ident.datfse
+            CCAMrecherche.CCAM_DateReference = Strfse.facfse.ident.datfse
 			CCAMrecherche.CCAM_DefautSpecialite = sDefautSpecialite
 			frmCCAM.ShowDialog()
 			frmCCAM = Nothing

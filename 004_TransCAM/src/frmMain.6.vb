@@ -590,8 +590,8 @@ erreur:
     Public Sub callback_retourAPCV()
         ' Both APCV flags are set on the sheet before the beneficiary choice opens, so the choice
         ' is made in APCV mode.
-        TransCAM_Library.Strfse.facfse.ident.avecAPCV = True
-        TransCAM_Library.Strfse.facfse.ident.avecAPCVTeleservice = True
+        Strfse.facfse.ident.avecAPCV = True
+        Strfse.facfse.ident.avecAPCVTeleservice = True
 
         choixbenvit.ShowDialog()
     End Sub

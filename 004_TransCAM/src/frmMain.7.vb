@@ -111,7 +111,7 @@ Partial Friend Class frmMain
 
     Public Sub brouillon_enreg_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles brouillon_enreg.Click
         Dim r As Integer
-        r = Interface_entree_librairie.stockage_saisie_brouillon()
+        r = stockage_saisie_brouillon()
     End Sub
 
     Public Sub brouillon_lire_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles brouillon_lire.Click
@@ -212,7 +212,7 @@ Partial Friend Class frmMain
         End If
     End Sub
     Public Sub createacteccam_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles createacteccam.Click
-        Dim creec As New TransCAM_Library.FormCreateActeCCAM
+        Dim creec As New FormCreateActeCCAM
         ' The flag is set before ShowDialog so that the form opens with it already in place.
         creec.creationALaVolee = False
         creec.ShowDialog()

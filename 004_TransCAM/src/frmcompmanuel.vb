@@ -67,7 +67,7 @@ Friend Class frmcompmanuel
 
         Dim perdmutbis As Integer
 
-        If TransCAM_Library.Strfse.facfse.ident.cc.modegestion = 2 Or Len(frm.Text2.Text) > 8 Then
+        If Strfse.facfse.ident.cc.modegestion = 2 Or Len(frm.Text2.Text) > 8 Then
             If VITALE_TYPE_LECTURE = 1 Then
             End If
 

@@ -112,21 +112,21 @@ Partial Friend Class frmdetailCCAM
         ' it stands. Example: 10 × 1 × 1 × 2 ÷ 1 = 20; changing the count from 2 to 3 gives 20 ÷ 2
         ' × 3 = 30. This reads the old wdenombrement, so it must run before the count is stored
         ' below.
-        If arrondi1_lib(TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye) = arrondi1_lib((TransCAM_Library.Strfse.facfse.prest(detpremlig + Index + 1).prixunitaire * TransCAM_Library.Strfse.facfse.prest(detpremlig + Index + 1).quantite * TransCAM_Library.Strfse.facfse.prest(detpremlig + Index + 1).coefficient * TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wdenombrement) / (TransCAM_Library.Strfse.facfse.prest(detpremlig + Index + 1).diviseur)) Then
-            TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye = TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye / TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wdenombrement * CDbl(denombrement(Index).Text)
+        If arrondi1_lib(Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye) = arrondi1_lib((Strfse.facfse.prest(detpremlig + Index + 1).prixunitaire * Strfse.facfse.prest(detpremlig + Index + 1).quantite * Strfse.facfse.prest(detpremlig + Index + 1).coefficient * Strfse.facfse.wprest(detpremlig + Index + 1).wdenombrement) / (Strfse.facfse.prest(detpremlig + Index + 1).diviseur)) Then
+            Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye = Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye / Strfse.facfse.wprest(detpremlig + Index + 1).wdenombrement * CDbl(denombrement(Index).Text)
         End If
 
-        TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wdenombrement = CShort(denombrement(Index).Text)
+        Strfse.facfse.wprest(detpremlig + Index + 1).wdenombrement = CShort(denombrement(Index).Text)
         set_parametres_calcul_base_taux_remb()
         ' The record arrays are addressed one past the visible row (detpremlig + Index + 1), while
         ' the entered-line table uses detpremlig + Index. This call receives both offsets.
         ssvfse.CalculBaseTauxRembW_140_NGAP(detpremlig + Index + 1, indc, detpremlig + Index)
 
-        montant(Index).Text = TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye.ToString("0.00")
+        montant(Index).Text = Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye.ToString("0.00")
         ' Base and rate are read from the billed line referenced by wnoprestfac, not from the row
         ' position.
-        baseremb(Index).Text = TransCAM_Library.Strfse.facfse.prest(TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wnoprestfac).baseremb.ToString("0.00")
-        tauxremb(Index).Text = TransCAM_Library.Strfse.facfse.prest(TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wnoprestfac).tauxremb.ToString("0.00")
+        baseremb(Index).Text = Strfse.facfse.prest(Strfse.facfse.wprest(detpremlig + Index + 1).wnoprestfac).baseremb.ToString("0.00")
+        tauxremb(Index).Text = Strfse.facfse.prest(Strfse.facfse.wprest(detpremlig + Index + 1).wnoprestfac).tauxremb.ToString("0.00")
     End Sub
 
     Private Sub dentccam_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dentccam.Leave
@@ -170,7 +170,7 @@ Partial Friend Class frmdetailCCAM
             ' And binds tighter than Or, so the "SCM" act check applies only to code "01". The
             ' four other codes open the tooth dialog on a right click whatever the act. Or does
             ' not short-circuit, so every comparison is evaluated.
-            If situcps(situec).Fields(13) = "19" Or situcps(situec).Fields(13) = "36" Or situcps(situec).Fields(13) = "18" Or situcps(situec).Fields(13) = "45" Or situcps(situec).Fields(13) = "01" And TransCAM_Library.Strfse.facfse.prest(Strfse.saisiefse(indc).prestfac(detpremlig + Index)).presta_Renamed = "SCM" Then
+            If situcps(situec).Fields(13) = "19" Or situcps(situec).Fields(13) = "36" Or situcps(situec).Fields(13) = "18" Or situcps(situec).Fields(13) = "45" Or situcps(situec).Fields(13) = "01" And Strfse.facfse.prest(Strfse.saisiefse(indc).prestfac(detpremlig + Index)).presta_Renamed = "SCM" Then
                 Vitale_declaration.indjust = Index
                 Formdent.provenance = Formdent.tprov.ccam
                 Formdent.ShowDialog()
@@ -198,7 +198,7 @@ Partial Friend Class frmdetailCCAM
             End If
         End If
         ' The code is stored on every change, including when it is cleared.
-        TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wep = ep(Index).Text
+        Strfse.facfse.wprest(detpremlig + Index + 1).wep = ep(Index).Text
         List4.Visible = False
     End Sub
 
@@ -285,7 +285,7 @@ Partial Friend Class frmdetailCCAM
         Else
             ' Only a valid date reaches the record, so invalid text leaves the previously stored
             ' date in place.
-            TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wdatep = epdate(Index).Text
+            Strfse.facfse.wprest(detpremlig + Index + 1).wdatep = epdate(Index).Text
             epdate(Index).ForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
         End If
 

@@ -295,7 +295,7 @@ Partial Friend Class frmdetailCCAM
         FormInfoscomppresta = Nothing
 
         ' Forced data flag 4 shows the button in bold red, otherwise plain black.
-        If TransCAM_Library.Strfse.facfse.wprestCCAM(indexWork + Index).wdonneeforcee(4) Then
+        If Strfse.facfse.wprestCCAM(indexWork + Index).wdonneeforcee(4) Then
             PlusCCAM(indexWork + Index - 1).ForeColor = System.Drawing.Color.Red
             PlusCCAM(indexWork + Index - 1).Font = Compatibility.VB6.FontChangeBold(PlusCCAM(indexWork + Index - 1).Font, True)
         Else

@@ -151,16 +151,16 @@ Partial Friend Class frmdetailCCAM
     If IsNumeric(montnum) = False Then Exit Sub
     ' Stops when the stored amount already equals the text. This ends the second TextChanged
     ' raised when the IK branch rewrites the text.
-    If TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye = montnum Then Exit Sub
+    If Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye = montnum Then Exit Sub
 
     ' IK rows always go back to the stored amount, so typed amounts on IK rows never stick.
     If presta(Index).Text = "IK" Then
-      montant(Index).Text = CStr(TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye)
+      montant(Index).Text = CStr(Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye)
     Else
       If IsNumeric(montnum) = True Then
         ' The work line is detpremlig + Index + 1, one above the prest index used elsewhere. With
         ' detpremlig 5, row 0 writes wprest(6).
-        TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye = CDbl(montnum)
+        Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye = CDbl(montnum)
         ' &H80000008 is the system window text colour and &HFF is red, so invalid amounts show in
         ' red.
         montant(Index).ForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
@@ -177,7 +177,7 @@ Partial Friend Class frmdetailCCAM
 
     ' Typing in an editable unit price marks slot 3 of wdonneeforcee as a user-forced value.
     If puccam(Index).ReadOnly = False Then
-      TransCAM_Library.Strfse.facfse.wprestCCAM(indexWork + Index).wdonneeforcee(3) = True
+      Strfse.facfse.wprestCCAM(indexWork + Index).wdonneeforcee(3) = True
     End If
 
     eventArgs.KeyChar = Chr(KeyAscii)
@@ -207,7 +207,7 @@ Partial Friend Class frmdetailCCAM
 
     ' Typing in an editable amount marks slot 1 of wdonneeforcee as a user-forced value.
     If mtccam(Index).ReadOnly = False Then
-      TransCAM_Library.Strfse.facfse.wprestCCAM(indexWork + Index).wdonneeforcee(1) = True
+      Strfse.facfse.wprestCCAM(indexWork + Index).wdonneeforcee(1) = True
     End If
 
     eventArgs.KeyChar = Chr(KeyAscii)
@@ -240,13 +240,13 @@ Partial Friend Class frmdetailCCAM
     End If
     ' And binds tighter than Or, so the SCM condition applies only to code 1. Codes 19, 36, 18 and
     ' 45 take any act.
-    If (Val(situcps(situec).Fields(13)) = 19) Or (Val(situcps(situec).Fields(13)) = 36) Or (Val(situcps(situec).Fields(13)) = 18) Or (Val(situcps(situec).Fields(13)) = 45) Or (Val(situcps(situec).Fields(13)) = 1) And (TransCAM_Library.Strfse.facfse.prest(saisiefse(indc).prestfac(detpremlig + Index)).presta_Renamed = "SCM") Then
+    If (Val(situcps(situec).Fields(13)) = 19) Or (Val(situcps(situec).Fields(13)) = 36) Or (Val(situcps(situec).Fields(13)) = 18) Or (Val(situcps(situec).Fields(13)) = 45) Or (Val(situcps(situec).Fields(13)) = 1) And (Strfse.facfse.prest(saisiefse(indc).prestfac(detpremlig + Index)).presta_Renamed = "SCM") Then
       nomenclatent = nomenc(Index).Text
 
       ' The detail is stored only when it is numeric. Otherwise it turns red and the previous
       ' stored value stays.
       If IsNumeric(nomenclatent) = True Then
-        TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wdetaildent = nomenclatent
+        Strfse.facfse.wprest(detpremlig + Index + 1).wdetaildent = nomenclatent
         nomenc(Index).ForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
       Else
         nomenc(Index).ForeColor = System.Drawing.ColorTranslator.FromOle(&HFF)
@@ -256,7 +256,7 @@ Partial Friend Class frmdetailCCAM
     If Val(situcps(situec).Fields(13)) = 37 Then
       nomenclatent = nomenc(Index).Text
       ' For code 37 the text is stored even when the check fails; the colour is the only signal.
-      TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wdetaildent = nomenclatent
+      Strfse.facfse.wprest(detpremlig + Index + 1).wdetaildent = nomenclatent
       If controlePrestaDetailCCAM(nomenclatent) = True Then
         nomenc(Index).ForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
       Else
@@ -267,7 +267,7 @@ Partial Friend Class frmdetailCCAM
     If Val(situcps(situec).Fields(13)) = 27 Then
       nomenclatent = nomenc(Index).Text
       ' For code 27 the text is stored even when the check fails; the colour is the only signal.
-      TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wdetaildent = nomenclatent
+      Strfse.facfse.wprest(detpremlig + Index + 1).wdetaildent = nomenclatent
       If controlePrestaDetailCCAM(nomenclatent) = True Then
 
         nomenc(Index).ForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
@@ -398,20 +398,20 @@ Partial Friend Class frmdetailCCAM
       ' second pass finds the same text and changes nothing.
       qd(Index).Text = UCase(qd(Index).Text)
 
-      TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wqualifdep = qd(Index).Text
+      Strfse.facfse.wprest(detpremlig + Index + 1).wqualifdep = qd(Index).Text
 
       ' A free act ('G') gets a paid amount of 0 before the base and rate are computed, and the
       ' computed amount is then shown.
       If qd(Index).Text = "G" Then
 
-        TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye = 0
+        Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye = 0
         set_parametres_calcul_base_taux_remb()
         ssvfse.CalculBaseTauxRembW_140_NGAP(detpremlig + Index + 1, indc, detpremlig + Index)
-        montant(Index).Text = TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye.ToString("0.00")
+        montant(Index).Text = Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye.ToString("0.00")
 
         ' Base and rate come from the billed act that the work line points to through wnoprestfac.
-        baseremb(Index).Text = TransCAM_Library.Strfse.facfse.prest(TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wnoprestfac).baseremb.ToString("0.00")
-        tauxremb(Index).Text = TransCAM_Library.Strfse.facfse.prest(TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wnoprestfac).tauxremb.ToString("0.00")
+        baseremb(Index).Text = Strfse.facfse.prest(Strfse.facfse.wprest(detpremlig + Index + 1).wnoprestfac).baseremb.ToString("0.00")
+        tauxremb(Index).Text = Strfse.facfse.prest(Strfse.facfse.wprest(detpremlig + Index + 1).wnoprestfac).tauxremb.ToString("0.00")
       End If
 
       ' 'F' checks Option1 for code 21 or an auxiliary's card (NGAP).

@@ -155,9 +155,9 @@ Partial Friend Class frmdetailCCAM
         If rmo(Index).CheckState = System.Windows.Forms.CheckState.Checked Then
             ' Rows on screen are offset by the scroll position. With detpremlig = 0, row 0 writes
             ' wprest(1); after scrolling to 3, it writes wprest(4).
-            TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wrmo = "R"
+            Strfse.facfse.wprest(detpremlig + Index + 1).wrmo = "R"
         Else
-            TransCAM_Library.Strfse.facfse.wprest(detpremlig + Index + 1).wrmo = ""
+            Strfse.facfse.wprest(detpremlig + Index + 1).wrmo = ""
         End If
     End Sub
 	

@@ -62,7 +62,7 @@ Partial Friend Class frmdetailCCAM
                 PlusCCAM(ibcl - 1).Visible = True
                 ' Element 4 of wdonneeforcee alone decides red bold or black regular. A new Font
                 ' is built each time because a Font's style cannot be changed in place.
-                If TransCAM_Library.Strfse.facfse.wprestCCAM(index).wdonneeforcee(4) = True Then
+                If Strfse.facfse.wprestCCAM(index).wdonneeforcee(4) = True Then
                     PlusCCAM(ibcl - 1).ForeColor = Color.Red
                     PlusCCAM(ibcl - 1).Font = New Font(PlusCCAM(ibcl - 1).Font, FontStyle.Bold)
                 Else
@@ -72,32 +72,32 @@ Partial Friend Class frmdetailCCAM
 
                 ' Unlike the other fields, RE is not trimmed, and the add row sets it to a single
                 ' space rather than an empty string.
-                RE(ibcl - 1).Text = TransCAM_Library.Strfse.facfse.wprestCCAM(index).wremboursementexceptionnelCCAM
-                SC(ibcl - 1).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wsupplementchargeCCAM)
-                ccam(ibcl - 1).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wacteCCAM)
-                act(ibcl - 1).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wactiviteCCAM)
-                ph(ibcl - 1).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wphasetraitementCCAM)
-                dentccam(ibcl - 1).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wdetaildent)
+                RE(ibcl - 1).Text = Strfse.facfse.wprestCCAM(index).wremboursementexceptionnelCCAM
+                SC(ibcl - 1).Text = VB.Trim(Strfse.facfse.wprestCCAM(index).wsupplementchargeCCAM)
+                ccam(ibcl - 1).Text = VB.Trim(Strfse.facfse.wprestCCAM(index).wacteCCAM)
+                act(ibcl - 1).Text = VB.Trim(Strfse.facfse.wprestCCAM(index).wactiviteCCAM)
+                ph(ibcl - 1).Text = VB.Trim(Strfse.facfse.wprestCCAM(index).wphasetraitementCCAM)
+                dentccam(ibcl - 1).Text = VB.Trim(Strfse.facfse.wprestCCAM(index).wdetaildent)
 
-                ToolTip1.SetToolTip(dentccam(ibcl - 1), VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wdetaildent))
+                ToolTip1.SetToolTip(dentccam(ibcl - 1), VB.Trim(Strfse.facfse.wprestCCAM(index).wdetaildent))
 
-                mod1(ibcl - 1).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wmodCCAM.modAMO(1))
-                mod2(ibcl - 1).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wmodCCAM.modAMO(2))
-                mod3(ibcl - 1).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wmodCCAM.modAMO(3))
-                mod4(ibcl - 1).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wmodCCAM.modAMO(4))
-                just1(ibcl - 1).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wcodjustifccam)
+                mod1(ibcl - 1).Text = VB.Trim(Strfse.facfse.wprestCCAM(index).wmodCCAM.modAMO(1))
+                mod2(ibcl - 1).Text = VB.Trim(Strfse.facfse.wprestCCAM(index).wmodCCAM.modAMO(2))
+                mod3(ibcl - 1).Text = VB.Trim(Strfse.facfse.wprestCCAM(index).wmodCCAM.modAMO(3))
+                mod4(ibcl - 1).Text = VB.Trim(Strfse.facfse.wprestCCAM(index).wmodCCAM.modAMO(4))
+                just1(ibcl - 1).Text = VB.Trim(Strfse.facfse.wprestCCAM(index).wcodjustifccam)
 
-                qdccam(ibcl - 1).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wqualifdep)
-                epccam(ibcl - 1).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wep)
-                epdateccam(ibcl - 1).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wdatep)
+                qdccam(ibcl - 1).Text = VB.Trim(Strfse.facfse.wprestCCAM(index).wqualifdep)
+                epccam(ibcl - 1).Text = VB.Trim(Strfse.facfse.wprestCCAM(index).wep)
+                epdateccam(ibcl - 1).Text = VB.Trim(Strfse.facfse.wprestCCAM(index).wdatep)
                 ' ToString("0.00") uses the current culture, so under French settings 23.5 shows
                 ' as "23,50".
-                puccam(ibcl - 1).Text = TransCAM_Library.Strfse.facfse.wprestCCAM(index).wprixunitaire.ToString("0.00")
-                mtccam(ibcl - 1).Text = TransCAM_Library.Strfse.facfse.wprestCCAM(index).wmontantpaye.ToString("0.00")
-                brccam(ibcl - 1).Text = TransCAM_Library.Strfse.facfse.wprestCCAM(index).wbaseremb.ToString("0.00")
-                tauxrccam(ibcl - 1).Text = TransCAM_Library.Strfse.facfse.wprestCCAM(index).wtauxremb.ToString("0.00")
-                crccam(ibcl - 1).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wregroupementCCAM)
-                caccam(ibcl - 1).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprestCCAM(index).wassociationCCAM)
+                puccam(ibcl - 1).Text = Strfse.facfse.wprestCCAM(index).wprixunitaire.ToString("0.00")
+                mtccam(ibcl - 1).Text = Strfse.facfse.wprestCCAM(index).wmontantpaye.ToString("0.00")
+                brccam(ibcl - 1).Text = Strfse.facfse.wprestCCAM(index).wbaseremb.ToString("0.00")
+                tauxrccam(ibcl - 1).Text = Strfse.facfse.wprestCCAM(index).wtauxremb.ToString("0.00")
+                crccam(ibcl - 1).Text = VB.Trim(Strfse.facfse.wprestCCAM(index).wregroupementCCAM)
+                caccam(ibcl - 1).Text = VB.Trim(Strfse.facfse.wprestCCAM(index).wassociationCCAM)
 
                 ' Called only after every field of the row is filled. It takes the on-screen row
                 ' index, not the data index.
@@ -286,7 +286,7 @@ Partial Friend Class frmdetailCCAM
 
     Public Sub DET_AffichageExecutant()
         'alim par manuel ou carte vitale *********************************************
-        Dim identificationTD As TransCAM_Library.Strfse.executant = Interface_entree_librairie.getExecutantSaisie()
+        Dim identificationTD As Strfse.executant = Interface_entree_librairie.getExecutantSaisie()
 
         'Si la feuille de soins a été initialisée via un flux manuel ou lecture de la carte vitale, on alimente le bloc
         If Not identificationTD.numident = "" Then
@@ -344,7 +344,7 @@ Partial Friend Class frmdetailCCAM
                 tauxremb(inddetail).Visible = True
                 ' The reimbursement base can be edited only when the nomenclature of the linked
                 ' prest entry is "LPP".
-                If interface_entree_tarifs.typenomenclature_lib(TransCAM_Library.Strfse.facfse.prest(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wnoprestfac).presta_Renamed) = "LPP" Then
+                If interface_entree_tarifs.typenomenclature_lib(Strfse.facfse.prest(Strfse.facfse.wprest(indaffdetail).wnoprestfac).presta_Renamed) = "LPP" Then
                     baseremb(inddetail).ReadOnly = False
                 Else
                     baseremb(inddetail).ReadOnly = True
@@ -355,7 +355,7 @@ Partial Friend Class frmdetailCCAM
                 rmo(inddetail).Visible = False
                 ' wprest lines point to their prest entry through wnoprestfac. Every prest lookup
                 ' on this row goes through that index.
-                pr = TransCAM_Library.Strfse.facfse.prest(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wnoprestfac).presta_Renamed
+                pr = Strfse.facfse.prest(Strfse.facfse.wprest(indaffdetail).wnoprestfac).presta_Renamed
                 ' For the "ID" functional group the complement field is hidden. Counting is also
                 ' hidden when the detail group is KILOM or FORFAIT.
                 If interface_entree_tarifs.groupefonctionnelgeneral_lib(pr) = "ID" Then
@@ -399,12 +399,12 @@ Partial Friend Class frmdetailCCAM
                     ' record is read again on each iteration but does not change within the loop.
                     _Label1_1.Text = "Dent"
 
-                    nomenc(inddetail).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wdetaildent)
+                    nomenc(inddetail).Text = VB.Trim(Strfse.facfse.wprest(indaffdetail).wdetaildent)
                     nomenc(inddetail).ReadOnly = False
                     nomenc(inddetail).MaxLength = 2
                 ElseIf situcps(situec).Fields(13) = 37 Then
                     _Label1_1.Text = "Détail"
-                    nomenc(inddetail).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wdetaildent)
+                    nomenc(inddetail).Text = VB.Trim(Strfse.facfse.wprest(indaffdetail).wdetaildent)
                     nomenc(inddetail).ReadOnly = False
                     ' A MaxLength of 0 removes the custom limit, so "Détail" entries are bounded
                     ' only by the TextBox default.
@@ -415,7 +415,7 @@ Partial Friend Class frmdetailCCAM
                     nomenc(inddetail).ReadOnly = False
 
                     nomenc(inddetail).MaxLength = 7
-                    nomenc(inddetail).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wdetaildent)
+                    nomenc(inddetail).Text = VB.Trim(Strfse.facfse.wprest(indaffdetail).wdetaildent)
 
                 Else
                     _Label1_1.Text = "Détail"
@@ -424,37 +424,37 @@ Partial Friend Class frmdetailCCAM
                     nomenc(inddetail).ReadOnly = True
                 End If
 
-                montant(inddetail).Text = TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wmontantpaye.ToString("0.00")
-                baseremb(inddetail).Text = TransCAM_Library.Strfse.facfse.prest(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wnoprestfac).baseremb.ToString("0.00")
-                tauxremb(inddetail).Text = TransCAM_Library.Strfse.facfse.prest(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wnoprestfac).tauxremb.ToString("0.00")
+                montant(inddetail).Text = Strfse.facfse.wprest(indaffdetail).wmontantpaye.ToString("0.00")
+                baseremb(inddetail).Text = Strfse.facfse.prest(Strfse.facfse.wprest(indaffdetail).wnoprestfac).baseremb.ToString("0.00")
+                tauxremb(inddetail).Text = Strfse.facfse.prest(Strfse.facfse.wprest(indaffdetail).wnoprestfac).tauxremb.ToString("0.00")
                 ' Str always uses a period and adds a leading space for non-negative values, so
                 ' 1.5 shows as " 1.5", unlike the culture-formatted amounts above.
-                coefficient(inddetail).Text = Str(TransCAM_Library.Strfse.facfse.prest(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wnoprestfac).coefficient)
-                quantite(inddetail).Text = TransCAM_Library.Strfse.facfse.prest(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wnoprestfac).quantite
-                presta(inddetail).Text = TransCAM_Library.Strfse.facfse.prest(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wnoprestfac).presta_Renamed
-                comp(inddetail).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wcomplementp)
-                qd(inddetail).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wqualifdep)
-                epdate(inddetail).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wdatep)
-                ep(inddetail).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wep)
-                ina = VB.Trim(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wdenombrement)
-                denombrement(inddetail).Text = VB.Trim(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wdenombrement)
+                coefficient(inddetail).Text = Str(Strfse.facfse.prest(Strfse.facfse.wprest(indaffdetail).wnoprestfac).coefficient)
+                quantite(inddetail).Text = Strfse.facfse.prest(Strfse.facfse.wprest(indaffdetail).wnoprestfac).quantite
+                presta(inddetail).Text = Strfse.facfse.prest(Strfse.facfse.wprest(indaffdetail).wnoprestfac).presta_Renamed
+                comp(inddetail).Text = VB.Trim(Strfse.facfse.wprest(indaffdetail).wcomplementp)
+                qd(inddetail).Text = VB.Trim(Strfse.facfse.wprest(indaffdetail).wqualifdep)
+                epdate(inddetail).Text = VB.Trim(Strfse.facfse.wprest(indaffdetail).wdatep)
+                ep(inddetail).Text = VB.Trim(Strfse.facfse.wprest(indaffdetail).wep)
+                ina = VB.Trim(Strfse.facfse.wprest(indaffdetail).wdenombrement)
+                denombrement(inddetail).Text = VB.Trim(Strfse.facfse.wprest(indaffdetail).wdenombrement)
                 ' A justification code of 999 is shown as "R". Any other value is shown as its
                 ' number.
-                If TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wcodjustif = 999 Then
+                If Strfse.facfse.wprest(indaffdetail).wcodjustif = 999 Then
                     just(inddetail).Text = "R"
                 Else
-                    just(inddetail).Text = TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wcodjustif
+                    just(inddetail).Text = Strfse.facfse.wprest(indaffdetail).wcodjustif
                 End If
 
                 ' Option Compare Text makes this and the other string tests in the file
                 ' case-insensitive, so "r" also checks the box.
-                If TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wrmo = "R" Then
+                If Strfse.facfse.wprest(indaffdetail).wrmo = "R" Then
                     rmo(inddetail).CheckState = CheckState.Checked
                 Else
                     rmo(inddetail).CheckState = CheckState.Unchecked
                 End If
                 'Annexe Médicale
-                If TransCAM_Library.Strfse.facfse.prest(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wnoprestfac).presta_Renamed = "Z" Or TransCAM_Library.Strfse.facfse.prest(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wnoprestfac).presta_Renamed = "ZN" Or TransCAM_Library.Strfse.facfse.prest(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wnoprestfac).presta_Renamed = "FTN" Or TransCAM_Library.Strfse.facfse.prest(TransCAM_Library.Strfse.facfse.wprest(indaffdetail).wnoprestfac).presta_Renamed = "FTR" Then
+                If Strfse.facfse.prest(Strfse.facfse.wprest(indaffdetail).wnoprestfac).presta_Renamed = "Z" Or Strfse.facfse.prest(Strfse.facfse.wprest(indaffdetail).wnoprestfac).presta_Renamed = "ZN" Or Strfse.facfse.prest(Strfse.facfse.wprest(indaffdetail).wnoprestfac).presta_Renamed = "FTN" Or Strfse.facfse.prest(Strfse.facfse.wprest(indaffdetail).wnoprestfac).presta_Renamed = "FTR" Then
 
                     ' This method only ever shows the device label and combo, never hides them.
                     ' The list is loaded only while it is empty, and a single item is selected

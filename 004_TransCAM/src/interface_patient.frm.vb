@@ -20,13 +20,13 @@ Partial Friend Class frmpatient
             Text_Renamed(variable).Text = ""
         Next
         If lispat.SelectedIndex > -1 Then
-            TransCAM_Library.gmanuelle.modpatient = -1
-            TransCAM_Library.gmanuelle.suppatient = 0
-            TransCAM_Library.gmanuelle.noupatient = 0
+            gmanuelle.modpatient = -1
+            gmanuelle.suppatient = 0
+            gmanuelle.noupatient = 0
             Dim sql As String
             sql = "select * from patient where identifiant=" & VB6.GetItemData(lispat, lispat.SelectedIndex) & ""
 
-            TransCAM_Library.patient_base.db_dyna_patient(sql)
+            patient_base.db_dyna_patient(sql)
             With Vitale_declaration.dyna_patient
                 ' EOF and BOF both true means the query returned no row.
                 If .EOF And .BOF Then
@@ -105,7 +105,7 @@ Partial Friend Class frmpatient
 
                     ' The box is checked only when the stored convention equals field 2 of
                     ' bloc1cps and medecinreferent is set.
-                    If fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("conventionreferent")) = structures_publiques_cps.bloc1cps.Fields(2) And TransCAM_Library.Declarat.medecinreferent Then
+                    If fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("conventionreferent")) = structures_publiques_cps.bloc1cps.Fields(2) And Declarat.medecinreferent Then
                         Check2.CheckState = System.Windows.Forms.CheckState.Checked
                     Else
                         Check2.CheckState = System.Windows.Forms.CheckState.Unchecked
@@ -160,9 +160,9 @@ Partial Friend Class frmpatient
         End If
         patient_base.val_patient(num_ident)
 
-        TransCAM_Library.gmanuelle.modpatient = 0
-        TransCAM_Library.gmanuelle.suppatient = 0
-        TransCAM_Library.gmanuelle.noupatient = 0
+        gmanuelle.modpatient = 0
+        gmanuelle.suppatient = 0
+        gmanuelle.noupatient = 0
 
         supprimer.Enabled = True
         nouveau.Enabled = True
@@ -243,7 +243,7 @@ EventExitSub:
         End If
         ' The Vitale label combo is reloaded only when a regime was returned.
         If Len(ADR_infos.regime) > 0 Then
-            Interface_pour_library_transCAM_sortie.chargercombolibellesvitale(Me, ADR_infos.regime)
+            chargercombolibellesvitale(Me, ADR_infos.regime)
         End If
 
 
@@ -263,10 +263,10 @@ EventExitSub:
             Text_Renamed(variable).Text = ""
         Next
 
-        TransCAM_Library.gmanuelle.modpatient = 0
-        TransCAM_Library.gmanuelle.suppatient = 0
+        gmanuelle.modpatient = 0
+        gmanuelle.suppatient = 0
         ' Only the new-patient flag is set, so the save path treats this as a creation.
-        TransCAM_Library.gmanuelle.noupatient = -1
+        gmanuelle.noupatient = -1
 
         modifier.Enabled = False
         supprimer.Enabled = False
@@ -293,7 +293,7 @@ EventExitSub:
             differencesAdrFrm.useDifferencesCouverture = True
         End If
 
-        Dim parametresDifferencesADR As New Global.structures_publiques_cartevitale.parametresDifferencesADRStructure
+        Dim parametresDifferencesADR As New parametresDifferencesADRStructure
 
 
         parametresDifferencesADR.regime = FrmNouveauPatientAdr.RegimeTextBox.Text
@@ -368,7 +368,7 @@ EventExitSub:
                 Dim sql As String
                 sql = "delete from patient where identifiant=" & VB6.GetItemData(lispat, lispat.SelectedIndex) & ";"
 
-                TransCAM_Library.patient_base.base_patient.Execute(sql)
+                patient_base.base_patient.Execute(sql)
                 chglispat()
 
             End If
