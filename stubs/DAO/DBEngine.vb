@@ -20,6 +20,7 @@ Namespace DAO
             SqliteFunction.RegisterFunction(GetType(JetUCase))
             SqliteFunction.RegisterFunction(GetType(JetCDate))
             SqliteFunction.RegisterFunction(GetType(JetDateValue))
+            SqliteFunction.RegisterFunction(GetType(JetLike))
         End Sub
 
         ''' <summary>

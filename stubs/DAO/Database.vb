@@ -125,7 +125,7 @@ Namespace DAO
 
         Friend Sub New(db As Database)
             Me.Db = db
-            Using cmd = db.File.Command("SELECT name FROM sqlite_master WHERE type='table' AND name NOT LIKE 'sqlite_%' AND name <> '" & PropertyTable & "' ORDER BY name")
+            Using cmd = db.File.Command("SELECT name FROM sqlite_master WHERE type='table' AND name NOT LIKE 'sqlite_*' AND name <> '" & PropertyTable & "' ORDER BY name")
                 Using r = cmd.ExecuteReader()
                     While r.Read()
                         Names.Add(r.GetString(0))

@@ -2,6 +2,7 @@
 ' differ for that SQL, and converts values between Jet's types and what the SQLite file stores.
 Imports System.Globalization
 Imports System.Text
+Imports Microsoft.VisualBasic.CompilerServices
 Imports Mono.Data.Sqlite
 
 Namespace DAO
@@ -187,10 +188,6 @@ Namespace DAO
                 Select Case tk.Kind
                     Case TokKind.Str
                         If tk.Text(0) = """"c Then tk.Text = Quote(StrValue(tk))
-                        Dim p = PrevSig(t, i)
-                        If p >= 0 AndAlso t(p).IsWord("LIKE") Then
-                            tk.Text = Quote(StrValue(tk).Replace("*", "%").Replace("?", "_"))
-                        End If
                     Case TokKind.DateLit
                         tk.Kind = TokKind.Str
                         tk.Text = Quote(ParseJetDate(tk.Text).ToString(StoreDateFormat, CultureInfo.InvariantCulture))
@@ -476,6 +473,16 @@ Namespace DAO
         Public Overrides Function Invoke(args() As Object) As Object
             If TypeOf args(0) Is DBNull Then Return args(0)
             Return CStr(args(0)).ToUpper()
+        End Function
+    End Class
+
+    ' LIKE reads Jet's pattern (*, ?, #, [...], [!...]), case-insensitive as Jet's LIKE is
+    <SqliteFunction(Name:="LIKE", Arguments:=2, FuncType:=FunctionType.Scalar)>
+    Public Class JetLike
+        Inherits SqliteFunction
+        Public Overrides Function Invoke(args() As Object) As Object
+            If TypeOf args(0) Is DBNull OrElse TypeOf args(1) Is DBNull Then Return DBNull.Value
+            Return LikeOperator.LikeString(Convert.ToString(args(1), CultureInfo.InvariantCulture), CStr(args(0)), CompareMethod.Text)
         End Function
     End Class
 

@@ -8,7 +8,8 @@ Public Class PatientsTests
     ''' <summary>
     ''' Fichier > Patients, as its callers open it (the default instance, which the module code reads):
     ''' Enregistrer creates the new patient typed, Rechercher lists it, choosing it in the list fills
-    ''' the boxes, an address typed and Enregistrer saves it.
+    ''' the boxes, an address typed and Enregistrer saves it. The search is the program's (its e and c
+    ''' become Jet's character lists, [eéèêë]), whatever the case typed.
     ''' </summary>
     <Fact>
     Public Sub APatientIsCreatedSearchedAndEdited()
@@ -22,14 +23,14 @@ Public Class PatientsTests
             ' A new patient, as Nouveau leaves the form (its dialog needs the care sheet): the boxes typed.
             TransCAM_Library.gmanuelle.modpatient = 0
             TransCAM_Library.gmanuelle.noupatient = -1
-            For Each saisie In {(2, "MARTIN"), (4, "PAUL"), (8, "15/05/1985"), (9, "MARTIN"), (10, "PAUL"), (15, "1850575123456"),
+            For Each saisie In {(2, "LEROY"), (4, "PAUL"), (8, "15/05/1985"), (9, "LEROY"), (10, "PAUL"), (15, "1850575123456"),
                                 (16, "73"), (17, "01"), (18, "131"), (26, "A"), (27, "0")}
                 fiche.Text_Renamed(saisie.Item1).Text = saisie.Item2
             Next
             fiche.Text10.Text = "1"
             fiche.modifier.PerformClick()
 
-            fiche.critrech.Text = "MAR"
+            fiche.critrech.Text = "ler"
             fiche.Command1.PerformClick()
             Assert.Equal(1, fiche.lispat.Items.Count)
             fiche.lispat.SelectedIndex = 0
@@ -38,7 +39,7 @@ Public Class PatientsTests
             fiche.modifier.PerformClick()
             fiche.Close()
             Dim patient = TransCAM_Library.accesbd32.bdd.OpenRecordset("select * from patient")
-            Assert.Equal("MARTIN", patient.Fields("nom").Value)
+            Assert.Equal("LEROY", patient.Fields("nom").Value)
             Assert.Equal("3 RUE DES LILAS", patient.Fields("adresse").Value)
             Assert.Equal(#5/15/1985#, patient.Fields("dnaiss").Value)
             patient.MoveNext()
