@@ -25,6 +25,7 @@
 #define CODE_PORTEUR_ERRONE 61443
 #define VITALE_ABSENTE 61457
 #define LECTEUR_SANS_REPONSE 0x800C
+#define FICHIER_INTROUVABLE 0xF00F /* l'application à charger dans le lecteur */
 #define SRT_INITIALISE 54784
 #define STS_INITIALISE 54896
 #define BLOC_INEXISTANT (-1)
@@ -176,6 +177,19 @@ int FISISV_STS_InitLIB(void) { return STS_INITIALISE; }
 int FISISV_LireConfiguration(void)
 {
     return lire_fichier("lecteur.txt", NULL, 0) ? 0 : LECTEUR_SANS_REPONSE;
+}
+
+/* Charge dans le lecteur l'application d'un fichier : un fichier qui ne s'ouvre pas est refusé. */
+int FISISV_ChargerApplication(const char *lecteur, const char *type, const char *version, const char *fichier)
+{
+    char *chemin = chemin_unix(fichier);
+    FILE *f = fopen(chemin, "rb");
+    (void)lecteur, (void)type, (void)version;
+    free(chemin);
+    if (!f)
+        return FICHIER_INTROUVABLE;
+    fclose(f);
+    return 0;
 }
 
 int FISISV_LireDroitsVitale(const char *ressource_ps, const char *ressource_lecteur,

@@ -1,4 +1,5 @@
 Imports System.Globalization
+Imports System.IO
 Imports System.Threading
 Imports TransCAM_Library
 Imports Xunit
@@ -30,5 +31,21 @@ Public Class CarteVitaleTests
                 Thread.CurrentThread.CurrentCulture = culture
             End Try
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' Paramètres > Lecteur SESAM-Vitale: the file chosen is loaded into the reader; one that does not
+    ''' open is refused, its error code kept for the log.
+    ''' </summary>
+    <Fact>
+    Public Sub AnApplicationFileIsLoadedIntoTheReader()
+        Dim fichier = Path.GetTempFileName()
+        Try
+            Assert.True(Interface_entree_librairie.chargementLogicielLecteur(fichier))
+            Assert.False(Interface_entree_librairie.chargementLogicielLecteur(fichier & ".absent"))
+            Assert.Contains("Erreur SESAM-Vitale F00F", Teleservices.Fisisv32.SSV_LibelleDerniereErreur)
+        Finally
+            File.Delete(fichier)
+        End Try
     End Sub
 End Class
