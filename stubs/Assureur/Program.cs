@@ -1,6 +1,7 @@
 // Stand-in de la passerelle de messagerie de l'assureur, que l'on ne peut pas avoir ici.
-//   SMTP (SmtpServer) : reçoit les fichiers de lots que TransCAM envoie (SMTPUtil.envoyerSMTP),
-//   les déchiffre avec la clé de l'assureur (CMS, certificat amo_pj.vn.cer), les décompresse
+//   SMTP (SmtpServer) : reçoit les fichiers de lots que TransCAM envoie (SMTPUtil.envoyerSMTP) et
+//   ses rapports de réclamation (RapportDeReclamation), les déchiffre avec la clé de l'assureur
+//   (CMS, certificats amo_pj.vn.cer des lots et cesi_pj.test.cer des rapports), les décompresse
 //   (gzip) et les lit (entête « HDR; », une ligne « L… » par lot, fin « FIN; », voir
 //   stubs/native/fisisv32_lots.c) ; chaque lot reçoit un ARL calculé de ce qu'il contient (accepté,
 //   ou refusé avec son motif) et ses factures acceptées un RSP (paiement de leur part AMO).
@@ -34,7 +35,8 @@ public static class Program
         string ici = AppContext.BaseDirectory;
         var caisse = new Caisse(
             Option("dossier", Path.Combine(ici, "boites")),
-            X509Certificate2.CreateFromPemFile(Path.Combine(ici, "amo_pj.vn.cer"), Path.Combine(ici, "assureur-cle.pem")),
+            new X509Certificate2Collection(new[] { "amo_pj.vn.cer", "cesi_pj.test.cer" }.Select(c =>
+                X509Certificate2.CreateFromPemFile(Path.Combine(ici, c), Path.Combine(ici, "assureur-cle.pem"))).ToArray()),
             X509Certificate2.CreateFromPem(File.ReadAllText(Option("cps", Path.Combine(ici, "cps-certificat.pem")))),
             Option("opposition", "").Split(',', StringSplitOptions.RemoveEmptyEntries));
         int portSmtp = int.Parse(Option("smtp", "2525")), portPop = int.Parse(Option("pop3", "1110"));
@@ -76,7 +78,7 @@ class Depot(Caisse caisse) : MessageStore
 }
 
 /// <summary>La caisse : lit le fichier, juge chaque lot et dépose ARL et RSP dans la boîte de l'expéditeur.</summary>
-class Caisse(string dossier, X509Certificate2 certificat, X509Certificate2 cps, string[] opposition)
+class Caisse(string dossier, X509Certificate2Collection certificats, X509Certificate2 cps, string[] opposition)
 {
     public string Dossier { get; } = Path.GetFullPath(dossier);
     readonly object verrou = new();
@@ -86,9 +88,10 @@ class Caisse(string dossier, X509Certificate2 certificat, X509Certificate2 cps, 
     {
         var cms = new EnvelopedCms();
         cms.Decode(chiffre);
-        cms.Decrypt(new X509Certificate2Collection(certificat));
+        cms.Decrypt(certificats);
         byte[] donnees = cms.ContentInfo.Content;
-        if (donnees.Length > 2 && donnees[0] == 0x1f && donnees[1] == 0x8b)
+        bool gzip = donnees.Length > 2 && donnees[0] == 0x1f && donnees[1] == 0x8b;
+        if (gzip)
         {
             using var gz = new GZipStream(new MemoryStream(donnees), CompressionMode.Decompress);
             using var clair = new MemoryStream();
@@ -104,6 +107,8 @@ class Caisse(string dossier, X509Certificate2 certificat, X509Certificate2 cps, 
         string motifFichier = entete == null || entete.Length < 12 || fin == null ? "Entête ou fin de fichier absente"
             : entete[4] != lots.Count.ToString() || entete[5] != lots.Sum(l => l.Length + 1).ToString() || fin[1] != entete[4]
                 ? $"Le fichier tient {lots.Count} lot(s) de {lots.Sum(l => l.Length + 1)} caractères, son entête en annonce {entete[4]} de {entete[5]}" : null;
+        if (lots.Count == 0)
+            Console.WriteLine($"Fichier sans lot de {expediteur} ({(gzip ? "gzip, " : "")}{donnees.Length} octets) : {string.Join(" ", lignes.Take(2))}");
         foreach (var ligne in lots)
             Juger(expediteur, ligne, motifFichier, entete != null && entete.Length > 8 ? entete[8] : "");
     }
@@ -165,20 +170,22 @@ class Caisse(string dossier, X509Certificate2 certificat, X509Certificate2 cps, 
         Console.WriteLine($"Lot {noLot} de {expediteur} : {(code == "" ? "accepté" : "refusé " + code + " " + libelle)}");
         var pieces = new List<(string, string)> { ("ARL", arl) };
         if (code == "")
-            pieces.Add(("RSP", Rsp(emetteur, noLot, factures)));
+            pieces.Add(("RSP", Rsp(emetteur, Champ(ps, 0), noLot, factures)));
         Deposer(expediteur, emetteur, destinataire, pieces);
     }
 
     /// <summary>
     /// Le retour de paiement (enregistrements séparés par « @ », tels que RSP.trtetiq les lit) : pour
-    /// chaque facture, son numéro (100) et une ligne 210 qui paie sa part AMO ; le virement (071) est daté du jour.
+    /// chaque facture, son numéro (100) et une ligne 210 qui paie sa part AMO ; le virement (071) est daté du jour,
+    /// le destinataire (040) est le n° de facturation du praticien.
     /// </summary>
-    static string Rsp(string emetteur, string noLot, List<string[]> factures)
+    static string Rsp(string emetteur, string praticien, string noLot, List<string[]> factures)
     {
         // Un enregistrement dont la valeur commence à la position (1 en tête) donnée.
         static StringBuilder A(StringBuilder s, int position, string valeur) => s.Append(' ', Math.Max(0, position - 1 - s.Length)).Append(valeur);
         var r = new StringBuilder();
         r.Append(A(A(new StringBuilder("000OT" + emetteur.PadRight(14)[..14]), 62, "580"), 70, "U")).Append('@')
+            .Append("040  ").Append(praticien).Append('@')
             .Append("08000").Append(noLot).Append('@').Append("081  01").Append('@')
             .Append("071  ").Append(DateTime.Today.ToString("ddMMyy")).Append('@');
         long total = 0;

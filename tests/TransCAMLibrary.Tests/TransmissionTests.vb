@@ -69,6 +69,27 @@ Public Class TransmissionTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The complaint report on an invoice sent and returned (the follow-up's Envoyer un rapport de réclamation) goes
+    ''' to the insurer gzipped and encrypted, which reads it: its sending is recorded.
+    ''' </summary>
+    <Fact>
+    Public Sub ComplaintReportIsSent()
+        Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier)
+            assureur.Preparer(No)
+            Stockage.SignerFSEStockee(accesbd32.bdd, "stockage", No)
+            MettreEnLot()
+            Transmit.Transmission(0)
+            assureur.AttendreRetours()
+            Transmit.Transmission(0)
+            Dim rapport As New RapportDeReclamation With {.noFse = No, .partAmo = True}
+            rapport.Show()
+            rapport.reclamationText.Text = "Part AMO non reçue"
+            rapport.btEnvoyer.PerformClick()
+            Assert.Equal({"cesi.test@cesi.rss.fr", "Part AMO non reçue"}, BaseDeTest.Lire("select ENV_RSS_DEST, ENV_BLOC from ENVOI_RR").Cast(Of String))
+        End Using
+    End Sub
+
     ''' <summary>The FSE waiting for its lot, as the signing screen marks it, goes in a lot.</summary>
     Private Shared Function MettreEnLot() As Boolean
         accesbd32.bdd.Execute("update stockage_DES set SDES_TRANS_EN_COURS = True")
