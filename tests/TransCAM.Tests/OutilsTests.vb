@@ -153,6 +153,31 @@ Public Class OutilsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Outils > Spécial > Vidage mémoire de la facture writes the invoice's dump and opens it in Windows'
+    ''' Notepad, which the program finds by name on the PATH, where its start puts its folder: the viewer.
+    ''' </summary>
+    <Fact>
+    Public Sub TheInvoiceDumpOpensInNotepad()
+        Dim chemins = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", chemins & ":" & Path.GetDirectoryName(GetType(frmMain).Assembly.Location))
+        Dim fenetre As New frmMain()
+        Try
+            fenetre.mnuAnalyseMemoire_Click(Nothing, EventArgs.Empty)
+            Dim visionneuse As Process = Nothing
+            For i = 1 To 50
+                visionneuse = Process.GetProcesses().FirstOrDefault(Function(p) LigneDeCommande(p).Contains("notepad.exe" & vbNullChar) AndAlso LigneDeCommande(p).Contains("TC_dump_"))
+                If visionneuse IsNot Nothing Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Assert.NotNull(visionneuse)
+            visionneuse.Kill()
+        Finally
+            fenetre.Dispose()
+            Environment.SetEnvironmentVariable("PATH", chemins)
+        End Try
+    End Sub
+
     Private Shared Function LigneDeCommande(p As Process) As String
         Try
             Return File.ReadAllText("/proc/" & p.Id & "/cmdline")
