@@ -244,7 +244,8 @@ Partial Friend Class Formsoin
 	End Sub
 
 	''' <summary>
-	''' Shows a line of a draft being loaded, when it falls in the lines on screen.
+	''' Shows a line of a draft being loaded, when it falls in the lines on screen, and prices it as
+	''' a line left after its act is typed.
 	''' </summary>
 	Public Sub mise_a_jour_ligne_prestation_charger_fse_brouillon(ByVal ligne As Integer)
 		Dim L As Integer = ligne - pfds.premlig
@@ -254,6 +255,8 @@ Partial Friend Class Formsoin
 		prescs(L).Text = saisiefse(ligne).prescri
 		saisiePrestation.SP_Gotfocus(tableaucp(L), saisiefse(ligne).prestasaisie, ligne, True)
 		AfficherChampSaisie(saisiefse(ligne).prestasaisie, tableaucp(L), 0, pfds.couleurzs)
+		Interface_pour_library_transCAM_sortie.SP_LostFocus(tableaucp(L), saisiefse(ligne).prestasaisie, ligne)
+		chgdetfds_interface(ligne)
 	End Sub
 
 	''' <summary>

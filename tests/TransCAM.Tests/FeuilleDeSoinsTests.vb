@@ -28,7 +28,7 @@ Public Class FeuilleDeSoinsTests
         Public Overrides Function Invoke(msg As IMessage) As IMessage
             Dim appel = CType(msg, IMethodCallMessage)
             Select Case appel.MethodName
-                Case "verifierSaisie"
+                Case "verifierSaisie", "mise_a_jour_ligne_prestation_charger_fse_brouillon"
                     Dim arguments = appel.Args
                     appel.MethodBase.Invoke(programme, arguments)
                     Return New ReturnMessage(Nothing, arguments, arguments.Length, appel.LogicalCallContext, appel)
@@ -80,7 +80,7 @@ Public Class FeuilleDeSoinsTests
                                        For Each f In Application.OpenForms.Cast(Of Form)().ToList()
                                            If f.GetType().Name = "Formcreateacte" And acteAFaire IsNot Nothing Then
                                                RemplirActe(f)
-                                           ElseIf f.GetType().Name <> "rendubloc" Then
+                                           ElseIf f.GetType().Name <> "rendubloc" And Not f.IsMdiContainer And Not f.IsMdiChild Then
                                                Dim texte = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
                                                messages.Add(If(texte Is Nothing, f.Text, CStr(texte.GetValue(f))))
                                                f.Close()
@@ -189,7 +189,8 @@ Public Class FeuilleDeSoinsTests
 
     ''' <summary>
     ''' The sheet stored as a draft (its Brouillon button), then a new sheet: Fichier > Ouvrir
-    ''' Brouillon lists the draft, and a double click on it puts its acts back on the sheet.
+    ''' Brouillon lists the draft, and a double click on it puts its acts back on the sheet's lines,
+    ''' each priced as the sheet prices a line left (C and V, quantity 1, coefficient 1).
     ''' </summary>
     <Fact>
     Public Sub ADraftIsStoredAndReadBack()
@@ -197,7 +198,21 @@ Public Class FeuilleDeSoinsTests
         Interface_entree_librairie.initialisationNouvelleFeuilleDeSoins()
         Assert.Equal("", sfse.saisiefse(0).prestasaisie)
 
-        Using fenetre As New TransCAM.frmMain()
+        ' The care sheet in the main window, with the date and the two act lines that its Load
+        ' gives it (the main window's own Load and close, the start and the end, are the test's).
+        Dim principal = TransCAM.My.MyProject.Forms.frmMain
+        RemoveHandler principal.Load, CType([Delegate].CreateDelegate(GetType(EventHandler), principal, "frmMain_Load"), EventHandler)
+        RemoveHandler principal.FormClosed, CType([Delegate].CreateDelegate(GetType(FormClosedEventHandler), principal, "frmMain_FormClosed"), FormClosedEventHandler)
+        TransCAM.frmMain.fMainForm = principal
+        Using feuille As New TransCAM.Formsoin(), fenetre As New TransCAM.frmMain()
+            TransCAM.Formsoin.FormSoin_Instance = feuille
+            feuille.datefds.Text = jour
+            ReDim feuille.tableaucp(1)
+            feuille.ajoutcp(0)
+            feuille.datact.Load(1) : feuille.ordo.Load(1) : feuille.prescs.Load(1)
+            feuille.ajoutcp(1)
+            TransCAM.structures_variables_globales_interface.pfds.premlig = 0
+            TransCAM.structures_variables_globales_interface.pfds.nbligs1 = 2
             fenetre.brouillon_lire_Click(fenetre.brouillon_lire, EventArgs.Empty)
             Application.DoEvents()
             Dim liste = Application.OpenForms.OfType(Of TransCAM.rendubloc)().Single()
@@ -209,9 +224,13 @@ Public Class FeuilleDeSoinsTests
             Finally
                 liste.Dispose()
             End Try
+            Assert.Equal("V", feuille.tableaucp(1).Text)
         End Using
+        TransCAM.My.MyProject.Forms.frmMain = Nothing
         Assert.Equal({"C", "V"}, {sfse.saisiefse(0).prestasaisie, sfse.saisiefse(1).prestasaisie})
         Assert.Equal(jour, sfse.saisiefse(1).datesaisie)
+        Dim actes = {sfse.facfse.prest(sfse.saisiefse(0).prestfac(0)), sfse.facfse.prest(sfse.saisiefse(1).prestfac(0))}
+        Assert.Equal({"C 1 1 26,5", "V 1 1 25"}, actes.Select(Function(a) String.Join(" ", a.presta_Renamed, a.quantite, a.coefficient, a.prixunitaire)))
         Assert.Empty(messages)
     End Sub
 
