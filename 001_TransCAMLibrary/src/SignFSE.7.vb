@@ -270,7 +270,7 @@ Partial Public Class SignFSE
     ''' replaced by a space, keeping its length. For example "AB" &amp; vbCrLf &amp; "C" gives "AB
     ''' C". p is not changed.
     ''' </summary>
-    Public Function ConvertirARLpourImpression(ByRef p As String) As String
+    Public Shared Function ConvertirARLpourImpression(ByRef p As String) As String
         Dim i As Short
         ConvertirARLpourImpression = ""
         For i = 1 To Len(p)

@@ -1,3 +1,4 @@
+Imports System.Runtime.Remoting.Messaging
 Imports System.Windows.Forms
 Imports TransCAM
 Imports TransCAM_Library
@@ -25,28 +26,7 @@ Public Class TransmissionTests
         CommonServices.cheminInstanceApplication = AppDomain.CurrentDomain.BaseDirectory
         Try
             Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier)
-                assureur.Preparer(No)
-                structures_publiques_librairie.fisisoinini = IO.Path.Combine(base.Dossier, "transcam.ini")
-                Dim signable = False
-                Choisir(Sub(f) f.trSign.PerformClick(),
-                        Sub(f)
-                            Dim ecran = DirectCast(f, SignFSE)
-                            ' Non signées ticked: the list reloaded with no row selected, as its timer does it.
-                            ecran.ckFS5.Checked = True
-                            ecran.LoadFS()
-                            ecran.ListeFS.ClearSelection()
-                            Cliquer(ecran.ListeFS, 0, 1)
-                            signable = ecran.bSigner.Enabled
-                            ecran.bSigner.PerformClick()
-                            ecran.LoadFS()
-                            Cliquer(ecran.ListeFS, 0, 7)
-                            ecran.bEnvoi.PerformClick()
-                        End Sub,
-                        Saisir("4321", "OK"))
-                Assert.True(signable)
-                Choisir(Sub(f) f.mnuTransfert.PerformClick(), Bouton("Yes"))
-                assureur.AttendreRetours()
-                Choisir(Sub(f) f.mnuTransfert.PerformClick(), Bouton("Yes"))
+                Assert.True(EnvoyerEtLireLesRetours(base, assureur))
 
                 Dim lot = BaseDeTest.Lire("select ENV_ETAT, ENV_ACCEPTE from ENVOI_LOT")
                 Assert.Equal({CInt(structures_publiques_fse.EtatLot.ETATLOT_ARLRECU), True}, {CInt(lot(0)), CBool(lot(1))})
@@ -57,6 +37,71 @@ Public Class TransmissionTests
             Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A lot of a practitioner in opposition comes back refused: Transmission > Erreurs de Traitement,
+    ''' its invoice's row, Détail de l'erreur shows the ARL received for it (3002), the return's file.
+    ''' </summary>
+    <Fact>
+    Public Sub TheErrorDetailShowsTheArlOfTheRefusedLot()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
+        CommonServices.cheminInstanceApplication = AppDomain.CurrentDomain.BaseDirectory
+        Try
+            Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier, "991234567")
+                EnvoyerEtLireLesRetours(base, assureur)
+                structures_publiques_librairie.interface_librairie = CType(New HoteDesArl().GetTransparentProxy(), Formsoin_interface)
+                Dim arl As String = Nothing
+                Choisir(Sub(f) f.trErrTrans.PerformClick(),
+                        Sub(f)
+                            Dim erreurs = DirectCast(f, ErreursTrans).Listeerreur
+                            Cliquer(erreurs, erreurs.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value).EndsWith("[" & No & "]")).Index, 0)
+                            DirectCast(f, ErreursTrans).bARL.PerformClick()
+                        End Sub,
+                        Sub(f) arl = String.Concat(DirectCast(f, visuarl).Listearl.Items.Cast(Of String)()))
+                Assert.Contains(";R;3002;000000042 CPS en opposition", arl)
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    ' The library's host: the program's own for the ARL's screen; the other calls are only noted.
+    Private Class HoteDesArl
+        Inherits HoteDeTest
+        Public Overrides Function Invoke(msg As IMessage) As IMessage
+            If CType(msg, IMethodCallMessage).MethodName = "visualiser_ARL" Then Call New Interface_pour_library_transCAM_entree().visualiser_ARL()
+            Return MyBase.Invoke(msg)
+        End Function
+    End Class
+
+    ''' <summary>
+    ''' The stored FSE signed, marked for sending and prepared (the CPS PIN asked) from Préparation
+    ''' des feuilles de soins, the lot sent by Transmettre maintenant and its returns read by the next
+    ''' one. True when the sheet's row, clicked once, enabled Signer la facture.
+    ''' </summary>
+    Private Shared Function EnvoyerEtLireLesRetours(base As BaseDeTest, assureur As AssureurDeTest) As Boolean
+        assureur.Preparer(No)
+        structures_publiques_librairie.fisisoinini = IO.Path.Combine(base.Dossier, "transcam.ini")
+        Choisir(Sub(f) f.trSign.PerformClick(),
+                Sub(f)
+                    Dim ecran = DirectCast(f, SignFSE)
+                    ' Non signées ticked: the list reloaded with no row selected, as its timer does it.
+                    ecran.ckFS5.Checked = True
+                    ecran.LoadFS()
+                    ecran.ListeFS.ClearSelection()
+                    Cliquer(ecran.ListeFS, 0, 1)
+                    EnvoyerEtLireLesRetours = ecran.bSigner.Enabled
+                    ecran.bSigner.PerformClick()
+                    ecran.LoadFS()
+                    Cliquer(ecran.ListeFS, 0, 7)
+                    ecran.bEnvoi.PerformClick()
+                End Sub,
+                Saisir("4321", "OK"))
+        Choisir(Sub(f) f.mnuTransfert.PerformClick(), Bouton("Yes"))
+        assureur.AttendreRetours()
+        Choisir(Sub(f) f.mnuTransfert.PerformClick(), Bouton("Yes"))
+    End Function
 
     ''' <summary>The user's press of the mouse on the grid's cell.</summary>
     Private Shared Sub Cliquer(grille As DataGridView, ligne As Integer, colonne As Integer)
