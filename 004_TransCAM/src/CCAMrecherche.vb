@@ -69,11 +69,24 @@ Friend Class CCAMrecherche
 		If Len(Trim(rcodeacte.Text)) > 0 Then rechercher()
 	End Sub
 
+	''' <summary>
+	''' Searches the referential as the detailed entry's search does: by the key word typed as the
+	''' label, else by the code's first letters, every act (2); a key word's acts keep the code typed.
+	''' </summary>
 	Private Sub rechercher()
+		Dim codes As List(Of String)
 		Listeactes.Items.Clear()
-		actes = TransCAM_Library.interface_entree_CCAM.getListeRechercheCCAM(False, Trim(rcodeacte.Text), Trim(rlibelle.Text))
-		For Each a As TransCAM_Library.structures_publiques_librairie.CCAM_ActeSelect In actes
-			Listeactes.Items.Add(a.code & "  " & a.libelle)
+		actes = New List(Of TransCAM_Library.structures_publiques_librairie.CCAM_ActeSelect)
+		If Len(Trim(rlibelle.Text)) > 0 Then
+			codes = TransCAM_Library.interface_entree_CCAM.rechercheActeCCAM(Trim(rlibelle.Text), True, 2)
+		Else
+			codes = TransCAM_Library.interface_entree_CCAM.rechercheActeCCAM(Trim(rcodeacte.Text), False, 2)
+		End If
+		For Each code As String In codes
+			If Strings.Left(code, Len(Trim(rcodeacte.Text))) = Trim(rcodeacte.Text) Then
+				actes.Add(TransCAM_Library.interface_entree_CCAM.getInfosActeCCAM(code, CCAM_DefautCodeActivite, CCAM_DefautCodePhase))
+				Listeactes.Items.Add(code & "  " & actes(actes.Count - 1).libelle)
+			End If
 		Next
 	End Sub
 
@@ -84,7 +97,13 @@ Friend Class CCAMrecherche
 	Private Sub cmdDetail_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDetail.Click, Listeactes.DoubleClick
 		If Listeactes.SelectedIndex < 0 Then Exit Sub
 		Dim detail As New CCAMdetail
+		detail.CCAM_TcsoinIni = CCAM_TcsoinIni
 		detail.CCAM_CodeActe = actes(Listeactes.SelectedIndex).code
+		detail.CCAM_bAvecModification = CCAM_bAvecModification
+		detail.CCAM_DefautCodeActivite = CCAM_DefautCodeActivite
+		detail.CCAM_DefautCodePhase = CCAM_DefautCodePhase
+		detail.CCAM_DefautNoCaisseExecutant = CCAM_DefautNoCaisseExecutant
+		detail.CCAM_DateReference = CCAM_DateReference
 		detail.ShowDialog()
 	End Sub
 

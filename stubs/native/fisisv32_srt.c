@@ -416,10 +416,13 @@ static int consulter(const char *id, const char *date)
     case 19: reponse(3113, champ(a, A_FIN)); return 0;
     case 24: reponse(3116, *champ(a, A_ENTENTE) ? champ(a, A_ENTENTE) : "N"); return 0;
     case 37: /* le prix de l'acte, de l'activité et de la phase */
-    case 42: /* le code de regroupement de l'activité */
+    case 42: /* le code de regroupement de l'activité (3118 : code, modificateur associé, sans) */
         if (!t)
             return ACTIVITE_INCONNUE;
-        reponse(num == 37 ? 3117 : 3118, champ(t, num == 37 ? T_PRIX : T_REGROUPE));
+        if (num == 37)
+            reponse(3117, champ(t, T_PRIX));
+        else
+            ajouter_champ(reponse(3118, champ(t, T_REGROUPE)), "", 0);
         return 0;
     }
     /* Les autres données de l'acte (type, supplément de charge, remboursement exceptionnel,

@@ -111,4 +111,68 @@ Public Class ParametresTests
             Assert.Equal(70.0, CDbl(rs.Fields(0).Value))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Référentiel CCAM searches the referential (the shipped referentiel.txt, indexed in the CCAM base):
+    ''' by a code's first letters and by a key word typed as the label; Détail shows the act chosen.
+    ''' The detailed entry's search (CCAM_Recherche, with selection) hands back the act selected.
+    ''' </summary>
+    <Fact>
+    Public Sub TheReferentialSearchFindsTheActsByCodeAndKeyWord()
+        Using base As New BaseDeTest()
+            ' The CCAM base that the library reads from the tcsoin.ini of the Windows folder.
+            File.WriteAllLines(Path.Combine(base.Dossier, "tcsoin.ini"), {"[general]", "baseccam=" & Path.Combine(base.Dossier, "CCAM.mdb")})
+            Environment.SetEnvironmentVariable("TRANSCAM_WINDOWS", base.Dossier)
+            TransCAM_Library.CCAMmod.CCAM_db = Nothing
+            Try
+                TransCAM_Library.structures_publiques_librairie.tcecini = Path.Combine(base.Dossier, "tcsoin.ini")
+                Assert.True(TransCAM_Library.interface_entree_CCAM.initialiserCCAM())
+                TransCAM_Library.interface_entree_CCAM.indexerCCAM(False, True)
+                ' The sheet's date, the search's reference date.
+                TransCAM_Library.Strfse.facfse.ident.datfse = Today
+                ' The card's situation that prices the acts (conventioned, general practice), as its read sets it.
+                structures_publiques_cps.situec = 1
+                structures_publiques_cps.situcps(1).Fields = Enumerable.Repeat("", 20).ToArray()
+                structures_publiques_cps.situcps(1).Fields(12) = "1" : structures_publiques_cps.situcps(1).Fields(13) = "01"
+                Dim listes As New List(Of String)
+                Dim detail = ""
+                Dim chercher = Sub(recherche As CCAMrecherche, code As String, motCle As String)
+                                   recherche.rcodeacte.Text = code
+                                   recherche.rlibelle.Text = motCle
+                                   recherche.cmdRechercher.PerformClick()
+                                   listes.Add(String.Join(" | ", recherche.Listeactes.Items.Cast(Of String)()))
+                               End Sub
+                Choisir(Sub(f) f.mnuCCAM.PerformClick(),
+                        Sub(f)
+                            chercher(DirectCast(f, CCAMrecherche), "DEQP", "")
+                            chercher(DirectCast(f, CCAMrecherche), "", "SUTURE")
+                            DirectCast(f, CCAMrecherche).Listeactes.SelectedIndex = 0
+                            DirectCast(f, CCAMrecherche).cmdDetail.PerformClick()
+                        End Sub,
+                        Sub(f)
+                            Dim lignes = DirectCast(f, CCAMdetail).Grid.Rows.Cast(Of DataGridViewRow)()
+                            For i = 1 To 100
+                                detail = f.Text & ": " & String.Join(" | ", lignes.Where(Function(r) {"CCAM-8", "CCAM-37"}.Contains(CStr(r.Cells(0).Value))).Select(Function(r) CStr(r.Cells(2).Value)))
+                                If detail.EndsWith("2569") Then Exit For
+                                Application.DoEvents()
+                                Thread.Sleep(20)
+                            Next
+                        End Sub)
+                Assert.Equal({"DEQP003  ECG sur au moins 12 dérivations", "QZJA002  Suture de plaie superficielle < 3 cm | QZJA001  Suture de plaie superficielle 3 à 10 cm"}, listes)
+                Assert.Equal("Détail de l'acte 'QZJA002': Parage et/ou suture de plaie superficielle de la peau de moins de 3 cm de grand axe, en dehors de la face | 2569", detail)
+
+                Dim acte As TransCAM_Library.structures_publiques_librairie.CCAM_ActeSelect = Nothing
+                Dim jour = Today
+                Choisir(Sub(f) acte = CCAMrecherche.CCAM_Recherche(TransCAM_Library.structures_publiques_librairie.tcecini, True, False, True, "1", "0", "991", jour, "", False, "QZJA00"),
+                        Sub(f)
+                            DirectCast(f, CCAMrecherche).Listeactes.SelectedIndex = 1
+                            DirectCast(f, CCAMrecherche).cmdSelection.PerformClick()
+                        End Sub)
+                Assert.Equal({"QZJA001", "41"}, {acte.code, acte.montant.ToString()})
+            Finally
+                TransCAM_Library.CCAMmod.CCAM_db = Nothing
+                Environment.SetEnvironmentVariable("TRANSCAM_WINDOWS", Nothing)
+            End Try
+        End Using
+    End Sub
 End Class
