@@ -1296,9 +1296,8 @@ Public Class RapportDeReclamation
 
         rsRetour = bdd.OpenRecordset(strSql, DAO.RecordsetTypeEnum.dbOpenSnapshot)
 
-        ' At least one return row for noFseRsp is required, because the first row's ident is read
-        ' without an EOF check.
-        ident = rsRetour.Fields("ident").Value
+        ' A part still unpaid (en cours) may have no return row yet: the list of RSPs is then empty.
+        If Not rsRetour.EOF Then ident = rsRetour.Fields("ident").Value
 
         ' Under gestion unique the complementary recordset holds the other return rows with the
         ' same fsecreation and a different ident. Otherwise it is the same recordset, so mtcomp,

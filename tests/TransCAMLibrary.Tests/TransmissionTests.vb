@@ -50,8 +50,9 @@ Public Class TransmissionTests
     End Sub
 
     ''' <summary>
-    ''' The complaint report on an invoice sent and returned (the follow-up's Envoyer un rapport de réclamation) goes
-    ''' to the insurer gzipped and encrypted, which reads it: its sending is recorded.
+    ''' The complaint report on an invoice sent (the follow-up's Envoyer un rapport de réclamation) goes to the
+    ''' insurer gzipped and encrypted, which reads it: its sending is recorded. The follow-up offers it for a part
+    ''' still unpaid, before any return (en cours), as for one returned.
     ''' </summary>
     <Fact>
     Public Sub ComplaintReportIsSent()
@@ -60,14 +61,21 @@ Public Class TransmissionTests
             Stockage.SignerFSEStockee(accesbd32.bdd, "stockage", No)
             MettreEnLot()
             Transmit.Transmission(0)
+            Reclamer("Part AMO non reçue")
+            Assert.Equal({"cesi.test@cesi.rss.fr", "Part AMO non reçue"}, BaseDeTest.Lire("select ENV_RSS_DEST, ENV_BLOC from ENVOI_RR").Cast(Of String))
             assureur.AttendreRetours()
             Transmit.Transmission(0)
-            Dim rapport As New RapportDeReclamation With {.noFse = No, .partAmo = True}
-            rapport.Show()
-            rapport.reclamationText.Text = "Part AMO non reçue"
-            rapport.btEnvoyer.PerformClick()
-            Assert.Equal({"cesi.test@cesi.rss.fr", "Part AMO non reçue"}, BaseDeTest.Lire("select ENV_RSS_DEST, ENV_BLOC from ENVOI_RR").Cast(Of String))
+            Reclamer("Part AMO contestée")
+            Assert.Equal(2, CInt(BaseDeTest.Lire("select count(*) from ENVOI_RR")(0)))
         End Using
+    End Sub
+
+    ''' <summary>The report's screen on the invoice's AMO part, its object typed, sent.</summary>
+    Private Shared Sub Reclamer(objet As String)
+        Dim rapport As New RapportDeReclamation With {.noFse = No, .partAmo = True}
+        rapport.Show()
+        rapport.reclamationText.Text = objet
+        rapport.btEnvoyer.PerformClick()
     End Sub
 
     ''' <summary>The FSE waiting for its lot, as the signing screen marks it, goes in a lot.</summary>
