@@ -330,8 +330,15 @@ Partial Friend Class frmdetailCCAM
     End Sub
 
     Private Sub Command5_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command5.Click
-        ' Opens the reference search on the act of the current line.
-        CCAMrecherche.CCAM_Recherche(structures_publiques_generales.tcecini, True, False, True, Defaut_Activite, Defaut_Phase, Interface_entree_cps.getCaisseExecutant(), CDate(datprest(0).Text), "", False, Trim(ccam(0).Text))
+        ' Opens the reference search on the code typed on the add row; the act chosen (Sélectionner)
+        ' goes on the add row and is added as a code typed there is.
+        Dim lettres As String = ""
+        If indexAjoutCCAM >= 0 Then lettres = Replace(Trim(ccam(indexAjoutCCAM).Text), LIB_AJOUT, "")
+        CCAMrecherche.oCCAM_ActeSelect = Nothing
+        Dim acte = CCAMrecherche.CCAM_Recherche(structures_publiques_generales.tcecini, True, False, True, Defaut_Activite, Defaut_Phase, Interface_entree_cps.getCaisseExecutant(), CDate(datprest(0).Text), "", False, lettres)
+        If Trim(acte.code) = "" Or indexAjoutCCAM < 0 Then Exit Sub
+        ccam(indexAjoutCCAM).Text = acte.code
+        ccam_Leave(ccam(indexAjoutCCAM), EventArgs.Empty)
     End Sub
 
     Private Sub Command6_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command6.Click

@@ -65,7 +65,7 @@ Public Class FeuilleDeSoinsTests
         CommonServices.cheminInstanceApplication = base.Dossier
         TransCAM_Library.accesbd32.base_envoi = TransCAM_Library.accesbd32.bdd
         TransCAM_Library.accesbd32.base_brouillon = TransCAM_Library.accesbd32.bdd
-        For Each nom In {"cps.txt", "cps-certificat.pem", "cps-cle.pem", "lecteur.txt"}
+        For Each nom In {"cps.txt", "cps-certificat.pem", "cps-cle.pem", "lecteur.txt", "referentiel.txt"}
             File.Copy(Path.Combine(racine, "stubs/native/cartes", nom), Path.Combine(base.Dossier, nom))
         Next
         File.WriteAllLines(Path.Combine(base.Dossier, "vitale.txt"), {
@@ -110,6 +110,7 @@ Public Class FeuilleDeSoinsTests
         ' The CCAM base as the start opens it: the library reads the tcsoin.ini of the Windows folder first,
         ' which for the program is the ini it was given (setup/), here the test's own.
         Environment.SetEnvironmentVariable("TRANSCAM_WINDOWS", base.Dossier)
+        CCAMmod.CCAM_db = Nothing
         CCAMmod.CCAM_Init(lib_.tcecini, "general", "baseccam")
         Environment.SetEnvironmentVariable("TRANSCAM_WINDOWS", Nothing)
         TransCAM.SPrest.SP_Init()
@@ -233,6 +234,41 @@ Public Class FeuilleDeSoinsTests
         Dim actes = {sfse.facfse.prest(sfse.saisiefse(0).prestfac(0)), sfse.facfse.prest(sfse.saisiefse(1).prestfac(0))}
         Assert.Equal({"C 1 1 26,5", "V 1 1 25"}, actes.Select(Function(a) String.Join(" ", a.presta_Renamed, a.quantite, a.coefficient, a.prixunitaire)))
         Assert.Empty(messages)
+    End Sub
+
+    ''' <summary>
+    ''' Saisie détaillée of the sheet's line: Recherche dans le Référentiel finds the sutures by their key
+    ''' word, and the act selected goes on the detail's add row, priced from the referential.
+    ''' </summary>
+    <Fact>
+    Public Sub TheDetailsReferentialSearchAddsTheActSelected()
+        ' Choisir answers the windows, which the messages' timer would close; the referential indexed.
+        minuterie.Stop()
+        interface_entree_CCAM.indexerCCAM(False, True)
+        ' The care sheet in the main window, whose Load the test's steps stand for.
+        Dim principal = TransCAM.My.MyProject.Forms.frmMain
+        RemoveHandler principal.Load, CType([Delegate].CreateDelegate(GetType(EventHandler), principal, "frmMain_Load"), EventHandler)
+        TransCAM.frmMain.fMainForm = principal
+        Dim ajout = ""
+        Using feuille As New TransCAM.Formsoin()
+            TransCAM.Formsoin.FormSoin_Instance = feuille
+            Choisir(Sub(f) TransCAM.My.MyProject.Forms.frmdetailCCAM.ShowDialog(),
+                    Sub(f)
+                        ' The window enlarged, which lays its frames out (the search's among them).
+                        f.Size = New Drawing.Size(1000, 900)
+                        DirectCast(f, TransCAM.frmdetailCCAM).Command5.PerformClick()
+                        ajout = sfse.facfse.wprestCCAM(1).wacteCCAM & " " & DirectCast(f, TransCAM.frmdetailCCAM).puccam(0).Text
+                    End Sub,
+                    Sub(f)
+                        Dim recherche = DirectCast(f, TransCAM.CCAMrecherche)
+                        recherche.rlibelle.Text = "SUTURE"
+                        recherche.cmdRechercher.PerformClick()
+                        recherche.Listeactes.SelectedIndex = 1
+                        recherche.cmdSelection.PerformClick()
+                    End Sub)
+        End Using
+        TransCAM.My.MyProject.Forms.frmMain = Nothing
+        Assert.Equal("QZJA001 41,00", ajout)
     End Sub
 
     ''' <summary>

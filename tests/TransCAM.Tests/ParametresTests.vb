@@ -112,7 +112,6 @@ Public Class ParametresTests
     ''' <summary>
     ''' Référentiel CCAM searches the referential (the shipped referentiel.txt, indexed in the CCAM base):
     ''' by a code's first letters and by a key word typed as the label; Détail shows the act chosen.
-    ''' The detailed entry's search (CCAM_Recherche, with selection) hands back the act selected.
     ''' </summary>
     <Fact>
     Public Sub TheReferentialSearchFindsTheActsByCodeAndKeyWord()
@@ -157,15 +156,6 @@ Public Class ParametresTests
                         End Sub)
                 Assert.Equal({"DEQP003  ECG sur au moins 12 dérivations", "QZJA002  Suture de plaie superficielle < 3 cm | QZJA001  Suture de plaie superficielle 3 à 10 cm"}, listes)
                 Assert.Equal("Détail de l'acte 'QZJA002': Parage et/ou suture de plaie superficielle de la peau de moins de 3 cm de grand axe, en dehors de la face | 2569", detail)
-
-                Dim acte As TransCAM_Library.structures_publiques_librairie.CCAM_ActeSelect = Nothing
-                Dim jour = Today
-                Choisir(Sub(f) acte = CCAMrecherche.CCAM_Recherche(TransCAM_Library.structures_publiques_librairie.tcecini, True, False, True, "1", "0", "991", jour, "", False, "QZJA00"),
-                        Sub(f)
-                            DirectCast(f, CCAMrecherche).Listeactes.SelectedIndex = 1
-                            DirectCast(f, CCAMrecherche).cmdSelection.PerformClick()
-                        End Sub)
-                Assert.Equal({"QZJA001", "41"}, {acte.code, acte.montant.ToString()})
             Finally
                 TransCAM_Library.CCAMmod.CCAM_db = Nothing
                 Environment.SetEnvironmentVariable("TRANSCAM_WINDOWS", Nothing)
