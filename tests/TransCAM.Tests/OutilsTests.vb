@@ -140,12 +140,7 @@ Public Class OutilsTests
             TransCAM_Library.interface_entree_generale_librairie.Log("Outils > Visualiser le journal")
             fenetre.visujournal_Click(Nothing, EventArgs.Empty)
             Dim journal = Path.GetDirectoryName(GetType(frmMain).Assembly.Location) & "\TransCAM.log"
-            Dim visionneuse As Process = Nothing
-            For i = 1 To 50
-                visionneuse = Process.GetProcesses().FirstOrDefault(Function(p) LigneDeCommande(p).Contains("FISIpad.exe" & vbNullChar & journal))
-                If visionneuse IsNot Nothing Then Exit For
-                Threading.Thread.Sleep(100)
-            Next
+            Dim visionneuse = Attendre(Function(ligne) ligne.Contains("FISIpad.exe" & vbNullChar & journal))
             Assert.NotNull(visionneuse)
             visionneuse.Kill()
         Finally
@@ -164,12 +159,7 @@ Public Class OutilsTests
         Dim fenetre As New frmMain()
         Try
             fenetre.mnuAnalyseMemoire_Click(Nothing, EventArgs.Empty)
-            Dim visionneuse As Process = Nothing
-            For i = 1 To 50
-                visionneuse = Process.GetProcesses().FirstOrDefault(Function(p) LigneDeCommande(p).Contains("notepad.exe" & vbNullChar) AndAlso LigneDeCommande(p).Contains("TC_dump_"))
-                If visionneuse IsNot Nothing Then Exit For
-                Threading.Thread.Sleep(100)
-            Next
+            Dim visionneuse = Attendre(Function(ligne) ligne.Contains("notepad.exe" & vbNullChar) AndAlso ligne.Contains("TC_dump_"))
             Assert.NotNull(visionneuse)
             visionneuse.Kill()
         Finally
@@ -177,6 +167,17 @@ Public Class OutilsTests
             Environment.SetEnvironmentVariable("PATH", chemins)
         End Try
     End Sub
+
+    ''' <summary>The process whose command line fits, once it has started (Nothing after 5 s).</summary>
+    Private Shared Function Attendre(convient As Func(Of String, Boolean)) As Process
+        Dim trouve As Process = Nothing
+        For i = 1 To 50
+            trouve = Process.GetProcesses().FirstOrDefault(Function(p) convient(LigneDeCommande(p)))
+            If trouve IsNot Nothing Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Return trouve
+    End Function
 
     Private Shared Function LigneDeCommande(p As Process) As String
         Try
