@@ -68,13 +68,13 @@ Public Module accesMSSante
         Dim l As Integer = GetPrivateProfileString("MsSante", "annuaireLDAP", "", serveur, 255, teleservices_dossier_patient.getConfigIniMsSante())
         serveur = Left(serveur, l)
         If serveur.Length = 0 Then Return liste
-        Dim connexion As New System.DirectoryServices.Protocols.LdapConnection(New System.DirectoryServices.Protocols.LdapDirectoryIdentifier(serveur))
+        ' le serveur (hôte:port), sans base de recherche : celle que le serveur donne par défaut
+        Dim racine As New System.DirectoryServices.DirectoryEntry("LDAP://" & serveur)
         Try
-            connexion.AuthType = System.DirectoryServices.Protocols.AuthType.Anonymous
-            connexion.SessionOptions.ProtocolVersion = 3
-            Dim requete As New System.DirectoryServices.Protocols.SearchRequest("", filtre, System.DirectoryServices.Protocols.SearchScope.Subtree)
-            Dim reponse = CType(connexion.SendRequest(requete), System.DirectoryServices.Protocols.SearchResponse)
-            For Each entree As System.DirectoryServices.Protocols.SearchResultEntry In reponse.Entries
+            racine.AuthenticationType = System.DirectoryServices.AuthenticationTypes.Anonymous
+            Dim requete As New System.DirectoryServices.DirectorySearcher(racine, filtre)
+            requete.SearchScope = System.DirectoryServices.SearchScope.Subtree
+            For Each entree As System.DirectoryServices.SearchResult In requete.FindAll()
                 Dim ps As New DMPLibrary.Tools.CDAReader.annuaireSante
                 ps.nom = valeurLDAP(entree, "sn")
                 ps.prenom = valeurLDAP(entree, "givenName")
@@ -92,13 +92,13 @@ Public Module accesMSSante
         Catch ex As Exception
             OutilsCommunication.Log("annuaire : " & ex.Message)
         Finally
-            connexion.Dispose()
+            racine.Dispose()
         End Try
         Return liste
     End Function
 
-    Private Function valeurLDAP(entree As System.DirectoryServices.Protocols.SearchResultEntry, attribut As String) As String
-        If entree.Attributes.Contains(attribut) AndAlso entree.Attributes(attribut).Count > 0 Then Return CStr(entree.Attributes(attribut)(0))
+    Private Function valeurLDAP(entree As System.DirectoryServices.SearchResult, attribut As String) As String
+        If entree.Properties.Contains(attribut) AndAlso entree.Properties(attribut).Count > 0 Then Return CStr(entree.Properties(attribut)(0))
         Return ""
     End Function
 
