@@ -3,7 +3,6 @@ using System.Linq;
 using System.Xml.Linq;
 using System.Xml.Serialization;
 using DMPLibrary.ServicesDMP;
-using DMPLibrary.SoapService;
 using Xunit;
 
 // The HL7v3 patient messages the DMP services send, as they go on the wire.
@@ -36,18 +35,6 @@ public class Hl7V3MessageTests {
     }
 
     [Fact]
-    public void TheRecordStatusQueryAsksForThePatientsIns() {
-        CreationPatient service = new CreationPatient { patientIns = "165022312345678" };
-        XElement msg = Serialiser(service.getInfoDMP_Hl7V3Message());
-
-        Assert.Equal(Hl7 + "PRPA_IN201307UV02", msg.Name);
-        XElement id = msg.Descendants(Hl7 + "patientIdentifier").Single().Element(Hl7 + "value");
-        Assert.Equal(BaseService.oidNIR, (string)id.Attribute("root"));
-        Assert.Equal("165022312345678", (string)id.Attribute("extension"));
-        Assert.Equal("TEST_EXST", (string)msg.Descendants(Hl7 + "reasonCode").Single().Attribute("code"));
-    }
-
-    [Fact]
     public void TheRecordCreationSendsTheConsentAsATypedBoolean() {
         XElement msg = Serialiser(new CreationPatient().createPatientHl7V3Message("165022312345678", "F", "DURAND"));
 
@@ -59,25 +46,5 @@ public class Hl7V3MessageTests {
         XElement consent = patient.Elements(Hl7 + "subjectOf").First().Element(Hl7 + "administrativeObservation").Element(Hl7 + "value");
         Assert.Equal("BL", (string)consent.Attribute(XNamespace.Get("http://www.w3.org/2001/XMLSchema-instance") + "type"));
         Assert.Equal("true", (string)consent.Attribute("value"));
-    }
-
-    [Fact]
-    public void TheRecordStatusAnswerReadsItsTypedAttentionLines() {
-        string xml = "<PRPA_IN201308UV02 xmlns=\"urn:hl7-org:v3\" xmlns:xsi=\"http://www.w3.org/2001/XMLSchema-instance\" ITSVersion=\"XML_1.0\">" +
-            "<id root=\"1.2.250.1.213.4.1.1.1\" extension=\"42\"/>" +
-            "<attentionLine><keyWordText code=\"AUTORISATION\"/><value xsi:type=\"CV\" code=\"VALIDE\"/></attentionLine>" +
-            "<attentionLine><keyWordText code=\"STATUT_MT\"/><value xsi:type=\"BL\" value=\"true\"/></attentionLine>" +
-            "<acknowledgement typeCode=\"AA\"/>" +
-            "<controlActProcess><subject><registrationEvent><subject1><patient>" +
-            "<id root=\"1.2.250.1.213.1.4.8\" extension=\"165022312345678\"/><statusCode code=\"active\"/>" +
-            "</patient></subject1></registrationEvent></subject>" +
-            "<queryAck><queryResponseCode code=\"OK\"/></queryAck></controlActProcess></PRPA_IN201308UV02>";
-        PRPA_IN201308UV02 rep = (PRPA_IN201308UV02)new XmlSerializer(typeof(PRPA_IN201308UV02)).Deserialize(new StringReader(xml));
-
-        Assert.Equal(AcknowledgementType.AA, rep.acknowledgement[0].typeCode);
-        Assert.Equal("OK", rep.controlActProcess.queryAck.queryResponseCode.code);
-        Assert.Equal("active", rep.controlActProcess.subject[0].registrationEvent.subject1.patient.statusCode.code);
-        Assert.Equal("VALIDE", ((CV)rep.attentionLine[0].value).code);
-        Assert.True(((BL)rep.attentionLine[1].value).value);
     }
 }

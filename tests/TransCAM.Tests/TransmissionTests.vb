@@ -43,6 +43,7 @@ Public Class TransmissionTests
     ''' <summary>
     ''' A lot of a practitioner in opposition comes back refused: Transmission > Erreurs de Traitement,
     ''' its invoice's row, Détail de l'erreur shows the ARL received for it (3002), the return's file.
+    ''' The invoice is cancelled and no payment comes back for it.
     ''' </summary>
     <Fact>
     Public Sub TheErrorDetailShowsTheArlOfTheRefusedLot()
@@ -62,6 +63,8 @@ Public Class TransmissionTests
                         End Sub,
                         Sub(f) arl = String.Concat(DirectCast(f, visuarl).Listearl.Items.Cast(Of String)()))
                 Assert.Contains(";R;3002;000000042 CPS en opposition", arl)
+                Assert.True(BaseDeTest.Lire("select SDES_ANNULEE from stockage_DES")(0))
+                Assert.Empty(BaseDeTest.Lire("select fsecreation from retourpaiements"))
             End Using
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = culture

@@ -7,7 +7,8 @@ Imports lib_ = TransCAM_Library.structures_publiques_librairie
 ' A stored care sheet goes the way of a lot through the library's own calls: signed with the CPS
 ' (Stockage.SignerFSEStockee), put in a lot (EnvoyerFSE), sent to the insurer's stand-in
 ' (stubs/Assureur, started on free ports) by a transmission, whose next run reads its returns. The
-' accepted lot's way is the program's menus' (TransCAM.Tests' TransmissionTests); here, a refused one.
+' lot's way, accepted or refused, is the program's menus' (TransCAM.Tests' TransmissionTests); here, the
+' complaint report on it.
 <Collection("bibliotheque")>
 Public Class TransmissionTests
     Implements IDisposable
@@ -29,24 +30,6 @@ Public Class TransmissionTests
     Public Sub Dispose() Implements IDisposable.Dispose
         reponse.Dispose()
         Threading.Thread.CurrentThread.CurrentCulture = culture
-    End Sub
-
-    ''' <summary>A lot from a practitioner in opposition comes back refused (3002): its invoice is cancelled.</summary>
-    <Fact>
-    Public Sub LotOfAPractitionerInOppositionIsRefused()
-        Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier, "991234567")
-            assureur.Preparer(No)
-            Stockage.SignerFSEStockee(accesbd32.bdd, "stockage", No)
-            MettreEnLot()
-            Transmit.Transmission(0)
-            assureur.AttendreRetours()
-            Transmit.Transmission(0)
-
-            Assert.False(BaseDeTest.Lire("select ENV_ACCEPTE from ENVOI_LOT")(0))
-            Assert.Equal({"3002", "000000042 CPS en opposition"}, BaseDeTest.Lire("select ARL_CODE_TRAIT, ARL_LIBELLE_TRAIT from ARL").Cast(Of String))
-            Assert.True(BaseDeTest.Lire("select SDES_ANNULEE from stockage_DES")(0))
-            Assert.Empty(BaseDeTest.Lire("select fsecreation from retourpaiements"))
-        End Using
     End Sub
 
     ''' <summary>
