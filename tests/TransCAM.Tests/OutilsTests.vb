@@ -150,16 +150,18 @@ Public Class OutilsTests
 
     ''' <summary>
     ''' Outils > Spécial > Vidage mémoire de la facture writes the invoice's dump and opens it in Windows'
-    ''' Notepad, which the program finds by name on the PATH, where its start puts its folder: the viewer.
+    ''' Notepad, which the program finds by name on the PATH, where its start puts its folder: the viewer,
+    ''' on the dump written in the Log folder beside the program.
     ''' </summary>
     <Fact>
     Public Sub TheInvoiceDumpOpensInNotepad()
         Dim chemins = Environment.GetEnvironmentVariable("PATH")
-        Environment.SetEnvironmentVariable("PATH", chemins & ":" & Path.GetDirectoryName(GetType(frmMain).Assembly.Location))
+        Dim dossier = Path.GetDirectoryName(GetType(frmMain).Assembly.Location)
+        Environment.SetEnvironmentVariable("PATH", chemins & ":" & dossier)
         Dim fenetre As New frmMain()
         Try
             fenetre.mnuAnalyseMemoire_Click(Nothing, EventArgs.Empty)
-            Dim visionneuse = Attendre(Function(ligne) ligne.Contains("notepad.exe" & vbNullChar) AndAlso ligne.Contains("TC_dump_"))
+            Dim visionneuse = Attendre(Function(ligne) ligne.Contains("notepad.exe" & vbNullChar & dossier & "\Log\TC_dump_"))
             Assert.NotNull(visionneuse)
             visionneuse.Kill()
         Finally
