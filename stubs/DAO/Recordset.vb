@@ -216,15 +216,16 @@ Namespace DAO
             End Get
         End Property
 
+        ''' <summary>As DAO: 3021 only where BOF and EOF are both True; a move from the last row deleted leaves them both True.</summary>
         Public Sub MoveFirst()
             CheckOpen()
-            If Empty Then Throw New DAOException(3021, "Aucun enregistrement en cours.")
+            If BOF AndAlso EOF Then Throw New DAOException(3021, "Aucun enregistrement en cours.")
             Goto_(NextVisible(-1, 1))
         End Sub
 
         Public Sub MoveLast(Optional Options As Integer = 0)
             CheckOpen()
-            If Empty Then Throw New DAOException(3021, "Aucun enregistrement en cours.")
+            If BOF AndAlso EOF Then Throw New DAOException(3021, "Aucun enregistrement en cours.")
             Goto_(NextVisible(Data.Rows.Count, -1))
         End Sub
 
@@ -249,7 +250,7 @@ Namespace DAO
 
         Public Sub Move(Rows As Integer, Optional StartBookmark As Object = Nothing)
             CheckOpen()
-            If Empty Then Throw New DAOException(3021, "Aucun enregistrement en cours.")
+            If BOF AndAlso EOF Then Throw New DAOException(3021, "Aucun enregistrement en cours.")
             Dim k = If(Pos = EofPos, Data.Rows.Count, Pos)
             Dim d = Math.Sign(Rows)
             For n = 1 To Math.Abs(Rows)

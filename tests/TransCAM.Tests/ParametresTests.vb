@@ -85,6 +85,25 @@ Public Class ParametresTests
     End Sub
 
     ''' <summary>
+    ''' The GIE's receiving bodies (orgadest.csv) replace the table's rows, the shipped one emptied first.
+    ''' </summary>
+    <Fact>
+    Public Sub TheReceivingBodiesOfTheGieFileReplaceTheTable()
+        Using base As New BaseDeTest()
+            Dim fichier = Path.Combine(base.Dossier, "orgadest.csv")
+            File.WriteAllLines(fichier, {"""code régime"";""caisse"";""centre"";""libellé"";""dest"";""destfse""", "01;131;0002;CPAM DE MARSEILLE;131;131", "02;751;0001;MSA DE PARIS;751;751"})
+            Choisir(Sub(f) f.importorgadest.PerformClick(), Saisir(fichier, "Open"), Bouton("OK"))
+            Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset("select regime, caisse, centre, libelle from orgadest order by regime")
+            Dim lignes As New List(Of String)
+            While Not rs.EOF
+                lignes.Add(String.Join(" ", Enumerable.Range(0, 4).Select(Function(i) rs.Fields(i).Value)))
+                rs.MoveNext()
+            End While
+            Assert.Equal({"1 131 0002 CPAM DE MARSEILLE", "2 751 0001 MSA DE PARIS"}, lignes)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' An import from the reference base that a menu asks for, the AMC groupings (Paramètres): majref
     ''' names the table, and its start copies the rows.
     ''' </summary>
