@@ -120,9 +120,9 @@ Public Module interface_entree_reglement
     End Function
     Public Sub enregistrerReglement(params As parametresSauvegardeReglement, exportVersAg2035 As Boolean, reglementSeul As Boolean)
         Dim moderglt As Integer = 0
-        ' The mode comes from slot PAI_INDP and stays 0 when pai is not allocated.
+        ' The mode is that of the last payment (slot nbpai) and stays 0 when pai is not allocated.
         If ereglement.pai IsNot Nothing Then
-            moderglt = listeIdentifiantsReglements.Item(ereglement.pai(PAI_INDP).modereg)
+            moderglt = listeIdentifiantsReglements.Item(ereglement.pai(ereglement.nbpai).modereg)
         End If
 
         Dim iMax As Integer

@@ -141,7 +141,7 @@ Module mbrouillon
 
         'charger les actes au brouillon
         Dim I As Integer
-        Dim indsai As Integer, indfac As Object
+        Dim indsai As Integer, indfac As Object, indsto2 As Short
 
         I = 0
         indsai = -1

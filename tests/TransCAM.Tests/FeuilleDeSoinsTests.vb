@@ -17,24 +17,20 @@ Public Class FeuilleDeSoinsTests
     Implements IDisposable
 
     ' The library's host: the program's own (Interface_pour_library_transCAM_entree) for the check
-    ' of the acts typed; the payment as the sheet records it when it is saved (reglementPartielFsoin:
-    ' the amount due, the mode and payer chosen in their lists, the patient as payer); the other
-    ' calls, which would draw on the window, are only noted.
+    ' of the acts typed, the draft's lines and the payment that the sheet records when it is saved
+    ' (reglementPartielFsoin: the amount, mode and payer of the sheet's fields); the other calls,
+    ' which would draw on the window, are only noted.
     Private Class HoteDuProgramme
         Inherits HoteDeTest
         Private ReadOnly programme As New TransCAM.Interface_pour_library_transCAM_entree()
-        Public Montant, Payeur As String, Mode, Tiers As Integer
 
         Public Overrides Function Invoke(msg As IMessage) As IMessage
             Dim appel = CType(msg, IMethodCallMessage)
             Select Case appel.MethodName
-                Case "verifierSaisie", "mise_a_jour_ligne_prestation_charger_fse_brouillon"
+                Case "verifierSaisie", "mise_a_jour_ligne_prestation_charger_fse_brouillon", "reglementpartiel"
                     Dim arguments = appel.Args
-                    appel.MethodBase.Invoke(programme, arguments)
-                    Return New ReturnMessage(Nothing, arguments, arguments.Length, appel.LogicalCallContext, appel)
-                Case "reglementpartiel"
-                    Dim regle = Montant
-                    Return New ReturnMessage(interface_entree_reglement.reglementpartiel(regle, Mode, Tiers, Payeur, Montant, "", "", False), Nothing, 0, appel.LogicalCallContext, appel)
+                    Dim retour = appel.MethodBase.Invoke(programme, arguments)
+                    Return New ReturnMessage(retour, arguments, arguments.Length, appel.LogicalCallContext, appel)
             End Select
             Return MyBase.Invoke(msg)
         End Function
@@ -129,11 +125,15 @@ Public Class FeuilleDeSoinsTests
         structures_publiques_cartevitale.vitale_presente = True
         structures_publiques_cartevitale.benec = 2
         vbcartevitale.charger_donnees_vitale(2)
-        ' The sheet's date and its parcours panel shown, as the sheet hands them on; the acts
-        ' typed on two lines, each checked and priced as its line is left.
+        ' The sheet's date and its parcours panel shown, as the sheet hands them on; the acts typed.
         sfse.facfse.ident.date_fse_ok = True
         sfse.facfse.ident.datfse = Today
         sfse.facfse.ident.panelParcoursVisible = True
+        SaisirActes()
+    End Sub
+
+    ' The acts typed on two lines, each checked and priced as its line is left.
+    Private Sub SaisirActes()
         For i As Short = 0 To 1
             sfse.saisiefse(i).datesaisie = jour
             sfse.saisiefse(i).prestasaisie = {"C", "V"}(i)
@@ -164,35 +164,66 @@ Public Class FeuilleDeSoinsTests
     End Sub
 
     ''' <summary>
-    ''' The payer (Paiement patient) and the mode (Espèces, from the base's payment modes) chosen,
-    ''' Enregistrer stores the FSE (stockage_DES and its blocks in stockage_FSE) of the beneficiary
-    ''' chosen, and its payment of the whole amount, as enregreg_Click calls them.
+    ''' The payer (Paiement patient) and a mode (Chèque, from the base's payment modes) chosen on the
+    ''' sheet, Enregistrer stores the FSE (stockage_DES and its blocks in stockage_FSE) of the
+    ''' beneficiary chosen, and its payment of the whole amount; the next sheet of the run, saved
+    ''' with Carte bancaire, stores its own mode.
     ''' </summary>
     <Fact>
     Public Sub TheSaveStoresTheFseAndItsPayment()
+        Using feuille = NouvelleFeuille()
+            Enregistrer(feuille, "Chèque")
+            Dim fse = TransCAM_Library.accesbd32.bdd.OpenRecordset("stockage_DES")
+            Assert.Equal({"MARTIN", "CLAIRE"}, {fse.Fields("sdes_nompatient").Value, fse.Fields("sdes_prenompatient").Value})
+            Assert.Equal(Today, CDate(fse.Fields("sdes_datfse").Value))
+            Assert.True(CInt(TransCAM_Library.accesbd32.bdd.OpenRecordset("select count(*) as n from stockage_FSE where SFSE_CODE_STOCK=" & fse.Fields("SDES_CODE").Value).Fields("n").Value) > 0)
+            Interface_entree_librairie.fin_enregistrement_fse(False)
+            SaisirActes()
+            Enregistrer(feuille, "Carte bancaire")
+        End Using
+        TransCAM.My.MyProject.Forms.frmMain = Nothing
+        Assert.Empty(messages)
+        Dim paiement = TransCAM_Library.accesbd32.bdd.OpenRecordset("select * from paiements order by identpaiement")
+        Assert.Equal({51.5, 1.0}, {CDbl(paiement.Fields("montantpaye").Value), CDbl(paiement.Fields("modereglement").Value)})
+        paiement.MoveNext()
+        Assert.Equal({51.5, 3.0}, {CDbl(paiement.Fields("montantpaye").Value), CDbl(paiement.Fields("modereglement").Value)})
+    End Sub
+
+    ' Enregistrer as enregreg_Click saves: the sheet's lists and payment state as its Load sets them,
+    ' the payer and the mode chosen in the lists, the amount due; then the FSE and its payment.
+    Private Sub Enregistrer(feuille As TransCAM.Formsoin, mode As String)
         interface_entree_reglement.chargerDateListeTiersPayantsDefaut()
         interface_entree_reglement.initialiserReglement()
-        Assert.Equal({"Espèces", "Chèque", "Virement", "Carte bancaire"}, interface_entree_reglement.chargerListeReglement())
+        feuille.chargementreglements()
+        feuille.Combotiers.SelectedIndex = 0
+        feuille.Comboreglement.SelectedIndex = feuille.Comboreglement.FindStringExact(mode)
+        feuille.Text1.Text = "MARTIN CLAIRE"
+        feuille.Montantregle.Text = sfse.facfse.ident.mtdu.ToString("0.00")
+        feuille.mtpaye.Text = feuille.Montantregle.Text
         sfse.facfse.ident.parcours_de_soins = ParcoursDeSoin.choixnonconcerne
         sfse.facfse.ident.origine_prescription = ""
-        Assert.True(interface_entree_reglement.setReglement(0))
-        hote.Montant = "51,50" : hote.Mode = 0 : hote.Tiers = 0 : hote.Payeur = "MARTIN CLAIRE"
-        Assert.True(Interface_entree_librairie.enregistrement_fse(jour, 1, "51,50", Nothing))
+        Assert.True(Interface_entree_librairie.enregistrement_fse(jour, 1, feuille.mtpaye.Text, Nothing))
         interface_entree_reglement.enregistrerReglement(New lib_.parametresSauvegardeReglement With {
             .typeReglement = "Paiement patient", .nomCompletPatient = "MARTIN CLAIRE", .dateFeuilleDeSoins = jour}, False, False)
-        Assert.Empty(messages)
-        Dim fse = TransCAM_Library.accesbd32.bdd.OpenRecordset("stockage_DES")
-        Assert.Equal({"MARTIN", "CLAIRE"}, {fse.Fields("sdes_nompatient").Value, fse.Fields("sdes_prenompatient").Value})
-        Assert.Equal(Today, CDate(fse.Fields("sdes_datfse").Value))
-        Assert.True(CInt(TransCAM_Library.accesbd32.bdd.OpenRecordset("select count(*) as n from stockage_FSE where SFSE_CODE_STOCK=" & fse.Fields("SDES_CODE").Value).Fields("n").Value) > 0)
-        Dim paiement = TransCAM_Library.accesbd32.bdd.OpenRecordset("paiements")
-        Assert.Equal({51.5, 0.0}, {CDbl(paiement.Fields("montantpaye").Value), CDbl(paiement.Fields("modereglement").Value)})
     End Sub
+
+    ' A care sheet in the main window, with the date that its Load gives it (the main window's own
+    ' Load and close, the start and the end, are the test's).
+    Private Function NouvelleFeuille() As TransCAM.Formsoin
+        Dim principal = TransCAM.My.MyProject.Forms.frmMain
+        RemoveHandler principal.Load, CType([Delegate].CreateDelegate(GetType(EventHandler), principal, "frmMain_Load"), EventHandler)
+        RemoveHandler principal.FormClosed, CType([Delegate].CreateDelegate(GetType(FormClosedEventHandler), principal, "frmMain_FormClosed"), FormClosedEventHandler)
+        TransCAM.frmMain.fMainForm = principal
+        NouvelleFeuille = New TransCAM.Formsoin()
+        TransCAM.Formsoin.FormSoin_Instance = NouvelleFeuille
+        NouvelleFeuille.datefds.Text = jour
+    End Function
 
     ''' <summary>
     ''' The sheet stored as a draft (its Brouillon button), then a new sheet: Fichier > Ouvrir
     ''' Brouillon lists the draft, and a double click on it puts its acts back on the sheet's lines,
-    ''' each priced as the sheet prices a line left (C and V, quantity 1, coefficient 1).
+    ''' each priced as the sheet prices a line left (C and V, quantity 1, coefficient 1); Enregistrer
+    ''' then stores each act once.
     ''' </summary>
     <Fact>
     Public Sub ADraftIsStoredAndReadBack()
@@ -200,15 +231,8 @@ Public Class FeuilleDeSoinsTests
         Interface_entree_librairie.initialisationNouvelleFeuilleDeSoins()
         Assert.Equal("", sfse.saisiefse(0).prestasaisie)
 
-        ' The care sheet in the main window, with the date and the two act lines that its Load
-        ' gives it (the main window's own Load and close, the start and the end, are the test's).
-        Dim principal = TransCAM.My.MyProject.Forms.frmMain
-        RemoveHandler principal.Load, CType([Delegate].CreateDelegate(GetType(EventHandler), principal, "frmMain_Load"), EventHandler)
-        RemoveHandler principal.FormClosed, CType([Delegate].CreateDelegate(GetType(FormClosedEventHandler), principal, "frmMain_FormClosed"), FormClosedEventHandler)
-        TransCAM.frmMain.fMainForm = principal
-        Using feuille As New TransCAM.Formsoin(), fenetre As New TransCAM.frmMain()
-            TransCAM.Formsoin.FormSoin_Instance = feuille
-            feuille.datefds.Text = jour
+        ' The care sheet in the main window, with the date and the two act lines that its Load gives it.
+        Using feuille = NouvelleFeuille(), fenetre As New TransCAM.frmMain()
             ReDim feuille.tableaucp(1)
             feuille.ajoutcp(0)
             feuille.datact.Load(1) : feuille.ordo.Load(1) : feuille.prescs.Load(1)
@@ -227,6 +251,8 @@ Public Class FeuilleDeSoinsTests
                 liste.Dispose()
             End Try
             Assert.Equal("V", feuille.tableaucp(1).Text)
+            ' Saved, the FSE stores each act of the draft once.
+            Enregistrer(feuille, "Chèque")
         End Using
         TransCAM.My.MyProject.Forms.frmMain = Nothing
         Assert.Equal({"C", "V"}, {sfse.saisiefse(0).prestasaisie, sfse.saisiefse(1).prestasaisie})
@@ -234,6 +260,13 @@ Public Class FeuilleDeSoinsTests
         Dim actes = {sfse.facfse.prest(sfse.saisiefse(0).prestfac(0)), sfse.facfse.prest(sfse.saisiefse(1).prestfac(0))}
         Assert.Equal({"C 1 1 26,5", "V 1 1 25"}, actes.Select(Function(a) String.Join(" ", a.presta_Renamed, a.quantite, a.coefficient, a.prixunitaire)))
         Assert.Empty(messages)
+        Dim stockes As New List(Of String)
+        Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset("actes")
+        Do Until rs.EOF
+            stockes.Add(String.Join(" ", rs.Fields("prestation").Value, rs.Fields("quantite").Value, rs.Fields("coefficient").Value, rs.Fields("prixacte").Value))
+            rs.MoveNext()
+        Loop
+        Assert.Equal({"C 1 1 26,5", "V 1 1 25"}, stockes)
     End Sub
 
     ''' <summary>
