@@ -15,7 +15,8 @@ Public Class TableauDeBord
     Public enchargement As Boolean
     'pour initialisation spécifique contenant la valeur du praticien par défaut (de formulaire)
     Protected lDefaultPrat As Integer
-    Protected dateDuJourStr As String
+    ' Today, which the date fields open on and the first button puts back.
+    Protected dateDuJourStr As String = Today.ToString("dd/MM/yyyy")
     ''' <summary>
     ''' Kept in combo order, shifted by one because of "(Tous)".
     ''' </summary>

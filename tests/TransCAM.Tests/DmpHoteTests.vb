@@ -90,4 +90,26 @@ Public Class DmpHoteTests
             End Try
         End Using
     End Sub
+
+    ' The teleservices' dashboard, opened on the patients' base that the start hands the teleservices (the
+    ' shipped schema's): its first query reads the MSSanté messages and the DMP documents of the day, none.
+    <Fact>
+    Public Sub TheDashboardOpensOnThePatientsBase()
+        Using base As New BaseDeTest()
+            Teleservices.structures_publiques_dmp.dbaseDMP = TransCAM_Library.accesbd32.bdd
+            Teleservices.structures_publiques_generalesVB.teleservices_librairie = New TransCAM_Library.Interface_teleservices_entree()
+            Teleservices.structures_publiques_generalesVB.teleservices_dossier_patient = New TransCAM.Interface_pour_library_transCAM_entree()
+            Using tableau As New Teleservices.TableauDeBord()
+                tableau.Show()
+                Dim compte = tableau.Controls.Find("TextBox1", True).Single()
+                Dim fin = Now.AddSeconds(10)
+                While Now < fin AndAlso compte.Text.EndsWith(": ")
+                    Windows.Forms.Application.DoEvents()
+                    Threading.Thread.Sleep(50)
+                End While
+                Assert.Equal("Nombre d'éléments affichés : 0", compte.Text)
+            End Using
+            Teleservices.structures_publiques_dmp.dbaseDMP = Nothing
+        End Using
+    End Sub
 End Class

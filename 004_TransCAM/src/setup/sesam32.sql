@@ -181,6 +181,14 @@ CREATE TABLE confrere (
   nom TEXT,
   prenom TEXT
 );
+-- The DMP documents and the MSSanté messages sent that 002's dashboard (TableauDeBord) lists, in the patients'
+-- base that the program hands the teleservices.
+CREATE TABLE Elements_Dmp (
+  etat_document_dmp LONG,
+  id_table LONG,
+  identifiant_dmp TEXT,
+  index_dans_table LONG
+);
 CREATE TABLE entente (
   codeprestation TEXT,
   coefficient DOUBLE,
@@ -286,6 +294,16 @@ CREATE TABLE gestionAccident (
 CREATE TABLE HistoriqueMAJ (
   TYPE TEXT,
   Version TEXT
+);
+CREATE TABLE Historique_MsSante (
+  id INTEGER PRIMARY KEY AUTOINCREMENT,
+  date_envoi DATETIME,
+  destinataire TEXT,
+  etat LONG,
+  id_table LONG,
+  index_dans_table LONG,
+  insQualifie BIT DEFAULT 0,
+  objet TEXT
 );
 CREATE TABLE jourferies (
   ident INTEGER PRIMARY KEY AUTOINCREMENT,
