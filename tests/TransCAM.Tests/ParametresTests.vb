@@ -162,4 +162,44 @@ Public Class ParametresTests
             End Try
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Options...: the options changed (Tiers payant AMO by default, the overrun allowed) and OK are kept in
+    ''' the ini, where the options opened again read them back.
+    ''' </summary>
+    <Fact>
+    Public Sub TheOptionsChangedAreKeptInTheIniAndReadBack()
+        ' The care sheet, which the options refresh, in the main window, whose Load the test's steps stand for.
+        Dim principal = TransCAM.My.MyProject.Forms.frmMain
+        RemoveHandler principal.Load, CType([Delegate].CreateDelegate(GetType(EventHandler), principal, "frmMain_Load"), EventHandler)
+        Using base As New BaseDeTest(), feuille As New Formsoin()
+            ' The card's practitioner and situation, as the start reads them.
+            BaseDeTest.AjouterPraticien(TransCAM_Library.accesbd32.bdd)
+            structures_publiques_cps.identtableprat = 1
+            structures_publiques_cps.situec = 1
+            structures_publiques_cps.situcps(1).Fields = "01|0|1|31|4|999000123|4|CABINET DUPONT|991234567|8|||1|01|24|00|0|0|0|1|1".Split("|"c)
+            Formsoin.FormSoin_Instance = feuille
+            ' The layouts (transcam.ini) in the test's Windows folder, those of the card's specialty.
+            TransCAM_Library.structures_publiques_librairie.fisisoinini = Path.Combine(base.Dossier, "transcam.ini")
+            TransCAM_Library.donfds.initparfds()
+            Environment.SetEnvironmentVariable("TRANSCAM_WINDOWS", base.Dossier)
+            Try
+                Choisir(Sub(f) f.mnuViewOptions.PerformClick(),
+                        Sub(f)
+                            DirectCast(f, frmOptions).tpamo.Checked = True
+                            DirectCast(f, frmOptions).depass.Text = "150"
+                            DirectCast(f, frmOptions).cmdOK.PerformClick()
+                        End Sub)
+                Dim relues = ""
+                Choisir(Sub(f) f.mnuViewOptions.PerformClick(),
+                        Sub(f) relues = DirectCast(f, frmOptions).tpamo.Checked & " " & DirectCast(f, frmOptions).depass.Text)
+                Dim ini = File.ReadAllLines(Path.Combine(base.Dossier, "tcsoin.ini"))
+                Assert.Equal({"depass=150", "tpamo=1"}, ini.Where(Function(l) l.StartsWith("depass=") Or l.StartsWith("tpamo=")))
+                Assert.Equal("True 150", relues)
+            Finally
+                Environment.SetEnvironmentVariable("TRANSCAM_WINDOWS", Nothing)
+            End Try
+        End Using
+        TransCAM.My.MyProject.Forms.frmMain = Nothing
+    End Sub
 End Class

@@ -8,7 +8,7 @@ Imports Xunit
 ' feuilles de soins signs it and puts it in a lot, Transmettre maintenant sends the lot to the
 ' insurer's stand-in (stubs/Assureur, on free ports) and, chosen again, reads its returns: the lot
 ' acknowledged, the invoice's AMO part paid (what Corbeille Arrivée and the third-party follow-up
-' list; both take their colours from the care sheet, which needs the whole start).
+' list).
 <Collection("bibliotheque")>
 Public Class TransmissionTests
     Const No As Integer = 42
@@ -110,5 +110,33 @@ Public Class TransmissionTests
         Dim r = grille.GetCellDisplayRectangle(colonne, ligne, False)
         GetType(DataGridView).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
             Invoke(grille, {New MouseEventArgs(MouseButtons.Left, 1, r.X + 2, r.Y + 2, 0)})
+    End Sub
+
+    ''' <summary>
+    ''' Gestion > Tiers payants > Tableau de suivi des facturations en tiers payants lists the sheet stored
+    ''' in tiers payant with its AMO part, paid once its lot is sent and its RSP read.
+    ''' </summary>
+    <Fact>
+    Public Sub TheFollowUpShowsTheAmoPartPaidOnceItsRspIsRead()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
+        CommonServices.cheminInstanceApplication = AppDomain.CurrentDomain.BaseDirectory
+        Try
+            Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier)
+                EnvoyerEtLireLesRetours(base, assureur)
+                Dim ligne = ""
+                Choisir(Sub(f) f.TableauDeSuiviDesFacturationsEnTriersPayantsToolStripMenuItem.PerformClick(),
+                        Sub(f)
+                            ' Rapprochées ticked, the list loaded as its timer does it.
+                            DirectCast(f, ftableausuivitierspayants).RBrapprochees.Checked = True
+                            DirectCast(f, ftableausuivitierspayants).LoadFS()
+                            Dim cellules = DirectCast(f, ftableausuivitierspayants).Listefs.Rows(0).Cells
+                            ligne = String.Join(" | ", cellules(3).Value, cellules(7).Value, cellules(7).ToolTipText)
+                        End Sub)
+                Assert.Equal("DURAND LÉA | 17,50 | Part AMO payée", ligne)
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 End Class

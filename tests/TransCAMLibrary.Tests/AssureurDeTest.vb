@@ -75,7 +75,7 @@ Public Class AssureurDeTest
 
         TransCAM_Library.accesbd32.bdd.Execute("insert into praticien (noidentfac, cleidentfac, noidentnat, nomps) values ('991234567', '8', '99900012345', 'DUPONT')")
         cps.identtableprat = TransCAM_Library.accesbd32.bdd.OpenRecordset("select IdPS from praticien").Fields(0).Value
-        TransCAM_Library.accesbd32.bdd.Execute("insert into paiements (identpaiement, nofse, typetierspayant, montantdu) values (1, " & No & ", 'CPAM', 17.5)")
+        TransCAM_Library.accesbd32.bdd.Execute("insert into paiements (identpaiement, nofse, typetierspayant, montantdu, montanttotal) values (1, " & No & ", 'CPAM', 17.5, 25)")
         Dim ds As New Stockage.descsto With {.datfse = Today, .nompatient = "DURAND", .prenompatient = "LÉA", .nosecu = "2900613055012",
             .typefs = "E", .type_facture = "1", .codepraticien = cps.identtableprat, .identps = "991234567", .cleidentps = "8",
             .noemetteur = "9912345678", .nomprat = "DUPONT"}
