@@ -125,14 +125,18 @@ Public Class TransmissionTests
             Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier)
                 EnvoyerEtLireLesRetours(base, assureur)
                 Dim ligne = ""
+                Dim suivi As ftableausuivitierspayants = Nothing
                 Choisir(Sub(f) f.TableauDeSuiviDesFacturationsEnTriersPayantsToolStripMenuItem.PerformClick(),
                         Sub(f)
                             ' Rapprochées ticked, the list loaded as its timer does it.
-                            DirectCast(f, ftableausuivitierspayants).RBrapprochees.Checked = True
-                            DirectCast(f, ftableausuivitierspayants).LoadFS()
-                            Dim cellules = DirectCast(f, ftableausuivitierspayants).Listefs.Rows(0).Cells
+                            suivi = DirectCast(f, ftableausuivitierspayants)
+                            suivi.RBrapprochees.Checked = True
+                            suivi.LoadFS()
+                            Dim cellules = suivi.Listefs.Rows(0).Cells
                             ligne = String.Join(" | ", cellules(3).Value, cellules(7).Value, cellules(7).ToolTipText)
                         End Sub)
+                ' Answered and closed during its Load, which then starts its timer: disposed with it.
+                suivi.Dispose()
                 Assert.Equal("DURAND LÉA | 17,50 | Part AMO payée", ligne)
             End Using
         Finally
