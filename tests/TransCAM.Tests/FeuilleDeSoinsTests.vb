@@ -279,12 +279,8 @@ Public Class FeuilleDeSoinsTests
         minuterie.Stop()
         interface_entree_CCAM.indexerCCAM(False, True)
         ' The care sheet in the main window, whose Load the test's steps stand for.
-        Dim principal = TransCAM.My.MyProject.Forms.frmMain
-        RemoveHandler principal.Load, CType([Delegate].CreateDelegate(GetType(EventHandler), principal, "frmMain_Load"), EventHandler)
-        TransCAM.frmMain.fMainForm = principal
         Dim ajout = ""
-        Using feuille As New TransCAM.Formsoin()
-            TransCAM.Formsoin.FormSoin_Instance = feuille
+        Using feuille = NouvelleFeuille()
             Choisir(Sub(f) TransCAM.My.MyProject.Forms.frmdetailCCAM.ShowDialog(),
                     Sub(f)
                         ' The window enlarged, which lays its frames out (the search's among them).

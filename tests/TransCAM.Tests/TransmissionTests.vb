@@ -11,7 +11,19 @@ Imports Xunit
 ' list).
 <Collection("bibliotheque")>
 Public Class TransmissionTests
+    Implements IDisposable
     Const No As Integer = 42
+    Private ReadOnly culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+
+    Public Sub New()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
+        ' The program's folder (OpenSsl, where the lots are encrypted), as the program's start names it.
+        CommonServices.cheminInstanceApplication = AppDomain.CurrentDomain.BaseDirectory
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Threading.Thread.CurrentThread.CurrentCulture = culture
+    End Sub
 
     ''' <summary>
     ''' The sheet's row clicked once enables Signer la facture; signed, marked for sending and
@@ -21,23 +33,15 @@ Public Class TransmissionTests
     ''' </summary>
     <Fact>
     Public Sub TheMenusSignSendAndReadTheReturnsOfAStoredFse()
-        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
-        ' The program's folder (OpenSsl, where the lots are encrypted), as the program's start names it.
-        CommonServices.cheminInstanceApplication = AppDomain.CurrentDomain.BaseDirectory
-        Try
-            Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier)
-                Assert.True(EnvoyerEtLireLesRetours(base, assureur))
+        Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier)
+            Assert.True(EnvoyerEtLireLesRetours(base, assureur))
 
-                Dim lot = BaseDeTest.Lire("select ENV_ETAT, ENV_ACCEPTE from ENVOI_LOT")
-                Assert.Equal({CInt(structures_publiques_fse.EtatLot.ETATLOT_ARLRECU), True}, {CInt(lot(0)), CBool(lot(1))})
-                Assert.True(BaseDeTest.Lire("select SDES_ACCEPTEE from stockage_DES")(0))
-                Dim paiement = BaseDeTest.Lire("select fsecreation, montantact, retourtraite from retourpaiements")
-                Assert.Equal({No, 17.5, "P"}, {paiement(0), paiement(1), paiement(2)})
-            End Using
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = culture
-        End Try
+            Dim lot = BaseDeTest.Lire("select ENV_ETAT, ENV_ACCEPTE from ENVOI_LOT")
+            Assert.Equal({CInt(structures_publiques_fse.EtatLot.ETATLOT_ARLRECU), True}, {CInt(lot(0)), CBool(lot(1))})
+            Assert.True(BaseDeTest.Lire("select SDES_ACCEPTEE from stockage_DES")(0))
+            Dim paiement = BaseDeTest.Lire("select fsecreation, montantact, retourtraite from retourpaiements")
+            Assert.Equal({No, 17.5, "P"}, {paiement(0), paiement(1), paiement(2)})
+        End Using
     End Sub
 
     ''' <summary>
@@ -47,28 +51,21 @@ Public Class TransmissionTests
     ''' </summary>
     <Fact>
     Public Sub TheErrorDetailShowsTheArlOfTheRefusedLot()
-        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
-        CommonServices.cheminInstanceApplication = AppDomain.CurrentDomain.BaseDirectory
-        Try
-            Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier, "991234567")
-                EnvoyerEtLireLesRetours(base, assureur)
-                structures_publiques_librairie.interface_librairie = CType(New HoteDesArl().GetTransparentProxy(), Formsoin_interface)
-                Dim arl As String = Nothing
-                Choisir(Sub(f) f.trErrTrans.PerformClick(),
-                        Sub(f)
-                            Dim erreurs = DirectCast(f, ErreursTrans).Listeerreur
-                            Cliquer(erreurs, erreurs.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value).EndsWith("[" & No & "]")).Index, 0)
-                            DirectCast(f, ErreursTrans).bARL.PerformClick()
-                        End Sub,
-                        Sub(f) arl = String.Concat(DirectCast(f, visuarl).Listearl.Items.Cast(Of String)()))
-                Assert.Contains(";R;3002;000000042 CPS en opposition", arl)
-                Assert.True(BaseDeTest.Lire("select SDES_ANNULEE from stockage_DES")(0))
-                Assert.Empty(BaseDeTest.Lire("select fsecreation from retourpaiements"))
-            End Using
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = culture
-        End Try
+        Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier, "991234567")
+            EnvoyerEtLireLesRetours(base, assureur)
+            structures_publiques_librairie.interface_librairie = CType(New HoteDesArl().GetTransparentProxy(), Formsoin_interface)
+            Dim arl As String = Nothing
+            Choisir(Sub(f) f.trErrTrans.PerformClick(),
+                    Sub(f)
+                        Dim erreurs = DirectCast(f, ErreursTrans).Listeerreur
+                        Cliquer(erreurs, erreurs.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value).EndsWith("[" & No & "]")).Index, 0)
+                        DirectCast(f, ErreursTrans).bARL.PerformClick()
+                    End Sub,
+                    Sub(f) arl = String.Concat(DirectCast(f, visuarl).Listearl.Items.Cast(Of String)()))
+            Assert.Contains(";R;3002;000000042 CPS en opposition", arl)
+            Assert.True(BaseDeTest.Lire("select SDES_ANNULEE from stockage_DES")(0))
+            Assert.Empty(BaseDeTest.Lire("select fsecreation from retourpaiements"))
+        End Using
     End Sub
 
     ' The library's host: the program's own for the ARL's screen; the other calls are only noted.
@@ -121,29 +118,22 @@ Public Class TransmissionTests
     ''' </summary>
     <Fact>
     Public Sub TheFollowUpShowsTheAmoPartPaidOnceItsRspIsRead()
-        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
-        CommonServices.cheminInstanceApplication = AppDomain.CurrentDomain.BaseDirectory
-        Try
-            Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier)
-                EnvoyerEtLireLesRetours(base, assureur)
-                Dim ligne = ""
-                Dim suivi As ftableausuivitierspayants = Nothing
-                Choisir(Sub(f) f.TableauDeSuiviDesFacturationsEnTriersPayantsToolStripMenuItem.PerformClick(),
-                        Sub(f)
-                            ' Rapprochées ticked, the list loaded as its timer does it.
-                            suivi = DirectCast(f, ftableausuivitierspayants)
-                            suivi.RBrapprochees.Checked = True
-                            suivi.LoadFS()
-                            Dim cellules = suivi.Listefs.Rows(0).Cells
-                            ligne = String.Join(" | ", cellules(3).Value, cellules(7).Value, cellules(7).ToolTipText)
-                        End Sub)
-                ' Answered and closed during its Load, which then starts its timer: disposed with it.
-                suivi.Dispose()
-                Assert.Equal("DURAND LÉA | 17,50 | Part AMO payée", ligne)
-            End Using
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = culture
-        End Try
+        Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier)
+            EnvoyerEtLireLesRetours(base, assureur)
+            Dim ligne = ""
+            Dim suivi As ftableausuivitierspayants = Nothing
+            Choisir(Sub(f) f.TableauDeSuiviDesFacturationsEnTriersPayantsToolStripMenuItem.PerformClick(),
+                    Sub(f)
+                        ' Rapprochées ticked, the list loaded as its timer does it.
+                        suivi = DirectCast(f, ftableausuivitierspayants)
+                        suivi.RBrapprochees.Checked = True
+                        suivi.LoadFS()
+                        Dim cellules = suivi.Listefs.Rows(0).Cells
+                        ligne = String.Join(" | ", cellules(3).Value, cellules(7).Value, cellules(7).ToolTipText)
+                    End Sub)
+            ' Answered and closed during its Load, which then starts its timer: disposed with it.
+            suivi.Dispose()
+            Assert.Equal("DURAND LÉA | 17,50 | Part AMO payée", ligne)
+        End Using
     End Sub
 End Class
