@@ -5,6 +5,9 @@
 //   (gzip) et les lit (entête « HDR; », une ligne « L… » par lot, fin « FIN; », voir
 //   stubs/native/fisisv32_lots.c) ; chaque lot reçoit un ARL calculé de ce qu'il contient (accepté,
 //   ou refusé avec son motif) et ses factures acceptées un RSP (paiement de leur part AMO).
+//   Il tient aussi lieu du serveur de messagerie du praticien : un message qui ne porte aucun fichier
+//   (un courrier, telle la réponse de la messagerie sécurisée, FrmMail) va tel quel dans la boîte de
+//   chacun de ses destinataires.
 //   POP3 (Pop3.cs) : ARL et RSP attendent dans la boîte de l'adresse qui a envoyé le lot, que
 //   TransCAM relève (PopInterface) ; l'utilisateur POP3 est cette adresse.
 // Options : --smtp PORT (2525), --pop3 PORT (1110), --dossier DOSSIER des boîtes (boites à côté du
@@ -51,16 +54,19 @@ public static class Program
     }
 }
 
-/// <summary>Le message SMTP reçu : son fichier chiffré va à la caisse.</summary>
+/// <summary>Le message SMTP reçu : son fichier chiffré va à la caisse, un courrier sans fichier à ses destinataires.</summary>
 class Depot(Caisse caisse) : MessageStore
 {
     public override Task<SmtpResponse> SaveAsync(ISessionContext context, IMessageTransaction transaction,
         ReadOnlySequence<byte> buffer, CancellationToken cancellationToken)
     {
         var message = MimeMessage.Load(new MemoryStream(buffer.ToArray()));
-        var fichier = message.BodyParts.OfType<MimePart>().FirstOrDefault();
+        var fichier = message.BodyParts.OfType<MimePart>().FirstOrDefault(p => p is not TextPart);
         if (fichier == null)
-            return Task.FromResult(new SmtpResponse(SmtpReplyCode.TransactionFailed, "pas de fichier"));
+        {
+            caisse.Distribuer(transaction.To.Select(d => d.User + "@" + d.Host), message);
+            return Task.FromResult(SmtpResponse.Ok);
+        }
         using var contenu = new MemoryStream();
         fichier.Content.DecodeTo(contenu);
         string expediteur = transaction.From.User + "@" + transaction.From.Host;
@@ -218,9 +224,7 @@ class Caisse(string dossier, X509Certificate2Collection certificats, X509Certifi
         var corps = new Multipart("mixed");
         lock (verrou)
         {
-            string boite = Path.Combine(Dossier, adresse);
-            Directory.CreateDirectory(boite);
-            string horodatage = DateTime.Now.ToString("yyMMddHHmmss") + (++compteur % 1000).ToString("000");
+            string horodatage = Horodatage();
             foreach (var (type, texte) in pieces)
             {
                 var gz = new MemoryStream();
@@ -237,7 +241,25 @@ class Caisse(string dossier, X509Certificate2Collection certificats, X509Certifi
                 corps.Add(piece);
             }
             message.Body = corps;
-            message.WriteTo(Path.Combine(boite, horodatage + ".eml"));
+            message.WriteTo(Boite(adresse, horodatage));
         }
+    }
+
+    /// <summary>Un courrier (sans fichier) : tel quel dans la boîte de chacun de ses destinataires.</summary>
+    public void Distribuer(IEnumerable<string> destinataires, MimeMessage message)
+    {
+        lock (verrou)
+            foreach (string adresse in destinataires)
+                message.WriteTo(Boite(adresse, Horodatage()));
+    }
+
+    string Horodatage() => DateTime.Now.ToString("yyMMddHHmmss") + (++compteur % 1000).ToString("000");
+
+    /// <summary>Le fichier .eml d'un message dans la boîte de l'adresse, que POP3 sert.</summary>
+    string Boite(string adresse, string horodatage)
+    {
+        string boite = Path.Combine(Dossier, adresse);
+        Directory.CreateDirectory(boite);
+        return Path.Combine(boite, horodatage + ".eml");
     }
 }
