@@ -139,9 +139,9 @@ Public Class TransmissionTests
 
     ''' <summary>
     ''' The secure mail reply (002's FrmMail, with the program's classes as the teleservices' hosts, as its
-    ''' start hands them on; the library's host notes the popups) goes through the SMTP of the card's mail settings, the insurer's stand-in,
-    ''' which leaves it in its recipient's box: from the card's address, with its subject, its typed text
-    ''' and its priority.
+    ''' start hands them on; the library's host notes the popups) goes through the SMTP of the card's mail
+    ''' settings, the insurer's stand-in, which leaves it in its recipient's box: from the card's address,
+    ''' with its subject, its typed text and its priority.
     ''' </summary>
     <Fact>
     Public Sub TheSecureMailReplyIsLeftInItsRecipientsBox()
@@ -149,7 +149,7 @@ Public Class TransmissionTests
             assureur.Preparer(No)
             Dim hote As New Interface_pour_library_transCAM_entree()
             Teleservices.structures_publiques_generalesVB.teleservices_librairie = New Interface_teleservices_entree()
-            Teleservices.teleservices_dossier_patient = hote
+            Teleservices.structures_publiques_generalesVB.teleservices_dossier_patient = hote
             Teleservices.interface_entree_TLSI.initialiser_acces_dmp(hote)
             Using mail As New Teleservices.FrmMail With {.mailOrigine = "praticien.test@medecin.mssante.example", .objetOrigine = "Compte rendu"}
                 mail.Show()
@@ -158,7 +158,7 @@ Public Class TransmissionTests
                 DirectCast(mail.Controls.Find("btEnvoyer", True).Single(), Button).PerformClick()
                 Assert.True(mail.IsDisposed)
             End Using
-            Dim recu = IO.File.ReadAllText(IO.Directory.GetFiles(IO.Path.Combine(base.Dossier, "assureur", "praticien.test@medecin.mssante.example")).Single())
+            Dim recu = IO.File.ReadAllText(IO.Directory.GetFiles(IO.Path.Combine(assureur.Boites, "praticien.test@medecin.mssante.example")).Single())
             For Each attendu In {"From: ps@localhost", "Subject: Compte rendu", "Importance: high", "Bien recu, merci"}
                 Assert.Contains(attendu, recu)
             Next

@@ -9,7 +9,9 @@ Public Class AssureurDeTest
 
     Public ReadOnly Racine As String = AppDomain.CurrentDomain.BaseDirectory
     Public ReadOnly PortSmtp As Integer = PortLibre(), PortPop As Integer = PortLibre()
-    ReadOnly dossier, boites As String
+    ReadOnly dossier As String
+    ''' <summary>The stand-in's mailboxes, one folder an address.</summary>
+    Public ReadOnly Boites As String
     ReadOnly processus As Process
     ' The cards' and Windows folders as they were before the test's.
     ReadOnly environnement As New Dictionary(Of String, String)
@@ -19,7 +21,7 @@ Public Class AssureurDeTest
             Racine = Path.GetDirectoryName(Racine.TrimEnd("/"c))
         End While
         Me.dossier = dossier
-        boites = Path.Combine(dossier, "assureur")
+        Boites = Path.Combine(dossier, "assureur")
         Dim dll = Directory.GetFiles(Path.Combine(Racine, "stubs/Assureur/bin"), "Assureur.dll", SearchOption.AllDirectories).First()
         processus = Process.Start(New ProcessStartInfo("dotnet", String.Join(" ", {dll, "--smtp", PortSmtp, "--pop3", PortPop, "--dossier", boites, "--opposition", If(opposition = "", "-", opposition)})) With {
             .UseShellExecute = False, .RedirectStandardOutput = True})
