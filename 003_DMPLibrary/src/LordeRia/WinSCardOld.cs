@@ -20,7 +20,7 @@ namespace LordeRia
         [DllImport("WinScard.dll")]
         public static extern int SCardFreeMemory(int hContext, string cResourceToFree);
         [DllImport("WinScard.dll")]
-        public static extern int SCardGetAttrib(int hContext, uint dwAttrId, ref byte[] bytRecvAttr, ref int nRecLen);
+        public static extern int SCardGetAttrib(IntPtr hCard, uint dwAttrId, [Out] byte[] pbAttr, ref int pcbAttrLen);
         /// <summary>
         /// Bound to the ANSI entry point, so reader names come back as a single-byte list of names,
         /// each ending in zero. Calling with a null mszReaders returns the needed length in
