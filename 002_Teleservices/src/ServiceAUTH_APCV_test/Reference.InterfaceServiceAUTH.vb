@@ -2,7 +2,8 @@ Option Strict Off
 Option Explicit On
 
 ' Le contrat ServiceAUTH de l'environnement de test et les messages de ses opérations, de la même
-' génération que ceux de ServiceAUTH_APCV (Reference.3.vb), avec les types de données de ce dossier.
+' génération que ceux de ServiceAUTH_APCV (Reference.MessagesServiceAUTH.vb), avec les types de
+' données de ce dossier.
 Namespace ServiceAUTH_APCV_test
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
