@@ -445,7 +445,7 @@ Partial Friend Class Formsoin
         Me.Frame15.Name = "Frame15"
         Me.Frame15.Padding = New System.Windows.Forms.Padding(0)
         Me.Frame15.RightToLeft = System.Windows.Forms.RightToLeft.No
-        Me.Frame15.Size = New System.Drawing.Size(138, KEY_DELETE)
+        Me.Frame15.Size = New System.Drawing.Size(138, 46)
         Me.Frame15.TabIndex = 38
         Me.Frame15.TabStop = False
         Me.Frame15.Text = "Signature"
@@ -510,7 +510,7 @@ Partial Friend Class Formsoin
         Me.Frame17.Name = "Frame17"
         Me.Frame17.Padding = New System.Windows.Forms.Padding(0)
         Me.Frame17.RightToLeft = System.Windows.Forms.RightToLeft.No
-        Me.Frame17.Size = New System.Drawing.Size(138, KEY_DELETE)
+        Me.Frame17.Size = New System.Drawing.Size(138, 46)
         Me.Frame17.TabIndex = 26
         Me.Frame17.TabStop = False
         Me.Frame17.Text = "Mode"

@@ -7,7 +7,7 @@ Partial Class Formsoin
 		Me._saiprescripteur_2.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
 		Me._saiprescripteur_2.Cursor = System.Windows.Forms.Cursors.IBeam
 		Me._saiprescripteur_2.ForeColor = System.Drawing.SystemColors.WindowText
-		Me._saiprescripteur_2.Location = New System.Drawing.Point(138, KEY_DELETE)
+		Me._saiprescripteur_2.Location = New System.Drawing.Point(138, 46)
 		Me._saiprescripteur_2.MaxLength = 9
 		Me._saiprescripteur_2.Name = "_saiprescripteur_2"
 		Me._saiprescripteur_2.RightToLeft = System.Windows.Forms.RightToLeft.No
@@ -58,7 +58,7 @@ Partial Class Formsoin
 		Me._saiprescripteur_1.Cursor = System.Windows.Forms.Cursors.IBeam
 		Me._saiprescripteur_1.ForeColor = System.Drawing.SystemColors.WindowText
 		saiprescripteur.SetIndex(_saiprescripteur_1, CType(1, Short))
-		Me._saiprescripteur_1.Location = New System.Drawing.Point(KEY_DELETE, 24)
+		Me._saiprescripteur_1.Location = New System.Drawing.Point(46, 24)
 		Me._saiprescripteur_1.MaxLength = 0
 		Me._saiprescripteur_1.Name = "_saiprescripteur_1"
 		Me._saiprescripteur_1.RightToLeft = System.Windows.Forms.RightToLeft.No
@@ -565,7 +565,7 @@ Partial Class Formsoin
 		Me._Label9_5.Location = New System.Drawing.Point(124, 0)
 		Me._Label9_5.Name = "_Label9_5"
 		Me._Label9_5.RightToLeft = System.Windows.Forms.RightToLeft.No
-		Me._Label9_5.Size = New System.Drawing.Size(KEY_DELETE, 17)
+		Me._Label9_5.Size = New System.Drawing.Size(46, 17)
 		Me._Label9_5.TabIndex = 175
 		Me._Label9_5.Text = " OUI"
 		Me._Label9_30.BackColor = System.Drawing.Color.Transparent
@@ -799,7 +799,7 @@ Partial Class Formsoin
 		Me._Label9_12.Location = New System.Drawing.Point(270, 70)
 		Me._Label9_12.Name = "_Label9_12"
 		Me._Label9_12.RightToLeft = System.Windows.Forms.RightToLeft.No
-		Me._Label9_12.Size = New System.Drawing.Size(KEY_DELETE, 17)
+		Me._Label9_12.Size = New System.Drawing.Size(46, 17)
 		Me._Label9_12.TabIndex = 162
 		Me._Label9_12.Text = " OUI"
 		Me._Label9_33.BackColor = System.Drawing.Color.Transparent
@@ -878,7 +878,7 @@ Partial Class Formsoin
 		Me._Label9_18.Cursor = System.Windows.Forms.Cursors.Default
 		Me._Label9_18.ForeColor = System.Drawing.SystemColors.ControlText
 		Label9.SetIndex(_Label9_18, CType(18, Short))
-		Me._Label9_18.Location = New System.Drawing.Point(18, KEY_DELETE)
+		Me._Label9_18.Location = New System.Drawing.Point(18, 46)
 		Me._Label9_18.Name = "_Label9_18"
 		Me._Label9_18.RightToLeft = System.Windows.Forms.RightToLeft.No
 		Me._Label9_18.Size = New System.Drawing.Size(101, 17)

@@ -825,7 +825,7 @@ Partial Class Formsoin
 		Me.CASAME.Name = "CASAME"
 		Me.CASAME.RightToLeft = System.Windows.Forms.RightToLeft.No
 		Me.CASAME.Size = New System.Drawing.Size(49, 16)
-		Me.CASAME.TabIndex = KEY_DELETE
+		Me.CASAME.TabIndex = 46
 		Me.CASAME.Text = "AME"
 		Me.ToolTip1.SetToolTip(Me.CASAME, "Cochez ici dans le cas de l'aide médicale d'état de base")
 		Me.CASAME.UseVisualStyleBackColor = False
