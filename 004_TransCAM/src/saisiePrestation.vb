@@ -167,9 +167,9 @@ Module saisiePrestation
                     End If
                 End If
 
-            ' Codes up to space, the apostrophe, codes above 255 (the value of SP_ERROR_COLOR) and
+            ' Codes up to space, the apostrophe, codes above 255 and
             ' lowercase "w" insert nothing, but the field is still rechecked and redrawn below.
-            Case Is <= SP_KEYSPACE, SP_KEYGASP, Is > SP_ERROR_COLOR, Asc("w")
+            Case Is <= SP_KEYSPACE, SP_KEYGASP, Is > 255, Asc("w")
 
             ' Code 187 is inserted as "+".
             Case 187
