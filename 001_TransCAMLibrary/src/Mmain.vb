@@ -1058,20 +1058,20 @@ Erreur_format_date_systeme:
         ' rechercher les applications ouvertes pour retrouver le numero de processus
         indexi = fu32_TaskList()
 
-        For kkinsi1 = 1 To indexi
+        For iTache = 1 To indexi
 
             ' A running window whose caption contains vnameapp, other than a tooltips window, is
             ' brought back instead of starting a second copy.
-            If InStr(fu32_TabTaskList(kkinsi1).pAppCaption, vnameapp) <> 0 And _
-                    InStr(fu32_TabTaskList(kkinsi1).pAppClass, "tooltips") = 0 Then
+            If InStr(fu32_TabTaskList(iTache).pAppCaption, vnameapp) <> 0 And _
+                    InStr(fu32_TabTaskList(iTache).pAppClass, "tooltips") = 0 Then
                 ' si application déjà ouverte la reactiver
-                classi = Trim(fu32_TabTaskList(kkinsi1).pAppClass)
-                namei = Trim(fu32_TabTaskList(kkinsi1).pAppCaption)
+                classi = Trim(fu32_TabTaskList(iTache).pAppClass)
+                namei = Trim(fu32_TabTaskList(iTache).pAppCaption)
 
                 Exit For
 
             End If
-        Next kkinsi1
+        Next iTache
 
         If classi = "" Then
 

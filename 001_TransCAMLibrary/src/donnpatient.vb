@@ -156,22 +156,22 @@ Public Module donnpatient
         Dim dossier As String = ""
         ' The buffer is 255 characters, and GetPrivateProfileString returns the number of
         ' characters copied without the terminator, so Left keeps only the value read.
-        Dim chainedethilqdmquotedee As New VB6.FixedLengthString(255)
+        Dim tampon As New VB6.FixedLengthString(255)
         Dim Longueur As Integer
         ' The buffer is refilled with spaces before each read so each call gets a full
         ' 255-character buffer.
-        chainedethilqdmquotedee.Value = Space(255)
-        Longueur = GetPrivateProfileString("dorderix", "dossiertemp", "c:\transcam", chainedethilqdmquotedee.Value, 255, tcecini$)
-        dossiertemp = Left(chainedethilqdmquotedee.Value, Longueur)
+        tampon.Value = Space(255)
+        Longueur = GetPrivateProfileString("dorderix", "dossiertemp", "c:\transcam", tampon.Value, 255, tcecini$)
+        dossiertemp = Left(tampon.Value, Longueur)
         If Right(dossier, 1) <> "\" Then dossiertemp = dossiertemp + "\"
-        chainedethilqdmquotedee.Value = Space(255)
-        Longueur = GetPrivateProfileString("dorderix", "dossier", "c:\transcam", chainedethilqdmquotedee.Value, 255, tcecini$)
-        dossier = Left(chainedethilqdmquotedee.Value, Longueur)
+        tampon.Value = Space(255)
+        Longueur = GetPrivateProfileString("dorderix", "dossier", "c:\transcam", tampon.Value, 255, tcecini$)
+        dossier = Left(tampon.Value, Longueur)
         ' Ensures the folder ends with a backslash before the file name is appended at the rename.
         If Right(dossier, 1) <> "\" Then dossier = dossier + "\"
-        chainedethilqdmquotedee.Value = Space(255)
-        Longueur = GetPrivateProfileString("dorderix", "fichiertemp", "test.ini", chainedethilqdmquotedee.Value, 255, tcecini$)
-        fichier = Left(chainedethilqdmquotedee.Value, Longueur)
+        tampon.Value = Space(255)
+        Longueur = GetPrivateProfileString("dorderix", "fichiertemp", "test.ini", tampon.Value, 255, tcecini$)
+        fichier = Left(tampon.Value, Longueur)
         exportdossiervitale(dossiertemp, dossier, fichier, benec)
     End Sub
     ''' <summary>

@@ -261,12 +261,12 @@ Partial Public Class ftableausuivitierspayants
 	
 	Private Sub visufacture()
 		Dim nofse As Long
-		Dim blah As Boolean
+		Dim jeviensdeerreur As Boolean
 		If grilledonnefacture(Listefs, Listefs.CurrentCell.RowIndex, nofse) = True Then
 			' Only claims with a positive number are shown.
 			If nofse > 0 Then
-				blah = False
-                Strfse.VisualiserActes(CInt(nofse), blah)
+				jeviensdeerreur = False
+                Strfse.VisualiserActes(CInt(nofse), jeviensdeerreur)
 			End If
 		End If
 	End Sub

@@ -424,24 +424,24 @@ Public Module impfds
 
     Function recherchecomp(ByRef rsa As DAO.Recordset, ByVal critere As String) As Integer
 
-        Dim soso As String
-        soso = ""
+        Dim sqlstr As String
+        sqlstr = ""
         ' Doubling single quotes keeps the criterion inside its SQL string literal.
         critere = Replace(critere, "'", "''")
         If triencours2comp = "" Then
             If triencourscomp = "" And descencourscomp = "" Then
                 ' The trailing * is the Access LIKE wildcard, so each field matches values that
                 ' start with the criterion.
-                soso = "select * from mutuelles4 where (specialite=" & situcps(situec).Fields(13) & ") and (numcontrat like '" & critere & "*' or criteresecondaire like '" & critere & "*' or identsignataire like '" & critere & "*' or libellesignataire like '" & critere & "*' or libelleorganisme like '" & critere & "*')"
-            Else : soso = "select * from mutuelles4 where (specialite=" & situcps(situec).Fields(13) & ") and (numcontrat like '" & critere & "*' or criteresecondaire like '" & critere & "*' or identsignataire like '" & critere & "*' or libellesignataire like '" & critere & "*' or libelleorganisme like '" & critere & "*') order by " & triencourscomp & descencourscomp
+                sqlstr = "select * from mutuelles4 where (specialite=" & situcps(situec).Fields(13) & ") and (numcontrat like '" & critere & "*' or criteresecondaire like '" & critere & "*' or identsignataire like '" & critere & "*' or libellesignataire like '" & critere & "*' or libelleorganisme like '" & critere & "*')"
+            Else : sqlstr = "select * from mutuelles4 where (specialite=" & situcps(situec).Fields(13) & ") and (numcontrat like '" & critere & "*' or criteresecondaire like '" & critere & "*' or identsignataire like '" & critere & "*' or libellesignataire like '" & critere & "*' or libelleorganisme like '" & critere & "*') order by " & triencourscomp & descencourscomp
             End If
         Else
             If triencourscomp = "" And descencourscomp = "" Then
-                soso = "select * from mutuelles4 where (specialite=" & situcps(situec).Fields(13) & ") and (numcontrat like '" & critere & "*' or criteresecondaire like '" & critere & "*' or identsignataire like '" & critere & "*' or libellesignataire like '" & critere & "*' or libelleorganisme like '" & critere & "*') order by " & triencours2comp
-            Else : soso = "select * from mutuelles4 where (specialite=" & situcps(situec).Fields(13) & ") and (numcontrat like '" & critere & "*' or criteresecondaire like '" & critere & "*' or identsignataire like '" & critere & "*' or libellesignataire like '" & critere & "*' or libelleorganisme like '" & critere & "*') order by " & triencourscomp & descencourscomp & ", " & triencours2comp
+                sqlstr = "select * from mutuelles4 where (specialite=" & situcps(situec).Fields(13) & ") and (numcontrat like '" & critere & "*' or criteresecondaire like '" & critere & "*' or identsignataire like '" & critere & "*' or libellesignataire like '" & critere & "*' or libelleorganisme like '" & critere & "*') order by " & triencours2comp
+            Else : sqlstr = "select * from mutuelles4 where (specialite=" & situcps(situec).Fields(13) & ") and (numcontrat like '" & critere & "*' or criteresecondaire like '" & critere & "*' or identsignataire like '" & critere & "*' or libellesignataire like '" & critere & "*' or libelleorganisme like '" & critere & "*') order by " & triencourscomp & descencourscomp & ", " & triencours2comp
             End If
         End If
-        rsa = bdd.OpenRecordset(soso, DAO.RecordsetTypeEnum.dbOpenDynaset)
+        rsa = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
         If rsa.EOF And rsa.EOF Then
             recherchecomp = 0
         Else
