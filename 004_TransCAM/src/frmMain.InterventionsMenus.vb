@@ -370,10 +370,10 @@ Partial Friend Class frmMain
 	
 	Public Sub MnuFileprintfac_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MnuFileprintfac.Click
 		Dim frep As Integer
-		Dim okok As MsgBoxResult
+		Dim reponse As MsgBoxResult
 		
 		If benec = 0 Then
-			okok = MsgBox("Il faut au moins choisir un patient" & Chr(10) & Chr(13) & "Ou bien lire une carte VITALE", MsgBoxStyle.OkOnly)
+			reponse = MsgBox("Il faut au moins choisir un patient" & Chr(10) & Chr(13) & "Ou bien lire une carte VITALE", MsgBoxStyle.OkOnly)
 			Exit Sub
 		End If
 		'****option publique lue dans l'ini
