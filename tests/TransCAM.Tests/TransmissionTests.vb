@@ -12,7 +12,7 @@ Imports Xunit
 <Collection("bibliotheque")>
 Public Class TransmissionTests
     Implements IDisposable
-    Const No As Integer = 42
+    Const NoFse As Integer = 42
     Private ReadOnly culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
 
     Public Sub New()
@@ -40,7 +40,7 @@ Public Class TransmissionTests
             Assert.Equal({CInt(structures_publiques_fse.EtatLot.ETATLOT_ARLRECU), True}, {CInt(lot(0)), CBool(lot(1))})
             Assert.True(BaseDeTest.Lire("select SDES_ACCEPTEE from stockage_DES")(0))
             Dim paiement = BaseDeTest.Lire("select fsecreation, montantact, retourtraite from retourpaiements")
-            Assert.Equal({No, 17.5, "P"}, {paiement(0), paiement(1), paiement(2)})
+            Assert.Equal({NoFse, 17.5, "P"}, {paiement(0), paiement(1), paiement(2)})
         End Using
     End Sub
 
@@ -58,7 +58,7 @@ Public Class TransmissionTests
             Choisir(Sub(f) f.trErrTrans.PerformClick(),
                     Sub(f)
                         Dim erreurs = DirectCast(f, ErreursTrans).Listeerreur
-                        Cliquer(erreurs, erreurs.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value).EndsWith("[" & No & "]")).Index, 0)
+                        Cliquer(erreurs, erreurs.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.Cells(0).Value).EndsWith("[" & NoFse & "]")).Index, 0)
                         DirectCast(f, ErreursTrans).bARL.PerformClick()
                     End Sub,
                     Sub(f) arl = String.Concat(DirectCast(f, visuarl).Listearl.Items.Cast(Of String)()))
@@ -83,7 +83,7 @@ Public Class TransmissionTests
     ''' one. True when the sheet's row, clicked once, enabled Signer la facture.
     ''' </summary>
     Private Shared Function EnvoyerEtLireLesRetours(base As BaseDeTest, assureur As AssureurDeTest) As Boolean
-        assureur.Preparer(No)
+        assureur.Preparer(NoFse)
         structures_publiques_librairie.fisisoinini = IO.Path.Combine(base.Dossier, "transcam.ini")
         Choisir(Sub(f) f.trSign.PerformClick(),
                 Sub(f)
@@ -146,7 +146,7 @@ Public Class TransmissionTests
     <Fact>
     Public Sub TheSecureMailReplyIsLeftInItsRecipientsBox()
         Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier)
-            assureur.Preparer(No)
+            assureur.Preparer(NoFse)
             Dim hote As New Interface_pour_library_transCAM_entree()
             Teleservices.structures_publiques_generalesVB.teleservices_librairie = New Interface_teleservices_entree()
             Teleservices.structures_publiques_generalesVB.teleservices_dossier_patient = hote

@@ -40,7 +40,7 @@ Public Class AssureurDeTest
     ''' the settings of the transmission (Internet, mailboxes in the test's folder, the mail settings
     ''' of its invoicing number pointing at the stand-in), and one FSE stored with its CPAM payment.
     ''' </summary>
-    Public Sub Preparer(No As Integer)
+    Public Sub Preparer(NoFse As Integer)
         Dim d = dossier
         File.WriteAllLines(Path.Combine(d, "cps.txt"), {"code=4321", "1|0|8|99900012345|6|22|DUPONT|JEANNE",
             "2|01|0|1|31|4|999000123|4|CABINET DUPONT|991234567|8|||1|01|24|00|0|0|0|1|1"})
@@ -77,17 +77,17 @@ Public Class AssureurDeTest
 
         TransCAM_Library.accesbd32.bdd.Execute("insert into praticien (noidentfac, cleidentfac, noidentnat, nomps) values ('991234567', '8', '99900012345', 'DUPONT')")
         cps.identtableprat = TransCAM_Library.accesbd32.bdd.OpenRecordset("select IdPS from praticien").Fields(0).Value
-        TransCAM_Library.accesbd32.bdd.Execute("insert into paiements (identpaiement, nofse, typetierspayant, montantdu, montanttotal) values (1, " & No & ", 'CPAM', 17.5, 25)")
+        TransCAM_Library.accesbd32.bdd.Execute("insert into paiements (identpaiement, nofse, typetierspayant, montantdu, montanttotal) values (1, " & NoFse & ", 'CPAM', 17.5, 25)")
         Dim ds As New Stockage.descsto With {.datfse = Today, .nompatient = "DURAND", .prenompatient = "LÉA", .nosecu = "2900613055012",
             .typefs = "E", .type_facture = "1", .codepraticien = cps.identtableprat, .identps = "991234567", .cleidentps = "8",
             .noemetteur = "9912345678", .nomprat = "DUPONT"}
         Dim blocs(4) As SSVBloc
-        blocs(0) = New SSVBloc With {.Type = 1110, .Fields = {Format(No, "000000000"), "1", Format(Today, "yyyyMMdd") & "0000"}, .FieldsCount = 3}
+        blocs(0) = New SSVBloc With {.Type = 1110, .Fields = {Format(NoFse, "000000000"), "1", Format(Today, "yyyyMMdd") & "0000"}, .FieldsCount = 3}
         blocs(1) = New SSVBloc With {.Type = 101, .Fields = {"0", "0123456789", "20301231", "", "", "", "0", "2900613055012", "11", "01", "751", "0001"}, .FieldsCount = 12}
         blocs(2) = New SSVBloc With {.Type = 1610, .Fields = {"0001", "", "", "C", "", "2500", "", "100", "01", "01", "2500", "2500", "70", "1750"}, .FieldsCount = 14}
         Stockage.Stocker(TransCAM_Library.accesbd32.bdd, "stockage", Stockage.CreerStockage(TransCAM_Library.accesbd32.bdd, "stockage", ds), blocs)
-        TransCAM_Library.accesbd32.bdd.Execute("update stockage_DES set SDES_CODE = " & No)
-        TransCAM_Library.accesbd32.bdd.Execute("update stockage_FSE set SFSE_CODE_STOCK = " & No)
+        TransCAM_Library.accesbd32.bdd.Execute("update stockage_DES set SDES_CODE = " & NoFse)
+        TransCAM_Library.accesbd32.bdd.Execute("update stockage_FSE set SFSE_CODE_STOCK = " & NoFse)
     End Sub
 
     ''' <summary>The insurer answers each lot it received by a message in the sender's mailbox.</summary>

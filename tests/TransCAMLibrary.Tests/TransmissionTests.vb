@@ -12,7 +12,7 @@ Imports lib_ = TransCAM_Library.structures_publiques_librairie
 <Collection("bibliotheque")>
 Public Class TransmissionTests
     Implements IDisposable
-    Const No As Integer = 42
+    Const NoFse As Integer = 42
     ReadOnly culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
 
     ''' <summary>Closes the questions the transmission asks (the error list to show), as a user who answers no.</summary>
@@ -40,8 +40,8 @@ Public Class TransmissionTests
     <Fact>
     Public Sub ComplaintReportIsSent()
         Using base As New BaseDeTest(), assureur As New AssureurDeTest(base.Dossier)
-            assureur.Preparer(No)
-            Stockage.SignerFSEStockee(accesbd32.bdd, "stockage", No)
+            assureur.Preparer(NoFse)
+            Stockage.SignerFSEStockee(accesbd32.bdd, "stockage", NoFse)
             MettreEnLot()
             Transmit.Transmission(0)
             Reclamer("Part AMO non reçue")
@@ -55,7 +55,7 @@ Public Class TransmissionTests
 
     ''' <summary>The report's screen on the invoice's AMO part, its object typed, sent.</summary>
     Private Shared Sub Reclamer(objet As String)
-        Dim rapport As New RapportDeReclamation With {.noFse = No, .partAmo = True}
+        Dim rapport As New RapportDeReclamation With {.noFse = NoFse, .partAmo = True}
         rapport.Show()
         rapport.reclamationText.Text = objet
         rapport.btEnvoyer.PerformClick()
