@@ -346,9 +346,9 @@ Partial Friend Class Formsoin
         ' A failed entry only changes the text colour, and the save buttons keep their previous
         ' state.
         If IsNumeric(entree) = False Then
-            Me.Montantregle.ForeColor = System.Drawing.ColorTranslator.FromOle(&HFF)
+            Me.Montantregle.ForeColor = System.Drawing.ColorTranslator.FromOle(vbRed)
         Else
-            Me.Montantregle.ForeColor = System.Drawing.ColorTranslator.FromOle(&H80000008)
+            Me.Montantregle.ForeColor = System.Drawing.ColorTranslator.FromOle(vbWindowText)
             ' CheckState 1 is Checked. If either tpamo or tpcomp is ticked, the payment is
             ' measured against mtdu; otherwise it is measured against mttotal.
             If Me.tpamo.CheckState = 1 Or Me.tpcomp.CheckState = 1 Then

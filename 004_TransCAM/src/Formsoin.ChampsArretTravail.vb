@@ -37,9 +37,9 @@ Partial Friend Class Formsoin
 				' Text that is not a date leaves the end date as it was and is shown in red.
 				If t(5).Text = "" Or IsDate(t(5).Text) Then
 					facfse.ident.atdatefin = t(5).Text
-					t(5).ForeColor = ColorTranslator.FromOle(&H80000008)
+					t(5).ForeColor = ColorTranslator.FromOle(vbWindowText)
 				Else
-					t(5).ForeColor = ColorTranslator.FromOle(&HFF)
+					t(5).ForeColor = ColorTranslator.FromOle(vbRed)
 				End If
 		End Select
 	End Sub

@@ -20,8 +20,8 @@ Partial Friend Class Formsoin
 		' Invalid non-empty text leaves the stored date unchanged. Only an empty field clears it,
 		' and only a valid date replaces it.
 		If Not IsDate(datact(Index).Text) Then 
-			' OLE colours are BGR, so &HFF is pure red.
-			datact(Index).ForeColor = ColorTranslator.FromOle(&HFF)
+			' OLE colours are BGR, so vbRed (&HFF) is pure red.
+			datact(Index).ForeColor = ColorTranslator.FromOle(vbRed)
 			If datact(Index).Text = "" Then
 				'UPGRADE_WARNING: Couldn't resolve default property of object saisiefse(Index).datesaisie. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
 				saisiefse(pfds.premlig + Index).datesaisie = ""
@@ -48,7 +48,7 @@ Partial Friend Class Formsoin
 		If facfse.ident.dateDeReferencePartComplementaire = Strfse.identfse.typeDateReferenceComplementaire.cTrim0 Then
 			date_de_reference_AMC = date_de_reference_AMO
 		End If
-		datact(Index).ForeColor = ColorTranslator.FromOle(&H80000008)
+		datact(Index).ForeColor = ColorTranslator.FromOle(vbWindowText)
 		'P2V-MV3-68
 		If ps_concerne_parcours() And IsDate(datact(Index).Text) Then
 			Dim ai As Integer = 0
@@ -260,14 +260,14 @@ Partial Friend Class Formsoin
 		If IsDate(datefds.Text) Then 
 			' Invalid text leaves datfse at its previous value; only the colour changes.
 			facfse.ident.datfse = CDate(datefds.Text)
-			datefds.ForeColor = ColorTranslator.FromOle(&H80000008)
+			datefds.ForeColor = ColorTranslator.FromOle(vbWindowText)
 			' The complementary reference date follows the sheet date only under the cDFSE
 			' setting.
 			If facfse.ident.dateDeReferencePartComplementaire = Strfse.identfse.typeDateReferenceComplementaire.cDFSE Then
 				date_de_reference_AMC = facfse.ident.datfse
 			End If
 		Else
-			datefds.ForeColor = ColorTranslator.FromOle(&HFF)
+			datefds.ForeColor = ColorTranslator.FromOle(vbRed)
 		End If
 	End Sub
 	
@@ -308,9 +308,9 @@ Partial Friend Class Formsoin
 	Private Sub datenc_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles datenc.TextChanged
 		datenc.Text = trtdatechange(datenc)
 		If IsDate(datenc.Text) Then 
-			datenc.ForeColor = ColorTranslator.FromOle(&H80000008)
+			datenc.ForeColor = ColorTranslator.FromOle(vbWindowText)
 		Else
-			datenc.ForeColor = ColorTranslator.FromOle(&HFF)
+			datenc.ForeColor = ColorTranslator.FromOle(vbRed)
 		End If
 	End Sub
 	
@@ -361,12 +361,12 @@ Partial Friend Class Formsoin
 	Private Sub datmat_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles datmat.TextChanged
 		datmat.Text = trtdatechange(datmat)
 		If Not IsDate(datmat.Text) Then 
-			datmat.ForeColor = ColorTranslator.FromOle(&HFF)
+			datmat.ForeColor = ColorTranslator.FromOle(vbRed)
 		Else
 			' dateacc also writes dateaccmat, so whichever field changed last sets the value. This
 			' field updates it only for a valid date.
 			facfse.ident.dateaccmat = datmat.Text
-			datmat.ForeColor = ColorTranslator.FromOle(&H80000008)
+			datmat.ForeColor = ColorTranslator.FromOle(vbWindowText)
 		End If
 	End Sub
 	

@@ -339,9 +339,9 @@ Partial Friend Class Formsoin
 			Case 0
 				If saiprescripteur(0).Text = "" Or IsDate(saiprescripteur(0).Text) Then
 					facfse.ident.datpres = saiprescripteur(0).Text
-					saiprescripteur(0).ForeColor = ColorTranslator.FromOle(&H80000008)
+					saiprescripteur(0).ForeColor = ColorTranslator.FromOle(vbWindowText)
 				Else
-					saiprescripteur(0).ForeColor = ColorTranslator.FromOle(&HFF)
+					saiprescripteur(0).ForeColor = ColorTranslator.FromOle(vbRed)
 				End If
 				recalculFeuille()
 			Case 2
@@ -405,9 +405,9 @@ Partial Friend Class Formsoin
 	' The origin of the proof piece only means something with its nature.
 	Private Sub origpj_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles origpj.TextChanged
 		If origpj.Text <> "" And Combonpj.SelectedIndex = -1 Then
-			origpj.ForeColor = ColorTranslator.FromOle(&HFF)
+			origpj.ForeColor = ColorTranslator.FromOle(vbRed)
 		Else
-			origpj.ForeColor = ColorTranslator.FromOle(&H80000008)
+			origpj.ForeColor = ColorTranslator.FromOle(vbWindowText)
 		End If
 	End Sub
 
