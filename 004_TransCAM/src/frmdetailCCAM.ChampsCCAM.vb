@@ -266,7 +266,7 @@ Partial Friend Class frmdetailCCAM
     ''' </summary>
     Private Sub ouvrirListeSurPlus(ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs, ByVal c As System.Windows.Forms.TextBox, ByVal Index As Short)
         Dim KeyAscii As Short = Asc(UCase(eventArgs.KeyChar))
-        If KeyAscii = 43 Then
+        If KeyAscii = PLUS Then
             DET_AfficherListeChoix(ccam(Index).Text, act(Index).Text, c, Index, False)
             KeyAscii = 0
         End If

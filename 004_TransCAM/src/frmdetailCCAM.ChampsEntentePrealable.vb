@@ -14,7 +14,7 @@ Partial Friend Class frmdetailCCAM
         Dim Index As Short = comp.GetIndex(eventSender)
         ' Code 43 is "+". It opens the pick list just under the field instead of being typed, and
         ' the key is then swallowed by setting it to 0.
-        If KeyAscii = 43 Then
+        If KeyAscii = PLUS Then
             ' The list lies inside the form, not the frame, so the frame offset is added to the
             ' field's position: field top + field height + frame top.
             List2.Top = ImprimanteUtil._TwipsToPixelsY(ImprimanteUtil._PixelsToTwipsY(comp(Index).Top) + ImprimanteUtil._PixelsToTwipsY(comp(Index).Height) + ImprimanteUtil._PixelsToTwipsY(FrameNGAP.Top))
@@ -75,7 +75,7 @@ Partial Friend Class frmdetailCCAM
         Dim Index As Short = crccam.GetIndex(eventSender)
         ' Characters are upper-cased before the "+" test; "+" itself is unchanged by this.
         KeyAscii = Asc(UCase(Chr(KeyAscii)))
-        If KeyAscii = 43 Then
+        If KeyAscii = PLUS Then
             DET_AfficherListeChoix(ccam(Index).Text, act(Index).Text, crccam(Index), Index, False)
             KeyAscii = 0
         End If
@@ -206,7 +206,7 @@ Partial Friend Class frmdetailCCAM
         conv_keyascii(eventArgs) 'changement detail fse 22/06/2009
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
         Dim Index As Short = ep.GetIndex(eventSender)
-        If KeyAscii = 43 Then
+        If KeyAscii = PLUS Then
             List4.Top = ImprimanteUtil._TwipsToPixelsY(ImprimanteUtil._PixelsToTwipsY(ep(Index).Top) + ImprimanteUtil._PixelsToTwipsY(ep(Index).Height) + ImprimanteUtil._PixelsToTwipsY(FrameNGAP.Top))
             List4.Left = ImprimanteUtil._TwipsToPixelsX(ImprimanteUtil._PixelsToTwipsX(ep(Index).Left) + ImprimanteUtil._PixelsToTwipsX(FrameNGAP.Left))
             List4.Visible = True
@@ -259,7 +259,7 @@ Partial Friend Class frmdetailCCAM
         Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
         Dim Index As Short = epccam.GetIndex(eventSender)
         KeyAscii = Asc(UCase(Chr(KeyAscii)))
-        If KeyAscii = 43 Then
+        If KeyAscii = PLUS Then
             DET_AfficherListeChoix(ccam(Index).Text, act(Index).Text, epccam(Index), Index, False)
             KeyAscii = 0
         End If

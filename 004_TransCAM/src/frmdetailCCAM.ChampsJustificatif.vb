@@ -82,7 +82,7 @@ Partial Friend Class frmdetailCCAM
         Dim Index As Short = just.GetIndex(eventSender)
         ' 43 is the "+" key. It opens the justification list instead of being typed, and setting
         ' KeyAscii to 0 marks the key as handled.
-        If KeyAscii = 43 Then
+        If KeyAscii = PLUS Then
             ' The list sits on the form while the box sits inside FrameNGAP, so the frame offset
             ' is added to place the list just under the box.
             List1.Top = Teleservices.ImprimanteUtil._TwipsToPixelsY(Teleservices.ImprimanteUtil._PixelsToTwipsY(just(Index).Top) + Teleservices.ImprimanteUtil._PixelsToTwipsY(just(Index).Height) + Teleservices.ImprimanteUtil._PixelsToTwipsY(Me.FrameNGAP.Top))
@@ -191,7 +191,7 @@ Partial Friend Class frmdetailCCAM
         Dim Index As Short = just1.GetIndex(eventSender)
         ' The key is upper-cased, so a lowercase letter is entered in capitals.
         KeyAscii = Asc(UCase(Chr(KeyAscii)))
-        If KeyAscii = 43 Then
+        If KeyAscii = PLUS Then
             Call DET_AfficherListeChoix(ccam(Index).Text, act(Index).Text, just1(Index), Index, False)
             KeyAscii = 0
         End If

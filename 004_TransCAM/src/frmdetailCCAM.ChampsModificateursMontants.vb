@@ -22,7 +22,7 @@ Partial Friend Class frmdetailCCAM
     Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
     Dim Index As Short = mod1.GetIndex(eventSender)
     KeyAscii = Asc(UCase(Chr(KeyAscii)))
-    If KeyAscii = 43 Then 'touche +
+    If KeyAscii = PLUS Then 'touche +
       DET_AfficherListeChoix(ccam(Index).Text, act(Index).Text, mod1(Index), Index, False)
       KeyAscii = 0
     End If
@@ -55,7 +55,7 @@ Partial Friend Class frmdetailCCAM
     Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
     Dim Index As Short = mod2.GetIndex(eventSender)
     KeyAscii = Asc(UCase(Chr(KeyAscii)))
-    If KeyAscii = 43 Then 'touche +
+    If KeyAscii = PLUS Then 'touche +
       DET_AfficherListeChoix(ccam(Index).Text, act(Index).Text, mod2(Index), Index, False)
       KeyAscii = 0
     End If
@@ -84,7 +84,7 @@ Partial Friend Class frmdetailCCAM
     Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
     Dim Index As Short = mod3.GetIndex(eventSender)
     KeyAscii = Asc(UCase(Chr(KeyAscii)))
-    If KeyAscii = 43 Then 'touche +
+    If KeyAscii = PLUS Then 'touche +
       DET_AfficherListeChoix(ccam(Index).Text, act(Index).Text, mod3(Index), Index, False)
       KeyAscii = 0
     End If
@@ -113,7 +113,7 @@ Partial Friend Class frmdetailCCAM
     Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
     Dim Index As Short = mod4.GetIndex(eventSender)
     KeyAscii = Asc(UCase(Chr(KeyAscii)))
-    If KeyAscii = 43 Then 'touche +
+    If KeyAscii = PLUS Then 'touche +
       DET_AfficherListeChoix(ccam(Index).Text, act(Index).Text, mod4(Index), Index, False)
       KeyAscii = 0
     End If
@@ -362,7 +362,7 @@ Partial Friend Class frmdetailCCAM
     Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
     Dim Index As Short = ph.GetIndex(eventSender)
     KeyAscii = Asc(UCase(Chr(KeyAscii)))
-    If KeyAscii = 43 Then 'touche +
+    If KeyAscii = PLUS Then 'touche +
       DET_AfficherListeChoix(ccam(Index).Text, act(Index).Text, ph(Index), Index, False)
       KeyAscii = 0
     End If
@@ -429,7 +429,7 @@ Partial Friend Class frmdetailCCAM
     Dim KeyAscii As Short = Asc(eventArgs.KeyChar)
     Dim Index As Short = qd.GetIndex(eventSender)
 
-    If KeyAscii = 43 Then 'touche +
+    If KeyAscii = PLUS Then 'touche +
       ' qd sits inside FrameNGAP, so the frame offset is added to place the list just below the
       ' field.
       List3.Top = ImprimanteUtil._TwipsToPixelsY(ImprimanteUtil._PixelsToTwipsY(qd(Index).Top) + ImprimanteUtil._PixelsToTwipsY(qd(Index).Height) + ImprimanteUtil._PixelsToTwipsY(FrameNGAP.Top))

@@ -20,7 +20,7 @@ Partial Friend Class frmdetailCCAM
 		
 		' After upper-casing, 43 is "+". It opens the choice list for this row, and the key is
 		' swallowed so it never reaches the text box.
-		If KeyAscii = 43 Then
+		If KeyAscii = PLUS Then
             DET_AfficherListeChoix(ccam(Index).Text, act(Index).Text, RE(Index), Index, False)
             KeyAscii = 0
 		End If
@@ -180,7 +180,7 @@ Partial Friend Class frmdetailCCAM
 		Dim Index As Short = SC.GetIndex(eventSender)
         KeyAscii = Asc(VB.UCase(Chr(KeyAscii)))
 		
-		If KeyAscii = 43 Then
+		If KeyAscii = PLUS Then
             DET_AfficherListeChoix(ccam(Index).Text, act(Index).Text, SC(Index), Index, False)
             KeyAscii = 0
 		End If
