@@ -64,7 +64,7 @@ Partial Friend Class Formsoin
 			prescs(L).Top = datact(L).Top
 			sigpres(L).Top = datact(L).Top
 			BTA(L).Top = BTA(0).Top + L * hauteurligne
-			BTA(L).Text = CInt(pfds.premlig + L + 1).ToString("00")
+			BTA(L).Text = (pfds.premlig + L + 1).ToString("00")
 			datact(L).Visible = L < pfds.nbligs1
 			tableaucp(L).Visible = L < pfds.nbligs1
 			ordo(L).Visible = L < pfds.nbligs1
@@ -180,7 +180,7 @@ Partial Friend Class Formsoin
 				ordo(L).Text = ""
 				prescs(L).Text = ""
 				sigpres(L).Text = ""
-				BTA(L).Text = CInt(L + 1).ToString("00")
+				BTA(L).Text = (L + 1).ToString("00")
 			Next L
 		End If
 		t(4).Text = ""

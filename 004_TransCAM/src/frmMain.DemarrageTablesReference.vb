@@ -147,7 +147,7 @@ Partial Friend Class frmMain
             Formsoin.FormSoin_Instance.datact(k).Text = saisiefse(pfds.premlig + k).datesaisie
             forclost = False
             SP_Gotfocus(Formsoin.FormSoin_Instance.tableaucp(k), saisiefse(pfds.premlig + k).prestasaisie, pfds.premlig + k, True)
-            Formsoin.FormSoin_Instance.BTA(k).Text = CInt(pfds.premlig + k + 1).ToString("00")
+            Formsoin.FormSoin_Instance.BTA(k).Text = (pfds.premlig + k + 1).ToString("00")
         Next k
         Formsoin.FormSoin_Instance.cp_Click(Formsoin.FormSoin_Instance.tableaucp(der - pfds.premlig), New System.EventArgs())
     End Sub

@@ -146,7 +146,7 @@ Partial Class frmMain
                         saisiefse(indpr).prestasaisie = saisiefse(indpr - 1).prestasaisie
                         ' Unlike the "later" variant, the copied line is dated today rather than
                         ' the day after the previous line.
-                        saisiefse(indpr).datesaisie = CDate(Now).ToString("dd/MM/yyyy")
+                        saisiefse(indpr).datesaisie = Now.ToString("dd/MM/yyyy")
                         If indpr >= pfds.premlig And indpr <= (pfds.premlig + pfds.nbligs1 - 1) Then
                             SP_LostFocus(Formsoin.FormSoin_Instance.tableaucp(pfds.oligec - pfds.premlig), saisiefse(pfds.oligec).prestasaisie, pfds.oligec)
                             set_parametres_ligne_presta()
