@@ -383,9 +383,9 @@ Public Module AnnuaireAMCService
 
                 ' Code 9, and code 3 when the user declines to refine, fall through to the "OK"
                 ' log line and then return False with resultat_annuaire unchanged.
-                If CType(ResultatOuputData, fr.annuaireamc.ws.OutputData).etat_demande.code_retour = 9 Then
+                If ResultatOuputData.etat_demande.code_retour = 9 Then
 
-                ElseIf CType(ResultatOuputData, fr.annuaireamc.ws.OutputData).etat_demande.code_retour = 3 Then
+                ElseIf ResultatOuputData.etat_demande.code_retour = 3 Then
                     'Demande affinage de la recherche
                     If MsgBox("Trop de résultats, souhaitez vous affiner vos critères de recherche ?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                         ' Lets the caller tell a refine request apart from a failed search, since
@@ -398,7 +398,7 @@ Public Module AnnuaireAMCService
                     Return False
                 ElseIf ResultatOuputData.resultats.Length = 1 And DeclareCS32.GetPrivateProfileInt("general",
                                             "afficheconventionunique", 0, tcecini) = 0 Then
-                    resultat_annuaire = CType(ResultatOuputData, fr.annuaireamc.ws.OutputData).resultats(0)
+                    resultat_annuaire = ResultatOuputData.resultats(0)
                     Return True
                 Else
                     'ResultatOuputData.resultats avec + 1 résultat
@@ -408,13 +408,13 @@ Public Module AnnuaireAMCService
                     fm_choixconvention.Show()
                     fm_choixconvention.windicechoixcomp = 0
                     fm_choixconvention.wcontchoixcomp = ""
-                    res = fm_choixconvention.remplirlistecompDeResultats(CType(ResultatOuputData, fr.annuaireamc.ws.OutputData).resultats, fm_choixconvention, fm_choixconvention.lv1, "")
+                    res = fm_choixconvention.remplirlistecompDeResultats(ResultatOuputData.resultats, fm_choixconvention, fm_choixconvention.lv1, "")
                     fm_choixconvention.Visible = False
                     fm_choixconvention.ShowDialog()
                     Dim monrous = fm_choixconvention.wcontchoixcomp
                     ' windicechoixcomp is 1-based. If the dialog closes with it still at 0, the
                     ' index is -1, and the outer Catch logs the error and returns False.
-                    resultat_annuaire = CType(ResultatOuputData, fr.annuaireamc.ws.OutputData).resultats(fm_choixconvention.windicechoixcomp - 1)
+                    resultat_annuaire = ResultatOuputData.resultats(fm_choixconvention.windicechoixcomp - 1)
 
                     Return True
                 End If

@@ -587,13 +587,13 @@ changer_type_fse:
             lRetour = GetPrivateProfileString("messagecertificat", "dernieredatemessage", "", dernieredatemessage, 255, tcecini)
             dernieredatemessage = Trim(Left(dernieredatemessage, lRetour))
             If IsDate(dernieredatemessage) Then
-                If Format(CDate(Now), "dd/MM/yyyy") <> dernieredatemessage Then
+                If Format(Now, "dd/MM/yyyy") <> dernieredatemessage Then
                     MsgBox("Les certificats de chiffrement utilisés sont périmés et doivent être mis à jour" & vbCrLf & "Veuillez contacter votre éditeur ou votre distributeur")
-                    Call WritePrivateProfileString("messagecertificat", "dernieredatemessage", Format(CDate(Now), "dd/MM/yyyy"), tcecini)
+                    Call WritePrivateProfileString("messagecertificat", "dernieredatemessage", Format(Now, "dd/MM/yyyy"), tcecini)
                 End If
             Else
                 MsgBox("Les certificats de chiffrement utilisés sont périmés et doivent être mis à jour" & vbCrLf & "Veuillez contacter votre éditeur ou votre distributeur")
-                Call WritePrivateProfileString("messagecertificat", "dernieredatemessage", Format(CDate(Now), "dd/MM/yyyy"), tcecini)
+                Call WritePrivateProfileString("messagecertificat", "dernieredatemessage", Format(Now, "dd/MM/yyyy"), tcecini)
             End If
 
             lRetour = 0

@@ -633,7 +633,7 @@ Partial Module mControlesCCAM
             RC15RC17 = True
             ' Result structures are read by index until 3531 or -4 is returned, at most 101 reads.
             For j = 0 To 100
-                erreur = FISISV_RecupStruct(CInt(j), buffer.Value, 10000)
+                erreur = FISISV_RecupStruct(j, buffer.Value, 10000)
                 If erreur = 3531 Then Exit For 'Sortie de la boucle
                 If erreur <> -4 Then 'Recup des controles avec erreurs
                     gsvmotcle.Buffer = buffer.Value

@@ -306,7 +306,7 @@ L0:
             ss = Fisisv32.FISISV_RecupStruct(1, param.Value, 32000)
             ' si le logiciel n'est pas TLA alors on passe ...
             If UCase$(Left(ssvbloc.Fields(5), 3)) <> "TLA" And Val(ssvbloc.Fields(4)) = 1 Then
-                If DVlecteur < CInt(DVslash3) Then
+                If DVlecteur < DVslash3 Then
                     DiagLog(False, "     Logiciel lecteur : " & DVlecteur & " (Version incorrecte)", True)
                     DiagLecteur = False
                 Else
@@ -324,14 +324,14 @@ L0:
                     If DiagLecteurTLA Then
                         ' A TLA reader is held to DVvitale; other multi-software readers are held
                         ' to DVslash3.
-                        If DVlecteur < CInt(DVvitale) Then
+                        If DVlecteur < DVvitale Then
                             DiagLog(False, "     Logiciel lecteur : " & DVlecteur & " (Version incorrecte)", True)
                             DiagLecteur = False
                         Else
                             DiagLog(False, "     Logiciel lecteur : " & DVlecteur & " (OK)", True)
                         End If
                     Else
-                        If DVlecteur < CInt(DVslash3) Then
+                        If DVlecteur < DVslash3 Then
                             DiagLog(False, "     Logiciel lecteur : " & DVlecteur & " (Version incorrecte)", True)
                             DiagLecteur = False
                         Else
@@ -392,11 +392,11 @@ L0:
         Klibre = VB6.Format(octetsparsecteur * secteurparcluster * (nclusterlibre / 1024), "0")
         Ktotal = VB6.Format(octetsparsecteur * secteurparcluster * (nclustertotal / 1024), "0")
 
-        Mlibre = VB6.Format((CDbl(Klibre) / 1024), "0.00")
-        Mtotal = VB6.Format((CDbl(Ktotal) / 1024), "0.00")
+        Mlibre = VB6.Format((Klibre / 1024), "0.00")
+        Mtotal = VB6.Format((Ktotal / 1024), "0.00")
 
-        Glibre = VB6.Format((CDbl(Mlibre) / 1024), "0.00")
-        Gtotal = VB6.Format((CDbl(Mtotal) / 1024), "0.00")
+        Glibre = VB6.Format((Mlibre / 1024), "0.00")
+        Gtotal = VB6.Format((Mtotal / 1024), "0.00")
 
         CalculerEspaceLibre = res
         Exit Function

@@ -317,7 +317,7 @@ coeffaux:
                 End If
                 'hack sinon je ne passe pas dans le if
                 If VITALE_TYPE_LECTURE <> 2 Then
-                    VITALE.benef(benec).Fields(VITALE_COMPL_MUTUELLE) = CStr(maj_amc)
+                    VITALE.benef(benec).Fields(VITALE_COMPL_MUTUELLE) = maj_amc
                 End If
             ElseIf (VITALE_TYPE_LECTURE = 0) Then
                 'avoir lu la carte vitale n'a plus aucune incidence sur le bas volet...

@@ -146,7 +146,7 @@ Partial Module trfsexml
                             ' An invalid date leaves datepj unchanged. A valid one is rewritten as
                             ' a dd/mm/yyyy string.
                             If Not IsDate(strxml) Then Exit Select
-                            facxml.ident.datepj = CStr(VB6.Format(CDate(strxml), "dd/mm/yyyy"))
+                            facxml.ident.datepj = VB6.Format(CDate(strxml), "dd/mm/yyyy")
                         Case "IDFSEORIGPJ"
                             ' Only numeric values of at most 3 characters after trimming are kept.
                             ' "12" is kept, while "1234" is dropped and the field keeps its
