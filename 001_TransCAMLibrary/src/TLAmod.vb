@@ -1852,8 +1852,7 @@ erreur:
         Dim oldCursor As Cursor = Cursor.Current
         Cursor.Current = Cursors.WaitCursor
         ' The cursor is restored on every path, including the PIN prompt.
-        Dim etat As AssertionFactory.CPS_Status = ServiceCommon.getCPS_Status()
-        Select Case etat
+        Select Case ServiceCommon.getCPS_Status()
             Case AssertionFactory.CPS_Status.CPS_ACTIVE
                 codepin2 = codepin : EchangeCPSok = 0
             Case AssertionFactory.CPS_Status.CPS_CHANGED, AssertionFactory.CPS_Status.CPS_NON_PRESENTE

@@ -36,8 +36,7 @@ Public Module TPACS
 
     Public Function estcontratcompACS(ByVal indbenef As Short, ByVal en_AME As Boolean) As String
         Dim code_service_AMO As String = VITALE.benef(indbenef).Fields(VITALE_SERVICE_AMO)
-        Dim no_contrat_complementaire As String = vbcartevitale.nocontratcomp(indbenef, date_de_reference_AMO, en_AME)
-        estcontratcompACS = estcontratcompACS_general(code_service_AMO, no_contrat_complementaire)
+        estcontratcompACS = estcontratcompACS_general(code_service_AMO, vbcartevitale.nocontratcomp(indbenef, date_de_reference_AMO, en_AME))
     End Function
 
     Public Sub determinecontratACS(ByVal indbenef As Short, ByVal en_AME As Boolean, Optional ByVal check5checked As Boolean = False)

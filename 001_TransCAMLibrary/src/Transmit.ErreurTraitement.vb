@@ -284,8 +284,7 @@ traite_erreur:
         Do While Not rsLots.EOF
             lYEnACombien += 1
 
-            Dim enteteBloc As SSVBloc = InterfaceSSV.SSVBuffer2Bloc(CStr(rsLots.Fields("ENV_BLOC").Value))
-            lCestGrosComment += Len(enteteBloc.Fields(0))
+            lCestGrosComment += Len(InterfaceSSV.SSVBuffer2Bloc(CStr(rsLots.Fields("ENV_BLOC").Value)).Fields(0))
 
             rsLots.MoveNext()
         Loop

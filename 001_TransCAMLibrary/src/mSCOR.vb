@@ -2209,9 +2209,7 @@ Module mSCOR
 
         Dim dosierFSE = getBalBase(rs) & "\SCOR\" & _numFse
 
-        Dim infos As structures_publiques_generales.infoPraticien = teleservices_librairie.getInfosPraticien(rs.Fields("SDES_CODE_PRATICIEN").Value)
-
-        Dim statut As StatutPJSCOR = getStatutPJScorSpecialite(infos.specialite, videsinull(rs.Fields("SDES_ACTES_FACTURE")), rs.Fields("SDES_TYPE_FSE").Value, dosierFSE)
+        Dim statut As StatutPJSCOR = getStatutPJScorSpecialite(teleservices_librairie.getInfosPraticien(rs.Fields("SDES_CODE_PRATICIEN").Value).specialite, videsinull(rs.Fields("SDES_ACTES_FACTURE")), rs.Fields("SDES_TYPE_FSE").Value, dosierFSE)
         rs.Close()
 
         Return statut
