@@ -376,9 +376,7 @@ Public Class Interface_pour_library_transCAM_entree
 
         Dim code_retour_carte_ps_inconnue As Integer = 0
 
-        Dim ret As Boolean = Interface_entree_cps.lire_carte_ps(frmMain.fMainForm.timercps, carte_inconnue_erreur, carte_non_programmee, code_retour_carte_ps_inconnue)
-
-        If ret Then
+        If Interface_entree_cps.lire_carte_ps(frmMain.fMainForm.timercps, carte_inconnue_erreur, carte_non_programmee, code_retour_carte_ps_inconnue) Then
 
             CommonServices.Log("miseajour_manuelle_autres_fichiers")
             TransCAM_Library.Mmain.miseajour_manuelle_autres_fichiers()
@@ -1253,9 +1251,7 @@ Public Class Interface_pour_library_transCAM_entree
                         recherche.nomPs = ""
                         recherche.prenomPs = ""
                         recherche.identifiantPs = pratinfos.identifiantFacturationPs
-                        Dim num As Integer = Interface_entree_cps.getIndexPraticien(recherche)
-
-                        pratinfos = Teleservices.structures_publiques_generalesVB.teleservices_librairie.getInfosPraticien(CStr(num))
+                        pratinfos = Teleservices.structures_publiques_generalesVB.teleservices_librairie.getInfosPraticien(CStr(Interface_entree_cps.getIndexPraticien(recherche)))
                     Else
                         pratinfos.nomPs = bloc1cps.Fields(5)
                         pratinfos.prenomPs = bloc1cps.Fields(6)

@@ -357,8 +357,7 @@ Friend Class ListeActes
             Dim valeur As String = accesbd32.videsinull(snapnat.Fields("acte_saisi"))
 
             ' Quotes are doubled so the code can sit inside an SQL string literal.
-            Dim requete2 = "select * from prestations where code='" & Replace(accesbd32.videsinull(snapnat.Fields("acte")), "'", "''") & "'"
-            Dim snapPrestations = bdd.OpenRecordset(requete2, DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
+            Dim snapPrestations = bdd.OpenRecordset("select * from prestations where code='" & Replace(accesbd32.videsinull(snapnat.Fields("acte")), "'", "''") & "'", DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
             If Not snapPrestations.EOF Then
 
                 valeur = valeur & " : " & accesbd32.videsinull(snapPrestations.Fields("Libelle"))

@@ -387,8 +387,7 @@ EventExitSub:
             ' Setting Text inside TextChanged raises the event again unless the text is unchanged,
             ' so trtdatechange must return an already formatted date as it is, or this handler
             ' calls itself again.
-            Dim texteOpt As String = TransCAM_Library.interface_entree_generale_librairie.trtdatechange(Text_Renamed(Index))
-            Text_Renamed(Index).Text = texteOpt
+            Text_Renamed(Index).Text = TransCAM_Library.interface_entree_generale_librairie.trtdatechange(Text_Renamed(Index))
             If Not IsDate(Text_Renamed(Index).Text) Then
                 ' OLE colour &HFF is red and marks text that is not a date. &H80000008 is the
                 ' system window-text colour.
