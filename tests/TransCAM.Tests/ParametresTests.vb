@@ -123,8 +123,7 @@ Public Class ParametresTests
                     End Sub,
                     Bouton("OK"))
             Assert.Equal("Mettre à jour la table : Regroupements mutuelles", titre)
-            Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset("select libelleOC from mutregroup where AMC='12345678'")
-            Assert.Equal("MUTUELLE DU TEST", rs.Fields(0).Value)
+            Assert.Equal("MUTUELLE DU TEST", TransCAM_Library.accesbd32.bdd.OpenRecordset("select libelleOC from mutregroup where AMC='12345678'").Fields(0).Value)
         End Using
     End Sub
 
@@ -212,8 +211,7 @@ Public Class ParametresTests
                 Dim relues = ""
                 Choisir(Sub(f) f.mnuViewOptions.PerformClick(),
                         Sub(f) relues = DirectCast(f, frmOptions).tpamo.Checked & " " & DirectCast(f, frmOptions).depass.Text)
-                Dim ini = File.ReadAllLines(Path.Combine(base.Dossier, "tcsoin.ini"))
-                Assert.Equal({"depass=150", "tpamo=1"}, ini.Where(Function(l) l.StartsWith("depass=") Or l.StartsWith("tpamo=")))
+                Assert.Equal({"depass=150", "tpamo=1"}, File.ReadAllLines(Path.Combine(base.Dossier, "tcsoin.ini")).Where(Function(l) l.StartsWith("depass=") Or l.StartsWith("tpamo=")))
                 Assert.Equal("True 150", relues)
             Finally
                 Environment.SetEnvironmentVariable("TRANSCAM_WINDOWS", Nothing)

@@ -15,8 +15,7 @@ Public Class TlaTests
     Private Class HoteDuTla
         Inherits HoteDeTest
         Public Overrides Function Invoke(msg As IMessage) As IMessage
-            Dim appel = CType(msg, IMethodCallMessage)
-            If appel.MethodName = "demandeCodePinTLA" Then Call New Interface_pour_library_transCAM_entree().demandeCodePinTLA()
+            If CType(msg, IMethodCallMessage).MethodName = "demandeCodePinTLA" Then Call New Interface_pour_library_transCAM_entree().demandeCodePinTLA()
             Return MyBase.Invoke(msg)
         End Function
     End Class
