@@ -3,7 +3,7 @@ Imports Xunit
 
 Public Class UneCopieTests
     ''' <summary>
-    ''' Each class is compiled once (issue 22): no top-level type stands in two of the four parts under
+    ''' Each class is compiled once: no top-level type stands in two of the four parts under
     ''' one simple name, whatever its namespace (001's TransCAM_Library.StreamUtil and 003's
     ''' DMPLibrary.Tools.StreamUtil would be one class twice), but for the two names that two services'
     ''' different messages share: Requete and Resultat (001's AMC directory, fr.annuaireamc.ws, and
