@@ -91,10 +91,10 @@ Public Module accesAPCV
         ' sansRetour set to True and signing is retried exactly once. Whatever that retry
         ' returns is final.
         If reconnect Then
-            Dim toto As FrmAuthentificationAppliCarteVitale
-            toto = New FrmAuthentificationAppliCarteVitale
-            toto.ShowDialog()
-            If toto.succes Then
+            Dim fenetreAuthentification As FrmAuthentificationAppliCarteVitale
+            fenetreAuthentification = New FrmAuthentificationAppliCarteVitale
+            fenetreAuthentification.ShowDialog()
+            If fenetreAuthentification.succes Then
                 appelAUTH_APCV(_tokenVitale, , , True)
                 result = SignerAPCV(fact)
             Else

@@ -378,9 +378,9 @@ Public MustInherit Class Teleservice_interface_acces_dmp
 
                 While Not mydyna1.EOF
                     Dim ins As New Structures_publiques_services.INS
-                    Dim inscjh As String = videsinull(mydyna1.Fields("NirIndividu"))
+                    Dim insAvecCle As String = videsinull(mydyna1.Fields("NirIndividu"))
                     ' Rows with status 0 keep their place in the history but carry no identifier.
-                    If mydyna1.Fields("StatutINS").Value = 0 Then inscjh = ""
+                    If mydyna1.Fields("StatutINS").Value = 0 Then insAvecCle = ""
                     ' Name, first names, sex and birthplace come from the newest row that has a
                     ' non-empty name.
                     If videsinull(mydyna1.Fields("Nom")).Length > 0 And ins_infos.nom_naissance.Length = 0 Then
@@ -391,9 +391,9 @@ Public MustInherit Class Teleservice_interface_acces_dmp
                     End If
                     ' A 15-character value splits into a 13-character identifier and a 2-character
                     ' key. Shorter values leave both empty.
-                    If inscjh.Length >= 13 Then
-                        ins.num_identifiant = inscjh.Substring(0, inscjh.Length - 2)
-                        ins.cle = inscjh.Substring(13)
+                    If insAvecCle.Length >= 13 Then
+                        ins.num_identifiant = insAvecCle.Substring(0, insAvecCle.Length - 2)
+                        ins.cle = insAvecCle.Substring(13)
                     Else
                         ins.num_identifiant = ""
                         ins.cle = ""

@@ -203,7 +203,7 @@ Module HRI
             ' falls through to the transport branch.
             If index = 0 Or index = 1 Or index = 2 Or index = 3 Then
                 For Each donnees_histo As ServiceHR.CURMEDContexteMA In donnees_Histo_Response.CURMED.ContexteMA
-                    Dim fojk As String = donnees_histo.Nature.Value
+                    Dim nature As String = donnees_histo.Nature.Value
                     If (donnees_histo.Nature.Value = "AM" And index = 0) Or _
                         (donnees_histo.Nature.Value = "RD" And index = 1) Or _
                         (donnees_histo.Nature.Value = "LB" And index = 2) Or _
@@ -335,7 +335,7 @@ Module HRI
                 Next
             ElseIf index = 4 Then '/////////////////////at
                 For Each donnees_histo As ServiceHR.CURMEDContexteMA In donnees_Histo_Response.CURMED.ContexteMA
-                    Dim fojk As String = donnees_histo.Nature.Value
+                    Dim nature As String = donnees_histo.Nature.Value
                     If Not donnees_histo.ArretDeTravail Is Nothing Then
                         If aafficherhospitalisation(dansdetailhop, donnees_histo.ArretDeTravail.Debut) = True Then
                             list_histo.Items.Add(New ListViewItem(New String() {"",
@@ -347,7 +347,7 @@ Module HRI
                 Next
             ElseIf index = 5 And dansdetailhop = False Then '///////////////////hospitalisations seulement
                 For Each donnees_histo As ServiceHR.CURMEDContexteMA In donnees_Histo_Response.CURMED.ContexteMA
-                    Dim fojk As String = donnees_histo.Nature.Value
+                    Dim nature As String = donnees_histo.Nature.Value
                     If donnees_histo.Nature.Value = "CP" Then
                         If Not donnees_histo.Hospitalisation Is Nothing Then
                             If IsDate(donnees_histo.Hospitalisation.Debut) And IsDate(donnees_histo.Hospitalisation.Fin) Then
@@ -389,7 +389,7 @@ Module HRI
                 Next
             ElseIf index = 6 Or (index = 5 And dansdetailhop) Then
                 For Each donnees_histo As ServiceHR.CURMEDContexteMA In donnees_Histo_Response.CURMED.ContexteMA
-                    Dim fojk As String = donnees_histo.Nature.Value
+                    Dim nature As String = donnees_histo.Nature.Value
                     If donnees_histo.Nature.Value = "TR" Then
 
                         If Not donnees_histo.Execution Is Nothing Then

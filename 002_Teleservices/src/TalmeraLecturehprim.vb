@@ -102,7 +102,7 @@ CatchError:
         ' Retourne True si le format est respecté
         Dim s_ligne As String = ""
         Const i_len_line As Short = 256
-        Dim vifd As Integer
+        Dim colonne As Integer
         On Error GoTo CatchError
 
         Verif_Entete = True
@@ -122,38 +122,38 @@ CatchError:
         s_ligne = LineInput(1)
         ' Columns 1 to 124 only have to hold characters whose code is at most 255. Columns 123 and
         ' 124 are the ones isHPRIM1 reads.
-        For vifd = 1 To i_nb_car_entete
-            If Asc(Mid(s_ligne, vifd, 1)) > 255 Then
+        For colonne = 1 To i_nb_car_entete
+            If Asc(Mid(s_ligne, colonne, 1)) > 255 Then
                 GoTo INVALID
             End If
-        Next vifd
-        For vifd = 41 To 80
-            If Asc(Mid(s_ligne, vifd, 1)) > 255 Then
+        Next colonne
+        For colonne = 41 To 80
+            If Asc(Mid(s_ligne, colonne, 1)) > 255 Then
                 GoTo INVALID
             End If
-        Next vifd
-        For vifd = 81 To 120
-            If Asc(Mid(s_ligne, vifd, 1)) > 255 Then
+        Next colonne
+        For colonne = 81 To 120
+            If Asc(Mid(s_ligne, colonne, 1)) > 255 Then
                 GoTo INVALID
             End If
-        Next vifd
-        For vifd = 121 To 122
-            If Asc(Mid(s_ligne, vifd, 1)) > 255 Then
+        Next colonne
+        For colonne = 121 To 122
+            If Asc(Mid(s_ligne, colonne, 1)) > 255 Then
                 GoTo INVALID
             End If
-        Next vifd
-        For vifd = 123 To 124
-            If Asc(Mid(s_ligne, vifd, 1)) > 255 Then
+        Next colonne
+        For colonne = 123 To 124
+            If Asc(Mid(s_ligne, colonne, 1)) > 255 Then
                 GoTo INVALID
             End If
-        Next vifd
+        Next colonne
         ' Columns 125 to 256 must all be spaces. A header shorter than 256 characters makes Asc
         ' fail on an empty string, which lands in CatchError and returns False.
-        For vifd = 125 To 256
-            If Asc(Mid(s_ligne, vifd, 1)) <> 32 Then
+        For colonne = 125 To 256
+            If Asc(Mid(s_ligne, colonne, 1)) <> 32 Then
                 GoTo INVALID
             End If
-        Next vifd
+        Next colonne
         FileClose(1)
 ExitHere:
         Exit Function
@@ -210,7 +210,7 @@ CatchError:
     Private Function Convers_tild(ByRef s_str As String, ByRef i_len_name As Short) As String
         Dim i_nb_blanc As Short = 0
         Dim s_blanc As String = ""
-        Dim vifd As Short
+        Dim i As Short
 
         On Error GoTo CatchError
         ' Option Compare Text applies here, so "~f" matches "~F". Any other code pads the
@@ -227,9 +227,9 @@ CatchError:
         ' unchanged. Above 40 the count is negative, the loop does not run and the escape becomes
         ' an empty string.
         If i_nb_blanc Then
-            For vifd = 1 To i_nb_blanc
+            For i = 1 To i_nb_blanc
                 s_blanc = s_blanc & " "
-            Next vifd
+            Next i
         Else
             s_blanc = s_str
         End If

@@ -120,14 +120,14 @@ Public Class WebSocketClient
                         While DecodedBytes(z) = 0
                             z += 1
                         End While
-                        Dim ztos As Integer = 0
+                        Dim iCor As Integer = 0
                         Do Until DecodedBytes(z) = 0
-                            DecodedBytesCor(ztos) = DecodedBytes(z)
+                            DecodedBytesCor(iCor) = DecodedBytes(z)
                             z += 1
-                            ztos += 1
+                            iCor += 1
                         Loop
 
-                        DecodedBytesCor(ztos) = 0
+                        DecodedBytesCor(iCor) = 0
                         Data = Encoding.UTF8.GetString(DecodedBytesCor)
                         If Not messageReceivedHandler Is Nothing Then
                             messageReceivedHandler(Data)

@@ -308,34 +308,34 @@ Public Class destinataireMsSante
     ''' </summary>
     Private Sub Button4_Click(sender As System.Object, e As System.EventArgs) Handles Button4.Click
 
-        Dim neTrouverPas As New List(Of String)()
+        Dim mailsTrouves As New List(Of String)()
         Dim rechercheAnnuaire = New rechercheAnnuaire
 
         rechercheAnnuaire.ShowDialog()
         If rechercheAnnuaire.infosMedecin IsNot Nothing Then
             If fonctionsCommunes.videsinothing(rechercheAnnuaire.infosMedecin.mailMsSante).Length > 0 Then
-                neTrouverPas.Add(rechercheAnnuaire.infosMedecin.mailMsSante)
+                mailsTrouves.Add(rechercheAnnuaire.infosMedecin.mailMsSante)
             Else
                 If fonctionsCommunes.videsinothing(rechercheAnnuaire.infosMedecin.IdentificationNationalePP).Length > 0 Then
                     Dim mails = accesMSSante.rechercherMailsMedecinParId(rechercheAnnuaire.infosMedecin.IdentificationNationalePP)
-                    For Each injafi As DMPLibrary.Tools.CDAReader.annuaireSante In mails
-                        neTrouverPas.Add(injafi.mailMsSante)
+                    For Each medecin As DMPLibrary.Tools.CDAReader.annuaireSante In mails
+                        mailsTrouves.Add(medecin.mailMsSante)
 
                     Next
                 Else
                     accesMSSante.rechercherMedecin(rechercheAnnuaire.infosMedecin.nom & " " & rechercheAnnuaire.infosMedecin.prenom)
                 End If
             End If
-            If neTrouverPas.Count > 0 Then
-                tbDestinataire.Text = neTrouverPas(0)
-                Dim injafi As DMPLibrary.Tools.CDAReader.annuaireSante = rechercheAnnuaire.infosMedecin
-                If (injafi.nom.ToUpper = "GENE RPPS" And injafi.prenom.ToUpper = "ALAIN") Then
-                    injafi.tel = "0100000000"
-                    injafi.IdentificationNationalePP = "899900093586"
+            If mailsTrouves.Count > 0 Then
+                tbDestinataire.Text = mailsTrouves(0)
+                Dim medecin As DMPLibrary.Tools.CDAReader.annuaireSante = rechercheAnnuaire.infosMedecin
+                If (medecin.nom.ToUpper = "GENE RPPS" And medecin.prenom.ToUpper = "ALAIN") Then
+                    medecin.tel = "0100000000"
+                    medecin.IdentificationNationalePP = "899900093586"
                 End If
 
                 ' Each successful lookup appends to dests without checking for duplicates.
-                Me.dests.Add(injafi)
+                Me.dests.Add(medecin)
             End If
 
         End If

@@ -171,7 +171,7 @@ Public Module fonctionsCommunes
 
         Dim temp As String
         Dim i As Short
-        Dim ricom As Short
+        Dim posNul As Short
 
         If t Is Nothing Then
             Reduc = ""
@@ -195,9 +195,9 @@ Public Module fonctionsCommunes
                 ' mode. For example, 31 keeps trailing spaces, replaces underscores and
                 ' uppercases.
                 If idModif >= 40 Then
-                    ricom = InStr(temp, vbNullChar)
-                    If ricom > 0 Then
-                        temp = VB.Left(temp, ricom - 1)
+                    posNul = InStr(temp, vbNullChar)
+                    If posNul > 0 Then
+                        temp = VB.Left(temp, posNul - 1)
                     End If
                     ' retre -=40
                     idModif = idModif - 40
