@@ -104,9 +104,9 @@ Public Module accesIMT
 
             IMTservice.frmSync = parametresIMT.synchronizingObject
             IMTservice.datereference = getDateText_DD_MM_YYYY_FromXMLDate(datereference)
-            IMTservice.type_Carte = bloc1cps.Fields(0)
-            IMTservice.nom_Patronymique = bloc1cps.Fields(5)
-            IMTservice.prenom_Usuel = bloc1cps.Fields(6)
+            IMTservice.type_Carte = bloc1cps.Fields(CPS_TYPE_CARTE)
+            IMTservice.nom_Patronymique = bloc1cps.Fields(CPS_NOM)
+            IMTservice.prenom_Usuel = bloc1cps.Fields(CPS_PRENOM)
 
             InitialiserServiceDeStructure(parametresIMT)
 

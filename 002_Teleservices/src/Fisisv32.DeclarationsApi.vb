@@ -351,8 +351,8 @@ Partial Public Module Fisisv32
     ' Référentiel (SRT) : tables TB consultées par le CCAM
     '------------------------------------------------
     ''' <summary>
-    ''' Room given to FISISV_RecupStruct for one group of a table answer, as the CCAM search reads
-    ''' its result (64000 characters).
+    ''' Room given to FISISV_RecupStruct for one group of an answer, as the CCAM search reads a table
+    ''' answer and the card readings read the card's groups (64000 characters).
     ''' </summary>
     Public Const SSVTAILLEBUFFER As Integer = 64000
     ''' <summary>The last slot of facfse.prest that a care line can take.</summary>

@@ -29,8 +29,8 @@ Partial Public Module Fisisv32
         Dim serieLecteur As String = Nothing
         If FISISV_LireConfiguration() = 0 Then
             For index As Integer = 0 To 300
-                Dim tampon As String = New String(Chr(0), 64000)
-                Dim ret As Integer = FISISV_RecupStruct(index, tampon, 64000)
+                Dim tampon As String = New String(Chr(0), SSVTAILLEBUFFER)
+                Dim ret As Integer = FISISV_RecupStruct(index, tampon, SSVTAILLEBUFFER)
                 If ret < 0 Then Exit For
                 If ret = 61 Then serieLecteur = SSVBuffer2Bloc(tampon).Fields(2)
             Next

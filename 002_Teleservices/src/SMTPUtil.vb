@@ -135,7 +135,7 @@ Public Module SMTPUtil
 
     ' la section et le fichier des paramètres d'envoi de la situation de la carte CPS lue
     Public Sub retrieveConnectionIniInfos(ByRef pcode As String, ByRef iniFile As String)
-        If situec > 0 Then retrieveConnectionIniInfos(pcode, iniFile, situcps(situec).Fields(8), situcps(situec).Fields(9))
+        If situec > 0 Then retrieveConnectionIniInfos(pcode, iniFile, situcps(situec).Fields(CPS_IDENT_FACTURATION), situcps(situec).Fields(CPS_CLE_IDENT_FACTURATION))
     End Sub
 
     Public Sub initialiserClientSMTPDeFISISV32_Ini()
@@ -145,7 +145,7 @@ Public Module SMTPUtil
             Dim reponseChemin As String = Strings.Space(256)
             Dim uidIniPS As String = ""
             Dim iniFile As String = ""
-            retrieveConnectionIniInfos(uidIniPS, iniFile, situcps(situec).Fields(8), situcps(situec).Fields(9))
+            retrieveConnectionIniInfos(uidIniPS, iniFile, situcps(situec).Fields(CPS_IDENT_FACTURATION), situcps(situec).Fields(CPS_CLE_IDENT_FACTURATION))
             Dim smtpServeur As String
             nreadini = GetPrivateProfileString(uidIniPS, "SmtpServer", "", reponseChemin, 255, iniFile)
             smtpServeur = Strings.Left(reponseChemin, nreadini)

@@ -388,11 +388,11 @@ Public Module ServiceCommon
         nom_usuel = appel.nom_usuel
         nom_patronymique = appel.nom_patro
         prenom_beneficiaire = appel.prenom_beneficiare
-        type_Id_National = bloc1cps.Fields(1)
-        id_National = bloc1cps.Fields(2)
-        identifiant_Type = situcps(situec).Fields(8)
-        cle_Identifiant_Type = situcps(situec).Fields(9)
-        Code_specialite = situcps(situec).Fields(13)
+        type_Id_National = bloc1cps.Fields(CPS_TYPE_IDENT)
+        id_National = bloc1cps.Fields(CPS_NUMERO_IDENT)
+        identifiant_Type = situcps(situec).Fields(CPS_IDENT_FACTURATION)
+        cle_Identifiant_Type = situcps(situec).Fields(CPS_CLE_IDENT_FACTURATION)
+        Code_specialite = situcps(situec).Fields(CPS_CODE_SPECIALITE)
         vrai_code_specialite = Code_specialite
         compteur = CVcompteur
     End Sub

@@ -149,7 +149,7 @@ CatchError:
         Next colonne
         ' Columns 125 to 256 must all be spaces. A header shorter than 256 characters makes Asc
         ' fail on an empty string, which lands in CatchError and returns False.
-        For colonne = 125 To 256
+        For colonne = 125 To i_len_line
             If Asc(Mid(s_ligne, colonne, 1)) <> 32 Then
                 GoTo INVALID
             End If

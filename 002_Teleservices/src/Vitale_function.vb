@@ -87,8 +87,8 @@ Public Module Vitale_function
             If index = 0 Then
                 ' Each call gets a fresh 64000-character buffer of Chr(0), so nothing from the
                 ' previous block remains in it.
-                tbv = New String(Chr(0), 64000)
-                ret = FISISV_RecupStruct(index, tbv, 64000)
+                tbv = New String(Chr(0), SSVTAILLEBUFFER)
+                ret = FISISV_RecupStruct(index, tbv, SSVTAILLEBUFFER)
                 TrapError(ret)
                 If ret = VITALE_NO_BLOC_ASSURE Then
                     VITALE.assure = SSVBuffer2Bloc(tbv)
@@ -111,9 +111,9 @@ Public Module Vitale_function
                 End If
                 If ret < 0 Then Exit For
             Else
-                tbv = New String(Chr(0), 64000)
+                tbv = New String(Chr(0), SSVTAILLEBUFFER)
 
-                ret = FISISV_RecupStruct(index, tbv, 64000)
+                ret = FISISV_RecupStruct(index, tbv, SSVTAILLEBUFFER)
                 TrapError(ret)
                 ' A negative return ends the read. It is tested before the Select so an error code
                 ' is never taken for a block type.
@@ -744,8 +744,8 @@ Public Module Vitale_function
 
         ReDim struct140(0)
         Do
-            tbv = New String(Chr(0), 64000)
-            res = FISISV_RecupStruct(ind, tbv, 64000)
+            tbv = New String(Chr(0), SSVTAILLEBUFFER)
+            res = FISISV_RecupStruct(ind, tbv, SSVTAILLEBUFFER)
 
             ind = ind + 1
             If res > 0 Then

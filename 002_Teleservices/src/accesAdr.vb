@@ -1189,10 +1189,10 @@ Public Module accesAdr
             AdrService.nom_Famille = ""
             AdrService.prenom_Beneficiaire = ""
             AdrService.dateReference = getDateText_DD_MM_YYYY_FromXMLDate(xmlDateDeReference)
-            AdrService.type_Carte = bloc1cps.Fields(0)
+            AdrService.type_Carte = bloc1cps.Fields(CPS_TYPE_CARTE)
 
-            AdrService.nom_Patronymique = bloc1cps.Fields(5)
-            AdrService.prenom_Usuel = bloc1cps.Fields(6)
+            AdrService.nom_Patronymique = bloc1cps.Fields(CPS_NOM)
+            AdrService.prenom_Usuel = bloc1cps.Fields(CPS_PRENOM)
             InitialiserServiceDeStructure(parametresAdr)
 
             ' NIR_Assure is checked after InitialiserServiceDeStructure. When empty, the caller is

@@ -26,7 +26,7 @@ Public Module interface_entree_TLSI
             teleservices_librairie.afficherPopUp("Choisissez d'abord un patient en lisant sa carte VITALE avant d'accéder à la déclaration médecin traitant", PopupErreurType.type_erreur, "")
             Exit Sub
         End If
-        DMTiService.AppelerDMT(bloc1cps.Fields(5), bloc1cps.Fields(6), Nothing, avecAPCV)
+        DMTiService.AppelerDMT(bloc1cps.Fields(CPS_NOM), bloc1cps.Fields(CPS_PRENOM), Nothing, avecAPCV)
     End Sub
 
     Public Sub historiqueDesRemboursements(avecAPCV As Boolean)

@@ -51,9 +51,9 @@ Public Class ServicesEnLigne
         structures_publiques_cps.bloc1cps.Fields = {"0", "8", "99900012345", "6", "22", "DUPONT", "JEANNE"}
         structures_publiques_cps.situec = 1
         structures_publiques_cps.situcps(1).Fields = Enumerable.Repeat("", 21).ToArray()
-        structures_publiques_cps.situcps(1).Fields(8) = "991234567"
-        structures_publiques_cps.situcps(1).Fields(9) = "8"
-        structures_publiques_cps.situcps(1).Fields(13) = "01"
+        structures_publiques_cps.situcps(1).Fields(structures_publiques_cps.CPS_IDENT_FACTURATION) = "991234567"
+        structures_publiques_cps.situcps(1).Fields(structures_publiques_cps.CPS_CLE_IDENT_FACTURATION) = "8"
+        structures_publiques_cps.situcps(1).Fields(structures_publiques_cps.CPS_CODE_SPECIALITE) = "01"
         ServiceCommon.lireCartePS_Internal("CPS", "Log_SV", "1234")
         If ServiceCommon.getCPS_Status() <> TLSi_AssertionLibrary.AssertionFactory.CPS_Status.CPS_ACTIVE Then Throw New InvalidOperationException("carte CPS illisible")
 
