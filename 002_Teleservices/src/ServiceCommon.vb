@@ -121,8 +121,7 @@ Public Module ServiceCommon
             End If
             ' compteur is passed by reference to the factory, which may update it. Only Lecteur_OK
             ' counts as success.
-            Dim statutLecteur As LordeRia.NFCReader.Statut_Lecteur = factory.initialiserCarteVitale(g_resVitale, compteur)
-            If statutLecteur = LordeRia.NFCReader.Statut_Lecteur.STATUT_PRET Then
+            If factory.initialiserCarteVitale(g_resVitale, compteur) = LordeRia.NFCReader.Statut_Lecteur.STATUT_PRET Then
                 Return True
             End If
 
@@ -162,8 +161,7 @@ Public Module ServiceCommon
     ''' <param name="endPoint">le point d'accès du service</param>
     Public Function common_service_initialization(ByRef endPoint As ServiceEndpoint, ByVal useVitale As Boolean, ByVal identifiant_Type As String, ByVal code_specialite As String, ByVal cps_id As String, ByVal vitale_id As String, ByVal compteur As Integer, ByVal g_cps As String, ByVal g_resVitale As String) As Boolean
 
-        Dim url As String = AdresseLPS()
-        endPoint.Address = New EndpointAddress(url)
+        endPoint.Address = New EndpointAddress(AdresseLPS())
         ' ajout des assertions
         If factory Is Nothing Then
             factory = New AssertionFactory
@@ -196,8 +194,7 @@ Public Module ServiceCommon
 
         ' The inspector is built only after the assertions were initialized successfully, so it
         ' works from the factory state set up just above.
-        Dim inspector As LordeRia.MessageInspector = New LordeRia.MessageInspector(useVitale, False) 'throws AssertionException
-        endPoint.Behaviors.Add(inspector)
+        endPoint.Behaviors.Add(New LordeRia.MessageInspector(useVitale, False)) 'throws AssertionException
         Return True
     End Function
 

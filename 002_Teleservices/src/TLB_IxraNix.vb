@@ -264,7 +264,7 @@ Public Class TLB_IxraNix
         DateZeroSiNull(rh.Fields("datecre"))
         datecourante = DateZeroSiNull(rh.Fields("datemaj"))
         If datecourante > DernièreModificationDossier Then
-            DernièreModificationDossier = CDate(datecourante)
+            DernièreModificationDossier = datecourante
         End If
         rh.Close()
         rh = Nothing
@@ -277,7 +277,7 @@ Public Class TLB_IxraNix
             ' si pas de soins pour ce patient pas de current
             datecourante = DateZeroSiNull(rh.Fields("maxdate"))
             If datecourante > DernièreModificationDossier Then
-                DernièreModificationDossier = CDate(datecourante)
+                DernièreModificationDossier = datecourante
             End If
         End If
         rh.Close()
@@ -287,7 +287,7 @@ Public Class TLB_IxraNix
             ' si pas de soins pour ce patient pas de current
             datecourante = DateZeroSiNull(rh.Fields("maxdate"))
             If datecourante > DernièreModificationDossier Then
-                DernièreModificationDossier = CDate(datecourante)
+                DernièreModificationDossier = datecourante
             End If
         End If
         rh.Close()
@@ -297,7 +297,7 @@ Public Class TLB_IxraNix
             ' si pas de soins pour ce patient pas de current
             datecourante = DateZeroSiNull(rh.Fields("maxdate"))
             If datecourante > DernièreModificationDossier Then
-                DernièreModificationDossier = CDate(datecourante)
+                DernièreModificationDossier = datecourante
             End If
         End If
         rh.Close()
@@ -307,7 +307,7 @@ Public Class TLB_IxraNix
             ' si pas de soins pour ce patient pas de current
             datecourante = DateZeroSiNull(rh.Fields("maxdate"))
             If datecourante > DernièreModificationDossier Then
-                DernièreModificationDossier = CDate(datecourante)
+                DernièreModificationDossier = datecourante
             End If
         End If
         rh.Close()
@@ -319,7 +319,7 @@ Public Class TLB_IxraNix
             ' si pas de soins pour ce patient pas de current
             datecourante = DateZeroSiNull(rh.Fields("maxdate"))
             If datecourante > DernièreModificationDossier Then
-                DernièreModificationDossier = CDate(datecourante)
+                DernièreModificationDossier = datecourante
             End If
         End If
         rh.Close()
@@ -329,7 +329,7 @@ Public Class TLB_IxraNix
             ' si pas de soins pour ce patient pas de current
             datecourante = DateZeroSiNull(rh.Fields("maxdate"))
             If datecourante > DernièreModificationDossier Then
-                DernièreModificationDossier = CDate(datecourante)
+                DernièreModificationDossier = datecourante
             End If
         End If
         rh.Close()
@@ -341,11 +341,11 @@ Public Class TLB_IxraNix
             ' si pas de soins pour ce patient pas de current
             datecourante = DateZeroSiNull(rh.Fields("maxdate1"))
             If datecourante > DernièreModificationDossier Then
-                DernièreModificationDossier = CDate(datecourante)
+                DernièreModificationDossier = datecourante
             End If
             datecourante = DateZeroSiNull(rh.Fields("maxdate2"))
             If datecourante > DernièreModificationDossier Then
-                DernièreModificationDossier = CDate(datecourante)
+                DernièreModificationDossier = datecourante
             End If
         End If
         rh.Close()
@@ -357,11 +357,11 @@ Public Class TLB_IxraNix
             ' si pas de soins pour ce patient pas de current
             datecourante = DateZeroSiNull(rh.Fields("maxdate1"))
             If datecourante > DernièreModificationDossier Then
-                DernièreModificationDossier = CDate(datecourante)
+                DernièreModificationDossier = datecourante
             End If
             datecourante = DateZeroSiNull(rh.Fields("maxdate2"))
             If datecourante > DernièreModificationDossier Then
-                DernièreModificationDossier = CDate(datecourante)
+                DernièreModificationDossier = datecourante
             End If
         End If
         rh.Close()

@@ -367,7 +367,7 @@ Public Module fonctionsCommunes
         If System.Math.Abs(entree) < 0.01 Then
             formatvidesizero = ""
         Else
-            formatvidesizero = ((CDbl(entree)).ToString(formats))
+            formatvidesizero = entree.ToString(formats)
         End If
     End Function
 
@@ -744,9 +744,7 @@ GestErr:
                 deb = InStr(List1.Text, " : ")
                 deb = deb + 4
             End If
-            Dim SystemRereouce As String
 
-            SystemRereouce = Space(255)
             If deb > 0 Then
                 repertoire_windows = System.Environment.GetFolderPath(Environment.SpecialFolder.Windows)
 
