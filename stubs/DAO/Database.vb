@@ -218,8 +218,7 @@ Namespace DAO
             Using cmd = db.File.Command("PRAGMA index_list([" & name & "])")
                 Using r = cmd.ExecuteReader()
                     While r.Read()
-                        Dim idx As New Index With {.Name = CStr(r("name")), .Unique = Convert.ToInt32(r("unique")) <> 0}
-                        Indexes.Items.Add(idx)
+                        Indexes.Items.Add(New Index With {.Name = CStr(r("name")), .Unique = Convert.ToInt32(r("unique")) <> 0})
                     End While
                 End Using
             End Using
