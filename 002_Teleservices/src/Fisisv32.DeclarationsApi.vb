@@ -75,8 +75,8 @@ Partial Public Module Fisisv32
     Declare Function FISISV_ZLIB_Decompresser_buffer_GZIP Lib "FISISV32.DLL" Alias "FISISV_ZLIB_Decompresser_buffer_GZIP" (ByVal dest() As Byte, ByRef destLen As Integer, ByVal source() As Byte, ByVal sourceLen As Integer) As Integer
 
     ''' <summary>
-    ''' Declared as a Sub, so no status code comes back. The only way to know the compression worked
-    ''' is to check outFile after the call.
+    ''' Returns a status code, which its one caller (SMTPUtil.CompressZLIB_FisiSV32_fichier) keeps
+    ''' without reading it: that caller opens outFile after the call.
     ''' </summary>
     Declare Function FISISV_ZLIB_Compresser_GZIP Lib "FISISV32.DLL" Alias "FISISV_ZLIB_Compresser_GZIP" (ByVal pFile As String, ByVal outFile As String) As Integer
 

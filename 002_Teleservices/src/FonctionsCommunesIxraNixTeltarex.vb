@@ -27,7 +27,7 @@ Public Module FonctionsCommunesIxraNixTeltarex
         ' compared.
         chaine = Left(chaine, Len(chaine) - 1)
 
-        ' Option Compare Text makes this test ignore case, so "YES" also selects W.
+        ' Option Compare Text makes this test ignore case, so "YES" also sets vformatel.
         If chaine = "yes" Then
             StringUtil.vformatel = True
         Else
