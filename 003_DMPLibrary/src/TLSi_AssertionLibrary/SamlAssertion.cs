@@ -53,7 +53,7 @@ namespace TLSi_AssertionLibrary
         /// authnContext how the subject was authenticated (the card type). apcv marks an assertion
         /// of the Vitale card application rather than of the card.
         /// </summary>
-        public XDocument build(bool signer, string nameIdFormat, string issuer, string authnContext, string nameId, DateTime issueInstant, bool apcv)
+        public XDocument build(bool aSigner, string nameIdFormat, string issuer, string authnContext, string nameId, DateTime issueInstant, bool apcv)
         {
             string id = "_" + Guid.NewGuid().ToString("N");
             string instant = issueInstant.ToString("yyyy-MM-ddTHH:mm:ssZ");
@@ -86,7 +86,7 @@ namespace TLSi_AssertionLibrary
             XmlDocument doc = new XmlDocument();
             doc.PreserveWhitespace = true;
             doc.Load(assertion.CreateReader());
-            if (signer && provider != null)
+            if (aSigner && provider != null)
                 XmlSignature.Envelopper(doc.DocumentElement, id, provider.Signer, provider.SignatureAlgorithm, provider.KeyInfo);
             return XDocument.Parse(doc.OuterXml, LoadOptions.PreserveWhitespace);
         }

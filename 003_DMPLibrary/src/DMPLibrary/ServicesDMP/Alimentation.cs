@@ -424,19 +424,19 @@ namespace DMPLibrary.ServicesDMP
             if (BaseService.dateVIHF.AddHours(1) < DateTime.UtcNow)
                 BaseService.rafraichirVIHF(patientIns);
 
-            DMPLibrary.DocumentRegistry_Service2.AdhocQueryRequest test = new DMPLibrary.DocumentRegistry_Service2.AdhocQueryRequest();
-            test.ResponseOption = new DMPLibrary.DocumentRegistry_Service2.ResponseOptionType();
-            test.ResponseOption.returnComposedObjects = true;
-            test.AdhocQuery = new AdhocQueryType();
+            DMPLibrary.DocumentRegistry_Service2.AdhocQueryRequest requete = new DMPLibrary.DocumentRegistry_Service2.AdhocQueryRequest();
+            requete.ResponseOption = new DMPLibrary.DocumentRegistry_Service2.ResponseOptionType();
+            requete.ResponseOption.returnComposedObjects = true;
+            requete.AdhocQuery = new AdhocQueryType();
 
-            test.ResponseOption.returnType = DMPLibrary.DocumentRegistry_Service2.ResponseOptionTypeReturnType.LeafClass;
+            requete.ResponseOption.returnType = DMPLibrary.DocumentRegistry_Service2.ResponseOptionTypeReturnType.LeafClass;
            
-            test.AdhocQuery.id = "urn:uuid:a7ae438b-4bc2-4642-93e9-be891f7bb155";
-            test.AdhocQuery.Slot = new SlotType1[1];
-            test.AdhocQuery.Slot[0] = createSlot("$uuid", "('" + oidDoc + "')");
+            requete.AdhocQuery.id = "urn:uuid:a7ae438b-4bc2-4642-93e9-be891f7bb155";
+            requete.AdhocQuery.Slot = new SlotType1[1];
+            requete.AdhocQuery.Slot[0] = createSlot("$uuid", "('" + oidDoc + "')");
 
             tAssociations retour = new tAssociations();
-            DMPLibrary.DocumentRegistry_Service2.AdhocQueryResponse response = service.GetDocumentSet(test, vihfElt);
+            DMPLibrary.DocumentRegistry_Service2.AdhocQueryResponse response = service.GetDocumentSet(requete, vihfElt);
             err = traiterErreurs(response);
             if (err.CodeErreur == "DMPOk")
             {
@@ -481,16 +481,16 @@ namespace DMPLibrary.ServicesDMP
             if (BaseService.dateVIHF.AddHours(1) < DateTime.UtcNow)
                 BaseService.rafraichirVIHF(patientIns);
 
-            DMPLibrary.DocumentRegistry_Service2.AdhocQueryRequest test = new DMPLibrary.DocumentRegistry_Service2.AdhocQueryRequest();
-            test.ResponseOption = new DMPLibrary.DocumentRegistry_Service2.ResponseOptionType();
-            test.ResponseOption.returnComposedObjects = true;
-            test.AdhocQuery = new AdhocQueryType();
+            DMPLibrary.DocumentRegistry_Service2.AdhocQueryRequest requete = new DMPLibrary.DocumentRegistry_Service2.AdhocQueryRequest();
+            requete.ResponseOption = new DMPLibrary.DocumentRegistry_Service2.ResponseOptionType();
+            requete.ResponseOption.returnComposedObjects = true;
+            requete.AdhocQuery = new AdhocQueryType();
             bool useAssociations = true;
-            test.ResponseOption.returnType = returnType;
+            requete.ResponseOption.returnType = returnType;
             if (typeRecherche == eTypeRequeteRechercheAttribut.GetDocuments)
             {
                 useAssociations = false;
-                test.AdhocQuery.id = "urn:uuid:14d4debf-8f97-4251-9a74-a90016b0af0d";
+                requete.AdhocQuery.id = "urn:uuid:14d4debf-8f97-4251-9a74-a90016b0af0d";
                 int nbrSlot = 1;
                 if(typeDocument.Length>0)
                 {
@@ -518,8 +518,8 @@ namespace DMPLibrary.ServicesDMP
                 // the type at 1, and nbrSlot 1 puts the end date at 2. A condition added to the
                 // count but not to the filling, or the reverse, leaves a null slot or runs past
                 // the end.
-                test.AdhocQuery.Slot = new SlotType1[nbrSlot];
-                test.AdhocQuery.Slot[0] = createSlot("$XDSDocumentEntryPatientId", "'" + getPatientXDSId(false) + "'");
+                requete.AdhocQuery.Slot = new SlotType1[nbrSlot];
+                requete.AdhocQuery.Slot[0] = createSlot("$XDSDocumentEntryPatientId", "'" + getPatientXDSId(false) + "'");
                 // From here on, nbrSlot counts the slots still to fill.
                 nbrSlot--;
 
@@ -539,7 +539,7 @@ namespace DMPLibrary.ServicesDMP
                         }
                     }
                     typeValuesList += ")";
-                    test.AdhocQuery.Slot[test.AdhocQuery.Slot.Length - nbrSlot] = createSlot("$XDSDocumentEntryTypeCode", typeValuesList);
+                    requete.AdhocQuery.Slot[requete.AdhocQuery.Slot.Length - nbrSlot] = createSlot("$XDSDocumentEntryTypeCode", typeValuesList);
                     nbrSlot--;
                 }
                 if (statutDocument.Count > 0)
@@ -555,7 +555,7 @@ namespace DMPLibrary.ServicesDMP
                         }
                     }
                     statutValues += ")";
-                    test.AdhocQuery.Slot[test.AdhocQuery.Slot.Length - nbrSlot] = createSlot("$XDSDocumentEntryStatus", statutValues);
+                    requete.AdhocQuery.Slot[requete.AdhocQuery.Slot.Length - nbrSlot] = createSlot("$XDSDocumentEntryStatus", statutValues);
                     nbrSlot--;
                 }
                 if (visibiliteDocument.Count > 0)
@@ -570,17 +570,17 @@ namespace DMPLibrary.ServicesDMP
                         }
                     }
                     visiValues += ")";
-                    test.AdhocQuery.Slot[test.AdhocQuery.Slot.Length - nbrSlot] = createSlot("$XDSDocumentEntry.confidentialityCode", visiValues);
+                    requete.AdhocQuery.Slot[requete.AdhocQuery.Slot.Length - nbrSlot] = createSlot("$XDSDocumentEntry.confidentialityCode", visiValues);
                     nbrSlot--;
                 }
                 if(dateDebut.Length>0)
                 {
-                    test.AdhocQuery.Slot[test.AdhocQuery.Slot.Length - nbrSlot] = createSlot("$XDSDocumentEntryServiceStartTimeFrom", dateDebut);
+                    requete.AdhocQuery.Slot[requete.AdhocQuery.Slot.Length - nbrSlot] = createSlot("$XDSDocumentEntryServiceStartTimeFrom", dateDebut);
                     nbrSlot--;
                 }
                 if(dateFin.Length >0)
                 {
-                    test.AdhocQuery.Slot[test.AdhocQuery.Slot.Length - nbrSlot] = createSlot("$XDSDocumentEntryServiceStopTimeTo", dateFin);
+                    requete.AdhocQuery.Slot[requete.AdhocQuery.Slot.Length - nbrSlot] = createSlot("$XDSDocumentEntryServiceStopTimeTo", dateFin);
                     nbrSlot--;
                 }
 
@@ -588,7 +588,7 @@ namespace DMPLibrary.ServicesDMP
             else if (typeRecherche == eTypeRequeteRechercheAttribut.FindSubmissionSets)
             {
                 useAssociations = false;
-                test.AdhocQuery.id = "urn:uuid:f26abbcb-ac74-4422-8a30-edb644bbc1a9"; 
+                requete.AdhocQuery.id = "urn:uuid:f26abbcb-ac74-4422-8a30-edb644bbc1a9"; 
                 // The patient and status slots are always present here, so an empty status list is
                 // still sent, as ().
                 int nbrSlot = 2;
@@ -600,8 +600,8 @@ namespace DMPLibrary.ServicesDMP
                 {
                     nbrSlot++;
                 }
-                test.AdhocQuery.Slot = new SlotType1[nbrSlot];
-                test.AdhocQuery.Slot[0] = createSlot("$XDSSubmissionSetPatientId", "'" + getPatientXDSId(false) + "'");
+                requete.AdhocQuery.Slot = new SlotType1[nbrSlot];
+                requete.AdhocQuery.Slot[0] = createSlot("$XDSSubmissionSetPatientId", "'" + getPatientXDSId(false) + "'");
                 string statutValues="(";
                 for(int i=0; i< statutDocument.Count; i++)
                 {
@@ -612,41 +612,41 @@ namespace DMPLibrary.ServicesDMP
                     }
                 }
                 statutValues += ")";
-                test.AdhocQuery.Slot[1] = createSlot("$XDSSubmissionSetStatus", statutValues);
+                requete.AdhocQuery.Slot[1] = createSlot("$XDSSubmissionSetStatus", statutValues);
                 // The two fixed slots are filled; the date slots use the same Length - nbrSlot
                 // indexing as the document search.
                 nbrSlot -= 2;
                 if(dateDebut.Length>0)
                 {
-                    test.AdhocQuery.Slot[test.AdhocQuery.Slot.Length - nbrSlot] = createSlot("$XDSSubmissionSetSubmissionTimeFrom", dateDebut);
+                    requete.AdhocQuery.Slot[requete.AdhocQuery.Slot.Length - nbrSlot] = createSlot("$XDSSubmissionSetSubmissionTimeFrom", dateDebut);
                     nbrSlot-=1;
                 }
                 if(dateFin.Length>0)
                 {
-                    test.AdhocQuery.Slot[test.AdhocQuery.Slot.Length - nbrSlot] = createSlot("$XDSSubmissionSetSubmissionTimeTo", dateFin);
+                    requete.AdhocQuery.Slot[requete.AdhocQuery.Slot.Length - nbrSlot] = createSlot("$XDSSubmissionSetSubmissionTimeTo", dateFin);
                     nbrSlot-=1;
                 }
             }
             else if (typeRecherche == eTypeRequeteRechercheAttribut.GetSubmissionSetAndContents)
             {
                 useAssociations = false;
-                test.AdhocQuery.id = "urn:uuid:e8e3cb2c-e39c-46b9-99e4-c12f57260b83";   
-                test.AdhocQuery.Slot = new SlotType1[1];
-                test.AdhocQuery.Slot[0] = createSlot("$XDSSubmissionSetEntryUUID", "'" + oidDoc + "'");
+                requete.AdhocQuery.id = "urn:uuid:e8e3cb2c-e39c-46b9-99e4-c12f57260b83";   
+                requete.AdhocQuery.Slot = new SlotType1[1];
+                requete.AdhocQuery.Slot[0] = createSlot("$XDSSubmissionSetEntryUUID", "'" + oidDoc + "'");
 
             }
             else if (typeRecherche == eTypeRequeteRechercheAttribut.GetAssociations)
             {
                 useAssociations = true;
-                test.AdhocQuery.id = "urn:uuid:a7ae438b-4bc2-4642-93e9-be891f7bb155";
-                test.AdhocQuery.Slot = new SlotType1[1];
-                test.AdhocQuery.Slot[0] = createSlot("$uuid", "('" + oidDoc + "')");
+                requete.AdhocQuery.id = "urn:uuid:a7ae438b-4bc2-4642-93e9-be891f7bb155";
+                requete.AdhocQuery.Slot = new SlotType1[1];
+                requete.AdhocQuery.Slot[0] = createSlot("$uuid", "('" + oidDoc + "')");
             }
             else
             {
                 // With this query, the parser's single-result shortcut is enabled unless LeafClass
                 // was asked for.
-                if(test.ResponseOption.returnType == DMPLibrary.DocumentRegistry_Service2.ResponseOptionTypeReturnType.LeafClass)
+                if(requete.ResponseOption.returnType == DMPLibrary.DocumentRegistry_Service2.ResponseOptionTypeReturnType.LeafClass)
                 {
                     useAssociations = false;
                 }
@@ -654,20 +654,20 @@ namespace DMPLibrary.ServicesDMP
                 {
                     useAssociations = true;
                 }
-                test.AdhocQuery.id = "urn:uuid:5c4f972b-d56b-40ac-a5fc-c8ca9b40b9d4";
-                test.AdhocQuery.Slot = new SlotType1[1];
+                requete.AdhocQuery.id = "urn:uuid:5c4f972b-d56b-40ac-a5fc-c8ca9b40b9d4";
+                requete.AdhocQuery.Slot = new SlotType1[1];
                 // An id starting with urn:uuid is matched as an entry UUID, anything else as a
                 // unique id.
                 if( oidDoc.StartsWith("urn:uuid"))
                 {
-                    test.AdhocQuery.Slot[0] = createSlot("$XDSDocumentEntryEntryUUID", "('" + oidDoc + "')");
+                    requete.AdhocQuery.Slot[0] = createSlot("$XDSDocumentEntryEntryUUID", "('" + oidDoc + "')");
                 }
                 else
                 {
-                    test.AdhocQuery.Slot[0] = createSlot("$XDSDocumentEntryUniqueId", "('" + oidDoc + "')");
+                    requete.AdhocQuery.Slot[0] = createSlot("$XDSDocumentEntryUniqueId", "('" + oidDoc + "')");
                 }
             }
-            DMPLibrary.DocumentRegistry_Service2.AdhocQueryResponse response = service.GetDocumentSet(test, vihfElt);
+            DMPLibrary.DocumentRegistry_Service2.AdhocQueryResponse response = service.GetDocumentSet(requete, vihfElt);
             tErreursDMP err = traiterErreurs(response);
             if (err.CodeErreur == "DMPOk")
             {
@@ -702,9 +702,9 @@ namespace DMPLibrary.ServicesDMP
             {
                 err.CodeErreur = "PasDeDocumentTrouve";
                 err.LibelleErreur = "Aucun document n'a été trouvé par la recherche de document avec les attributs suivants : ";
-                for(int i=0;i<test.AdhocQuery.Slot.Length; i++)
+                for(int i=0;i<requete.AdhocQuery.Slot.Length; i++)
                 {
-                    err.LibelleErreur += "\n" + test.AdhocQuery.Slot[i].name + " = " + test.AdhocQuery.Slot[i].ValueList.Value[0];
+                    err.LibelleErreur += "\n" + requete.AdhocQuery.Slot[i].name + " = " + requete.AdhocQuery.Slot[i].ValueList.Value[0];
                 }
             }
            

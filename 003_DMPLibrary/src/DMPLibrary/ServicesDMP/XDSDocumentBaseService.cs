@@ -410,14 +410,14 @@ namespace DMPLibrary.ServicesDMP
 
             SlotType1[] slotsGenerique = creerBaseSlots(AuthentificationUtil.AuthentificationUtil_instance.identifiant_structure);
 
-            ClassificationType contentTypeCodeClassification = createClassificationScheme("urn:uuid:a7058bb9-b4e4-4307-ba5b-e3f0ab85e12d", nomLot, "cla55", "");
-            contentTypeCodeClassification.Slot = slotsGenerique;
+            ClassificationType auteurLot = createClassificationScheme("urn:uuid:a7058bb9-b4e4-4307-ba5b-e3f0ab85e12d", nomLot, "cla55", "");
+            auteurLot.Slot = slotsGenerique;
 
-            ClassificationType class54 = createClassification("urn:uuid:aa543740-bdda-424e-8c96-df4873be8500", nomLot, "cla56", "JDV_J59-ContentTypeCode-DMP.xml", AuthentificationUtil.AuthentificationUtil_instance.typeActivite);
+            ClassificationType contentTypeCodeClassification = createClassification("urn:uuid:aa543740-bdda-424e-8c96-df4873be8500", nomLot, "cla56", "JDV_J59-ContentTypeCode-DMP.xml", AuthentificationUtil.AuthentificationUtil_instance.typeActivite);
 
-            ClassificationType ext1 = createClassificationNode("urn:uuid:a54d6aa5-d40d-43f9-88c5-b4633d873bdd", nomLot, "cla57", null);
+            ClassificationType noeudLot = createClassificationNode("urn:uuid:a54d6aa5-d40d-43f9-88c5-b4633d873bdd", nomLot, "cla57", null);
 
-            RegistryPackageType.Classification = new ClassificationType[] { contentTypeCodeClassification, class54, ext1 };
+            RegistryPackageType.Classification = new ClassificationType[] { auteurLot, contentTypeCodeClassification, noeudLot };
 
             // The set's identifiers are the patient id, source_OID and submissionSet_OID. These
             // come from initialiserVariablesXDS, which must run first.

@@ -66,12 +66,12 @@ namespace DMPLibrary.Tools
         {
             try
             {
-                using (var inputStream = new MemoryStream())
+                using (var compresse = new MemoryStream())
                 {
                     // Disposing the DeflateStream writes the final block before the array is read.
-                    using (var outputStream = new System.IO.Compression.DeflateStream(inputStream, System.IO.Compression.CompressionMode.Compress))
-                        outputStream.Write(data, 0, data.Length);
-                    return inputStream.ToArray();
+                    using (var deflate = new System.IO.Compression.DeflateStream(compresse, System.IO.Compression.CompressionMode.Compress))
+                        deflate.Write(data, 0, data.Length);
+                    return compresse.ToArray();
                 }
             }
             catch (System.Exception)
@@ -88,8 +88,8 @@ namespace DMPLibrary.Tools
                 using (var retour = new MemoryStream())
                 using (var dataStream = new MemoryStream(data))
                 {
-                    using (var outputStream = new System.IO.Compression.DeflateStream(dataStream, System.IO.Compression.CompressionMode.Decompress))
-                        outputStream.CopyTo(retour);
+                    using (var deflate = new System.IO.Compression.DeflateStream(dataStream, System.IO.Compression.CompressionMode.Decompress))
+                        deflate.CopyTo(retour);
                     return retour.ToArray();
                 }
             }
