@@ -78,7 +78,6 @@ namespace LordeRia
         public Object BeforeSendRequest(ref Message request, IClientChannel channel)
         {
             //transformation du message pour le mettre au format XDocument
-            string requetetrsnsf=request.ToString();
             XDocument message = XDocument.Parse(request.ToString());
             //message d'exploration pour recupérer la balise du message en root
             XElement root = message.Root;
