@@ -188,9 +188,9 @@ class Caisse(string dossier, X509Certificate2Collection certificats, X509Certifi
     static string Rsp(string emetteur, string praticien, string noLot, List<string[]> factures)
     {
         // Un enregistrement dont la valeur commence à la position (1 en tête) donnée.
-        static StringBuilder A(StringBuilder s, int position, string valeur) => s.Append(' ', Math.Max(0, position - 1 - s.Length)).Append(valeur);
+        static StringBuilder EnColonne(StringBuilder s, int position, string valeur) => s.Append(' ', Math.Max(0, position - 1 - s.Length)).Append(valeur);
         var r = new StringBuilder();
-        r.Append(A(A(new StringBuilder("000OT" + emetteur.PadRight(14)[..14]), 62, "580"), 70, "U")).Append('@')
+        r.Append(EnColonne(EnColonne(new StringBuilder("000OT" + emetteur.PadRight(14)[..14]), 62, "580"), 70, "U")).Append('@')
             .Append("040  ").Append(praticien).Append('@')
             .Append("08000").Append(noLot).Append('@').Append("081  01").Append('@')
             .Append("071  ").Append(DateTime.Today.ToString("ddMMyy")).Append('@');
@@ -201,13 +201,13 @@ class Caisse(string dossier, X509Certificate2Collection certificats, X509Certifi
             string jjmmaa = date.Substring(6, 2) + date.Substring(4, 2) + date.Substring(2, 2);
             long amo = long.TryParse(Champ(f, 3), out long m) ? m : 0, depense = long.TryParse(Champ(f, 4), out long d) ? d : 0;
             total += amo;
-            var l = A(new StringBuilder("210"), 16, jjmmaa + jjmmaa + jjmmaa);
-            A(l, 53, amo.ToString("00000000") + "P");
-            A(l, 78, depense.ToString("00000000") + " ");
-            A(l, 88, "000" + "00000000" + "000" + "00000000" + "00000000");
+            var l = EnColonne(new StringBuilder("210"), 16, jjmmaa + jjmmaa + jjmmaa);
+            EnColonne(l, 53, amo.ToString("00000000") + "P");
+            EnColonne(l, 78, depense.ToString("00000000") + " ");
+            EnColonne(l, 88, "000" + "00000000" + "000" + "00000000" + "00000000");
             r.Append("10000").Append(Champ(f, 1)).Append('@').Append(l).Append('@');
         }
-        return r.Append(A(new StringBuilder("99003"), 31, total.ToString("00000000000") + "P")).Append("@99900@").ToString();
+        return r.Append(EnColonne(new StringBuilder("99003"), 31, total.ToString("00000000000") + "P")).Append("@99900@").ToString();
     }
 
     /// <summary>

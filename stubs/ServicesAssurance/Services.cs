@@ -111,7 +111,7 @@ namespace ServicesAssurance
                 identite.NIRcertifie == null ? null : identite.NIRcertifie.Value, identite.dateNaissance.Value, identite.dateNaissance.rang);
             RequetePersonneSujetCertificat certificat = demande.RequetePersonne.Sujet.Certificat;
             var natures = certificat.Objet == null ? new string[0] : certificat.Objet.Select(o => o.Code).ToArray();
-            var contextes = new List<CURMEDContexteMA>();
+            var contextesMA = new List<CURMEDContexteMA>();
             foreach (XElement soin in beneficiaire.Elements("soin"))
             {
                 DateTime date = DateTime.Today.AddDays(-(int)soin.Attribute("avant"));
@@ -138,7 +138,7 @@ namespace ServicesAssurance
                             new CURMEDContexteMAExecutionPrestationFactureeDetailDePrestationDelivre { L = "DCI", Libelle = Attribut(soin, "dci") },
                         },
                     } };
-                contextes.Add(new CURMEDContexteMA
+                contextesMA.Add(new CURMEDContexteMA
                 {
                     Nature = new Simple_Code { Value = Attribut(soin, "nature") },
                     Execution = new[] { new CURMEDContexteMAExecution
@@ -148,7 +148,7 @@ namespace ServicesAssurance
                     } },
                 });
             }
-            var curmed = new CURMED { Date = DateTime.Today, Fonction = demande.RequetePersonne.Fonction, ContexteMA = contextes.Count == 0 ? null : contextes.ToArray() };
+            var curmed = new CURMED { Date = DateTime.Today, Fonction = demande.RequetePersonne.Fonction, ContexteMA = contextesMA.Count == 0 ? null : contextesMA.ToArray() };
             return new ConsulterHistoriqueResponse { ConsulterHistoriqueResponse1 = new type_consulterHRResponse { CURMED = curmed } };
         }
 

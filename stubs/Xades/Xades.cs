@@ -114,9 +114,9 @@ namespace Microsoft.Xades
             objet.AppendChild(qualifying);
             XmlElement signed = Ajouter(qualifying, "SignedProperties");
             signed.SetAttribute("Id", proprietes.Id);
-            XmlElement signature = Ajouter(signed, "SignedSignatureProperties");
-            Ajouter(signature, "SigningTime").InnerText = XmlConvert.ToString(proprietes.SignedSignatureProperties.SigningTime, XmlDateTimeSerializationMode.RoundtripKind);
-            XmlElement certificats = Ajouter(signature, "SigningCertificate");
+            XmlElement proprietesSignature = Ajouter(signed, "SignedSignatureProperties");
+            Ajouter(proprietesSignature, "SigningTime").InnerText = XmlConvert.ToString(proprietes.SignedSignatureProperties.SigningTime, XmlDateTimeSerializationMode.RoundtripKind);
+            XmlElement certificats = Ajouter(proprietesSignature, "SigningCertificate");
             foreach (Cert cert in proprietes.SignedSignatureProperties.SigningCertificate.CertCollection)
             {
                 XmlElement certElt = Ajouter(certificats, "Cert");
@@ -128,7 +128,7 @@ namespace Microsoft.Xades
                 AjouterDsig(issuer, "X509IssuerName", cert.IssuerSerial.X509IssuerName);
                 AjouterDsig(issuer, "X509SerialNumber", cert.IssuerSerial.X509SerialNumber);
             }
-            XmlElement politique = Ajouter(signature, "SignaturePolicyIdentifier");
+            XmlElement politique = Ajouter(proprietesSignature, "SignaturePolicyIdentifier");
             if (proprietes.SignedSignatureProperties.SignaturePolicyIdentifier.SignaturePolicyImplied)
                 Ajouter(politique, "SignaturePolicyImplied");
 
