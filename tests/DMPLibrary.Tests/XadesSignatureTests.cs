@@ -49,8 +49,8 @@ public class XadesSignatureTests {
         XmlNamespaceManager ns = new XmlNamespaceManager(doc.NameTable);
         ns.AddNamespace("ds", Dsig);
         Assert.Equal("1.2.3.4.4", doc.DocumentElement.GetAttribute("Id"));
-        XmlNode document = doc.SelectSingleNode("//ds:Manifest[@Id='IHEManifest']/ds:Reference[@URI='urn:oid:1.2.3.4.1']/ds:DigestValue", ns);
-        Assert.Equal(Convert.ToBase64String(XDSDocumentBaseService.getHashFromNode(cda)), document.InnerText);
+        XmlNode empreinteDocument = doc.SelectSingleNode("//ds:Manifest[@Id='IHEManifest']/ds:Reference[@URI='urn:oid:1.2.3.4.1']/ds:DigestValue", ns);
+        Assert.Equal(Convert.ToBase64String(XDSDocumentBaseService.getHashFromNode(cda)), empreinteDocument.InnerText);
 
         ExtendedSignedXml verif = new ExtendedSignedXml();
         verif.LoadXml(doc.DocumentElement);
