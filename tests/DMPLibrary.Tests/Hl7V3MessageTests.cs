@@ -17,8 +17,7 @@ public class Hl7V3MessageTests {
 
     [Fact]
     public void ThePatientQueryCarriesTheIdentityItSearchesFor() {
-        VerifierPatient service = new VerifierPatient { nom_Usuel = "DURAND", prenom_Beneficiaire = "Marie" };
-        XElement msg = Serialiser(service.rechercherPatientHl7V3Message());
+        XElement msg = Serialiser(new VerifierPatient { nom_Usuel = "DURAND", prenom_Beneficiaire = "Marie" }.rechercherPatientHl7V3Message());
 
         Assert.Equal(Hl7 + "PRPA_IN201305UV02", msg.Name);
         Assert.Equal("XML_1.0", (string)msg.Attribute("ITSVersion"));
