@@ -33,9 +33,7 @@ namespace DMPLibrary.DocumentRegistry_Service2 {
 				SubmitObjectsRequest_Request inValue = new SubmitObjectsRequest_Request();
 				inValue.CustomData= submitObjectsRequest;
 
-            Task<RegistryResponseType_Response> task = Task.FromResult(Channel.DocumentRegistry_UpdateDocumentSet(inValue));
-			task.Wait();
-            return task.Result.ResponseData;
+            return Channel.DocumentRegistry_UpdateDocumentSet(inValue).ResponseData;
         }
         
         /// <remarks/>
@@ -47,9 +45,7 @@ namespace DMPLibrary.DocumentRegistry_Service2 {
 				AdhocQueryRequest_Request inValue = new AdhocQueryRequest_Request();
 				inValue.CustomData= adhocQueryRequest;
 
-            Task<AdhocQueryResponse_Response> task = Task.FromResult(Channel.DocumentRegistry_RegistryStoredQuery(inValue));
-			task.Wait();
-            return task.Result.ResponseData;
+            return Channel.DocumentRegistry_RegistryStoredQuery(inValue).ResponseData;
         }
     }
 }

@@ -35,9 +35,7 @@ using System.Threading.Tasks;
 				roleValue = role.ToString();
 			}
 
-			Task<setAuthorizationResponse> task = Task.FromResult(Channel.setAuthorization(action, roleValue));
-			task.Wait();
-			return task.Result;
+			return Channel.setAuthorization(action, roleValue);
 		}
 	}
 	

@@ -7,8 +7,8 @@ using DMPLibrary.SoapService;
 
 namespace DMPLibrary.SoapService {
     /// <summary>
-    /// Synchronous wrappers over the async channel. Each one packs the payload into its *_Request
-    /// type, blocks until the call completes, and unpacks ResponseData.
+    /// Synchronous wrappers. Each one packs the payload into its *_Request type, calls the channel
+    /// (PatientRevise its async operation, waiting for it to complete), and unpacks ResponseData.
     /// </summary>
     public class GDP_ServiceClient : AdvancedSoapHttpClientProtocol2<IGDP_Service>, IGDP_Service {
         public GDP_ServiceClient(System.ServiceModel.Channels.Binding binding, System.ServiceModel.EndpointAddress remoteAddress) : 
@@ -48,19 +48,13 @@ namespace DMPLibrary.SoapService {
         public PRPA_IN201311UV02_ResponseType PatientAdd(PRPA_IN201311UV02 request) { 
             PRPA_IN201311UV02_Request inValue = new PRPA_IN201311UV02_Request();
             inValue.CustomData = request;
-            System.Threading.Tasks.Task<PRPA_IN201311UV02_ResponseType_Response> retVal = System.Threading.Tasks.Task.FromResult(base.Channel.PatientAdd(inValue));
-            retVal.Wait();
-            return retVal.Result.ResponseData;
+            return base.Channel.PatientAdd(inValue).ResponseData;
         }
         
         public PRPA_IN201308UV02 PatientGetDemographics(PRPA_IN201307UV02 request) { 
             PRPA_IN201307UV02_Request inValue = new PRPA_IN201307UV02_Request();
             inValue.CustomData = request;
-            System.Threading.Tasks.Task<PRPA_IN201308UV02_Response> retVal = System.Threading.Tasks.Task.FromResult(base.Channel.PatientGetDemographics(inValue));
-            // Result is read only after Wait, so any failure has already been thrown at that
-            // point.
-            retVal.Wait();
-            return retVal.Result.ResponseData;
+            return base.Channel.PatientGetDemographics(inValue).ResponseData;
         }
     }
 }

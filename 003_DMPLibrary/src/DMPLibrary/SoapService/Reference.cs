@@ -896,7 +896,7 @@ namespace DMPLibrary.RecherchePatientsPDQService {
         PRPA_IN201306UV02_Response FindCandidatesQuery(PRPA_IN201305UV02_Request request);
     }
 
-    /// <summary>Synchronous wrapper over the async channel, as for the patients service client.</summary>
+    /// <summary>Synchronous wrapper over the channel's synchronous operation, as for the patients service client.</summary>
     public class PDQSupplierServiceClient : AdvancedSoapHttpClientProtocol2<IPDQSupplierService>, IPDQSupplierService {
         public PDQSupplierServiceClient(string endpointConfigurationName) :
                 base(endpointConfigurationName) {
@@ -917,9 +917,7 @@ namespace DMPLibrary.RecherchePatientsPDQService {
         public PRPA_IN201306UV02 FindCandidatesQuery(PRPA_IN201305UV02 request) {
             PRPA_IN201305UV02_Request inValue = new PRPA_IN201305UV02_Request();
             inValue.CustomData = request;
-            System.Threading.Tasks.Task<PRPA_IN201306UV02_Response> retVal = System.Threading.Tasks.Task.FromResult(base.Channel.FindCandidatesQuery(inValue));
-            retVal.Wait();
-            return retVal.Result.ResponseData;
+            return base.Channel.FindCandidatesQuery(inValue).ResponseData;
         }
     }
 }

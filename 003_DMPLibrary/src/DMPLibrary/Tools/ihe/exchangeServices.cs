@@ -97,7 +97,7 @@ namespace DMPLibrary.Tools.ihe.exchangeServices {
     }
 
     /// <summary>
-    /// Synchronous wrappers over the async channel, as for the registry client.
+    /// Synchronous wrappers over the channel's synchronous operations, as for the registry client.
     /// </summary>
     public class DocumentRepositoryServiceClient : AdvancedSoapHttpClientProtocol2<IDocumentRepositoryService>, IDocumentRepositoryService {
 
@@ -124,17 +124,13 @@ namespace DMPLibrary.Tools.ihe.exchangeServices {
         public RegistryResponseType ProvideAndRegisterDocumentSetb(ProvideAndRegisterDocumentSetRequestType request) {
             ProvideAndRegisterDocumentSetRequest_Request inValue = new ProvideAndRegisterDocumentSetRequest_Request();
             inValue.CustomData = request;
-            Task<RegistryResponseType_Response> task = Task.FromResult(Channel.DocumentRepository_ProvideAndRegisterDocumentSet_b(inValue));
-            task.Wait();
-            return task.Result.ResponseData;
+            return Channel.DocumentRepository_ProvideAndRegisterDocumentSet_b(inValue).ResponseData;
         }
 
         public RetrieveDocumentSetResponseType RetrieveDocumentSet(DocumentRequest[] request) {
             RetrieveDocumentSetRequest_Request inValue = new RetrieveDocumentSetRequest_Request();
             inValue.DocumentRequest = request;
-            Task<RetrieveDocumentSetResponse_Response> task = Task.FromResult(Channel.DocumentRepository_RetrieveDocumentSet(inValue));
-            task.Wait();
-            return task.Result.ResponseData;
+            return Channel.DocumentRepository_RetrieveDocumentSet(inValue).ResponseData;
         }
     }
 }
