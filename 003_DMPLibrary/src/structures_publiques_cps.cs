@@ -222,7 +222,7 @@ public static class structures_publiques_cps
         // All conditions must hold together: fields 13 and 14 equal "99", field 12 equals "9",
         // field 15 equals "09", the third character of field 8 is "0", field 10 is blank, and
         // bloc1cps Fields[5] is not empty.
-        if (structures_publiques_cps.situcps[(int)situation].Fields[13] == "99" && structures_publiques_cps.situcps[(int)situation].Fields[14] == "99" && structures_publiques_cps.situcps[(int)situation].Fields[12] == "9" && structures_publiques_cps.situcps[(int)situation].Fields[15] == "09" && Strings.Mid(structures_publiques_cps.situcps[(int)situation].Fields[8], 3, 1) == "0" && Strings.Trim(structures_publiques_cps.situcps[(int)situation].Fields[10]) == "" && structures_publiques_cps.bloc1cps.Fields[5] != "")
+        if (structures_publiques_cps.situcps[situation].Fields[CPS_CODE_SPECIALITE] == "99" && structures_publiques_cps.situcps[situation].Fields[CPS_ZONE_TARIFAIRE] == "99" && structures_publiques_cps.situcps[situation].Fields[CPS_CODE_CONVENTION] == "9" && structures_publiques_cps.situcps[situation].Fields[CPS_ZONE_IK] == "09" && Strings.Mid(structures_publiques_cps.situcps[situation].Fields[CPS_IDENT_FACTURATION], 3, 1) == "0" && Strings.Trim(structures_publiques_cps.situcps[situation].Fields[CPS_IDENT_REMPLACE]) == "" && structures_publiques_cps.bloc1cps.Fields[CPS_NOM] != "")
         {
             estCentreDeSante = true;
         }

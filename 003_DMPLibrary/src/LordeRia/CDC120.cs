@@ -24,7 +24,7 @@ namespace LordeRia
                 return "0";
 
             // Reported only after InitInstance succeeds. Otherwise "0" is returned.
-            return Convert.ToString(40000);
+            return Convert.ToString(Fisisv.CPT_VERSION);
         }
 
         public static long FISISV_VersionString(ref string buffer, long bufferSize)
@@ -143,7 +143,7 @@ namespace LordeRia
         {
             // Mode 0 reads the patient card only, with no practitioner reader and a holder code of
             // "0".
-            return (Tools.TrapFISISVError(FISISV_SSV.PRIVE_LireCarte(0, null, readerVIT, currentDate, prescriptionDate, "0")));
+            return (Tools.TrapFISISVError(FISISV_SSV.PRIVE_LireCarte(Fisisv.TYPE_CARTEVITALE, null, readerVIT, currentDate, prescriptionDate, "0")));
         }
 
         public static int FISISV_LireCartePS(string readerCPS, string readerVIT, string cardholderCode)
@@ -153,7 +153,7 @@ namespace LordeRia
 
             // Mode 1 reads the practitioner card with its holder code, and the dates are left
             // null.
-            return (Tools.TrapFISISVError(FISISV_SSV.PRIVE_LireCarte(1, readerCPS, readerVIT, null, null, cardholderCode)));
+            return (Tools.TrapFISISVError(FISISV_SSV.PRIVE_LireCarte(Fisisv.TYPE_CARTEPS, readerCPS, readerVIT, null, null, cardholderCode)));
         }
         /// <summary>
         /// Byte form of FISISV_RecupStruct: one byte per char of the text result, with the same

@@ -120,7 +120,7 @@ namespace TraitementSydetiaCA
 			public short nErrCode;
 			public short Reserved1;
 			public short Reserved2;
-			[VBFixedArray(128)]
+			[VBFixedArray(OFS_MAXPATHNAME)]
 			public byte[] szPathName;
 
 			//Pour initialiser le tableau de taille donnée
@@ -128,7 +128,7 @@ namespace TraitementSydetiaCA
 			{
 				// Allocates 129 bytes; VB array bounds are inclusive, so size 128 meant indices 0
 				// to 128.
-				szPathName = new byte[128 + 1];
+				szPathName = new byte[OFS_MAXPATHNAME + 1];
 			}
 		}
 
