@@ -50,7 +50,7 @@ namespace LordeRia
 
             // A Vitale card uses only the Vitale reader. A practitioner card also needs the CPS
             // reader and the holder code. Any other type throws before a native call is made.
-            switch ((int)iTypeCarte)
+            switch (iTypeCarte)
             {
                 case Fisisv.TYPE_CARTEVITALE:
                     pNomRessource_VIT = pLecteur_VIT;
@@ -91,7 +91,7 @@ namespace LordeRia
                     // The blocks from the previous read are dropped only on success. A failed read
                     // leaves them in place.
                     Fisisv.ClearStruct();
-                    while (iPos < (long)iTailleBloc)
+                    while (iPos < iTailleBloc)
                     {
                         // Splits the output zone into consecutive blocks. Each block reports its
                         // own length, which moves the read position forward. A block of length 0

@@ -89,7 +89,7 @@ namespace LordeRia
             //on l'ecrit dans le buffer
             Marshal.WriteInt32(pfin, Crc32);
             //on ecrit la taille non compresser
-            Marshal.WriteInt32((IntPtr)(pfin + 4), inLen);
+            Marshal.WriteInt32(pfin + 4, inLen);
             //on rectifie la taille du buffer compresser
             outLen = outLen + 10 - 2 + 8 - 4; // header + (+8) on ajoute les 6 octets qu'on va mettre a la fin du buffer
                                               //avec le Checksum et la taille non compresée + (-4) les 4 octets qui sont deja mis a la fin du buffer

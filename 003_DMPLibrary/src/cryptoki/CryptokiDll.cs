@@ -19,7 +19,7 @@ namespace cryptoki
         /// <summary>
         /// Class codes at or above this value are vendor specific.
         /// </summary>
-        VendorDefined = (uint)0x80000000
+        VendorDefined = 0x80000000
     }
 
     public enum CertificateType : uint
@@ -27,7 +27,7 @@ namespace cryptoki
         X_509 = 0x00000000,
         X_509_ATTR_CERT = 0x00000001,
         CKC_WTLS = 0x00000002,
-        VENDOR_DEFINED = (uint)0x80000000
+        VENDOR_DEFINED = 0x80000000
     }
 
 

@@ -12,8 +12,8 @@ namespace LordeRia.cps
     /// </summary>
     public class CpsUtil
     {
-        const byte bTrue = (byte)1;
-        const byte bFalse = (byte)0;
+        const byte bTrue = 1;
+        const byte bFalse = 0;
 
         /// <summary>
         /// Retourne la liste des noms des slots : épssss (cps) supportées
