@@ -46,8 +46,7 @@ namespace DMPLibrary.Tools
         /// <summary>The stream's text, read as UTF-8 when utf8 is set, else as ISO-8859-1.</summary>
         public static string GetStandardStringFromStream(Stream ms, bool utf8)
         {
-            byte[] b = GetBytesFromStream(ms);
-            return (utf8 ? Encoding.UTF8 : Encoding.GetEncoding("iso-8859-1")).GetString(b);
+            return (utf8 ? Encoding.UTF8 : Encoding.GetEncoding("iso-8859-1")).GetString(GetBytesFromStream(ms));
         }
 
         public static void CopyTo(Stream input, Stream output)

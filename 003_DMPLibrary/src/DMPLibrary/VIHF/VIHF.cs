@@ -62,8 +62,7 @@ namespace DMPLibrary.VIHF
             assertion.SetAttribute("ID", id);
             assertion.SetAttribute("IssueInstant", instant);
             assertion.SetAttribute("Version", "2.0");
-            XmlElement issuer = Ajouter(assertion, "Issuer", Issuer);
-            issuer.SetAttribute("Format", "urn:oasis:names:tc:SAML:1.1:nameid-format:X509SubjectName");
+            Ajouter(assertion, "Issuer", Issuer).SetAttribute("Format", "urn:oasis:names:tc:SAML:1.1:nameid-format:X509SubjectName");
             XmlElement subject = Ajouter(assertion, "Subject", null);
             Ajouter(subject, "NameID", NameId).SetAttribute("Format", "urn:oasis:names:tc:SAML:1.1:nameid-format:unspecified");
             XmlElement authn = Ajouter(assertion, "AuthnStatement", null);
