@@ -121,8 +121,7 @@ namespace Microsoft.Xades
             {
                 XmlElement certElt = Ajouter(certificats, "Cert");
                 XmlElement digest = Ajouter(certElt, "CertDigest");
-                XmlElement methode = AjouterDsig(digest, "DigestMethod", null);
-                methode.SetAttribute("Algorithm", cert.CertDigest.DigestMethod.Algorithm);
+                AjouterDsig(digest, "DigestMethod", null).SetAttribute("Algorithm", cert.CertDigest.DigestMethod.Algorithm);
                 AjouterDsig(digest, "DigestValue", Convert.ToBase64String(cert.CertDigest.DigestValue));
                 XmlElement issuer = Ajouter(certElt, "IssuerSerial");
                 AjouterDsig(issuer, "X509IssuerName", cert.IssuerSerial.X509IssuerName);
