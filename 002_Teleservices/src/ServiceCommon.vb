@@ -119,7 +119,7 @@ Public Module ServiceCommon
             If factory Is Nothing Then
                 factory = New AssertionFactory
             End If
-            ' compteur is passed by reference to the factory, which may update it. Only Lecteur_OK
+            ' compteur is passed by reference to the factory, which may update it. Only STATUT_PRET
             ' counts as success.
             If factory.initialiserCarteVitale(g_resVitale, compteur) = LordeRia.NFCReader.Statut_Lecteur.STATUT_PRET Then
                 Return True

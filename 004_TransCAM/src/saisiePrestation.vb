@@ -167,8 +167,8 @@ Module saisiePrestation
                     End If
                 End If
 
-            ' Codes up to space, the apostrophe, codes above 255 and
-            ' lowercase "w" insert nothing, but the field is still rechecked and redrawn below.
+            ' Codes up to space, the apostrophe, codes above 255 and lowercase "w" insert nothing, but
+            ' the field is still rechecked and redrawn below.
             Case Is <= SP_KEYSPACE, SP_KEYGASP, Is > 255, Asc("w")
 
             ' Code 187 is inserted as "+".
