@@ -48,6 +48,10 @@ namespace DMPLibrary
 
             if (vihf != null)
             {
+                if (OperationContext.Current == null)
+                {
+                    new OperationContextScope((IContextChannel)channelToBeSecured);
+                }
                 OperationContext.Current.OutgoingMessageHeaders.Add(vihf);
                
             }
