@@ -30,6 +30,7 @@ namespace DMPLibrary
             else
             {
                 httpRequestMessage = new HttpRequestMessageProperty();
+                request.Properties.Add(HttpRequestMessageProperty.Name, httpRequestMessage);
             }
 
             request.Headers.Clear();
