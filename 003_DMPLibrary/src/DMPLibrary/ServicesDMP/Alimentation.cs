@@ -790,12 +790,19 @@ namespace DMPLibrary.ServicesDMP
                 RegistryResponseType responseRegistery = alimentationSoapService.ProvideAndRegisterDocumentSetb(document);
                 System.Xml.Serialization.XmlSerializer writerResp = new System.Xml.Serialization.XmlSerializer(typeof(RegistryResponseType));
                 // The raw response is written to the working directory before errors are read,
-                // overwriting the file on every send. A failure writing it lands in the catch and
-                // returns DMPSystemError, even though the submission was already sent.
+                // overwriting the file on every send. A failure writing it is only logged, since
+                // the submission was already sent.
                 const string fileName = "responseAlimentation.xml";
-                using (System.IO.StreamWriter fileResp = new System.IO.StreamWriter(fileName))
+                try
                 {
-                    writerResp.Serialize(fileResp, responseRegistery);
+                    using (System.IO.StreamWriter fileResp = new System.IO.StreamWriter(fileName))
+                    {
+                        writerResp.Serialize(fileResp, responseRegistery);
+                    }
+                }
+                catch (Exception exFichier)
+                {
+                    Console.WriteLine("Ecriture de " + fileName + " impossible : " + exFichier.Message);
                 }
                 return traiterErreurs(responseRegistery);
             }
