@@ -79,13 +79,17 @@ namespace DMPLibrary.ServicesDMP
                     x.Serialize(writer, resPatientAccess);
                 }
 
-                // Only an existing access counts as success. DMPPatientNotFound and any other
+                // A created or existing access counts as success. DMPPatientNotFound and any other
                 // status, including an unrecognised one, return false.
                 if (resPatientAccess.status == "DMPPatientNotFound")
                 {
                     return false;
                 }
                 else if (resPatientAccess.status == "DMPPatientAccessAlreadyExists")
+                {
+                    return true;
+                }
+                else if (resPatientAccess.status == "DMPOk")
                 {
                     return true;
                 }
@@ -286,7 +290,7 @@ namespace DMPLibrary.ServicesDMP
                             // closure date and reason are read without checks, so a terminated
                             // reply must carry a registration effective time and at least one
                             // reasonOf.
-                            if (resInfos.controlActProcess.reasonOf[0].detectedIssueEvent.text.Text != null)
+                            if (resInfos.controlActProcess.reasonOf[0].detectedIssueEvent.text != null && resInfos.controlActProcess.reasonOf[0].detectedIssueEvent.text.Text != null)
                             {
                                 infosDmp.infosFermeture.detailRaisonFermeture = resInfos.controlActProcess.reasonOf[0].detectedIssueEvent.text.Text[0];
                             }
