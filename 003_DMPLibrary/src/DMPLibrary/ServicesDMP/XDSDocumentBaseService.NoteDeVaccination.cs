@@ -120,7 +120,7 @@ namespace DMPLibrary.ServicesDMP
                 tr.Attributes.Append(att);
 
                 // Date effective
-                string dateen_clair = donnees.dateDebut.Substring(6, 2) + "/" + donnees.dateDebut.Substring(4, 2) + "/" + donnees.dateDebut.Substring(0, 4);
+                string dateen_clair = donnees.dateDebut.Length >= 8 ? donnees.dateDebut.Substring(6, 2) + "/" + donnees.dateDebut.Substring(4, 2) + "/" + donnees.dateDebut.Substring(0, 4) : donnees.dateDebut;
                 createBasicSubElement(document, tr, "td", dateen_clair);
 
                 // Nom commercial du vaccin
@@ -284,7 +284,7 @@ namespace DMPLibrary.ServicesDMP
             //   Entrées
             // *******************************************************
 
-            for (int jj = 0; jj < donneesVaccinations.Count; jj++)
+            for (int jj = 0; jj < vaccinIds.Count; jj++)
             {
                 XmlElement entry               = document.CreateElement("entry", hl7Uri);
                 XmlElement substanceAdministrat= document.CreateElement("substanceAdministration", hl7Uri);
