@@ -320,7 +320,7 @@ namespace DMPLibrary.ServicesDMP
             xmlId.Attributes.Append(att);
             observation.AppendChild(xmlId);
 
-            creerCodeElement(document, observation, "MED-1274", "Repérage troubles du neurodéveloppement", "2.16.840.1.113883.6.1", "LOINC", "code");
+            creerCodeElement(document, observation, "MED-1274", "Repérage troubles du neurodéveloppement", "1.2.250.1.213.1.1.4.322", "TA_ASIP", "code");
 
             XmlElement xmltxt = document.CreateElement("text", hl7Uri);
             XmlElement reference = document.CreateElement("reference", hl7Uri);
@@ -472,15 +472,15 @@ namespace DMPLibrary.ServicesDMP
 
                     value = document.CreateElement("value", hl7Uri);
                     att = document.CreateAttribute("xsi:type", "http://www.w3.org/2001/XMLSchema-instance");
-                    // A physical quantity in unit "m", with the month count as value, e.g. 14
-                    // becomes value="14" unit="m".
+                    // A physical quantity in unit "mo", with the month count as value, e.g. 14
+                    // becomes value="14" unit="mo".
                     att.Value = "PQ";
                     value.Attributes.Append(att);
                     att = document.CreateAttribute("value");
                     att.Value = synthese.troublesPsychomoteurEtDeveloppement.nbMoisAcquisitionMarche.ToString();
                     value.Attributes.Append(att);
                     att = document.CreateAttribute("unit");
-                    att.Value = "m";
+                    att.Value = "mo";
                     value.Attributes.Append(att);
 
                     observation.AppendChild(value);
