@@ -722,12 +722,12 @@ namespace DMPLibrary.ServicesDMP
 
                     //            <given>PRENOM</given>
                     elt = document.CreateElement("given", hl7Uri);
-                    elt.InnerText = prenom_medecin_effectuant_acte;
+                    elt.InnerText = AuthentificationUtil.AuthentificationUtil_instance.estMedecin ? AuthentificationUtil.AuthentificationUtil_instance.prenom_Usuel_medecin : prenom_medecin_effectuant_acte;
                     eltName.AppendChild(elt);
 
                     //            <family>NOM</family>
                     elt = document.CreateElement("family", hl7Uri);
-                    elt.InnerText = nom_medecin_effectuant_acte;
+                    elt.InnerText = AuthentificationUtil.AuthentificationUtil_instance.estMedecin ? AuthentificationUtil.AuthentificationUtil_instance.nom_Patronymique_medecin : nom_medecin_effectuant_acte;
                     eltName.AppendChild(elt);
 
                     //            <suffix>DR</suffix>
