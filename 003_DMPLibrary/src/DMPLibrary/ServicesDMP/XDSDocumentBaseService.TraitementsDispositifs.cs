@@ -24,7 +24,7 @@ namespace DMPLibrary.ServicesDMP
             // This follows the usual nesting of CDA body sections.
             var xmlElement = document.CreateElement("component", hl7Uri);
             var sectionElt = document.CreateElement("section", hl7Uri);
-            var sectionTemplateIdElt = creerTemplateIdElement(document, "2.16.840.1.11383.10.20.1.7");
+            var sectionTemplateIdElt = creerTemplateIdElement(document, "2.16.840.1.113883.10.20.1.7");
             sectionElt.AppendChild(sectionTemplateIdElt);
 
             var templateId2Elt = creerTemplateIdElement(document, "1.3.6.1.4.1.19376.1.5.3.1.1.5.3.5");
@@ -249,7 +249,7 @@ namespace DMPLibrary.ServicesDMP
                 }
                 else
                 {
-                    var br = document.CreateElement("br");
+                    var br = document.CreateElement("br", hl7Uri);
                     textElt.AppendChild(br);
                     textElt.AppendChild(document.CreateTextNode(medicament));
                 }
@@ -309,8 +309,8 @@ namespace DMPLibrary.ServicesDMP
             // Entry->Substanceadministration->Id
             var entryIdElt = document.CreateElement("id", hl7Uri);
             attr = document.CreateAttribute("root");
-            // This id root is the same fixed value for every entry.
-            attr.Value = "8EB396A9-79A4-4716-BF9D-38F5CE2652E3";
+            // Each entry gets a fresh GUID in upper case, so every entry has its own id root.
+            attr.Value = Guid.NewGuid().ToString().ToUpper();
             entryIdElt.Attributes.Append(attr);
             subsanceadministrationElt.AppendChild(entryIdElt);
 
