@@ -606,7 +606,7 @@ namespace DMPLibrary.ServicesDMP
             // Removes the signature entry and its two associations, which the new-document branch
             // skips together. A new document without signature then gives 3, or 4 with a
             // replacement.
-            if(avecSignature==false)
+            if(avecSignature==false && changementAttributs == XDSDocumentBaseService.eChangeAttribut.Change_Rien && !update)
                 nbObjets -= 3;
             SubmitObjectsRequest.RegistryObjectList = new IdentifiableType[nbObjets];
 
