@@ -313,9 +313,9 @@ namespace DMPLibrary.ServicesDMP
                         rootAttr.Value = "SBJ";
                         subjectElt.Attributes.Append(rootAttr);
                         templateIdElt = creerTemplateIdElement(document, "1.3.6.1.4.1.19376.1.5.3.1.4.15.2");
-                        modeDeVieObsElt.AppendChild(templateIdElt);
+                        subjectElt.AppendChild(templateIdElt);
                         templateIdElt = creerTemplateIdElement(document, "1.2.250.1.213.1.1.3.60");
-                        modeDeVieObsElt.AppendChild(templateIdElt);
+                        subjectElt.AppendChild(templateIdElt);
                         XmlElement relatedSubjectElt = document.CreateElement("relatedSubject", hl7Uri);
                         rootAttr = document.CreateAttribute("classCode");
                         rootAttr.Value = "PRS";
@@ -330,6 +330,8 @@ namespace DMPLibrary.ServicesDMP
                             libelle = "Père";
                         }
                         creerCodeElement(document, relatedSubjectElt, modeDeVie.personneReferencee.codeSpecialite, libelle, "2.16.840.1.113883.5.111", "", "code");
+                        subjectElt.AppendChild(relatedSubjectElt);
+                        modeDeVieObsElt.AppendChild(subjectElt);
                     }
 
                     modeDeVieEntryElt.AppendChild(modeDeVieObsElt);
