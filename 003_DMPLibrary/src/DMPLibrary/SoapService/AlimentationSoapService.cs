@@ -56,11 +56,12 @@ namespace DMPLibrary.SoapService
         /// </summary>
         public RegistryResponseType ProvideAndRegisterDocumentSetb(ProvideAndRegisterDocumentSetRequestType request)
         {
-            ContextMessageInspector forgeHeader = new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>() ?? new ContextMessageInspector();
             forgeHeader._headers = headerNew;
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
 
-            service.Endpoint.EndpointBehaviors.Add(forgeHeader);
+            if (!service.Endpoint.EndpointBehaviors.Contains(typeof(ContextMessageInspector)))
+                service.Endpoint.EndpointBehaviors.Add(forgeHeader);
 
             var mySerializer = new XmlSerializer(typeof(ProvideAndRegisterDocumentSetRequestType));
             using (var writer = new StreamWriter("requestAlimentation.xml"))
@@ -82,12 +83,13 @@ namespace DMPLibrary.SoapService
         /// <param name="request">Message</param>
         /// <returns></returns>
         public RetrieveDocumentSetResponseType RetrieveDocumentSet(DocumentRequest[] request) {
-            ContextMessageInspector forgeHeader = new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>() ?? new ContextMessageInspector();
             // The VIHF element comes from the static BaseService.vihfElement, not from a
             // parameter, so it must be initialised before this call.
             forgeHeader._headers = createNewArrayHeader("urn:ihe:iti:2007:RetrieveDocumentSet", DMPLibrary.ServicesDMP.BaseService.vihfElement);
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
-            service.Endpoint.EndpointBehaviors.Add(forgeHeader);
+            if (!service.Endpoint.EndpointBehaviors.Contains(typeof(ContextMessageInspector)))
+                service.Endpoint.EndpointBehaviors.Add(forgeHeader);
 
             var mySerializer = new XmlSerializer(typeof(DocumentRequest));
             using (var writer = new StreamWriter("requestRetrieveDocumentSet.xml"))
