@@ -41,10 +41,14 @@ namespace DMPLibrary.SoapService
         /// <returns></returns>
         public setAuthorizationResponse setAuthorization(actionType type, roleType role, Boolean defineRole, System.Xml.XmlElement vihfElt) {
             VihfSoapHeader[] headerNew = createNewArrayHeader("urn:si-dmp-habilitations:HabilitationsEndPoint:setAuthorization", vihfElt);
-            ContextMessageInspector forgeHeader = new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>();
+            if (forgeHeader == null)
+            {
+                forgeHeader = new ContextMessageInspector();
+                service.Endpoint.EndpointBehaviors.Add(forgeHeader);
+            }
             forgeHeader._headers = headerNew;
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
-            service.Endpoint.EndpointBehaviors.Add(forgeHeader);
             // When defineRole is false the role argument is ignored and null is sent, so the
             // request carries no role.
             if (!defineRole)
