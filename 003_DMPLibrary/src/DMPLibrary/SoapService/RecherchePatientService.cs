@@ -26,10 +26,11 @@ namespace DMPLibrary.SoapService
         {
             // The VIHF assertion goes in the headers, as for the other patient services. Only the
             // request is written to disk; the reply is not logged.
-            ContextMessageInspector forgeHeader = new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>() ?? new ContextMessageInspector();
             forgeHeader._headers = createNewArrayHeader("urn:hl7-org:v3:PRPA_IN201305UV02", vihfElt);
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
-            service.Endpoint.EndpointBehaviors.Add(forgeHeader);
+            if (!service.Endpoint.EndpointBehaviors.Contains(typeof(ContextMessageInspector)))
+                service.Endpoint.EndpointBehaviors.Add(forgeHeader);
             var mySerializer2 = new XmlSerializer(typeof(PRPA_IN201305UV02));
             using (var writer = new StreamWriter("requestRecherchePatient.xml"))
             {
