@@ -41,9 +41,10 @@ namespace DMPLibrary.SoapService
         {
             // For this action, creerHeaderXML sets mustUnderstand="true" on the Action header.
             VihfSoapHeader[] headerNew = createNewArrayHeader("urn:si-dmp-patients:PatientSpecificEndPoint:createPatientAccess", vihfElt);
-            ContextMessageInspector forgeHeader = new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>() ?? new ContextMessageInspector();
             forgeHeader._headers = headerNew;
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
+            service.Endpoint.Behaviors.Remove<ContextMessageInspector>();
             service.Endpoint.EndpointBehaviors.Add(forgeHeader);
 
             return service.createPatientAccess(channel, canal);
@@ -59,9 +60,10 @@ namespace DMPLibrary.SoapService
         public WebServiceResponse patientOTPUpdate(otpChannelTypeEnum channel, String canal, System.Xml.XmlElement vihfElt)
         {
             VihfSoapHeader[] headerNew = createNewArrayHeader("urn:si-dmp-patients:PatientSpecificEndPoint:patientOTPUpdate", vihfElt);
-            ContextMessageInspector forgeHeader = new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>() ?? new ContextMessageInspector();
             forgeHeader._headers = headerNew;
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
+            service.Endpoint.Behaviors.Remove<ContextMessageInspector>();
             service.Endpoint.EndpointBehaviors.Add(forgeHeader);
 
             // The action is fixed to SUPPRESSION, so this method can only remove an OTP channel,
@@ -78,12 +80,12 @@ namespace DMPLibrary.SoapService
         /// <returns></returns>
         public PatientListDataResponse patientListF(String startDate, System.Xml.XmlElement vihfElt, dateTypeEnum typeRecherche)
         {
-            // This action URN is the same one patientOTPUpdate uses, so the Action header sent
-            // here names patientOTPUpdate.
-            VihfSoapHeader[] headerNew = createNewArrayHeader("urn:si-dmp-patients:PatientSpecificEndPoint:patientOTPUpdate", vihfElt);
-            ContextMessageInspector forgeHeader = new ContextMessageInspector();
+            // The Action header sent here names the patientList operation.
+            VihfSoapHeader[] headerNew = createNewArrayHeader("urn:si-dmp-patients:PatientSpecificEndPoint:patientList", vihfElt);
+            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>() ?? new ContextMessageInspector();
             forgeHeader._headers = headerNew;
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
+            service.Endpoint.Behaviors.Remove<ContextMessageInspector>();
             service.Endpoint.EndpointBehaviors.Add(forgeHeader);
 
             // startDate is passed as a string without formatting, so the caller must supply the
