@@ -42,9 +42,10 @@ namespace DMPLibrary.SoapService
         public string urlService = "";
         public System.Security.Cryptography.X509Certificates.X509Certificate _clientCertificate;
         /// <summary>
-        /// One shared document for every service instance. Each header build replaces it, so
-        /// building headers and exporting them must not interleave across threads.
+        /// One document per thread, shared by every service instance on that thread. Each header
+        /// build replaces it, so build and export a header on the same thread.
         /// </summary>
+        [ThreadStatic]
         public static XmlDocument soapHeader;
 
 
@@ -100,8 +101,8 @@ namespace DMPLibrary.SoapService
 
         /// <summary>
         /// Checks the server against the two CommonServices authority certificates, which are
-        /// expected in that order as intermediate and then root. The SslPolicyErrors argument is
-        /// not consulted.
+        /// expected in that order as intermediate and then root. Of the SslPolicyErrors flags,
+        /// only a name mismatch is consulted.
         /// </summary>
         public static bool ValidateServerCertificate(
        object sender,
@@ -109,6 +110,10 @@ namespace DMPLibrary.SoapService
        X509Chain chain,
        System.Net.Security.SslPolicyErrors sslPolicyErrors)
         {
+            if ((sslPolicyErrors & SslPolicyErrors.RemoteCertificateNameMismatch) != 0)
+            {
+                return false;
+            }
             List<X509Certificate2> certificateChain = new List<X509Certificate2>();
             certificateChain.Add(CommonServices.certificatACElementaire);
             certificateChain.Add(CommonServices.certificatACElementaireOrganisation);
