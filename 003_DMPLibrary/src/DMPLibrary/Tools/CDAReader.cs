@@ -596,8 +596,7 @@ namespace DMPLibrary.Tools
                 if (dateTest > DateTime.Now)
                 {
                     // conversion date de naissance cassée
-                    string annee = System.Convert.ToString(dateTest.Year);
-                    DateTime dateNaissConv = new DateTime((System.Convert.ToInt32(annee.Substring(annee.Length - 2, 2))), dateTest.Month, dateTest.Day);
+                    DateTime dateNaissConv = dateTest.AddYears(-100);
                     return dateNaissConv;
                 }
                 else
@@ -1601,7 +1600,7 @@ namespace DMPLibrary.Tools
                             {
                                 if (doseQuantiteySubNode.Attributes["value"] != null)
                                 {
-                                    traitement.quantiteMin = System.Convert.ToInt32(doseQuantiteySubNode.Attributes["value"].Value);
+                                    traitement.quantiteMin = System.Convert.ToDouble(doseQuantiteySubNode.Attributes["value"].Value.Replace(".", ","));
                                     traitement.quantiteMax = traitement.quantiteMin;
                                 }
                                 if (doseQuantiteySubNode.Attributes["unit"] != null)
@@ -1613,7 +1612,7 @@ namespace DMPLibrary.Tools
                             {
                                 if (doseQuantiteySubNode.Attributes["value"] != null)
                                 {
-                                    traitement.quantiteMax = System.Convert.ToInt32(doseQuantiteySubNode.Attributes["value"].Value);
+                                    traitement.quantiteMax = System.Convert.ToDouble(doseQuantiteySubNode.Attributes["value"].Value.Replace(".", ","));
                                 }
                                 if (doseQuantiteySubNode.Attributes["unit"] != null)
                                 {
