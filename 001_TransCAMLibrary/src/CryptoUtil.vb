@@ -175,7 +175,7 @@ Friend Module CryptoUtil
         Dim decryptor As ICryptoTransform = algo.CreateDecryptor(key, iv)
 
         'Decrypt bytes
-        Dim decryptedByte As Byte() = DecryptBytesFromBytesAes(encryptedBytes, decryptor, algo.BlockSize)
+        Dim decryptedByte As Byte() = DecryptBytesFromBytesAes(encryptedBytes, decryptor, algo.BlockSize >> 3)
 
         Return decryptedByte
 

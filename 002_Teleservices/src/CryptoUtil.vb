@@ -271,7 +271,7 @@ Public Module CryptoUtil
         'Dechiffrement
         Dim algorithm As SymmetricAlgorithm = createAlgorithmAES()
         Dim decryptor As ICryptoTransform = algorithm.CreateDecryptor(key, IV)
-        Return DecryptBytesFromBytesAes(encrypted_data, decryptor, algorithm.BlockSize)
+        Return DecryptBytesFromBytesAes(encrypted_data, decryptor, algorithm.BlockSize >> 3)
     End Function
 
     Public Function DecryptDataFromPassword_Aes(ByRef encryptedBytesWithSalt As Byte(), ByVal passphrase As String) As Byte()
@@ -288,7 +288,7 @@ Public Module CryptoUtil
         'Dechiffrement
         Dim algorithm As SymmetricAlgorithm = createAlgorithmAES()
         Dim decryptor As ICryptoTransform = algorithm.CreateDecryptor(key, IV)
-        Return DecryptBytesFromBytesAes(encrypted_data, decryptor, algorithm.BlockSize)
+        Return DecryptBytesFromBytesAes(encrypted_data, decryptor, algorithm.BlockSize >> 3)
     End Function
 
     Private Sub CreateKeyAndIV_From_PublicKey(algorithm As AesManaged, publicKey As AsymmetricAlgorithm, ByRef key As Byte(), ByRef iv As Byte())
@@ -396,7 +396,7 @@ Public Module CryptoUtil
         Try
             Using memStream As New MemoryStream()
                 Using decryptStream As New CryptoStream(memStream, decryptor, CryptoStreamMode.Write)
-                    Dim padding As Integer = blockSize - (data.Length Mod blockSize)
+                    Dim padding As Integer = (blockSize - (data.Length Mod blockSize)) Mod blockSize
                     Dim dataWithoutPadding(data.Length + padding - 1) As Byte
                     data.CopyTo(dataWithoutPadding, 0)
 

@@ -123,7 +123,7 @@ namespace DMPLibrary.Tools {
 
             using (var alg = CreateAlgorithmAES()) {
                 using (var decryptor = alg.CreateDecryptor(key, iv)) {
-                    return DecryptBytesFromBytesAes(encryptedBytes, decryptor, alg.BlockSize);
+                    return DecryptBytesFromBytesAes(encryptedBytes, decryptor, alg.BlockSize / 8);
                 }
             }
 
@@ -144,7 +144,7 @@ namespace DMPLibrary.Tools {
                 using (var msDecrypt = new MemoryStream()) {
                     using (var csDecrypt = new CryptoStream(msDecrypt, decryptor, CryptoStreamMode.Write)) {
 
-                        int toPad = blockSize - (data.Length % blockSize);
+                        int toPad = (blockSize - (data.Length % blockSize)) % blockSize;
                         byte[] toDecryptData = new byte[data.Length + toPad];
                         data.CopyTo(toDecryptData, 0);
 
