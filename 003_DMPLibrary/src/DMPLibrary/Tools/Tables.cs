@@ -197,7 +197,7 @@ namespace DMPLibrary.Tools {
 
 
                 for (int i = 0; i <= t.GetLength(0) - 1; i++) {
-                    if (t[i, 0] != "") {
+                    if (!string.IsNullOrEmpty(t[i, 0])) {
                         allroles[i] = new DMPLibrary.VIHF.Role();
                         allroles[i].codeSystem = t[i, 0];
                         allroles[i].code = t[i, 1];
@@ -206,7 +206,7 @@ namespace DMPLibrary.Tools {
                     }
                 }
 
-                return allroles;
+                return Array.FindAll(allroles, r => r != null);
             } else if (Path.GetExtension(table) == ".xml") {
                 return chargerTableBase_xml(table);
             }
