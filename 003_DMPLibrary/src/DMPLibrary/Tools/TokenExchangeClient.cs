@@ -9,7 +9,7 @@ using LordeRia;
 namespace DMPLibrary.Tools {
     public class TokenExchangeClient {
 
-        private static HttpClient Client;
+        private HttpClient Client;
 
         public TokenExchangeClient(X509Certificate2 authcertificate) {
             HttpClientHandler handler = new HttpClientHandler();
