@@ -9,7 +9,9 @@ namespace DMPLibrary
         public string headerValue;
         public VihfSoapHeader(XmlDocument value)        
         {
-            this.headerValue = value.OuterXml;
+            Name = value.DocumentElement.LocalName;
+            Namespace = value.DocumentElement.NamespaceURI;
+            this.headerValue = value.DocumentElement.InnerXml;
         }
         public VihfSoapHeader(System.Xml.XmlElement value)
         {
