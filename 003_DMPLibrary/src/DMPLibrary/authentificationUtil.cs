@@ -257,7 +257,7 @@ namespace DMPLibrary
                     foreach (System.Security.Cryptography.X509Certificates.X509Certificate2 certif in store.Certificates)
 
                     {
-                        if (certif.Issuer.Equals(cpsIssuer))
+                        if (certif.Issuer.Equals(cpsIssuer) && certif.NotAfter > DateTime.Now)
                         {
                             foreach (System.Security.Cryptography.X509Certificates.X509Extension extension in certif.Extensions)
                             {
