@@ -427,8 +427,8 @@ namespace LordeRia
                 return (Tools.TrapFISISVError(-7));
             block = Tools.PRIVE_SSVBuffer2Databloc(new string(pGroupeFSE.Select(b => (char)b).ToArray()), lBufLen);
 
-            // A block whose type parses as 0 is refused with -6.
-            if (block.GetNumType() == 0)
+            // A block that cannot be parsed, or whose type parses as 0, is refused with -6.
+            if (block == null || block.GetNumType() == 0)
             {
                 block = null;
                 return (Tools.TrapFISISVError(-6));
@@ -546,7 +546,7 @@ namespace LordeRia
             ulong[] tailleFlux = new ulong[30];
             IntPtr[] pData_FluxIn = new IntPtr[30];
             short nbZDataOut = 30;
-            long[] ZDataOut = new long[30];
+            int[] ZDataOut = new int[30];
             IntPtr pZDataOut = Marshal.AllocHGlobal(30 * IntPtr.Size);
             IntPtr[] pZDonneesSortie = new IntPtr[30];
             IntPtr pZDonneesSortie_2 = Marshal.AllocHGlobal(30 * IntPtr.Size);
@@ -1175,6 +1175,7 @@ namespace LordeRia
             // The library returns the output through pZDataOut2 passed by reference. This earlier
             // allocation is replaced by whatever the library writes there.
             pZDataOut2 = Marshal.AllocHGlobal(IntPtr.Size * pZDataOut.Length);
+            IntPtr pZDataOut2Alloue = pZDataOut2;
             string pDataIn = "";
             lot = Fisisv.GetLot();
             if (lot == null)
@@ -1253,7 +1254,8 @@ namespace LordeRia
             else fisisv_envoilot = ssv_envoilot;
 
             //Libération du buffer en sortie
-            for (i = 0; i < nbZDataOut; i++)
+            Marshal.FreeHGlobal(pZDataOut2Alloue);
+            if (pZDataOut2 != pZDataOut2Alloue)
             {
                 LibererBlocs(pZDataOut2);
             }
@@ -1293,6 +1295,8 @@ namespace LordeRia
             string tmpStr = "";
             tailleFlux[0] = 0;
             block = Tools.PRIVE_SSVBuffer2Databloc(pBuffer30, lBuf30Len);
+            if (block == null)
+                return (Tools.TrapFISISVError(-6));
             tailleFlux[0] += block.GetBlocLen();
             tmpStr += block.GetCalculatedBloc();
 
@@ -1410,12 +1414,18 @@ namespace LordeRia
             // The blocks are passed in the order 10, 12, 14, and their lengths are summed into
             // tailleDataIn.
             block = Tools.PRIVE_SSVBuffer2Databloc(pBuffer10, lBuf10Len);
+            if (block == null)
+                return (Tools.TrapFISISVError(-6));
             tailleDataIn += block.GetBlocLen();
             pDataIn += block.GetCalculatedBloc();
             block = Tools.PRIVE_SSVBuffer2Databloc(pBuffer12, lBuf12Len);
+            if (block == null)
+                return (Tools.TrapFISISVError(-6));
             tailleDataIn += block.GetBlocLen();
             pDataIn += block.GetCalculatedBloc();
             block = Tools.PRIVE_SSVBuffer2Databloc(pBuffer14, lBuf14Len);
+            if (block == null)
+                return (Tools.TrapFISISVError(-6));
             tailleDataIn += block.GetBlocLen();
             pDataIn += block.GetCalculatedBloc();
             if (FISISV_SSV.TrapSSVError(0) == 0)

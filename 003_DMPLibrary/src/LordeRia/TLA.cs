@@ -372,8 +372,8 @@ namespace LordeRia
 
             // création du bloc databloc
             aBloc = Tools.PRIVE_SSVBuffer2Databloc(pGroupe, lBufLen);
-            // si le nTypeCourant du bloc crée est ZERO alors il y a eu une erreur
-            if (aBloc.GetNumType() == 0)
+            // si le bloc n'a pas pu être créé, ou si son nTypeCourant est ZERO, il y a eu une erreur
+            if (aBloc == null || aBloc.GetNumType() == 0)
             {
                 aBloc = null;
                 return Tools.TrapFISISVError(-6);
