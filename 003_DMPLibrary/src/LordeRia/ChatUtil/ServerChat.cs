@@ -284,10 +284,9 @@ namespace LordeRia.ChatUtil
                 if (File.Exists(cheminFic))
                 {
                     FileInfo infoFic = new FileInfo(cheminFic);
-                    // The file is judged by creation time here, not by the last write time that
-                    // checkServer uses, so it is replaced through chat2.chat once it is over 60
-                    // seconds old.
-                    if (infoFic.CreationTime < DateTime.Now.AddSeconds(-60))
+                    // The file is judged by its last write time, as in checkServer, so it is
+                    // replaced through chat2.chat once it has not been written for 60 seconds.
+                    if (infoFic.LastWriteTime < DateTime.Now.AddSeconds(-60))
                     {
                         try
                         {
@@ -337,7 +336,15 @@ namespace LordeRia.ChatUtil
             // Stopped during the tick so that a slow tick cannot overlap the next one; it is
             // restarted only on the normal path, not after shutdown.
             timer.Stop();
-            ipAddress = rafraichirIP(false);
+            try
+            {
+                ipAddress = rafraichirIP(false);
+            }
+            catch (Exception)
+            {
+                timer.Start();
+                return;
+            }
 
             // Clears the table, stops the accept thread and disposes the shared instance, so this
             // process stops being host.
