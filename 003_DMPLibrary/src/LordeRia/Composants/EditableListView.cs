@@ -117,6 +117,7 @@ namespace LordeRia.Composants
                 // Checked before the new row is added; otherwise the edited row would no longer be
                 // the last.
                 bool endOfList = currentItem.Index == Items.Count - 1;
+                currentItem = null;
                 editBox.Dispose();
                 if (endOfList)
                 {
@@ -126,7 +127,6 @@ namespace LordeRia.Composants
                     Items.Add(item);
                     index = Items.Count - 1;
                 }
-                currentItem = null;
                 currentSubItemIndex = -1;
 
                 // index is set only when a row was appended, so editing moves to that row's first
@@ -145,9 +145,9 @@ namespace LordeRia.Composants
             // Resets the edit state only when a box is open.
             if (editBox != null)
             {
+                currentItem = null;
                 editBox.Dispose();
                 editBox = null;
-                currentItem = null;
                 currentSubItemIndex = -1;
             }
         }
