@@ -86,8 +86,9 @@ namespace LordeRia
             var managedDelegate = System.Runtime.InteropServices.Marshal.GetDelegateForFunctionPointer<SRT_RechercherParMotCle>(nativeMethodPointer);
             errode = managedDelegate(mot_cle, cadre_rech, ref ZDonneesSortie, ref TailleDonneesSortie);
 
-            // The search result is freed without being stored, so only the error code reaches the
-            // caller.
+            Tools.PRIVE_StockerStruct(errode, ZDonneesSortie, TailleDonneesSortie, true);
+
+            // The search result is stored before the native zone is freed.
             if (ZDonneesSortie != System.IntPtr.Zero)
             {
                 var nativeMethodPointer1 = DeclareCS32.GetProcAddress(Fisisv.hDll_SRT, "SRT_LibererZoneMem");
