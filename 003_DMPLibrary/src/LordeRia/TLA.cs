@@ -88,7 +88,7 @@ namespace LordeRia
 
             retSSV = fonctionSSV(pResCPS, pResLecteur, pCodePorteur, pNumeroFacturation, ref nbDonneesSortie, ptr1, ptr2);
 
-            Marshal.Copy(ptr2, ttDonneesSortie, 0, ttDonneesSortie.Length);
+            for (int i = 0; i < ttDonneesSortie.Length; i++) { ttDonneesSortie[i] = (long)Marshal.ReadIntPtr(ptr2, i * IntPtr.Size); }
             Marshal.Copy(ptr1, ZDonneesSortie, 0, ZDonneesSortie.Length);
 
             if (retSSV.TrapSSVError() == 0)
@@ -268,7 +268,7 @@ namespace LordeRia
             }
 
 
-            Marshal.Copy(ptr2, ttDonneesSortie, 0, ttDonneesSortie.Length);
+            for (int i = 0; i < ttDonneesSortie.Length; i++) { ttDonneesSortie[i] = (long)Marshal.ReadIntPtr(ptr2, i * IntPtr.Size); }
             Marshal.Copy(ptr3, ZDonneesSortie, 0, ZDonneesSortie.Length);
 
             if (retSSV.TrapSSVError() == 0)
