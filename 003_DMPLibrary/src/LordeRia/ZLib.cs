@@ -136,10 +136,15 @@ namespace LordeRia
             //on alloue un buffer de 5M
             Length = 5242880 * Marshal.SizeOf(typeof(byte));
             Out = Marshal.AllocHGlobal(Convert.ToInt32(Length));
-            Length = Convert.ToInt32(gzread(_ptrfic, Out, Length));
-            byte[] outByteArray = new byte[Length - 1 + 1];
-            Marshal.Copy(Out, outByteArray, 0, Convert.ToInt32(Length));
-            ftmp_DefZip.Write(outByteArray, 0, Convert.ToInt32(Length));
+            int BufLen = Length;
+            Length = Convert.ToInt32(gzread(_ptrfic, Out, BufLen));
+            while (Length != 0)
+            {
+                byte[] outByteArray = new byte[Length - 1 + 1];
+                Marshal.Copy(Out, outByteArray, 0, Convert.ToInt32(Length));
+                ftmp_DefZip.Write(outByteArray, 0, Convert.ToInt32(Length));
+                Length = Convert.ToInt32(gzread(_ptrfic, Out, BufLen));
+            }
             ftmp_DefZip.Close();
             gzclose(_ptrfic);
             //on libère le buffer
