@@ -191,12 +191,12 @@ namespace LordeRia
                         // keeps the whole token, so the same property has two formats depending on
                         // its source.
                         tokenTeleservicesPSC.AccessTokenPSCBase64 = sToken[1];
-                        sJsonToken = Base64Decode(sToken[1], true);
+                        sJsonToken = Base64UrlDecode(sToken[1]);
                         tokenTeleservicesPSC.DicAccessTokenPSC = mJsonUtil.decodeJSON(sJsonToken);
 
                         sToken = token.Split('.');
                         tokenTeleservicesPSC.RefreshTokenPSCBase64 = sToken[1];
-                        sJsonToken = Base64Decode(sToken[1], true);
+                        sJsonToken = Base64UrlDecode(sToken[1]);
                         tokenTeleservicesPSC.DicRefreshTokenPSC = mJsonUtil.decodeJSON(sJsonToken);
                         // These decode the stored payload directly, without GetTokenExpiration,
                         // because the stored value is already the middle segment.
@@ -209,7 +209,7 @@ namespace LordeRia
                 }
                 catch
                 {
-
+                    tokenTeleservicesPSC = null;
                 }
                 if (ok) break;
             } while ((System.DateTime.Now - tmpDebut).TotalSeconds <= tmpSecondes);
