@@ -44,6 +44,7 @@ namespace LordeRia
                 // Splitting on the quote character puts the text between quotes at odd indexes; an
                 // empty piece is skipped, so a key of "" adds nothing.
                 string[] s2 = ss[i].Split('\"');
+                bool startInQuotes = commaFlag;
                 // While continuing, the comma removed by Split is put back; a piece holding a
                 // quote ends the continuation.
                 if (commaFlag)
@@ -61,6 +62,10 @@ namespace LordeRia
                 }
                 for (int j = 0; j < s2.Length; j++)
                 {
+                    if ((j % 2 == 0) != startInQuotes)
+                    {
+                        s2[j] = s2[j].Trim();
+                    }
                     if (s2[j].Length > 0)
                     {
                         if (doublePointActive)
@@ -78,7 +83,7 @@ namespace LordeRia
                         } else if (s2[j][0] == ':')
                         {
                             doublePointActive = true;
-                            value += s2[j].Substring(1);
+                            value += s2[j].Substring(1).TrimStart();
                         } else
                         {
                             key += s2[j];
@@ -108,16 +113,19 @@ namespace LordeRia
                     result += ",";
                 }
                 result += "\"" + item.Key + "\":";
-                // A value that starts with "{" or ends with "}" gets no quote on that side, so
-                // nested objects stay unquoted.
-                if (!item.Value.StartsWith("{"))
+                // A value that starts with "{" and ends with "}" is written unquoted, so nested
+                // objects stay unquoted; other values are quoted and escaped, and null is written as null.
+                if (item.Value == null)
                 {
-                    result += "\"";
+                    result += "null";
                 }
-                result += item.Value;
-                if (!item.Value.EndsWith("}"))
+                else if (item.Value.StartsWith("{") && item.Value.EndsWith("}"))
                 {
-                    result += "\"";
+                    result += item.Value;
+                }
+                else
+                {
+                    result += "\"" + item.Value.Replace("\\", "\\\\").Replace("\"", "\\\"") + "\"";
                 }
                 firstItem = false;
             }
