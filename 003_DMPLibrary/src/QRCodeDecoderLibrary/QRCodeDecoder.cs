@@ -118,18 +118,31 @@ namespace QRCodeDecoderLibrary
     [ComImport, Guid("8f537d09-f85e-4414-b23b-502e54c79927"), InterfaceType(ComInterfaceType.InterfaceIsIUnknown), SuppressUnmanagedCodeSecurity]
     public interface IVMRWindowlessControl9
     {
+        [PreserveSig]
         int GetNativeVideoSize(out int lpWidth, out int lpHeight, out int lpARWidth, out int lpARHeight);
+        [PreserveSig]
         int GetMinIdealVideoSize(out int lpWidth, out int lpHeight);
+        [PreserveSig]
         int GetMaxIdealVideoSize(out int lpWidth, out int lpHeight);
+        [PreserveSig]
         int SetVideoPosition([In] DsRect lpSRCRect, [In] DsRect lpDSTRect);
+        [PreserveSig]
         int GetVideoPosition([Out] DsRect lpSRCRect, [Out] DsRect lpDSTRect);
+        [PreserveSig]
         int GetAspectRatioMode(out VMR9AspectRatioMode lpAspectRatioMode);
+        [PreserveSig]
          int SetAspectRatioMode([In] VMR9AspectRatioMode AspectRatioMode);
+        [PreserveSig]
          int SetVideoClippingWindow([In] IntPtr hwnd);
+        [PreserveSig]
          int RepaintVideo([In]  IntPtr hwnd, [In] IntPtr hdc);
+        [PreserveSig]
          int DisplayModeChanged();
+        [PreserveSig]
          int GetCurrentImage(out IntPtr lpDib);
+        [PreserveSig]
          int SetBorderColor([In] int Clr);
+        [PreserveSig]
          int GetBorderColor(out int lpClr);
     }
 
