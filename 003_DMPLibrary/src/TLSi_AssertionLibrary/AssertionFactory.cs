@@ -456,6 +456,7 @@ namespace TLSi_AssertionLibrary
             if (!File.Exists(CommonServices.cheminInstanceApplication + "/lcc.dll"))
             {
                 value_compteur = NFCReader.compteurCarte;
+                etat_presence = 1;
             }
             else
             {
@@ -466,12 +467,13 @@ namespace TLSi_AssertionLibrary
                 catch (Exception)
                 {
                     value_compteur = NFCReader.compteurCarte;
+                    etat_presence = 1;
                 }
             }
 
             // ancien_compteur 0 means there is no earlier read to compare, so the card is
-            // accepted. If lcc.dll is missing or throws, etat_presence stays 0, so any nonzero
-            // ancien_compteur is reported as an absent card.
+            // accepted. If lcc.dll is missing or throws, presence is assumed and only the
+            // NFCReader counter is compared with ancien_compteur.
             if (!this.utilise_pcsc)
             {
                 if (ancien_compteur == 0)
