@@ -153,6 +153,7 @@ namespace TLSi_AssertionLibrary
                 catch (Exception)
                 {
                     certificatSignature = null;
+                    throw new AssertionException("Session CPS invalide");
                 }
             }
             CommonServices.Log("getCertificate");
