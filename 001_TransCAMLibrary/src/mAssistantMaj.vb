@@ -450,7 +450,7 @@ Public Module mAssistantMaj
             ccc = "sesam.ini"
             ax = GetPrivateProfileString(c2, c3, c4, cc, c5, ccc)
             Chemin = Left$(cc, ax)
-            Chemin = GetlocalappdataDir() & "\VirtualStore" & Mid(Chemin, 3, Len(Chemin) - 2) & Right(p, Len(p) - 21)
+            Chemin = GetlocalappdataDir() & "\VirtualStore" & Mid(Chemin, 3) & Right(p, Len(p) - 21)
         End If
         If UCase(Left(p, 21)) = "%REPERTOIREVSTABLESTS" Then
             cc = Space(255)
@@ -461,7 +461,7 @@ Public Module mAssistantMaj
             ccc = "sesam.ini"
             ax = GetPrivateProfileString(c4, c3, c2, cc, c5, ccc)
             Chemin = Left$(cc, ax)
-            Chemin = GetlocalappdataDir() & "\VirtualStore" & Mid(Chemin, 3, Len(Chemin) - 2) & Right(p, Len(p) - 21)
+            Chemin = GetlocalappdataDir() & "\VirtualStore" & Mid(Chemin, 3) & Right(p, Len(p) - 21)
         End If
     End Function
 

@@ -191,15 +191,16 @@ namespace TraitementSydetiaCA
 
 
 		[DllImport("ntdll.dll", SetLastError = true)]
-		public static extern int NtQueryInformationProcess(IntPtr handle, uint Processinformationclass, ref PROCESS_BASIC_INFORMATION? ProcessInformation, int ProcessInformationLength, ref uint ReturnLength);
+		public static extern int NtQueryInformationProcess(IntPtr handle, uint Processinformationclass, ref PROCESS_BASIC_INFORMATION ProcessInformation, int ProcessInformationLength, ref uint ReturnLength);
 
 		public static bool VerifierProcess(IntPtr Handle)
 		{
-			PROCESS_BASIC_INFORMATION? PBI = null;
+			PROCESS_BASIC_INFORMATION PBI = new PROCESS_BASIC_INFORMATION();
+			PBI.Reserved2 = new IntPtr[2];
 			uint retLength = 0;
 			// The information class 0 returns the basic process information, whose
 			// InheritedFromUniqueProcessId field holds the parent process id.
-			int status = NtQueryInformationProcess(Handle, 0, ref PBI, System.Runtime.InteropServices.Marshal.SizeOf(PBI), ref retLength);
+			int status = NtQueryInformationProcess(Handle, 0, ref PBI, System.Runtime.InteropServices.Marshal.SizeOf(typeof(PROCESS_BASIC_INFORMATION)), ref retLength);
 			if (status != 0)
 			{
 				// A non-zero NTSTATUS is turned into an exception here, so callers never get a
@@ -410,14 +411,14 @@ namespace TraitementSydetiaCA
                 // Mid from position 3 drops the two-character drive prefix, so a table folder
                 // "C:\Tables" becomes "<LOCALAPPDATA>\VirtualStore\Tables" followed by the rest of
                 // the placeholder path.
-                chm = GetlocalappdataDir() + "\\VirtualStore" + Strings.Mid(chm, 3, Strings.Len(chm) - 2) + Strings.Right(p, Strings.Len(p) - 21);
+                chm = GetlocalappdataDir() + "\\VirtualStore" + Strings.Mid(chm, 3) + Strings.Right(p, Strings.Len(p) - 21);
             }
             if (Strings.UCase(Strings.Left(p, 21)) == "%REPERTOIREVSTABLESTS")
             {
                 buf = new string(' ', 255);
                 b = DeclareCS32.GetPrivateProfileString("STS", "RepertoireTable", "", buf, 255, "sesam.ini");
                 chm = buf.Substring(0, Convert.ToInt32(b));
-                chm = GetlocalappdataDir() + "\\VirtualStore" + Strings.Mid(chm, 3, Strings.Len(chm) - 2) + Strings.Right(p, Strings.Len(p) - 21);
+                chm = GetlocalappdataDir() + "\\VirtualStore" + Strings.Mid(chm, 3) + Strings.Right(p, Strings.Len(p) - 21);
             }
             return chm;
         }
