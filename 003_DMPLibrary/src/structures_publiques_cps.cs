@@ -236,10 +236,10 @@ public static class structures_publiques_cps
     public static bool carte_de_test = false;
 
     /// <summary>
-    /// The array has 11 slots, 0 to 10, but lireBlocsCarteCPS writes up to index numSituation + 1,
+    /// The array has 12 slots, 0 to 11, because lireBlocsCarteCPS writes up to index numSituation + 1,
     /// which reaches 11.
     /// </summary>
-    public static Structures_publiques_services.SSVBloc[] situcps = new Structures_publiques_services.SSVBloc[11];
+    public static Structures_publiques_services.SSVBloc[] situcps = new Structures_publiques_services.SSVBloc[12];
 
     public static Structures_publiques_services.SSVBloc[] situcps2 = new Structures_publiques_services.SSVBloc[11];
 
