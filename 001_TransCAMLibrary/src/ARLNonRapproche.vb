@@ -41,8 +41,10 @@ Public Class ARLNonRapproche
                     dictArl.Add(.Tag, rs.Fields("ARL_CODE_RECEPTION").Value)
                 End With
             End If
+            rs2.Close()
             rs.MoveNext()
         Loop
+        rs.Close()
         ListView1.Update()
         ListView1.Sorting = SortOrder.Descending
         ListView1.ListViewItemSorter = New Teleservices.frmTracesINS.ListViewItemComparer(0)
