@@ -350,13 +350,23 @@ Module AdrService
                     PrintLine(98, "<?xml version=""1.0"" encoding=""ISO8859-1"" ?>")
                     PrintLine(98, "<errors>")
                     PrintLine(98, "     <error>")
-                    PrintLine(98, "         <code>" & code & "</code>")
-                    PrintLine(98, "         <message>" & messageErreur & "</message>")
+                    PrintLine(98, "         <code>" & System.Security.SecurityElement.Escape(code) & "</code>")
+                    PrintLine(98, "         <message>" & System.Security.SecurityElement.Escape(messageErreur) & "</message>")
                     PrintLine(98, "     </error>")
                     PrintLine(98, "</errors>")
                     FileClose(98)
                 End If
                 Return
+            Finally
+                If service.State = CommunicationState.Faulted Then
+                    service.Abort()
+                Else
+                    Try
+                        service.Close()
+                    Catch
+                        service.Abort()
+                    End Try
+                End If
             End Try
         Catch ex3 As System.ServiceModel.CommunicationObjectAbortedException
             'In progress abord on error

@@ -232,8 +232,8 @@ Public Module AdrService
                     PrintLine(98, "<?xml version=" + Chr(34) + "1.0" + Chr(34) + " encoding=" + Chr(34) + "ISO8859-1" + Chr(34) + " ?>")
                     PrintLine(98, "<errors>")
                     PrintLine(98, "     <error>")
-                    PrintLine(98, "         <code>" + code_erreur + "</code>")
-                    PrintLine(98, "         <message>" + messageErreur + "</message>")
+                    PrintLine(98, "         <code>" + System.Security.SecurityElement.Escape(code_erreur) + "</code>")
+                    PrintLine(98, "         <message>" + System.Security.SecurityElement.Escape(messageErreur) + "</message>")
                     PrintLine(98, "     </error>")
                     PrintLine(98, "</errors>")
                     FileClose(98)
@@ -241,6 +241,16 @@ Public Module AdrService
 
                 Return "Retour 3"
 
+            Finally
+                If client.State = CommunicationState.Faulted Then
+                    client.Abort()
+                Else
+                    Try
+                        client.Close()
+                    Catch
+                        client.Abort()
+                    End Try
+                End If
             End Try
 
         Catch ex As System.ServiceModel.CommunicationObjectAbortedException
