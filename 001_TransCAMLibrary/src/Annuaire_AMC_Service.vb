@@ -328,6 +328,8 @@ Public Module AnnuaireAMCService
             Next
         Catch ex As Exception
 
+        Finally
+            store.Close()
         End Try
 
         ' ServicePointManager settings are process-wide and apply to every later HTTP request, not
@@ -335,6 +337,9 @@ Public Module AnnuaireAMCService
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
         ServicePointManager.ServerCertificateValidationCallback = Nothing
         ServicePointManager.Expect100Continue = True
+        If ClientCertificateAmc Is Nothing Then
+            Return False
+        End If
         Dim tcoll = New X509Certificate2Collection
         tcoll.Add(ClientCertificateAmc)
         annuaireAMC.ClientCertificates.Add(ClientCertificateAmc)
