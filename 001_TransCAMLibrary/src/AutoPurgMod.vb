@@ -42,6 +42,7 @@ Module AutoPurgMod
         Dim rqo As String
         Dim datesuppr As String
         Dim refdate As Date
+        Dim rslot As DAO.Recordset = Nothing
 
         ' attendant un peu avant d'afficher le message.
         timer_maj_purge.Interval = 1000
@@ -161,7 +162,6 @@ Module AutoPurgMod
             Case PURGEAUTO_TYPE.PURGEAUTO_LOT_ACC   'Lots envoyés acceptés et + vieux que "moisreference" mois
                 ' recupération des fichiers des lots acceptés
                 Dim rqolot As String
-                Dim rslot As DAO.Recordset
                 rqolot = "SELECT DISTINCTROW ENVOI_LOT.ENV_CODE, ENVOI_LOT.ENV_ETAT, ENVOI_LOT.ENV_ACCEPTE, ENVOI_LOT.ENV_DATE_RECEPT_ARL, ENVOI_LOT.ENV_BAL, ENVOI_LOT.ENV_FICHIER " & _
                     " From ENVOI_LOT" & _
                     " WHERE (((ENVOI_LOT.ENV_ETAT)=4) AND ((ENVOI_LOT.ENV_ACCEPTE)=Yes) AND ((ENVOI_LOT.ENV_DATE_RECEPT_ARL)<#" & datesuppr & "#));"
@@ -368,6 +368,8 @@ gesterr:
         Log("Erreur " & Err.Number & " pendant la purge : " & ErrorToString() & ". Il est très fortement déconseillé de continuer à télétransmettre avant d'avoir résolu ce problème et relancé une purge sans obtenir d'erreur.")
         System.Windows.Forms.Cursor.Current = vstab
         timer_maj_purge.Stop()
+        If Not rslot Is Nothing Then rslot.Close()
+        rslot = Nothing
         PurgeAuto = False
     End Function
 
@@ -614,6 +616,7 @@ ErrSub:
                     If NullDonneVide(rslot.Fields("ENV_DATE_RECEPT_ARL")) = "" Then
                         'pas de date ARL
                         FichierNeContientQueDesLotsAPurger = False
+                        rslot.Close()
                         Exit Function
                     Else
                         If rslot.Fields("ENV_ACCEPTE").Value = True And rslot.Fields("ENV_DATE_RECEPT_ARL").Value < dateref Then
@@ -621,6 +624,7 @@ ErrSub:
                         Else
                             ' non purgeable
                             FichierNeContientQueDesLotsAPurger = False
+                            rslot.Close()
                             Exit Function
                         End If
                     End If
@@ -629,6 +633,7 @@ ErrSub:
                     If NullDonneVide(rslot.Fields("ENV_DATE_T_MANUEL")) = "" Then
                         'pas de date traitement manuel
                         FichierNeContientQueDesLotsAPurger = False
+                        rslot.Close()
                         Exit Function
                     Else
                         If rslot.Fields("ENV_DATE_T_MANUEL").Value < dateref Then
@@ -636,16 +641,19 @@ ErrSub:
                         Else
                             ' non purgeable
                             FichierNeContientQueDesLotsAPurger = False
+                            rslot.Close()
                             Exit Function
                         End If
                     End If
                 Case Else
                     'lot non terminé ou indéterminé ( cf erreur lors de décomposition par exemple) ou non créé comme les lots manuels
                     FichierNeContientQueDesLotsAPurger = False
+                    rslot.Close()
                     Exit Function
             End Select
             rslot.MoveNext()
         Loop
+        rslot.Close()
 
         FichierNeContientQueDesLotsAPurger = True
     End Function
