@@ -21,10 +21,14 @@ Friend Class CCAMhorscab
             Command1.Enabled = False
             Command2.Enabled = True
             Command3.Enabled = False
-            lecturefichier(nomfichierccam, Trim(Text1.Text), Trim(Text2.Text))
-            Command1.Enabled = True
-            Command2.Enabled = False
-            Command3.Enabled = True
+            Try
+                lecturefichier(nomfichierccam, Trim(Text1.Text), Trim(Text2.Text))
+            Finally
+                FileClose(1)
+                Command1.Enabled = True
+                Command2.Enabled = False
+                Command3.Enabled = True
+            End Try
         End If
     End Sub
 
@@ -72,6 +76,7 @@ Friend Class CCAMhorscab
                             Else
                                 litem.SubItems.Insert(1, New System.Windows.Forms.ListViewItem.ListViewSubItem(Nothing, Trim(Mid(ligne, 21, 50))))
                             End If
+                            litem.SubItems.Add("")
                             datenaisPS = ""
                         Else
                             Good = False
@@ -84,6 +89,8 @@ Friend Class CCAMhorscab
                             Good = False
                         End If
                     End If
+                Else
+                    Good = False
                 End If
             End If
             ' Good carries over from the last 1010101 header, so the 2100101 and 3100101 lines
@@ -221,6 +228,7 @@ Friend Class CCAMhorscab
         If Not CCAM_Init(tcecini, "general", "baseccam") Then
             MsgBox("Erreur d'ouverture de la base CCAM.", MsgBoxStyle.Critical, "TransCAM")
             Me.Close()
+            Exit Sub
         End If
 
         nomfichierccam = ""
