@@ -124,6 +124,7 @@ Module CertificateUtil
     Public Function ImportFromPEM(path As String) As X509Certificate2
         Dim cert As X509Certificate2 = Nothing
         Dim fs As FileStream = System.IO.File.Open(path, FileMode.Open)
+        Try
         Dim buffer As Byte() = StreamUtil.getBytesFromStream(fs)
 
         Dim s2 As String = System.Text.Encoding.ASCII.GetString(buffer)
@@ -131,7 +132,7 @@ Module CertificateUtil
             ' The +1 also drops the character after each marker, normally the line break; any
             ' whitespace left is ignored by FromBase64String.
             s2 = s2.Remove(s2.IndexOf("-----BEGIN CERTIFICATE-----"), "-----BEGIN CERTIFICATE-----".Length + 1)
-            s2 = s2.Remove(s2.IndexOf("-----END CERTIFICATE-----"), "-----END CERTIFICATE-----".Length + 1)
+            s2 = s2.Remove(s2.IndexOf("-----END CERTIFICATE-----"), Math.Min("-----END CERTIFICATE-----".Length + 1, s2.Length - s2.IndexOf("-----END CERTIFICATE-----")))
             s2 = s2.Trim
 
             Dim cert_buffer As Byte() = System.Convert.FromBase64String(s2)
@@ -142,7 +143,9 @@ Module CertificateUtil
 
         End If
 
-        fs.Close()
+        Finally
+            fs.Close()
+        End Try
 
         Return cert
     End Function

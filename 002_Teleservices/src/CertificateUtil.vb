@@ -111,6 +111,7 @@ Public Module CertificateUtil
         Dim cert As X509Certificate2 = Nothing
 
         Dim fs As FileStream = File.Open(path, FileMode.Open)
+        Try
         Dim filebytes As Byte()
         filebytes = StreamUtil.GetBytesFromStream(fs)
         Dim filestring As String
@@ -129,7 +130,9 @@ Public Module CertificateUtil
             End If
 
         End If
-        fs.Close()
+        Finally
+            fs.Close()
+        End Try
         Return cert
     End Function
     ''' <summary>
