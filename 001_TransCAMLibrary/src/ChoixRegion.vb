@@ -36,9 +36,10 @@ Friend Class ChoixRegion
         ' With nothing hovered or selected, the PictureBox shows its own Image and nothing is
         ' drawn over it.
         If Me.imageIndex >= 0 Or Me.imageSelectedIndex >= 0 Then
-            Dim img As Image = Image.FromFile(Application.StartupPath + "\images\carte_regions_plein.png")
-            'Paint your image(s)
-            e.Graphics.DrawImage(img, 0, 0, 500, 462)
+            Using img As Image = Image.FromFile(Application.StartupPath + "\images\carte_regions_plein.png")
+                'Paint your image(s)
+                e.Graphics.DrawImage(img, 0, 0, 500, 462)
+            End Using
             If Me.imageIndex >= 0 Then
                 Dim bmp As Bitmap = Me.images(Me.imageIndex)
                 e.Graphics.DrawImage(bmp, 0, 0, 500, 462)
@@ -55,6 +56,9 @@ Friend Class ChoixRegion
     Private Sub ChoixRegion_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Clear first so that loading the form again does not append a second set of masks and
         ' shift the indices.
+        For Each bmp As Bitmap In images
+            bmp.Dispose()
+        Next
         images.Clear()
         'Alsace Grand est
         images.Add(Image.FromFile(Application.StartupPath + "\images\alsace.png"))
@@ -318,5 +322,12 @@ Friend Class ChoixRegion
             Me.regionLbl.Text = getRegionName(Me.imageSelectedIndex)
 
         End If
+    End Sub
+
+    Private Sub ChoixRegion_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        For Each bmp As Bitmap In images
+            bmp.Dispose()
+        Next
+        images.Clear()
     End Sub
 End Class
