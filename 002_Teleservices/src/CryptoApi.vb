@@ -311,6 +311,8 @@ Public Class CryptoApi
 
             End If
 
+            System.Runtime.InteropServices.Marshal.FreeHGlobal(pvData)
+
             Return Nothing
 
         End If
@@ -331,7 +333,7 @@ Public Class CryptoApi
 
             Try
 
-                Dim cspPara As CspParameters = New CspParameters(System.Runtime.InteropServices.Marshal.ReadInt32(New IntPtr(pvData.ToInt32 + 8)), System.Runtime.InteropServices.Marshal.PtrToStringUni(New IntPtr(System.Runtime.InteropServices.Marshal.ReadInt32(New IntPtr(pvData.ToInt32 + 4)))), System.Runtime.InteropServices.Marshal.PtrToStringUni(New IntPtr(System.Runtime.InteropServices.Marshal.ReadInt32(pvData))))
+                Dim cspPara As CspParameters = New CspParameters(System.Runtime.InteropServices.Marshal.ReadInt32(pvData, 2 * IntPtr.Size), System.Runtime.InteropServices.Marshal.PtrToStringUni(System.Runtime.InteropServices.Marshal.ReadIntPtr(pvData, IntPtr.Size)), System.Runtime.InteropServices.Marshal.PtrToStringUni(System.Runtime.InteropServices.Marshal.ReadIntPtr(pvData)))
 
                 System.Runtime.InteropServices.Marshal.FreeHGlobal(pvData)
 
