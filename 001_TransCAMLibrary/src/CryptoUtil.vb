@@ -35,6 +35,10 @@ Friend Module CryptoUtil
                 p.WaitForExit()
                 Dim cmdOuput As String = p.StandardOutput.ReadToEnd()
                 Dim cmdErrOuput As String = p.StandardError.ReadToEnd()
+                If p.ExitCode <> 0 Then
+                    interface_entree_generale_librairie.Log("échec de l'encryptage OpenSSL (smtpUtil.encryptFileOpenSSL): code " & p.ExitCode & " " & cmdErrOuput)
+                    Return ""
+                End If
             End If
             Return outputFile
         Catch ex As Exception
@@ -57,6 +61,7 @@ Friend Module CryptoUtil
 
 
         Dim encFile As String = encryptFileOpenSSL(appPath & "\tmpFact.txt", pathCertificat)
+        System.IO.File.Delete(appPath & "\tmpFact.txt")
         If encFile = "" Then
             Dim pathToOpenssl As String = appPath & "\OpenSsl\openssl.exe"
             MessageBox.Show("Impossible de Crypter les Fichiers à Envoyer avec le Certificat! OpenSSL est-il Correctement Installé?" & vbCrLf & "Chemin = " & pathToOpenssl)
@@ -87,7 +92,7 @@ Friend Module CryptoUtil
         Dim encryptedBytes As Byte() = EncryptBytesAes(data, key, iv)
 
         'cretae output
-        Dim concatenatedBytes As Byte() = New Byte(salt.Length + encryptedBytes.Length + 8) {}
+        Dim concatenatedBytes As Byte() = New Byte(salt.Length + encryptedBytes.Length + 8 - 1) {}
         System.Buffer.BlockCopy(System.Text.Encoding.ASCII.GetBytes("Salted__"), 0, concatenatedBytes, 0, 8)
         System.Buffer.BlockCopy(salt, 0, concatenatedBytes, 8, salt.Length)
         System.Buffer.BlockCopy(encryptedBytes, 0, concatenatedBytes, salt.Length + 8, encryptedBytes.Length)
@@ -113,7 +118,7 @@ Friend Module CryptoUtil
         Dim encryptedBytes As Byte() = EncryptBytes(data, encryptor)
 
         'cretae output
-        Dim concatenatedBytes As Byte() = New Byte(iv.Length + encryptedBytes.Length) {}
+        Dim concatenatedBytes As Byte() = New Byte(iv.Length + encryptedBytes.Length - 1) {}
         System.Buffer.BlockCopy(iv, 0, concatenatedBytes, 0, iv.Length)
         System.Buffer.BlockCopy(encryptedBytes, 0, concatenatedBytes, iv.Length, encryptedBytes.Length)
 

@@ -37,6 +37,10 @@ Public Module CryptoUtil
                 outputProcess.WaitForExit()
                 Dim outputString As String = outputProcess.StandardOutput.ReadToEnd()
                 Dim messageError As String = outputProcess.StandardError.ReadToEnd()
+                If outputProcess.ExitCode <> 0 Then
+                    OutilsCommunication.Log("échec du décryptage OpenSSL (decryptFileOpenSSL): code " & outputProcess.ExitCode & " " & messageError)
+                    Return ""
+                End If
             End If
             Return outFile
         Catch ex As Exception
@@ -74,6 +78,10 @@ Public Module CryptoUtil
                 outputProcess.WaitForExit()
                 Dim outputString As String = outputProcess.StandardOutput.ReadToEnd()
                 Dim messageError As String = outputProcess.StandardError.ReadToEnd()
+                If outputProcess.ExitCode <> 0 Then
+                    OutilsCommunication.Log("échec de l'encryptage OpenSSL (smtpUtil.encryptFileOpenSSL): code " & outputProcess.ExitCode & " " & messageError)
+                    Return ""
+                End If
             End If
             Return outFile
         Catch ex As Exception
@@ -100,6 +108,7 @@ Public Module CryptoUtil
 
         Dim cheminEncrypt = dirRessources & "\tmpFact.pkcs7"
         cheminEncrypt = CryptoUtil.encryptFileOpenSSL(dirRessources & "\tmpFact.txt", pathCertificat, cheminEncrypt)
+        System.IO.File.Delete(dirRessources & "\tmpFact.txt")
 
         'si le fichier est encrypté , le lire pour redonner les bytes cryptés
         If cheminEncrypt = "" Then
@@ -141,7 +150,7 @@ Public Module CryptoUtil
 
         'On prépare la longueur totale du tableau final.
         Dim total_milange_salt_donnees_chiffrees As Byte() =
-            New Byte(salt.Length + encrypted_data.Length + 8) {}
+            New Byte(salt.Length + encrypted_data.Length + 8 - 1) {}
 
         'On mélange le tout :
         'Si vous avez bien compris la structure du résultat que vous visez,
@@ -177,7 +186,7 @@ Public Module CryptoUtil
 
         'On prépare la longueur totale du tableau final.
         Dim total_milange_salt_donnees_chiffrees As Byte() =
-            New Byte(salt.Length + encrypted_data.Length + 8) {}
+            New Byte(salt.Length + encrypted_data.Length + 8 - 1) {}
 
         'On mélange le tout :
         'Si vous avez bien compris la structure du résultat que vous visez,
@@ -203,7 +212,7 @@ Public Module CryptoUtil
 
         'On prépare la longueur totale du tableau final.
         Dim total_milange_salt_donnees_chiffrees As Byte() =
-            New Byte(IV.Length + encrypted_data.Length) {}
+            New Byte(IV.Length + encrypted_data.Length - 1) {}
 
         'On mélange le tout :
         'Si vous avez bien compris la structure du résultat que vous visez,
