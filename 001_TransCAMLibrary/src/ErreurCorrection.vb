@@ -66,6 +66,7 @@ Public Class ErreurCorrection
                     If Not (jcrst.EOF And jcrst.BOF) Then
                         Me.Label6.Text = interface_librairie.getLibelleRegimePatient(jcrst.Fields("sdes_nopatient").Value)
                     End If
+                    jcrst.Close()
                 End If
             End If
             Me.Label2.Text = Me.Label2.Text & erreurstrans.Listeerreur.SelectedRows(0).Cells(1).Value
@@ -83,6 +84,7 @@ Public Class ErreurCorrection
                     Me.cCorr.Text = "Corrigée"
                 Else
                     Me.cCorr.Text = "Corrigée le " & erreurstrans.Listeerreur.SelectedRows(0).Cells(4).Value
+                    PDateCorr = CDate(erreurstrans.Listeerreur.SelectedRows(0).Cells(4).Value)
                 End If
             End If
             If erreurstrans.Listeerreur.SelectedRows(0).Cells(5).Value IsNot Nothing Then
