@@ -104,6 +104,7 @@ Public Class FSE
         ' Returns Nothing when either the DES row or the unsigned FSE rows are missing. RsD is
         ' still handed back to the caller through ByRef.
         If RsD.EOF Or rsl.EOF Then
+            rsl.Close()
             Return Nothing
         End If
 
@@ -353,7 +354,7 @@ Public Class FSE
                         facture_fse.prest(ssvbloc(i).Fields(0)).codjustifCCAM = ssvbloc(i).Fields(1)
                     End If
                 Case 1840
-                    facture_fse.prest(numpresta).datep = Mid(ssvbloc(i).Fields(2), 7, 2) & "/" & Mid(ssvbloc(i).Fields(2), 5, 2) & "/" & Mid(ssvbloc(i).Fields(2), 1, 4)
+                    facture_fse.prest(numpresta - 1).datep = Mid(ssvbloc(i).Fields(2), 7, 2) & "/" & Mid(ssvbloc(i).Fields(2), 5, 2) & "/" & Mid(ssvbloc(i).Fields(2), 1, 4)
                 Case 1910
                     facture_fse.ident.montant_global = ssvbloc(i).Fields(1)
                     facture_fse.ident.montant_RO_demande = ssvbloc(i).Fields(2)
