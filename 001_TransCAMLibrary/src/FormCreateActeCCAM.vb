@@ -207,6 +207,7 @@ Partial Public Class FormCreateActeCCAM
             End If
             RS.MoveNext()
         End While
+        RS.Close()
     End Sub
 
     Private Sub ChargerRegroup()
