@@ -168,8 +168,9 @@ Partial Public Class FormDiag
         ' Earlier archives are removed so the folder holds only the new one.
         If Dir(rep_TransCAM & "Diag\*.cab", FileAttribute.Normal) <> "" Then Kill(rep_TransCAM & "Diag\*.cab")
 
-        ' Entries are joined with single spaces into one command line, without quotes.
-        liste_fichiers = liste_fichiers & rep_TransCAM & "Diag\*.log "
+        ' Entries are joined with single spaces into one command line; those under the program
+        ' folder are quoted.
+        liste_fichiers = liste_fichiers & """" & rep_TransCAM & "Diag\*.log"" "
         If Dir(fisisoinini, FileAttribute.Normal) <> "" Then liste_fichiers = liste_fichiers & fisisoinini & " "
         ' The bare name TCSOIN.INI is taken from the Windows folder. Any other value is used as
         ' given, and only if the file exists.
@@ -180,9 +181,9 @@ Partial Public Class FormDiag
         End If
         If Dir(rep_windows & "galss.ini", FileAttribute.Normal) <> "" Then liste_fichiers = liste_fichiers & rep_windows & "galss.ini" & " "
         If Dir(rep_windows & "rss.ini", FileAttribute.Normal) <> "" Then liste_fichiers = liste_fichiers & rep_windows & "rss.ini" & " "
-        If Dir(rep_TransCAM & "transcam.log", FileAttribute.Normal) <> "" Then liste_fichiers = liste_fichiers & rep_TransCAM & "transcam.log" & " "
-        If Dir(rep_TransCAM & "FISIcopy.log", FileAttribute.Normal) <> "" Then liste_fichiers = liste_fichiers & rep_TransCAM & "FISIcopy.log" & " "
-        If Dir(rep_TransCAM & "FISImaj.log", FileAttribute.Normal) <> "" Then liste_fichiers = liste_fichiers & rep_TransCAM & "FISImaj.log" & " "
+        If Dir(rep_TransCAM & "transcam.log", FileAttribute.Normal) <> "" Then liste_fichiers = liste_fichiers & """" & rep_TransCAM & "transcam.log" & """ "
+        If Dir(rep_TransCAM & "FISIcopy.log", FileAttribute.Normal) <> "" Then liste_fichiers = liste_fichiers & """" & rep_TransCAM & "FISIcopy.log" & """ "
+        If Dir(rep_TransCAM & "FISImaj.log", FileAttribute.Normal) <> "" Then liste_fichiers = liste_fichiers & """" & rep_TransCAM & "FISImaj.log" & """ "
         If Dir(rep_windows & "fisisv32.ini", FileAttribute.Normal) <> "" Then liste_fichiers = liste_fichiers & rep_windows & "fisisv32.ini" & " "
         If Dir(rep_windows & "flic32c.ini", FileAttribute.Normal) <> "" Then liste_fichiers = liste_fichiers & rep_windows & "flic32c.ini" & " "
 
@@ -196,7 +197,7 @@ Partial Public Class FormDiag
 
         ' Shell returns without waiting, so the message below can appear before the archive is
         ' written.
-        Call Shell(repPakZIP_decomp_exe & " -p -r n " & zip_file & " " & liste_fichiers, AppWinStyle.NormalFocus)
+        Call Shell("""" & repPakZIP_decomp_exe & """ -p -r n """ & zip_file & """ " & liste_fichiers, AppWinStyle.NormalFocus)
 
         MsgBox("Le Dossier de diagnostic est stocké dans le fichier compressé suivant : " & vbCrLf & vbCrLf & zip_file & vbCrLf & vbCrLf & vbCrLf & "Vous pouvez transmettre ce fichier au Support Technique DALNERIA " & vbCrLf & "par le moyen de votre choix (Message électronique à 'assistance@logiciel.example', " & vbCrLf & "disquettes, disque ZIP, CD-ROM, ...)" & vbCrLf & vbCrLf, MsgBoxStyle.Information, "TransCAM")
 
@@ -220,8 +221,8 @@ Partial Public Class FormDiag
             If iprotocole = 1 Then
                 ' Drops the last character of the national number. Example: "1234567890" becomes
                 ' "123456789".
-                DiagNoCps = VB.Left(.Fields("noidentnat").Value, Len(.Fields("noidentnat").Value) - 1)
-                    DiagCleCps = .Fields("cleidentnat").Value
+                DiagNoCps = VB.Left("" & .Fields("noidentnat").Value, Math.Max(0, Len("" & .Fields("noidentnat").Value) - 1))
+                    DiagCleCps = "" & .Fields("cleidentnat").Value
             Else
                 DiagNoCps = .Fields("noidentfac").Value
                     DiagCleCps = .Fields("cleidentfac").Value
