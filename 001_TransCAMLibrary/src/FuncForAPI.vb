@@ -170,6 +170,7 @@ Public Module FuncForAPI
             ' Without this move, the loop never reaches EOF.
             rsfse.MoveNext()
         End While
+        rsfse.Close()
 
         Return tableauResultatsFse
     End Function
