@@ -15,8 +15,9 @@ Public Class GestionFSE_Etendu
         params.dateNaissanceBenef = DateNaissanceTb.Text
 
         ' Empty or non-numeric rank becomes 0.
-        If IsNumeric(RangNaissanceTb.Text) Then
-            params.rangNaissance = Convert.ToInt32(RangNaissanceTb.Text)
+        Dim rang As Integer
+        If Integer.TryParse(RangNaissanceTb.Text, rang) Then
+            params.rangNaissance = rang
         Else
             params.rangNaissance = 0
         End If
