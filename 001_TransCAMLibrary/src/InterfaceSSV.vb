@@ -173,9 +173,9 @@ Public Module InterfaceSSV
                     ' A count of 0 or a non-numeric count skips the loop. The prefix test ignores
                     ' case.
                     For i = 1 To Val(pBloc.Fields(4))
-                        If VB.Left(UCase(pBloc.Fields(5)), 2) = "EI" Then
-                            EmplacementID.Value = pBloc.Fields(5)
-                            CPS.Value = VB.Left(pBloc.Fields(6), 2) & "." & VB.Right(pBloc.Fields(6), 2)
+                        If VB.Left(UCase(pBloc.Fields(3 + 2 * i)), 2) = "EI" Then
+                            EmplacementID.Value = pBloc.Fields(3 + 2 * i)
+                            CPS.Value = VB.Left(pBloc.Fields(4 + 2 * i), 2) & "." & VB.Right(pBloc.Fields(4 + 2 * i), 2)
                             Exit For
                         End If
                     Next i
@@ -264,9 +264,9 @@ Public Module InterfaceSSV
                     NomProgicielLecteur.Value = ""
                     NumOrdreProglec.Value = ""
                     For i = 1 To Val(pBloc.Fields(4))
-                        If VB.Left(UCase(pBloc.Fields(5)), 2) = "EI" Then
-                            NomProgicielLecteur.Value = pBloc.Fields(5)
-                            NumOrdreProglec.Value = VB.Left(pBloc.Fields(6), 2) & "." & VB.Right(pBloc.Fields(6), 2)
+                        If VB.Left(UCase(pBloc.Fields(3 + 2 * i)), 2) = "EI" Then
+                            NomProgicielLecteur.Value = pBloc.Fields(3 + 2 * i)
+                            NumOrdreProglec.Value = VB.Left(pBloc.Fields(4 + 2 * i), 2) & "." & VB.Right(pBloc.Fields(4 + 2 * i), 2)
                             Exit For
                         End If
                     Next i
