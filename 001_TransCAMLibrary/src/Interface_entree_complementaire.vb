@@ -398,6 +398,8 @@ Public Module Interface_entree_complementaire
             rsmajmutuelle = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
             If rsmajmutuelle.EOF And rsmajmutuelle.EOF Then
                 MsgBox("MAJ et pas trouvé ???")
+                rsmajmutuelle.Close()
+                Exit Sub
             Else
                 ' A row whose specialite is empty or 0 is left as it is and a new row is added
                 ' instead, which then gets the current specialty.
@@ -461,6 +463,7 @@ Public Module Interface_entree_complementaire
         Else
             rsmajmutuelle.Delete()
         End If
+        rsmajmutuelle.Close()
     End Sub
 
     Public Function dupliquerParametres(ByVal paramEntree As infosComplementaireStr) As infosComplementaireStr
