@@ -241,6 +241,7 @@ Public Module interface_entree_Transmission
             nSeq_grp = nSeq_grp + 1
             rsFacture.MoveNext()
         End While
+        rsFacture.Close()
     End Sub
 
     ''' <summary>
@@ -260,6 +261,7 @@ Public Module interface_entree_Transmission
             "where SSTS_CODE_STOCK = " & indiceFacture & "  order by ssts_code")
 
         If rsFacture.EOF Then
+            rsFacture.Close()
             Return False
         End If
 
@@ -273,6 +275,7 @@ Public Module interface_entree_Transmission
             nSeq_grp = nSeq_grp + 1
             rsFacture.MoveNext()
         End While
+        rsFacture.Close()
         Return True
     End Function
 
@@ -289,9 +292,11 @@ Public Module interface_entree_Transmission
             rsFacture.Edit()
             rsFacture.Fields.Item("SDES_ANNULEE").Value = True
             rsFacture.Update()
+            rsFacture.Close()
             Return True
         End If
 
+        rsFacture.Close()
         Return False
     End Function      '11-01-12
 
@@ -310,6 +315,7 @@ Public Module interface_entree_Transmission
             "where SSTS_CODE_STOCK = " & indiceFacture & "  order by ssts_code")
 
         If rsFacture.EOF Then
+            rsFacture.Close()
             Return False
         End If
 
@@ -325,6 +331,7 @@ Public Module interface_entree_Transmission
 
             rsFacture.MoveNext()
         End While
+        rsFacture.Close()
         Return True
 
     End Function
@@ -344,7 +351,7 @@ Public Module interface_entree_Transmission
         If Not (rsfse.EOF And rsfse.BOF) Then
             'correction ticket 916 (fse non retrouvée par le visualiseur ARL)
             rsfse.FindFirst("SDES_CODE = " & Format$(noFse, "0"))
-            Transmit.TransVisuARL(rsfse.Fields("SDES_CODE").Value, Nothing)
+            If Not rsfse.NoMatch Then Transmit.TransVisuARL(rsfse.Fields("SDES_CODE").Value, Nothing)
         End If
     End Sub
 
@@ -554,7 +561,7 @@ Public Module interface_entree_Transmission
             End If
 
         Else
-            Shell(My.Application.Info.DirectoryPath & "\FISIpad.exe " & rsListeErreur.Fields("ERSP_CHEMIN_FICHIER").Value, AppWinStyle.MaximizedFocus)
+            Shell(Chr(34) & My.Application.Info.DirectoryPath & "\FISIpad.exe" & Chr(34) & " " & Chr(34) & rsListeErreur.Fields("ERSP_CHEMIN_FICHIER").Value & Chr(34), AppWinStyle.MaximizedFocus)
         End If
 
         Exit Sub
@@ -694,12 +701,18 @@ visuParDefaut:
     Public Function setBaseEnvoi(ByVal cheminBase As String) As Integer
         Dim txt As String
         Dim res As Integer
+        Dim dbTest As DAO.Database = Nothing
+        Dim rsTest As DAO.Recordset
 
         On Error GoTo erreur_setBaseEnvoi
 
         ' The path is written to the ini file only after the database opens and envoi_lot can be
         ' queried. Any failure returns Err.Number and leaves the ini unchanged.
-        UpgradeSupport.DAODBEngine_definst.OpenDatabase(cheminBase).OpenRecordset("select env_code from envoi_lot")
+        dbTest = UpgradeSupport.DAODBEngine_definst.OpenDatabase(cheminBase)
+        rsTest = dbTest.OpenRecordset("select env_code from envoi_lot")
+        rsTest.Close()
+        dbTest.Close()
+        dbTest = Nothing
 
         'ok
         txt = Trim(cheminBase)
@@ -708,7 +721,9 @@ visuParDefaut:
         Return 0
 
 erreur_setBaseEnvoi:
-        Return Err.Number
+        res = Err.Number
+        If dbTest IsNot Nothing Then dbTest.Close()
+        Return res
 
     End Function
 
@@ -1041,6 +1056,7 @@ erreur_choix:
                     nomFichierRsp = videsinull(rsRspLot.Fields("rec_nom_fichier"))
                     dateFSE = rsRspLot.Fields("rec_date_recept").Value
                 End If
+                rsRspLot.Close()
             Else
                 nomFichierRsp = ""    '06-01-12
                 dateFSE = System.DateTime.FromOADate(0)
@@ -1111,6 +1127,7 @@ erreur_choix:
                                         totalfseregle = totalfseregle + rsPaiement.Fields.Item("montantdu").Value
                                         rsPaiement.MoveNext()
                                     End While
+                                    rsPaiement.Close()
                                     rspRetour.totalAttendu = totalRegleFseCourant
                                     differenceFse = totalRegleFseCourant - (zerorsinull(rsretour.Fields("montantact")) + zerorsinull(rsretour.Fields("montantsup")) + zerorsinull(rsretour.Fields("mtalsace")) + zerorsinull(rsretour.Fields.Item("mtcomp")))
                                     rspRetour.difference = differenceFse
@@ -1266,21 +1283,21 @@ erreur_choix:
         Dim fsecreationcourante As Integer
 
         ' Jet reads date literals between # signs month first, hence the mm/dd/yyyy format. The
-        ' end bound is the day after dateFin with <=, so returns received on dateFin are kept:
-        ' 31/01/2012 gives rec_date_recept <= #02/01/2012#.
+        ' end bound is the day after dateFin with <, so returns received on dateFin are kept:
+        ' 31/01/2012 gives rec_date_recept < #02/01/2012#.
         If (tousPs = True) Then
             'pas de sélection par patient
             sqlstr = "select * from retourpaiements inner join reception_arl on retourpaiements.identrsp =reception_arl.rec_code" & _
-                        " where rec_date_recept>=#" & VB6.Format(dateDebut, "mm/dd/yyyy") & "# and rec_date_recept<=#" & VB6.Format(DateAdd(DateInterval.Day, 1, CDate(dateFin)), "mm/dd/yyyy") & "#"
+                        " where rec_date_recept>=#" & VB6.Format(dateDebut, "mm/dd/yyyy") & "# and rec_date_recept<#" & VB6.Format(DateAdd(DateInterval.Day, 1, CDate(dateFin)), "mm/dd/yyyy") & "#"
         Else
             sqlstr = "select * from retourpaiements inner join reception_arl on retourpaiements.identrsp =reception_arl.rec_code" & _
-                        " where rec_date_recept>=#" & VB6.Format(dateDebut, "mm/dd/yyyy") & "# and rec_date_recept<=#" & VB6.Format(DateAdd(DateInterval.Day, 1, CDate(dateFin)), "mm/dd/yyyy") & "# and destinataire='" & _
+                        " where rec_date_recept>=#" & VB6.Format(dateDebut, "mm/dd/yyyy") & "# and rec_date_recept<#" & VB6.Format(DateAdd(DateInterval.Day, 1, CDate(dateFin)), "mm/dd/yyyy") & "# and destinataire='" & _
             VB6.Format(situcps(situec).Fields(8) & situcps(situec).Fields(9), "000000000000000") & "'"
         End If
         ' In Jet SQL a null retourtraite does not satisfy <> 'T', so rows with a null retourtraite
-        ' are also excluded by this filter.
+        ' are kept by an explicit null test.
         If (avecRetoursDejaTraites = False) Then
-            sqlstr = sqlstr & " and retourtraite <> 'T'"
+            sqlstr = sqlstr & " and (retourtraite is null or retourtraite<>'T')"
         End If
         ' note: le numero d'identrsp n'est pas unique. Ceci explique pour quoi il apparait plusieurs fois sur des dates différentes.
         sqlstr = sqlstr & " order by destinataire, identrsp desc, fsecreation desc, datecreation desc, nompatient, prenompatient, datedessoins"
@@ -1404,7 +1421,7 @@ erreur_choix:
                             ' difference is expected minus paid: montantTotalFse 80, with 50 AMO
                             ' and 20 complementary paid, gives 10.
                             RspRetour.difference = montantTotalFse - (montantTotalAct + montantTotalComp)
-                            RspRetour.organisme = regimeEmetteur
+                            RspRetour.organisme = getNomLisibleOrganisme(regimeEmetteur)
                             RspRetour.libelle1 = devisecourant
                             RspRetour.libelle2 = archivage   '05-12-12 modif faite en fonction de la nécessité pour avoir le No du fichier
                             retour.Add(RspRetour)
@@ -1461,7 +1478,7 @@ erreur_choix:
                             Else
                                 montantTotalDepense = 0
                                 fsecreationcourante = rsretour.Fields.Item("fsecreation").Value
-                                sqlstr = "select * from paiements where typetierspayant is not null and nofse=" & VB6.Format(rsretour.Fields.Item("fsecreation").Value, "#####0")
+                                sqlstr = "select * from paiements where typetierspayant is not null and typetierspayant <>'' and nofse=" & VB6.Format(rsretour.Fields.Item("fsecreation").Value, "#####0")
                                 rsFacture = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
                                 While Not rsFacture.EOF
                                     montantTotalFse = montantTotalFse + rsFacture.Fields("montantdu").Value
@@ -1678,6 +1695,7 @@ erreur_choix:
                             ident_ps = Microsoft.VisualBasic.Right(rsretour.Fields.Item("destinataire").Value, 9)
                             tmpretour.psDestinataire = nom_ps
                         End If
+                        rsps.Close()
                     End If
                 Else
                     tmpretour.psDestinataire = ("")

@@ -228,7 +228,7 @@ controlecle:
                 If Dir(My.Application.Info.DirectoryPath & "\fisipad.exe") = "" Then
                     pc = Shell("c:\Transcam\fisipad.exe " & repertoiredest, AppWinStyle.MaximizedFocus)
                 Else
-                    pc = Shell(My.Application.Info.DirectoryPath & "\fisipad.exe " & repertoiredest, AppWinStyle.MaximizedFocus)
+                    pc = Shell(Chr(34) & My.Application.Info.DirectoryPath & "\fisipad.exe" & Chr(34) & " " & Chr(34) & repertoiredest & Chr(34), AppWinStyle.MaximizedFocus)
                 End If
             End If
             Exit Sub
@@ -261,7 +261,7 @@ controlecle:
             If Dir(My.Application.Info.DirectoryPath & "\fisipad.exe") = "" Then
                 pc = Shell("c:\Transcam\fisipad.exe " & nomfichier, AppWinStyle.MaximizedFocus)
             Else
-                pc = Shell(My.Application.Info.DirectoryPath & "\fisipad.exe " & nomfichier, AppWinStyle.MaximizedFocus)
+                pc = Shell(Chr(34) & My.Application.Info.DirectoryPath & "\fisipad.exe" & Chr(34) & " " & Chr(34) & nomfichier & Chr(34), AppWinStyle.MaximizedFocus)
             End If
         End If
 
@@ -342,7 +342,7 @@ err_edit_rtf:
                 If Dir(My.Application.Info.DirectoryPath & "\fisipad.exe") = "" Then
                     pc = Shell("c:\Transcam\fisipad.exe " & repertoiredest, AppWinStyle.MaximizedFocus)
                 Else
-                    pc = Shell(My.Application.Info.DirectoryPath & "\fisipad.exe " & repertoiredest, AppWinStyle.MaximizedFocus)
+                    pc = Shell(Chr(34) & My.Application.Info.DirectoryPath & "\fisipad.exe" & Chr(34) & " " & Chr(34) & repertoiredest & Chr(34), AppWinStyle.MaximizedFocus)
                 End If
             End If
             Exit Sub

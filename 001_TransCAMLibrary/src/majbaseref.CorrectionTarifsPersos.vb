@@ -231,7 +231,7 @@ Partial Module majbaseref
 
                 PrintLine(123, MsgAvert & Message & vbCrLf & vbCrLf & MsgListeIntegrale)
                 FileClose(123)
-                Shell("Notepad.exe " & CheminApplication & "CorrectionsActesV2Bis.txt", AppWinStyle.MaximizedFocus)
+                Shell("Notepad.exe """ & CheminApplication & "CorrectionsActesV2Bis.txt""", AppWinStyle.MaximizedFocus)
 
             End If
 
