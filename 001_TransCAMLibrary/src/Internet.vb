@@ -39,9 +39,9 @@ Public Module Internet
             ' With situationcourante nonzero (the default), only the current practitioner is
             ' transmitted; otherwise every practitioner with a billing number and key is
             ' transmitted.
-            item = bdd.OpenRecordset("select * from praticien where idps = " & identtableprat & " and noidentfac <> null and cleidentfac <> null")
+            item = bdd.OpenRecordset("select * from praticien where idps = " & identtableprat & " and noidentfac is not null and cleidentfac is not null")
         Else
-            item = bdd.OpenRecordset("select * from praticien where noidentfac <> null and cleidentfac <> null")
+            item = bdd.OpenRecordset("select * from praticien where noidentfac is not null and cleidentfac is not null")
         End If
 
         ' Récupérer l'adresse
@@ -214,6 +214,7 @@ Public Module Internet
                         TransEcrireResultat()
                         Log("Erreur d'envoi des fichiers : no de cps = " & identifiant)
                         INTERNETTransferts = False
+                        item.Close()
                         If GetPrivateProfileint("options", "utiliserCDO", 0, tcecini) = 1 Then
                             retourFisis = CDOinternetlogoutsmtp()
                         End If
@@ -251,6 +252,7 @@ Public Module Internet
                     TransEcrireResultat()
                     Log("Erreur de réception des fichiers : no de cps = " & identifiant)
                     INTERNETTransferts = False
+                    item.Close()
 
                     ' Fermeture de la session POP
                     If iNewPop = 1 Then
@@ -379,6 +381,7 @@ Public Module Internet
         If GetPrivateProfileint("general", "newPop", 1, tcecini) = 1 Then
             ' POP settings come from the same ini section and file as the SMTP settings. Defaults
             ' are port 110 and no SSL.
+            Dim clientPop As PopInterface = Nothing
             Try
 
                 ' Récup des paramètres de connexion
@@ -386,7 +389,7 @@ Public Module Internet
                 Dim cheminFichierIni As String = ""
                 retrieveConnectionIniInfos(identifiantConnexionSmtp, cheminFichierIni)
 
-                Dim clientPop As New PopInterface()
+                clientPop = New PopInterface()
                 Ret = GetPrivateProfileString(identifiantConnexionSmtp, "Pop3Server", "", nombcrincar.Value, 255, cheminFichierIni)
                 Dim serveurPop As String = Left(nombcrincar.Value, Ret)
                 Dim portPop As Integer = GetPrivateProfileint(identifiantConnexionSmtp, "Pop3ServerPort", 110, cheminFichierIni)
@@ -403,6 +406,7 @@ Public Module Internet
 
             Catch ex As Exception
                 Dim traceExceptionMsg As String
+                If clientPop IsNot Nothing Then clientPop.disposeClient()
                 If ex.InnerException Is Nothing Then
                     traceExceptionMsg = "exception dans la reception : " & ex.Message & " " & ex.StackTrace
                 Else
@@ -789,6 +793,7 @@ Public Module Internet
                         Ret = FISISV_INTERNETclose()
                         Cursor.Current = Cursors.Default
                         TransEcrireResultat()
+                        Stream.Close()
                         Exit Function
                     End If
                     Stream.Close()
@@ -846,6 +851,9 @@ Public Module Internet
                             Ret = FISISV_INTERNETclose()
                             Cursor.Current = Cursors.Default
                             TransEcrireResultat()
+                            Stream.Close()
+                            exped.Close()
+                            item.Close()
                             Exit Function
                         End If
                         Stream.Close()
@@ -909,12 +917,19 @@ ErreurInternet:
         TransEcrireResultat()
         Log("ERREUR programme : " & ErrorToString())
         Cursor.Current = Cursors.Default
-        DAODBEngine_definst.Rollback()
+        annulerTransaction()
 
         '=========================================================================================================
         INTERNETEnvoyerFichiers = False
 
     End Function
+
+    Private Sub annulerTransaction()
+        Try
+            DAODBEngine_definst.Rollback()
+        Catch
+        End Try
+    End Sub
 
     ''' <summary>
     ''' Uses the same split as the sending code: null or 1 is an FSE, any other invoice type is a
