@@ -21,6 +21,7 @@ Module LOI
     End Sub
     Sub charger_Fichier_LOI(ByVal pathLoi As String, ByRef donnees_chargees As Byte())
         Dim mon_flux_fichier As FileStream = File.Open(pathLoi, FileMode.Open)
+        Try
         Dim mon_lecteur As BinaryReader
 
         If Path.GetExtension(pathLoi) = ".gz" Then
@@ -75,10 +76,14 @@ Module LOI
         controle_certificat = mon_lecteur.ReadBytes(longueur_certificat1)
 
 
-        verifier_signature_loi(controle_signature, controle_certificat)
+        If Not verifier_signature_loi(controle_signature, controle_certificat) Then
+            donnees_chargees = Nothing
+        End If
 
 
+        Finally
         mon_flux_fichier.Close()
+        End Try
 
     End Sub
     Private Function verifier_signature_loi(ByRef controle_signature As Byte(), ByRef controle_certificat As Byte()) As Boolean
@@ -110,7 +115,7 @@ Module LOI
     End Function
     Function verifier_carte_vitale(ByVal num_serie_vitale As Integer) As Boolean
         Dim position_octet As Integer = num_serie_vitale \ 8
-        If (position_octet >= donnees_LOI.Length) Then Return True
+        If donnees_LOI Is Nothing OrElse (position_octet >= donnees_LOI.Length) Then Return True
         If (donnees_LOI(position_octet) And (1 << (num_serie_vitale Mod 8))) = 0 Then
             Return False
         Else
