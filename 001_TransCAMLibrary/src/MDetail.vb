@@ -37,8 +37,10 @@ Public Module MDetail
         rstnb = base_tnbio.OpenRecordset(requete, DAO.RecordsetTypeEnum.dbOpenSnapshot)
         If (rstnb.EOF And rstnb.BOF) Then
             controleexistetnb = False
+            rstnb.Close()
             Exit Function
         End If
+        rstnb.Close()
     End Function
 
     ''' <summary>
@@ -70,6 +72,7 @@ Public Module MDetail
                 If InStr(1, Codesincompatible, CStr(l_Z)) <> 0 Then EstCeIncompatible = True : l_Tab(I).incompatibilite = True
             Next l_y
 Erreur:
+            l_lerecordset.Close()
         Next I
         Exit Function
     End Function
