@@ -29,9 +29,9 @@ Public Module Mbaseremb
             base1 = 0
         End If
 
-        If speciaps1 = 0 Or speciaps1 > 80 Then
+        If Not IsNumeric(speciaps1) Then
             baseremb = -6
-        ElseIf Not IsNumeric(speciaps1) Then
+        ElseIf speciaps1 = 0 Or speciaps1 > 80 Then
             baseremb = -6
         ElseIf Not IsNumeric(codconvent1) Then
             baseremb = -17
@@ -252,11 +252,15 @@ suite_R_chgt_cont:
             Select Case natmaj
                 Case "P"
                     traitB7(mcoef, prixumaj, majob7)
-                    traitB8(mdatebase, mspecia, mconvent, mpresta, mzontarif, majob8)
+                    resul = traitB8(mdatebase, mspecia, mconvent, mpresta, mzontarif, majob8)
                 Case "F"
                     resul = traitB8(mdatebase, mspecia, mconvent, mpresta, mzontarif, majob8)
 
             End Select
+            If resul < 0 Then
+                majoration = resul
+                Exit Function
+            End If
             resul = traitB9(prixumaj, natmaj, majob7, majob8, MajoB9)
             Majofin = MajoB9
         End If
@@ -269,11 +273,15 @@ suite_R_chgt_cont:
                 Case "P"
                     traitB10(mcoef, prixumaj, MajoB10)
 
-                    traitB11(mdatebase, mspecia, mconvent, mpresta, mzontarif, MajoB11)
+                    resul = traitB11(mdatebase, mspecia, mconvent, mpresta, mzontarif, MajoB11)
 
                 Case "F"
                     resul = traitB11(mdatebase, mspecia, mconvent, mpresta, mzontarif, MajoB11)
             End Select
+            If resul < 0 Then
+                majoration = resul
+                Exit Function
+            End If
             resul = traitB12(prixumaj, natmaj, MajoB10, MajoB11, MajoB12)
             Majofin = MajoB12
         End If ' prestcompl="F"
@@ -482,6 +490,9 @@ suite_R_chgt_cont:
     Function traitB14(ByRef datebase14 As Object, ByRef speciaB14 As Object, ByRef conventB14 As Object, ByRef prestaB14 As Object, ByRef zontarifB14 As Object, ByRef prixuB14 As Double, ByRef honorB14 As Object, ByRef Majofin As Object, ByRef baseB14 As Object) As Short
         Dim prix As Single
         traitB14 = liretarifss(datebase14, speciaB14, conventB14, zontarifB14, prestaB14, prix, 0, 0)
+        If traitB14 < 0 Then
+            Exit Function
+        End If
         prix = prix + Majofin
         If prix < honorB14 Then
             baseB14 = prix
@@ -544,7 +555,7 @@ suite_R_chgt_cont:
     ''' </summary>
     Function traitB4(ByRef datinstalB4, ByRef clasaparB4, ByRef zonimplanB4, ByRef numexamB4, ByRef honorB4, ByRef baseB4) As Short
         Dim requete As String
-        Dim FTN As Short
+        Dim FTN As Double
 
 
         ' Install dates before 1894 mean the date is unknown, so only the class is matched.
@@ -595,7 +606,7 @@ suite_R_chgt_cont:
     ''' </summary>
     Function traitB5(ByRef datinstalB5, ByRef clasaparB5, ByRef zonimplanB5, ByRef numexamB5, ByRef honorB5, ByRef baseB5) As Short
         Dim requete As String
-        Dim FTN As Short
+        Dim FTN As Double
         'code xray=675,code irm=701
         requete = " select * from APPAREILS where classe = '" & Replace(Trim(clasaparB5), "'", "''") & "'"
         snapirm = bdd.OpenRecordset(requete, RecordsetTypeEnum.dbOpenSnapshot)
