@@ -85,8 +85,10 @@ Friend Class MessageInspector
 
         'Affichage de la requete SOAP( pour le debug)
         RequestMessage = request.ToString()
-        ' Overwrites the file on every call, so only the last request is kept.
+#If DEBUG Then
+        ' In debug builds, overwrites the file on every call, so only the last request is kept.
         XDocument.Parse(RequestMessage).Save(Application.StartupPath & "/TLSI/MessageSOAPEnvoye.xml")
+#End If
 
         Return Nothing
 
