@@ -1580,13 +1580,13 @@ ERREUR_PROGRAMME:
             End Try
         End If
 
+        If Command() = "" Then
+            tcecini = "tcsoin.ini"
+        Else
+            tcecini = Command()
+        End If
         If Not miseajour_ccam_faite Then
             'verification si sesam Vitale mis à jour
-            If Command() = "" Then
-                tcecini = "tcsoin.ini"
-            Else
-                tcecini = Command()
-            End If
             Dim mem80 As String = Space(255)
             e1 = GetPrivateProfileString("general", "actesNGAPModifies", "", mem80, 255, tcecini)
             If Trim(Microsoft.VisualBasic.Left(mem80, e1)).Length > 0 Then
@@ -1654,6 +1654,7 @@ ERREUR_PROGRAMME:
         Else
             LibelleSpecialite = rs.Fields("libelle").Value
         End If
+        rs.Close()
 
     End Function
 
@@ -1727,6 +1728,7 @@ ERREUR_PROGRAMME:
 
         rs = bdd.OpenRecordset(strreqtarifspe)
         If rs.EOF = True Then
+            rs.Close()
             rs = bdd.OpenRecordset(strreqdefaut)
         End If
         If rs.EOF = True Then
@@ -1758,6 +1760,7 @@ ERREUR_PROGRAMME:
 
         rs = bdd.OpenRecordset(strreqtarifspe)
         If rs.EOF = True Then
+            rs.Close()
             rs = bdd.OpenRecordset(strreqdefaut)
         End If
         If rs.EOF = True Then
@@ -1784,7 +1787,7 @@ ERREUR_PROGRAMME:
                 ' GetProcessesByName expects the name without ".exe". Any exception ends the loop
                 ' silently.
                 Dim RunningProc As Process() = Process.GetProcessesByName(NameProcess)
-                For i = 0 To RunningProc.Count
+                For i = 0 To RunningProc.Count - 1
 
                     ' now we can iterate through our process list and close the process with the given name
                     RunningProc(i).Kill()
