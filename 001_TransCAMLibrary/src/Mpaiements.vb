@@ -149,6 +149,7 @@ Public Module mpaiements
         While PAI_INDP <= maxipr
             maxpai = maxpai + 1
             sqlstr = "select * from paiements where identpaiement=" & Trim(Str(maxpai)) & ""
+            dnr.Close()
             dnr = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
             If dnr.EOF = False Or dnr.BOF = False Then
                 ' i is never reset, so five taken ids across the payment, AMO and AMC rows
@@ -261,6 +262,7 @@ Public Module mpaiements
             Do
                 maxpai = maxpai + 1
                 sqlstr = "select * from paiements where identpaiement=" & Trim(Str(maxpai)) & ""
+                dnr.Close()
                 dnr = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
                 If dnr.EOF And dnr.BOF Then Exit Do
                 i = i + 1
@@ -300,6 +302,7 @@ Public Module mpaiements
             Do
                 maxpai = maxpai + 1
                 sqlstr = "select * from paiements where identpaiement=" & Trim(Str(maxpai)) & ""
+                dnr.Close()
                 dnr = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
                 If dnr.EOF And dnr.BOF Then Exit Do
                 i = i + 1
@@ -309,14 +312,15 @@ Public Module mpaiements
                 End If
             Loop
             dnr.AddNew()
-            dnr.Fields("nofse").Value = facfse.ident.nofse(1)
+            dnr.Fields("nofse").Value = facfse.ident.nofse(indicefse)
             dnr.Fields("montantpaye").Value = 0
             dnr.Fields("montantdu").Value = montantc1910
             dnr.Fields("montanttotal").Value = facfse.ident.mttotal
-            dnr.Fields("novisite").Value = facfse.ident.nofse(1)
+            dnr.Fields("novisite").Value = facfse.ident.nofse(indicefse)
             dnr.Fields("patient").Value = nom_prenom_patient
             dnr.Fields("hp").Value = ""
             dnr.Fields("identps").Value = identtableprat
+            dnr.Fields("identpatient").Value = identpatient
             dnr.Fields("datefds").Value = dateFds
             dnr.Fields("datepaiement").Value = dateFds
             dnr.Fields("datevisite").Value = dateFds
