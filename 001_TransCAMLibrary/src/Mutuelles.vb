@@ -193,8 +193,8 @@ Public Module Mutuelles
                     End If
                 End If
 
-                If presenceenvitale And presenceconvention <> 0 Or Trim(valeurvitale) = "" Then
-                    If valeurvitale = valeurconvention Then
+                If presenceenvitale And presenceconvention <> 0 Then
+                    If valeurvitale = valeurconvention Or Trim(valeurvitale) = "" Then
 
                         retour = valeurconvention
                         Return 0
@@ -522,7 +522,7 @@ Public Module Mutuelles
             Case 5
                 limiremb = (tauxlimite / 100) * (lbaseremb * ltauxremb / 100) + limfix2
             Case 6
-                limiremb = tauxlimite * (lbaseremb * ltauxremb / 100)
+                limiremb = (tauxlimite / 100) * (lbaseremb * ltauxremb / 100)
             Case 7
                 limiremb = limfix2
         End Select
@@ -679,6 +679,9 @@ Public Module Mutuelles
 
         End If
 suite:
+        rssoc.Close()
+        rssoc = Nothing
+        If Not newrs Is Nothing Then newrs.Close()
         Return 0
 
     End Function
@@ -960,11 +963,13 @@ suite:
                 modegestion = 1
                 recherche_OC = True
             End If
+            rssoc.Close()
         Else
             If vbcartevitale.contratCMU140(CType(benef, Int16), 0, modegestion, "", "", CDate(dateref), contrat) Then
                 sqlstr = "select * from mutuelles4 where numcontrat='" & sqlchaine(contrat) & "' and presta is null"
                 rssoc = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
                 If rssoc.EOF And rssoc.BOF Then
+                    rssoc.Close()
                     ' Routing "RO" means a single combined routing. Any other value is searched as
                     ' a separate complementary.
                     If Routage = "RO" Then
@@ -976,6 +981,7 @@ suite:
                     ' si la mutuelle 140 a été retrouvée
                     widentct = rssoc.Fields("numero").Value
                     ident = rssoc.Fields("numero").Value
+                    rssoc.Close()
                     Return True
                 End If
 
@@ -987,6 +993,7 @@ suite:
                 ' An ACS contract uses its own row only with coordinated third-party payment.
                 ' Otherwise it goes through the routing search like any other contract.
                 If (rssoc.EOF And rssoc.BOF) Or Not facfse.ident.tpcoordonne Then
+                    rssoc.Close()
                     If Routage = "RO" Then
                         Return recherche_OC_unique(contrat, regime, caisse, centre, Routage, servicemutuelle, complementaireEDI, numOC, ident, modegestion, servicesstscomp(benef, dateref))
                     Else
@@ -994,6 +1001,7 @@ suite:
                     End If
                 Else
                     widentct = rssoc.Fields("numero").Value : ident = rssoc.Fields("numero").Value
+                    rssoc.Close()
                     If facfse.ident.tpcoordonne Then modegestion = 1
                     Return True
                 End If
@@ -1054,6 +1062,8 @@ suite:
             newrs3 = bdd.OpenRecordset(wrsAMCunique, DAO.RecordsetTypeEnum.dbOpenSnapshot)
             If newrs3.EOF And newrs3.BOF Then
                 ctconv = ""
+                newrs3.Close()
+                newrs3 = Nothing
             Else
                 Do While Not newrs3.EOF
 
@@ -1231,6 +1241,8 @@ suite:
             End If
 
             modegestion = 1
+            newrs.Close()
+            newrs = Nothing
         End If
 
     End Function
@@ -1337,6 +1349,7 @@ suite:
                 Loop
             End If
 
+            rssoc.Close()
             If nbamc = 0 And ctconv = "" Then
                 recherche_OC_separee = False : numOC = ""
             Else
@@ -1421,6 +1434,8 @@ suite:
                     ' no row passed okcorreg and ident was left unchanged.
                     modegestion = 2
                 End If
+                rssoc.Close()
+                rssoc = Nothing
             End If
         End If
 
