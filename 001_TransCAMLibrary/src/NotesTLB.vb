@@ -131,7 +131,7 @@ Module NotesTLB
         'Facture
         sdump = sdump & "facfse {facture}" & vbNewLine
         sdump = sdump & vbTab & "facfse.ident {identfse}" & vbNewLine
-        sdump = sdump & vbTab & vbTab & "fsevalid:" & Strfse.facfse.ident.datfse & vbNewLine
+        sdump = sdump & vbTab & vbTab & "fsevalid:" & Strfse.facfse.ident.fsevalid & vbNewLine
         ' Starting at 1 with posmax 0 lists slot 1 up to UBound; slot 0 is not shown.
         sdump = sdump & vbTab & vbTab & "nofse():" & DumpTableauLong(Strfse.facfse.ident.nofse, 1, 0) & vbNewLine
         sdump = sdump & vbTab & vbTab & "couvfse() {couverturefse}" & vbNewLine
@@ -212,8 +212,8 @@ Module NotesTLB
         sdump = sdump & vbTab & vbTab & "STSversionModule:" & Strfse.facfse.ident.STSversionModule & vbNewLine
         ' A zero nbforcageFACAMO (and, on the next line, nbforcageFACAMC) lists the whole array
         ' from slot 1 rather than nothing.
-        sdump = sdump & vbTab & vbTab & "forcageFACAMO():" & DumpTableauString(Strfse.facfse.ident.forcageFACAMO, 1, Strfse.facfse.ident.nbforcageFACAMO) & vbNewLine
-        sdump = sdump & vbTab & vbTab & "forcageFACAMC():" & DumpTableauString(Strfse.facfse.ident.forcageFACAMC, 1, Strfse.facfse.ident.nbforcageFACAMC) & vbNewLine
+        sdump = sdump & vbTab & vbTab & "forcageFACAMO():" & DumpTableauString(Strfse.facfse.ident.forcageFACAMO, 1, (Strfse.facfse.ident.nbforcageFACAMO)) & vbNewLine
+        sdump = sdump & vbTab & vbTab & "forcageFACAMC():" & DumpTableauString(Strfse.facfse.ident.forcageFACAMC, 1, (Strfse.facfse.ident.nbforcageFACAMC)) & vbNewLine
         sdump = sdump & vbTab & vbTab & "topMT:" & Strfse.facfse.ident.topMT & vbNewLine
         sdump = sdump & vbTab & vbTab & "IPS:" & Strfse.facfse.ident.IPS & vbNewLine
         sdump = sdump & vbTab & vbTab & "majorationok:" & Strfse.facfse.ident.majorationok & vbNewLine
@@ -272,7 +272,7 @@ Module NotesTLB
                 sdump = sdump & vbTab & vbTab & "topexofacture:" & Strfse.facfse.prest(j).topexofacture & vbNewLine
                 ' When nbforcageCCAM is 0, the helper treats posmax 0 as UBound and lists the
                 ' whole array from slot 1.
-                sdump = sdump & vbTab & vbTab & "forcageCCAM():" & DumpTableauString(Strfse.facfse.prest(j).forcageCCAM, 1, Strfse.facfse.prest(j).nbforcageCCAM) & vbNewLine
+                sdump = sdump & vbTab & vbTab & "forcageCCAM():" & DumpTableauString(Strfse.facfse.prest(j).forcageCCAM, 1, (Strfse.facfse.prest(j).nbforcageCCAM)) & vbNewLine
                 ' A count of 0 is written as "null" here. Passed on as posmax 0, it would instead
                 ' dump every slot from 1 to UBound.
                 If Strfse.facfse.prest(j).nbforcageAMO = 0 Then
@@ -281,7 +281,7 @@ Module NotesTLB
                     sdump = sdump & vbTab & vbTab & "forcageAMO():" & DumpTableauString(Strfse.facfse.prest(j).forcageAMO, 1, Strfse.facfse.prest(j).nbforcageAMO) & vbNewLine
                 End If
                 ' The same applies here: a zero nbforcageAMC lists every slot from 1 to UBound.
-                sdump = sdump & vbTab & vbTab & "forcageAMC():" & DumpTableauString(Strfse.facfse.prest(j).forcageAMC, 1, Strfse.facfse.prest(j).nbforcageAMC) & vbNewLine
+                sdump = sdump & vbTab & vbTab & "forcageAMC():" & DumpTableauString(Strfse.facfse.prest(j).forcageAMC, 1, (Strfse.facfse.prest(j).nbforcageAMC)) & vbNewLine
                 ' No line at all is written for this array when its count is 0.
                 If Strfse.facfse.prest(j).nbforcageacteNGAP > 0 Then
                     sdump = sdump & vbTab & vbTab & "forcageacteNGAP():" & DumpTableauString(Strfse.facfse.prest(j).forcageacteNGAP, 1, Strfse.facfse.prest(j).nbforcageacteNGAP) & vbNewLine
