@@ -30,7 +30,7 @@ Public Class OutBox
 
     ''' <summary>
     ''' Open recordset behind the grid, replaced by every LoadLot. Grid row N was filled from record
-    ''' N, which is what the MoveFirst plus Move(li) lookups rely on.
+    ''' N, but lookups go by env_code because the grid can be sorted again by the user.
     ''' </summary>
     Dim rsListeLot As DAO.Recordset
 
@@ -92,8 +92,7 @@ Public Class OutBox
         result = MsgBox("Voulez-vous vraiment retransmettre le fichier d'envoi contenant ce lot (l'ensemble des lots contenus dans ce fichier seront retransmis) ?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "Transcam")
         If result = MsgBoxResult.Yes Then
             li = Listelot.SelectedRows(0).Index
-            rsListeLot.MoveFirst()
-            rsListeLot.Move(li)
+            rsListeLot.FindFirst("env_code = " + Format(Val(Listelot.Rows(li).Cells(0).Value), "0"))
             wrefsujet = rsListeLot.Fields("ENV_RSS_SUJET").Value
 
             ' Resends the whole file: every batch sharing the same ENV_RSS_SUJET is set back to
@@ -124,8 +123,7 @@ err_bretfich_click:
 
         If result = MsgBoxResult.Yes Then
             li = Listelot.SelectedRows(0).Index
-            rsListeLot.MoveFirst()
-            rsListeLot.Move(li)
+            rsListeLot.FindFirst("env_code = " + Format(Val(Listelot.Rows(li).Cells(0).Value), "0"))
             ' Only sent batches, or received batches that were refused, are put back to "à
             ' envoyer". Other states are left as they are.
             If (rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ENVOYE) Or (rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ARLRECU And Not (rsListeLot.Fields("ENV_ACCEPTE").Value)) Then
@@ -337,10 +335,10 @@ err_bretrans_click:
 
         ' Size and position are stored in twips and converted to pixels. When the keys are
         ' missing, the defaults are 629 by 404 twips at 0,0.
-        Me.Width = mimpgrid._TwipsToPixelsX(GetPrivateProfileint("inbox", "widthn", 629, tcecini))
-        Me.Height = mimpgrid._TwipsToPixelsY(GetPrivateProfileint("inbox", "heightn", 404, tcecini))
-        Me.Top = mimpgrid._TwipsToPixelsY(GetPrivateProfileint("inbox", "topn", 0, tcecini))
-        Me.Left = mimpgrid._TwipsToPixelsX(GetPrivateProfileint("inbox", "leftn", 0, tcecini))
+        Me.Width = mimpgrid._TwipsToPixelsX(GetPrivateProfileint("outbox", "widthn", 629, tcecini))
+        Me.Height = mimpgrid._TwipsToPixelsY(GetPrivateProfileint("outbox", "heightn", 404, tcecini))
+        Me.Top = mimpgrid._TwipsToPixelsY(GetPrivateProfileint("outbox", "topn", 0, tcecini))
+        Me.Left = mimpgrid._TwipsToPixelsX(GetPrivateProfileint("outbox", "leftn", 0, tcecini))
 
         Nomsection = "specia" & wspecia
         nomproprio = "couleurpg"
@@ -418,22 +416,22 @@ err_bretrans_click:
         ' the stored one.
         If Me.WindowState = System.Windows.Forms.FormWindowState.Normal Then
             Nstd = Trim(Str(mimpgrid._PixelsToTwipsX(Me.Width)))
-            Nsection = "inbox"
+            Nsection = "outbox"
             Nproprio = "widthn"
             WritePrivateProfileString(Nsection, Nproprio, Nstd, tcecini)
 
             Nstd = Trim(Str(mimpgrid._PixelsToTwipsY(Me.Height)))
-            Nsection = "inbox"
+            Nsection = "outbox"
             Nproprio = "heightn"
             WritePrivateProfileString(Nsection, Nproprio, Nstd, tcecini)
 
             Nstd = Trim(Str(mimpgrid._PixelsToTwipsY(Me.Top)))
-            Nsection = "inbox"
+            Nsection = "outbox"
             Nproprio = "topn"
             WritePrivateProfileString(Nsection, Nproprio, Nstd, tcecini)
 
             Nstd = Trim(Str(mimpgrid._PixelsToTwipsX(Me.Left)))
-            Nsection = "inbox"
+            Nsection = "outbox"
             Nproprio = "leftn"
             WritePrivateProfileString(Nsection, Nproprio, Nstd, tcecini)
         End If
@@ -739,7 +737,7 @@ err_bretrans_click:
         bDifférer.Text = "Différer l'envoi du lot"
         ' Applies only when no row is being examined. It is set back to False below once a row is
         ' read.
-        If (encoursagrement) = 0 Then
+        If (encoursagrement) = 0 Or Listelot.SelectedRows.Count = 0 Then
             btnRefuser.Enabled = False
         Else
             btnRefuser.Enabled = True
@@ -828,6 +826,8 @@ err_bretrans_click:
         btnRefuser.Enabled = False
 
         If (rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ENVOYE) Or (rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ARLRECU And Not (rsListeLot.Fields("ENV_ACCEPTE").Value)) Then
+            bRetransmettre.Enabled = True
+            bRetFichier.Enabled = True
             If encoursagrement <> 0 Then
             End If
         Else
@@ -931,8 +931,7 @@ err_ppositionbouton:
         ac = VB.Right(ac, 10)
         If UCase(ac) = "/DIFFERER*" Then
             li = Listelot.SelectedRows(0).Index
-            rsListeLot.MoveFirst()
-            rsListeLot.Move(li)
+            rsListeLot.FindFirst("env_code = " + Format(Val(Listelot.Rows(li).Cells(0).Value), "0"))
             ' Each typed command also clears ENV_ARL_PROV. The grid is not refreshed here, so the
             ' change only appears after the next LoadLot.
             rsListeLot.Edit()
@@ -943,8 +942,7 @@ err_ppositionbouton:
         End If
         If UCase(ac) = "/AENVOYER*" Then
             li = Listelot.SelectedRows(0).Index
-            rsListeLot.MoveFirst()
-            rsListeLot.Move(li)
+            rsListeLot.FindFirst("env_code = " + Format(Val(Listelot.Rows(li).Cells(0).Value), "0"))
             rsListeLot.Edit()
             rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_AENVOYER
             rsListeLot.Fields("ENV_ARL_PROV").Value = False
@@ -952,8 +950,7 @@ err_ppositionbouton:
         End If
         If UCase(ac) = "/ATRAITER*" Then
             li = Listelot.SelectedRows(0).Index
-            rsListeLot.MoveFirst()
-            rsListeLot.Move(li)
+            rsListeLot.FindFirst("env_code = " + Format(Val(Listelot.Rows(li).Cells(0).Value), "0"))
             rsListeLot.Edit()
             rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ATRAITERMANUELLEMENT
             rsListeLot.Fields("ENV_ARL_PROV").Value = False
@@ -962,8 +959,7 @@ err_ppositionbouton:
         ' "/REFUSER*" is 9 characters long, so only the last 9 are compared.
         If VB.Right(UCase(ac), 9) = "/REFUSER*" Then
             li = Listelot.SelectedRows(0).Index
-            rsListeLot.MoveFirst()
-            rsListeLot.Move(li)
+            rsListeLot.FindFirst("env_code = " + Format(Val(Listelot.Rows(li).Cells(0).Value), "0"))
             rsListeLot.Edit()
             rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ARLRECU
             rsListeLot.Fields("ENV_ACCEPTE").Value = False
@@ -972,8 +968,7 @@ err_ppositionbouton:
         End If
         If UCase(ac) = "/ACCEPTER*" Then
             li = Listelot.SelectedRows(0).Index
-            rsListeLot.MoveFirst()
-            rsListeLot.Move(li)
+            rsListeLot.FindFirst("env_code = " + Format(Val(Listelot.Rows(li).Cells(0).Value), "0"))
             rsListeLot.Edit()
             rsListeLot.Fields("ENV_ETAT").Value = EtatLot.ETATLOT_ARLRECU
             rsListeLot.Fields("ENV_ACCEPTE").Value = True
