@@ -189,7 +189,7 @@ Class PopInterface
         lLocalEns = lLocalEns & Right(pSelectSujet, pSelectSujet.Length - 2)
 
         Dim originalId As String = header.UnknownHeaders("ORIGINAL-ENVELOPE-ID")
-        If originalId IsNot Nothing AndAlso (originalId <> FISISV_PREFIXE_MESSAGES And originalId <> FISISV_PREFIXE_MESSAGES_DRE) Then
+        If originalId IsNot Nothing AndAlso Not (originalId.StartsWith(FISISV_PREFIXE_MESSAGES, StringComparison.Ordinal) Or originalId.StartsWith(FISISV_PREFIXE_MESSAGES_DRE, StringComparison.Ordinal)) Then
             originalId = Nothing
         End If
 
@@ -279,6 +279,7 @@ Class PopInterface
                             'On écrit le nouveau fichier ETC dans le répertoire d'entrée
                             Dim MyFileETc As System.IO.FileStream
                             MyFileETc = System.IO.File.Open(New String(arr), IO.FileMode.Create)
+                            Try
 
                             'On rajoute dans le fichier les infos contenu dans le mail
                             WritePrivateProfileString("TransCAM", "Emetteur", lEmetteur, lFileNameETC)
@@ -295,7 +296,9 @@ Class PopInterface
 
                             Dim toWrite As Integer = FindHeaderEndPosition(message.RawMessage)
                             MyFileETc.Write(message.RawMessage, 0, toWrite)
-                            MyFileETc.Close()
+                            Finally
+                                MyFileETc.Close()
+                            End Try
 
                         ElseIf Left(lAttachmentType, 7) = "SERVICE" Then
                             If header.InReplyTo.Count > 0 Then
@@ -318,9 +321,9 @@ Class PopInterface
                 If Left(subject, lcSujet.Length) = lcSujet Then
                     Dim lTime As String
                     lFileName = PRIVE_GetNewFileName("RR", pInPath, pErrPath, "")
-                    Dim lcnttype As String
+                    Dim lcnttype As String = ""
 
-                    lcnttype = header.InReplyTo(0)
+                    If header.InReplyTo.Count > 0 Then lcnttype = header.InReplyTo(0)
 
                     If lcnttype.Length > 0 Then
                         WritePrivateProfileString("TransCAM", "InReplyTo", lcnttype, lFileName)
@@ -339,7 +342,7 @@ Class PopInterface
                         End If
                     End If
 
-                    If header.ContentDescription.Length > 0 Then
+                    If header.ContentDescription IsNot Nothing AndAlso header.ContentDescription.Length > 0 Then
                         If Left(header.ContentDescription, 7) = "SERVICE" Then
                             Dim CacheMessage As OpenPop.Mime.Message = popClient.GetMessage(messageNumber)
                             Dim attachmentsCache = CacheMessage.FindAllAttachments()
@@ -348,7 +351,7 @@ Class PopInterface
                             WritePrivateProfileString("TransCAM", "Erreur", subject.Substring(foundIndex + 1, subject.Length - foundIndex - 1), lFileName)
                             Dim FICHIERERREUR As System.IO.FileStream
                             FICHIERERREUR = System.IO.File.Open(lFileName, IO.FileMode.Append)
-                            FICHIERERREUR.Write(attachmentsCache(0).Body, findIndex, attachmentsCache(0).Body.Length - findIndex)
+                            If findIndex >= 0 Then FICHIERERREUR.Write(attachmentsCache(0).Body, findIndex, attachmentsCache(0).Body.Length - findIndex)
                             FICHIERERREUR.Close()
                         End If
                     End If
