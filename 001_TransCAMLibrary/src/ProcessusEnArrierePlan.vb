@@ -16,9 +16,12 @@ Module ProcessusEnArrierePlan
         While True
             Thread.Sleep(500000)
             'Ajout de la vérification pour la liste de révocation des certificats pour la facturation
-            If verifier_crl() Then
+            Try
+                If verifier_crl() Then
 
-            End If
+                End If
+            Catch ex As Exception
+            End Try
         End While
     End Sub
 
