@@ -542,7 +542,7 @@ erreurdttmaj262:
         ' Rows written for this file carry one more than the highest REC_CODE already received.
         ' widentnew returns the current highest value to the caller.
         rs = base_envoi.OpenRecordset("select max(REC_CODE) as [maxcode] from reception_arl", RecordsetTypeEnum.dbOpenSnapshot)
-        If rs.EOF And rs.BOF Then
+        If (rs.EOF And rs.BOF) OrElse IsDBNull(rs.Fields("maxcode").Value) Then
             widentnew = 0
         Else
             widentnew = rs.Fields("maxcode").Value
@@ -623,7 +623,7 @@ Err_RSP_traitement:
                 rsp_courant.RSPmandataire = rsp_courant.RSPmandataire.Replace(" ", "0")
             Case "040"
                 ' Only a change of recipient is reported and stored.
-                If Right(wstr, Len(wstr) - 7) = desti Then Exit Select
+                If Mid(wstr, 6, 15) = desti Then Exit Select
                 retour = retour & "Destinataire: " & Right(wstr, Len(wstr) - 7) & vbCrLf
                 desti = Mid(wstr, 6, 15)
             Case "070"
@@ -938,7 +938,7 @@ Err_RSP_traitement:
     ''' Compares the sum of the rows written for this file with the total line and logs the result.
     ''' </summary>
     Public Sub updbdtotal(ByVal norsp As Int64, ByVal montant As String)
-        Dim itot As Single
+        Dim itot As Double
         Dim rs1 As Recordset
         Dim rs As Recordset
         Dim stri As String
@@ -953,11 +953,11 @@ Err_RSP_traitement:
         Loop
         rs.Close()
         rs = Nothing
-        If itot = CSng(montant) Then
+        If Math.Round(itot - CDbl(montant), 2) = 0 Then
             stri = "RSP : " & norsp & " montants unitaires et total identiques "
             Log(stri)
         Else
-            stri = "RSP : " & norsp & " montants unitaires et total différents on corrige de " & Format(itot - CSng(montant), "######0.00")
+            stri = "RSP : " & norsp & " montants unitaires et total différents on corrige de " & Format(CDbl(montant) - itot, "######0.00")
             Log(stri)
             ' A correction row is written against the same identrsp only when the sum of the unit
             ' rows differs from the file total. It holds the difference in montantact and zero in
@@ -975,7 +975,7 @@ Err_RSP_traitement:
             rs1.Fields("tpcomp").Value = 0
             rs1.Fields("mtcomp").Value = 0
             rs1.Fields("basecomp").Value = 0
-            rs1.Fields("montantact").Value = itot - CSng(montant)
+            rs1.Fields("montantact").Value = Math.Round(CDbl(montant) - itot, 2)
             rs1.Fields("depense").Value = 0
             rs1.Fields("tcalsace").Value = "0"
             rs1.Fields("mtalsace").Value = 0
@@ -998,6 +998,8 @@ Err_RSP_traitement:
             rs.Fields("ERSP_REMARQUES").Value = stri & mess
             rs.Update(UpdateTypeEnum.dbUpdateRegular)
         End If
+        rs.Close()
+        rs = Nothing
     End Sub
     ''' <summary>
     ''' Logs a rejection against the sent lot and marks the invoice as rejected.
@@ -1083,7 +1085,10 @@ Err_RSP_traitement:
         Dim payeCOMP As Double
         rs = bdd.OpenRecordset(sqlstr, RecordsetTypeEnum.dbOpenDynaset)
         ' An invoice with no payment rows returns 0 and changes nothing.
-        If rs.BOF And rs.EOF Then Return oktraitepaiement
+        If rs.BOF And rs.EOF Then
+            rs.Close()
+            Return oktraitepaiement
+        End If
         Do While Not rs.EOF
             Select Case videsinull(rs.Fields("typetierspayant"))
                 Case "CPAM"
@@ -1116,6 +1121,8 @@ Err_RSP_traitement:
                 rs.MoveNext()
             Loop
         End If
+        rs.Close()
+        rs = Nothing
         Return oktraitepaiement
     End Function
 End Module
