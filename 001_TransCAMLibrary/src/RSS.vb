@@ -23,6 +23,7 @@ Public Module RSS
 				If typident = "8" Then
 					tailleretour = GetPrivateProfileString("0" & noRPPS, "Pop3Login", "", sRetour, 255, "rss.ini")
 					If tailleretour = 0 Then
+						tailleretour = GetPrivateProfileString("0" & noidentnat, "Pop3Login", "", sRetour, 255, "rss.ini")
 						tailleretour = WritePrivateProfileString("0" & noRPPS, "Pop3Login", sRetour, "rss.ini")
 						tailleretour = GetPrivateProfileString("0" & noidentnat, "Pop3Password", "", sRetour, 255, "rss.ini")
 						tailleretour = WritePrivateProfileString("0" & noRPPS, "Pop3Password", sRetour, "rss.ini")
@@ -90,7 +91,7 @@ Public Module RSS
 				'*******************************************************************************************************
 				'* On differencie les FSE (RM=00) des factures (RM=01), des demandes d'accord prealable de transports (RM=02)
 				
-				If rs.Fields("ENV_TYPE_FACTURE").Value = 1 Or IsDBNull(rs.Fields("ENV_TYPE_FACTURE").Value) Then
+				If IsDBNull(rs.Fields("ENV_TYPE_FACTURE").Value) OrElse rs.Fields("ENV_TYPE_FACTURE").Value = 1 Then
 					Dim ccham As String
 					Dim cdis As String
 					' These are fixed positions in ENV_REGROUP_FIC: 2 characters from 17 and 3
@@ -204,6 +205,8 @@ Public Module RSS
 					ResultatTransecInt = 0
 					res = FISISV_RSSlogout
 					res = FISISV_RSSclose
+					rs2.Close()
+					rs.Close()
 					' Message de fin
 					System.Windows.Forms.Cursor.Current = vbnormal
 					TransEcrireResultat()
@@ -229,12 +232,15 @@ Public Module RSS
 				Loop 
 				DAODBEngine_definst.CommitTrans()
 				rs2.Close()
+				rs2 = Nothing
 			End If
 			rs.MoveNext()
 		Loop 
 		
 		' Message de fin
 		System.Windows.Forms.Cursor.Current = vbnormal
+		rs.Close()
+		rs = Nothing
 		ResultatTransec = "Transmission effectuée correctement"
 		ResultatTransecInt = True
 		TransEcrireResultat()
@@ -248,8 +254,12 @@ FSess:
 		ResultatTransecInt = 0
 		TransEcrireResultat()
 		Log("ERREUR programme : " & ErrorToString)
+		res = FISISV_RSSlogout
+		res = FISISV_RSSclose
 		' Message de fin
 		System.Windows.Forms.Cursor.Current = vbnormal
+		If Not rs2 Is Nothing Then rs2.Close()
+		If Not rs Is Nothing Then rs.Close()
 		DAODBEngine_definst.Rollback()
 	End Function
 	
@@ -300,6 +310,7 @@ FSess:
 				System.Windows.Forms.Cursor.Current = vbnormal
 				TransEcrireResultat()
 				RSSTransferts = False
+				rs.Close()
 				Exit Function
 			End If
 			noidentnat = rs.Fields("noidentnat").Value
@@ -334,6 +345,7 @@ FSess:
 							System.Windows.Forms.Cursor.Current = vbnormal
 							TransEcrireResultat()
 							RSSTransferts = False
+							rs.Close()
 							Exit Function
 						End If
 					End If
@@ -349,6 +361,7 @@ FSess:
 						TransEcrireResultat()
 						Log("Erreur de connexion, login=" & RecupRSSid(nocps))
 						RSSTransferts = False
+						rs.Close()
 						Exit Function
 					End If
 					
@@ -371,6 +384,7 @@ FSess:
 							If Not bInitRSS Then
 								res = FISISV_RSSclose
 							End If
+							rs.Close()
 							Exit Function
 						End If
 						res = TransTraiterLotsPraticienSansARL(nocps)
@@ -386,6 +400,7 @@ FSess:
 						If Not bInitRSS Then
 							res = FISISV_RSSclose
 						End If
+						rs.Close()
 						Exit Function
 					End If
 					transvoirfichiersamettreajour()
