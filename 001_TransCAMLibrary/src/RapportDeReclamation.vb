@@ -1164,7 +1164,7 @@ Public Class RapportDeReclamation
 
                 niveauErreur = descErreur(2)
 
-                If niveauErreur = "L" Then
+                If niveauErreur = "L" AndAlso descErreur.Length >= 5 Then
 
                     ' For level "L" the care date is the fifth part, from its tenth character
                     ' onward.
@@ -1528,6 +1528,10 @@ Public Class RapportDeReclamation
 
         rsRetour.Close()
 
+        If gestion_unique Then
+            rsRetourComplementaire.Close()
+        End If
+
         createRSPs = root
 
     End Function
@@ -1692,6 +1696,8 @@ Public Class RapportDeReclamation
 
                 If vsv(7) = "RO" Then
 
+                    rs.Close()
+
                     estGestionUnique = True
 
                     Exit Function
@@ -1703,6 +1709,8 @@ Public Class RapportDeReclamation
             If vsv.TypeDeGroupe = 1410 Then
 
                 If vsv(0) = 3 Or vsv(0) = 4 Then
+
+                    rs.Close()
 
                     estGestionUnique = True
 
@@ -1741,6 +1749,10 @@ Public Class RapportDeReclamation
             rsfse = bdd.OpenRecordset("select * from stockage_DES where SDES_NO_FACT_TLA = " & noFse & "")
             If Not rsfse.EOF Then
                 noFse = rsfse.Fields("sdes_code").Value
+            Else
+                MessageBox.Show("Impossible d'envoyer le Rapport de Réclamation : la feuille de soin " & noFse & " n'a pas été trouvée dans la base de données")
+                rsfse.Close()
+                Exit Sub
             End If
         End If
 
@@ -1759,6 +1771,8 @@ Public Class RapportDeReclamation
             ' The lookup for the DRE failed, so noFse is still the code used in the search.
             If rsdre.EOF Then
                 MessageBox.Show("Impossible d'envoyer le Rapport de Réclamation : la dre associée à la feuille de soin " & noFse & " n'a pas été trouvée dans la base de données")
+                rsdre.Close()
+                rsfse.Close()
                 Exit Sub
             End If
 
@@ -1776,6 +1790,7 @@ Public Class RapportDeReclamation
 
         If rsdre IsNot Nothing Then
             noLotDeLadre = rsdre.Fields("sdes_no_lot").Value
+            rsdre.Close()
         End If
 
         noAgrement = "NO_AGREMENT_PLACEHOLDER"
@@ -1784,6 +1799,8 @@ Public Class RapportDeReclamation
 
         If LotFSE.EOF Then
             MessageBox.Show("Impossible d'envoyer le Rapport de Réclamation : le lot " & noLotDeLaFeuilleDeSoin & " n'a pas été trouvée dans la base de données")
+            LotFSE.Close()
+            rsfse.Close()
             Exit Sub
         End If
 
@@ -1802,6 +1819,8 @@ Public Class RapportDeReclamation
 
             dateLotDre = LotDRE.Fields("ENV_DATE_ENVOI").Value
 
+            LotDRE.Close()
+
         Else
 
             noLotDre = ""
@@ -1815,6 +1834,8 @@ Public Class RapportDeReclamation
         rs = bdd.OpenRecordset("select * from stockage_FSE where SFSE_CODE_STOCK = " & noFse & " and SFSE_SIGNEE = false order by sfse_code", DAO.RecordsetTypeEnum.dbOpenSnapshot)
 
         Call lireFacture(rs)
+
+        rs.Close()
 
         ' Evaluated only after lireFacture, which is where gestion_unique gets set. When true, the
         ' builders leave out the AMC organism fields, the DRE batch, the RC amounts, the assured
@@ -2120,6 +2141,8 @@ Public Class RapportDeReclamation
             End If
 
             rs.Update()
+
+            rs.Close()
 
         Else
 
