@@ -117,6 +117,7 @@ Public Module Rembkilo
                     rembdeplace1 = 0
                     traitF1 = CShort(-18)
                 End If
+                snapdepla.Close()
 
             ' Convention 0 is a success with nothing reimbursed, not an error.
             Case 0 '(1ere annee de debutant)
@@ -204,6 +205,7 @@ Public Module Rembkilo
         Else
             traitF3 = CShort(-18) '- tarif non defini
         End If
+        snapdepla.Close()
 
     End Function
 
@@ -243,12 +245,15 @@ Public Module Rembkilo
                 Case Else
 
                     traitF4 = CShort(-18) '- tarif non defini
+                    snapikm.Close()
                     Exit Function
             End Select
         Else
             traitF4 = CShort(-18) '- tarif non defini
+            snapikm.Close()
             Exit Function
         End If
+        snapikm.Close()
 
         ' Single precision. Example: prixik 0.50 and 20 km give 10.00; charged 12 pays 10.00,
         ' charged 8 pays 8. A tie pays the charged amount.
