@@ -71,9 +71,11 @@ Module SMTPUtil
     End Function
 
     Public Function DecompressZLIB_FisiSV32_data(data As Byte()) As Byte()
-        Dim lData As Integer = Fisisv32.FISISV_ZLIB_Get_Taille_Decompressee_buffer_GZIP(data, data.Length) + 1
+        Dim lTaille As Integer = Fisisv32.FISISV_ZLIB_Get_Taille_Decompressee_buffer_GZIP(data, data.Length)
+        Dim lData As Integer = lTaille + 1
         Dim deflateData(lData) As Byte
         Dim _result As Integer = Fisisv32.FISISV_ZLIB_Decompresser_buffer_GZIP(deflateData, lData, data, data.Length)
+        ReDim Preserve deflateData(lTaille - 1)
         Return deflateData
     End Function
 
@@ -123,8 +125,8 @@ Module SMTPUtil
         If Not identificationSMTP Is Nothing Then
             client.UseDefaultCredentials = False
             client.Credentials = identificationSMTP
-            client.EnableSsl = enableSSL
         End If
+        client.EnableSsl = enableSSL
     End Sub
 
 
@@ -135,7 +137,11 @@ Module SMTPUtil
         Dim fs As System.IO.FileStream = Nothing
         If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\crl_facturation.crl") = True Then
             fs = System.IO.File.Open(My.Application.Info.DirectoryPath & "\crl_facturation.crl", IO.FileMode.Open)
-            data = StreamUtil.getBytesFromStream(fs)
+            Try
+                data = StreamUtil.getBytesFromStream(fs)
+            Finally
+                fs.Close()
+            End Try
         Else
             If structures_publiques_librairie.encoursagrement = 1 Or structures_publiques_cps.carte_de_test Then
                 data = CertificateUtil.getDataLDAP("cn=AC-FACTURATION-TEST,ou=AC-FACTURATION-TEST,ou=AC-SESAM-VITALE-TEST-2034,o=sesam-vitale,c=fr", "certificateRevocationList", "annuaire.sesam-vitale.fr")
@@ -200,7 +206,7 @@ Module SMTPUtil
     End Function
 
 
-    ' Self-signed certificates with an untrusted root are accepted
+    ' Self-signed certificates with an untrusted root are rejected
     Public Function ValidateServerCertificate( _
       ByVal sender As Object, _
       ByVal certificate As X509Certificate, _
@@ -211,14 +217,15 @@ Module SMTPUtil
         If sslPolicyErrors = System.Net.Security.SslPolicyErrors.RemoteCertificateNameMismatch Then
             Log("RemoteCertificateNameMismatch " & certificate.GetName)
             'le nom correspondant ne correspond pas
-            Return True
+            Return False
         End If
         If sslPolicyErrors = System.Net.Security.SslPolicyErrors.RemoteCertificateChainErrors Then
             If Not chain Is Nothing And chain.ChainStatus() IsNot Nothing Then
                 For Each status As X509ChainStatus In chain.ChainStatus()
                     If certificate.Subject = certificate.Issuer And status.Status = X509ChainStatusFlags.UntrustedRoot Then
-                        ' Self-signed certificates with an untrusted root are valid. 
-                        Log("Self-signed certificates with an untrusted root are valid. ")
+                        ' Self-signed certificates with an untrusted root are rejected.
+                        Log("Self-signed certificates with an untrusted root are rejected. ")
+                        Return False
                     ElseIf status.Status <> X509ChainStatusFlags.NoError Then
                         Log("status.Status : " & CInt(status.Status))
                         Return False
@@ -292,9 +299,12 @@ Module SMTPUtil
             message.Headers.Add("Content-Description", parametresSmtp.typeFichier)
 
             ' Send the message.
-            client.Send(message)
-            message.Dispose()
-            data_stream.Close()
+            Try
+                client.Send(message)
+            Finally
+                message.Dispose()
+                data_stream.Close()
+            End Try
             Return True
         Catch e As Exception
             Dim messageLog As String

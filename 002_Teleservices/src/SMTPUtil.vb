@@ -185,8 +185,8 @@ Public Module SMTPUtil
         If identificationSMTP IsNot Nothing Then
             client.UseDefaultCredentials = False
             client.Credentials = identificationSMTP
-            client.EnableSsl = enableSSL
         End If
+        client.EnableSsl = enableSSL
         If adresseExpediteur.Contains("mssante.fr") Then
             client.ClientCertificates.Add(DMPLibrary.AuthentificationUtil.AuthentificationUtil_instance.authCertificate)
         End If
@@ -197,7 +197,11 @@ Public Module SMTPUtil
         Dim f As FileStream = Nothing
         If File.Exists(My.Application.Info.DirectoryPath & "\crl_facturation.crl") Then
             f = File.Open(My.Application.Info.DirectoryPath & "\crl_facturation.crl", FileMode.Open)
-            certificateList = StreamUtil.GetBytesFromStream(f)
+            Try
+                certificateList = StreamUtil.GetBytesFromStream(f)
+            Finally
+                f.Close()
+            End Try
         Else
             If encoursagrement = 1 Or carte_de_test Then
                 certificateList = CertificateUtil.getDataLDAP("cn=AC-FACTURATION-TEST,ou=AC-FACTURATION-TEST,ou=AC-SESAM-VITALE-TEST-2034,o=sesam-vitale,c=fr", "certificateRevocationList", "annuaire.sesam-vitale.fr")
@@ -209,9 +213,6 @@ Public Module SMTPUtil
             End If
         End If
         IsCertificateInCrl = CertificateUtil.IsCertificateInCrl(cert, certificateList)
-        If f IsNot Nothing Then
-            f.Close()
-        End If
     End Function
 
     Public Function getCertificate(nomCertificat As String, certificatSesamVitale As Boolean) As X509Certificate2
@@ -300,7 +301,7 @@ Public Module SMTPUtil
         End If
         If (erreursSsl = SslPolicyErrors.RemoteCertificateNameMismatch) Then
             OutilsCommunication.Log("RemoteCertificateNameMismatch " + certificate.Subject)
-            Return True
+            Return False
         End If
         If sender.host.contains("mssante.fr") Then
             Return True
@@ -309,8 +310,9 @@ Public Module SMTPUtil
             If (chain IsNot Nothing And chain.ChainStatus IsNot Nothing) Then
                 For Each status As X509ChainStatus In chain.ChainStatus
                     If (certificate.Subject = certificate.Issuer) And status.Status = X509ChainStatusFlags.UntrustedRoot Then
-                        ' Self-signed certificates with an untrusted root are valid. 
-                        OutilsCommunication.Log("Self-signed certificates with an untrusted root are valid. ")
+                        ' Self-signed certificates with an untrusted root are rejected.
+                        OutilsCommunication.Log("Self-signed certificates with an untrusted root are rejected. ")
+                        Return False
                     Else
                         If status.Status <> X509ChainStatusFlags.NoError Then
                             OutilsCommunication.Log("status.Status : " & status.Status)
