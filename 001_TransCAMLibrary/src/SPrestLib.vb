@@ -209,6 +209,7 @@ L0:
                             fin_qte = 0
                             iQte = 0
                             deb_acte = 1
+                            sActeSaisi = Mid(pActes, deb_acte, i - deb_acte + 1)
                             i = i + 1
                     End Select
                 Else 'Cas du fonctionnement de SP_Nov
@@ -627,6 +628,10 @@ L0:
         End If
 
         'Controle existence table Prestations
+        If SP_Rs Is Nothing Then
+            RechercheLettreCle = 0
+            Exit Function
+        End If
         SP_Rs.MoveFirst()
         SP_Rs.FindFirst("ACTE_SAISI = '" + Replace(pActe, "'", "''") + "'")
         If SP_Rs.NoMatch Then
