@@ -913,17 +913,17 @@ sortie:
                                     If Left(bloc(1), 2) = "00" Then
                                         If Not recherche_OC_separee(Right(bloc(1), Len(bloc(1)) - 2), "", "", "", "", "", "", protitu, altnum, proord) Then
                                             MsgBox("ERREUR : La convention PS-AMC n'a pas été trouvée, génération d'une DRE d'annulation impossible.", vbExclamation, "TransCAM")
-                                            Exit Sub
+                                            prod551.Close() : Exit Sub
                                         End If
                                     Else
                                         If Not recherche_OC_separee(bloc(1), "", "", "", "", "", "", protitu, altnum, proord) Then
                                             MsgBox("ERREUR : La convention PS-AMC n'a pas été trouvée, génération d'une DRE d'annulation impossible.", vbExclamation, "TransCAM")
-                                            Exit Sub
+                                            prod551.Close() : Exit Sub
                                         End If
                                     End If
                                     If altnum = 0 Then
                                         MsgBox("ERREUR : La convention PS-AMC n'a pas été trouvée, génération d'une DRE d'annulation impossible.", vbExclamation, "TransCAM")
-                                        Exit Sub
+                                        prod551.Close() : Exit Sub
                                     End If
 
                                     proimp = bdd.OpenRecordset("select * from mutuelles4 where numero = " & altnum & "", DAO.RecordsetTypeEnum.dbOpenDynaset)
@@ -931,12 +931,14 @@ sortie:
                                         Case "N"
                                             MsgBox("ERREUR : La convention PS-AMC de l'organisme complémentaire '" & bloc(1) & "'" & vbCrLf _
                                                    & " n'autorise pas la création d'une DRE d'annulation.", vbExclamation, "TransCAM")
-                                            Exit Sub
+                                            proimp.Close() : prod551.Close() : Exit Sub
 
                                     End Select
+                                    proimp.Close()
                                 End If
                                 prod551.MoveNext()
                             Loop
+                            prod551.Close()
 
                             If protypedre = "D" Then
                                 erreur = DupliquerStockageversdegrade(bdd, "stockage", CType(Val(idsaisie), Integer), True, False)
@@ -949,7 +951,7 @@ sortie:
                             ' A 0 result leaves the loop with no cancellation created.
                             If fact = 0 Then Exit Do
                             ' Declining removes the copy just made before leaving.
-                            If MsgBox("Confirmez-vous la création d'une DRE d'annulation de la DRE numéro " & Convert.ToInt32(idsaisie) - 1 & " ?", vbQuestion + vbYesNo + vbDefaultButton2, "TransCAM") = vbNo Then SupprimerStockage(bdd, "stockage", fact) : Exit Sub
+                            If MsgBox("Confirmez-vous la création d'une DRE d'annulation de la DRE numéro " & Val(idsaisie) & " ?", vbQuestion + vbYesNo + vbDefaultButton2, "TransCAM") = vbNo Then SupprimerStockage(bdd, "stockage", fact) : Exit Sub
 
                             ' Creation de l'annulation
                             provig = bdd.OpenRecordset("select * from stockage_des where sdes_code = " & fact, DAO.RecordsetTypeEnum.dbOpenDynaset)
@@ -1151,6 +1153,7 @@ sortie:
                     provig.Update(1)
                 End If
             Next
+            provig.Close()
         End If
     End Sub
 
@@ -1464,7 +1467,7 @@ sortie:
 
             ' If the same formula is already stored, nothing is rewritten and the existing
             ' amounts and forcings are kept. The function still returns the formula position.
-            If STS_Resultats(posresultat).Fields(1) <> noformule Then
+            If STS_Resultats(posresultat).Fields(If(nopresta = 0, 0, 1)) <> noformule Then
                 modifencours = True
             End If
         End If
