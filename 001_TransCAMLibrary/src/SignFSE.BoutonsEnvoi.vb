@@ -89,7 +89,7 @@ erreur:
 
     Private Sub bEnvoi_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles bEnvoi.Click
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-        ' The button and Timer1 are switched back on only inside the CPSCS_EstOK branch.
+        ' The button and Timer1 are switched back on after the CPSCS_EstOK check, whatever its result.
         bEnvoi.Enabled = False
         Timer1.Enabled = False
         Dim r As Short
@@ -117,10 +117,10 @@ erreur:
             Call LoadFS()
             ListeFS.ClearSelection()
             Call PositionnerBoutons(False)
-            Timer1.Enabled = True
-            bEnvoi.Enabled = True
-            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         End If
+        Timer1.Enabled = True
+        bEnvoi.Enabled = True
+        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
     Private Sub bImpARL_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles bImpARL.Click
         If rsfse.EOF And rsfse.BOF Then GoTo pas_de_facture
@@ -201,8 +201,8 @@ pas_de_facture:
         If comboPrat.SelectedIndex > 0 Then
             Dim LignesCochees As List(Of Boolean)
             LignesCochees = New List(Of Boolean)
-            ' The loop starts at row 1, so entry k of LignesCochees describes grid row k+1.
-            For i As Integer = 1 To ListeFS.Rows.Count - 1
+            ' The loop starts at row 0, so entry k of LignesCochees describes grid row k.
+            For i As Integer = 0 To ListeFS.Rows.Count - 1
                 If ListeFS.Rows(i).Cells(7).Value = "Oui" Then
                     LignesCochees.Add(True)
                 Else
@@ -246,7 +246,7 @@ pas_de_facture:
                     Me.Cursor = Cursors.WaitCursor
                     Dim LignesCochees As List(Of Boolean)
                     LignesCochees = New List(Of Boolean)
-                    For i = 1 To ListeFS.Rows.Count - 1
+                    For i = 0 To ListeFS.Rows.Count - 1
                         If ListeFS.Rows(i).Cells(7).Value = "Oui" Then
                             LignesCochees.Add(True)
                         Else
@@ -468,12 +468,12 @@ pas_de_facture:
                         pasactualites = True
                     End If
                 End Try
-                Timer1.Enabled = True
-
-                bTrans.Enabled = True
-                System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             End If
         End If
+        Timer1.Enabled = True
+
+        bTrans.Enabled = True
+        System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
     Private Sub cDateFSE_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cDateFSE.TextChanged
         ' Marks the selection as changed, for the timer and the other handlers.
