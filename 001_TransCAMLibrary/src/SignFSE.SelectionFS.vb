@@ -148,9 +148,10 @@ Partial Public Class SignFSE
 
 ListeFS_CellClick_End:
         Exit Sub
-' Any runtime error ends the click silently. The clicked row may already have changed while its
+' Any runtime error ends the click with a message. The clicked row may already have changed while its
 ' linked sheet has not.
 ListeFS_CellClick_Err:
+        MsgBox(Err.Description, MsgBoxStyle.Exclamation, "TransCAM")
         Resume ListeFS_CellClick_End
 
     End Sub
