@@ -211,7 +211,7 @@ Partial Public Class SignFSE
                 FileOpen(2, NullDonneVide(rechercheFSE.Fields("ENV_BAL")) & NullDonneVide(rechercheFSE.Fields("ENV_FICHIER")), OpenMode.Input)
                 Do
                     SQLARL = ""
-                    SQLARL = InputString(2, 50)
+                    SQLARL = InputString(2, CInt(Math.Min(50, LOF(2) - Seek(2) + 1)))
                     If Len(SQLARL) > 0 Then
                         PrintLine(1, "     " & ConvertirARLpourImpression(SQLARL))
                     End If
@@ -225,7 +225,7 @@ Partial Public Class SignFSE
                 FileOpen(2, NullDonneVide(rechercheFSE.Fields("REC_CHEMIN_FICHIER")), OpenMode.Input)
                 Do
                     SQLARL = ""
-                    SQLARL = InputString(2, 50)
+                    SQLARL = InputString(2, CInt(Math.Min(50, LOF(2) - Seek(2) + 1)))
                     If Len(SQLARL) > 0 Then
                         PrintLine(1, "     " & ConvertirARLpourImpression(SQLARL))
                     End If
@@ -238,17 +238,17 @@ Partial Public Class SignFSE
             ' FISIpad.exe in the application folder is used when it is present; otherwise Notepad
             ' is used.
             If Dir(My.Application.Info.DirectoryPath & "\FISIpad.exe", FileAttribute.Normal) <> "" Then
-                Shell(My.Application.Info.DirectoryPath & "\FISIpad.exe " & NomRepLog & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", AppWinStyle.MaximizedFocus)
+                Shell("""" & My.Application.Info.DirectoryPath & "\FISIpad.exe"" """ & NomRepLog & "\ARL_" & VB6.Format(nofse, "00000000") & ".log""", AppWinStyle.MaximizedFocus)
             Else
-                Shell("notepad.exe " & NomRepLog & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", AppWinStyle.MaximizedFocus)
+                Shell("notepad.exe """ & NomRepLog & "\ARL_" & VB6.Format(nofse, "00000000") & ".log""", AppWinStyle.MaximizedFocus)
             End If
         Else
             ' With no matching claim, an existing report from an earlier run is shown again.
             If Dir(NomRepLog & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", FileAttribute.Normal) <> "" Then
                 If Dir(My.Application.Info.DirectoryPath & "\FISIpad.exe", FileAttribute.Normal) <> "" Then
-                    Shell(My.Application.Info.DirectoryPath & "\FISIpad.exe " & NomRepLog & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", AppWinStyle.MaximizedFocus)
+                    Shell("""" & My.Application.Info.DirectoryPath & "\FISIpad.exe"" """ & NomRepLog & "\ARL_" & VB6.Format(nofse, "00000000") & ".log""", AppWinStyle.MaximizedFocus)
                 Else
-                    Shell("notepad.exe " & NomRepLog & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", AppWinStyle.MaximizedFocus)
+                    Shell("notepad.exe """ & NomRepLog & "\ARL_" & VB6.Format(nofse, "00000000") & ".log""", AppWinStyle.MaximizedFocus)
                 End If
             Else
                 ' A nonzero number means the claim was deleted from the base, while zero means no
