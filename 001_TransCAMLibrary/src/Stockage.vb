@@ -187,6 +187,7 @@ err_supp:
         Return (-1)
 err_stock:
         erreur("Erreur dans la fonction Stocker")
+        If rs IsNot Nothing Then rs.Close()
         Return 0
     End Function
 #Disable Warning BC42105 ' La fonction ne « retourne » pas de valeur sur tous les chemins de code
@@ -231,6 +232,8 @@ err_recup:
         rs_p = bdd.OpenRecordset("select * from praticien where idps = " & identtableprat, RecordsetTypeEnum.dbOpenSnapshot)
         If rs_p.EOF Then
             MsgBox("Fonction SecuriserFactureStockee: enregistrement praticien courant non trouvé", vbCritical, "TransCAM")
+            rs_p.Close()
+            rs_p = Nothing
             Return False
         End If
 
@@ -238,6 +241,12 @@ err_recup:
         rs_f = db.OpenRecordset("select * from " & racine_table & "_FSE where sfse_code_stock = " & no & " and SFSE_SIGNEE = true", RecordsetTypeEnum.dbOpenDynaset)
         If rs_t.EOF Or rs_f.EOF Then
             MsgBox("Fonction SecuriserFactureStockee: Impossible de trouver la facture à sécuriser dans le stockage", vbCritical, "TransCAM")
+            rs_p.Close()
+            rs_p = Nothing
+            rs_t.Close()
+            rs_t = Nothing
+            rs_f.Close()
+            rs_f = Nothing
             Return False
         End If
 
@@ -307,6 +316,13 @@ err_recup:
         If lRetour <> 150 And lRetour <> 160 Then
             MsgBox("Structure récupérée différente de 150 ou 160 dans SecuriserFactureStockee()", vbCritical, "Erreur RecupStruct")
             SecuriserFactureStockee = False
+            rs_p.Close()
+            rs_p = Nothing
+            rs_t.Close()
+            rs_t = Nothing
+            rs_f.Close()
+            rs_f = Nothing
+            Exit Function
         End If
 TraiterResultat:
         ' The delete of the old signed block, the insert of the result and the header edit commit
@@ -468,6 +484,10 @@ changer_type_fse:
         lRetour = FISISV_CommencerFSE()
         If TrapSSVError(lRetour) <> 0 Then
             SignerFSEStockee = 0
+            rs_t.Close()
+            rs_t = Nothing
+            rs_f.Close()
+            rs_f = Nothing
             Exit Function
         End If
 
@@ -482,10 +502,10 @@ changer_type_fse:
                     Dim reservePS As Boolean = False
                     Dim acte As String = getActeBloc1610(SSVBloc_fse)
 
-                    ' The duplicate test is a substring search on the comma-joined list, and at
+                    ' The duplicate test compares with each code of the comma-joined list, and at
                     ' most 9 codes are kept. For example the act codes A, B, A give "A,B" with
                     ' nbActes = 2.
-                    If nbActes < 9 AndAlso Not acteAConsigner.Contains(acte) Then
+                    If nbActes < 9 AndAlso Array.IndexOf(acteAConsigner.Split(","c), acte) < 0 Then
                         If nbActes = 0 Then
                             acteAConsigner = acte
                         Else
@@ -653,7 +673,7 @@ changer_type_fse:
         If Not rs.EOF Then
             While Not rs.EOF
                 rs.Delete()
-                rs.MoveFirst()
+                rs.MoveNext()
             End While
         End If
         rs.Close()
@@ -679,6 +699,8 @@ changer_type_fse:
             MsgBox("Structure récupérée différente de 150, 151, 152, 160, 161 ou 162 dans SignerFSEStockee()", MsgBoxStyle.Critical, "Erreur RecupStruct")
             Log("Structure récupérée différente de 150, 151, 152, 160, 161 ou 162 dans SignerFSEStockee()")
             SignerFSEStockee = 0
+            rs_t.Close()
+            rs_t = Nothing
             Exit Function
         End If
 
@@ -771,6 +793,10 @@ changer_type_fse:
                         End If
                         MsgBox("Structure récupérée différente de 160, 161 ou 162 dans SignerFSEStockee()", MsgBoxStyle.Critical, "Erreur RecupStruct")
                         SignerFSEStockee = 0
+                        rs_f.Close()
+                        rs_f = Nothing
+                        rs_t.Close()
+                        rs_t = Nothing
                         Exit Function
                     End If
 
@@ -793,11 +819,21 @@ changer_type_fse:
                         Titre = "Signature d'une DRE"
                         style = MsgBoxStyle.Exclamation
                         reponse = MsgBox("La DRE N° " & no_dre_associee & " n'a pas été stockée. Cette DRE ne peut pas être signée. Il est conseillé de la supprimer.", style, Titre)
-                        SignerFSEStockee = -1
+                        If GetPrivateProfileint("TRANSACTIONS", "Signerfsestockee", 1, tcecini) = 1 Then
+                            Try
+                                DAODBEngine_definst.Rollback()
+                            Catch
+                            End Try
+                        End If
+                        SignerFSEStockee = 0
                         rs_t_new.Close()
                         rs_t_new = Nothing
                         rs_f_new.Close()
                         rs_f_new = Nothing
+                        rs_f.Close()
+                        rs_f = Nothing
+                        rs_t.Close()
+                        rs_t = Nothing
                         Exit Function
                     End If
 
@@ -834,11 +870,12 @@ changer_type_fse:
 
                     rs_f_new.Update()
 
-                    ' A failure to commit is swallowed, and the function still returns -1.
+                    ' A failure to commit goes to erreur_base, and the function returns 0.
                     If GetPrivateProfileint("TRANSACTIONS", "Signerfsestockee", 1, tcecini) = 1 Then
                         Try
                             DAODBEngine_definst.CommitTrans()
                         Catch
+                            GoTo erreur_base
                         End Try
                     End If
 
@@ -1031,6 +1068,7 @@ erreur_base:
         If dupliquer_blocs_signes = True Then
             MsgBox("ERREUR GRAVE dans la fonction DupliquerStockage : on ne peut dupliquer vers dégradé que si pas signé", vbCritical, "TransCAM")
             DupliquerStockageversdegrade = 0
+            Exit Function
         End If
 
         rs_t_s = db.OpenRecordset("select * from " & racine_table & "_DES where SDES_CODE = " & no_origine, RecordsetTypeEnum.dbOpenSnapshot)
