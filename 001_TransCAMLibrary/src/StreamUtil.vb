@@ -1,9 +1,10 @@
 Module StreamUtil
     Public Sub exporterDataDansFichier(ByVal data As Byte(), filePath As String)
         ' FileMode.Create truncates an existing file.
-        Dim strm As New IO.FileStream(filePath, IO.FileMode.Create)
-        strm.Write(data, 0, data.Length)
-        strm.Close()
+        Using strm As New IO.FileStream(filePath, IO.FileMode.Create)
+            strm.Write(data, 0, data.Length)
+            strm.Close()
+        End Using
     End Sub
 
     Public Sub CopyTo(ByRef input As IO.Stream, ByRef output As IO.Stream)
