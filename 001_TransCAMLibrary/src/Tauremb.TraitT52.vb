@@ -120,7 +120,7 @@ Partial Module Tauremb
 			' This is a string comparison of four-character values, so "0520" < "0550". Example:
 			' 10520 is rerouted to 10120.
 			Case Is < "0550"
-				finducc = Left(t52cc, 2) & "1" & Right(t52cc, 2)
+				finducc = Left(VB6.Format(t52cc, "00000"), 2) & "1" & Right(VB6.Format(t52cc, "00000"), 2)
 				autoref7 = 1
 				traitt52 = traitt2(autoref7, t52typs, finducc, t52ald, t52acc, t52date, t52presta, t52specia, tauxt52, tauxcomt52, justt52)
 			Case Is > "0550"
@@ -192,7 +192,7 @@ Partial Module Tauremb
 				End Select
 				
 			Case Is < "0550"
-				finducc = Left(t52bcc, 2) & "1" & Right(t52bcc, 2)
+				finducc = Left(VB6.Format(t52bcc, "00000"), 2) & "1" & Right(VB6.Format(t52bcc, "00000"), 2)
 				autoref7 = 1
 				traitt52bis = traitt2(autoref7, t52btyps, finducc, t52bald, t52bacc, t52bdate, t52bpresta, t52bspecia, tauxt52bis, tauxcomt52bis, justt52bis)
 			Case Is > "0550"
@@ -256,7 +256,7 @@ Partial Module Tauremb
 				End Select
 				
 			Case Is < "0550"
-				finducc = Left(t52tcc, 2) & "1" & Right(t52tcc, 2)
+				finducc = Left(VB6.Format(t52tcc, "00000"), 2) & "1" & Right(VB6.Format(t52tcc, "00000"), 2)
 				autoref7 = 1
 				traitt52ter = traitt2(autoref7, t52ttyps, finducc, t52tald, t52tacc, t52tdate, t52tpresta, t52tspecia, tauxt52ter, tauxcomt52ter, justt52ter)
 			Case Is > "0550"
