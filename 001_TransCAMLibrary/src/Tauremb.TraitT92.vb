@@ -194,7 +194,9 @@ Partial Module Tauremb
                     Case "0900"
                         If prestaT21X(8, Trim(CStr(t92Bpresta))) Then
                             tauxt92bis = 100
-                            traitt92bis = 0
+                            tauxcomt92bis = 0
+                            justt92bis = CShort(0)
+                            traitt92bis = 1
                             Exit Function
 
                         ElseIf t92Bpresta = "HN" Then
@@ -326,7 +328,7 @@ Partial Module Tauremb
                     ' An accident row whose flag differs from genacc is skipped, not used as a
                     ' default.
                     If snapremb.Fields("accident").Value = genacc Then
-                        If snapremb.Fields("prest").Value Is System.DBNull.Value Or snapremb.Fields("prest").Value = "" Then
+                        If snapremb.Fields("prest").Value Is System.DBNull.Value OrElse snapremb.Fields("prest").Value = "" Then
                             traittgen = gettaux(snapremb.Fields("tauxremb").Value, snapremb.Fields("justifexo").Value, tauxgen, justgen)
                             snapremb.Close()
                             snapremb = Nothing
@@ -362,7 +364,7 @@ Partial Module Tauremb
                     End If
                 Else
                     If snapremb.Fields("accident").Value = genacc Then
-                        If snapremb.Fields("prest").Value Is System.DBNull.Value Or snapremb.Fields("prest").Value = "" Then
+                        If snapremb.Fields("prest").Value Is System.DBNull.Value OrElse snapremb.Fields("prest").Value = "" Then
                             traittgen = gettaux(snapremb.Fields("tauxremb").Value, snapremb.Fields("justifexo").Value, tauxgen, justgen)
                             snapremb.Close()
                             snapremb = Nothing
