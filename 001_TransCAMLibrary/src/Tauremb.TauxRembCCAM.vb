@@ -314,6 +314,7 @@ traitement0:
                             tauxt162 = 0
                             justt162 = 0
                             traitt162 = -12
+                            Exit Function
                     End Select
                 End If
 
