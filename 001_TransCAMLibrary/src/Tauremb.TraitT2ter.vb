@@ -195,7 +195,8 @@ Partial Module Tauremb
         ' zeroed.
         If snapbase37.EOF And snapbase37.BOF Then
             tauxt37 = 0
-            justt37 = 0 : traitt37 = -8 : Exit Function
+            justt37 = 0 : traitt37 = -8
+            snapbase37.Close() : qdft37.Close() : Exit Function
         Else
             ' If several rows share the code, only the first is read.
             snapbase37.MoveFirst()
@@ -207,6 +208,8 @@ Partial Module Tauremb
                 tauxt37 = snapbase37.Fields("TRtheorAMPI").Value : justt37 = CShort(0) : traitt37 = 1
             End If
         End If
+        snapbase37.Close()
+        qdft37.Close()
     End Function
 
 
