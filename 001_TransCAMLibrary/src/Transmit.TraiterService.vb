@@ -308,6 +308,8 @@ TransKillTempNoname_err:
                 ' reused. Reusing it would give two batches the same file.
                 If rs.EOF Then
                     NoFichier = sPrefixeFichier & VB6.Format(i, "000000")
+                    rs.Close()
+                    rs = Nothing
                     Exit Do
                 Else
                     'UPDATE 13/07/2007 Si l'enregistrement existe quand même dans
@@ -465,6 +467,8 @@ TransKillTempNoname_err:
                         MsgBox("Impossible de télétransmettre : type de destinataire non défini pour le régime " & lCodeRegime & "." & vbCrLf & vbCrLf & "Vérifiez la table des types de destinataires.", vbOKOnly + vbCritical, "TransCAM")
                     End If
                     GetTypeDestinataire = "ERREUR"
+                    RS.Close()
+                    RS = Nothing
                     Exit Function
                 Else
                     ' A null value reads as empty and is rejected like any other value whose
@@ -474,6 +478,8 @@ TransKillTempNoname_err:
                             MsgBox("Impossible de télétransmettre : type de destinataire incorrect pour le régime " & lCodeRegime & "." & vbCrLf & vbCrLf & "Vérifiez la table des types de destinataires.", vbOKOnly + vbCritical, "TransCAM")
                         End If
                         GetTypeDestinataire = "ERREUR"
+                        RS.Close()
+                        RS = Nothing
                         Exit Function
                     Else
                         GetTypeDestinataire = NullDonneVide(RS.Fields("typedestinataire"))
@@ -594,14 +600,14 @@ GetTypeDestinataire:
             RecupEtatLot = EtatLot.ETATLOT_INCONNU
         Else
             Et = Rs.Fields("env_etat").Value
-            If Et = 0 Then RecupEtatLot = EtatLot.ETATLOT_ENCOURS : Exit Function
-            If Et = 1 Then RecupEtatLot = EtatLot.ETATLOT_AENVOYER : Exit Function
-            If Et = 2 Then RecupEtatLot = EtatLot.ETATLOT_DIFFERE : Exit Function
-            If Et = 3 Then RecupEtatLot = EtatLot.ETATLOT_ENVOYE : Exit Function
-            If Et = 4 Then RecupEtatLot = EtatLot.ETATLOT_ARLRECU : Exit Function
-            If Et = 5 Then RecupEtatLot = EtatLot.ETATLOT_ENVOIEC : Exit Function
-            If Et = 6 Then RecupEtatLot = EtatLot.ETATLOT_ATRAITERMANUELLEMENT : Exit Function
-            If Et = 7 Then RecupEtatLot = EtatLot.ETATLOT_TRAITEMANUELLEMENT : Exit Function
+            If Et = 0 Then RecupEtatLot = EtatLot.ETATLOT_ENCOURS : Rs.Close() : Exit Function
+            If Et = 1 Then RecupEtatLot = EtatLot.ETATLOT_AENVOYER : Rs.Close() : Exit Function
+            If Et = 2 Then RecupEtatLot = EtatLot.ETATLOT_DIFFERE : Rs.Close() : Exit Function
+            If Et = 3 Then RecupEtatLot = EtatLot.ETATLOT_ENVOYE : Rs.Close() : Exit Function
+            If Et = 4 Then RecupEtatLot = EtatLot.ETATLOT_ARLRECU : Rs.Close() : Exit Function
+            If Et = 5 Then RecupEtatLot = EtatLot.ETATLOT_ENVOIEC : Rs.Close() : Exit Function
+            If Et = 6 Then RecupEtatLot = EtatLot.ETATLOT_ATRAITERMANUELLEMENT : Rs.Close() : Exit Function
+            If Et = 7 Then RecupEtatLot = EtatLot.ETATLOT_TRAITEMANUELLEMENT : Rs.Close() : Exit Function
             RecupEtatLot = EtatLot.ETATLOT_INCONNU
         End If
         Rs.Close()
