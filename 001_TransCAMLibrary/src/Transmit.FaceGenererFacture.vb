@@ -236,9 +236,9 @@ Partial Module Transmit
         Dim lefichier As Integer
         Dim msgretour As String
 
-        ' Any failure, such as a missing log folder or an unreadable block, skips that statement
-        ' silently and the loop goes on.
-        On Error Resume Next
+        ' Any failure, such as a missing log folder or an unreadable block, stops the export and
+        ' is reported.
+        On Error GoTo erreurexport
 
         msgretour = ""
         rs = bdd.OpenRecordset("select * from stockage_FSE where SFSE_CODE_STOCK = " & inofacture & " and SFSE_SIGNEE = true order by sfse_code", DAO.RecordsetTypeEnum.dbOpenSnapshot)
@@ -276,6 +276,12 @@ Partial Module Transmit
         Else
             MsgBox("Aucun groupe B2 n'a été trouvé pour la facture " & inofacture)
         End If
+        Exit Sub
+erreurexport:
+        msgretour = Err.Description
+        FileClose(69)
+        If Not rs Is Nothing Then rs.Close()
+        MsgBox("L'export de la facture " & inofacture & " a échoué : " & msgretour)
 
     End Sub
 
@@ -297,7 +303,7 @@ Partial Module Transmit
         IdentSecteur = New Compatibility.VB6.FixedLengthString(255)
         ' Only practitioners with a billing number and key are read; with no such row the result
         ' is "ERREUR!".
-        rs = bdd.OpenRecordset("select * from praticien where idps = " & NumeroPS & " and noidentfac <> null and cleidentfac <> null", DAO.RecordsetTypeEnum.dbOpenSnapshot)
+        rs = bdd.OpenRecordset("select * from praticien where idps = " & NumeroPS & " and noidentfac is not null and cleidentfac is not null", DAO.RecordsetTypeEnum.dbOpenSnapshot)
         If rs.EOF = True Then
             GetBALSesamVitale = "ERREUR!"
         Else
@@ -456,7 +462,7 @@ Partial Module Transmit
 
     Public Function TransRecupererIdentFacturation() As String
         Dim rsIdent As DAO.Recordset
-        rsIdent = bdd.OpenRecordset("select * from praticien where idps = " & identtableprat & " and noidentfac <> null and cleidentfac <> null", DAO.RecordsetTypeEnum.dbOpenSnapshot)
+        rsIdent = bdd.OpenRecordset("select * from praticien where idps = " & identtableprat & " and noidentfac is not null and cleidentfac is not null", DAO.RecordsetTypeEnum.dbOpenSnapshot)
         If rsIdent.EOF Then
             ' On failure the error is reported and "" is returned, so callers receive an empty
             ' identifier.
