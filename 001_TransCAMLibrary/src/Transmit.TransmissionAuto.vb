@@ -161,7 +161,7 @@ fin:
         'déterminer les dossiers des factures RSS
         Dim rspart As DAO.Recordset
 
-        rspart = bdd.OpenRecordset("select * from praticien where noidentfac <> null and cleidentfac <> null", DAO.RecordsetTypeEnum.dbOpenDynaset)
+        rspart = bdd.OpenRecordset("select * from praticien where noidentfac is not null and cleidentfac is not null", DAO.RecordsetTypeEnum.dbOpenDynaset)
 
         While Not rspart.EOF
 
@@ -238,6 +238,7 @@ fin:
                 typeFSETest = rsdf.Fields("SDES_TYPE_FSE").Value
             End If
             rsdf.Close()
+            rsdf = Nothing
 
             '  si FSE electroniques alors
             ' ou si FSE saisie alors
@@ -328,6 +329,7 @@ fin:
                 ' accepted.
                 rslot.Update()
                 rsdf.Close()
+                rsdf = Nothing
             End If
 
             rslot.MoveNext()
@@ -340,6 +342,8 @@ fin:
         Exit Function
 
 Err_TransTraiterLotsPraticienSansARL:
+        If Not rsdf Is Nothing Then rsdf.Close()
+        If Not rslot Is Nothing Then rslot.Close()
 
         ResultatVB = "Erreur dans la fonction TransTraiterLotsPraticienSansARL"
         erreur(ResultatVB)
