@@ -37,7 +37,7 @@ Partial Module Transmit
                 While Not rsmessage.EOF
 
                     Dim TrtIfLot As Boolean = False
-                    If rsmessage.Fields("ENV_ARL_NO_LOT").Value > 0 Then
+                    If NullDonneZero(rsmessage.Fields("ENV_ARL_NO_LOT")) > 0 Then
                         ' And binds tighter than Or here: an empty filter accepts every lot,
                         ' otherwise the lot's type code must appear inside the filter string.
                         If (Len(typeLotFSE) = 0) Or (Len(typeLotFSE) > 0) And (InStr(typeLotFSE, TransRecupTypeLot(rsmessage.Fields("ENV_CODE").Value)) <> 0) Then TrtIfLot = True
@@ -72,6 +72,7 @@ Partial Module Transmit
                     rsmessage.MoveNext()
 
                 End While
+                rsmessage.Close()
             End If
         End If
         If Not bouclegen Then
@@ -82,13 +83,14 @@ Partial Module Transmit
             rserreur.Fields("ERSP_NO_LOT").Value = NoLot
             If (NoLot <> 0) Then
                 Dim rsmessage As Recordset = base_envoi.OpenRecordset("select * from envoi_lot where env_code = " & NoLot, RecordsetTypeEnum.dbOpenDynaset)
-                If (Not rserreur.EOF) Then
+                If (Not rsmessage.EOF) Then
                     If NullDonneZero(rsmessage.Fields("ENV_ARL_NO_LOT")) = 0 Then
                         rserreur.Fields("ERSP_NO_LOT_TRANS").Value = rsmessage.Fields("ENV_ARL_NO_LOT_DRE").Value
                     Else
                         rserreur.Fields("ERSP_NO_LOT_TRANS").Value = rsmessage.Fields("ENV_ARL_NO_LOT").Value
                     End If
                 End If
+                rsmessage.Close()
             End If
             rserreur.Fields("ERSP_LIBELLE").Value = Left(libelle, 100)
             rserreur.Fields("ERSP_REMARQUES").Value = remarques
@@ -109,6 +111,7 @@ Partial Module Transmit
             trans_nberreurtrait = trans_nberreurtrait + 1
         End If
 
+        rserreur.Close()
         TransGenererErreurTraitement = True
     End Function
 
@@ -186,7 +189,7 @@ Partial Module Transmit
             ' avoid "not responding"
             monnoserie = InputString(1, nbnoserie)
             nosecu = Bcd2Long(monnoserie)
-            rs = base_envoi.OpenRecordset("select * from oppositionvitale where noserie ='" & nosecu & "'", RecordsetTypeEnum.dbOpenDynaset)
+            rs = base_envoi.OpenRecordset("select * from oppositionvitale where noserie ='" & VB6.Format(nosecu, "00000000000000000000") & "'", RecordsetTypeEnum.dbOpenDynaset)
             If rs.EOF Then
                 rs.AddNew()
                 ' Serial numbers are stored left-padded with zeros to 20 digits.
@@ -214,6 +217,7 @@ Partial Module Transmit
         Exit Function
 
 traite_erreur:
+        FileClose(1)
         erreur("Erreur dans la fonction TransGenererListeOpposition")
         MsgBox("Impossible de traiter la liste d'opposition " & pFile, MsgBoxStyle.Critical, "TransCAM")
 
