@@ -161,6 +161,8 @@ Partial Module Transmit
 				qdCentre.Parameters("pRegime").Value = regime
 				Dim rs As DAO.Recordset = qdCentre.OpenRecordset(DAO.RecordsetTypeEnum.dbOpenDynaset)
 				If rs.EOF Then
+					rs.Close()
+					qdCentre.Close()
 					System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 					MsgBox("Erreur interne : centre informatique non trouvé (regime='" & regime & "', Orgadest='" & Organisme & "')", MsgBoxStyle.OkOnly, "TransCAM")
 					generationEntetes = False
