@@ -81,6 +81,9 @@ Partial Module Transmit
                     FileOpen(1, FichierBal, OpenMode.Output)
                     Print(1, entetelot)
                 Else
+                    System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+                    rsFSE.Close()
+                    rsFSE = Nothing
                     TransGenerationFichiers = 0
                     Exit Function
                 End If
