@@ -39,6 +39,8 @@ Partial Module Transmit
 			' This returns before the transaction starts, so a file seen twice counts as success
 			' with no database change.
 			TransTraiterUnANRouService_BALerr = True
+			rsra.Close()
+			rsra = Nothing
 			Exit Function
 		End If
 
@@ -205,6 +207,14 @@ SuppressionDesFichiers:
 ' Any runtime error undoes every change made since BeginTrans and returns False.
 Err_TraiterANR:
 		DAODBEngine_definst.Rollback()
+		If Not vRsDiag Is Nothing Then
+			vRsDiag.Close()
+			vRsDiag = Nothing
+		End If
+		If Not rsra Is Nothing Then
+			rsra.Close()
+			rsra = Nothing
+		End If
 		TransTraiterUnANRouService_BALerr = False
 		Exit Function
 	End Function
