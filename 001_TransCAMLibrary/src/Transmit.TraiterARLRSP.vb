@@ -36,6 +36,7 @@ Public Function TransTraiterUnARLouRSP_BALin(ByVal AppelAvantEnvoi As Boolean, B
     Dim DateRejet As String
     Dim HeureRejet As String
     Dim chainelog As String
+    Dim st_recherchersp As DAO.Recordset
     System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
     'on vérifie que le fichier ARL n'est pas déjà traité
     sSQL = "SELECT * From RECEPTION_ARL WHERE (((RECEPTION_ARL.REC_CODEBAL)='" & EchapperQuotesSQL(pCodeBal) & "') AND ((RECEPTION_ARL.REC_NOM_FICHIER)='" & EchapperQuotesSQL(pFile) & "'));"
@@ -130,7 +131,7 @@ Public Function TransTraiterUnARLouRSP_BALin(ByVal AppelAvantEnvoi As Boolean, B
         INTarlcode = rsfichier.Fields("REC_CODE").Value
         ' The reply is found through its subject, which matches the InReplyTo value. When no reply
         ' matches, the reception is still recorded but trans_nbArlRR is not incremented.
-        Dim st_recherchersp As DAO.Recordset = bdd.OpenRecordset("select * from ENVOI_RR where ENV_RSS_SUJET='" & EchapperQuotesSQL(chaineret) & "'", DAO.RecordsetTypeEnum.dbOpenDynaset)
+        st_recherchersp = bdd.OpenRecordset("select * from ENVOI_RR where ENV_RSS_SUJET='" & EchapperQuotesSQL(chaineret) & "'", DAO.RecordsetTypeEnum.dbOpenDynaset)
         If Not st_recherchersp.EOF Then
             st_recherchersp.Edit()
             ' The ARL date is written only when DATE_REJET is present. A value CDate cannot read
@@ -152,9 +153,10 @@ Public Function TransTraiterUnARLouRSP_BALin(ByVal AppelAvantEnvoi As Boolean, B
                 st_recherchersp.Fields("ENV_ACCEPTE").Value = True
             End If
             st_recherchersp.Update(1)
-            st_recherchersp.Close()
             trans_nbArlRR += 1
         End If
+        st_recherchersp.Close()
+        st_recherchersp = Nothing
     ElseIf ((Right(UCase(pFile), 3) = "CSV") And ((Left(UCase(pFile), 1) = "C") Or Left(UCase(pFile), 1) = "R")) Then 'API Fiscale et Confraternelles et RR
         If Not AppelAvantEnvoi Then
             If TransTraiterUnFichierConvention_BALin(pPathName) Then
@@ -539,6 +541,10 @@ Public Function TransTraiterUnARLouRSP_BALin(ByVal AppelAvantEnvoi As Boolean, B
     Exit Function
 Erreur:
     erreur("Erreur dans la fonction TransTraiterUnARLouRSP_BALin")
+    If Not st_recherchersp Is Nothing Then
+        st_recherchersp.Close()
+        st_recherchersp = Nothing
+    End If
     'On cloture dans le state
     TransTraiterUnARLouRSP_BALin = False
     rsfichier.Close()
