@@ -47,7 +47,7 @@ Partial Module Transmit
     If Right(tcheminBAL, 1) <> "\" Then tcheminBAL = tcheminBAL & "\"
     'Et je récupère aussi le chemin de la boite d'entrée pour les conventions
     tcheminBALconv = New String(" ", 255)
-    tret = GetPrivateProfileString("inbox", "balconvpath", "Conv\", tcheminBALconv, 255, tcecini)
+    tret = GetPrivateProfileString("RSS", "balconvpath", "Conv\", tcheminBALconv, 255, tcecini)
     tcheminBALconv = Trim(Left(tcheminBALconv, tret))
     If Right(tcheminBALconv, 1) <> "\" Then tcheminBALconv = tcheminBALconv & "\"
     'Je vais maintenant lister tous les répertoires de la boite aux lettres
@@ -92,6 +92,7 @@ Partial Module Transmit
       interface_librairie.montrerMessageAttente(False)
       If MsgBox("Des fichiers normés (Conventions complémentaires) sont en attente de traitement." & vbCrLf & vbCrLf & "Voulez-vous les traiter maintenant ?", vbYesNo + vbQuestion, "TransCAM") = vbYes Then
         For ti = 1 To tdirnbrtfichiersBALconv
+          resultat_frmimptab = 0
           TransTraiterUnFichierConvention_BALconv(tdirtfichiersBALconv(ti))
           If resultat_frmimptab > 0 Then
             FileCopy(tdirtfichiersBALconv(ti), tdirtfichiersBALconv(ti) & ".old")
@@ -129,8 +130,11 @@ Partial Module Transmit
       If Left$(UCase$(tnomfic), 3) = "CNV" Or (Left$(UCase$(tnomfic), 1) <> "C" And Left$(UCase$(tnomfic), 1) <> "R") Then
         '----- Ancienne format directionnel CNVaayymmjj.in des convention envoyées par YPTO
         FileOpen(222, fic, OpenMode.Input)
-        tDiffuse = LineInput(222)
-        FileClose(222)
+        Try
+          tDiffuse = LineInput(222)
+        Finally
+          FileClose(222)
+        End Try
         tchamp = Split(tDiffuse, ";")
         ' UBound is the field count minus one. So 22, 23, 18 or 19 fields mean conventions, and 10
         ' or 11 fields mean groupings.
@@ -241,10 +245,11 @@ Partial Module Transmit
     tret = GetPrivateProfileString("Conventions", "EmetteursDeConfiance" & tnomfic, "", tchaine, 1024, "fisisv32.ini")
     Dim tliste As String = Left(tchaine, tret)
     tliste = "diffusion@services.tpcomplementaire.fr," & tliste
-    ' The full sender is tried first, then the cleaned domain. Both are substring searches in the
-    ' comma list, so any part of a listed entry matches.
-    If InStr(tliste, temetteur) = 0 Then
-      If tcorrespondant.Length = 0 Or InStr(tliste, tcorrespondant) = 0 Then
+    Dim tl As String = "," & Replace(tliste, " ", "") & ","
+    ' The full sender is tried first, then the cleaned domain. Both must match a whole entry of
+    ' the comma list; the domain may also match the domain part of a listed address.
+    If InStr(tl, "," & temetteur & ",") = 0 Then
+      If tcorrespondant.Length = 0 Or (InStr(tl, "," & tcorrespondant & ",") = 0 And InStr(tl, "@" & tcorrespondant & ",") = 0) Then
         '----- L'émetteur ne fait pas partie des émetteurs de confiance : on rapporte un message d'erreur
         '----- en demandant à l'utilisateur s'il souhaite que l'on garde ce fichier. (2008-02-14)
         Dim message As String = ""
@@ -263,8 +268,8 @@ Partial Module Transmit
         message &= vbCrLf
         If MsgBox(message, vbYesNo + vbQuestion, "TransCAM") = vbYes Then
           trans_nbficnormesnontraites = trans_nbficnormesnontraites + 1
-          ' False is the only path that leaves the file in place for the next transmission. Every
-          ' other outcome returns True.
+          ' False leaves the file in place for the next transmission, as does a failed copy below.
+          ' Every other outcome returns True.
           Return False
         Else
           Log("Rejet du fichier normé " & fic & " (l'émetteur ne fait pas partie de la liste des émetteurs de confiance)")
@@ -312,7 +317,12 @@ Partial Module Transmit
       End If
     End If
     '----- On enregistre le fichier dans la BAL de réception des conventions complémentaires
+    Err.Clear()
     FileCopy(fic, tcheminrcpt)
+    If Err.Number <> 0 Then
+      Log("Echec de la copie du fichier normé " & fic & " vers " & tcheminrcpt & " : " & Err.Description)
+      Return False
+    End If
     Log("Réception du fichier normé " & fic)
     Return True
   End Function
