@@ -34,7 +34,7 @@ Public Class Interface_teleservices_entree
 
     Public Function getIdentifiantPraticienCourant(identtableprat As Integer) As String Implements Teleservices_interface.getIdentifiantPraticienCourant
         Dim lerset As DAO.Recordset
-        lerset = bdd.OpenRecordset("select noidentfac, cleidentfac from praticien where idps = " & identtableprat & " and noidentfac <> null and cleidentfac <> null", DAO.RecordsetTypeEnum.dbOpenSnapshot, dbOptions)
+        lerset = bdd.OpenRecordset("select noidentfac, cleidentfac from praticien where idps = " & identtableprat & " and noidentfac is not null and cleidentfac is not null", DAO.RecordsetTypeEnum.dbOpenSnapshot, dbOptions)
         ' No matching practitioner gives an empty string, not an error. The result is the number
         ' followed by its key, with no separator.
         If lerset.EOF Then

@@ -290,9 +290,9 @@ FSess:
 		' The default of 1 limits the run to the current practitioner. A value of 0 processes
 		' every practitioner with billing identifiers.
 		If GetPrivateProfileint("ParamEnv", "situationcourante", 1, tcecini) Then
-			rs = bdd.OpenRecordset("select * from praticien where idps = " & identtableprat & " and noidentfac <> null and cleidentfac <> null")
+			rs = bdd.OpenRecordset("select * from praticien where idps = " & identtableprat & " and noidentfac is not null and cleidentfac is not null")
 		Else
-			rs = bdd.OpenRecordset("select * from praticien where noidentfac <> null and cleidentfac <> null")
+			rs = bdd.OpenRecordset("select * from praticien where noidentfac is not null and cleidentfac is not null")
 		End If
 		
 		Do While Not rs.EOF

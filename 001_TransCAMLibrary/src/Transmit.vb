@@ -204,7 +204,7 @@ erreur_dir:
 
 
         ' Lecture du no de facturation de l'utilisateur
-        RS = bdd.OpenRecordset("select noidentfac, cleidentfac, noidentnat from praticien where idps = " & identtableprat & " and noidentfac <> null and cleidentfac <> null", DAO.RecordsetTypeEnum.dbOpenSnapshot)
+        RS = bdd.OpenRecordset("select noidentfac, cleidentfac, noidentnat from praticien where idps = " & identtableprat & " and noidentfac is not null and cleidentfac is not null", DAO.RecordsetTypeEnum.dbOpenSnapshot)
         ' aa is noidentfac followed by cleidentfac. It stays empty when no practitioner row has
         ' both values.
         If Not RS.EOF Then aa = RS.Fields("noidentfac").Value & RS.Fields("cleidentfac").Value Else aa = ""

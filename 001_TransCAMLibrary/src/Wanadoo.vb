@@ -413,9 +413,9 @@ EnvoisErr:
 		' With situationcourante at its default of 1, only the current practitioner is processed;
 		' otherwise every practitioner is.
 		If GetPrivateProfileint("ParamEnv", "situationcourante", 1, tcecini) Then
-			RS = bdd.OpenRecordset("select * from praticien where idps = " & identtableprat & " and noidentfac <> null and cleidentfac <> null")
+			RS = bdd.OpenRecordset("select * from praticien where idps = " & identtableprat & " and noidentfac is not null and cleidentfac is not null")
 		Else
-			RS = bdd.OpenRecordset("select * from praticien where noidentfac <> null and cleidentfac <> null")
+			RS = bdd.OpenRecordset("select * from praticien where noidentfac is not null and cleidentfac is not null")
 		End If
 		
 		Do While Not RS.EOF

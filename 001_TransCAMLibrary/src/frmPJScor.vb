@@ -40,7 +40,7 @@ Public Class frmPJScor
 
     Function getSpecialite() As String
         Dim specialite As String
-        Dim recordsetPS As Recordset = bdd.OpenRecordset("select * from praticien where idps = " & identtableprat & " and noidentfac <> null and cleidentfac <> null", RecordsetTypeEnum.dbOpenDynaset, dbOptions)
+        Dim recordsetPS As Recordset = bdd.OpenRecordset("select * from praticien where idps = " & identtableprat & " and noidentfac is not null and cleidentfac is not null", RecordsetTypeEnum.dbOpenDynaset, dbOptions)
         If recordsetPS.EOF = True Then
             MessageBox.Show("PS inconnu, verifiez votre carte CPS")
             Return ""

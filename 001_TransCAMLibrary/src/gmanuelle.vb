@@ -191,7 +191,7 @@ controlecle:
         ' The invoice identifier plus its key selects a per-practitioner template copy.
         ' identtableprat must already be set; charger_cps_manuelle sets it.
         r_donnees = bdd.OpenRecordset("select * from praticien " & _
-                                     "where idps = " & identtableprat & " and noidentfac <> null and cleidentfac <> null", )
+                                     "where idps = " & identtableprat & " and noidentfac is not null and cleidentfac is not null", )
         If Not r_donnees.EOF Then
             nopc = r_donnees("noidentfac").Value & r_donnees("cleidentfac").Value
         Else
@@ -306,7 +306,7 @@ err_edit_rtf:
 
 
         r_donnees = bdd.OpenRecordset("select * from praticien " & _
-                         "where idps = " & identtableprat & " and noidentfac <> null and cleidentfac <> null",  )
+                         "where idps = " & identtableprat & " and noidentfac is not null and cleidentfac is not null",  )
         If Not r_donnees.EOF Then
             nopc = r_donnees("noidentfac").Value & r_donnees("cleidentfac").Value
         Else
@@ -389,7 +389,7 @@ err_open:
         On Error GoTo err_non_edit_rtf
 
         dr = bdd.OpenRecordset("Select * from praticien " & _
-                    "where idps = " & identtableprat & " And noidentfac <> null And cleidentfac <> null",  )
+                    "where idps = " & identtableprat & " And noidentfac is not null And cleidentfac is not null",  )
         If Not dr.EOF Then
             nopc = dr("noidentfac").Value & dr("cleidentfac").Value
         Else
