@@ -146,6 +146,8 @@ Public Class UserControlSignature
         gBg.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
         '   dessin de la ligne
         gBg.DrawLine(pen, PreviousPoint, newPoint)
+        gBg.Dispose()
+        If pen IsNot ThePen Then pen.Dispose()
         PreviousPoint = newPoint
         modifie = True
     End Sub
@@ -174,10 +176,13 @@ Public Class UserControlSignature
 
     Public Sub effacer()
         'On efface l'image de fond
+        Dim oldBmp As Bitmap = bmp
         bmp = New Bitmap(Width, Height)
         Dim g As Graphics = Graphics.FromImage(bmp)
         g.Clear(Color.White)
+        g.Dispose()
         Me.BackgroundImage = bmp
+        If oldBmp IsNot Nothing Then oldBmp.Dispose()
         PreviousPoint = New Point(-1, -1)
         If padHandler IsNot Nothing Then
             padHandler.effacer()
@@ -201,7 +206,7 @@ Public Class UserControlSignature
 
     'Lorsque la tablette n'est plus affichée
     Private Sub UserControlSignature_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
-        If padHandler IsNot Nothing Then
+        If padHandler IsNot Nothing AndAlso padHandler.SignatureEvent IsNot Nothing AndAlso padHandler.SignatureEvent.Target Is Me Then
             ' Detaches this control from the shared pad, which stays open for other instances.
             padHandler.SignatureEvent = Nothing
         End If
