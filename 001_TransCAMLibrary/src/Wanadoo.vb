@@ -199,6 +199,8 @@ Public Module Wanadoo
 					retour = FISISV_WANADOOclose()
 					System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 					TransEcrireResultat()
+					EnvLotMessageFSE.Close()
+					EnvLot.Close()
 					WANADOOEnvoyerFichiers = 0
 					Exit Function
 				End If
@@ -238,6 +240,7 @@ Public Module Wanadoo
 		Loop 
 		
 		System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+		EnvLot.Close()
 		ResultatTransec = "Transmission effectuée correctement"
 		' Success is reported as True (-1) and failure as 0, matching the caller's "<> True" test.
 		ResultatTransecInt = True
@@ -257,6 +260,7 @@ EnvoisErr:
 		' Only the pair in progress is undone. Pairs already committed in earlier iterations stay
 		' marked as sent.
 		UpgradeSupport.DAODBEngine_definst.Rollback()
+		EnvLot.Close()
 		
 		'DSA002
 		WANADOOEnvoyerFichiers = 0
@@ -432,6 +436,8 @@ EnvoisErr:
 				TransEcrireResultat()
 				WANADOOTransferts = 0
 				' This stops the whole run, including practitioners not yet processed.
+				If erreur_connexionRSS Then retour = FISISV_WANADOOclose()
+				RS.Close()
 				GoTo quitter
 			End If
 			'dsa008
