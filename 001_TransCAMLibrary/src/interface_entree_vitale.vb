@@ -171,6 +171,7 @@ Public Module interface_entree_vitale
     recinter = bdd.OpenRecordset(sqlstr)
 
     If recinter.EOF = True And recinter.BOF = True Then
+      recinter.Close()
       Return False
     End If
 
@@ -686,7 +687,7 @@ Public Module interface_entree_vitale
       If VITALE.cbenef(index_beneficiaire).nbpermutuelle > 0 Then
         Dim finDuDernierChange As String
         finDuDernierChange = VITALE.cbenef(index_beneficiaire).perdmut(VITALE.cbenef(index_beneficiaire).nbpermutuelle).Fields(VITALE_MUT_FINDROITS)
-        If IsDate(finDuDernierChange) Then
+        If IsDate(cvdatejjmmaaaa(finDuDernierChange)) Then
           dateDeReference = cvdatejjmmaaaa(finDuDernierChange)
         Else
           dateDeReference = Strfse.facfse.ident.datfse
@@ -701,7 +702,7 @@ Public Module interface_entree_vitale
         If VITALE.cbenef(index_beneficiaire).nbdonneescomp > 0 Then
           Dim finDuDernierChange As String
           finDuDernierChange = VITALE.cbenef(index_beneficiaire).donneescomp(VITALE.cbenef(index_beneficiaire).nbdonneescomp).Fields(VITALE_COMPL_FINVALID)
-          If IsDate(finDuDernierChange) Then
+          If IsDate(cvdatejjmmaaaa(finDuDernierChange)) Then
             dateDeReference = cvdatejjmmaaaa(finDuDernierChange)
           Else
             dateDeReference = Strfse.facfse.ident.datfse
@@ -926,7 +927,7 @@ Public Module interface_entree_vitale
             End If
         End Select
         ' Once an ACS contract has been set, it is sent through STS code "U" with routing "RO".
-        If infosComplementaire.parametres.contrat.Length > 0 Then
+        If Len(infosComplementaire.parametres.contrat) > 0 Then
           infosComplementaire.parametres.codeSTS = "U"
           infosComplementaire.parametres.routage = "RO"
         End If
@@ -1063,10 +1064,10 @@ Public Module interface_entree_vitale
     ' verifierDonneesCodeService.
     If VITALE.amofamille.FieldsCount > 0 Then
       If Not CBool(Not vbcartevitale.verifierDonneesCodeService(codeService, dateDebut, dateFin)) Then
-        ' Each comparison reads as (a = b) = False, so the three fields are overwritten only when
-        ' the code, the start and the end all differ from what is stored. One forcing is then
+        ' Each comparison reads as (a = b) = False, so the three fields are overwritten when any
+        ' of the code, the start or the end differs from what is stored. One forcing is then
         ' counted, not three.
-        If VB6.Format(codeService, "00") = VITALE.amofamille.Fields(0) = False And dateDebut.ToString("yyyyMMdd0000") = VITALE.amofamille.Fields(1) = False And dateFin.ToString("yyyyMMdd0000") = VITALE.amofamille.Fields(2) = False Then
+        If VB6.Format(codeService, "00") = VITALE.amofamille.Fields(0) = False Or dateDebut.ToString("yyyyMMdd0000") = VITALE.amofamille.Fields(1) = False Or dateFin.ToString("yyyyMMdd0000") = VITALE.amofamille.Fields(2) = False Then
           ' Dates are stored as yyyyMMdd0000 to match the card, and the service code as two
           ' digits, so 5 becomes "05".
           VITALE.amofamille.Fields(0) = VB6.Format(codeService, "00")
@@ -1130,11 +1131,13 @@ Public Module interface_entree_vitale
     rech_mut = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
 
     If rech_mut.EOF And rech_mut.BOF Then
+      rech_mut.Close()
       MsgBox("AME : " & "Le numéro de contrat AME n'est pas connu : " & num_contrat_AME)
       Return False
     Else
 
       widentct = rech_mut.fields("numero").value
+      rech_mut.Close()
       utilisationSTS = False
 
       ' Every complementary field is set to the fixed AME profile, so nothing from a previous
@@ -1683,7 +1686,7 @@ E0:
             If VITALE.accidenttravail.Fields(7) <> "" Or (VITALE.accidenttravail.Fields(6) <> "" And VITALE.accidenttravail.Fields(8) <> "" And VITALE.accidenttravail.Fields(8) <> "0") Then
                 dateAtOrganisme2 = VB6.Format(Mid$(VB6.Format(VITALE.accidenttravail.Fields(8), "000000"), 7, 2) & "/" & Mid$(VB6.Format(VITALE.accidenttravail.Fields(8), "000000"), 5, 2) & "/" & Left$(VB6.Format(VITALE.accidenttravail.Fields(8), "000000"), 4), "dd/mm/yyyy")
 
-                If VITALE.accidenttravail.Fields(4) = "01" Or Not IsDate(dateAtOrganisme2) Then
+                If VITALE.accidenttravail.Fields(7) = "01" Or Not IsDate(dateAtOrganisme2) Then
                     dateAtOrganisme2 = getDateTheoriqueAtMethod2(VB6.Format(VITALE.accidenttravail.Fields(8), "000000000"))
                 End If
 
