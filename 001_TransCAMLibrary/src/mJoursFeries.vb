@@ -17,6 +17,7 @@ Module mJoursFeries
         oTRs = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
         ' The deletes and all the inserts are committed together at the end.
         DAODBEngine_definst.BeginTrans()
+        Try
         If Not (oTRs.EOF And oTRs.BOF) Then
             Do While Not oTRs.EOF
                 oTRs.Delete()
@@ -76,6 +77,12 @@ Module mJoursFeries
             End If
         Next
         DAODBEngine_definst.CommitTrans(0)
+        Catch
+            DAODBEngine_definst.Rollback()
+            Throw
+        Finally
+            oTRs.Close()
+        End Try
 
     End Sub
     Public Function supprimerJourFerie(ByVal identifant As String) As Boolean
@@ -93,6 +100,8 @@ Module mJoursFeries
         Else
             supprimerJourFerie = False
         End If
+        oTRs.Close()
+        oQdf.Close()
     End Function
     Public Sub ajouterJourFerie(ByVal dateJour As Date)
         Dim oTRs As DAO.Recordset
@@ -109,5 +118,6 @@ Module mJoursFeries
         Else
             MsgBox("La date à ajouter existe déjà")
         End If
+        oTRs.Close()
     End Sub
 End Module
