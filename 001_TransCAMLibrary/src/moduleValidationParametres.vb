@@ -737,10 +737,10 @@ Module moduleValidationParametres
                     If gestionbrouillon = 1 Then
                         codegrp = wsnapbrouillon.Fields("sdes_code").Value
                         interface_entree_librairie.charger_brouillon(codegrp)
-                        wsnapbrouillon.Fields("sdes_code").Value = codegrp
                     End If
                     interface_librairie.chdonfds()
                 End If
+                wsnapbrouillon.Close()
             End If
         Else
             interface_librairie.chdonfds()
@@ -1008,7 +1008,7 @@ Module moduleValidationParametres
         If wsnap_mutuelle140.EOF And wsnap_mutuelle140.BOF Then
             rep = MsgBox("Attention : Le numéro de contrat complémentaire n'est pas connu dans la table des conventions." _
                    & Chr(13) & Chr(10) & "Pas de tiers payant sur part AMC possible", MsgBoxStyle.OkCancel)
-            If rep = MsgBoxResult.Cancel Then Return retour
+            If rep = MsgBoxResult.Cancel Then wsnap_mutuelle140.Close() : Return retour
         Else
             Strfse.facfse.ident.cc.criteresecondaire = videsinull(wsnap_mutuelle140.Fields("criteresecondaire"))
             Strfse.facfse.ident.cc.typeconvention = videsinull(wsnap_mutuelle140.Fields("typeconvention"))
@@ -1037,8 +1037,8 @@ Module moduleValidationParametres
             End If
         End If
         wcontratcompm = parametresComplementaire.contrat
-        ' Contract data is filled only for a positive agreement id.
-        If widentct > 0 Then
+        ' Contract data is filled only for a positive agreement id with a row in the agreements table.
+        If widentct > 0 AndAlso Not (wsnap_mutuelle140.EOF And wsnap_mutuelle140.BOF) Then
             Strfse.facfse.ident.cc.contrat = parametresComplementaire.contrat
             waiguillagests = traiteaiguillagests(4, False, True, widentct, "", parametresComplementaire.codeSTS,
                 videsinull(wsnap_mutuelle140.Fields("aiguillageSTS")), zerosinull(wsnap_mutuelle140.Fields("attestationpapier")),
@@ -1124,6 +1124,7 @@ Module moduleValidationParametres
             End If
 
         End If
+        wsnap_mutuelle140.Close()
         retour.enErreur = False
         Return retour
 
