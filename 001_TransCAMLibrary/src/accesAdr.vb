@@ -446,7 +446,7 @@ Public Module accesAdr
                             If posCodePostalEnd - posCodePostalBegin <> 5 Then Continue For
                             ' GetIndexesOfNumber gives 0-based positions and Mid is 1-based, hence
                             ' the + 1. For "75001 PARIS" the run is 0 to 5, which gives "75001".
-                            ADR_infos.codePostal = Mid(ADR_infos.ville, posCodePostalBegin + 1, posCodePostalEnd)
+                            ADR_infos.codePostal = Mid(ADR_infos.ville, posCodePostalBegin + 1, posCodePostalEnd - posCodePostalBegin)
                             ' The city starts one character after the digits, which skips the
                             ' separator: "75001 PARIS" gives Mid(…, 7) = "PARIS".
                             ADR_infos.ville = Mid(ADR_infos.ville, posCodePostalEnd + 2, ADR_infos.ville.Length)
@@ -728,7 +728,7 @@ Public Module accesAdr
                                 If regimeAt = "08" And centreAt = "0000" Then
                                     ADR_accidentTravail.Fields((ADR_nbAt + 1) * 3 + 1) = ""
                                     ADR_accidentTravail.Fields((ADR_nbAt + 1) * 3 + 2) = ""
-                                    ADR_accidentTravail.Fields((ADR_nbAt + 1) * 3 + 3) = ""
+                                    ADR_accidentTravail.Fields((ADR_nbAt + 1) * 3) = ""
                                 End If
 
                             End If
@@ -934,6 +934,7 @@ Public Module accesAdr
             statutAdr = TransCAM_Library.structures_publiques_librairie.statutAdrType.EnErreur
             erreurAdr = TransCAM_Library.structures_publiques_librairie.adrErreurType.ValeurInconnueRetournée
             texteErreurADR = "code ald ou situation inconnu"
+            saut.Close()
             Exit Sub
         Else
 
@@ -943,6 +944,7 @@ Public Module accesAdr
                 ' complementary organism.
                 ADR_infosComplementaires.PieceJustificative = "5"
             End If
+            saut.Close()
 
         End If
 
@@ -987,6 +989,7 @@ Public Module accesAdr
         End If
 
         dateAssertion = Convert.ToDateTime(dateString)
+        If dateAssertion.Kind = DateTimeKind.Local Then dateAssertion = dateAssertion.ToUniversalTime()
 
         ' The assertion is valid for DELAI_VALIDITE_ASSERTION_PS seconds (one hour) after
         ' IssueInstant, checked against UTC now.
@@ -1008,6 +1011,7 @@ Public Module accesAdr
     End Function
 
     Public Sub adr_thread_exited_on_form_thread()
+        adrTimeOutTimer.Stop()
         handle_Adr_Response()
         If Not Nothing Is methode Then methode()
     End Sub
@@ -1143,12 +1147,13 @@ Public Module accesAdr
             Try
                 If Not (ServiceCommon.initialiser_carte_vitale(G_resVitale, CVcompteur)) Then
                     ' When the card cannot be initialised the call stops here, and statutAdr keeps
-                    ' its previous value. An exception from the card reader is only kept in
-                    ' catchError, and the call goes on.
+                    ' its previous value. An exception from the card reader is kept in
+                    ' catchError and stops the call too.
                     Return
                 End If
             Catch ex As Exception
                 catchError = ex
+                Return
             End Try
         End If
 

@@ -736,7 +736,7 @@ Public Module accesAdr
                             If regime = "08" And centre = "0000" Then
                                 ADR_accidentTravail.Fields((ADR_nbAt + 1) * 3 + 1) = ""
                                 ADR_accidentTravail.Fields((ADR_nbAt + 1) * 3 + 2) = ""
-                                ADR_accidentTravail.Fields((ADR_nbAt + 1) * 3 + 3) = ""
+                                ADR_accidentTravail.Fields((ADR_nbAt + 1) * 3) = ""
                             End If
                         End If
                         ADR_nbAt = ADR_nbAt + 1
@@ -980,6 +980,7 @@ Public Module accesAdr
     End Sub
 
     Public Sub adr_thread_exited_on_form_thread()
+        adrTimeOutTimer.Stop()
 
         handle_Adr_Response()
 
