@@ -91,8 +91,8 @@ Public Module accesbd32
             zerorsinull = champbdd.value
             'modif du 27 mai 2020 pour eviter la migration sur double
         ElseIf TypeOf (champbdd.value) Is String Then
-            If IsNumeric(Replace(champbdd, ",", ".")) Then
-                zerorsinull = CDbl(Replace(champbdd, ",", "."))
+            If IsNumeric(Replace(champbdd.value, ",", ".")) Then
+                zerorsinull = CDbl(Replace(champbdd.value, ",", "."))
             Else
                 zerorsinull = 0
             End If
@@ -216,6 +216,7 @@ Public Module accesbd32
             Loop Until mnom = mcnom
 
             DAODBEngine_definst.BeginTrans()
+            Try
             snappass.AddNew()
             identtableprat = snappass.Fields("IdPS").Value
             snappass.Fields("Password").Value = mnom
@@ -250,6 +251,10 @@ Public Module accesbd32
             snappass.Fields("hablot").Value = situcps(situ).Fields(20)
             snappass.Update()
             DAODBEngine_definst.CommitTrans(0)
+            Catch
+                DAODBEngine_definst.Rollback()
+                Throw
+            End Try
             snappass.MoveFirst()
             'recuperation des infos du controleur ameli si retraite
             If typps = "R" Then
