@@ -68,6 +68,7 @@ Partial Public Class choixat
 				myChoix.dateacc = VB6.Format(Mois & "/" & JOUR & "/" & ANNEE, "dd/mm/yyyy")
 			Else
 				myChoix.dateacc = VB6.Format(Mid(VB6.Format(VITALE.accidenttravail.Fields(8), "000000"), 7, 2) & "/" & Mid(VB6.Format(VITALE.accidenttravail.Fields(8), "000000"), 5, 2) & "/" & Strings.Left(VB6.Format(VITALE.accidenttravail.Fields(8), "000000"), 4), "dd/mm/yyyy")
+				If Not IsDate(myChoix.dateacc) Then myChoix.dateacc = ""
 			End If
 		End If
 		If Option3.Checked = True Then
