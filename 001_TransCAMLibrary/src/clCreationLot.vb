@@ -308,6 +308,8 @@ ERR_Renamed:
         End If
 
         rslot.Update()
+        rslot.Close()
+        rslot = Nothing
         finLotFse = True
 
     End Function
@@ -540,6 +542,7 @@ ERR_Renamed:
         End If
 
         Dim i As Short
+        Dim rsbis As DAO.Recordset = Nothing
 
         ' The library must hand back the closed batch's structures before the ENVOI_LOT row can be
         ' filled. So the structures are fetched first, then the row is written, then the claims
@@ -593,7 +596,6 @@ ERR_Renamed:
             Next
             tmpstring = tmpstring & ")"
             lieuprobleme = "APRES BEGINTRANS AVANT OPENRECORDSET FSE A METTRE EN COURS"
-            Dim rsbis As DAO.Recordset
             rsbis = bdd.OpenRecordset(tmpstring)
 
             System.Windows.Forms.Application.DoEvents()
@@ -617,6 +619,8 @@ ERR_Renamed:
                 rsbis.MoveNext()
             Loop
             lieuprobleme = "APRES BOUCLE FSE A METTRE EN COURS AVANT CLOSE"
+            rsbis.Close()
+            rsbis = Nothing
 
             lieuprobleme = "APRES  CLOSE FSE A METTRE EN COURS AVANT COMMITTRANS"
 
@@ -642,6 +646,10 @@ ERR_Renamed:
                 Log(ex.Message & " –> " & ex.InnerException.Message & " " & ex.StackTrace)
             End If
             finLotPrecedent = False
+            If Not rsbis Is Nothing Then
+                rsbis.Close()
+                rsbis = Nothing
+            End If
         End Try
     End Function
 
