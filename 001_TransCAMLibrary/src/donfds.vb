@@ -146,6 +146,8 @@ Public Module donfds
                                 If MsgBox("Un changement de tarif intervient dans la période de dates" & vbCrLf & _
                            "Voulez vous le prendre en compte", vbYesNo) = MsgBoxResult.Yes Then
                                     gererchangementdetarif = True
+                                    Template0.Close()
+                                    Template0 = Nothing
                                     Exit For
                                 End If
                             End If
@@ -348,6 +350,8 @@ Public Module donfds
 
                             End If
                         End If
+                        Template0.Close()
+                        Template0 = Nothing
                     End If
 
                 End If
@@ -986,10 +990,9 @@ Public Module donfds
             If enSMG Then
                 VITALE.orgadest = "835"
                 VITALE.centreinfo = "000"
-            End If
-            ' The 349 tests come before any regime test, so those cards route to 349 whatever
-            ' their regime.
-            If VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE) = "349" Then
+                ' The 349 tests come before any regime test, so those cards route to 349 whatever
+                ' their regime.
+            ElseIf VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE) = "349" Then
                 VITALE.orgadest = "349"
                 VITALE.centreinfo = "000"
             ElseIf VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE) = "0349" Then
@@ -1182,6 +1185,8 @@ Public Module donfds
                                 MsgBox("Triplet régime/caisse/centre gestionnaire invalide (" & Str(regime) & " / " & Str(caisse) & " / " & VB6.Format(VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE), "0000") & ")")
                                 vitale_presente = False
                                 benec = 0
+                                rs.Close()
+                                rs = Nothing
                                 Exit Sub
 
                             End If
