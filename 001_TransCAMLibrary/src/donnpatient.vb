@@ -163,7 +163,7 @@ Public Module donnpatient
         tampon.Value = Space(255)
         Longueur = GetPrivateProfileString("dorderix", "dossiertemp", "c:\transcam", tampon.Value, 255, tcecini$)
         dossiertemp = Left(tampon.Value, Longueur)
-        If Right(dossier, 1) <> "\" Then dossiertemp = dossiertemp + "\"
+        If Right(dossiertemp, 1) <> "\" Then dossiertemp = dossiertemp + "\"
         tampon.Value = Space(255)
         Longueur = GetPrivateProfileString("dorderix", "dossier", "c:\transcam", tampon.Value, 255, tcecini$)
         dossier = Left(tampon.Value, Longueur)
@@ -221,7 +221,7 @@ Public Module donnpatient
         ' The certified NIR keys are written only when a certified NIR is present.
         If Not VITALE.benef(beneficiaire).Fields(VITALE_NIR_CERTIFIE) = "" Then
             exportdonneeini(sectionini, "c_id_nircertifie", tohexasigems(VITALE.benef(beneficiaire).Fields(VITALE_NIR_CERTIFIE) + " " + VITALE.benef(beneficiaire).Fields(VITALE_CLE_NIR_CERTIFIE)), dossiertemp & fichier)
-            exportdonneeini(sectionini, "c_id_datecertification", cvdateaaaammjjtiret(VITALE.benef(beneficiaire).Fields(VITALE_DATE_NIR_CERTIFIE) + " " + VITALE.benef(beneficiaire).Fields(VITALE_CLE_NIR_CERTIFIE)), dossiertemp & fichier)
+            exportdonneeini(sectionini, "c_id_datecertification", cvdateaaaammjjtiret(VITALE.benef(beneficiaire).Fields(VITALE_DATE_NIR_CERTIFIE)), dossiertemp & fichier)
         End If
         exportdonneeini(sectionini, "c_id_adresse", tohexasigems(VITALE.benef(beneficiaire).Fields(VITALE_ADRESSE)), dossiertemp & fichier)
         exportdonneeini(sectionini, "c_amo_codeservice", tohexasigems(VITALE.benef(beneficiaire).Fields(VITALE_SERVICE_AMO)), dossiertemp & fichier)
@@ -315,12 +315,13 @@ Public Module donnpatient
         For i = 0 To 100000
             System.Windows.Forms.Application.DoEvents()
         Next i
-        ' From here on, errors are ignored: if the rename fails, the file stays in the temporary
-        ' folder under its temporary name.
+        ' If the rename fails, the file stays in the temporary folder under its temporary name
+        ' and the failure is written to the log.
         On Error Resume Next
-        ' The stamp uses yyyy, mm, dd, then nn (minutes) and ss (seconds); hours are not part of
-        ' it. Beneficiary 2 gives a name starting "sv-B02-".
-        Rename(dossiertemp & fichier, dossier & "sv-" & "B" & VB6.Format(beneficiaire, "00") & "-" & VB6.Format(Now, "yyyymmddnnss") & ".txt")
+        ' The stamp uses yyyy, mm, dd, then hh (hours), nn (minutes) and ss (seconds).
+        ' Beneficiary 2 gives a name starting "sv-B02-".
+        Rename(dossiertemp & fichier, dossier & "sv-" & "B" & VB6.Format(beneficiaire, "00") & "-" & VB6.Format(Now, "yyyymmddhhnnss") & ".txt")
+        If Err.Number <> 0 Then Log("Echec de l'export du dossier vitale vers " & dossier & " : " & Err.Description)
     End Sub
 
     ''' <summary>
