@@ -17,7 +17,7 @@ Public Class frmChoixCaisse
 
     Private Sub TextBox1_TextChanged(sender As Object, e As EventArgs) Handles TextBox1.TextChanged
         ' Reaching 971 ticks the overseas tariffs. Other numbers never untick them.
-        If TextBox1.Text.Length = 3 AndAlso CDbl(TextBox1.Text) = 971 Then
+        If TextBox1.Text.Length = 3 AndAlso IsNumeric(TextBox1.Text) AndAlso CDbl(TextBox1.Text) = 971 Then
             CheckBoxOM.Checked = True
         End If
     End Sub
