@@ -97,7 +97,7 @@ Public Class frmChoixOrdo
     '   Dessin des items de la liste
     Private Sub ListView1_DrawItem(sender As Object, e As DrawListViewItemEventArgs) Handles ListView1.DrawItem
         ' Since OwnerDraw is on, only the thumbnail is drawn, with no label text.
-        Dim img As Image = ImageList1.Images(e.Item.ImageIndex)
+        Using img As Image = ImageList1.Images(e.Item.ImageIndex)
         Dim itemRect As Rectangle = e.Bounds
 
         If e.Item.Selected Then
@@ -115,6 +115,7 @@ Public Class frmChoixOrdo
                                  ImageList1.ImageSize.Width,
                                  ImageList1.ImageSize.Height)
         End If
+        End Using
 
         ' (Ne pas appeler DrawText() si on ne veut pas de libellé sous l’image)
         e.DrawFocusRectangle()
@@ -144,9 +145,14 @@ Public Class frmChoixOrdo
         For Each cheminComplet As String In fileDropList
 
             Dim nomFichier As String = IO.Path.GetFileNameWithoutExtension(cheminComplet)
-            ' Every dropped file becomes a PDF named after its base name. Two files sharing a base
-            ' name target the same destination and get two list entries.
+            ' Every dropped file becomes a PDF named after its base name. When that name is already
+            ' taken, a suffix is added so each list entry has its own file.
             Dim nomDestination As String = cheminDossier & "\" & nomFichier & ".pdf"
+            Dim numeroSuffixe As Integer = 1
+            While IO.File.Exists(nomDestination)
+                nomDestination = cheminDossier & "\" & nomFichier & "_" & numeroSuffixe & ".pdf"
+                numeroSuffixe += 1
+            End While
 
             Dim extensionFichier As String = IO.Path.GetExtension(cheminComplet)
 
@@ -164,9 +170,10 @@ Public Class frmChoixOrdo
                     Else
                         MessageBox.Show(ex.Message)
                     End If
-                    ' Exit Sub abandons the remaining dropped files too, not just this one. The
-                    ' unsupported-format case uses Continue For instead.
-                    Exit Sub
+                    ' The copied file is removed and the remaining dropped files are still
+                    ' processed, as in the unsupported-format case.
+                    If IO.File.Exists(nomDestination) Then IO.File.Delete(nomDestination)
+                    Continue For
 
                 End Try
                 '
@@ -185,10 +192,9 @@ Public Class frmChoixOrdo
                 '   est ce un format d'image connu ?
                 Dim verifBufferExtension As Boolean = False
                 For Each codec As ImageCodecInfo In decodersInstalles
-                    ' FilenameExtension is a list such as "*.BMP;*.DIB". An empty extension is
-                    ' contained in every list, so a dropped file without an extension is treated
-                    ' as an image.
-                    If codec.FilenameExtension.Contains(extensionFichier.ToUpper()) Then
+                    ' FilenameExtension is a list such as "*.BMP;*.DIB". The extension must match
+                    ' one entry of the list exactly.
+                    If extensionFichier <> "" AndAlso Array.IndexOf(codec.FilenameExtension.ToUpper().Split(";"c), "*" & extensionFichier.ToUpper()) >= 0 Then
                         verifBufferExtension = True
                         Exit For
                     End If
