@@ -2,7 +2,9 @@ Imports System.Security.Cryptography.X509Certificates
 
 Public Class frmConfigOCT
     Private Sub OpenCertificat_Click(sender As Object, e As EventArgs) Handles OpenCertificat.Click
-        OpenFileDialog1.ShowDialog()
+        If OpenFileDialog1.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then
+            Exit Sub
+        End If
         Try
             Dim cert As X509Certificate2
             cert = interface_entree_Transmission.chargerCertificat(OpenFileDialog1.FileName)
@@ -10,7 +12,7 @@ Public Class frmConfigOCT
             CertificatCombo.Text = getCertificateName(cert)
 
         Catch ex As Exception
-
+            MsgBox("Impossible de charger le certificat : " & ex.Message)
         End Try
     End Sub
 
