@@ -112,6 +112,21 @@ public class DmpServeurTests {
         serveur.Arreter();
     }
 
+    // A document the record stored is reported sent even when its reply can't be written in the
+    // working folder (a folder stands where the file goes): reported failed, it would be sent twice.
+    [Fact]
+    public void ADocumentStoredIsReportedSentWhenItsReplyCannotBeWritten() {
+        ServeurDMP.Serveur serveur = Demarrer();
+        Assert.True(new SetAuthorization { patientIns = Ins }.launchExample(true, actionType.AJOUT, false, false));
+        Alimentation envoi = Envoi("44");
+        Directory.CreateDirectory(Path.Combine(CommonServices.cheminInstanceApplication, "responseAlimentation.xml"));
+
+        Assert.Equal("DMPOk", Envoyer(envoi).CodeErreur);
+        tErreursDMP err;
+        Assert.Single(Documents(envoi, "urn:oasis:names:tc:ebxml-regrep:StatusType:Approved", out err));
+        serveur.Arreter();
+    }
+
     // The metadata update: an archived document leaves the approved ones, once only.
     [Fact]
     public void AnArchivedDocumentIsFoundAmongTheArchivedOnes() {
