@@ -53,6 +53,21 @@ Public Class TransmissionTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A payment return (RSP) whose total line is the sum of its invoices' rows, in cents (18.55
+    ''' and 16.10, total 34.65), is found whole: no correcting row is written.
+    ''' </summary>
+    <Fact>
+    Public Sub AReturnWhoseRowsAddUpToItsTotalIsLeftAsItIs()
+        Using base As New BaseDeTest()
+            accesbd32.base_envoi = accesbd32.bdd
+            accesbd32.bdd.Execute("INSERT INTO retourpaiements (identrsp, fsecreation, montantact, montantsup, mtcomp, mtalsace) VALUES (7, 12, 18.55, 0, 0, 0)")
+            accesbd32.bdd.Execute("INSERT INTO retourpaiements (identrsp, fsecreation, montantact, montantsup, mtcomp, mtalsace) VALUES (7, 13, 16.1, 0, 0, 0)")
+            RSP.updbdtotal(7, CStr(34.65))
+            Assert.Equal(2, CInt(BaseDeTest.Lire("select count(*) from retourpaiements where identrsp = 7")(0)))
+        End Using
+    End Sub
+
     ''' <summary>The report's screen on the invoice's AMO part, its object typed, sent.</summary>
     Private Shared Sub Reclamer(objet As String)
         Dim rapport As New RapportDeReclamation With {.noFse = NoFse, .partAmo = True}
