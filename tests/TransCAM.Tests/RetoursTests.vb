@@ -32,4 +32,32 @@ Public Class RetoursTests
             End Using
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Gestion > Tiers payants by transfer, the period ending yesterday: the two transfers received in
+    ''' it are each named by their paying fund (regime 01, fund 751: CPAM de test), and the one
+    ''' received today, stored with its date alone, is left out.
+    ''' </summary>
+    <Fact>
+    Public Sub TheTransfersTableKeepsToItsPeriodAndNamesEachPayer()
+        Using base As New BaseDeTest()
+            Dim decalages = {-7, -3, 0}
+            For i = 0 To 2
+                Dim jour = Today.AddDays(decalages(i)).ToString("MM\/dd\/yyyy")
+                TransCAM_Library.accesbd32.bdd.Execute("INSERT INTO reception_arl (rec_code, rec_nom_fichier, rec_date_recept) VALUES (" & (7 + i) & ", 'RSP00" & (7 + i) & "', #" & jour & "#)")
+                TransCAM_Library.accesbd32.bdd.Execute("INSERT INTO retourpaiements (identrsp, fsecreation, nompatient, prenompatient, datedessoins, dernieredate, " &
+                                      "montantact, montantsup, mtcomp, mtalsace, tcalsace, depense, regimeemetteur, caisseemetteur, libellevir1, destinataire) " &
+                                      "VALUES (" & (7 + i) & ", " & (12 + i) & ", 'DURAND', 'LÉA', '01/12/2026', #" & jour & "#, 30, 0, 0, 0, 0, 30, '01', '751', 'VIR CPAM', '000991234567000')")
+            Next
+            declare32.retoursreglement = True
+            Using tableau As New ftableaudesvirements()
+                tableau.Show()
+                tableau.dateFin.Value = Today.AddDays(-1)
+                Dim lignes = tableau.Listevirements.Items.Cast(Of String)().ToList()
+                Assert.Equal(2, lignes.Count)
+                Assert.All(lignes, Sub(l) Assert.Contains(vbTab & "CPAM CPAM de test" & vbTab, l))
+            End Using
+            declare32.retoursreglement = False
+        End Using
+    End Sub
 End Class

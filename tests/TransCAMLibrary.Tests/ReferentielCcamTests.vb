@@ -37,4 +37,27 @@ Public Class ReferentielCcamTests
         Assert.True(interface_entree_CCAM.CalculMontantPrestation("1", 1, Jour))
         Assert.Equal(14.26, Strfse.facfse.wprestCCAM(1).wprixunitaire)
     End Sub
+
+    ''' <summary>
+    ''' The off-practice CCAM entry's scan of a CCAM file: an act that the referential lacks, whose
+    ''' price line comes with no grouping line dated before today, is listed with its label and price.
+    ''' </summary>
+    <Fact>
+    Public Sub AnActWithoutAPastGroupingIsListedWithItsPrice()
+        Praticien()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
+        Dim fichier = IO.Path.GetTempFileName()
+        Try
+            IO.File.WriteAllLines(fichier, {"1010101ABCD123      " & "ACTE D'ESSAI".PadRight(50), "3100101" & New String(" "c, 36) & "001250"})
+            Using f As New CCAMhorscab()
+                f.lecturefichier(fichier, "", "")
+                Assert.Equal(1, f.ListView1.Items.Count)
+                Assert.Equal({"ABCD123", "ACTE D'ESSAI", "", "12,50"}, f.ListView1.Items(0).SubItems.Cast(Of Windows.Forms.ListViewItem.ListViewSubItem)().Select(Function(s) s.Text).ToArray())
+            End Using
+        Finally
+            IO.File.Delete(fichier)
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
 End Class
