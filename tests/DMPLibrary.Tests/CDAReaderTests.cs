@@ -81,6 +81,25 @@ public class CDAReaderTests {
     }
 
     [Fact]
+    public void ReadsAVaccinationGivenInHalfDoses() {
+        CDAReader.CDAFile cda = Lire(Document(
+            "<component><structuredBody><component><section>" +
+            "<code code=\"11369-6\"/><text><paragraph>Vaccinations</paragraph></text>" +
+            "<entry><substanceAdministration classCode=\"SBADM\" moodCode=\"EVN\">" +
+            "<effectiveTime value=\"20240110\"/>" +
+            "<doseQuantity><low value=\"0.5\" unit=\"mL\"/><high value=\"1.5\" unit=\"mL\"/></doseQuantity>" +
+            "</substanceAdministration></entry>" +
+            "</section></component></structuredBody></component>"));
+
+        Assert.NotNull(cda);
+        CDAReader.clTraitementAuLongCours vaccination = Assert.Single(cda.vaccinations);
+        Assert.Equal(0.5, vaccination.quantiteMin);
+        Assert.Equal(1.5, vaccination.quantiteMax);
+        Assert.Equal("mL", vaccination.uniteMin);
+        Assert.Equal("10/01/2024", vaccination.dateDebut);
+    }
+
+    [Fact]
     public void AnUnreadableDocumentGivesNull() {
         Assert.Null(Lire("<ClinicalDocument xmlns=\"" + Hl7 + "\"><title>tronqué"));
     }
