@@ -68,6 +68,20 @@ Public Class TransmissionTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A payment return whose rows (18.55) fall short of its total line (34.65) gets a correcting row
+    ''' of the difference, 16.10, so that its rows add up to the total.
+    ''' </summary>
+    <Fact>
+    Public Sub AReturnShortOfItsTotalGetsTheDifferenceAsACorrectingRow()
+        Using base As New BaseDeTest()
+            accesbd32.base_envoi = accesbd32.bdd
+            accesbd32.bdd.Execute("INSERT INTO retourpaiements (identrsp, fsecreation, montantact, montantsup, mtcomp, mtalsace) VALUES (7, 12, 18.55, 0, 0, 0)")
+            RSP.updbdtotal(7, CStr(34.65))
+            Assert.Equal(16.1, CDbl(BaseDeTest.Lire("select montantact from retourpaiements where identrsp = 7 and fsecreation = 0")(0)), 2)
+        End Using
+    End Sub
+
     ''' <summary>The report's screen on the invoice's AMO part, its object typed, sent.</summary>
     Private Shared Sub Reclamer(objet As String)
         Dim rapport As New RapportDeReclamation With {.noFse = NoFse, .partAmo = True}
