@@ -48,4 +48,39 @@ Public Class CarteVitaleTests
             File.Delete(fichier)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A card's work accidents: the second organisation's accident date is read by its own key, not
+    ''' by the first one's; a forcing of the family's AMO service that changes only its end date is
+    ''' kept, and counted as one forcing.
+    ''' </summary>
+    <Fact>
+    Public Sub TheCardsWorkAccidentsAndAmoServiceForcingAreReadAsEntered()
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Dim accidents = cv.VITALE.accidenttravail
+        Dim amoFamille = cv.VITALE.amofamille
+        Dim nbForcages = Strfse.facfse.ident.nbforcageFACAMO
+        Dim forcages = Strfse.facfse.ident.forcageFACAMO
+        Try
+            cv.VITALE.accidenttravail.Fields = {"", "", "", "011234567", "01", "240315123", "012345678", "02", "20240410"}
+            cv.VITALE.accidenttravail.FieldsCount = 9
+            Dim organismes = interface_entree_vitale.getOrganismesAt()
+            Assert.Equal({"15/03/2024", "10/04/2024"}, organismes.Select(Function(o) o.dateAt).ToArray())
+
+            cv.VITALE.amofamille.Fields = {"05", "202401010000", "202412310000"}
+            cv.VITALE.amofamille.FieldsCount = 3
+            Strfse.facfse.ident.nbforcageFACAMO = 0
+            interface_entree_vitale.ForcageServicesAMOFamille(5, New Date(2024, 1, 1), New Date(2025, 6, 30))
+            Assert.Equal({"05", "202401010000", "202506300000"}, cv.VITALE.amofamille.Fields)
+            Assert.Equal(1, CInt(Strfse.facfse.ident.nbforcageFACAMO))
+            Assert.Equal("S", Strfse.facfse.ident.forcageFACAMO(1))
+        Finally
+            cv.VITALE.accidenttravail = accidents
+            cv.VITALE.amofamille = amoFamille
+            Strfse.facfse.ident.nbforcageFACAMO = nbForcages
+            Strfse.facfse.ident.forcageFACAMO = forcages
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
 End Class
