@@ -209,11 +209,6 @@ Namespace DAO
                                     If p >= 0 AndAlso t(p).Kind = TokKind.Op AndAlso (t(p).Text = "=" OrElse t(p).Text = "<>") Then
                                         tk.Text = If(tk.Text.ToUpperInvariant() = "YES", "-1", "0")
                                     End If
-                                Case "NULL"
-                                    ' x <> Null, as the transmission's practitioner queries write it: Jet
-                                    ' keeps the rows that have a value, SQLite none
-                                    Dim p = PrevSig(t, i)
-                                    If p >= 0 AndAlso t(p).Kind = TokKind.Op AndAlso t(p).Text = "<>" Then t(p).Text = "IS NOT"
                                 Case "DISTINCTROW"
                                     t.RemoveAt(i)
                                     If i < t.Count AndAlso t(i).Kind = TokKind.Space Then t.RemoveAt(i)
