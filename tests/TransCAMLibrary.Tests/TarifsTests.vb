@@ -48,4 +48,60 @@ Public Class TarifsTests
             Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
+
+    ''' <summary>
+    ''' In detailed entry (pharmacies, laboratories), an act of one letter typed alone is the act
+    ''' itself: it is found in the entry acts and kept, with no error marked.
+    ''' </summary>
+    <Fact>
+    Public Sub DetailedEntryKeepsAOneLetterAct()
+        Using base As New BaseDeTest()
+            Dim rs = accesbd32.bdd.OpenRecordset("saisie_actes", DAO.RecordsetTypeEnum.dbOpenDynaset)
+            rs.AddNew()
+            rs.Fields("specialite").Value = "1"
+            rs.Fields("acte_saisi").Value = "G"
+            rs.Fields("acte").Value = "G"
+            rs.Fields("coef_autorise").Value = False
+            rs.Fields("prix_acte").Value = 30.0
+            rs.Update()
+            rs.Close()
+            declare32.posteuro = ""
+            cps.situec = 1
+            cps.situcps(1).Fields = Enumerable.Repeat("", 20).ToArray()
+            cps.situcps(1).Fields(13) = "01"
+            Assert.True(interface_entree_vitale.initialiserListeSaisieActes())
+            structures_publiques_librairie.SP_NdecSais = 0
+            structures_publiques_librairie.SP_NbrErr = 0
+            declare32.saisiedetaillee = True
+            Try
+                Interface_entree_librairie.VerifSaisiePrestations(1, 1, 1, 1, "G", 1, 0, 0)
+            Finally
+                declare32.saisiedetaillee = False
+            End Try
+            Assert.Equal(0S, structures_publiques_librairie.SP_NbrErr)
+            Assert.Equal(1S, structures_publiques_librairie.SP_NdecSais)
+            Assert.Equal("G", structures_publiques_librairie.SP_TdecSais(0).acte)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The general rate of an accident's care (tauremb1) comes from the row of that accident
+    ''' flag whose service is left empty, whatever the act.
+    ''' </summary>
+    <Fact>
+    Public Sub AccidentRateWithoutServiceAppliesToAnyAct()
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Try
+            Using base As New BaseDeTest()
+                accesbd32.bdd.Execute("INSERT INTO tauremb1 (accident, codecouverture, debutvalid, finvalid, justifexo, numero, regimepat, tauxremb, typeps) " &
+                                      "VALUES ('O', '00200', #01/01/2000#, #12/31/2099#, '0', 2, 1, 100, 'R')")
+                Dim regime As Object = 1, taux As Single, tauxcom As Object = 0, just As Short
+                Assert.Equal(1S, Tauremb.traittgen(regime, "R", "00200", "", "O", #12/21/2024#, "C", 1, taux, tauxcom, just))
+                Assert.Equal(100.0F, taux)
+            End Using
+        Finally
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
 End Class
