@@ -56,12 +56,9 @@ namespace DMPLibrary.SoapService
         /// </summary>
         public RegistryResponseType ProvideAndRegisterDocumentSetb(ProvideAndRegisterDocumentSetRequestType request)
         {
-            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>() ?? new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = inspecteurEntetes(service.Endpoint);
             forgeHeader._headers = headerNew;
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
-
-            if (!service.Endpoint.EndpointBehaviors.Contains(typeof(ContextMessageInspector)))
-                service.Endpoint.EndpointBehaviors.Add(forgeHeader);
 
             var mySerializer = new XmlSerializer(typeof(ProvideAndRegisterDocumentSetRequestType));
             using (var writer = new StreamWriter("requestAlimentation.xml"))
@@ -83,13 +80,11 @@ namespace DMPLibrary.SoapService
         /// <param name="request">Message</param>
         /// <returns></returns>
         public RetrieveDocumentSetResponseType RetrieveDocumentSet(DocumentRequest[] request) {
-            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>() ?? new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = inspecteurEntetes(service.Endpoint);
             // The VIHF element comes from the static BaseService.vihfElement, not from a
             // parameter, so it must be initialised before this call.
             forgeHeader._headers = createNewArrayHeader("urn:ihe:iti:2007:RetrieveDocumentSet", DMPLibrary.ServicesDMP.BaseService.vihfElement);
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
-            if (!service.Endpoint.EndpointBehaviors.Contains(typeof(ContextMessageInspector)))
-                service.Endpoint.EndpointBehaviors.Add(forgeHeader);
 
             var mySerializer = new XmlSerializer(typeof(DocumentRequest));
             using (var writer = new StreamWriter("requestRetrieveDocumentSet.xml"))

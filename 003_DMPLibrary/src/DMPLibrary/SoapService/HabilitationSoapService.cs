@@ -41,12 +41,7 @@ namespace DMPLibrary.SoapService
         /// <returns></returns>
         public setAuthorizationResponse setAuthorization(actionType type, roleType role, Boolean defineRole, System.Xml.XmlElement vihfElt) {
             VihfSoapHeader[] headerNew = createNewArrayHeader("urn:si-dmp-habilitations:HabilitationsEndPoint:setAuthorization", vihfElt);
-            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>();
-            if (forgeHeader == null)
-            {
-                forgeHeader = new ContextMessageInspector();
-                service.Endpoint.EndpointBehaviors.Add(forgeHeader);
-            }
+            ContextMessageInspector forgeHeader = inspecteurEntetes(service.Endpoint);
             forgeHeader._headers = headerNew;
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
             // When defineRole is false the role argument is ignored and null is sent, so the

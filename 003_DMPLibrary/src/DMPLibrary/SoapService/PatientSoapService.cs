@@ -37,11 +37,9 @@ namespace DMPLibrary.SoapService
         {
             // The Action URN is the HL7 interaction identifier of the message type being sent.
             VihfSoapHeader[] headerNew = createNewArrayHeader("urn:hl7-org:v3:PRPA_IN201311UV02", vihfElt);
-            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>() ?? new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = inspecteurEntetes(service.Endpoint);
             forgeHeader._headers = headerNew;
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
-            if (!service.Endpoint.EndpointBehaviors.Contains(typeof(ContextMessageInspector)))
-                service.Endpoint.EndpointBehaviors.Add(forgeHeader);
             return service.PatientAdd(hl7creationMessage);
         }
 
@@ -56,11 +54,9 @@ namespace DMPLibrary.SoapService
             // The header must be built before exporterVersLog, which reads the static soapHeader
             // that this call replaces.
             VihfSoapHeader[] headerNew = createNewArrayHeader("urn:hl7-org:v3:PRPA_IN201307UV02", vihfElt);
-            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>() ?? new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = inspecteurEntetes(service.Endpoint);
             forgeHeader._headers = headerNew;
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
-            if (!service.Endpoint.EndpointBehaviors.Contains(typeof(ContextMessageInspector)))
-                service.Endpoint.EndpointBehaviors.Add(forgeHeader);
             var mySerializer = new System.Xml.Serialization.XmlSerializer(typeof(PRPA_IN201307UV02));
             using (var writer = new System.IO.StreamWriter("requestGetInfos.xml"))
             {

@@ -41,11 +41,9 @@ namespace DMPLibrary.SoapService
         {
             // For this action, creerHeaderXML sets mustUnderstand="true" on the Action header.
             VihfSoapHeader[] headerNew = createNewArrayHeader("urn:si-dmp-patients:PatientSpecificEndPoint:createPatientAccess", vihfElt);
-            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>() ?? new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = inspecteurEntetes(service.Endpoint);
             forgeHeader._headers = headerNew;
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
-            service.Endpoint.Behaviors.Remove<ContextMessageInspector>();
-            service.Endpoint.EndpointBehaviors.Add(forgeHeader);
 
             return service.createPatientAccess(channel, canal);
         }
@@ -60,11 +58,9 @@ namespace DMPLibrary.SoapService
         public WebServiceResponse patientOTPUpdate(otpChannelTypeEnum channel, String canal, System.Xml.XmlElement vihfElt)
         {
             VihfSoapHeader[] headerNew = createNewArrayHeader("urn:si-dmp-patients:PatientSpecificEndPoint:patientOTPUpdate", vihfElt);
-            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>() ?? new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = inspecteurEntetes(service.Endpoint);
             forgeHeader._headers = headerNew;
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
-            service.Endpoint.Behaviors.Remove<ContextMessageInspector>();
-            service.Endpoint.EndpointBehaviors.Add(forgeHeader);
 
             // The action is fixed to SUPPRESSION, so this method can only remove an OTP channel,
             // never add one.
@@ -82,11 +78,9 @@ namespace DMPLibrary.SoapService
         {
             // The Action header sent here names the patientList operation.
             VihfSoapHeader[] headerNew = createNewArrayHeader("urn:si-dmp-patients:PatientSpecificEndPoint:patientList", vihfElt);
-            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>() ?? new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = inspecteurEntetes(service.Endpoint);
             forgeHeader._headers = headerNew;
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
-            service.Endpoint.Behaviors.Remove<ContextMessageInspector>();
-            service.Endpoint.EndpointBehaviors.Add(forgeHeader);
 
             // startDate is passed as a string without formatting, so the caller must supply the
             // format the service expects.

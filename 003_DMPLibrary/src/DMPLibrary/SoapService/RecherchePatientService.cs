@@ -26,11 +26,9 @@ namespace DMPLibrary.SoapService
         {
             // The VIHF assertion goes in the headers, as for the other patient services. Only the
             // request is written to disk; the reply is not logged.
-            ContextMessageInspector forgeHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>() ?? new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = inspecteurEntetes(service.Endpoint);
             forgeHeader._headers = createNewArrayHeader("urn:hl7-org:v3:PRPA_IN201305UV02", vihfElt);
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
-            if (!service.Endpoint.EndpointBehaviors.Contains(typeof(ContextMessageInspector)))
-                service.Endpoint.EndpointBehaviors.Add(forgeHeader);
             var mySerializer2 = new XmlSerializer(typeof(PRPA_IN201305UV02));
             using (var writer = new StreamWriter("requestRecherchePatient.xml"))
             {

@@ -42,6 +42,21 @@ namespace DMPLibrary.SoapService
         public string urlService = "";
         public System.Security.Cryptography.X509Certificates.X509Certificate _clientCertificate;
         /// <summary>
+        /// The endpoint's header inspector, added before its first call and reused by the next
+        /// ones: the endpoint holds one behavior of a type, and applies none added after it opens.
+        /// </summary>
+        protected static ContextMessageInspector inspecteurEntetes(System.ServiceModel.Description.ServiceEndpoint endpoint)
+        {
+            ContextMessageInspector inspecteur = endpoint.Behaviors.Find<ContextMessageInspector>();
+            if (inspecteur == null)
+            {
+                inspecteur = new ContextMessageInspector();
+                endpoint.EndpointBehaviors.Add(inspecteur);
+            }
+            return inspecteur;
+        }
+
+        /// <summary>
         /// One document per thread, shared by every service instance on that thread. Each header
         /// build replaces it, so build and export a header on the same thread.
         /// </summary>

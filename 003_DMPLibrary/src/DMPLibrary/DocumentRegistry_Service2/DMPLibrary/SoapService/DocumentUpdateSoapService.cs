@@ -58,17 +58,11 @@ namespace DMPLibrary.DocumentRegistry_Service2.DMPLibrary.SoapService
             // wrapped in a wsse:Security header. This call also replaces the static soapHeader
             // that exporterVersLog reads below.
             VihfSoapHeader[] headerNew = createNewArrayHeader("urn:ihe:iti:2010:UpdateDocumentSet", vihfElt);
-            ContextMessageInspector existingHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>();
-            ContextMessageInspector forgeHeader = existingHeader ?? new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = inspecteurEntetes(service.Endpoint);
             forgeHeader._headers = headerNew;
             // When OAuth is in use, the inspector forwards the token that initialiserService
             // copied onto the client.
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
-
-            // The inspector is added to the endpoint's behaviors once, before the first call, so it
-            // can inject these headers into the outgoing message.
-            if (existingHeader == null)
-                service.Endpoint.EndpointBehaviors.Add(forgeHeader);
 
             var mySerializer = new XmlSerializer(typeof(SubmitObjectsRequest));
             // The relative path resolves against the current working directory, and each call
@@ -127,12 +121,9 @@ namespace DMPLibrary.DocumentRegistry_Service2.DMPLibrary.SoapService
             // RegistryStoredQuery is one of the actions for which creerHeaderXML adds
             // mustUnderstand attributes.
             VihfSoapHeader[] headerNew = createNewArrayHeader("urn:ihe:iti:2007:RegistryStoredQuery", vihfElt);
-            ContextMessageInspector existingHeader = service.Endpoint.Behaviors.Find<ContextMessageInspector>();
-            ContextMessageInspector forgeHeader = existingHeader ?? new ContextMessageInspector();
+            ContextMessageInspector forgeHeader = inspecteurEntetes(service.Endpoint);
             forgeHeader._headers = headerNew;
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
-            if (existingHeader == null)
-                service.Endpoint.EndpointBehaviors.Add(forgeHeader);
 
             var mySerializer = new XmlSerializer(typeof(AdhocQueryRequest));
             using (var writer = new StreamWriter("requestGetDocuments.xml"))
