@@ -42,11 +42,13 @@ Public Class frmPJScor
         Dim specialite As String
         Dim recordsetPS As Recordset = bdd.OpenRecordset("select * from praticien where idps = " & identtableprat & " and noidentfac is not null and cleidentfac is not null", RecordsetTypeEnum.dbOpenDynaset, dbOptions)
         If recordsetPS.EOF = True Then
+            recordsetPS.Close()
             MessageBox.Show("PS inconnu, verifiez votre carte CPS")
             Return ""
         Else
             specialite = recordsetPS.Fields("specialite").Value
         End If
+        recordsetPS.Close()
         Return specialite
     End Function
     ''' <summary>
@@ -511,7 +513,7 @@ Public Class frmPJScor
                 exeProcess.Start()
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
@@ -570,7 +572,7 @@ Public Class frmPJScor
                             If extOk Then
 
                                 images = New List(Of Image)
-                                Dim image1 As Bitmap = New Bitmap(stf)
+                                Dim image1 As Bitmap = New Bitmap(New MemoryStream(File.ReadAllBytes(stf)))
                                 images.Add(image1)
                                 ImprPdf1A_Images(images, nomFicMoselle, 7, True)
                             Else
@@ -634,7 +636,8 @@ Public Class frmPJScor
                 End If
 
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message)
+                Return
             End Try
 
         End If
@@ -779,7 +782,7 @@ Public Class frmPJScor
                     ListView1.Items(num).Selected = True
                 End If
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message)
             End Try
 
         End If
@@ -825,7 +828,7 @@ Public Class frmPJScor
         End If
     End Sub
     ''' <summary>
-    ''' Toggles the PAPIER_ prefix on the file name. The stored path is updated before the move, and
+    ''' Toggles the PAPIER_ prefix on the file name. The stored path is updated after the move, and
     ''' a missing file only changes the label.
     ''' </summary>
     Private Sub MenuItemPapier_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -842,17 +845,17 @@ Public Class frmPJScor
         End If
         Try
             Dim pathDirSCOR As String = Path.GetDirectoryName(nomFic)
-            listeFichiers(num) = pathDirSCOR & "/" & nomFicPapier
             If File.Exists(nomFic) Then
                 File.Move(nomFic, pathDirSCOR & "/" & nomFicPapier)
             End If
+            listeFichiers(num) = pathDirSCOR & "/" & nomFicPapier
             If passePapier Then
                 ListView1.Items(num).SubItems(1).Text = "PAPIER"
             Else
                 ListView1.Items(num).SubItems(1).Text = "NUMERIQUE"
             End If
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
