@@ -10,6 +10,7 @@ Partial Public Class frmparspecia
 	Public Sub enregistre()
 		Dim rs As DAO.Recordset
 		Dim sql As String
+		If List1.SelectedIndex < 0 Then Exit Sub
 		' Entry "00" is the "Toutes spécialités" line and has no row in specialites. Only the T18
 		' durations below are saved for it.
 		If VB6.GetItemData(List1, List1.SelectedIndex) <> "00" Then
@@ -56,6 +57,7 @@ Partial Public Class frmparspecia
 					rs.Update()
 				End If
 			End If
+			rs.Close()
 		End If
 		
 		' Text1 is blank for every specialty except code 1. Saving any other specialty therefore
@@ -82,6 +84,7 @@ Partial Public Class frmparspecia
 				rs.Update()
 			End If
 		End If
+		rs.Close()
 		sql = "select * from T18 where contexte=2 and specialite=" & VB6.GetItemData(List1, List1.SelectedIndex)
 		rs = bdd.OpenRecordset(sql, DAO.RecordsetTypeEnum.dbOpenDynaset)
 		If rs.EOF And rs.EOF Then
@@ -101,6 +104,7 @@ Partial Public Class frmparspecia
 				rs.Update()
 			End If
 		End If
+		rs.Close()
 		EcrireParametre(bdd, "FORCAGET", 1)
 	End Sub
 
@@ -285,6 +289,7 @@ FIN:
 						Text5.Text = videsinull(rs.Fields("hadsagemax"))
 					End If
 				End If
+				rs.Close()
 			Else
 				Check1.Visible = False
 			End If
@@ -303,6 +308,7 @@ FIN:
 					' with the locale's decimal separator.
 					Text1.Text = VB6.Format(rs.Fields("durval").Value, "#####0.00")
 				End If
+				rs.Close()
 			Else
 				Label1.Visible = False
 				Label2.Visible = False
@@ -316,6 +322,7 @@ FIN:
 			Else
 				Text2.Text = VB6.Format(rs.Fields("durval").Value, "#####0.00")
 			End If
+			rs.Close()
 		End If
 		encours = False
 	End Sub
