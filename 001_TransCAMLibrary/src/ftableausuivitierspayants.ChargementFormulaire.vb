@@ -48,7 +48,7 @@ Partial Public Class ftableausuivitierspayants
         Dim ns As String
         Dim no As String
         ns = Listefs.Columns.Item(1).HeaderText
-        no = CType(Listefs.Rows.Item(0).Cells(1).Value, String)
+        If Listefs.RowCount > 0 Then no = CType(Listefs.Rows.Item(0).Cells(1).Value, String)
 
         Call Listefs.imprimergrille(New String() {"Suivi des Tiers payants à recevoir au : %date                                            page : %page / %totalpages", ""}, 60, 45, "Arial", 10.0#, Fisigrille.Fisigrille.typeselectionexport.tout, Nothing)
 
