@@ -65,7 +65,7 @@ Partial Public Class ftableausuivitierspayants
         ' LEFT JOIN keeps invoices that have no return row; their retourtraite is null, which the
         ' "not reconciled" filter counts as open.
         requeteSelect = "SELECT DISTINCT stockage_DES.*, praticien.noidentfac, praticien.cleidentfac, praticien.nomps, praticien.prenomps, retourpaiements.retourtraite " _
-                & "FROM (stockage_DES INNER JOIN praticien ON stockage_DES.SDES_CODE_PRATICIEN = praticien.idps) LEFT JOIN retourpaiements ON stockage_DES.SDES_CODE = retourpaiements.FSECREATION "
+                & "FROM ((stockage_DES INNER JOIN praticien ON stockage_DES.SDES_CODE_PRATICIEN = praticien.idps) LEFT JOIN retourpaiements ON stockage_DES.SDES_CODE = retourpaiements.FSECREATION) LEFT JOIN ENVOI_LOT ON stockage_DES.SDES_NO_LOT = ENVOI_LOT.ENV_CODE "
 
         ' Combo index 0 applies no filter. Index n maps to record n-1 of rsPraticien, so the combo
         ' must list practitioners in rsPraticien order after one leading entry.
@@ -486,7 +486,11 @@ Partial Public Class ftableausuivitierspayants
                         i = i + 1
                         ' The row cap is read from the ini key for every listed row, with 99999
                         ' when the key is absent.
-                        If i > GetPrivateProfileint("tableausuivitierspayants", "nbmaxlignestableau", 99999, tcecini) Then Exit While
+                        If i > GetPrivateProfileint("tableausuivitierspayants", "nbmaxlignestableau", 99999, tcecini) Then
+                            rspaiement.Close()
+                            rspaiement = Nothing
+                            Exit While
+                        End If
                     End If
                 End If
                 rspaiement.Close()
