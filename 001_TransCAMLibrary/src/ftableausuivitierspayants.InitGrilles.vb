@@ -292,29 +292,29 @@ Partial Public Class ftableausuivitierspayants
             .Rows.Clear()
             .Columns.Clear()
             varcol = 0
-            ' This grid has six columns, at indexes 0 to 5, so only the first six shared width
-            ' keys affect it.
+            ' This grid has six columns, at indexes 0 to 5, so only the first six width keys of
+            ' its own prefix affect it.
             .Columns.Add("Col" & Trim(Str(Varcol)), "Date Envoi")
-            ' These widths are read with the "Nonaffectescolwidthn" keys, the same keys the
-            ' Nonaffectes grid uses. A width stored for indexes 0 to 5 therefore sizes both grids,
-            ' and the defaults given here apply only while a key is absent.
-            .Columns(Varcol).Width = GetPrivateProfileInt("tableausuivitierspayants", "Nonaffectescolwidthn" & varcol, 71, tcecini)
+            ' These widths are read with the "RapportsDeReclamationcolwidthn" keys, kept apart from
+            ' the keys the Nonaffectes grid uses, and the defaults given here apply only while a
+            ' key is absent.
+            .Columns(Varcol).Width = GetPrivateProfileInt("tableausuivitierspayants", "RapportsDeReclamationcolwidthn" & varcol, 71, tcecini)
             varcol = varcol + 1
             .Columns.Add("Col" & Trim(Str(Varcol)), "Libellé")
-            .Columns(Varcol).Width = GetPrivateProfileInt("tableausuivitierspayants", "Nonaffectescolwidthn" & varcol, 150, tcecini)
+            .Columns(Varcol).Width = GetPrivateProfileInt("tableausuivitierspayants", "RapportsDeReclamationcolwidthn" & varcol, 150, tcecini)
             .Columns(Varcol).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
             varcol = varcol + 1
             .Columns.Add("Col" & Trim(Str(Varcol)), "Etat")
-            .Columns(Varcol).Width = GetPrivateProfileInt("tableausuivitierspayants", "Nonaffectescolwidthn" & varcol, 100, tcecini)
+            .Columns(Varcol).Width = GetPrivateProfileInt("tableausuivitierspayants", "RapportsDeReclamationcolwidthn" & varcol, 100, tcecini)
             varcol = varcol + 1
             .Columns.Add("Col" & Trim(Str(Varcol)), "Date Retour")
-            .Columns(Varcol).Width = GetPrivateProfileInt("tableausuivitierspayants", "Nonaffectescolwidthn" & varcol, 71, tcecini)
+            .Columns(Varcol).Width = GetPrivateProfileInt("tableausuivitierspayants", "RapportsDeReclamationcolwidthn" & varcol, 71, tcecini)
             varcol = varcol + 1
             .Columns.Add("Col" & Trim(Str(Varcol)), "Retour")
-            .Columns(Varcol).Width = GetPrivateProfileInt("tableausuivitierspayants", "Nonaffectescolwidthn" & varcol, 120, tcecini)
+            .Columns(Varcol).Width = GetPrivateProfileInt("tableausuivitierspayants", "RapportsDeReclamationcolwidthn" & varcol, 120, tcecini)
             varcol = varcol + 1
             .Columns.Add("Col" & Trim(Str(Varcol)), "Erreur")
-            .Columns(Varcol).Width = GetPrivateProfileInt("tableausuivitierspayants", "Nonaffectescolwidthn" & varcol, 160, tcecini)
+            .Columns(Varcol).Width = GetPrivateProfileInt("tableausuivitierspayants", "RapportsDeReclamationcolwidthn" & varcol, 160, tcecini)
             varcol = varcol + 1
 
         End With
