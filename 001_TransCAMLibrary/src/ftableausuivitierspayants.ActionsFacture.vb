@@ -154,7 +154,7 @@ Partial Public Class ftableausuivitierspayants
 	''' reglecomp do not. For example, returns of 30 and 5 extra with no type, 12 complementary and
 	''' a "04" row of -3 give regleamo 35, reglecomp 12 and a total of 44.
 	''' </summary>
-	Function montanttotalregle(ByVal nofact As Long, ByRef regleamo As Single, ByRef reglecomp As Single, ByRef reglesup As Single, ByRef reglealsace As Single, ByRef rejetamo As Boolean, ByRef rejetcomp As Boolean, ByRef differeamo As Boolean, ByVal differecomp As Boolean, ByRef regulAMO As Double, ByRef regulcomp As Double, ByRef ilyarspamo As Boolean, ByRef ilyarspcomp As Boolean, ByRef amcdest As String, ByRef anoamo As Boolean, ByRef anomalieamc As Boolean, ByRef mtSupRegul As Double) As Single
+	Function montanttotalregle(ByVal nofact As Long, ByRef regleamo As Single, ByRef reglecomp As Single, ByRef reglesup As Single, ByRef reglealsace As Single, ByRef rejetamo As Boolean, ByRef rejetcomp As Boolean, ByRef differeamo As Boolean, ByRef differecomp As Boolean, ByRef regulAMO As Double, ByRef regulcomp As Double, ByRef ilyarspamo As Boolean, ByRef ilyarspcomp As Boolean, ByRef amcdest As String, ByRef anoamo As Boolean, ByRef anomalieamc As Boolean, ByRef mtSupRegul As Double) As Single
 
         Dim rs As DAO.Recordset
         Dim totalamo As Double
@@ -317,11 +317,11 @@ Partial Public Class ftableausuivitierspayants
                     Dim wligne As String
                     wligne = Listefs.Rows(wrow).Cells(1).Value
                     wnotraitee = InStr(wligne, "/")
-                    nfac = Mid(wligne, 1, wnotraitee - 1)
-                    If Mid(nfac, Len(nfac), 1) = "T" Then
-                        nfac = Mid(nfac, 1, Len(nfac) - 1)
-                    End If
                     If wnotraitee > 1 Then
+                        nfac = Mid(wligne, 1, wnotraitee - 1)
+                        If Mid(nfac, Len(nfac), 1) = "T" Then
+                            nfac = Mid(nfac, 1, Len(nfac) - 1)
+                        End If
                         nofac = Val(nfac)
                         grilledonnefacture = True
                     End If
@@ -448,6 +448,7 @@ Partial Public Class ftableausuivitierspayants
             End While
 
         End If
+        rrs.Close()
 
         Dim rejetamo As Boolean
         Dim rejetcomp As Boolean
@@ -469,6 +470,7 @@ Partial Public Class ftableausuivitierspayants
         Dim mtRegle As Single = montanttotalregle(rs.Fields("SDES_CODE").Value, regleamo, reglecomp, reglesup, reglealsace, rejetamo, rejetcomp, differeamo, differecomp, regulAMO, regulcomp, ilyarspamo, ilyarspcomp, amcdest, anoamo, anomalieamc, 0)
         ' Compared as Single, matching the precision of mtRegle.
         If CSng(mtDu - mtRegle) = 0 Then
+            rs.Close()
             Return
         End If
         'différentiel anormal
@@ -510,5 +512,6 @@ Partial Public Class ftableausuivitierspayants
                 If typeErreurAmc = RapportDeReclamation.typeErreurPourReclamation.EnCours Then typeErreurAmc = RapportDeReclamation.typeErreurPourReclamation.Succes
             End If
         End If
+        rs.Close()
     End Sub
 End Class
