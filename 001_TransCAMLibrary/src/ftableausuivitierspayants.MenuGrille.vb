@@ -12,7 +12,7 @@ Partial Public Class ftableausuivitierspayants
         If (e.RowIndex <> -1) Then
             ' The clicked cell becomes current before the menu opens, so a right-click also moves
             ' the selection to that row.
-            Listefs.CurrentCell = Me.Listefs.Rows(e.RowIndex).Cells(e.ColumnIndex())
+            If e.ColumnIndex <> -1 Then Listefs.CurrentCell = Me.Listefs.Rows(e.RowIndex).Cells(e.ColumnIndex())
 
             If e.Button = MouseButtons.Right Then
 
