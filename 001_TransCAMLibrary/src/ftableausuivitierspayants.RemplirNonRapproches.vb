@@ -9,7 +9,7 @@ Partial Public Class ftableausuivitierspayants
     ''' </summary>
     Private Sub remplirnonrapproches(ByVal nir As String)
         Dim m As Integer
-        Dim temp As Single
+        Dim temp As Double
         Dim total As Double
         Dim montantsup As Double
         Dim montantcomp As Double
@@ -270,15 +270,16 @@ Partial Public Class ftableausuivitierspayants
                     strtypeerreur = ""
                 Else
                     strtypeerreur = Mid$(tbdesordres(2), 1, 1)
+                    strresult = ""
 
                     Select Case strtypeerreur
                         Case "F"
                             strtypeerreur = "Facture"
                             'rrr/jjj/CIRCUIT pour éliminer la date pas forcement renseignée
-                            strresult = tbdesordres(0) & "/" & tbdesordres(1) & " " & tbdesordres(3)
+                            strresult = tbdesordres(0) & "/" & tbdesordres(1) & " " & If(UBound(tbdesordres) > 2, tbdesordres(3), "")
                         Case "L"
                             strtypeerreur = "Ligne de prestation"
-                            strresult = tbdesordres(0) & "/" & tbdesordres(1) & "/" & tbdesordres(3)
+                            strresult = tbdesordres(0) & "/" & tbdesordres(1) & "/" & If(UBound(tbdesordres) > 2, tbdesordres(3), "")
 
                             If UBound(tbdesordres) > 3 Then
                                 strresult = strresult & " " & tbdesordres(4)
