@@ -146,6 +146,8 @@ Public Class gestionFSE
 	End Sub
 
 	Private Sub CkFS2_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CkFS2.CheckStateChanged
+		Timer1.Enabled = False
+		Timer1.Enabled = True
 		bSelectChange = -1
 	End Sub
 
@@ -288,6 +290,8 @@ Public Class gestionFSE
 	End Sub
 
 	Private Sub comboPrat_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles comboPrat.SelectedIndexChanged
+		Timer1.Enabled = False
+		Timer1.Enabled = True
 		bSelectChange = -1
 	End Sub
 
@@ -296,6 +300,7 @@ Public Class gestionFSE
 		' Skips a grid holding a single row with an empty claim number.
 		If (Listefs.Rows.Count <> 1 OrElse Listefs.Rows(0).Cells(0).Value <> "") Then
 
+			ReDim seliris(Listefs.RowCount)
 			For i = 0 To Listefs.Rows.Count - 1
 				If Listefs.Rows(i).Cells(11).Value = "Oui" Then
 					seliris(i) = True : n = n + 1
@@ -680,6 +685,7 @@ Public Class gestionFSE
 				wc = wc & ")"
 				rs.Close() : rs = Nothing
 			Else
+				rs.Close() : rs = Nothing
 				wc = AddWhereClause(wc, "AND", "(stockage_DES.SDES_ACTES_FACTURE like 'NEXIST')")
 			End If
 		End If
@@ -698,6 +704,7 @@ Public Class gestionFSE
 
 		' rsfse is replaced on every load. The other handlers reach a row's record with FindFirst
 		' on column 0, which holds SDES_CODE.
+		If Not rsfse Is Nothing Then rsfse.Close()
 		rsfse = bdd.OpenRecordset(Sql)
 		i = 0
 		While Not rsfse.EOF
@@ -852,9 +859,11 @@ pompeb:
 			RecupNoLot = eRs.Fields("derniernolot").Value
 			eRs.Update(1)
 		End If
+		eRs.Close()
 		Exit Function
 err_:
 		erreur("Erreur dans la fonction RecupNoLot")
+		If Not eRs Is Nothing Then eRs.Close()
 		Exit Function
 	End Function
 
