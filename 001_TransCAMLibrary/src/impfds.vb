@@ -240,13 +240,16 @@ Public Module impfds
 
 
     Function resizeliste(ByRef colaff As colaff, ByRef Ch As champaff, ByRef versqui As ListView) As Integer
-        Dim ll As Short, kk As Integer
+        Dim ll As Short, kk As Integer, nn As Integer
 
         For ll = 0 To colaff.colno(0) - 1
             kk = champdelacolonne(colaff, ll + 1)
             ' colw is in thousandths of the list width. For example, colw 250 on an 800-pixel list
             ' gives 200 pixels, and the default of 100 gives a tenth of the width.
-            versqui.Columns.Item(ll).Width = colaff.colwidth(kk) * versqui.Width / 1000
+            If kk > 0 Then
+                versqui.Columns.Item(nn).Width = colaff.colwidth(kk) * versqui.Width / 1000
+                nn = nn + 1
+            End If
         Next ll
     End Function
 
@@ -343,8 +346,8 @@ Public Module impfds
             Dim gg As Integer
             For gg = 1 To ll
                 Dim iCol As Integer
-                iCol = colaffa.colno(gg)
-                If Ch.chnom(iCol) <> "" Then
+                iCol = champdelacolonne(colaffa, gg)
+                If iCol > 0 AndAlso Ch.chnom(iCol) <> "" Then
                     If gg = 1 Then
                         ' numéroligne is not read from the recordset. It shows the running record
                         ' number, starting at 1.
@@ -362,13 +365,15 @@ Public Module impfds
                         ' exists for this row.
                         lli.subitems.add("")
                         If rsa.Fields(Ch.chnom(iCol)).Type = 0 Then
-                            lli.SubItems(gg - 1) = VB6.Format(zerosinull(rsa.Fields(Ch.chnom(iCol))), Ch.chfmt(iCol))
+                            lli.SubItems(gg - 1).Text = VB6.Format(zerosinull(rsa.Fields(Ch.chnom(iCol))), Ch.chfmt(iCol))
                         ElseIf rsa.Fields(Ch.chnom(iCol)).Type = 8 Then
-                            lli.SubItems(gg - 1) = VB6.Format(rsa.Fields(Ch.chnom(iCol)).Value, Ch.chfmt(iCol))
+                            lli.SubItems(gg - 1).Text = VB6.Format(rsa.Fields(Ch.chnom(iCol)).Value, Ch.chfmt(iCol))
                         Else
                             lli.SubItems(gg - 1).text = VB6.Format(videsinull(rsa.Fields(Ch.chnom(iCol))), Ch.chfmt(iCol))
                         End If
                     End If
+                ElseIf gg > 1 Then
+                    lli.subitems.add("")
                 End If
             Next gg
             rsa.MoveNext()
