@@ -124,11 +124,14 @@ Public Module interface_entree_CCAM
             If MsgBox("Voulez-vous vraiment supprimer la saisie" & vbCrLf & "'" & rs.Fields("libelle").Value & "' ?", MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2 + MsgBoxStyle.Question) = MsgBoxResult.Yes Then
                 CCAM_db.Execute("delete from CCAM_SaisieLigne where idsaisie = " & nosaisie)
                 CCAM_db.Execute("delete from CCAM_Saisie where id = " & nosaisie)
+                rs.Close()
                 Return True
             Else
+                rs.Close()
                 Return False
             End If
         End If
+        rs.Close()
     End Function
 
     ''' <summary>
@@ -263,6 +266,7 @@ Public Module interface_entree_CCAM
             getTexteSaisie &= ReconstituerActe(rs)
             rs.MoveNext()
         Loop
+        rs.Close()
 
     End Function
 
@@ -294,6 +298,7 @@ Public Module interface_entree_CCAM
             ' lines stay assigned to this line.
             If indexPrest = 0 Then
                 MsgBox("Nombre maximum de prestations atteint (" & VB6.Format(SSVMAXPRESTA, "##0") & ") pour une feuille de soins ... La saisie est ignorée.")
+                rs.Close()
                 Exit Sub
             End If
 
@@ -431,6 +436,7 @@ Public Module interface_entree_CCAM
             indexLignePresta = indexLignePresta + 1
             rs.MoveNext()
         Loop
+        rs.Close()
 
         ' This runs only after every template line has been placed. prestasaisie gets the
         ' "+"-joined act text, the line's own fields are blanked, and ald and lieu d'exécution are
@@ -589,11 +595,11 @@ Public Module interface_entree_CCAM
     End Function
 
     Public Function getCompatibiliteActe(code As String, dateReference As String, ByRef erreur As Boolean) As Boolean
-        Return getCompatibiliteActe(code, dateReference, erreur)
+        Return mdetailCCAM.getCompatibiliteActe(code, dateReference, erreur)
     End Function
 
     Public Function estJourFerie(dateReference As String, ByRef erreur As Boolean) As Boolean
-        Return estJourFerie(dateReference, erreur)
+        Return mdetailCCAM.estJourFerie(dateReference, erreur)
     End Function
 
     ''' <summary>
@@ -718,6 +724,7 @@ Public Module interface_entree_CCAM
             rs.Fields("acteperso").Value = True
             rs.Update()
         End If
+        rs.Close()
     End Sub
 
     ''' <summary>
@@ -995,8 +1002,11 @@ Public Module interface_entree_CCAM
     Public Function getNoteNodeArbre(id As Integer) As String
         Dim rs As DAO.Recordset = CCAM_db.OpenRecordset("select * from ccam_arborescence where id = " & id)
         If Not rs.EOF Then
-            Return rs.Fields("notes").Value
+            getNoteNodeArbre = rs.Fields("notes").Value
+            rs.Close()
+            Return getNoteNodeArbre
         End If
+        rs.Close()
         Return ""
     End Function
 
@@ -1011,6 +1021,7 @@ Public Module interface_entree_CCAM
             getListeArborescenceCCAM.Add(info)
             rs.MoveNext()
         Loop
+        rs.Close()
 
     End Function
 
@@ -1097,6 +1108,7 @@ Public Module interface_entree_CCAM
 
         rs = CCAM_db.OpenRecordset("select * from ccam_acte where acte ='" & echapperSQL(codeActe) & "'")
         If rs.EOF Then
+            rs.Close()
             Return Nothing
         Else
             Dim info As New infoActeCCAM
@@ -1143,6 +1155,7 @@ Public Module interface_entree_CCAM
             End If
             rs.MoveNext()
         Loop
+        rs.Close()
     End Function
 
     ''' <summary>
@@ -1535,8 +1548,10 @@ Public Module interface_entree_CCAM
                 rs.Fields("frequence").Value = 0
                 rs.Update()
             End If
+            rs.Close()
             Return True
         Else
+            rs.Close()
             Return False
         End If
     End Function
@@ -1593,8 +1608,10 @@ Public Module interface_entree_CCAM
             rs.Edit()
             rs.Fields("acteperso").Value = False
             rs.Update()
+            rs.Close()
             Return True
         End If
+        rs.Close()
         Return False
     End Function
 
