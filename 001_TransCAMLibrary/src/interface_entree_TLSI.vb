@@ -112,8 +112,8 @@ Public Module interface_entree_TLSI
         Dim prenomAssure As String
         nomAssure = ""
         prenomAssure = ""
-        ' Only the first filled beneficiary slot is examined, because Exit For runs whatever its
-        ' quality is. If that slot's quality is not "00", both insured-person names stay empty.
+        ' The first filled beneficiary slot whose quality is "00" is taken as the insured person.
+        ' If no slot has that quality, both insured-person names stay empty.
         For id As Short = 1 To 19
             If VITALE.benef(id).FieldsCount > 0 Then
                 If VITALE.benef(id).Fields(VITALE_QUALITE) = "00" Then
@@ -124,14 +124,18 @@ Public Module interface_entree_TLSI
                         nomAssure = VITALE.benef(id).Fields(VITALE_NOM_USUEL)
                     End If
                     prenomAssure = VITALE.benef(id).Fields(VITALE_PRENOM)
+                    Exit For
                 End If
-                Exit For
             End If
         Next
 
         ' Produces two-digit major and minor parts, e.g. major 3 and minor 12 give "03.12".
         Dim lversionTC As String = VB6.Format(Val(My.Application.Info.Version.Major), "00") & "." & VB6.Format(Val(My.Application.Info.Version.Minor), "00")
 
+
+        If Not Directory.Exists(My.Application.Info.DirectoryPath & "\TLSI\") Then
+            Directory.CreateDirectory(My.Application.Info.DirectoryPath & "\TLSI\")
+        End If
 
         ' File number 98 is fixed. Output mode replaces any earlier request file.
         FileOpen(98, My.Application.Info.DirectoryPath & "\TLSI\fisiDT.xml", OpenMode.Output)
@@ -190,7 +194,7 @@ Public Module interface_entree_TLSI
         ' When the executable is absent the request file is still written, but nothing is started
         ' and no message is shown.
         If Dir(My.Application.Info.DirectoryPath & "\FisiDMT.exe") <> "" Then
-            r = Shell(My.Application.Info.DirectoryPath & "\FisiDMT.exe " & My.Application.Info.DirectoryPath & "\TLSI\fisiDT.xml", AppWinStyle.NormalFocus)
+            r = Shell("""" & My.Application.Info.DirectoryPath & "\FisiDMT.exe"" """ & My.Application.Info.DirectoryPath & "\TLSI\fisiDT.xml""", AppWinStyle.NormalFocus)
         End If
 
     End Sub
@@ -337,7 +341,7 @@ Public Module interface_entree_TLSI
         ' The history tool is only started when its executable is present. Otherwise the call ends
         ' silently after writing the file.
         If Dir(My.Application.Info.DirectoryPath & "\FisiHR.exe") <> "" Then
-            r = Shell(My.Application.Info.DirectoryPath & "\FisiHR.exe " & My.Application.Info.DirectoryPath & "\TLSI\fisiHRI.xml", AppWinStyle.NormalFocus)
+            r = Shell("""" & My.Application.Info.DirectoryPath & "\FisiHR.exe"" """ & My.Application.Info.DirectoryPath & "\TLSI\fisiHRI.xml""", AppWinStyle.NormalFocus)
         End If
 
     End Sub
