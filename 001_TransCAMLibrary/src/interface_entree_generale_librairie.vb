@@ -128,10 +128,12 @@ Public Module interface_entree_generale_librairie
         rs = db.OpenRecordset("select * from parametres where nom = '" & Replace(nom, "'", "''") & "'")
         If rs.EOF Then
             LireParametre = ValeurDefaut
+            rs.Close()
             Exit Function
         End If
 
         LireParametre = rs.Fields("valeur").Value
+        rs.Close()
 
         Exit Function
 
@@ -157,12 +159,14 @@ erreur_dao:
             rs.Fields("nom").Value = nom
             rs.Fields("valeur").Value = Left(valeur, 255)
             rs.Update(DAO.UpdateTypeEnum.dbUpdateRegular)
+            rs.Close()
             EcrireParametre = True
             Exit Function
         Else
             rs.Edit()
             rs.Fields("valeur").Value = Left(valeur, 255)
             rs.Update(DAO.UpdateTypeEnum.dbUpdateRegular)
+            rs.Close()
             EcrireParametre = True
             Exit Function
         End If
