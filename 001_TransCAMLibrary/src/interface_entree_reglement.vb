@@ -231,21 +231,26 @@ Public Module interface_entree_reglement
         ' index 1 in recordset order, so it needs at least one more element than the record count.
         If rs.BOF And rs.EOF Then Return False
         DAODBEngine_definst.BeginTrans()
-        Dim i As Integer = 0
-        rs.MoveFirst()
-        Do Until rs.EOF
-            i += 1
-            If tabsel(i) Then
-                nombreEnvoye += 1
-                rs.Edit()
-                rs.Fields("remisenbanque").Value = "R"
-                rs.Update()
-            End If
-            rs.MoveNext()
-        Loop
-        ' The transaction is committed even when nothing was selected. False then only means that
-        ' no row was flagged "R".
-        DAODBEngine_definst.CommitTrans()
+        Try
+            Dim i As Integer = 0
+            rs.MoveFirst()
+            Do Until rs.EOF
+                i += 1
+                If tabsel(i) Then
+                    nombreEnvoye += 1
+                    rs.Edit()
+                    rs.Fields("remisenbanque").Value = "R"
+                    rs.Update()
+                End If
+                rs.MoveNext()
+            Loop
+            ' The transaction is committed even when nothing was selected. False then only means that
+            ' no row was flagged "R".
+            DAODBEngine_definst.CommitTrans()
+        Catch
+            DAODBEngine_definst.Rollback()
+            Throw
+        End Try
         If nombreEnvoye = 0 Then Return False
         Return True
     End Function
@@ -406,7 +411,10 @@ Public Module interface_entree_reglement
         sqlstr = sqlstr & " and datepaiement=#" & VB6.Format(CDate(dateReglement), "mm/dd/yyyy") & "#"
         Dim rs As DAO.Recordset = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
         ' With no rows this returns Nothing, not an empty list, so callers must test for it.
-        If rs.BOF And rs.EOF Then Return Nothing
+        If rs.BOF And rs.EOF Then
+            rs.Close()
+            Return Nothing
+        End If
         Dim infosReglement As New List(Of infosReglements)
         Do Until rs.EOF
             Dim infReg As New infosReglements
@@ -440,7 +448,7 @@ Public Module interface_entree_reglement
         Dim rs As DAO.Recordset = bdd.OpenRecordset("select * from stockage_FSE where SFSE_CODE_STOCK = " & rsfse.Fields("SDES_CODE").Value & " and SFSE_SIGNEE = false order by sfse_code")
         Dim MySSv As New GroupeSV()
 
-        rs.MoveFirst()
+        If Not (rs.BOF And rs.EOF) Then rs.MoveFirst()
         While rs.EOF = False
             MySSv.Buffer = rs.Fields("SFSE_SSVBLOC").Value
             Select Case MySSv.TypeDeGroupe
