@@ -70,11 +70,13 @@ Public Module interface_entree_tarifs
                     sRec.Update()
                 End If
 
+                sRec.Close()
                 Return True
 
 
             End If
         End If
+        sRec.Close()
         Return False
 
     End Function
@@ -254,9 +256,11 @@ Public Module interface_entree_tarifs
         If Not (Rec.EOF And Rec.BOF) Then
             '' on supprime le prix de la prestation
             Rec.Delete()
+            Rec.Close()
             Return True
         End If
 
+        Rec.Close()
         Return False
 
     End Function
@@ -281,6 +285,7 @@ Public Module interface_entree_tarifs
         Dim m_Rec As DAO.Recordset = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
 
         If (m_Rec.EOF And m_Rec.BOF) Then
+            m_Rec.Close()
             Return m_Retour
         End If
 
@@ -294,6 +299,7 @@ Public Module interface_entree_tarifs
             m_Rec.MoveNext()
         End While
 
+        m_Rec.Close()
         Return m_Retour
 
     End Function
@@ -337,6 +343,7 @@ Public Module interface_entree_tarifs
 
         If (m_rs.BOF And m_rs.EOF) Then
             'Pas d'information
+            m_rs.Close()
             Return Nothing
         End If
 
@@ -366,6 +373,7 @@ Public Module interface_entree_tarifs
             m_rs.MoveNext()
         End While
 
+        m_rs.Close()
         Return m_Retour
 
     End Function
@@ -452,6 +460,7 @@ Public Module interface_entree_tarifs
 
         If (m_Rec.EOF And m_Rec.BOF) Then
             'Pas de prestation 
+            m_Rec.Close()
             Return m_Retour
         End If
 
@@ -475,6 +484,7 @@ Public Module interface_entree_tarifs
 
         End While
 
+        m_Rec.Close()
         Return m_Retour
 
 
