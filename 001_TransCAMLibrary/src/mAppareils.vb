@@ -69,8 +69,12 @@ Module mAppareils
         sqlstr = "select * from appareils where libelle='" & Replace(UCase(libelle), "'", "''") & "'"
         RESI = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
         If RESI.EOF And RESI.BOF Then
+            RESI.Close()
+            RESI = Nothing
             Return False
         Else
+            RESI.Close()
+            RESI = Nothing
             Return True
         End If
 
@@ -89,6 +93,8 @@ Module mAppareils
             sqlstr = "select * from appareils where ident=" & Trim(CStr(listeIdentifiantsAppareils(index))) & ""
             RESI = bdd.OpenRecordset(sqlstr, 2)
             If RESI.EOF And RESI.BOF Then
+                RESI.close()
+                RESI = Nothing
                 Exit Sub
             Else
                 RESI.MoveFirst()
