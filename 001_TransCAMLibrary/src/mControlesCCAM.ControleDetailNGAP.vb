@@ -33,7 +33,7 @@ Partial Module mControlesCCAM
             End If
 
             'MODIF 05/06/2019
-            zonectlok = Trim(facfse.wprest(1).wqualifdep)
+            zonectlok = Trim(facfse.wprest(ia).wqualifdep)
             If zonectlok <> "" And zonectlok <> "D" And zonectlok <> "G" _
                 And zonectlok <> "F" And zonectlok <> "E" And zonectlok <> "N" _
                 And zonectlok <> "A" And zonectlok <> "B" _
@@ -117,8 +117,8 @@ Partial Module mControlesCCAM
 
             ' Under forcing code "5" the amount paid may not be lower than the AMO refund of the
             ' billed prestation.
-            For i = 1 To facfse.prest(ia).nbforcageacteNGAP
-                If facfse.prest(ia).forcageacteNGAP(i) = "5" Then
+            For i = 1 To facfse.prest(facfse.wprest(ia).wnoprestfac).nbforcageacteNGAP
+                If facfse.prest(facfse.wprest(ia).wnoprestfac).forcageacteNGAP(i) = "5" Then
                     If facfse.wprest(ia).wmontantpaye < facfse.prest(facfse.wprest(ia).wnoprestfac).rembamo Then
                         MsgBox("Montant forcé invalide")
                         controle_detailNGAP = -1
