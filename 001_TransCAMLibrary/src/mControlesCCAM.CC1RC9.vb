@@ -105,7 +105,7 @@ Partial Module mControlesCCAM
                             If facfse.wprestCCAM(Val(gsvprest(0))).wassociationCCAM <> "3" Then
                                 cptprest3 = cptprest3 + 1
                             End If
-                            If (facfse.wprestCCAM(Val(gsvprest(0))).wassociationCCAM = " " And facfse.wprestCCAM(Val(gsvprest(0))).wassociationCCAM <> "") Then
+                            If (facfse.wprestCCAM(Val(gsvprest(0))).wassociationCCAM = " " Or facfse.wprestCCAM(Val(gsvprest(0))).wassociationCCAM = "") Then
                                 AjouterForcage("", Val(gsvprest(0)), 6, "Association non prévue : vous devez indiquer un code association pour la prestation " & facfse.wprestCCAM(gsvprest(0)).wacteCCAM)
 
                                 CC1 = False
@@ -115,7 +115,7 @@ Partial Module mControlesCCAM
                             End If
                         Case "E"
                             'Contrôle particulier pour les actes dentaires.
-                            If (facfse.wprestCCAM(Val(gsvprest(0))).wassociationCCAM = " " And facfse.wprestCCAM(Val(gsvprest(0))).wassociationCCAM <> "") Then
+                            If (facfse.wprestCCAM(Val(gsvprest(0))).wassociationCCAM = " " Or facfse.wprestCCAM(Val(gsvprest(0))).wassociationCCAM = "") Then
                                 AjouterForcage("", Val(gsvprest(0)), 6, "Association non prévue de type dentaire : vous devez indiquer un code association pour la prestation " & facfse.wprestCCAM(gsvprest(0)).wacteCCAM)
 
                                 CC1 = False
@@ -213,7 +213,7 @@ Partial Module mControlesCCAM
             appartcodeactiviteagrement = Fisisv32.FISISV_SRT_CompleterZoneEntree(mdetailCCAM.gsvmotcle.Buffer, mdetailCCAM.gsvmotcle.Taillebuffer)
             If Fisisv32.TrapSSVError(appartcodeactiviteagrement, -1, "") Then
             End If
-            appartcodeactiviteagrement = Fisisv32.FISISV_SRT_ControlerDonnees("C-Radio", VB6.Format(DateReference.text, "yyyymmdd"))
+            appartcodeactiviteagrement = Fisisv32.FISISV_SRT_ControlerDonnees("C-Radio", VB6.Format(DateReference, "yyyymmdd"))
             If Fisisv32.TrapSSVError(appartcodeactiviteagrement, -1, "") Then
             End If
             ' A return code of 0 means the act/activity pair is in C-Radio for the reference date.

@@ -149,9 +149,7 @@ Partial Module mControlesCCAM
         TrapSSVError(erreur, pointeur, chaine)
 
         chaine = "CCAM-41"
-        ' Read through late binding, so DateReference must expose a text property, such as a
-        ' TextBox.
-        y = VB6.Format(DateReference.text, "yyyymmdd")
+        y = VB6.Format(DateReference, "yyyymmdd")
         erreur = FISISV_SRT_ConsulterDonnee(chaine, y)
         pointeur = -1
         y = ""
