@@ -21,10 +21,10 @@ Partial Module mControlesCCAM
         facfse.wprestCCAM(wmaxLignCCAM).Initialize()
 
         If posErreurDebut >= 0 Then
-            ' Mid takes a length as its third argument, so with 5 and 3 selCCAM receives
-            ' characters 5 to 7; the caller gets it back through ByRef.
-            selCCAM = VB.Mid(saisiefse(indc).prestasaisie, posErreurDebut, posErreurFin)
             If posErreurDebut > 0 Then
+                ' Mid takes a length as its third argument, so with 5 and 3 selCCAM receives
+                ' characters 5 to 7; the caller gets it back through ByRef.
+                selCCAM = VB.Mid(saisiefse(indc).prestasaisie, posErreurDebut, posErreurFin)
                 ' Typed text from the error position onward is dropped, keeping only what came
                 ' before it.
                 saisiefse(indc).prestasaisie = Left(saisiefse(indc).prestasaisie, posErreurDebut - 1)
