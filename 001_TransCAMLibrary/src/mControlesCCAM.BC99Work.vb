@@ -52,6 +52,9 @@ Partial Module mControlesCCAM
                     gsvmotcle.AjouterChamp(Trim(saisiefse(indc).executantligne.cleident))
                 End If
                 messf = FISISV_SRT_CompleterZoneEntree(gsvmotcle.Buffer, gsvmotcle.Taillebuffer)
+                i = -1
+                st = ""
+                TrapSSVError(messf, i, st)
                 gsvmotcle.SupprimerChamps()
                 gsvmotcle.TypeDeGroupe = 3470
                 gsvmotcle.AjouterChamp(Trim(CStr(lignccam)))
@@ -83,6 +86,11 @@ Partial Module mControlesCCAM
                     ' Result groups are zero-based, while invoice lines start at 1. This assumes
                     ' the engine returns one group per line, in line order.
                     messf = FISISV_RecupStruct(lignccam - 1, chrB.Value, 10000)
+                    ' The group's type comes back, or a negative code when there is none.
+                    If messf < 0 Then
+                        BC99_Work = False
+                        Exit Function
+                    End If
                     gsvmotcle.Buffer = chrB.Value
                     Select Case gsvmotcle.TypeDeGroupe
                         Case 3421
