@@ -133,6 +133,7 @@ Partial Module mControlesCCAM
                                 mdetailCCAM.gsvmotcle.AjouterChamp(Trim(saisiefse(i).executantligne.cleident)) 'siret de l'executant
                             End If
                             w = FISISV_SRT_CompleterZoneEntree(mdetailCCAM.gsvmotcle.Buffer, mdetailCCAM.gsvmotcle.Taillebuffer)
+                            Call TrapSSVError(w, -1, "")
 
 
                             'contexte tarifaire
@@ -256,8 +257,6 @@ Partial Module mControlesCCAM
             BC99 = True
         End If
 
-        BC99 = False
-
     End Function
 
     ''' <summary>
@@ -294,6 +293,7 @@ Partial Module mControlesCCAM
             mdetailCCAM.gsvmotcle.AjouterChamp("N")
         End If
         SSV_ErrorCode = FISISV_SRT_CompleterZoneEntree(mdetailCCAM.gsvmotcle.Buffer, mdetailCCAM.gsvmotcle.Taillebuffer)
+        Call TrapSSVError(SSV_ErrorCode, -1, "")
 
         retourGr = FISISV_SRT_AppliquerRegle("C-ExoPrevention")
         Call TrapSSVError(retourGr, 0, "")
