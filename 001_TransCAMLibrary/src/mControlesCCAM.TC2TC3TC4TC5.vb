@@ -241,7 +241,6 @@ Partial Module mControlesCCAM
             TC4TC5 = True
         End If
 
-        TC4TC5 = False
     End Function
 
 
