@@ -56,6 +56,9 @@ Partial Module mControlesCCAM
                 gsvmotcle.AjouterChamp(facfse.wprestCCAM(k).wacteCCAM)
 
                 erreurpsv = FISISV_SRT_CompleterZoneEntree(gsvmotcle.Buffer, gsvmotcle.Taillebuffer)
+                SSVrang = -1
+                zapsv = ""
+                If TrapSSVError(erreurpsv, SSVrang, zapsv) <> 0 Then Return False
 
                 I += 1
                 gsvmotcle.SupprimerChamps()
@@ -67,6 +70,9 @@ Partial Module mControlesCCAM
                 gsvmotcle.AjouterChamp(VB6.Format(facfse.wprestCCAM(k).wbaserembthAMO * 100, "######0"))
 
                 erreurpsv = FISISV_SRT_CompleterZoneEntree(gsvmotcle.Buffer, gsvmotcle.Taillebuffer)
+                SSVrang = -1
+                zapsv = ""
+                If TrapSSVError(erreurpsv, SSVrang, zapsv) <> 0 Then Return False
 
                 gsvmotcle.SupprimerChamps()
                 gsvmotcle.TypeDeGroupe = 3431
@@ -83,6 +89,9 @@ Partial Module mControlesCCAM
                 gsvmotcle.AjouterChamp(VB6.Format(facfse.wprestCCAM(k).wcodjustifccam, "0"))
 
                 erreurpsv = FISISV_SRT_CompleterZoneEntree(gsvmotcle.Buffer, gsvmotcle.Taillebuffer)
+                SSVrang = -1
+                zapsv = ""
+                If TrapSSVError(erreurpsv, SSVrang, zapsv) <> 0 Then Return False
 
 
                 gsvmotcle.SupprimerChamps()
@@ -98,6 +107,9 @@ Partial Module mControlesCCAM
 
 
                 erreurpsv = FISISV_SRT_CompleterZoneEntree(gsvmotcle.Buffer, gsvmotcle.Taillebuffer)
+                SSVrang = -1
+                zapsv = ""
+                If TrapSSVError(erreurpsv, SSVrang, zapsv) <> 0 Then Return False
 
             End If
 
@@ -156,7 +168,6 @@ Partial Module mControlesCCAM
         Else
             TC4TC5_LigneWork = True
         End If
-        TC4TC5_LigneWork = False
 
     End Function
     ''' <summary>
