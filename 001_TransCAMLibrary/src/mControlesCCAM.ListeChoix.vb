@@ -25,7 +25,6 @@ Partial Module mControlesCCAM
                 If CC11(datePrestation, pActe) = 3 Then
                     'liste de choix du remboursement exceptionnel 2 : choix non saisissable
                     ListeChoix.Add(New structures_publiques_fse.choixDetail("(Aucun)", " ", False))
-                    ListeChoix.Add(New structures_publiques_fse.choixDetail("(Aucun)", " ", False))
                     'liste de choix saisissable
                     ListeChoix.Add(New structures_publiques_fse.choixDetail("O - Oui", "O", True))
                     ListeChoix.Add(New structures_publiques_fse.choixDetail("N - Non", "N", True))
@@ -331,12 +330,15 @@ Partial Module mControlesCCAM
                         erreur = True
                         Return ListeChoix
                     End If
+                    Reponsestr = Space(1000)
                     X = Fisisv32.FISISV_RecupStruct(0, Reponsestr, 1000)
-                    GSV.Buffer = Reponsestr
-                    ' TB02-1 gives the rate with one implied decimal, so the last digit goes after
-                    ' the point. For example, "0500" becomes "50" & "." & "0" and is shown as
-                    ' "(50.0%)".
-                    ListeChoix.Add(New structures_publiques_fse.choixDetail(TableauCodeModActe(k).code & " - " & TableauCodeModActe(k).libelle & " (" & VB6.Format(Left(GSV.Champ(0), Len(GSV.Champ(0)) - 1), "0") & "." & Right(GSV.Champ(0), 1) & "%)", TableauCodeModActe(k).code, True))
+                    If X <> -4 Then
+                        GSV.Buffer = Reponsestr
+                        ' TB02-1 gives the rate with one implied decimal, so the last digit goes after
+                        ' the point. For example, "0500" becomes "50" & "." & "0" and is shown as
+                        ' "(50.0%)".
+                        ListeChoix.Add(New structures_publiques_fse.choixDetail(TableauCodeModActe(k).code & " - " & TableauCodeModActe(k).libelle & " (" & VB6.Format(Left(GSV.Champ(0), Len(GSV.Champ(0)) - 1), "0") & "." & Right(GSV.Champ(0), 1) & "%)", TableauCodeModActe(k).code, True))
+                    End If
                 Next k
 
             ' An unhandled choice type sets erreur and returns an empty list.
