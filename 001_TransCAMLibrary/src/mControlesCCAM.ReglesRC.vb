@@ -172,10 +172,14 @@ Partial Module mControlesCCAM
             ElseIf y = "B" Then
                 If codedeplacement = "IK" Then
                     RC6 = False
+                Else
+                    RC6 = True
                 End If
             ElseIf y = "C" Then
                 If codedeplacement = "ID" Then
                     RC6 = False
+                Else
+                    RC6 = True
                 End If
             End If
         Else
