@@ -510,9 +510,10 @@ Partial Module mControlesCCAM
         Dim i As Integer
 
         Dim z As Short
-        ' modAMC(1) is not reset here. Any entry whose AMO modifier is blank keeps its previous
-        ' AMC value.
+        ' These AMC entries are cleared first, so an entry whose AMO modifier is blank is left
+        ' empty.
         tableaudemodificateurs.modAMC(0) = ""
+        tableaudemodificateurs.modAMC(1) = ""
         tableaudemodificateurs.modAMC(2) = ""
         tableaudemodificateurs.modAMC(3) = ""
         tableaudemodificateurs.modAMC(4) = ""
