@@ -155,8 +155,7 @@ Partial Module mControlesCCAM
                             For m = 1 To 4 'Vérifier les 4 modificateurs tarifants
                                 If Trim(Strfse.facfse.wprestCCAM(i).wmodCCAM.modAMO(m)) <> "" Then
                                     If CCAM_ModificateurTarifant(date_prestation, Strfse.facfse.wprestCCAM(i).wmodCCAM.modAMO(m)) Then
-                                        Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = CC9(date_prestation, Strfse.facfse.wprestCCAM(i).wmodCCAM.modAMO(m))
-                                        If Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = False Then
+                                        If Not CC9(date_prestation, Strfse.facfse.wprestCCAM(i).wmodCCAM.modAMO(m)) Then
                                             Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = False
                                             AjouterForcage(Strfse.facfse.wprestCCAM(i).wmodCCAM.modAMO(m), i, j, "")
                                             ' A refused modifier marks as done the modifier checks
@@ -178,8 +177,7 @@ Partial Module mControlesCCAM
                             For m = 1 To 4 'Vérifier les 4 modificateurs tarifants
                                 If Trim(Strfse.facfse.wprestCCAM(i).wmodCCAM.modAMO(m)) <> "" Then
                                     If Not CCAM_ModificateurTarifant(date_prestation, Strfse.facfse.wprestCCAM(i).wmodCCAM.modAMO(m)) Then
-                                        Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = CC9(date_prestation, Strfse.facfse.wprestCCAM(i).wmodCCAM.modAMO(m))
-                                        If Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = False Then
+                                        If Not CC9(date_prestation, Strfse.facfse.wprestCCAM(i).wmodCCAM.modAMO(m)) Then
                                             Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = False
                                             AjouterForcage(Strfse.facfse.wprestCCAM(i).wmodCCAM.modAMO(m), i, j, "")
                                             Strfse.facfse.wprestCCAM(i).tControles_Renamed(20).Effectue = True
@@ -307,7 +305,6 @@ Partial Module mControlesCCAM
                                     End If
                                 End If
                             Next m
-                            Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = True
                         Case 16
                             If RC7(date_prestation, Strfse.facfse.wprestCCAM(i).wacteCCAM) Then
                                 ' When RC7 is true, wep must be filled, and an empty string or a
@@ -337,6 +334,7 @@ Partial Module mControlesCCAM
                             If RC9(date_prestation, Strfse.facfse.wprestCCAM(i).wacteCCAM, Strfse.facfse.wprestCCAM(i).wactiviteCCAM, situcps(situec).Fields(16)) Then
                             Else
                                 AjouterForcage(Strfse.facfse.wprestCCAM(i).wacteCCAM, i, j, "")
+                                Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = False
                             End If
                         Case 19
                             Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = True
@@ -503,6 +501,7 @@ Partial Module mControlesCCAM
                             Else
                                 If Trim(Strfse.facfse.wprestCCAM(i).wsupplementchargeCCAM) <> "" Then
                                     AjouterForcage(Strfse.facfse.wprestCCAM(i).wacteCCAM, i, j, "Le supplément de charge en cabinet ne peut être indiqué que si l'acte est effectué en cabinet.")
+                                    Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = False
                                 End If
                             End If
                         Case 34
