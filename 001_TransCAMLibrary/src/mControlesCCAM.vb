@@ -370,7 +370,6 @@ Public Partial Module mControlesCCAM
             'on n'a pas inséré le praticien au complément(3410)
             BC1 = True
         End If
-        BC1 = False
 
     End Function
 
