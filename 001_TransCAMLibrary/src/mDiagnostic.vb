@@ -304,6 +304,7 @@ L0:
         If res = 0 Then
             param.Value = New String(" ", 32000)
             ss = Fisisv32.FISISV_RecupStruct(1, param.Value, 32000)
+            If ss = 61 Then ssvbloc = InterfaceSSV.SSVBuffer2Bloc(param.Value)
             ' si le logiciel n'est pas TLA alors on passe ...
             If UCase$(Left(ssvbloc.Fields(5), 3)) <> "TLA" And Val(ssvbloc.Fields(4)) = 1 Then
                 If DVlecteur < DVslash3 Then
@@ -510,6 +511,7 @@ L0:
             ipsocket.Connect(ipEndPoint)
         Catch ex As Exception
             DiagLog(False, "ERREUR : Impossible de se connecter au serveur " & smtpserveur & vbCrLf & ex.Message, True)
+            ipsocket.Close()
             DiagSMTP = False
             Exit Function
         End Try
@@ -579,7 +581,8 @@ L0:
                     Exit Function
                 End If
             Catch ex As Exception
-
+                ipsocket.Close()
+                Exit Function
             End Try
 
             ' AUTH LOGIN is tried only for protocol 2 with smtplogin set. After each step DiagEtat
@@ -890,7 +893,7 @@ L0:
 
             If (DiagEtat <> 0) Then
                 DiagLog(False, ("ERREUR : Impossible de se connecter au serveur " & smtpserveur), True)
-                ipsocket.Shutdown(SocketShutdown.Both)
+                If (ipsocket.Connected) Then ipsocket.Shutdown(SocketShutdown.Both)
                 ipsocket.Close()
                 DiagPOP = False
                 Exit Function
@@ -903,7 +906,7 @@ L0:
             SMTPResponse()
 
             If (DiagEtat <> 1) Then
-                ipsocket.Shutdown(SocketShutdown.Both)
+                If (ipsocket.Connected) Then ipsocket.Shutdown(SocketShutdown.Both)
                 ipsocket.Close()
                 DiagPOP = False
                 Exit Function
@@ -916,7 +919,7 @@ L0:
             SMTPResponse()
 
             If (DiagEtat <> 2) Then
-                ipsocket.Shutdown(SocketShutdown.Both)
+                If (ipsocket.Connected) Then ipsocket.Shutdown(SocketShutdown.Both)
                 ipsocket.Close()
                 DiagPOP = False
                 Exit Function
@@ -936,7 +939,7 @@ L0:
             End While
 
             If (DiagEtat <> 3) Then
-                ipsocket.Shutdown(SocketShutdown.Both)
+                If (ipsocket.Connected) Then ipsocket.Shutdown(SocketShutdown.Both)
                 ipsocket.Close()
                 DiagPOP = False
                 Exit Function
@@ -946,8 +949,8 @@ L0:
             ' every RETR.
             For i = 1 To DiagNbMsg
 
-                ' Each RETR is checked with a single receive, so the reply passes only if that one
-                ' chunk ends with ".".
+                ' Each RETR reply is read until a chunk ends with "." or no more data arrives
+                ' before the receive timeout.
                 DiagEtat = 3
                 DiagLog(False, "RETR " + CStr(i), True)
 
@@ -955,8 +958,12 @@ L0:
 
                 SMTPResponse()
 
+                While (DiagEtat = 3) AndAlso ipsocket.Connected AndAlso ipsocket.Poll(ipsocket.ReceiveTimeout * 1000, SelectMode.SelectRead) AndAlso (ipsocket.Available > 0)
+                    SMTPResponse()
+                End While
+
                 If (DiagEtat <> 4) Then
-                    ipsocket.Shutdown(SocketShutdown.Both)
+                    If (ipsocket.Connected) Then ipsocket.Shutdown(SocketShutdown.Both)
                     ipsocket.Close()
                     DiagPOP = False
                     Exit Function
@@ -1220,7 +1227,7 @@ L0:
             ipsocket.Send(response, response.Length, SocketFlags.None)
             SMTPSend = True
         Catch ex As Exception
-            ipsocket.Shutdown(SocketShutdown.Both)
+            If ipsocket.Connected Then ipsocket.Shutdown(SocketShutdown.Both)
             ipsocket.Close()
             SMTPSend = False
         End Try
@@ -1246,7 +1253,7 @@ L0:
 
         Catch ex As Exception
             DiagLog(False, "SMTPResponse Error: " & ex.ToString, True)
-            ipsocket.Shutdown(SocketShutdown.Both)
+            If ipsocket.Connected Then ipsocket.Shutdown(SocketShutdown.Both)
             ipsocket.Close()
         End Try
 
@@ -1319,14 +1326,13 @@ L0:
         End If
 
         If ((DiagEtat = 2)) Then
-            ' For the other protocols the count comes from the first LIST line, and only when
-            ' everything after "+OK " is numeric. "+OK 3" gives 3, while "+OK 3 messages (120
-            ' octets)" gives 0.
+            ' For the other protocols the count comes from the first LIST line, from the digits
+            ' right after "+OK ". "+OK 3" and "+OK 3 messages (120 octets)" both give 3.
             If ((Left$(waresp, 3) = "+OK")) AndAlso iprotocole <> 1 Then
                 If (IsNumeric(Mid$(waresp, 5))) Then
                     DiagNbMsg = CInt(Val(Mid$(waresp, 5)))
                 Else
-                    DiagNbMsg = 0
+                    DiagNbMsg = CInt(Val(System.Text.RegularExpressions.Regex.Match(Mid$(waresp, 5), "^\d+").Value))
                 End If
             End If
             ' A trailing "." ends a POP3 multi-line reply. Without it the state stays at 2, so
@@ -1357,9 +1363,10 @@ L0:
             End If
         End If
 
-        ' Any reply containing "OK" anywhere is accepted as success for MAIL FROM or RCPT TO.
+        ' A positive completion reply, one starting with "2", is accepted as success for MAIL FROM
+        ' or RCPT TO.
         If (DiagEtat = 11) Then
-            If ((InStr(UCase$(waresp), "OK") <> 0) Or (waresp = "250 ")) Then
+            If (Left$(waresp, 1) = "2") Then
                 DiagEtat = 12
                 Exit Sub
             Else
