@@ -343,6 +343,7 @@ Module mInfos
 			' fails otherwise.
 			mListe.Add("[ORGADEST] Version de la table : " & Str(CDbl(videsinull(monrec.Fields("regime")))) & "." & Str(CDbl(videsinull(monrec.Fields("caisse")))) & "." & videsinull(monrec.Fields("centre")))
 		End If
+		monrec.Close()
 
 		mListe.Add("")
 		mListe.Add("[AMC] Table des conventions : " & LireParametre(bdd, "VER_CONVENTIONS", ""))
@@ -360,6 +361,7 @@ Module mInfos
 				monrec.MoveNext()
 			Loop
 		End If
+		monrec.Close()
 
 		Return mListe
 
