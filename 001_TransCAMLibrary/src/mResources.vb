@@ -95,7 +95,7 @@ Module mResources
                 sb &= chaine
             Next
 
-            StreamUtil.exporterDataDansFichier(System.Text.Encoding.UTF8.GetBytes(sb), Application.StartupPath & "/tables/ListeCodesAnnexe10RSP.tab")
+            StreamUtil.exporterDataDansFichier(System.Text.Encoding.UTF8.GetBytes(ChrW(&HFEFF) & sb), Application.StartupPath & "/tables/ListeCodesAnnexe10RSP.tab")
         End If
     End Sub
 
@@ -197,7 +197,7 @@ Module mResources
                 sb &= chaine
             Next
 
-            StreamUtil.exporterDataDansFichier(System.Text.Encoding.UTF8.GetBytes(sb), Application.StartupPath & "/tables/CcamHorsCabinet.tab")
+            StreamUtil.exporterDataDansFichier(System.Text.Encoding.UTF8.GetBytes(ChrW(&HFEFF) & sb), Application.StartupPath & "/tables/CcamHorsCabinet.tab")
         End If
     End Sub
 
