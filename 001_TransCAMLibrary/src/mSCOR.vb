@@ -87,6 +87,7 @@ Module mSCOR
     ''' </summary>
     Dim tailleMaxLot As Integer = 4194304 '4 mo
     Dim nombreDeParties As Integer = 1
+    Dim erreurLotPJScor As Boolean = False
 
     ''' <summary>
     ''' Builds "&lt;FINESS&gt;.&lt;nature&gt;.&lt;yyyyMMddHHmmss&gt;.&lt;3-digit index&gt;". With no
@@ -655,6 +656,7 @@ Module mSCOR
         trace.AppendChild(InfoType)
 
         Dim InfoNBFACT As XmlElement = document.CreateElement("InfoNBFACT", mainNamespaceEntScanOrdo)
+        RSFS.MoveLast()
         InfoNBFACT.InnerText = RSFS.RecordCount.ToString("000")
         trace.AppendChild(InfoNBFACT)
         Entete.AppendChild(trace)
@@ -683,6 +685,7 @@ Module mSCOR
 
 
         document.Save(dirZipScor + "/" + nomFichierScanOrdo & ".xml")
+        RSFS.Close()
 
 
         Return nomFichierScanOrdo
@@ -879,6 +882,7 @@ Module mSCOR
 
         mFseList.Clear()
 
+        Dim listeOuverteIci As Boolean = rsListeLot Is Nothing
         If rsListeLot Is Nothing Then
             rsListeLot = bdd.OpenRecordset("select * from envoi_lot where env_code = " & Format(numLot, "0"))
         Else
@@ -929,6 +933,8 @@ Module mSCOR
             If tmp > tailleMaxLot Then
 
                 Log("Impossible de générer le lot, taille des pièces jointes de la FSE " & RSFS.Fields("SDES_CODE").Value & " trop importante")
+                RSFS.Close()
+                If listeOuverteIci Then rsListeLot.Close()
                 Return False
             End If
             tailleLot += tmp
@@ -936,15 +942,18 @@ Module mSCOR
             If tailleLot > tailleMaxLot Then
                 nombreDeParties += 1
 
-                tailleLot = 0
+                tailleLot = tmp
             End If
 
             RSFS.MoveNext()
         End While
 
+        RSFS.Close()
+        erreurLotPJScor = False
         creerLotPJSCOR_interne(numLot, rsListeLot)
+        If listeOuverteIci Then rsListeLot.Close()
 
-        Return True
+        Return Not erreurLotPJScor
 
     End Function
 
@@ -1078,7 +1087,7 @@ Module mSCOR
 
             Dim dirFse = getBalScor(RSFS.Fields("SDES_CODE").Value)
 
-            If IO.Directory.Exists(dirFse) Then
+            If IO.Directory.Exists(dirFse) AndAlso getListFSScor(RSFS.Fields("SDES_CODE").Value).Any() Then
                 indexScanOrdo += 1
                 mFse = mFseList(RSFS.Fields("SDES_CODE").Value)
                 creerScanOrdo(date1, RSFS)
@@ -1099,7 +1108,8 @@ Module mSCOR
         RSFS = Nothing
 
 
-        ' If saving the ZIP fails, the row is left as it was and no further part is built.
+        ' If saving the ZIP fails, the row of part 0 is left as it was, a row added for a later
+        ' part is removed, and no further part is built.
         Try
 
             Dim zip As Ionic.Zip.ZipFile = New Ionic.Zip.ZipFile()
@@ -1112,6 +1122,10 @@ Module mSCOR
         Catch ex As Exception
 
             MsgBox(ex.Message)
+            erreurLotPJScor = True
+            RSInsertEnvoi.CancelUpdate()
+            If numPart > 0 Then RSInsertEnvoi.Delete()
+            RSInsertEnvoi.Close()
             Exit Sub
         End Try
 
@@ -1134,22 +1148,20 @@ Module mSCOR
         RSInsertEnvoi.Update()
 
         ' Part 0 opened every stockage_scor row of the lot, so the rows after the first belong to
-        ' parts from an earlier build. They are deleted so the following calls recreate them. For
-        ' later parts the recordset holds one row and this loop finds nothing.
-        If needsupplementaryLot Then
+        ' parts from an earlier build. They are deleted, and any following calls recreate the
+        ' ones still needed. For later parts the recordset holds one row and this loop finds
+        ' nothing.
+        RSInsertEnvoi.MoveNext()
+        While Not RSInsertEnvoi.EOF
+            RSInsertEnvoi.Delete()
             RSInsertEnvoi.MoveNext()
-            While Not RSInsertEnvoi.EOF
-                RSInsertEnvoi.Delete()
-                RSInsertEnvoi.MoveNext()
-            End While
-            RSInsertEnvoi.Close()
+        End While
+        RSInsertEnvoi.Close()
 
+        If needsupplementaryLot Then
             ' index is the position after the last invoice this part took, so the next part
             ' resumes there.
             creerLotPJSCOR_interne(numLot, rsListeLot, numPart + 1, index)
-
-        Else
-            RSInsertEnvoi.Close()
 
         End If
     End Sub
@@ -1416,7 +1428,9 @@ Module mSCOR
 
 
         Dim ms As FileStream = New FileStream(pPathName, FileMode.Open)
-        Dim archive As New ZipArchive(ms, ZipArchiveMode.Read)
+        Dim archive As ZipArchive = Nothing
+        Try
+        archive = New ZipArchive(ms, ZipArchiveMode.Read)
 
         For Each entry As ZipArchiveEntry In archive.Entries
             If entry.Name.ToUpper.Contains("ENTARLSCANORDO") Then
@@ -1561,10 +1575,12 @@ Module mSCOR
             End If
         Next
 
-        archive.Dispose()
+        Finally
+        If archive IsNot Nothing Then archive.Dispose()
         archive = Nothing
         ms.Close()
         ms = Nothing
+        End Try
 
         Dim valRetourARL As Integer = 0
         If ArlOk = True Then
@@ -2204,6 +2220,7 @@ Module mSCOR
 
 
         If rs.EOF Then
+            rs.Close()
             Return StatutPJSCOR.PJ_ERREUR
         End If
 
@@ -2318,6 +2335,7 @@ Module mSCOR
 
         RSStockageLotScor.Fields("SSCOR_REFERENCES_PJ").Value = ""
         RSStockageLotScor.Update()
+        RSStockageLotScor.Close()
 
         If possedePj And Not enAttentePj Then
 

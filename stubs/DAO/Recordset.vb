@@ -407,6 +407,14 @@ Namespace DAO
             EditMode = EditNone
         End Sub
 
+        ''' <summary>Drops the row being edited or added; the current row stays as it was.</summary>
+        Public Sub CancelUpdate()
+            CheckOpen()
+            If EditMode = EditNone Then Throw New DAOException(3020, "Update ou CancelUpdate sans AddNew ou Edit.")
+            Buffer = Nothing
+            EditMode = EditNone
+        End Sub
+
         ''' <summary>Deletes the current row from its table; it stays current, as a deleted row, until the next move.</summary>
         Public Sub Delete()
             CheckUpdatable()
