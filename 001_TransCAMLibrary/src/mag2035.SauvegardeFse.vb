@@ -124,6 +124,12 @@ Partial Module mag2035
 		' touched.
 		If tmpstr = "" Then
 			savfse2035 = False
+			reqde.Close()
+			reqde = Nothing
+			tablemaj_FSE.Close()
+			tablemaj_FSE = Nothing
+			reqfs.Close()
+			reqfs = Nothing
 			Exit Function
 		End If
 		
@@ -206,6 +212,10 @@ Partial Module mag2035
 		
 		' With no configured path nothing is written and the function returns False.
 		If varag2035b = "" Then
+			reqde.Close()
+			reqde = Nothing
+			reqfs.Close()
+			reqfs = Nothing
 			Exit Function
 		End If
 		If varag2035c = "" Then
@@ -234,9 +244,13 @@ Partial Module mag2035
 					Dim style As Short = vbYesNo + vbExclamation
 					handleenr = MsgBox(msgreq, style, tmpstr)
 					If handleenr = vbYes Then
-						Kill(Left(varag2035b, Len(varag2035b) - 10) & "ag2035.ag")
+						Kill(varag2035c)
 					Else
 						savfse2035 = False
+						reqde.Close()
+						reqde = Nothing
+						reqfs.Close()
+						reqfs = Nothing
 						Exit Function
 					End If
 				End If
@@ -552,30 +566,30 @@ Partial Module mag2035
 				PrintLine(1, """" & Left(JOUR_APP, 8) & """,""" & Left(TIC_DEL, 2) & """,""" & Left(ModeRegt, 1) & """," & Left(buff_enreg_1, 10) & "," & Left(cout, 3) & ",""" & Left(timbreA, 36) & """,""" & Left(champ, 8) & """,""" & Left(sdumAMO, 1) & """,""" & Left(CODE_ACTL, 8) & """," & Left(BASE_ACT1, 10) & ",""" & Left(COD_AMO, 4) & """,""" & Left(Trim(TIC_RES), 8) & """," & Left(COEF_ACT1, 8) & ",""" & Left(legmo, 1) & """,""" & Left(SDESA, 8) & """,""" & Left(COD_An, 1) & """,""" & Left(TIC_LIEU, 1) & """,,""" & Left(tarif, 1) & """")
 				FileClose(1)
 				
-				'ligne complementaire
-				If nbTicketDEL > 0 And base_MT > 0 Then
-					MONTANT = VB6.Format(base_MT, "######0.00")
-					Mid(MONTANT, Len(MONTANT) - 2, 1) = "."
-					buff_enreg_1 = MONTANT
-					JOUR_APP = Trim(VB6.Format(DTEFE, "dd/mm/yy"))
-					CODE_ACTL = "REG"
-					ModeRegt = "9"
-					TIC_DEL = "90"
-					COD_AMO = ag_mut2035
-					cout = "0"
-					SDESA = ""
-					If GetPrivateProfileint("options", "gerecodetpcomp", 0, tcecini) = 0 Then
-						TIC_RES = "CPAM"
-					Else
-						' tarif is not set for this line; it keeps the value from the insurer
-						' line.
-						TIC_RES = codetpcomp("1", regimeSSV, caisseSSV, "0000")
-					End If
-					COEF_ACT1 = "1.0"
-					FileOpen(1, varag2035c, OpenMode.Append)
-					PrintLine(1, """" & Left(JOUR_APP, 8) & """,""" & Left(TIC_DEL, 2) & """,""" & Left(ModeRegt, 1) & """," & Left(buff_enreg_1, 10) & "," & Left(cout, 3) & ",""" & Left(timbreA, 36) & """,""" & Left(champ, 8) & """,""" & Left(sdumAMO, 1) & """,""" & Left(CODE_ACTL, 8) & """," & Left(BASE_ACT1, 10) & ",""" & Left(COD_AMO, 4) & """,""" & Left(Trim(TIC_RES), 8) & """," & Left(COEF_ACT1, 8) & ",""" & Left(legmo, 1) & """,""" & Left(SDESA, 8) & """,""" & Left(COD_An, 1) & """,""" & Left(TIC_LIEU, 1) & """,,""" & Left(tarif, 1) & """")
-					FileClose(1)
+			End If
+			'ligne complementaire
+			If nbTicketDEL > 0 And base_MT > 0 Then
+				MONTANT = VB6.Format(base_MT, "######0.00")
+				Mid(MONTANT, Len(MONTANT) - 2, 1) = "."
+				buff_enreg_1 = MONTANT
+				JOUR_APP = Trim(VB6.Format(DTEFE, "dd/mm/yy"))
+				CODE_ACTL = "REG"
+				ModeRegt = "9"
+				TIC_DEL = "90"
+				COD_AMO = ag_mut2035
+				cout = "0"
+				SDESA = ""
+				If GetPrivateProfileint("options", "gerecodetpcomp", 0, tcecini) = 0 Then
+					TIC_RES = "CPAM"
+				Else
+					' tarif is not set for this line; it keeps the value from the insurer
+					' line, or from an earlier line when there is no insurer line.
+					TIC_RES = codetpcomp("1", regimeSSV, caisseSSV, "0000")
 				End If
+				COEF_ACT1 = "1.0"
+				FileOpen(1, varag2035c, OpenMode.Append)
+				PrintLine(1, """" & Left(JOUR_APP, 8) & """,""" & Left(TIC_DEL, 2) & """,""" & Left(ModeRegt, 1) & """," & Left(buff_enreg_1, 10) & "," & Left(cout, 3) & ",""" & Left(timbreA, 36) & """,""" & Left(champ, 8) & """,""" & Left(sdumAMO, 1) & """,""" & Left(CODE_ACTL, 8) & """," & Left(BASE_ACT1, 10) & ",""" & Left(COD_AMO, 4) & """,""" & Left(Trim(TIC_RES), 8) & """," & Left(COEF_ACT1, 8) & ",""" & Left(legmo, 1) & """,""" & Left(SDESA, 8) & """,""" & Left(COD_An, 1) & """,""" & Left(TIC_LIEU, 1) & """,,""" & Left(tarif, 1) & """")
+				FileClose(1)
 			End If
 		Else
 			
@@ -634,12 +648,12 @@ Partial Module mag2035
 						
 						Select Case ag_optccam2035
 							Case 0 'code acte 2
-								CODE_ACTL = Trim(structSSV(i).Fields(3))
+								CODE_ACTL = Trim(structSSV(i).Fields(2))
 							Case 1
-								CODE_ACTL = Trim(structSSV(i).Fields(3))
+								CODE_ACTL = Trim(structSSV(i).Fields(2))
 							Case 2
 								'code acte 2
-								CODE_ACTL = Trim(structSSV(i).Fields(3))
+								CODE_ACTL = Trim(structSSV(i).Fields(2))
 						End Select
 						COEF_ACT1 = VB6.Format(arrondi1(Val(structSSV(i).Fields(4))), "#####0.0")
 						Mid(COEF_ACT1, Len(COEF_ACT1) - 1, 1) = "."
@@ -660,13 +674,13 @@ Partial Module mag2035
 						tdtenreg = CDate(Mid(structSSV(i).Fields(1), 7, 2) & "/" & Mid(structSSV(i).Fields(1), 5, 2) & "/" & Mid(structSSV(i).Fields(1), 3, 2))
 						Select Case ag_optccam2035
 							Case 0 'code acte 1
-								CODE_ACTL = Trim(structSSV(i).Fields(3))
+								CODE_ACTL = Trim(structSSV(i).Fields(2))
 							Case 1
 								'code acte 1
-								CODE_ACTL = Trim(structSSV(i).Fields(3))
+								CODE_ACTL = Trim(structSSV(i).Fields(2))
 							Case 2
 								'code acte 1
-								CODE_ACTL = Trim(structSSV(i).Fields(3))
+								CODE_ACTL = Trim(structSSV(i).Fields(2))
 						End Select
 						COEF_ACT1 = VB6.Format(arrondi1(Val(structSSV(i).Fields(3))), "#####0.0")
 						Mid(COEF_ACT1, Len(COEF_ACT1) - 1, 1) = "."
