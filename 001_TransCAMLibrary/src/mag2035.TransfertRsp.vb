@@ -42,7 +42,7 @@ Partial Module mag2035
 
         rsAutoinc = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
         ' No line is written when the return has no rows.
-        If rsAutoinc.EOF And rsAutoinc.BOF Then Exit Function
+        If rsAutoinc.EOF And rsAutoinc.BOF Then rsAutoinc.Close() : Exit Function
         Do While Not rsAutoinc.EOF
             nomfichpdf = videsinull(rsAutoinc.Fields("rec_nom_fichier"))
             ' The four amounts are summed, null fields count as zero, and the total is negated.
@@ -95,7 +95,7 @@ Partial Module mag2035
                         Else
                             temprenumfact = "FSE" & VB6.Format(zerosinull(rsAutoinc.Fields("fsecreation")), "####0")
                         End If
-                        libéllé = Left(videsinull(rsAutoinc.Fields("nompatient")) & " " & videsinull(rsAutoinc.Fields("prenompatient")), 34 - Len(nomfichpdf)) & " (" & nomfichpdf & ")"
+                        libéllé = Left(videsinull(rsAutoinc.Fields("nompatient")) & " " & videsinull(rsAutoinc.Fields("prenompatient")), Math.Max(0, 33 - Len(nomfichpdf))) & " (" & nomfichpdf & ")"
                     Case 2
                         ' Modes 2 and 3 use the first 8 characters of the received file name as
                         ' the reference.
@@ -121,7 +121,7 @@ Partial Module mag2035
                             Else
                                 temprenumfact = "F" & Right(VB6.Format(zerosinull(rsAutoinc.Fields("fsecreation")), "########0"), 7)
                             End If
-                            libéllé = Left(videsinull(rsAutoinc.Fields("nompatient")) & " " & videsinull(rsAutoinc.Fields("prenompatient")), 34 - Len(nomfichpdf)) & " (" & nomfichpdf & ")"
+                            libéllé = Left(videsinull(rsAutoinc.Fields("nompatient")) & " " & videsinull(rsAutoinc.Fields("prenompatient")), Math.Max(0, 33 - Len(nomfichpdf))) & " (" & nomfichpdf & ")"
                         End If
                 End Select
             End If
@@ -152,6 +152,7 @@ Partial Module mag2035
             End If
             rsAutoinc.MoveNext()
         Loop
+        rsAutoinc.Close()
     End Function
 	
     Function acteregroupementccam(ByRef entree As Object) As Boolean
@@ -208,6 +209,8 @@ Partial Module mag2035
             db.Close()
         End If
 ErrCompte:
+        If rs.State <> 0 Then rs.Close()
+        If db IsNot Nothing AndAlso db.State <> 0 Then db.Close()
     End Function
     ''' <summary>
     ''' Each parcodetpamoN entry must be exactly 9 characters: 2 for the regime, 3 for the caisse

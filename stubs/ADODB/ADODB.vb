@@ -38,6 +38,12 @@ Namespace ADODB
     Public Class Recordset
         Private Rs As DAO.Recordset
 
+        Public ReadOnly Property State As Integer
+            Get
+                Return If(Rs Is Nothing, ObjectStateEnum.adStateClosed, ObjectStateEnum.adStateOpen)
+            End Get
+        End Property
+
         Public Sub Open(Optional Source As Object = Nothing, Optional ActiveConnection As Object = Nothing, Optional CursorType As Integer = -1, Optional LockType As Integer = -1, Optional Options As Integer = -1)
             Rs = DirectCast(ActiveConnection, Connection).Db.OpenRecordset(CStr(Source), DAO.RecordsetTypeEnum.dbOpenSnapshot)
         End Sub
