@@ -72,6 +72,7 @@ Partial Module mag2035
                 Exit Function
             End If
         End If
+        Try
         keyetude = "general"
         nomkey = "optionrspag"
         GetPrivateProfileint(keyetude, nomkey, 0, tcecini)
@@ -96,7 +97,11 @@ Partial Module mag2035
             'récupération de la référence du réglement
             referencepa2035 = Replace(Trim(videsinull(Rst.Fields("libellevir1")) & " " & videsinull(Rst.Fields("libellevir2"))), ",", ".")
             'récupération de la date comptable
-            datedessoins = Format(CDate(videsinull(Rst.Fields("Datecomptable"))), "dd/MM/yyyy")
+            If IsDate(videsinull(Rst.Fields("Datecomptable"))) AndAlso Format(CDate(videsinull(Rst.Fields("Datecomptable"))), "dd/MM/yyyy") <> "01/01/0001" Then
+                datedessoins = Format(CDate(videsinull(Rst.Fields("Datecomptable"))), "dd/MM/yyyy")
+            Else
+                datedessoins = Format(CDate(videsinull(Rst.Fields("Datedessoins"))), "dd/MM/yyyy")
+            End If
             'export des lignes de detail si demande
             If exporterdetail Then
                 'écriture des lignes de détails 
@@ -111,10 +116,10 @@ Partial Module mag2035
                     If Not IsDate(videsinull(Rst.Fields("Datecomptable"))) Then
                         datetraitement = Format(CDate(videsinull(Rst.Fields("Datedessoins"))), "dd/MM/yyyy")
                     Else
-                        If Format(CDate(videsinull(Rst.Fields("Datecomptable"))), "") = "01/01/0001" Then
-                            datetraitement = Format(CDate(videsinull(Rst.Fields("Datecomptable"))), "dd/MM/yyyy")
-                        Else
+                        If Format(CDate(videsinull(Rst.Fields("Datecomptable"))), "dd/MM/yyyy") = "01/01/0001" Then
                             datetraitement = Format(CDate(videsinull(Rst.Fields("Datedessoins"))), "dd/MM/yyyy")
+                        Else
+                            datetraitement = Format(CDate(videsinull(Rst.Fields("Datecomptable"))), "dd/MM/yyyy")
                         End If
                     End If
                     ttvaseul = "01" 'condition uniquement definie en mode mutualiste
@@ -144,7 +149,7 @@ Partial Module mag2035
                     codeligne = " "
                     codejournalag2035 = ""
                     debitag2035 = " "
-                    datecomptable = Format(CDate(videsinull(Rst.Fields("Datecomptable"))), "dd/MM/yyyy")
+                    datecomptable = datedessoins
 
                     ' Each field is cut to a fixed maximum width. Text fields are quoted, while
                     ' the amount, tax and dates are not. The final payer|reference field is not
@@ -158,7 +163,7 @@ Partial Module mag2035
 
             ' The total covers every row, including rows whose detail line was skipped for a zero
             ' amount or because detail export is off.
-            montantagtot = montantagtot + Rst.Fields("montantact").Value + Rst.Fields("mtcomp").Value + Rst.Fields("mtalsace").Value + Rst.Fields("montantsup").Value
+            montantagtot = montantagtot + zerorsinull(Rst.Fields("montantact")) + zerorsinull(Rst.Fields("mtcomp")) + zerorsinull(Rst.Fields("mtalsace")) + zerorsinull(Rst.Fields("montantsup"))
             Rst.MoveNext()
         End While
         ' écriture de la ligne de total réglement
@@ -192,7 +197,9 @@ Partial Module mag2035
         Rst = Nothing
 
         ev79exportrsp = True
-        FileClose(3)
+        Finally
+            FileClose(3)
+        End Try
     End Function
     ''' <summary>
     ''' Returns -1 when the target folder does not exist, otherwise the number of lines written,
@@ -241,6 +248,7 @@ Partial Module mag2035
                 FileOpen(3, varag2035n, OpenMode.Output)
             End If
         End If
+        Try
         nbecritures = 0
         ' Val returns 0 for non-numeric text, so the query always gets a number. A bad noRSP
         ' selects identrsp 0 rather than failing.
@@ -281,10 +289,10 @@ Partial Module mag2035
                         Else
                             libelleag2035 = "FSE" & VB6.Format(zerosinull(Rst.Fields("fsecreation")), "####0")
                         End If
-                        ' Left throws when its length is negative, so this case only works when
-                        ' the reference is at most 34 characters long.
+                        ' The name is cut so that it and the bracketed reference fit in 36
+                        ' characters, and is left out when the reference alone is too long.
                         libelleutil = Left(videsinull(Rst.Fields("nompatient")) & " " & _
-                                           videsinull(Rst.Fields("prenompatient")), 34 - Len(referencepa2035)) & _
+                                           videsinull(Rst.Fields("prenompatient")), Max(0, 33 - Len(referencepa2035))) & _
                                                         " (" & referencepa2035 & ")"
                     Case 2
                         libelleag2035 = Left(referencepa2035, 8)
@@ -309,7 +317,7 @@ Partial Module mag2035
                         Else
                             libelleag2035 = "FSE" & VB6.Format(zerosinull(Rst.Fields("fsecreation")), "####0")
                             libelleutil = (Left(videsinull(Rst.Fields("nompatient")) & " " & _
-                                                videsinull(Rst.Fields("prenompatient")), 34 - Len(referencepa2035))) & _
+                                                videsinull(Rst.Fields("prenompatient")), Max(0, 33 - Len(referencepa2035)))) & _
                                                 " (" & referencepa2035 & ")"
                         End If
 
@@ -346,7 +354,10 @@ Partial Module mag2035
         Rst.Close()
         Rst = Nothing
         exportRSP_Ag2035 = nbecritures
-        FileClose(3)
+        Finally
+            If Rst IsNot Nothing Then Rst.Close()
+            FileClose(3)
+        End Try
 
     End Function
 
