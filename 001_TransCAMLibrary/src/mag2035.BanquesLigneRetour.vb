@@ -64,6 +64,8 @@ Partial Module mag2035
                     bd.Close()
                 Catch ex As Exception
                     MsgBox(" Erreur " & ex.Message & ". Impossible de charger les banques depuis Ag2035!", MsgBoxStyle.Critical, "Attention")
+                    If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
+                    If bd.State <> ADODB.ObjectStateEnum.adStateClosed Then bd.Close()
                     X = -1
                     Exit Function
                 End Try
@@ -114,6 +116,11 @@ Partial Module mag2035
                             MsgBox(" Erreur " & ex.Message & ". Impossible de charger les banques depuis Ag2035.", MsgBoxStyle.Critical, "Attention")
                     End Select
                 End If
+                If Not (bdag2035 Is Nothing) Then
+                    bdag2035.Close()
+                    bdag2035 = Nothing
+                End If
+                tb2035 = Nothing
                 X = -1
                 Exit Function
             End Try
@@ -191,6 +198,8 @@ Partial Module mag2035
             If IsNumeric(ligne.regleAMC) And IsNumeric(regamc) Then
                 ' The AMO and AMC amounts are summed, for example 12.5 + 3 gives "15.50".
                 regamc = Microsoft.VisualBasic.Compatibility.VB6.Format(CDbl(regamc) + CDbl(ligne.regleAMC), "######.00")
+            Else
+                regamc = Microsoft.VisualBasic.Compatibility.VB6.Format(CDbl(regamc), "######.00")
             End If
             ' Forces a dot as the decimal separator whatever the locale, for example "15,50"
             ' becomes "15.50". This assumes two decimals.
@@ -243,7 +252,9 @@ Partial Module mag2035
                     doss2 = ligne.patient & " " & ligne.prenom
                     If ligne.numFse <> "0" Then
                         doss2 = doss2 & " (FSE" & ligne.numFse & ")"
-                        doss2 = videsinull(rstrp.Fields("nompatient")) & " " & videsinull(rstrp.Fields("prenompatient")) & " (FSE " & Trim(Str(zerosinull(rstrp.Fields("fsecreation"))))
+                        If Not (rstrp Is Nothing) AndAlso Not rstrp.EOF Then
+                            doss2 = videsinull(rstrp.Fields("nompatient")) & " " & videsinull(rstrp.Fields("prenompatient")) & " (FSE " & Trim(Str(zerosinull(rstrp.Fields("fsecreation"))))
+                        End If
                     End If
             End Select
 
