@@ -86,7 +86,7 @@ Partial Module mag2035
                         titre = "Attention"
                         ctrl = MsgBoxStyle.YesNo + MsgBoxStyle.Exclamation
                         If MsgBox("Le fichier d'échange Ag2035 contient le resultat d'un export." & Chr(10) & Chr(13) & "Voulez vous l'effacer pour enregistrer ?", ctrl, titre) = MsgBoxResult.Yes Then
-                            Kill(Left(varag2035b, Len(varag2035b) - 10) & "ag2035.ag")
+                            Kill(varag2035c)
                         Else
                             Exit Function
                         End If
@@ -241,6 +241,8 @@ Partial Module mag2035
                                             Else
                                                 acte = videsinull(recordset_Renamed.Fields("codeag")) & ag_prf2035
                                             End If
+                                            recordset_Renamed.Close()
+                                            recordset_Renamed = Nothing
                                         Else
                                             acte = facfse.prest(saisiefse(indicefse).prestfac(indice2mad)).presta_Renamed & ag_prf2035
                                         End If
@@ -365,6 +367,8 @@ suivant2035:
                                 ' Patient payment: modereg 0 gives "0", 3 gives "7", and any other
                                 ' value gives "6". The bank code and a valid collection date are
                                 ' added only when a bank label exists.
+                                numdossier = ""
+                                identpatie = ""
                                 If ereglement.pai(ifrap).modereg = 0 Then
                                     refrepet = "0"
                                 Else
@@ -628,6 +632,7 @@ suivant2035:
             savag2035 = -1
             Exit Function
 err_savag2035:
+            FileClose(1)
             Select Case Err.Number
                     'déja ouvert read-write
                 Case 3051
