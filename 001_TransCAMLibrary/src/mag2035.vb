@@ -135,7 +135,7 @@ tratlien:
             jusqua = ""
             Exit Function
         End If
-        For i = 1 To Len(Trim(txt))
+        For i = 1 To Len(txt)
             If Mid(txt, i, 1) = lt Then
                 Exit For
             Else
@@ -181,19 +181,19 @@ tratlien:
                     ' Boucle de lecture jusqu'à la fin du fichier
                     Do Until FileSystem.EOF(3)
                         ' Reads one byte at a time. LF ends a line, CR is dropped, and PrintLine
-                        ' writes each kept line back with CRLF. Text after the last LF is never
-                        ' written.
+                        ' writes each kept line back with CRLF. Text after the last LF is
+                        ' written after the loop.
                         FileGet(3, tmp.Value)
                         If Asc(tmp.Value) = 10 Then
                             ' Numbers above 100000 are matched as "F"+number, others as
                             ' "FSE"+number. Str(123) gives " 123", hence Trim, giving "FSE123".
-                            ' Any line containing that text is dropped.
+                            ' Any line containing that text not followed by a digit is dropped.
                             If fse > 100000 Then
-                                If InStr(1, tmp2035, "F" & Trim(Str(fse))) = 0 Then
+                                If Not contientfse(tmp2035, "F" & Trim(Str(fse))) Then
                                     PrintLine(2, tmp2035)
                                 End If
                             Else
-                                If InStr(1, tmp2035, "FSE" & Trim(Str(fse))) = 0 Then
+                                If Not contientfse(tmp2035, "FSE" & Trim(Str(fse))) Then
                                     PrintLine(2, tmp2035)
                                 End If
                             End If
@@ -204,6 +204,7 @@ tratlien:
                             tmp2035 = tmp2035 & tmp.Value
                         End If
                     Loop
+                    If tmp2035 <> "" AndAlso Not contientfse(tmp2035, If(fse > 100000, "F", "FSE") & Trim(Str(fse))) Then PrintLine(2, tmp2035)
                     Log("Suppression fse ag2035 : fin traitement de tempag : " & My.Application.Info.DirectoryPath & "\tempag.ag OK")
                     ' Both files are closed before the copy so the temp file is complete and the
                     ' target is not held open.
@@ -215,6 +216,15 @@ tratlien:
                 End If
             End If
         End If
+    End Function
+
+    Private Function contientfse(ByVal ligne As String, ByVal cle As String) As Boolean
+        Dim p As Integer = InStr(1, ligne, cle)
+        Do While p > 0
+            If p + Len(cle) > Len(ligne) OrElse Not Char.IsDigit(ligne.Chars(p + Len(cle) - 1)) Then Return True
+            p = InStr(p + 1, ligne, cle)
+        Loop
+        Return False
     End Function
 
 End Module
