@@ -127,6 +127,7 @@ Public Class majSaisies
             Dim rs As Recordset = CCAM_db.OpenRecordset(req, RecordsetTypeEnum.dbOpenSnapshot)
             ' A template without its header row gets no list row.
             If rs.EOF Then
+                rs.Close()
                 Continue For
             End If
             Dim idps As String = videsinull(rs!idps)
@@ -138,9 +139,10 @@ Public Class majSaisies
                 ligne.UseItemStyleForSubItems = False
                 ligne.Text = saisie.Value
                 ligne.SubItems.Add(videsinull(rs2!nomprenom))
+                ligne.Tag = saisie.Key
                 ListeMaj.Items.Add(ligne)
-                rs2.Close()
             End If
+            rs2.Close()
             rs.Close()
         Next
         ' Every row starts selected, so updating without touching the selection applies to all.
@@ -255,8 +257,12 @@ Public Class majSaisies
                     End If
 
                 End While
+                ' charger_cps_manuelle has already closed it when the practitioner was found.
+                If snappass IsNot Nothing Then snappass.Close()
             End If
+            rs2A.Close()
         End If
+        rs.Close()
 
         rs2.Close()
 
@@ -279,20 +285,27 @@ Public Class majSaisies
             End If
             open_bddration()
 
-            Dim index As Integer = 0
             For Each saisie As KeyValuePair(Of Integer, String) In listeSaisiesModifiees
-                ' The i-th list row is taken to be the i-th dictionary entry, so Load must add
-                ' rows in the same order with none skipped.
-                If ListeMaj.SelectedIndices.Contains(index) Then
+                ' Each list row carries its template id in Tag, so skipped templates do not
+                ' shift the selection.
+                If estSelectionnee(saisie.Key) Then
                     remettreAuTarifDeReference(saisie)
                 End If
-                index += 1
             Next
         End If
 
         ' The form closes whether or not anything was selected.
         Me.Close()
     End Sub
+
+    Private Function estSelectionnee(id As Integer) As Boolean
+        For Each item As ListViewItem In ListeMaj.SelectedItems
+            If item.Tag IsNot Nothing AndAlso CInt(item.Tag) = id Then
+                Return True
+            End If
+        Next
+        Return False
+    End Function
 
     Private Sub btAnnuler_Click(sender As Object, e As EventArgs) Handles btAnnuler.Click
         Me.Close()
