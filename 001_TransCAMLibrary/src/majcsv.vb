@@ -86,11 +86,11 @@ Public Module majcsv
         fs.Close()
         Dim chaineImportee As String
         ' A leading 239 187 191 is the UTF-8 byte order mark; it is skipped. Without it the bytes
-        ' are read as ASCII, where any byte above 127 becomes "?".
+        ' are read as Windows-1252, the ANSI code page of these files.
         If bytes(0) = 239 And bytes(1) = 187 And bytes(2) = 191 Then
             chaineImportee = System.Text.Encoding.UTF8.GetString(bytes, 3, bytes.Count - 3)
         Else
-            chaineImportee = System.Text.Encoding.ASCII.GetString(bytes)
+            chaineImportee = System.Text.Encoding.GetEncoding(1252).GetString(bytes)
         End If
         ' Splitting on LF alone, then dropping a trailing CR below, accepts both LF and CRLF line
         ' endings.
@@ -105,8 +105,10 @@ Public Module majcsv
         Dim form As Integer
         n = 0
         nblignesignorees = 0
+        Dim ligneprise As Boolean
         Do
             bonneligne = True
+            ligneprise = False
             L = lines(n)
             If L.Length > 0 Then
                 If L(L.Length - 1) = Chr(13) Then
@@ -146,6 +148,7 @@ Public Module majcsv
                     ' straight into wrecord(nblignesw).
                     nblignesw = nblignesw + 1
                     ReDim Preserve wrecord(nblignesw)
+                    ligneprise = True
                     nb = 0
                     k = 1
                     'colonne 1 ACTION
@@ -346,7 +349,9 @@ Public Module majcsv
                 End If
             End If
             If Not bonneligne Then
-                nblignesw = nblignesw - 1
+                If ligneprise Then
+                    nblignesw = nblignesw - 1
+                End If
                 ' Counts blank and header lines as well as filtered ones.
                 nblignesignorees += 1
             End If
@@ -569,6 +574,10 @@ Public Module majcsv
                 End If
             End If
         Loop Until i >= listSelectionnes.Count
+        If rs IsNot Nothing Then
+            rs.Close()
+            rs = Nothing
+        End If
     End Sub
 
     ''' <summary>
@@ -618,10 +627,10 @@ Public Module majcsv
         If bytes(0) = 239 And bytes(1) = 187 And bytes(2) = 191 Then
             chaineImportee = System.Text.Encoding.UTF8.GetString(bytes, 3, bytes.Count - 3)
         Else
-            chaineImportee = System.Text.Encoding.ASCII.GetString(bytes)
+            chaineImportee = System.Text.Encoding.GetEncoding(1252).GetString(bytes)
         End If
         Dim lines As String() = chaineImportee.Split(vbLf)
-        ReDim wrecord(0)
+        ReDim wrecordc(0)
         nblignesw = 0
         Cursor.Current = Cursors.WaitCursor
         Dim L As String
@@ -632,9 +641,11 @@ Public Module majcsv
         Dim w As Integer
         Dim trouve As Boolean
         Dim v As Integer
+        Dim ligneprisec As Boolean
         n = 0
         Do
             bonneligne = True
+            ligneprisec = False
             L = lines(n)
             If L.Length > 0 Then
                 If L(L.Length - 1) = Chr(13) Then
@@ -664,6 +675,7 @@ Public Module majcsv
                 Else
                     nblignesw = nblignesw + 1
                     ReDim Preserve wrecordc(nblignesw)
+                    ligneprisec = True
                     nb = 0
                     k = 1
                     'colonne 1 ACTION
@@ -800,6 +812,9 @@ Public Module majcsv
                     End If
                 End If
             End If
+            If Not bonneligne And ligneprisec Then
+                nblignesw = nblignesw - 1
+            End If
             ' Incremented after the line is handled, unlike the conventions loop; the exit test is
             ' the same.
             n += 1
@@ -907,7 +922,11 @@ Public Module majcsv
                             rs.Fields("libelleOC").Value = Left(wrecordc(k).wlibelleOC, 30)
                         End If
                         rs.Fields("typconv").Value = Trim(wrecordc(k).wtypconv)
-                        rs.Fields("Libelletyp").Value = wrecordc(k).wlibelletyp
+                        If Len(wrecordc(k).wlibelletyp) <= 30 Then
+                            rs.Fields("Libelletyp").Value = wrecordc(k).wlibelletyp
+                        Else
+                            rs.Fields("Libelletyp").Value = Left(wrecordc(k).wlibelletyp, 30)
+                        End If
                         rs.Fields("critsec").Value = wrecordc(k).wcritsec
                         rs.Fields("orgsignataire").Value = wrecordc(k).worgsignataire
                         rs.Fields("libelleOS").Value = wrecordc(k).wlibelleOS
@@ -926,9 +945,9 @@ Public Module majcsv
     End Sub
 
     ''' <summary>
-    ''' Tells whether mutuelles4 already holds a convention for this line. It always filters on the
-    ''' card's specialty; every other criterion applies only when its field is non-empty, so empty
-    ''' fields widen the match.
+    ''' Tells whether mutuelles4 already holds a convention for this line. It filters on the card's
+    ''' specialty, or on a null specialty when no card is present; every other criterion applies
+    ''' only when its field is non-empty, so empty fields widen the match.
     ''' </summary>
     Private Function CSVconventionExiste(ByRef ligne As Integer) As Boolean
         Dim rsc As Recordset
@@ -936,9 +955,14 @@ Public Module majcsv
 
         Dim sqlcumul As String
 
-        sqlcumul = "select * from mutuelles4 where " &
-             "specialite=" & situcps(situec).Fields(13) &
-             " and identsignataire='" & Replace(wrecord(ligne).widentsignataire, "'", "''") & "'"
+        If cpspresente <> False Then
+            sqlcumul = "select * from mutuelles4 where " &
+                 "specialite=" & situcps(situec).Fields(13) &
+                 " and identsignataire='" & Replace(wrecord(ligne).widentsignataire, "'", "''") & "'"
+        Else
+            sqlcumul = "select * from mutuelles4 where " &
+                 "specialite is null and identsignataire='" & Replace(wrecord(ligne).widentsignataire, "'", "''") & "'"
+        End If
 
         If wrecord(ligne).wconventiongroupee <> "" Then
             sqlcumul = sqlcumul & " and " &
