@@ -13,9 +13,11 @@ Module mbiolog
 
         If resBio.EOF And resBio.BOF Then
             MsgBox("On ne connait pas le tarif de base de la prestation B")
+            resBio.Close()
             Exit Sub
         End If
         tafb = resBio.Fields("prix_acte").Value
+        resBio.Close()
 
 
         sql = "select * from tnb order by code"
@@ -60,6 +62,7 @@ Module mbiolog
                     rb.Update()
                 End If
             End If
+            rb.Close()
             resnab.MoveNext()
         Loop
         Cursor.Current = Cursors.Default
