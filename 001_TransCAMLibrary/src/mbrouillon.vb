@@ -72,6 +72,7 @@ Module mbrouillon
         For indsto1 = 0 To 201
             If Strfse.saisiefse(indsto1).prestasaisie = "" Then Exit For
             indsto = indsto + 1
+            If indsto > UBound(brouillon) Then ReDim Preserve brouillon(indsto)
             ReDim brouillon(indsto).Fields(3)
             brouillon(indsto).FieldsCount = 4
             brouillon(indsto).Type = 9999
@@ -84,6 +85,7 @@ Module mbrouillon
                 ' empty prestation ends the list for that line.
                 If Strfse.facfse.prest(Strfse.saisiefse(indsto1).prestfac(indsto2)).presta_Renamed = "" Then Exit For
                 indsto = indsto + 1
+                If indsto > UBound(brouillon) Then ReDim Preserve brouillon(indsto)
                 ReDim brouillon(indsto).Fields(4)
                 brouillon(indsto).FieldsCount = 5
                 brouillon(indsto).Type = 9998
@@ -98,6 +100,7 @@ Module mbrouillon
         Next
         ' The Type 0 record ends the list. The reload loop stops only when it meets it.
         indsto = indsto + 1
+        If indsto > UBound(brouillon) Then ReDim Preserve brouillon(indsto)
         ReDim brouillon(indsto).Fields(0)
         brouillon(indsto).FieldsCount = 1
         brouillon(indsto).Type = 0
@@ -138,6 +141,7 @@ Module mbrouillon
             Strfse.facfse.ident.idprescription = Trim(videsinull(rsbr.Fields("SDES_idprescription")))
             Strfse.facfse.ident.nomprescrip = Trim(videsinull(rsbr.Fields("sdes_nom_prescript")))
         End If
+        rsbr.Close()
 
         'charger les actes au brouillon
         Dim I As Integer
@@ -201,15 +205,17 @@ Module mbrouillon
             ' read from.
             codestock = rsbr.Fields("sdes_code").Value
             rsbr.Delete()
-            ' After Delete there is no current record, so the loop goes back to the first
+            ' After Delete there is no current record, so the loop moves on to the next
             ' remaining row until EOF.
-            rsbr.MoveFirst()
+            rsbr.MoveNext()
             sqlstr = "select * from " & ractable & "_FSE where SFSE_CODE_STOCK=" & Trim(codestock) & ""
             rsux = base_brouillon.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
             While Not (rsux.EOF)
                 rsux.Delete()
-                rsux.MoveFirst()
+                rsux.MoveNext()
             End While
+            rsux.Close()
         End While
+        rsbr.Close()
     End Sub
 End Module
