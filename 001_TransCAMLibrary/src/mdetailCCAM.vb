@@ -688,23 +688,24 @@ Public Module mdetailCCAM
         gsv3.TypeDeGroupe = 3121
         gsv3.NombreDeChamps = 1
         gsv3.Champ(0) = code
+        erreur = False
 
         ret1 = FISISV_SRT_CommencerZoneEntree()
         ret = -1 : lig1 = ""
-        If TrapSSVError(ret1, ret, lig1) <> 0 Then : Return False : End If
+        If TrapSSVError(ret1, ret, lig1) <> 0 Then : erreur = True : Return False : End If
 
         ret1 = FISISV_SRT_CompleterZoneEntree(g3121.Buffer, CInt(g3121.Taillebuffer))
         ret = -1 : lig1 = ""
-        If TrapSSVError(ret1, ret, lig1) <> 0 Then : Return False : End If
+        If TrapSSVError(ret1, ret, lig1) <> 0 Then : erreur = True : Return False : End If
 
         ret1 = FISISV_SRT_CompleterZoneEntree(gsv3.Buffer, CInt(gsv3.Taillebuffer))
         ret = -1 : lig1 = ""
-        If TrapSSVError(ret1, ret, lig1) <> 0 Then : Return False : End If
+        If TrapSSVError(ret1, ret, lig1) <> 0 Then : erreur = True : Return False : End If
 
         lig1 = "TB09-1"
         ret1 = FISISV_SRT_ConsulterDonnee(lig1, VB6.Format(dateReference, "yyyymmdd"))
         ret = -1 : lig1 = ""
-        If TrapSSVError(ret1, ret, lig1) <> 0 Then : Return False : End If
+        If TrapSSVError(ret1, ret, lig1) <> 0 Then : erreur = True : Return False : End If
 
         Dim output As String = New String(" "c, 1000)
         Dim resu As Integer = FISISV_RecupStruct(0, output, 1000)
@@ -1070,6 +1071,7 @@ Public Module mdetailCCAM
         If reponse.EOF And reponse.BOF Then
             existe = False
         End If
+        reponse.Close()
         Return existe
     End Function
 
@@ -1108,6 +1110,7 @@ Public Module mdetailCCAM
                     Next
                 End If
             End If
+            lreponse.Close()
 
 
         Next
