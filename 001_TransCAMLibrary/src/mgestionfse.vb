@@ -105,6 +105,8 @@ Module mGestionFse
         rs = bdd.OpenRecordset("select * from stockage_des where sdes_code = " & Val(sdre) & "", DAO.RecordsetTypeEnum.dbOpenDynaset)
         If rs.EOF Then
             MsgBox("ERREUR : La DRE numéro " & Val(sdre) & " n'a pas été trouvée.", vbExclamation Or vbOKOnly, "TransCAM")
+            rs.Close()
+            rsident.Close()
             Exit Sub
         End If
 
@@ -119,6 +121,8 @@ Module mGestionFse
         If rs.Fields("sdes_ident_ps").Value = rsident.Fields("noidentfac").Value OrElse MsgBox("ATTENTION : Cette DRE a été créée par le praticien " & rs.Fields("sdes_ident_ps").Value & " (" & rs.Fields("sdes_nom_prat").Value & ")" & vbCrLf & vbCrLf & "Voulez-vous créer la DRE d'annulation ou de rectification en mode désynchronisé ?", vbQuestion Or vbYesNo Or vbCritical, "TransCAM") <> vbNo Then
             If rs.Fields("sdes_type_facture").Value <> 2 Then
                 MsgBox("ERREUR : La facture numéro " & Val(sdre) & " n'est pas une DRE.", vbExclamation Or vbOKOnly, "TransCAM")
+                rs.Close()
+                rsident.Close()
                 Exit Sub
             End If
 
@@ -126,11 +130,15 @@ Module mGestionFse
             ' in the ini file is nonzero.
             If (rs.Fields("sdes_transmise").Value = False) And (GetPrivateProfileint("FORCAGE_DEBUG", "DRE_RA_NE", 0, tcecini) = 0) Then
                 MsgBox("ERREUR : La DRE numéro " & Val(sdre) & " n'a pas été transmise.", vbExclamation Or vbOKOnly, "TransCAM")
+                rs.Close()
+                rsident.Close()
                 Exit Sub
             End If
 
             ' Passe en mode exceptionnel : on supprime les informations de paiement
             ' Ceci pour empécher que l'assurance maladie exige un justificatif
+            rs.Close()
+            rs = Nothing
             codeStockAnnul = DupliquerStockageversdegrade(bdd, "stockage", Val(sdre), True, False)
 
 
@@ -194,6 +202,8 @@ Module mGestionFse
             End If
 
         End If ' demande de création (en mode dégradé)
+        If Not rs Is Nothing Then rs.Close()
+        rsident.Close()
     End Sub
 
     ''' <summary>
@@ -304,6 +314,8 @@ Module mGestionFse
                                                 formerTypeOK = SecuriserFactureStockee(bdd, "stockage", numFseEnCours)
                                             End If
                                         End If
+                                        rs.Close()
+                                        rs = Nothing
                                     End If
                                 End If
                                 rsautres.MoveNext()
@@ -456,6 +468,8 @@ errsignerfse:
 
         rsdre.Close()
         rsdre = Nothing
+        rsfse.Close()
+        rsfse = Nothing
 
         ' True is always returned. A claim with no unsigned block still produces a line of nine
         ' empty columns.
@@ -511,9 +525,9 @@ errsignerfse:
 
                 titre = "TransCAM"
                 messageBoite = MsgBoxStyle.YesNo Or MsgBoxStyle.Question Or MsgBoxStyle.DefaultButton2
-                If rsfse.Fields("SDES_NO_FSE_ASSOCIEE").Value <> 0 Then
+                If NullDonneZero(rsfse.Fields("SDES_NO_FSE_ASSOCIEE")) <> 0 Then
                     texteBoite = "Vous allez restaurer la DRE N° " & rsfse.Fields("SDES_CODE").Value & " et sa FSE associée. Les informations de réglement et de paiement seront restaurées si elles n'ont pas été supprimées lors de l'annulation." & vbCrLf & vbCrLf & "Etes-vous sûr de vouloir continuer ?"
-                ElseIf rsfse.Fields("SDES_NO_DRE_ASSOCIEE").Value <> 0 Then
+                ElseIf NullDonneZero(rsfse.Fields("SDES_NO_DRE_ASSOCIEE")) <> 0 Then
                     texteBoite = "Vous allez restaurer la FSE N° " & rsfse.Fields("SDES_CODE").Value & " et sa DRE associée. Les informations de réglement et de paiement seront restaurées si elles n'ont pas été supprimées lors de l'annulation." & vbCrLf & vbCrLf & "Etes-vous sûr de vouloir continuer ?"
                 Else
                     texteBoite = "Vous allez restaurer la facture N° " & rsfse.Fields("SDES_CODE").Value & ". Les informations de réglement et de paiement seront restaurées si elles n'ont pas été supprimées lors de l'annulation." & vbCrLf & vbCrLf & "Etes-vous sûr de vouloir continuer ?"
@@ -535,6 +549,7 @@ errsignerfse:
                         rstr.Fields("SDES_ANNULEE").Value = False
                         rstr.Update()
                     End If
+                    rstr.Close()
                 ElseIf zerosinull(rsfse.Fields("SDES_NO_DRE_ASSOCIEE")) Then
                     rstr = base_envoi.OpenRecordset("select * from stockage_des where SDES_CODE = " & rsfse.Fields("SDES_NO_DRE_ASSOCIEE").Value, DAO.RecordsetTypeEnum.dbOpenDynaset)
                     If Not rstr.EOF Then
@@ -542,6 +557,7 @@ errsignerfse:
                         rstr.Fields("SDES_ANNULEE").Value = False
                         rstr.Update()
                     End If
+                    rstr.Close()
                 End If
                 Return True
             End If
@@ -624,6 +640,7 @@ errsignerfse:
                         End If
                     End If
                 End If
+                rstr.Close()
             ElseIf zerosinull(rsfse.Fields("SDES_NO_DRE_ASSOCIEE")) Then
                 rstr = base_envoi.OpenRecordset("select * from stockage_des where SDES_CODE = " & rsfse.Fields("SDES_NO_DRE_ASSOCIEE").Value, DAO.RecordsetTypeEnum.dbOpenDynaset)
                 If Not rstr.EOF Then
@@ -639,6 +656,7 @@ errsignerfse:
                         End If
                     End If
                 End If
+                rstr.Close()
             End If
 
             Return True
@@ -683,7 +701,7 @@ errsignerfse:
         ' Blocks of other types always pass, as do criteria left empty or zero. A single failing
         ' block is enough for the caller to reject the whole claim.
         If bloc.Type = 1160 And params.nirBenef.Length > 0 Then
-            If bloc.Fields(0) + bloc.Fields(1) <> params.nirBenef.Length Then
+            If bloc.Fields(0) + bloc.Fields(1) <> params.nirBenef Then
                 Return False
             End If
         ElseIf bloc.Type = 1130 And params.rangNaissance > 0 Then
@@ -731,6 +749,7 @@ errsignerfse:
         Dim numFse As Integer = -1
         Dim okFse As Boolean = True
         Dim nblues As Integer = 0
+        Dim nbluesAverti As Integer = 0
 
         Dim rs As DAO.Recordset
         Dim sreq As String = "select * from stockage_FSE where (SFSE_SIGNEE = false) order by SFSE_CODE"
@@ -770,7 +789,8 @@ errsignerfse:
             End If
 
             'cette fonction est trop longue
-            If nblues Mod 2000 = 0 Then
+            If nblues Mod 2000 = 0 AndAlso nblues <> nbluesAverti Then
+                nbluesAverti = nblues
                 If MessageBox.Show("Attention un grand nombre de fse sont présentes, voulez vous continuer ?", "Attention", MessageBoxButtons.YesNo) = DialogResult.No Then
                     rs.Close()
                     rs = Nothing
