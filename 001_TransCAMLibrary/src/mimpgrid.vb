@@ -47,6 +47,7 @@ Public Module mimpgrid
     Public linesPerPage As Integer = 72
     Public fgtitre() As String
     Private WithEvents PrintDocumentfisigrille As New PrintDocument
+    Private mi_imprimante As Printer ' imprimante commune pour l'impression directe
     ''' <summary>
     ''' The document whose printer settings the printing of other files (the SCOR attachments) uses and
     ''' keeps from one file to the next.
@@ -78,7 +79,7 @@ Public Module mimpgrid
         Dim lung As Short
         Dim lung1 As Short
 
-        imp = New Printer
+        imp = imprimantecommune()
         ' on se positionne sur la ligne ad hoc
         milignei = ""
 
@@ -153,13 +154,17 @@ Public Module mimpgrid
         End If
 
     End Sub
+    Private Function imprimantecommune() As Printer
+        If mi_imprimante Is Nothing Then mi_imprimante = New Printer
+        Return mi_imprimante
+    End Function
     Public Sub aperculigne(ByRef Texte As Object, ByRef ligne As Object)
 
     End Sub
     Public Sub eject()
         Dim i As Short
         Dim imp As Printer
-        imp = New Printer
+        imp = imprimantecommune()
         Select Case mi_optapercu
             Case 0
                 imp.NewPage()
@@ -235,7 +240,7 @@ Public Module mimpgrid
         Dim n As Short
         Dim nligne As Integer
 
-        imp = New Printer
+        imp = imprimantecommune()
         ngrille.Row() = 0
         For i = 0 To ngrille.Cols - 1
             ngrille.col() = i
@@ -283,6 +288,7 @@ Public Module mimpgrid
         If mi_optapercu <> 1 Then imprimeligne("")
         For nligne = 1 To ngrille.Rows - 1
             If tableauselection(nligne) Then
+                If mi_optapercu <> 1 And mi_nlpage >= mi_maxlpage Then entetedatepage(entete, dateedition)
                 impression_ligne_grille_variable(ngrille, nligne)
             End If
         Next
@@ -301,7 +307,7 @@ Public Module mimpgrid
         Dim ncar As Integer
         Dim imp As Printer
         Dim lignei As Object
-        imp = New Printer
+        imp = imprimantecommune()
         Dim c As New VB6.FixedLengthString(1)
         Select Case mi_optapercu
             Case -1
@@ -425,6 +431,7 @@ Public Module mimpgrid
 
         ligneencours = 0 : numeropage = 0 : fgtitre = titre
 
+        If wfont IsNot Nothing Then wfont.Dispose()
         wfont = New Font(police, taille)
 
         wpen = Pens.Black
@@ -591,7 +598,7 @@ Public Module mimpgrid
             End If
             ligneencours = ligneencours + 1
             deplagauche = e.MarginBounds.Left / 15
-            wligneencours = wligneencours + 1
+            If wokalimp = True Then wligneencours = wligneencours + 1
         Loop
         ' The last batch's subtotal is printed only on the page that uses up the final row.
         If ligneencours = fgr.RowCount Then
