@@ -36,10 +36,10 @@ Module modVersion
 	Private Declare Sub CopyMemory Lib "kernel32" Alias "RtlMoveMemory" (ByRef pDest As VERINFO, <System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.AnsiBStr)> ByVal pSource As String, ByVal ByteLen As Integer)
 	
 	Public Structure tVersionInfo
-		Dim v1 As Short
-		Dim v2 As Short
-		Dim v3 As Short
-		Dim v4 As Short
+		Dim v1 As Integer
+		Dim v2 As Integer
+		Dim v3 As Integer
+		Dim v4 As Integer
 	End Structure
 	
 	
