@@ -49,9 +49,9 @@ Public Module modimp
         Wcroix = VB.Left(Wcroix, Len(Wcroix) - 1)
         varint = InStr(Wcroix, ",")
         If Trim(Wcroix) <> "" Then
-            ' Unlike printer_X and printer_Y, this position and the margins go to DrawString
-            ' without dividing by rapportimpression.
-            e.Graphics.DrawString("X", wfont, wpen.Brush, VB.Left(Wcroix, varint - 1) + vmargeg, VB.Right(Wcroix, Len(Wcroix) - varint) + vmargeh)
+            ' Like printer_X and printer_Y, this position and the margins are divided by
+            ' rapportimpression.
+            e.Graphics.DrawString("X", wfont, wpen.Brush, (VB.Left(Wcroix, varint - 1) + vmargeg) / rapportimpression, (VB.Right(Wcroix, Len(Wcroix) - varint) + vmargeh) / rapportimpression)
         End If
     End Sub
 
@@ -125,6 +125,7 @@ Public Module modimp
         vmargeg = Val(VB6.Format((VB.Left(Wcroix, Len(Wcroix) - 1)), "###0.00") * 56.7)
         pd.DefaultPageSettings.Margins.Left = vmargeg
 
+        Wcroix = Space(254)
         wsection = wsverso
         wchamp = "police"
         lpDefault = ""
@@ -181,7 +182,7 @@ Public Module modimp
         lpDefault = "1 "
         hndpass = GetPrivateProfileString(wsection, wchamp, lpDefault, Wcroix, 250, fisisoinini)
         Wcroix = Trim(Wcroix)
-        If UCase(VB.Right(Wcroix, 4)) = "1" Then
+        If UCase(VB.Left(Wcroix, Len(Wcroix) - 1)) = "1" Then
             ' A nonzero msg_page makes each later page stop for the user to insert the next form.
             msg_page = True
         Else
@@ -476,10 +477,9 @@ Public Module modimp
         pa_reimp = MsgBoxResult.Yes
 
 
-        ' Same rapportx key as in imp_nou_feuille, but divided by 10 instead of 100. The defaults
-        ' give 14.5 and 14.4, while a value set in the file gives ratios ten times apart between
-        ' the two paths.
-        rapportimpression = GetPrivateProfileint("impressions", "rapportx", 145, fisisoinini) / 10
+        ' Same rapportx key as in imp_nou_feuille, also divided by 100. The defaults give 14.5
+        ' and 14.4, while a value set in the file gives the same ratio in both paths.
+        rapportimpression = GetPrivateProfileint("impressions", "rapportx", 1450, fisisoinini) / 100
 
         innumfse = nofse
 
@@ -499,6 +499,8 @@ Public Module modimp
         If rsdes.EOF Or rsfse.EOF Then
             Dim msgboffibench0 As MsgBoxResult
             msgboffibench0 = MsgBox("La feuille de soins N° " & innumfse & " n'a pas été stockée ou n'est pas signée.", MsgBoxStyle.Exclamation, "Copie d'une feuille de soins")
+            rsdes.Close()
+            rsfse.Close()
             reimpression_en_cours = False
             Return False
         End If
@@ -819,8 +821,8 @@ Public Module modimp
                 p = p + 1
             End While
 
-            ' Same rounding as in imp_nou_feuille. nbp is the total shown in the page label.
-            nbp = (p / nblignesfseimp) + 1
+            ' Whole pages needed for p entries. nbp is the total shown in the page label.
+            nbp = ((p - 1) \ nblignesfseimp) + 1
             nbc2 = impnfimp_i ' numero du tarif on continue la ou l'on en est.
             ' The page number comes from the entries already printed: after one full page of 2
             ' lines, impnfimp_i is 2 and ntp is 2.
@@ -959,6 +961,8 @@ Public Module modimp
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 
 
+        rsdes.Close()
+        rsfse.Close()
         reimpression_en_cours = False
         Return False
 
@@ -1568,6 +1572,8 @@ Public Module modimp
                 rs.MoveFirst()
                 radiaion = Videsinull(rs.fields("identification"))
             End If
+            rs.Close()
+            rs = Nothing
             radia_ion = radia_ion & radiaion
             varpkg = ""
             i = 0
@@ -1694,9 +1700,9 @@ Public Module modimp
             Waltere = Left(Waltere, varint)
             varint = InStr(Waltere, ",")
             If Waltere <> "" Then
-                ' X is the right edge: the measured width is subtracted, so with X 1500 and width
-                ' 300 the text starts at 1200. No margins or rapportimpression apply here.
-                e.Graphics.DrawString(Texte, wfont, wpen.Brush, Mid(Waltere, 1, varint - 1) - e.Graphics.MeasureString(Texte, wfont).Width, CDbl(Right(Waltere, Len(Waltere) - varint)))
+                ' X is the right edge: the measured width is subtracted from the position given
+                ' by printer_X, with margins and rapportimpression applied.
+                e.Graphics.DrawString(Texte, wfont, wpen.Brush, printer_X("r" & numero, 0) - e.Graphics.MeasureString(Texte, wfont).Width, printer_Y("r" & numero, 0))
             End If
         End If
     End Sub
