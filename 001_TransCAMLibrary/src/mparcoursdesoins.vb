@@ -355,7 +355,7 @@ Public Module mparcoursdesoins
                                             'du taux sur BR majore de 50% a l'assurlocal
                                             'du taux sur BR majoré de 20% minimum 5 euros
 
-                                            If DateAndTime.DateDiff(DateInterval.Day, CDate(saisiefse(ind1).datesaisie), CDate("31/01/2009")) > 0 Then
+                                            If DateAndTime.DateDiff(DateInterval.Day, CDate(saisiefse(ind1).datesaisie), CDate("31/01/2009")) < 0 Then
 
                                                 'selon avenant du 08/01/2009, depuis le 01/02/2009 taux de section 1 de 20% minimum 5 euros
                                                 If 5 > arrondi1((arrondi1(facfse.prest(saisiefse(ind1).prestfac(ind2)).baseremb) * 20 / 100)) Then
@@ -374,7 +374,7 @@ Public Module mparcoursdesoins
 
                                                 End If
 
-                                            ElseIf DateAndTime.DateDiff(DateInterval.Day, CDate(saisiefse(ind1).datesaisie), CDate("01/01/2007")) > 0 Then
+                                            ElseIf DateAndTime.DateDiff(DateInterval.Day, CDate(saisiefse(ind1).datesaisie), CDate("01/01/2007")) <= 0 Then
 
                                                 'cette condition doit etre testé avant celle de 2007, car test sur date systeme
                                                 'si le montant de remboursement est superieur au plafond, le mtm est de 5€
@@ -700,6 +700,7 @@ Public Module mparcoursdesoins
                 MsgBox("Erreur lors de la recherche en table T152 " + Str(numero))
                 Log("Erreur lors de la recherche en table T152 " + Str(numero))
                 patientconcerne = False
+                rs.Close()
                 rs = Nothing
                 Exit Function
             End Try
@@ -707,7 +708,7 @@ Public Module mparcoursdesoins
             MsgBox("Erreur lors de la recherche en table T152 " + Str(numero))
             Log("Erreur lors de la recherche en table T152 " + Str(numero))
             patientconcerne = False
-            rs.Close()
+            If rs IsNot Nothing Then rs.Close()
             rs = Nothing
             Exit Function
         End Try
@@ -914,6 +915,8 @@ Public Module mparcoursdesoins
                                 If Not (rs5bis.EOF And rs5bis.BOF) Then
                                     conditionurgence = True
                                 End If
+                                rs5bis.Close()
+                                rs5bis = Nothing
                             Next
 
 
@@ -926,6 +929,8 @@ Public Module mparcoursdesoins
                             If Not (rs5bis.EOF And rs5bis.BOF) Then
                                 conditionurgence = True
                             End If
+                            rs5bis.Close()
+                            rs5bis = Nothing
 
                         End If
                     End If
