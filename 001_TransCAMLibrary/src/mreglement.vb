@@ -355,6 +355,7 @@ Public Module mreglement
         ' At most nine partial payments are accepted, stored in slots 1 to 9 of ereglement.pai.
         ereglement.nbpai = ereglement.nbpai + 1
         If ereglement.nbpai > 9 Then
+            ereglement.nbpai = ereglement.nbpai - 1
             MsgBox("Plus de règlement partiel possible")
             reglementpartiel = -1
             Exit Function
