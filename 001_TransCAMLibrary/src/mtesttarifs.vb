@@ -254,7 +254,7 @@ Public Module mtesttarifs
                                     End If
 
                                     If tdtt = 1 Or tdtt = 2 Or tdtt = 3 Then
-                                        saisiefse(0).ald = "N"
+                                        saisiefse(0).ald = "O"
                                         calculbasetauxremb()
                                         If saisiefse(0).prestfac(tactt) = 0 Then Exit For
                                         If facfse.prest(saisiefse(0).prestfac(tactt)).presta_Renamed <> "" Then
@@ -313,7 +313,7 @@ Public Module mtesttarifs
                                 End If
 
                                 If tdtt = 1 Or tdtt = 2 Or tdtt = 3 Then
-                                    saisiefse(0).ald = "N"
+                                    saisiefse(0).ald = "O"
                                     calculbasetauxremb()
                                     If saisiefse(0).prestfac(tactt) = 0 Then Exit For
                                     If facfse.prest(saisiefse(0).prestfac(tactt)).presta_Renamed <> "" Then
@@ -441,6 +441,7 @@ Public Module mtesttarifs
         dbss = bdd.OpenRecordset("select * from saisie_actesE where specialite='" & Replace(specialiteDebut, "'", "''") & "' order by acte_saisi", DAO.RecordsetTypeEnum.dbOpenSnapshot)
         If dbss.EOF And dbss.BOF Then
             MsgBox("Verifiez la spécialité de départ ... aucun acte trouvé")
+            dbss.Close()
             Exit Sub
         End If
         Do While Not dbss.EOF
@@ -457,8 +458,10 @@ Public Module mtesttarifs
                 dbss1.Fields("specialite").Value = specialiteFin
                 dbss1.Update()
             End If
+            dbss1.Close()
             dbss.MoveNext()
         Loop
+        dbss.Close()
     End Sub
 
 End Module
