@@ -318,7 +318,7 @@ Public Module patient_base
                     snap_perioc = base_patient.OpenRecordset(dbsql4, RecordsetTypeEnum.dbOpenDynaset, dbOptions)
                     While Not snap_perioc.EOF
                         snap_perioc.Delete()
-                        snap_perioc.MoveFirst()
+                        snap_perioc.MoveNext()
                     End While
                     Dim compteur As Integer
                     For compteur = 1 To VITALE.cbenef(indpati).nbpercc
@@ -527,6 +527,8 @@ Public Module patient_base
                 sc_patient.MoveFirst()
                 idpat = sc_patient.Fields("maxid").Value + 1
             End If
+            sc_patient.Close()
+            sc_patient = Nothing
             dbsql1 = "select * from patient where identifiant=" & Microsoft.VisualBasic.Trim(Str(idpat))
             db_dyna_patient(dbsql1)
             If dyna_patient.EOF And dyna_patient.BOF Then
@@ -694,7 +696,17 @@ Public Module patient_base
                     Else
                         epanom = ""
                     End If
-                    datestr = CDate(dyna_patient.Fields("dnaiss").Value).ToString("dd/MM/yyyy")
+                    ' As in the first search: without a usable dnaiss, an eight-character
+                    ' datelunaire is shown, anything else "??/??/????".
+                    If Not IsDate(videsinull(dyna_patient.Fields("dnaiss"))) Then
+                        If Len(videsinull(dyna_patient.Fields("datelunaire"))) = 8 Then
+                            datestr = Mid(dyna_patient.Fields("datelunaire").Value, 7, 2) & "/" & Mid(dyna_patient.Fields("datelunaire").Value, 5, 2) & "/" & Left(dyna_patient.Fields("datelunaire").Value, 4)
+                        Else
+                            datestr = "??/??/????"
+                        End If
+                    Else
+                        datestr = CDate(dyna_patient.Fields("dnaiss").Value).ToString("dd/MM/yyyy")
+                    End If
 
                     retourListePatients.Add(datestr & Space(4) & dyna_patient.Fields("nom").Value & epanom & Chr(9) & dyna_patient.Fields("prenom").Value)
                     listeIdentifiantsPatients.Add(CInt(dyna_patient.Fields("identifiant").Value))
@@ -724,6 +736,8 @@ Public Module patient_base
 
         If sn_confrere.BOF And sn_confrere.EOF Then
             MsgBox("Confrère non trouvé !!")
+            sn_confrere.Close()
+            sn_confrere = Nothing
             Return False
         Else
             If MsgBox("Confirmez-vous la suppression du confrère " & nomOriente & " " & prenomOriente & vbCrLf & "ATTENTION TOUTES LES ASSOCIATIONS AVEC LES PATIENTS SERONT PERDUES !!!", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
@@ -738,12 +752,18 @@ Public Module patient_base
                         snap_medtraitant.MoveNext()
                     End While
                 End If
+                snap_medtraitant.Close()
+                snap_medtraitant = Nothing
                 sn_confrere.Delete()
+                sn_confrere.Close()
+                sn_confrere = Nothing
                 nomOriente = ""
                 prenomOriente = ""
                 Return True
             End If
         End If
+        sn_confrere.Close()
+        sn_confrere = Nothing
         Return False
 
     End Function
@@ -766,12 +786,16 @@ Public Module patient_base
         dbsql1 = "select * from confrere where identconfrere=" & Trim(Str(listeIdentifiantsOriente(indexListe)))
         snapconfrere = base_patient.OpenRecordset(dbsql1, RecordsetTypeEnum.dbOpenSnapshot, dbOptions)
         If snapconfrere.EOF = True Then
+            snapconfrere.Close()
+            snapconfrere = Nothing
             Return Nothing
         End If
         Dim enregOriente As infoOriente
         enregOriente = New infoOriente
         enregOriente.nom = videsinull(snapconfrere.Fields("nom"))
         enregOriente.prenom = videsinull(snapconfrere.Fields("prenom"))
+        snapconfrere.Close()
+        snapconfrere = Nothing
         Return enregOriente
     End Function
     '=================================================================
@@ -1185,12 +1209,14 @@ Public Module patient_base
         Else
             maxId = CInt(snapconfrere.Fields("maxid").Value)
         End If
+        snapconfrere.Close()
+        snapconfrere = Nothing
         dbImport = DAODBEngine_definst.OpenDatabase(cheminBase, False, False)
         bdimport = dbImport.OpenRecordset("select * from confrere order by nom", DAO.RecordsetTypeEnum.dbOpenSnapshot, dbOptions)
         If Not (bdimport.EOF And bdimport.BOF) Then
             While Not (bdimport.EOF)
                 If videsinull(bdimport.Fields("nom")) <> "" And videsinull(bdimport.Fields("prenom")) <> "" Then
-                    dbsql = "select * from confrere where nom='" & Replace(ucasejc(bdimport.Fields("nom").Value), "'", "''") & " ' and prenom='" & Replace(ucasejc(bdimport.Fields("prenom").Value), "'", "''") & "'"
+                    dbsql = "select * from confrere where nom='" & Replace(ucasejc(bdimport.Fields("nom").Value), "'", "''") & "' and prenom='" & Replace(ucasejc(bdimport.Fields("prenom").Value), "'", "''") & "'"
                     snapconfrerebis = base_patient.OpenRecordset(dbsql, RecordsetTypeEnum.dbOpenDynaset, dbOptions)
                     ' A row is added only when the lookup by upper-cased name and first name
                     ' returns nothing.
@@ -1203,10 +1229,16 @@ Public Module patient_base
                         snapconfrerebis.Update()
                         compteur += 1
                     End If
+                    snapconfrerebis.Close()
+                    snapconfrerebis = Nothing
                 End If
                 bdimport.MoveNext()
             End While
         End If
+        bdimport.Close()
+        bdimport = Nothing
+        dbImport.Close()
+        dbImport = Nothing
         Return (compteur)
     End Function
 
@@ -1244,9 +1276,11 @@ Public Module patient_base
         If Not (sn_verif.EOF And sn_verif.BOF) Then
             If zerosinull(sn_verif.Fields("maxid")) > 0 Then
                 MsgBox("Impossible de supprimer un patient qui est lié à des consultations")
+                sn_verif.Close()
                 Return (False)
             End If
         End If
+        sn_verif.Close()
         '**************verif Factures*******************
         dbsql = "select count (*) as [maxid] from paiements where identpatient='" & CStr(identPatient) & "'"
         ' identpatient is text in paiements, hence the quoted identifier.
@@ -1254,15 +1288,19 @@ Public Module patient_base
         If Not (sn_verif.EOF And sn_verif.BOF) Then
             If zerosinull(sn_verif.Fields("maxid")) > 0 Then
                 MsgBox("Impossible de supprimer un patient qui a été facturé")
+                sn_verif.Close()
                 Return (False)
             End If
         End If
+        sn_verif.Close()
+        sn_verif = Nothing
         Return True
     End Function
 
     '================================================================
     Public Function faitMiseAJourPatient(ByVal index_beneficiaire As Short) As Boolean
         'Determine s'il serait asscent de faire une mise à jour de la base de données patient
+        Teleservices.Vitale_declaration.dyna_patient.MoveLast()
         Teleservices.Vitale_declaration.dyna_patient.MoveFirst()
         ' False unless exactly one record; True when the card differs from it in any field below.
         If Teleservices.Vitale_declaration.dyna_patient.RecordCount <> 1 Then
@@ -1730,6 +1768,10 @@ Public Module patient_base
         dbsql = "select * from patient where identifiant=" & Microsoft.VisualBasic.Format(identPatient, "#######0")
         Dim rs As Recordset
         rs = base_patient.OpenRecordset(dbsql, DAO.RecordsetTypeEnum.dbOpenSnapshot, dbOptions)
+        If Not (dyna_patient Is Nothing) Then
+            dyna_patient.Close()
+            dyna_patient = Nothing
+        End If
         If rs.EOF And rs.BOF Then
             dyna_patient = patient_base.base_patient.OpenRecordset("select * from patient where identifiant=0", DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
         Else
@@ -1743,6 +1785,8 @@ Public Module patient_base
                 dyna_patient = patient_base.base_patient.OpenRecordset("select * from patient where identifiant=0", DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
             End If
         End If
+        rs.Close()
+        rs = Nothing
         Return infospat
 
     End Function
@@ -1924,6 +1968,8 @@ Public Module patient_base
                                 End Try
                                 snapconsult.Close()
                                 snapconsult = Nothing
+                                dbtcps.Close()
+                            Else
                                 dbtcps.Close()
                             End If
                         End If
