@@ -250,6 +250,7 @@ err_bretrans_click:
         If Button = 2 Then
             Selection.Mode = paramSelections.e_Mode.CORB_DEPART
             Selection.ShowDialog()
+            Selection.Dispose()
             InitSelection()
         End If
     End Sub

@@ -139,6 +139,7 @@ Public Class gestionFSE
 		If Button = 2 Then
 			paramselect.Mode = paramSelections.e_Mode.GEST_FACT
 			paramselect.ShowDialog()
+			paramselect.Dispose()
 			' Initselect reassigns the check boxes and PraticienDef. Boxes whose state changes
 			' raise their handlers, which schedule the reload.
 			Initselect()

@@ -61,6 +61,7 @@ Partial Class SignFSE
                 Dialog.Mode = paramSelections.e_Mode.FACT_PDT
             End If
             Dialog.ShowDialog()
+            Dialog.Dispose()
             Dialog = Nothing
             Me.pdt_premiereinitok = False
             Me.tla_premiereinitok = False
