@@ -24,6 +24,7 @@ Partial Public Module ssvfse
             fsessv(indfsessv).Fields(4) = "000"    'centre informatique
             If benec = 0 Then
                 mef_1310 = -1
+                Exit Function
             Else
                 mef_1310 = CShort(1)
                 Exit Function
