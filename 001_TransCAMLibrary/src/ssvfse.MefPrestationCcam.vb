@@ -15,7 +15,7 @@ Partial Public Module ssvfse
 		' The act number is padded to four digits, so 7 becomes "0007".
 		fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
 		'n° de prestation
-		fsessv(indfsessv).Fields(1) = VB6.Format(saisiefse(indfse1).datesaisie, "yyyymmddnnss")
+		fsessv(indfsessv).Fields(1) = VB6.Format(saisiefse(indfse1).datesaisie, "yyyymmddhhnn")
 		'date et heure de prestation
 		fsessv(indfsessv).Fields(2) = saisiefse(indfse1).lieuexec
 		'Lieu d'execution
@@ -172,7 +172,7 @@ Partial Public Module ssvfse
 		'qualificateur de depense
 		fsessv(indfsessv).Fields(10) = Trim(facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).qualifdep)
 		'MTM interdit pour le patient
-		fsessv(indfsessv).Fields(11) = VB6.Format(facfse.prest(saisiefse(indfse1).prestfac(indfse2)).mtm * 100, "#######")
+		fsessv(indfsessv).Fields(11) = VB6.Format(facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).mtm * 100, "#######")
 
 		Return 1S
 	End Function
@@ -189,7 +189,7 @@ Partial Public Module ssvfse
 		fsessv(indfsessv).Type = 1630
 		fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
 		'n° de prestation
-		fsessv(indfsessv).Fields(1) = VB6.Format(saisiefse(indfse1).datesaisie, "yyyymmddnnss")
+		fsessv(indfsessv).Fields(1) = VB6.Format(saisiefse(indfse1).datesaisie, "yyyymmddhhnn")
 		'date et heure de prestation
 		fsessv(indfsessv).Fields(2) = Trim(facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed)
 		'code prestation
