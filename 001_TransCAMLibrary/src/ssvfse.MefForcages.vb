@@ -72,13 +72,13 @@ Partial Public Module ssvfse
                 Next
             End If
         ElseIf facfse.prest(saisiefse(indfse1).prestfac(indfse2)).nbforcageacteNGAP > 0 Then
-            z = indfsessv
-            indfsessv = ajouteindfsessv(z)
-            fsessv(indfsessv).Fields = New String(1) {}
-            fsessv(indfsessv).FieldsCount = 2
-            fsessv(indfsessv).Type = 2000
-            fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
             For i = 1 To facfse.prest(saisiefse(indfse1).prestfac(indfse2)).nbforcageacteNGAP
+                z = indfsessv
+                indfsessv = ajouteindfsessv(z)
+                fsessv(indfsessv).Fields = New String(1) {}
+                fsessv(indfsessv).FieldsCount = 2
+                fsessv(indfsessv).Type = 2000
+                fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
                 If facfse.prest(saisiefse(indfse1).prestfac(indfse2)).forcagePlafondDesHonoraires Then
                     fsessv(indfsessv).Fields(1) = "6"
                 Else
@@ -111,13 +111,13 @@ Partial Public Module ssvfse
                 fsessv(indfsessv).Fields(1) = facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).forcageAMO(i)
             Next
         ElseIf facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).nbforcageacteNGAP > 0 Then
-            z = indfsessv
-            indfsessv = ajouteindfsessv(z)
-            fsessv(indfsessv).Fields = New String(1) {}
-            fsessv(indfsessv).FieldsCount = 2
-            fsessv(indfsessv).Type = 2000
-            fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
             For i = 1 To facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).nbforcageacteNGAP
+                z = indfsessv
+                indfsessv = ajouteindfsessv(z)
+                fsessv(indfsessv).Fields = New String(1) {}
+                fsessv(indfsessv).FieldsCount = 2
+                fsessv(indfsessv).Type = 2000
+                fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
                 fsessv(indfsessv).Fields(1) = facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).forcageacteNGAP(i)
             Next
         End If
