@@ -36,6 +36,7 @@ Partial Public Module ssvfse
         Dim codjustifcouverture As Short
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
+        Try
 
         'Ajout 13/05/2021
         BC1(situcps(situec).Fields(12))
@@ -108,6 +109,11 @@ Partial Public Module ssvfse
                                                 Case "IK", "IKM", "IKS"
                                                     mtgenerebrstspl = False
                                                     i = Rembkilo.rembkilom1(Strfse.facfse.ident.datfse, typps, situcps(situec).Fields(12), Val(executantcalcule), Strfse.facfse.prest(Strfse.saisiefse(trindfse1).prestfac(trindfse2)).presta_Renamed, zonetarifactecalcule, Strfse.facfse.prest(Strfse.saisiefse(trindfse1).prestfac(trindfse2)).presta_Renamed, Strfse.facfse.prest(Strfse.saisiefse(trindfse1).prestfac(trindfse2)).quantite, Strfse.facfse.prest(Strfse.saisiefse(trindfse1).prestfac(trindfse2)).montantpaye, Strfse.facfse.prest(Strfse.saisiefse(trindfse1).prestfac(trindfse2)).baseremb, Strfse.facfse.prest(Strfse.saisiefse(trindfse1).prestfac(trindfse2)).denombrement)
+                                                    If Strfse.facfse.prest(Strfse.saisiefse(trindfse1).prestfac(trindfse2)).codjustif = 3 And Not Strfse.facfse.ident.actenouveaune Then
+                                                        c_cpl = "O"
+                                                    Else
+                                                        c_cpl = "N"
+                                                    End If
                                                     ' Base thAMO is derived from the base just computed,
                                                     ' so this call must follow rembkilom1.
                                                     Strfse.facfse.prest(Strfse.saisiefse(trindfse1).prestfac(trindfse2)).baserembthAMO = calculbaserembthAMO_NGAP(situcps(situec).Fields(12), Strfse.facfse.prest(Strfse.saisiefse(trindfse1).prestfac(trindfse2)).baseremb, Strfse.facfse.prest(Strfse.saisiefse(trindfse1).prestfac(trindfse2)).presta_Renamed, CDate(Strfse.saisiefse(trindfse1).datesaisie))
@@ -613,7 +619,7 @@ Partial Public Module ssvfse
                 ' one. NGAP acts are not recomputed here.
                 trindfse1 = 0
                 Do While trindfse1 <= 201
-                    If Strfse.saisiefse(trindfse1).prestasaisie <> "" And Strfse.saisiefse(trindfse1).datesaisie <> "" Then
+                    If Strfse.saisiefse(trindfse1).prestasaisie <> "" And Strfse.saisiefse(trindfse1).datesaisie <> "" And VB.IsDate(Strfse.saisiefse(trindfse1).datesaisie) Then
                         If Trim(Strfse.saisiefse(trindfse1).executantligne.numident) = "" Then
                             executantcalcule = situcps(situec).Fields(13)
                             zonetarifactecalcule = situcps(situec).Fields(14)
@@ -673,6 +679,9 @@ Partial Public Module ssvfse
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             End If
         End If
+        Finally
+            System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+        End Try
 
     End Sub
 End Module
