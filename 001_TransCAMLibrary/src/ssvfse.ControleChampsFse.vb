@@ -50,10 +50,11 @@ Partial Public Module ssvfse
                 End If
             End If
 
-            ' In SMG mode the proof code is set to 1 without warning and without changing the
-            ' return value.
+            ' In SMG mode the proof code is set to 1 without warning, and the change is reported
+            ' through the return value.
             If facfse.ident.code_piece_justificative <> 1 Then
                 facfse.ident.code_piece_justificative = 1 'SMG
+                debutcontrolechampfse = True
             End If
             ' A zero total skips the check, so only a positive SMG amount below the AMO share is
             ' reported.
