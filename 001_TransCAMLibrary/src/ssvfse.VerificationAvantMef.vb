@@ -207,6 +207,7 @@ coeffaux:
                         End If
                         stdfse.MoveNext()
                     End While
+                    stdfse.Close()
                     stdes.MoveNext()
                 End While
                 stdes.Close()
