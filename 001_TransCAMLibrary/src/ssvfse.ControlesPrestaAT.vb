@@ -80,7 +80,7 @@ Partial Public Module ssvfse
 		If facfse.prest(saisiefse(ind1).prestfac(ind2)).montantpaye > facfse.prest(saisiefse(ind1).prestfac(ind2)).baseremb Then
             wmontantaprendre = facfse.prest(saisiefse(ind1).prestfac(ind2)).montantpaye - donfds.arrondi1(facfse.prest(saisiefse(ind1).prestfac(ind2)).baseremb)
             wmontantmax = facfse.prest(saisiefse(ind1).prestfac(ind2)).baseremb * coef
-			ReDim facfse.prest(saisiefse(ind1).prestfac(ind2)).prestaauto(wi + 1)
+			ReDim Preserve facfse.prest(saisiefse(ind1).prestfac(ind2)).prestaauto(wi + 1)
 			wi = wi + 1
 			facfse.prest(saisiefse(ind1).prestfac(ind2)).prestaauto(wi).typepresta = Strfse.typeprestaagenererenum.ATD
 			If wmontantaprendre > wmontantmax Then
@@ -115,7 +115,7 @@ Partial Public Module ssvfse
 		If facfse.prest(saisiefse(ind1).prestfac(ind2)).montantpaye > facfse.prest(saisiefse(ind1).prestfac(ind2)).baseremb Then
 			wmontantaprendre = facfse.prest(saisiefse(ind1).prestfac(ind2)).montantpaye - facfse.prest(saisiefse(ind1).prestfac(ind2)).baseremb
 			wmontantmax = facfse.prest(saisiefse(ind1).prestfac(ind2)).baseremb * coef
-			ReDim facfse.prest(saisiefse(ind1).prestfac(ind2)).prestaauto(wi + 1)
+			ReDim Preserve facfse.prest(saisiefse(ind1).prestfac(ind2)).prestaauto(wi + 1)
 			wi = wi + 1
 			facfse.prest(saisiefse(ind1).prestfac(ind2)).prestaauto(wi).typepresta = Strfse.typeprestaagenererenum.ATL
 			If wmontantaprendre > wmontantmax Then
@@ -248,6 +248,7 @@ Partial Public Module ssvfse
 	Public Function controlecomplementprest(ByRef indice1 As Object, ByRef indice2 As Object) As Short
 		'VERIFICATION SI LE COMPLEMENT DEMANDE EST ACCEPTABLE POUR CETTE PRESTA
 		'si majuit, et complement =n alors que le med a choisi une autre presta ce complement n'est pas acceptable
+        controlecomplementprest = 0
         If facfse.prest(saisiefse(indice1).prestfac(indice2)).presta_Renamed = Declarat.prescont.presta_Renamed Then
             If Trim(facfse.prest(saisiefse(indice1).prestfac(indice2)).complementp) = "N" Then
                 If Declarat.prescont.majnuit = False Then
@@ -255,7 +256,6 @@ Partial Public Module ssvfse
                 End If
             End If
         End If
-        controlecomplementprest = 0
 		
 	End Function
 	''' <summary>
@@ -393,6 +393,8 @@ Partial Public Module ssvfse
         If Not (snapcont.EOF And snapcont.BOF) Then
             isferie = True
         End If
+        snapcont.Close()
+        snapcont = Nothing
 
 
     End Function
@@ -451,6 +453,7 @@ Partial Public Module ssvfse
             Chaine = New String(" ", 30000)   'le traitement chaine est plus rapide que Chaine$=string$(2000,32)
             retcode = Fisisv32.FISISV_RecupStruct(indice, Chaine, 30000)
             If retcode > 0 Then
+                sortie = New GroupeSV
                 sortie.Buffer = Chaine
                 If RechercherValeurCCAMLocal.TypeDeGroupe = 0 Then RechercherValeurCCAMLocal = sortie
                 Select Case sortie.TypeDeGroupe
@@ -522,7 +525,7 @@ Partial Public Module ssvfse
                 Next indicefse
                 ' With nombrefse = 0 the first line always opens slot 1, even though it could
                 ' match the blank cleared slot.
-                If Not ((facfse.prest(saisiefse(indfse1).prestfac(indfse2)).soumisparcours = facfse.ident.couvfse(indicefse).soumisparcours Or retouracte) _
+                If Not ((actepatientsoumisparcours(indfse1, indfse2) = facfse.ident.couvfse(indicefse).soumisparcours Or retouracte) _
                     And saisiefse(indfse1).couvertureligne.ald = facfse.ident.couvfse(indicefse).ald _
                     And saisiefse(indfse1).couvertureligne.situation = facfse.ident.couvfse(indicefse).situation And nombrefse > 0) Then
                     nombrefse = nombrefse + 1
