@@ -214,6 +214,7 @@ Partial Public Module ssvfse
             If Strfse.facfse.ident.benevole Then
                 If IsDate(Strfse.facfse.ident.datpres) Then
                     err = mef_1214()
+                    If err < 0 Then GoTo erreur_mef
                 End If
             Else
                 If Strfse.facfse.ident.salarie Then
@@ -320,6 +321,7 @@ Partial Public Module ssvfse
         If Not Strfse.facfse.ident.mode_degrade Then
             If Strfse.facfse.ident.nbforcageFACAMO > 0 Or Strfse.facfse.ident.nbforcageFACAMC > 0 Then '(09/10/2014)
                 err = mef_1440()
+                If err < 0 Then GoTo erreur_mef
             End If
         End If
 
@@ -488,6 +490,7 @@ erreur_mef:
             If Not Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).forcageCCAM(j) = "" Then
 
                 err = mef_3530(j)
+                If err < 0 Then GoTo erreur_mef
             End If
         Next
 
@@ -497,6 +500,7 @@ erreur_mef:
                 For i = 1 To UBound(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaauto)
 
                     err = mise_en_forme_ligne_fse_PrestaAuto(getNomPrestaAuto(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaauto(i).typepresta), indfse1, indfse2, i)
+                    If err < 0 Then GoTo erreur_mef
                     ' Each supplement's base is added to the reimbursed total, so the remaining
                     ' amount is recomputed after every supplement.
                     montantr1910 += arrondi1(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaauto(i).baseremb)
@@ -504,8 +508,10 @@ erreur_mef:
                     If Strfse.facfse.ident.matfse <> "O" And Strfse.facfse.ident.acctfse <> "O" And Strfse.facfse.ident.SMGfse <> "O" Then
 
                         err = mef_1820CCAM()
+                        If err < 0 Then GoTo erreur_mef
                     End If
                     err = mef_2020_Direct(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaauto(i).baseremb)
+                    If err < 0 Then GoTo erreur_mef
 
                 Next
             End If
