@@ -38,7 +38,7 @@ Partial Public Module ssvfse
         fsessv(indfsessv).Type = 1610
         ' A number such as 7 becomes "0007".
         fsessv(indfsessv).Fields(0) = Format(noprest, "0000")
-        fsessv(indfsessv).Fields(1) = Format(datesaisie, "yyyyMMddmmss")
+        fsessv(indfsessv).Fields(1) = Format(datesaisie, "yyyyMMddHHmm")
         fsessv(indfsessv).Fields(2) = lieuexec
         fsessv(indfsessv).Fields(3) = presta
         fsessv(indfsessv).Fields(4) = ""
@@ -104,6 +104,7 @@ Partial Public Module ssvfse
                 ' The scan stops after index 201 even if no empty act code has been reached.
                 If deplafse2 > 201 Then Exit Do
             Loop
+            If r < 0 Then Return r
             ' The second pass restarts at 1, so all IK lines are numbered after every travel-fee
             ' line.
             deplafse2 = 1
@@ -154,6 +155,7 @@ Partial Public Module ssvfse
                             r = mef_3710(modeCalculSTS, indfse1, deplafse2)
                             If r < 0 Then Exit Do
                         Loop While nbi > 0
+                        If r < 0 Then Exit Do
                     Else
                         MessageBox.Show("Coefficient IK invalide : " & qq)
                         Exit Do
