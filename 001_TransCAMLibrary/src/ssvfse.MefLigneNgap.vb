@@ -259,6 +259,7 @@ Partial Public Module ssvfse
             If facfse.prest(saisiefse(indfse1).prestfac(indfse2)).prestaauto IsNot Nothing AndAlso UBound(facfse.prest(saisiefse(indfse1).prestfac(indfse2)).prestaauto) > 0 Then
                 For i = 1 To UBound(facfse.prest(saisiefse(indfse1).prestfac(indfse2)).prestaauto)
                     valRetour = mise_en_forme_ligne_fse_PrestaAuto(getNomPrestaAuto(facfse.prest(saisiefse(indfse1).prestfac(indfse2)).prestaauto(i).typepresta), indfse1, indfse2, i)
+                    If valRetour < 0 Then GoTo maj_table
 
                     ' A generated line adds its base to the reimbursed total only. The billed
                     ' total is not changed here.
@@ -269,20 +270,26 @@ Partial Public Module ssvfse
                         Case typeprestaagenererenum.forfait_at
                             If facfse.ident.matfse <> "O" And facfse.ident.acctfse <> "O" And facfse.ident.SMGfse <> "O" Then
                                 valRetour = mef_1820()
+                                If valRetour < 0 Then GoTo maj_table
                             End If
                             valRetour = mef_2020_Direct(facfse.prest(saisiefse(indfse1).prestfac(indfse2)).prestaauto(i).baseremb)
+                            If valRetour < 0 Then GoTo maj_table
 
                         Case typeprestaagenererenum.allocations_familiales
                             If facfse.ident.matfse <> "O" And facfse.ident.acctfse <> "O" And facfse.ident.SMGfse <> "O" Then
                                 valRetour = mef_1820()
+                                If valRetour < 0 Then GoTo maj_table
                             End If
                             valRetour = mef_2020_Direct(facfse.prest(saisiefse(indfse1).prestfac(indfse2)).prestaauto(i).baseremb)
+                            If valRetour < 0 Then GoTo maj_table
 
                         Case typeprestaagenererenum.indemnite_journaliere
                             If facfse.ident.matfse <> "O" And facfse.ident.acctfse <> "O" And facfse.ident.SMGfse <> "O" Then
                                 valRetour = mef_1820()
+                                If valRetour < 0 Then GoTo maj_table
                             End If
                             valRetour = mef_2020_Direct(facfse.prest(saisiefse(indfse1).prestfac(indfse2)).prestaauto(i).baseremb)
+                            If valRetour < 0 Then GoTo maj_table
                     End Select
                 Next
             End If
