@@ -19,6 +19,7 @@ Partial Public Module ssvfse
         Dim indsv As Integer
         Dim strBuffer As VB6.FixedLengthString
         Dim trouve As Boolean = False
+        Dim propositionForcage As Boolean = False
 
         Dim trace As Boolean = False
         Call calcul_nombre_fse(trace)
@@ -188,6 +189,7 @@ Partial Public Module ssvfse
                                         For Ib = 1 To Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).nbforcageCCAM
                                             If Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).forcageCCAM(Ib) <> "" Then
                                                 mise_en_forme_fse_pour_controle_CCAM = mef_3530(Ib)
+                                                If mise_en_forme_fse_pour_controle_CCAM < 0 Then Exit Function
                                             End If
                                         Next
                                         '------------------------------
@@ -313,6 +315,7 @@ Partial Public Module ssvfse
                         Next
 
                         mise_en_forme_fse_pour_controle_CCAM = -1
+                        propositionForcage = True
 
                     Case 3531
                         MsgBox("Pb ICI")
@@ -349,8 +352,10 @@ Partial Public Module ssvfse
 
         ' 1 means every claim went through with no step failing and no override proposed.
         If mise_en_forme_fse_pour_controle_CCAM >= 0 Then mise_en_forme_fse_pour_controle_CCAM = 1
-' Any runtime error after On Error GoTo lands here, so the function returns whatever value was
-' last assigned to it.
+        If propositionForcage Then mise_en_forme_fse_pour_controle_CCAM = -1
+        Exit Function
+' Any runtime error after On Error GoTo lands here, so the function returns -1.
 L1:
+        mise_en_forme_fse_pour_controle_CCAM = -1
     End Function
 End Module
