@@ -363,6 +363,7 @@ Partial Public Module ssvfse
 				Call interface_entree_generale_librairie.Log("Erreur stockage")
 				MsgBox("Erreur stockage")
 				mise_en_forme_fse = -1
+				Exit Function
 			End If
 
 
