@@ -36,6 +36,7 @@ Partial Module Transmit
                 If retLot!fsecreation = 0 Then
                     updateretoursunrspunefse(retLot!fsecreation, norsp, "N")
                 ElseIf retLot!fsecreation <> dre Then
+                    dre = retLot!fsecreation
                     '*************************************
                     'récup montant payé dans le RSP
                     '*************************************
