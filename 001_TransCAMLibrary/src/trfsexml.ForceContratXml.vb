@@ -27,6 +27,7 @@ Partial Module trfsexml
             ' EOF and BOF both true means the label matched no row.
             If rs.EOF And rs.BOF Then
                 MsgBox(" libellé vitale inconnu en mode sans VITALE")
+                rs.Close()
                 Return -1
             End If
             If videsinull(rs.Fields("couvertequiv")) = "" Then
@@ -37,6 +38,7 @@ Partial Module trfsexml
                 ' regime 1 gives "10150".
                 facfse.ident.situationsansvitale = Left(VB6.Format(rs.Fields("couvertequiv").Value, "00000"), 1) + VB6.Format(VITALE.assure.Fields(structures_publiques_cartevitale.VITALE_CODE_REGIME), "00") + Right(VB6.Format(rs.Fields("couvertequiv").Value, "00000"), 2)
             End If
+            rs.Close()
         End If
 
         Return 0
