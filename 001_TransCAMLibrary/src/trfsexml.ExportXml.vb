@@ -57,11 +57,11 @@ Partial Module trfsexml
                 End If
             End If
 
-            If (rs.EOF And rs.BOF) Then Exit Sub
+            If (rs.EOF And rs.BOF) Then rs.Close() : Exit Sub
 
             Strfse.facfse.ident.cc.criteresecondaire = videsinull(rs.Fields("criteresecondaire"))
 
-            If (rs.EOF And rs.BOF) Then Exit Sub
+            If (rs.EOF And rs.BOF) Then rs.Close() : Exit Sub
             If Strfse.facfse.ident.cc.Routage <> "RO" Then
                 ' A paper attestation of "0" forces "00". Otherwise the agreement type gives H as
                 ' "12", T as "22", and anything else as "32". This applies only when routing is
@@ -80,7 +80,7 @@ Partial Module trfsexml
                         End Select
                 End Select
             End If
-            If (rs.EOF And rs.BOF) Then Exit Sub
+            If (rs.EOF And rs.BOF) Then rs.Close() : Exit Sub
 
             ' A non-empty switch code stored for the insurer replaces the one from the XML.
             If videsinull(rs.Fields("aiguillageSTS")) <> "" Then Strfse.facfse.ident.cc.aiguillage = videsinull(rs.Fields("aiguillageSTS"))
@@ -91,7 +91,7 @@ Partial Module trfsexml
                 End If
             End If
 
-            If (rs.EOF And rs.BOF) Then Exit Sub
+            If (rs.EOF And rs.BOF) Then rs.Close() : Exit Sub
             If facxml.ident.attestationcomp Then
                 ' hote is computed first because the traitedomaine call receives the new hote. The
                 ' last argument is 1 only when the XML carries a complementary attestation.
@@ -104,7 +104,7 @@ Partial Module trfsexml
 
             Strfse.facfse.ident.cc.modegestion = modegestion
 
-            If (rs.EOF And rs.BOF) Then Exit Sub
+            If (rs.EOF And rs.BOF) Then rs.Close() : Exit Sub
 
         End If
 
@@ -130,6 +130,7 @@ Partial Module trfsexml
             Strfse.facfse.ident.cc.typeconvention = videsinull(rs.Fields("typeconvention"))
 
         End If
+        If rs IsNot Nothing Then rs.Close()
 
     End Sub
 
@@ -200,6 +201,10 @@ Partial Module trfsexml
                 tcareference = gsvmotcle.Buffer()
                 resFonc = FISISV_SRT_CompleterZoneEntree(tcareference, CInt(gsvmotcle.Taillebuffer))
                 gsvmotcle.Buffer = tcareference
+                errSSV = -1
+                messErrSSV = ""
+                TrapSSVError(resFonc, errSSV, messErrSSV)
+                If resFonc <> 0 Then Return False
 
                 gsvmotcle.SupprimerChamps()
                 gsvmotcle.TypeDeGroupe = 3411
@@ -308,6 +313,7 @@ Partial Module trfsexml
                         MsgBox("Le nom du prescripteur est ambigu : plusieurs noms correspondent. Le premier est pris.")
                     End If
                     sqlstr = "select * from prescripteur where nompresc like '" & Replace(normalizenomprenom(facxml.ident.nomprescrip), "'", "''") & "'"
+                    rs.Close()
                     rs = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
                     ' A null identifier becomes zeros, padded to nine digits.
                     facxml.ident.idprescripteur = VB6.Format(zerosinull(rs.Fields("identpresc")), "000000000")
