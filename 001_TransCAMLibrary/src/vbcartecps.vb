@@ -507,8 +507,10 @@ Public Module vbcartecps
         End If
 
         aujourdhui = Now.DayOfWeek
-        ' The character at position DayOfWeek is read, so Monday is position 1 and Saturday is
-        ' position 6. Only "O" allows the replacement on that day.
+        If aujourdhui = 0 Then aujourdhui = 7
+        ' The character at position DayOfWeek is read, so Monday is position 1, Saturday is
+        ' position 6 and Sunday, turned from 0 into 7 above, is position 7. Only "O" allows the
+        ' replacement on that day.
         If Mid(critremp, aujourdhui, 1) = "O" Then
             If Now >= debutaut And Now <= finaut Then
                 remplacementautoriseunjour = True
@@ -618,6 +620,10 @@ Public Module vbcartecps
                 End If
             End If
         End If
+        If Not rs Is Nothing Then
+            rs.Close()
+            rs = Nothing
+        End If
     End Function
 
     ''' <summary>
@@ -682,9 +688,14 @@ Public Module vbcartecps
                 charge_cps_CS = 0
             End If
             rs.Close()
+            rs = Nothing
         End If
 
 finanormale:
+        If Not rs Is Nothing Then
+            rs.Close()
+            rs = Nothing
+        End If
 
     End Function
 
@@ -1022,6 +1033,7 @@ finanormale:
                 MsgBox("Le numéro de caisse CPAM indiqué n'est pas valide." &
                        "TransCAM doit être arrêté...", vbCritical, "TransCAM")
                 Fisisv32.LibererResourcesAvantFermeture()
+                rsprat.Close()
                 Throw New System.Exception("numéro de caisse CPAM invalide")
             End If
             rsprat.Edit()
@@ -1029,12 +1041,13 @@ finanormale:
             rsprat.Update()
         End If
         CaisseExecutant = rsprat.Fields("caisseexecutant").Value
+        rsprat.Close()
     End Sub
 
     Public Function ControleCaissePraticien(ByRef no As String) As Boolean
         ' The input must be exactly three numeric characters, not zero. "e" is refused because
         ' IsNumeric accepts exponent forms such as "1e2".
-        If Not IsNumeric(no) Or Val(no) = 0 Or Len(no) <> 3 Or InStr(1, no, "e") <> 0 Then
+        If Not IsNumeric(no) Or Val(no) = 0 Or Len(no) <> 3 Or InStr(1, no, "e") <> 0 Or Not no Like "###" Then
             ControleCaissePraticien = False
         Else
             ControleCaissePraticien = True
@@ -1117,6 +1130,7 @@ finanormale:
 
             traiterretours = cpspraticien.Fields("traiterretours").Value
         End If
+        cpspraticien.Close()
         mparcoursdesoins.determineplafondmtm()
         On Error Resume Next
     End Sub
@@ -1162,6 +1176,9 @@ finanormale:
                 snapinsert.Close()
                 snapinsert = Nothing
             End If
+            snapmutu.Close()
+            snapmutu = Nothing
+        Else
             snapmutu.Close()
             snapmutu = Nothing
         End If
@@ -1213,10 +1230,10 @@ finanormale:
     ''' specialty 0 row.
     ''' </summary>
     Public Function recemmentinstalle(ByVal dateFeuilleDeSoins As String) As Boolean
-        Const requeteinstall As String = "select * from t18 where contexte=1 and specialite=0 or specialite="
+        Const requeteinstall As String = "select * from t18 where contexte=1 and (specialite=0 or specialite="
         Dim requetetot As String
         recemmentinstalle = False
-        requetetot = requeteinstall & VB6.Format(situcps(situec).Fields(13), "00") & " " & "order by specialite desc"
+        requetetot = requeteinstall & VB6.Format(situcps(situec).Fields(13), "00") & ") " & "order by specialite desc"
         Dim snapintall As DAO.Recordset
         snapintall = bdd.OpenRecordset(requetetot, DAO.RecordsetTypeEnum.dbOpenSnapshot)
         If Not snapintall.EOF Or Not snapintall.BOF Then
@@ -1234,10 +1251,10 @@ finanormale:
     ''' Same rule as recemmentinstalle, for context 2 and dateinstallsm.
     ''' </summary>
     Public Function sousmedicalisee(ByVal dateFeuilleDeSoins As String) As Boolean
-        Const requetesm As String = "select * from t18 where contexte=2 and specialite=0 or specialite="
+        Const requetesm As String = "select * from t18 where contexte=2 and (specialite=0 or specialite="
         Dim requetetot As String
         sousmedicalisee = False
-        requetetot = requetesm & VB6.Format(situcps(situec).Fields(13), "00") & " " & "order by specialite desc"
+        requetetot = requetesm & VB6.Format(situcps(situec).Fields(13), "00") & ") " & "order by specialite desc"
         Dim snapsm As DAO.Recordset
         snapsm = bdd.OpenRecordset(requetetot, DAO.RecordsetTypeEnum.dbOpenSnapshot)
         If Not snapsm.EOF Or Not snapsm.BOF Then
