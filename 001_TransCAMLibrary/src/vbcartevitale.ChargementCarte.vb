@@ -52,6 +52,8 @@ Partial Module vbcartevitale
                         If controle_donnees_vitale(indbvit) = False Then
                             enlecturevit = False
                             oklirevitale = -1
+                            datelecturesiperime1 = Date.FromOADate(0)
+                            datelecturesiperime2 = Date.FromOADate(0)
                             enleve_vitale()
                             rep = MsgBox("   ATTENTION ! " & vbLf & vbCr & "Cette carte VITALE comporte des données incorrectes, vous ne pouvez pas facturer avec !" & vbLf & vbCr & "Veuillez mettre à jour la carte !",
                                          vbExclamation Or vbOKCancel, "Lire carte VITALE")
@@ -234,6 +236,8 @@ Partial Module vbcartevitale
             If Not (rstopp.EOF And rstopp.BOF) Then
                 carte_en_opposition = True
             End If
+            rstopp.Close()
+            qdopp.Close()
         End If
     End Function
 
@@ -278,7 +282,7 @@ Partial Module vbcartevitale
                     datefin = CDate(date2)
             End Select
             ' Skip the card read when the date range matches the last successful read. Both bounds
-            ' are reset to zero after a blocking error, so the next call always reads the card
+            ' are reset to zero after a failed read, so the next call always reads the card
             ' again.
             If datedeb = datelecturesiperime1 And datefin = datelecturesiperime2 Then
                 enlecturevit = False
@@ -331,12 +335,20 @@ Partial Module vbcartevitale
                             TrapError(ret)
                             If ret <> VITALE_NO_BLOC_BENEFICIAIRE Then
                                 MsgBox("Erreur de lecture carte vitale")
+                                oklirevitale = -1
+                                datelecturesiperime1 = Date.FromOADate(0)
+                                datelecturesiperime2 = Date.FromOADate(0)
                             Else
                                 VITALE.benef(benec) = SSVBuffer2Bloc(tbv)
-                                controle_donnees_vitale(benec)
+                                If controle_donnees_vitale(benec) Then
+                                    charger_donnees_vitale(benec)
+                                    oklirevitale = 0
+                                Else
+                                    oklirevitale = -1
+                                    datelecturesiperime1 = Date.FromOADate(0)
+                                    datelecturesiperime2 = Date.FromOADate(0)
+                                End If
                             End If
-                            charger_donnees_vitale(benec)
-                            oklirevitale = 0
                         Else
                             charger_carte_vitale()
                             oklirevitale = 0
@@ -351,6 +363,8 @@ Partial Module vbcartevitale
                 enleve_vitale()
                 contrtim.Interval = timercourtvit
                 oklirevitale = -1
+                datelecturesiperime1 = Date.FromOADate(0)
+                datelecturesiperime2 = Date.FromOADate(0)
 
 
             End If
