@@ -221,6 +221,7 @@ Partial Module vbcartevitale
 		
 		
 		indsituation = getIndexSituationActuelle(benec, date_de_reference_AMO)
+		If indsituation = 0 Then Exit Function
 		datemaj = VITALE.cbenef(benec).percc(indsituation).Fields(0)
 		If datemaj <> "" Then
 			datemaj = cvdatejjmmaaaa(datemaj)
