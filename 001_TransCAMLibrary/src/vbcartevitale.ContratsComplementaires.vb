@@ -442,14 +442,14 @@ Partial Module vbcartevitale
                     If VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbmutuelle > 0 Then
                         Strfse.facfse.ident.cc.contrat = RTrim(parametresComplementaire.contrat)
                         ' réponse inversée car je pose la question : "le contrat a-t-il déjà été analysé"
-                        ret = traiteaiguillagests(3, Not cbvcontratmodifie, parametresComplementaire.attestationPresentee, widentct, "", parametresComplementaire.codeSTS, videsinull(wsnapmut.Fields("aiguillageSTS")), zerosinull(wsnapmut.Fields("attestationpapier")), aiguillagests, wsnapmut)
+                        ret = traiteaiguillagests(3, Not cbvcontratmodifie, parametresComplementaire.attestationPresentee, widentct, "", parametresComplementaire.codeSTS, If(wsnapmut.EOF, "", videsinull(wsnapmut.Fields("aiguillageSTS"))), If(wsnapmut.EOF, 0, zerosinull(wsnapmut.Fields("attestationpapier"))), aiguillagests, wsnapmut)
                         parametresComplementaire.codeSTS = aiguillagests
                         Strfse.facfse.ident.cc.aiguillage = aiguillagests
                         ' A blank routing result leaves STSidentModule unchanged.
                         If Trim(Strfse.facfse.ident.cc.aiguillage) <> "" Then Strfse.facfse.ident.STSidentModule = Strfse.facfse.ident.cc.aiguillage
                         Strfse.facfse.ident.cc.contratEDI = ""
-                        Strfse.facfse.ident.cc.domaine = Mutuelles.traitedomaine(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, parametresComplementaire.attestationPresentee)
-                        Strfse.facfse.ident.cc.hote = Mutuelles.traitehote(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, CInt(parametresComplementaire.attestationPresentee))
+                        Strfse.facfse.ident.cc.domaine = If(wsnapmut.EOF, parametresComplementaire.domaine, Mutuelles.traitedomaine(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, parametresComplementaire.attestationPresentee))
+                        Strfse.facfse.ident.cc.hote = If(wsnapmut.EOF, parametresComplementaire.hote, Mutuelles.traitehote(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, CInt(parametresComplementaire.attestationPresentee)))
                         ' A modified contract with RO routing and no indicator defaults to "01".
                         ' This must happen before traiteindictrt receives it and before it is
                         ' stored in the card data further down.
@@ -460,11 +460,11 @@ Partial Module vbcartevitale
                             Strfse.facfse.ident.cc.indictrt = Mutuelles.traiteindictrt(Strfse.facfse.ident.cc.modegestion, Not cbvcontratmodifie, parametresComplementaire.index_beneficiaire, parametresComplementaire.attestationPresentee, parametresComplementaire.tagDonneesFiches, parametresComplementaire.indicateurDeTraitement, videsinull(wsnapmut.Fields("attestationpapier")), videsinull(wsnapmut.Fields("typeaccord")))
                         End If
 
-                        If Strfse.facfse.ident.avecAdrMutuelle = True Then
+                        If Strfse.facfse.ident.avecAdrMutuelle = True AndAlso Not wsnapmut.EOF Then
                             Strfse.facfse.ident.cc.numeroAMC = wsnapmut.Fields("Numcontrat").Value
                         End If
                         Strfse.facfse.ident.cc.noadherent = parametresComplementaire.noAdherent
-                        Strfse.facfse.ident.cc.Routage = Mutuelles.traiteroutage(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, CInt(parametresComplementaire.attestationPresentee))
+                        Strfse.facfse.ident.cc.Routage = If(wsnapmut.EOF, parametresComplementaire.routage, Mutuelles.traiteroutage(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, CInt(parametresComplementaire.attestationPresentee)))
                         Strfse.facfse.ident.cc.service = ""
                         Strfse.facfse.ident.cc.typeservice = ""
 
