@@ -345,11 +345,11 @@ Partial Module vbcartevitale
             rs = Nothing
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
 
-        ' A database error ends the reading silently, and whatever was collected so far is
-        ' returned.
+        ' A database error ends the reading and is shown to the user, and whatever was collected
+        ' so far is returned.
         Return retour
     End Function
 
