@@ -172,16 +172,15 @@ Partial Module vbcartevitale
                 d2 = CDate(te)
 
                 If DateDiff(DateInterval.Day, dateavoir, d1) <= 0 And DateDiff(DateInterval.Day, dateavoir, d2) >= 0 Then
-                    ' When t is the last mutual block, the next line replaces this value with the
-                    ' padded contract.
+                    ' The next line replaces this value with the padded contract.
                     VITALE.cbenef(j).mutuelle(t).Fields(VITALE_MUT_IDENT) = ident
                     'ajout d'une mutuelle complementaire si methode de l'organisme
-                    VITALE.cbenef(j).mutuelle(VITALE.cbenef(j).nbmutuelle).Fields(VITALE_MUT_IDENT) = VB6.Format(UCase(RTrim(parametresComplementaire.contrat)), "00000000")
-                    VITALE.cbenef(j).mutuelle(VITALE.cbenef(j).nbmutuelle).Fields(VITALE_MUT_GARANTIES) = "OOOOOOOO"
-                    VITALE.cbenef(j).mutuelle(VITALE.cbenef(j).nbmutuelle).Fields(VITALE_MUT_INDICTRT) = VB6.Format(parametresComplementaire.indicateurDeTraitement, "00")
-                    VITALE.cbenef(j).mutuelle(VITALE.cbenef(j).nbmutuelle).Fields(VITALE_MUT_TYPSERVSTS) = ""
-                    VITALE.cbenef(j).mutuelle(VITALE.cbenef(j).nbmutuelle).Fields(VITALE_MUT_SERVICESSTS) = ""
-                    VITALE.cbenef(j).mutuelle(VITALE.cbenef(j).nbmutuelle).Fields(VITALE_MUT_AIGUILLAGESTS) = parametresComplementaire.codeSTS
+                    VITALE.cbenef(j).mutuelle(t).Fields(VITALE_MUT_IDENT) = VB6.Format(UCase(RTrim(parametresComplementaire.contrat)), "00000000")
+                    VITALE.cbenef(j).mutuelle(t).Fields(VITALE_MUT_GARANTIES) = "OOOOOOOO"
+                    VITALE.cbenef(j).mutuelle(t).Fields(VITALE_MUT_INDICTRT) = VB6.Format(parametresComplementaire.indicateurDeTraitement, "00")
+                    VITALE.cbenef(j).mutuelle(t).Fields(VITALE_MUT_TYPSERVSTS) = ""
+                    VITALE.cbenef(j).mutuelle(t).Fields(VITALE_MUT_SERVICESSTS) = ""
+                    VITALE.cbenef(j).mutuelle(t).Fields(VITALE_MUT_AIGUILLAGESTS) = parametresComplementaire.codeSTS
 
                     Exit Sub
                 End If
