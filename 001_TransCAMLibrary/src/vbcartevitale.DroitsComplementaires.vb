@@ -190,6 +190,7 @@ Partial Module vbcartevitale
                     ' bad date, gives "N".
                     If Not trouve Then resultat = "N"
                 ElseIf VITALE.cbenef(indicebenef).nbdonneescomp > 0 Then
+                    resultat = "N"
 
                     For i = 1 To VITALE.cbenef(indicebenef).nbdonneescomp
                         texte = Mid$(VITALE.cbenef(indicebenef).donneescomp(i).Fields(VITALE_COMPL_DEBUTVALID), 7, 2) & "/" & Mid$(VITALE.cbenef(indicebenef).donneescomp(i).Fields(VITALE_COMPL_DEBUTVALID), 5, 2) & "/" & Mid$(VITALE.cbenef(indicebenef).donneescomp(i).Fields(VITALE_COMPL_DEBUTVALID), 1, 4)
@@ -227,14 +228,14 @@ Partial Module vbcartevitale
                 Return "N"
             End If
             ' AMC dates begin one field after the AMC count; in the example above that is field
-            ' 16, and with 1 AMC period x runs from 16 to 18.
+            ' 16, and with 1 AMC period x runs from 16 to 17, one start/end pair per step.
             debut_donnees_AMC = VITALE_NOMBRE_PERIODES_DROITS_AMO + 2 * Val(VITALE.benef(indicebenef).Fields(VITALE_NOMBRE_PERIODES_DROITS_AMO)) + 1 + 1
             x_deb = debut_donnees_AMC
-            x_fin = debut_donnees_AMC + 2 * nombre_periodes_droits_AMC
-            For x = x_deb To x_fin
+            x_fin = debut_donnees_AMC + 2 * nombre_periodes_droits_AMC - 1
+            For x = x_deb To x_fin Step 2
                 texte = VITALE.benef(indicebenef).Fields(x)
                 ' The flag is reset on every pass, so the CMU and quality checks below are
-                ' evaluated again for each field.
+                ' evaluated again for each period.
                 drapou_droit_potentiel_AMC = True 'draporu pas droit potentiel
 
                 ' A CMU contract number on the card rules out the regime and centre shortcut
