@@ -336,10 +336,11 @@ relire:
 
                             ret = FISISV_RecupStruct(benec, tbv, 64000)
                             vbcartecps.TrapError(ret)
-                            ' On a mismatch the message is shown, but charger_donnees_vitale below
-                            ' still runs with the block held before.
                             If ret <> VITALE_NO_BLOC_BENEFICIAIRE Then
                                 MsgBox("Erreur de lecture carte vitale")
+                                structures_publiques_cartevitale.enlecturevit = False
+                                oklirevitale = -1
+                                Return retour_lire_carte_vitale_xml
                             Else
                                 VITALE.benef(benec) = SSVBuffer2Bloc(tbv)
                                 If Not vbcartevitale.controle_donnees_vitale(benec) Then

@@ -102,10 +102,9 @@ Partial Module vbcartevitale
             Case 61680 'Droits mutuelle et droits AMC sur la même carte
                 MsgBox("Cette carte contient à la fois des périodes de droits mutuelle et des périodes de droits AMC : il est impossible de l'utiliser.", MsgBoxStyle.OkOnly) : resultat = 1
             Case 61695 'Lecteur de cartes non initialisé ou changer de lecteur
-                ' Every OkOnly case that returns 2 retries with no chance to cancel. The loop ends
-                ' only when the reader returns another code.
-                MsgBox("Message lecteur de cartes incohérent" & vbLf & vbCr & _
-                            "Eteignez le lecteur puis mettez-le sous tension, et attendez le message ATTENTE ORDRE", MsgBoxStyle.OkOnly) : resultat = 2
+                ' OK retries the read; Cancel ends it as an irreversible error does.
+                If MsgBox("Message lecteur de cartes incohérent" & vbLf & vbCr & _
+                            "Eteignez le lecteur puis mettez-le sous tension, et attendez le message ATTENTE ORDRE", MsgBoxStyle.OkCancel) <> MsgBoxResult.Cancel Then resultat = 2 Else resultat = 1
             Case 61697 'Lecteur de cartes non configuré
                 MsgBox("Le lecteur n'est pas installé correctement", MsgBoxStyle.OkOnly) : resultat = 1
             Case 63504 '0xF830.Bloc ne contenant aucun champ dans la zone de mémoire en entrée
@@ -153,7 +152,7 @@ Partial Module vbcartevitale
 
         Cursor.Current = Cursors.WaitCursor
 
-        If encoursagrement Then
+        If encoursagrement And IsDate(dateFeuilleDeSoin) Then
             Date_navig = dateFeuilleDeSoin
         Else
             Date_navig = Now
@@ -307,6 +306,9 @@ dembis:
                             Loop Until ((ret < 0) Or (dernier_bloc = benec))
                             If (ret <> VITALE_NO_BLOC_BENEFICIAIRE) Then
                                 MsgBox("Erreur de lecture carte vitale")
+                                enlecturevit = False
+                                oklirevitale = -1
+                                Exit Sub
                             Else
                                 VITALE.benef(benec) = InterfaceSSV.SSVBuffer2Bloc(tbv)
                                 ' A beneficiary block with bad data makes the whole card unusable
