@@ -325,11 +325,12 @@ Partial Module vbcartevitale
         ' calculer l'index des droits AMO à la date actuelle
         For i = 1 To VITALE.cbenef(currentAdrBeneficiaire).nbperdamo
             With VITALE.cbenef(currentAdrBeneficiaire).perdamo(i)
-                ' A Nothing field keeps the date from the previous period rather than the default,
-                ' while an empty string resets to the 1800 or 3999 bound. These two cases are not
-                ' equivalent.
+                ' A Nothing start field resets to the 1800 bound, like an empty string. A Nothing
+                ' end field keeps the date from the previous period rather than the default, while
+                ' an empty string resets to the 3999 bound. These two cases are not equivalent.
                 If .Fields(0) Is Nothing Then
                     'pas de date de début
+                    dateDeb = CDate("01/01/1800")
                 Else
                     If .Fields(0).Length() > 0 Then
                         dateDeb = CDate(cvdatejjmmaaaa(.Fields(0)))
@@ -361,6 +362,7 @@ Partial Module vbcartevitale
             With VITALE.cbenef(currentAdrBeneficiaire).percc(i)
                 If .Fields(0) Is Nothing Then
                     'pas de date de début
+                    dateDebut = CDate("01/01/1800")
                 Else
                     If .Fields(0).Length() > 0 Then
                         dateDebut = CDate(cvdatejjmmaaaa(.Fields(0)))
@@ -370,6 +372,7 @@ Partial Module vbcartevitale
                 End If
                 If .Fields(1) Is Nothing Then
                     'pas de date de fin à l'ouverture
+                    dateFinCouverture = CDate("31/12/3999")
                 Else
                     If .Fields(1).Length() > 0 Then
                         dateFinCouverture = CDate(cvdatejjmmaaaa(.Fields(1)))
