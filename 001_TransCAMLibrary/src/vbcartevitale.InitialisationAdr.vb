@@ -138,7 +138,7 @@ Partial Module vbcartevitale
         Dim i As Short
         Dim x As Short
 
-        VITALE.cbenef(indm).nbmutuelle = VITALE.cbenef(indbvit).nbmutuelle + 1
+        VITALE.cbenef(indm).nbmutuelle = VITALE.cbenef(indm).nbmutuelle + 1
         ' ReDim Preserve keeps the existing mutuelle entries, and the new entry goes at index
         ' nbmutuelle.
         ReDim Preserve VITALE.cbenef(indm).mutuelle(VITALE.cbenef(indm).nbmutuelle)
