@@ -63,10 +63,10 @@ Public Module accesAPCV
         fact.donneeFSE = donneeFSE
         fact.prest = prest
         Dim reconnect As Boolean = False
-        ' Signing is attempted only while the stored context's end of validity is still ahead
-        ' of the current UTC time, measured in whole seconds. Otherwise the user is asked to
+        ' Signing is attempted only while a context is stored and its end of validity is still
+        ' ahead of the current UTC time, measured in whole seconds. Otherwise the user is asked to
         ' re-authenticate first.
-        If DateDiff(DateInterval.Second, DateTime.UtcNow, lastContextAPCV.DateFinValidite) > 0 Then
+        If lastContextAPCV IsNot Nothing AndAlso DateDiff(DateInterval.Second, DateTime.UtcNow, lastContextAPCV.DateFinValidite) > 0 Then
             result = SignerAPCV(fact)
             If result Is Nothing Then
                 If MsgBox("Erreur Inconnue, voulez vous recommencer l'authentification ?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then reconnect = True

@@ -91,6 +91,7 @@ Public Module ApcvService
 
                 If detruireContexteRepType.CodeStatut.ToString() = "Item0" Then
                     retourDestroy = "OK-0"
+                    lastContextAPCV = Nothing
                 Else
                     retourDestroy = "NOK-1"
                 End If
@@ -192,7 +193,7 @@ Public Module ApcvService
 
 
 
-        Dim APCV As Teleservices.ServiceAUTH_APCV.ServiceAUTHClient
+        Dim APCV As Teleservices.ServiceAUTH_APCV.ServiceAUTHClient = Nothing
 
         Dim lps As ContexteLPS
 
@@ -313,11 +314,12 @@ Public Module ApcvService
                     ' ex.Message.
                     Dim responseStream As System.IO.Stream = CType(ex.InnerException, System.Net.WebException).Response.GetResponseStream()
                     Dim responseReader As New StreamReader(responseStream, System.Text.Encoding.UTF8)
-                    Dim objDoc As XDocument = XDocument.Parse(responseReader.ReadToEnd)
+                    Dim responseText As String = responseReader.ReadToEnd
+                    responseReader.Close()
+                    Dim objDoc As XDocument = XDocument.Parse(responseText)
                     ' The fault body goes through a file, which handle_APCV_fault then reloads.
                     ' SignerAPCV writes the same file name, so each failure overwrites the last.
                     objDoc.Save(cheminInstanceApplication & "/TLSI/AUTH_APCV_ERROR.xml")
-                    responseReader.Close()
                     faultString = handle_APCV_fault(cheminInstanceApplication & "/TLSI/AUTH_APCV_ERROR.xml")
                 Catch e As Exception
                     'probleme lecture
@@ -350,6 +352,10 @@ Public Module ApcvService
 
             gererErreur(ex.Message)
 
+        Finally
+            If APCV IsNot Nothing Then
+                APCV.Abort()
+            End If
         End Try
     End Sub
 
@@ -379,7 +385,7 @@ Public Module ApcvService
     ''' for all but a thread abort, showing a popup.
     ''' </summary>
     Public Function SignerAPCV(facture As Structures_publiques_services.FactureAPCV) As ServiceSignAPCV.SignerVitaleRepType
-        Dim APCV As Teleservices.ServiceSignAPCV.ServiceSIGNClient
+        Dim APCV As Teleservices.ServiceSignAPCV.ServiceSIGNClient = Nothing
         Dim lps As ContexteLPS
 
         Try
@@ -446,9 +452,10 @@ Public Module ApcvService
                     'Essai de parsing de l erreur pour une correction
                     Dim responseStream As System.IO.Stream = CType(ex.InnerException, System.Net.WebException).Response.GetResponseStream()
                     Dim responseReader As New StreamReader(responseStream, System.Text.Encoding.UTF8)
-                    Dim objDoc As XDocument = XDocument.Parse(responseReader.ReadToEnd)
-                    objDoc.Save(Application.StartupPath & "/TLSI/AUTH_APCV_ERROR.xml")
+                    Dim responseText As String = responseReader.ReadToEnd
                     responseReader.Close()
+                    Dim objDoc As XDocument = XDocument.Parse(responseText)
+                    objDoc.Save(Application.StartupPath & "/TLSI/AUTH_APCV_ERROR.xml")
                     faultString = handle_APCV_fault(Application.StartupPath & "/TLSI/AUTH_APCV_ERROR.xml")
                 Catch e As Exception
                     'probleme lecture
@@ -480,6 +487,10 @@ Public Module ApcvService
             gererErreur(ex.Message)
             Return Nothing
 
+        Finally
+            If APCV IsNot Nothing Then
+                APCV.Abort()
+            End If
         End Try
 
     End Function
@@ -916,7 +927,7 @@ Public Module ApcvService
         ' "&é" becomes "12". IndexOf on a Char is ordinal, so Option Compare Text does not fold
         ' case here, and the lowercase and uppercase rows map separately.
         azerty = "azertyuiopqsdfghjklmwxcvbn,;:!AZERTYUIOPQSDFGHJKLMWXCVBN?./§&é""'(-è_çà)"
-        qwerty = "qwertyuiopasdfghjkl;zxcvbnm,./QWERTYUIOPASDFGHJKL;ZXCVBNM,./1234567890"
+        qwerty = "qwertyuiopasdfghjkl;zxcvbnm,./QWERTYUIOPASDFGHJKL;ZXCVBNM,./1234567890-"
 
         resultat = ""
         For Each curChar In strTexteAModifier

@@ -166,9 +166,10 @@ Public Module DMTiService
 
         If avecAPCV Then
             Dim doitAuth As Boolean = False
-            ' A zero or negative difference in seconds means the ApCV context has expired. If the
-            ' user declines to authenticate again, the call goes on with the expired context.
-            If DateDiff(DateInterval.Second, Date.UtcNow, ApcvService.lastContextAPCV.DateFinValidite) <= 0 Then
+            ' No context, or a zero or negative difference in seconds, means the ApCV context has
+            ' expired. If the user declines to authenticate again, the call goes on with the
+            ' context as it is.
+            If ApcvService.lastContextAPCV Is Nothing OrElse DateDiff(DateInterval.Second, Date.UtcNow, ApcvService.lastContextAPCV.DateFinValidite) <= 0 Then
                 If MsgBox("Données de l'ApCV périmées, voulez vous recommencer l'authentification ?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                     doitAuth = True
                 End If

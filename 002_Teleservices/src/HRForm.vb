@@ -530,9 +530,10 @@ Partial Public Class HRForm
         loadingForm = True
         If avecAPCV Then
             Dim authApcV As Boolean = False
-            ' A non-positive number of seconds until DateFinValidite means the ApCV context has
-            ' expired. If the user answers No, loading continues with the expired context.
-            If DateDiff(DateInterval.Second, DateTime.UtcNow, ApcvService.lastContextAPCV.DateFinValidite) <= 0 Then
+            ' No context, or a non-positive number of seconds until DateFinValidite, means the ApCV
+            ' context has expired. If the user answers No, loading continues with the context as
+            ' it is.
+            If ApcvService.lastContextAPCV Is Nothing OrElse DateDiff(DateInterval.Second, DateTime.UtcNow, ApcvService.lastContextAPCV.DateFinValidite) <= 0 Then
                 If MsgBox("Données de l'ApCV périmées, voulez vous recommencer l'authentification ?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                     authApcV = True
                 End If
