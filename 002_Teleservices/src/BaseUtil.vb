@@ -167,9 +167,9 @@ Partial Public Module BaseUtil
         Catch ex As Exception
             StrLog = StrLog & ex.Message & vbCrLf & ex.StackTrace
             MssgErreur(StrLog, True, True, True)
+            Return False
         End Try
-        ' Reached on both paths, so the function returns True whether or not the block above
-        ' threw.
+        ' Reached only when the block above did not throw, so the function then returns True.
         zzzOuvrirWork = True
 
     End Function
@@ -662,6 +662,7 @@ L0:
 
         ' The DAO error text is captured first, before later statements can change Err.
         LibelleErreur = AjouteCrLf(LibelleErreur) & "   " & AjouteCrLf(LibelleErrDao())
+        NumErr = Err.Number
         On Error GoTo L0
 
         ErrDaoNew = False
@@ -793,8 +794,8 @@ L1:
         ' From here on, errors are ignored, including a missing "num" index and failures of
         ' MoveLast or MoveFirst.
         On Error Resume Next
-        For i = 0 To (db.TableDefs.Count - 1)
-            If db.TableDefs(i).Name = "num" Then
+        For i = 0 To (tb.Fields.Count - 1)
+            If tb.Fields(i).Name = "num" Then
                 FlgNum = True
             End If
         Next i
@@ -962,8 +963,9 @@ L3:
             If Not IsNothing(Value5) Then StrLog = StrLog & "   - Value5 = " & CStr(Value5) & vbCrLf
             StrLog = StrLog & vbCrLf
 
+            CptErrDao = 0 ' on reinitialise le compteur pour chaque action nouvelle
+RepriseSeek:
             Try
-                CptErrDao = 0 ' on reinitialise le compteur pour chaque action nouvelle
                 ' The key count is set by the first missing value. For example, with Value2
                 ' Nothing and Value3 set, only Value1 is used.
                 If Value2 Is Nothing Then
@@ -981,10 +983,9 @@ L3:
 
             Catch ex As Exception
                 Dim erreur As String = Err.Number
-                ' When a retry is granted the seek is not repeated. The result is read from
-                ' NoMatch as it stands.
+                ' When a retry is granted the seek is repeated.
                 If ErrDaoNew(StrLog) Then 'bug trouve jamais creer accepte par un rollback 27072023t144028
-                    Return Not tb.NoMatch
+                    GoTo RepriseSeek
                 Else
                     FlgError = True
                 End If
@@ -1545,6 +1546,7 @@ L1:
         Else
             RécupererIdentMax = tb.Fields(colonne).Value
         End If
+        tb.Close()
     End Function
     Public Function SqlCtrlDate(ByVal sDateIn As String) As String
         ' Month first, the order Jet SQL date literals expect.
