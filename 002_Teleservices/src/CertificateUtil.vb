@@ -110,17 +110,17 @@ Public Module CertificateUtil
     Public Function ImportFromPEM(ByVal path As String) As X509Certificate2
         Dim cert As X509Certificate2 = Nothing
 
-        Dim fs As FileStream = File.Open(path, FileMode.Open)
+        Dim fs As FileStream = File.Open(path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
         Try
         Dim filebytes As Byte()
         filebytes = StreamUtil.GetBytesFromStream(fs)
         Dim filestring As String
         filestring = System.Text.Encoding.ASCII.GetString(filebytes)
         If filestring.Contains("-----BEGIN CERTIFICATE-----") And filestring.Contains("-----END CERTIFICATE-----") Then
-            ' The extra character removed is the line break after the begin marker. Any whitespace
-            ' left over is ignored by FromBase64String.
-            filestring = filestring.Remove(filestring.IndexOf("-----BEGIN CERTIFICATE-----"), "-----BEGIN CERTIFICATE-----".Length + 1)
-            filestring = filestring.Remove(filestring.IndexOf("-----END CERTIFICATE-----"), "-----END CERTIFICATE-----".Length)
+            ' Only the text between the first begin marker and the next end marker is kept. Any
+            ' whitespace left over is ignored by FromBase64String.
+            Dim startPos As Integer = filestring.IndexOf("-----BEGIN CERTIFICATE-----") + "-----BEGIN CERTIFICATE-----".Length
+            filestring = filestring.Substring(startPos, filestring.IndexOf("-----END CERTIFICATE-----", startPos) - startPos)
             filestring = filestring.Trim()
 
             Dim certContent() As Byte
