@@ -186,6 +186,8 @@ Module CommunBiologie
                 retour = 0
             End If
         End If
+        Table_Loinc.Close()
+        Table_Loinc = Nothing
         Return retour
     End Function
     Public Function getLibelleLoinc(ByVal codeLoinc As String) As String
@@ -257,10 +259,10 @@ Module CommunBiologie
                 Dim position3 As Integer = libelleOrigine.IndexOf("/", position)
                 If position3 < position2 Then
                     ' Keeps the text before "[" when the "[...]" part contains no "/" after the
-                    ' "[" or has one inside the brackets. Left takes position - 1 characters,
-                    ' which also drops the character just before "[". Example: "Glucose
-                    ' [Masse/Volume]" has "[" at 8, so Left(..., 7) gives "Glucose".
-                    retour = Trim(Left(libelleOrigine, position - 1))
+                    ' "[" or has one inside the brackets. Left takes position characters,
+                    ' everything before "[". Example: "Glucose
+                    ' [Masse/Volume]" has "[" at 8, so Left(..., 8) trimmed gives "Glucose".
+                    retour = Trim(Left(libelleOrigine, position))
                 Else
                     ' A "/" found only after "]" gives an empty label.
                     retour = ""
@@ -426,6 +428,7 @@ Module CommunBiologie
                 BioPs.MoveNext()
             End While
             For nV As Integer = 0 To ts.Count - 1
+                Dim teteEcrite As Boolean = False
                 For na As Integer = 0 To ts(nV).variable.uniteVariable.Count - 1
                     ' Unit entries with an empty value are not saved.
                     If ts(nV).variable.uniteVariable(na).valeurVariable.Length > 0 Then
@@ -437,7 +440,7 @@ Module CommunBiologie
                         BioPs.Fields("unite_lign_ex").Value = ts(nV).variable.uniteVariable(na).uniteVariable
                         BioPs.Fields("min_lign_ex").Value = ts(nV).variable.uniteVariable(na).lowRef
                         BioPs.Fields("max_lign_ex").Value = ts(nV).variable.uniteVariable(na).highRef
-                        If na > 0 Then
+                        If na > 0 AndAlso teteEcrite Then
                             ' Linked rows store the unit index here, not a row id. This is enough
                             ' on reload, because chargeTypeBiologieDeDataBase only tests whether
                             ' the value is zero.
@@ -446,6 +449,7 @@ Module CommunBiologie
                         BioPs.Fields("code_loinc").Value = Left(ts(nV).variable.codeVariable, 8)
                         BioPs.Fields("id_exam").Value = id_exam
                         BioPs.Update()
+                        teteEcrite = True
                     End If
                 Next
 
