@@ -22,6 +22,7 @@ Public Class ConnectionSansCIBA
         If [CObj].DialogResult = DialogResult.Cancel Then
             teleservices_librairie.fermerApplication()
         End If
+        [CObj].Dispose()
 
     End Sub
 End Class
