@@ -83,4 +83,38 @@ Public Class CarteVitaleTests
             Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A complementary contract typed for a beneficiary whose card holds two contracts, each with
+    ''' its period: the contract of the period that holds the date takes the number typed, padded to
+    ''' 8 digits, and full guarantees; the other contract keeps its own.
+    ''' </summary>
+    <Fact>
+    Public Sub AContractTypedReplacesTheContractOfItsPeriod()
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        If cv.VITALE.cbenef Is Nothing Then cv.VITALE.Initialize()
+        Dim beneficiaire = cv.VITALE.cbenef(1)
+        Dim modeGestion = Strfse.facfse.ident.cc.modegestion
+        Try
+            vbcartevitale.chargerconstcompunquarante()
+            Strfse.facfse.ident.cc.modegestion = 1
+            cv.VITALE.cbenef(1).nbdonneescomp = 0
+            cv.VITALE.cbenef(1).nbpermutuelle = 2
+            cv.VITALE.cbenef(1).perdmut = {Nothing, New SSVBloc With {.Type = 108, .Fields = {"202401010000", "202412310000"}, .FieldsCount = 2},
+                                           New SSVBloc With {.Type = 108, .Fields = {"202501010000", "202512310000"}, .FieldsCount = 2}}
+            cv.VITALE.cbenef(1).nbmutuelle = 2
+            cv.VITALE.cbenef(1).mutuelle = {Nothing, New SSVBloc With {.Type = 107, .Fields = {"11111111", "NNNNNNNN", "01", "", "", ""}, .FieldsCount = 6},
+                                            New SSVBloc With {.Type = 107, .Fields = {"22222222", "NNNNNNNN", "01", "", "", ""}, .FieldsCount = 6}}
+
+            vbcartevitale.forcecontratcomp(New cv.parametresComplementaireStructure With {.index_beneficiaire = 1, .contrat = "1234", .indicateurDeTraitement = "02"}, #6/15/2024#, "")
+
+            Assert.Equal({"00001234", "OOOOOOOO", "02"}, cv.VITALE.cbenef(1).mutuelle(1).Fields.Take(3).ToArray())
+            Assert.Equal({"22222222", "NNNNNNNN", "01"}, cv.VITALE.cbenef(1).mutuelle(2).Fields.Take(3).ToArray())
+        Finally
+            cv.VITALE.cbenef(1) = beneficiaire
+            Strfse.facfse.ident.cc.modegestion = modeGestion
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
 End Class

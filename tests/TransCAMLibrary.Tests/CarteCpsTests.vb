@@ -1,0 +1,44 @@
+Imports System.Globalization
+Imports System.Threading
+Imports TransCAM_Library
+Imports Xunit
+Imports cps = structures_publiques_cps
+
+' The practitioner's card (vbcartecps): what its situation and the parameter tables make of it.
+<Collection("bibliotheque")>
+Public Class CarteCpsTests
+    ''' <summary>
+    ''' Table t18 holds the period after a first installation (context 1) and the period in an
+    ''' under-served area (context 2): a practitioner installed 36 months before the sheet, with 24
+    ''' months in context 1 and 60 months in context 2 for the specialty, is no longer recently
+    ''' installed.
+    ''' </summary>
+    <Fact>
+    Public Sub RecentInstallationIsReadFromItsOwnContext()
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Try
+            Using base As New BaseDeTest()
+                Dim t18 = accesbd32.bdd.OpenRecordset("T18", DAO.RecordsetTypeEnum.dbOpenDynaset)
+                For Each ligne In {(1, 0, 24.0), (2, 1, 60.0)}
+                    t18.AddNew()
+                    t18.Fields("contexte").Value = ligne.Item1
+                    t18.Fields("specialite").Value = ligne.Item2
+                    t18.Fields("durval").Value = ligne.Item3
+                    t18.Update()
+                Next
+                t18.Close()
+                cps.situec = 1
+                cps.situcps(1).Fields = Enumerable.Repeat("", 20).ToArray()
+                cps.situcps(1).Fields(13) = "01"
+                vbcartecps.datepreminstall.Value = "15/01/2023"
+                vbcartecps.dateinstallsm.Value = "15/01/2023"
+
+                Assert.False(vbcartecps.recemmentinstalle("15/01/2026"))
+                Assert.True(vbcartecps.sousmedicalisee("15/01/2026"))
+            End Using
+        Finally
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+End Class
