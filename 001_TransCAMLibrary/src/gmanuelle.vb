@@ -197,6 +197,8 @@ controlecle:
         Else
             nopc = ""
         End If
+        r_donnees.Close()
+        r_donnees = Nothing
 
         ' Identifiers shorter than 9 characters fall back to the shared template name.
         If Len(nopc) < 9 Then nopc = ""
@@ -334,7 +336,7 @@ err_edit_rtf:
 
             If GetPrivateProfileint("options", "utittx", 0, tcecini) = 1 Then
 
-                nametitre = findexename(nomfichier)
+                nametitre = findexename(repertoiredest)
                 If Dir(nametitre) <> "" Then
                     pc = Shell(nametitre & " " & repertoiredest, AppWinStyle.MaximizedFocus)
                 End If
@@ -395,6 +397,8 @@ err_open:
         Else
             nopc = ""
         End If
+        dr.Close()
+        dr = Nothing
 
         If Len(nopc) < 9 Then nopc = ""
 
@@ -427,11 +431,11 @@ err_non_edit_rtf:
         Dim basebase As String
         Dim dtex1t As String
         Cursor.Current = Cursors.WaitCursor
+        ' The handler is armed before the files are opened, so a failure to open either file
+        ' closes both and restores the cursor.
+        On Error GoTo erregister
         FileOpen(1, namefichier, OpenMode.Input, , , 255)
         FileOpen(2, namefichierd, OpenMode.Output)
-        ' The handler is armed only after both files are open, so a failure to open either file
-        ' goes to the caller's handler.
-        On Error GoTo erregister
         Dim lacha As String = ""
 
         basebase = ""
@@ -486,9 +490,9 @@ err_non_edit_rtf:
                                         End If
                                     Loop While scel <> 0
                                     ' After the skipped cells one more character is discarded, and
-                                    ' the next one too if it is a space. A brace that stopped the
-                                    ' loop is also not written.
-                                    If suivant <> "'" And suivant <> "}" Then
+                                    ' the next one too if it is a space. When a brace stopped the
+                                    ' loop nothing more is discarded, but the brace is not written.
+                                    If suivant <> "'" And suivant <> "}" And suivant <> "{" Then
                                         suivant = InputString(1, 1)
                                         If suivant = " " Then
                                             suivant = InputString(1, 1)
