@@ -45,6 +45,20 @@ Public Class ServicesEnLigneTests
         Assert.NotEmpty(signature.SignatureFSE)
     End Sub
 
+    ' Fonction > Lire QR Vitale again, for another patient, with a QR code that the reader typed on an
+    ' AZERTY keyboard ("?DE" and the top row): the code is sent back in QWERTY keys to its last one, and
+    ' once the service refuses it no session is left, the previous one having been destroyed.
+    <Fact>
+    Public Sub AnotherQrCodeIsSentInFullAndItsRefusalLeavesNoSession()
+        accesAPCV.appelAUTH_APCV("PB83N8QZ4KM7XW1T")
+        Assert.True(ApcvService.lastContextAPCV IsNot Nothing, String.Join(vbLf, services.Hote.Appels))
+
+        accesAPCV.appelAUTH_APCV("?DE&é""'()")
+        Dim demande = IO.File.ReadAllText(IO.Path.Combine(services.Dossier, "TLSI", "testAPCV_AUTH.xml"))
+        Assert.Contains(">MDE12345-<", demande)
+        Assert.True(ApcvService.lastContextAPCV Is Nothing, String.Join(vbLf, services.Hote.Appels))
+    End Sub
+
     ' The patient screen's Nouveau (FrmNouveauPatientAdr): the rights of the insured typed in, asked of
     ' ADRi, come back in ADR_infos, which the screen shows.
     <Fact>
