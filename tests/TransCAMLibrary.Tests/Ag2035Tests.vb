@@ -51,4 +51,52 @@ Public Class Ag2035Tests
             Directory.Delete(dossier, True)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Taking a care sheet out of ag2035.ag (delfseag2035) drops its lines only: those of sheet 123,
+    ''' whose reference starts with the same digits as sheet 12's, stay.
+    ''' </summary>
+    <Fact>
+    Public Sub TakingASheetOutOfTheAg2035FileKeepsTheOtherSheetsLines()
+        Dim dossier = Path.Combine(Path.GetTempPath(), "ag2035-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dossier)
+        Try
+            mag2035.varag2035b = Path.Combine(dossier, "ag2035.mdb")
+            mag2035.varag2035c = Path.Combine(dossier, "ag2035.ag")
+            Dim ligne123 = """15/12/26"",""01"",""6"",25.00,100,""DURAND LEA"",""FSE123"",""A"",""G"",0.00,""411"""
+            File.WriteAllText(mag2035.varag2035c, """15/12/26"",""01"",""6"",30.00,100,""MARTIN PAUL"",""FSE12"",""A"",""G"",0.00,""411""" & vbCrLf & ligne123 & vbCrLf)
+
+            mag2035.delfseag2035(12)
+            Assert.Equal({ligne123}, File.ReadAllLines(mag2035.varag2035c))
+        Finally
+            Directory.Delete(dossier, True)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A payment return whose accounting date is not given is exported to Ag2035 (ev79exportrsp)
+    ''' with its care date in its place.
+    ''' </summary>
+    <Fact>
+    Public Sub AReturnWithNoAccountingDateIsExportedAtItsCareDate()
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Try
+            Using base As New BaseDeTest()
+                structures_publiques_librairie.tcecini = Path.Combine(base.Dossier, "tcsoin.ini")
+                File.WriteAllText(structures_publiques_librairie.tcecini, "[general]" & vbCrLf & "lienag2035=1" & vbCrLf)
+                structures_publiques_librairie.varag2035n = Path.Combine(base.Dossier, "export.ag")
+                mag2035.ag_comptee2035 = "411"
+                accesbd32.bdd.Execute("INSERT INTO retourpaiements (identrsp, fsecreation, montantact, datedessoins, nompatient, prenompatient, payeur) VALUES (7, 12, 18.55, '15/12/2026', 'MARTIN', 'PAUL', 'CPAM')")
+                Dim message As String = ""
+                Dim lignes As Integer = 0
+
+                Assert.True(mag2035.ev79exportrsp(7, True, False, message, lignes))
+                Dim champs = File.ReadAllLines(structures_publiques_librairie.varag2035n).Single().Split(","c)
+                Assert.Equal({"15/12/2026", "18.55", "15/12/2026"}, {champs(0), champs(3), champs(19)})
+            End Using
+        Finally
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
 End Class
