@@ -1216,7 +1216,7 @@ Public Module patient_base
         If Not (bdimport.EOF And bdimport.BOF) Then
             While Not (bdimport.EOF)
                 If videsinull(bdimport.Fields("nom")) <> "" And videsinull(bdimport.Fields("prenom")) <> "" Then
-                    dbsql = "select * from confrere where nom='" & Replace(ucasejc(bdimport.Fields("nom").Value), "'", "''") & "' and prenom='" & Replace(ucasejc(bdimport.Fields("prenom").Value), "'", "''") & "'"
+                    dbsql = "select * from confrere where nom='" & Replace(ucasejc(videsinull(bdimport.Fields("nom"))), "'", "''") & "' and prenom='" & Replace(ucasejc(videsinull(bdimport.Fields("prenom"))), "'", "''") & "'"
                     snapconfrerebis = base_patient.OpenRecordset(dbsql, RecordsetTypeEnum.dbOpenDynaset, dbOptions)
                     ' A row is added only when the lookup by upper-cased name and first name
                     ' returns nothing.
@@ -1224,8 +1224,8 @@ Public Module patient_base
                         maxId += 1
                         snapconfrerebis.AddNew()
                         snapconfrerebis.Fields("identconfrere").Value = maxId
-                        snapconfrerebis.Fields("nom").Value = ucasejc(bdimport.Fields("nom").Value)
-                        snapconfrerebis.Fields("prenom").Value = ucasejc(bdimport.Fields("prenom").Value)
+                        snapconfrerebis.Fields("nom").Value = ucasejc(videsinull(bdimport.Fields("nom")))
+                        snapconfrerebis.Fields("prenom").Value = ucasejc(videsinull(bdimport.Fields("prenom")))
                         snapconfrerebis.Update()
                         compteur += 1
                     End If

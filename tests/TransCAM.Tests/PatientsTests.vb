@@ -46,4 +46,26 @@ Public Class PatientsTests
             Assert.True(patient.EOF)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Importer les confrères from another base: each doctor that the patients' base lacks is added
+    ''' once, in capitals.
+    ''' </summary>
+    <Fact>
+    Public Sub TheDoctorsOfAnotherBaseAreImportedOnce()
+        Using base As New BaseDeTest()
+            Dim autre = Path.Combine(base.Dossier, "autre.mdb")
+            File.Copy(Path.Combine(base.Dossier, "sesam32.mdb"), autre)
+            Dim source = New DAO.DBEngineClass().OpenDatabase(autre)
+            source.Execute("insert into confrere (identconfrere, nom, prenom) values (7, 'martin', 'jean')")
+            source.Close()
+            TransCAM_Library.patient_base.base_patient = TransCAM_Library.accesbd32.bdd
+            TransCAM_Library.mmajus.chgconvc()
+
+            Assert.Equal(1, TransCAM_Library.patient_base.importerConfreres(autre))
+            Assert.Equal(0, TransCAM_Library.patient_base.importerConfreres(autre))
+            Dim confrere = TransCAM_Library.accesbd32.bdd.OpenRecordset("select nom, prenom from confrere")
+            Assert.Equal("MARTIN JEAN", confrere.Fields("nom").Value & " " & confrere.Fields("prenom").Value)
+        End Using
+    End Sub
 End Class
