@@ -362,4 +362,31 @@ Public Class FeuilleDeSoinsTests
         STS.STS_SauvegarderResultatsDansFacture()
         Assert.Equal({7.95, 7.5}, {sfse.facfse.prest(sfse.saisiefse(0).prestfac(0)).rembcomp, sfse.facfse.prest(sfse.saisiefse(1).prestfac(0)).rembcomp})
     End Sub
+
+    ''' <summary>
+    ''' The AMO part of the first act (C, which has its own forcing, A, from the express act window)
+    ''' forced in Saisie détaillée > Informations complémentaires (forcing 5): the FSE that
+    ''' Enregistrer stores carries one group 2000 for each of the act's forcings.
+    ''' </summary>
+    <Fact>
+    Public Sub EachForcingOfAnActGoesInTheStoredFse()
+        ' The line's detail as its window loads it, then the AMO part forced at 10,00.
+        lib_.indc = 0
+        interface_entree_vitale.DET_ChargementTravail("", -1, 0)
+        interface_entree_tarifs.forcageMontantPresta(True, "10", lib_.eTypePresta.ModeNGAP, sfse.facfse.wprest(1).wnoprestfac, 1, 0)
+        Interface_entree_librairie.recalculMontantsFse(False, False, False)
+        Using feuille = NouvelleFeuille()
+            Enregistrer(feuille, "Chèque")
+        End Using
+        TransCAM.My.MyProject.Forms.frmMain = Nothing
+        Assert.Empty(messages)
+        Dim forcages As New List(Of String)
+        Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset("select SFSE_SSVBLOC from stockage_FSE order by SFSE_CODE")
+        Do Until rs.EOF
+            Dim bloc = Teleservices.Vitale_function.SSVBuffer2Bloc(rs.Fields("SFSE_SSVBLOC").Value)
+            If bloc.Type = 2000 Then forcages.Add(bloc.Fields(0) & " " & bloc.Fields(1))
+            rs.MoveNext()
+        Loop
+        Assert.Equal({"0001 A", "0001 5", "0002 A"}, forcages)
+    End Sub
 End Class
