@@ -1,0 +1,29 @@
+Imports TransCAM_Library
+Imports Xunit
+
+<Collection("bibliotheque")>
+Public Class GestionFseTests
+    ''' <summary>
+    ''' The extended search of the claims' management (Recherche Avancée) by the beneficiary's NIR
+    ''' keeps the stored claims whose beneficiary has that NIR, and only those.
+    ''' </summary>
+    <Fact>
+    Public Sub TheSearchByTheBeneficiarysNirKeepsHisClaims()
+        Using base As New BaseDeTest()
+            Dim blocs = accesbd32.bdd.OpenRecordset("stockage_FSE")
+            For Each bloc In {(1, "001110", {"99123456", "8", "000042"}), (1, "001160", {"1850375123456", "41"}),
+                              (2, "001110", {"99123456", "8", "000043"}), (2, "001160", {"2120975123456", "12"}),
+                              (3, "001160", {"1850375123456", "41"})}
+                blocs.AddNew()
+                blocs.Fields("SFSE_CODE_STOCK").Value = bloc.Item1
+                blocs.Fields("SFSE_SIGNEE").Value = False
+                blocs.Fields("SFSE_SSVBLOC").Value = bloc.Item2 & FISISV_SEPAR & String.Join(FISISV_SEPAR, bloc.Item3) & FISISV_SEPAR
+                blocs.Update()
+            Next
+            Dim params As New structures_publiques_fse.parametresAvancesRecherche With {
+                .nirBenef = "185037512345641", .regime = "", .caisse = "", .centre = ""}
+
+            Assert.Equal({1, 3}, Interface_entree_transmission.filtreRechercheConvention2016(params))
+        End Using
+    End Sub
+End Class
