@@ -1394,7 +1394,7 @@ fin_activerlogiciel:
     Public Sub impression_grille_selection(ByRef Gridreb As Fisigrille.Fisigrille, ByRef tabsel() As Boolean)
         ' Lines per page come from impressions/nbligne1 in the ini file, or 50 when the key is
         ' missing.
-        mimpgrid.impression_grille_selection(Gridreb, "Statistiques d'actes", Now, GetPrivateProfileint("impressions", "nbligne1", 50, tcecini), 0, tabsel)
+        mimpgrid.impression_grille_selection(Gridreb, "Statistiques d'actes", Now, tcecini, 0, tabsel)
     End Sub
 
     Public Function getListeActesTelemedecine() As List(Of String)
