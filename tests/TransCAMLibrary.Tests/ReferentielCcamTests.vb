@@ -39,6 +39,37 @@ Public Class ReferentielCcamTests
     End Sub
 
     ''' <summary>
+    ''' The CCAM data window's public holiday line, asked for a fund and a reference date: a working
+    ''' day is answered as no public holiday.
+    ''' </summary>
+    <Fact>
+    Public Sub AWorkingDayIsNoPublicHoliday()
+        Praticien()
+        Dim erreur As Boolean
+        interface_entree_CCAM.setDonneesGenerales("991", Jour)
+        Assert.False(interface_entree_CCAM.estJourFerie("15/12/2026", erreur))
+    End Sub
+
+    ''' <summary>
+    ''' Two CCAM acts on one line with no association code typed: the association check, for which
+    ''' each of them needs a code, fails and asks for the code of each.
+    ''' </summary>
+    <Fact>
+    Public Sub TwoActsWithoutAssociationCodeFailTheAssociationCheck()
+        Praticien()
+        ReDim Strfse.facfse.wprestCCAM(2)
+        LigneCCAM(1, "DEQP003")
+        LigneCCAM(2, "JKHD001")
+        Strfse.facfse.wprestCCAM(1).wassociationCCAM = ""
+        Strfse.facfse.wprestCCAM(2).wassociationCCAM = ""
+        structures_publiques_librairie.wmaxLignCCAM = 2
+        Strfse.saisiefse(structures_publiques_librairie.indc).Initialize()
+        mControlesCCAM.nForcages = 0
+        Assert.False(mControlesCCAM.CC1(Jour, Jour))
+        Assert.Equal(2, mControlesCCAM.nForcages)
+    End Sub
+
+    ''' <summary>
     ''' The off-practice CCAM entry's scan of a CCAM file: an act that the referential lacks, whose
     ''' price line comes with no grouping line dated before today, is listed with its label and price.
     ''' </summary>

@@ -104,4 +104,37 @@ Public Class TarifsTests
             Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The surcharge of a care outside the coordinated pathway (MTM hors parcours) is, for a care
+    ''' date after January 2009, 20 % of the refund base when that is below 5 euros: a base of 23
+    ''' gives 4,60.
+    ''' </summary>
+    <Fact>
+    Public Sub OutOfPathwaySurchargeIsTwentyPercentOfASmallBase()
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Try
+            Using base As New BaseDeTest()
+                accesbd32.bdd.Execute("INSERT INTO T14 (caisse, justifexo, natureassu, regime, tauxhorsparcours) VALUES ('0', '0', 'M', '0', 40)")
+                structures_publiques_cartevitale.VITALE.assure.Fields = New String(20) {}
+                Strfse.facfse.Initialize()
+                Strfse.facfse.ident.tpamo = "N"
+                Strfse.facfse.ident.matfse = "N"
+                Strfse.facfse.ident.acctfse = "N"
+                Strfse.facfse.ident.modulationtaux = True
+                Strfse.facfse.prest(1).presta_Renamed = "C"
+                Strfse.facfse.prest(1).baseremb = 23
+                Strfse.facfse.prest(1).tauxremb = 70
+                Strfse.saisiefse(0).Initialize()
+                Strfse.saisiefse(0).ald = "N"
+                Strfse.saisiefse(0).datesaisie = "15/12/2026"
+                Strfse.saisiefse(0).prestfac(0) = 1
+                mparcoursdesoins.calculmtmhorsparcours(0, 0)
+                Assert.Equal(4.6, Strfse.facfse.prest(1).mtm, 2)
+            End Using
+        Finally
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
 End Class
