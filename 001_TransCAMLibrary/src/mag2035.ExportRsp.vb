@@ -113,15 +113,7 @@ Partial Module mag2035
                     ' so the separator sits three characters from the end. Example: "123,45"
                     ' becomes "123.45".
                     Mid(nclientag2035, Len(nclientag2035) - 2, 1) = "."
-                    If Not IsDate(videsinull(Rst.Fields("Datecomptable"))) Then
-                        datetraitement = Format(CDate(videsinull(Rst.Fields("Datedessoins"))), "dd/MM/yyyy")
-                    Else
-                        If Format(CDate(videsinull(Rst.Fields("Datecomptable"))), "dd/MM/yyyy") = "01/01/0001" Then
-                            datetraitement = Format(CDate(videsinull(Rst.Fields("Datedessoins"))), "dd/MM/yyyy")
-                        Else
-                            datetraitement = Format(CDate(videsinull(Rst.Fields("Datecomptable"))), "dd/MM/yyyy")
-                        End If
-                    End If
+                    datetraitement = datedessoins
                     ttvaseul = "01" 'condition uniquement definie en mode mutualiste
                     keyetude = "ev79lienag2035"
                     nomkey = "bqedefaut"
