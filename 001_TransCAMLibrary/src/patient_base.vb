@@ -595,6 +595,21 @@ Public Module patient_base
         End If
         Teleservices.Vitale_declaration.dyna_patient = base_patient.OpenRecordset(dbsqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
     End Sub
+    ''' <summary>
+    ''' The patient's birth date as the search lists show it. Without a usable dnaiss, an
+    ''' eight-character datelunaire is shown as dd/MM/yyyy; anything else shows "??/??/????".
+    ''' </summary>
+    Private Function dateNaissanceAffichee() As String
+        If Len(videsinull(dyna_patient.Fields("dnaiss"))) = 0 Or (Not IsDate(videsinull(dyna_patient.Fields("dnaiss")))) Then
+            If Len(videsinull(dyna_patient.Fields("datelunaire"))) = 8 Then
+                Return Mid(dyna_patient.Fields("datelunaire").Value, 7, 2) & "/" & Mid(dyna_patient.Fields("datelunaire").Value, 5, 2) & "/" & Left(dyna_patient.Fields("datelunaire").Value, 4)
+            Else
+                Return "??/??/????"
+            End If
+        Else
+            Return CDate(dyna_patient.Fields("dnaiss").Value).ToString("dd/MM/yyyy")
+        End If
+    End Function
     '=================================================================
     Public Function getListePatients(ByVal critereRecherche As String) As List(Of String)
         '=================================================================
@@ -644,17 +659,7 @@ Public Module patient_base
                 Else
                     epanom = ""
                 End If
-                ' Without a usable dnaiss, an eight-character datelunaire is shown as dd/MM/yyyy;
-                ' anything else shows "??/??/????".
-                If Len(videsinull(dyna_patient.Fields("dnaiss"))) = 0 Or (Not IsDate(videsinull(dyna_patient.Fields("dnaiss")))) Then
-                    If Len(videsinull(dyna_patient.Fields("datelunaire"))) = 8 Then
-                        datestr = Mid(dyna_patient.Fields("datelunaire").Value, 7, 2) & "/" & Mid(dyna_patient.Fields("datelunaire").Value, 5, 2) & "/" & Left(dyna_patient.Fields("datelunaire").Value, 4)
-                    Else
-                        datestr = "??/??/????"
-                    End If
-                Else
-                    datestr = CDate(dyna_patient.Fields("dnaiss").Value).ToString("dd/MM/yyyy")
-                End If
+                datestr = dateNaissanceAffichee()
                 ' Loading stops with a message once more than 32760 rows are listed, so at most
                 ' 32761 are returned.
                 If retourListePatients.Count > 32760 Then
@@ -696,17 +701,7 @@ Public Module patient_base
                     Else
                         epanom = ""
                     End If
-                    ' As in the first search: without a usable dnaiss, an eight-character
-                    ' datelunaire is shown, anything else "??/??/????".
-                    If Not IsDate(videsinull(dyna_patient.Fields("dnaiss"))) Then
-                        If Len(videsinull(dyna_patient.Fields("datelunaire"))) = 8 Then
-                            datestr = Mid(dyna_patient.Fields("datelunaire").Value, 7, 2) & "/" & Mid(dyna_patient.Fields("datelunaire").Value, 5, 2) & "/" & Left(dyna_patient.Fields("datelunaire").Value, 4)
-                        Else
-                            datestr = "??/??/????"
-                        End If
-                    Else
-                        datestr = CDate(dyna_patient.Fields("dnaiss").Value).ToString("dd/MM/yyyy")
-                    End If
+                    datestr = dateNaissanceAffichee()
 
                     retourListePatients.Add(datestr & Space(4) & dyna_patient.Fields("nom").Value & epanom & Chr(9) & dyna_patient.Fields("prenom").Value)
                     listeIdentifiantsPatients.Add(CInt(dyna_patient.Fields("identifiant").Value))
