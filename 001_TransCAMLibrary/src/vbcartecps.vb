@@ -1045,9 +1045,8 @@ finanormale:
     End Sub
 
     Public Function ControleCaissePraticien(ByRef no As String) As Boolean
-        ' The input must be exactly three numeric characters, not zero. "e" is refused because
-        ' IsNumeric accepts exponent forms such as "1e2".
-        If Not IsNumeric(no) Or Val(no) = 0 Or Len(no) <> 3 Or InStr(1, no, "e") <> 0 Or Not no Like "###" Then
+        ' The input must be exactly three digits, not zero.
+        If Val(no) = 0 Or Not no Like "###" Then
             ControleCaissePraticien = False
         Else
             ControleCaissePraticien = True
