@@ -138,13 +138,14 @@ Public Module DMTiService
     Private Function checkDeclarationFaite() As Integer
         Dim nir As String = ServiceCommon.NIR_Beneficiaire
         Dim sql As String
+        Dim dynarst As DAO.Recordset = Nothing
         If nir = "" Then
             nir = ServiceCommon.NIR_Assure
         End If
         Try
             ' Quotes are doubled so a first name or NIR containing ' stays inside the SQL literal.
             sql = "select * from HistoriqueDMT where NIR='" & Replace(Trim(nir), "'", "''") & "' AND PrenomBeneficiaire='" & Replace(Trim(ServiceCommon.prenom_beneficiaire), "'", "''") & "'"
-            Dim dynarst As DAO.Recordset = structures_publiques_generalesVB.teleservices_librairie.getSesam32().OpenRecordset(sql, DAO.RecordsetTypeEnum.dbOpenDynaset, structures_publiques_generalesVB.dbOptions)
+            dynarst = structures_publiques_generalesVB.teleservices_librairie.getSesam32().OpenRecordset(sql, DAO.RecordsetTypeEnum.dbOpenDynaset, structures_publiques_generalesVB.dbOptions)
             ' Only the first matching row's Teledeclaration flag is read. With several rows for
             ' one patient, the result depends on row order.
             If Not dynarst.EOF And Not dynarst.BOF Then
@@ -159,6 +160,8 @@ Public Module DMTiService
 
         Catch ex As Exception
             Return 0
+        Finally
+            If dynarst IsNot Nothing Then dynarst.Close()
         End Try
     End Function
 
@@ -203,6 +206,7 @@ Public Module DMTiService
 
         If checkTableHisto() Then
 
+            Dim client As DMTServiceClient = Nothing
             Try
                 ' checkTableHisto, with its possible repeat prompt, has already run before a
                 ' missing card is detected here.
@@ -217,7 +221,7 @@ Public Module DMTiService
                 Dim date_entree As Date = ServiceCommon.GetDateText_YYYY_MM_DD_From_DD_MM_YYYY(DateTime.Now)
                 Dim att As String = Format(DateAndTime.Year(date_entree), "0000") & Format(DateAndTime.Month(date_entree), "00") & Format(date_entree.Day, "00")
 
-                Dim client As New DMTServiceClient(LiaisonTeleservice(AdresseLPS()), New EndpointAddress(AdresseLPS()))
+                client = New DMTServiceClient(LiaisonTeleservice(AdresseLPS()), New EndpointAddress(AdresseLPS()))
                 Dim soapHeaderSecurityTele As New SecurityHeaderType
                 ' Leading zeros are stripped, then the value is padded back to 12. "0000123" gives
                 ' "000000000123", and an all-zero serial gives twelve zeros.
@@ -231,12 +235,13 @@ Public Module DMTiService
                     idsecurityUser = structures_publiques_cps.identremplace & structures_publiques_cps.cleidentremplace
                 End If
 
-                Dim dmtMed As New DMTinterface(nom_med, prenom_med)
-                ' Cancelling the doctor dialog ends the call with no error popup and no CERFA
-                ' offer.
-                If dmtMed.ShowDialog() <> DialogResult.OK Then 'on abandonne la tlt
-                    Exit Sub
-                End If
+                Using dmtMed As New DMTinterface(nom_med, prenom_med)
+                    ' Cancelling the doctor dialog ends the call with no error popup and no CERFA
+                    ' offer.
+                    If dmtMed.ShowDialog() <> DialogResult.OK Then 'on abandonne la tlt
+                        Exit Sub
+                    End If
+                End Using
 
                 retour = ""
 
@@ -349,8 +354,23 @@ Public Module DMTiService
                 Call gereErreur(methode, "Une erreur est servenue lors de l'envoi de la déclaration")
 
                 Exit Sub
+            Finally
+                fermerClient(client)
             End Try
         End If
+    End Sub
+
+    Private Sub fermerClient(client As DMTServiceClient)
+        If client Is Nothing Then Exit Sub
+        Try
+            If client.State = CommunicationState.Faulted Then
+                client.Abort()
+            Else
+                client.Close()
+            End If
+        Catch ex As Exception
+            client.Abort()
+        End Try
     End Sub
 
     ''' <summary>
@@ -485,8 +505,8 @@ Public Module DMTiService
                         End Select
                     Next
                 Case "TEMPS"
-                    ' The response time is converted to UTC before it is stored and printed.
-                    declarationMT.temps = XmlConvert.ToDateTime(node.InnerText, XmlDateTimeSerializationMode.Utc)
+                    ' The response time is converted to local time before it is stored and printed.
+                    declarationMT.temps = XmlConvert.ToDateTime(node.InnerText, XmlDateTimeSerializationMode.Local)
             End Select
         Next
         declarationMT.nom = ServiceCommon.nom_usuel
