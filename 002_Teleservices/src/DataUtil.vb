@@ -12,9 +12,13 @@ Module DataUtil
             If attr IsNot Nothing Then
                 Dim length As Integer = attr.Length
                 Dim str As String = If(elementValue IsNot Nothing, elementValue.ToString(), "")
-                ' Pads or cuts to the declared length in characters before encoding. With length
+                ' Encodes first, then pads with spaces or cuts to the declared length in bytes. With length
                 ' 5, "abc" becomes "abc  " and "abcdefg" becomes "abcde".
-                Dim bytes() As Byte = Encoding.Default.GetBytes(str.PadRight(length, " "c).Substring(0, length))
+                Dim encoded() As Byte = Encoding.Default.GetBytes(str)
+                Dim bytes(length - 1) As Byte
+                For k As Integer = 0 To length - 1
+                    bytes(k) = If(k < encoded.Length, encoded(k), CByte(32))
+                Next
                 bw.Write(bytes)
             End If
         ElseIf elementType Is GetType(Short) Then
@@ -127,17 +131,20 @@ Module DataUtil
     Private Function ReadValue(br As BinaryReader, valueType As Type, fi As System.Reflection.FieldInfo) As Object
         If valueType Is GetType(String) Then
             Dim attr = TryCast(fi.GetCustomAttribute(GetType(VBFixedStringAttribute)), VBFixedStringAttribute)
-            ' Without the attribute, a fixed 10 bytes are read.
-            Dim length = If(attr IsNot Nothing, attr.Length, 10)
+            ' Without the attribute, no bytes are read, matching the writer.
+            Dim length = If(attr IsNot Nothing, attr.Length, 0)
             Dim bin = br.ReadBytes(length)
             ' TrimEnd strips the padding, so trailing spaces in the saved text are lost too.
-            Return Encoding.ASCII.GetString(bin).TrimEnd()
+            Return Encoding.Default.GetString(bin).TrimEnd()
 
         ElseIf valueType Is GetType(Short) Then
             Return CType(br.ReadInt16(), Short)
 
         ElseIf valueType Is GetType(Integer) Then
             Return br.ReadInt32()
+
+        ElseIf valueType Is GetType(Long) Then
+            Return br.ReadInt64()
 
         ElseIf valueType Is GetType(Double) Then
             Return br.ReadDouble()
