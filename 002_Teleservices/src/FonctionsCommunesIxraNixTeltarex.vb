@@ -47,11 +47,12 @@ Public Module FonctionsCommunesIxraNixTeltarex
                     .Fields.Append(.CreateField("loinc_code", DAO.DataTypeEnum.dbText, 8))
                     .Fields.Append(.CreateField("unite_lign_ex", DAO.DataTypeEnum.dbText, 50))
                 End With
-                ' Appended only after its fields exist; any error here is swallowed and the caller
-                ' gets no sign of it.
+                ' Appended only after its fields exist; any error here is passed on to the
+                ' caller.
                 dbPat.TableDefs.Append(TableDef)
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
