@@ -3,7 +3,14 @@
 ''' list selects the same kind on the history screen.
 ''' </summary>
 Public Class Frm2HriService
-    Dim frmHr As New HRForm
+    Dim frmHr As HRForm = FindHrForm()
+
+    Private Shared Function FindHrForm() As HRForm
+        For Each f As System.Windows.Forms.Form In System.Windows.Forms.Application.OpenForms
+            If TypeOf f Is HRForm Then Return DirectCast(f, HRForm)
+        Next
+        Return New HRForm
+    End Function
     
     Private Sub Form2_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
 
