@@ -22,6 +22,10 @@ Public Class FrmAuthentificationAppliCarteVitale
         factory.cardReader.lireVitaleAPCV = AddressOf LireCarteVitaleAPCV
         frmLectQrCode.frmQrCode.majIdPrescAPCV = AddressOf LireCarteVitaleAPCV
     End Sub
+    Private Sub FrmAuthentificationAppliCarteVitale_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+        factory.cardReader.lireVitaleAPCV = saveAPCV
+        frmLectQrCode.frmQrCode.majIdPrescAPCV = saveAPCVQrCode
+    End Sub
     Public Sub LireCarteVitaleAPCV(tokenVitale As String)
         accesAPCV._tokenVitale = tokenVitale
         succes = True
