@@ -136,6 +136,7 @@ Public Module ImprimanteUtil
         Dim imprimante As TypeImprimante = getDefaultImprimante(ev)
         Dim clImpr As New clImpressionStandard()
         clImpr.ev = ev
+        Dim premierePage As Boolean = debutImpression
         If debutImpression Then
             rtfPrinterRtfImpression = New RtfPrinter()
             rtfPrinterRtfImpression.initialiserImpressionRTF(clImpr, rtfToPrint, SystemFonts.DefaultFont, False)
@@ -146,7 +147,7 @@ Public Module ImprimanteUtil
 
         ' The loop starts at the index held in h(0), not at index 0. It shifts every later entry
         ' by hauteurHeader.
-        If Not debutImpression Then
+        If Not premierePage Then
             Dim iligneNouvellePage As Integer
             iligneNouvellePage = rtfPrinterRtfImpression.optionsImpressionRTFActuelles.h(0)
             For iligneNouvellePage = iligneNouvellePage To rtfPrinterRtfImpression.optionsImpressionRTFActuelles.h.Length - 1
@@ -257,6 +258,7 @@ Public Module ImprimanteUtil
         Dim printSetup As PdfPrintSettings = New PdfPrintSettings()
         printSetup.PrinterName = settingsInit.PrinterName
         doc.Print(printSetup)
+        doc.Close()
 
     End Sub
     ''' <summary>
