@@ -41,7 +41,7 @@ Public Module KapLink
             ' connection active
             connecte = True
         Catch ex As Exception
-
+            OutilsCommunication.Log("KapLink : " & ex.Message)
         End Try
     End Sub
 
@@ -67,6 +67,7 @@ Public Module KapLink
 
 
         png = ""
+        res.Reset()
 
         '{
         '    "messageType": "signatureRequest",
@@ -99,7 +100,7 @@ Public Module KapLink
         png = ""
 
         For i As Integer = 0 To p.Length - 1
-            p(i) = p(i).Replace(vbLf, "")
+            p(i) = p(i).Replace(vbCr, "")
             p(i) = p(i).Replace(" ", "")
 
             ' on cherche la signaturePngBase64 : 
