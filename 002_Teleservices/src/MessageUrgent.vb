@@ -65,6 +65,7 @@ Public Class MessageUrgent
         Dim frm As New MessageUrgent(texte)
         frm.ShowDialog()
         frm.Close()
+        frm.Dispose()
 
         Return True
     End Function
