@@ -86,12 +86,12 @@ Public Module OutilsCDA
                             xmlF.Load(f)
                             Dim stylesheet_Present As Boolean = False
                             For Each c_n As XmlNode In xmlF.ChildNodes
-                                If c_n.Name = "stylesheet" Then
+                                If c_n.Name = "xml-stylesheet" Then
                                     stylesheet_Present = True
                                     Exit For
                                 End If
                             Next
-                            ' Without a top-level node named stylesheet, the embedded file is
+                            ' Without a top-level xml-stylesheet instruction, the embedded file is
                             ' pulled out of the CDA and opened in place of the XML.
                             If Not stylesheet_Present Then
                                 ' Fixed name: each document overwrites the previous copy, and
@@ -103,8 +103,12 @@ Public Module OutilsCDA
                                 IO.File.Copy(f, nv_fic)
                                 f = nv_fic
                                 Dim fs As New FileStream(f, FileMode.Open)
-                                Dim cda As CDAFile = getBinaryFileFromCDA(fs)
-                                fs.Close()
+                                Dim cda As CDAFile
+                                Try
+                                    cda = getBinaryFileFromCDA(fs)
+                                Finally
+                                    fs.Close()
+                                End Try
                                 ' The extension comes from the embedded file type, so documents of
                                 ' the same type share one output file.
                                 Dim nomFichierSortie As String = structures_publiques_generales.cheminRessourcesApplication & "/temp/" & "Fic" & DMPLibrary.ServicesDMP.XDSDocumentBaseService.getExtensionFromType(cda.typeFichier)
@@ -159,7 +163,7 @@ Public Module OutilsCDA
         Else
             indice_Tab = indice_Tab - 1
         End If
-        Dim tmp As String = tbl(indice_Tab)
+        Dim tmp As String = If(indice_Tab >= 0, tbl(indice_Tab), "")
 
         ' Binary comparison is required because Option Compare Text would make every word equal
         ' its uppercase form.
@@ -177,15 +181,15 @@ Public Module OutilsCDA
             Prenom = tmp
         End If
         Prenom = Trim(Prenom)
-        If indice_Tab > 0 Then
+        If indice_Tab >= 0 Then
             tmp = tbl(indice_Tab)
 
             Do
                 indice_Tab = indice_Tab - 1
+                Nom_Naissance = tmp & " " & Nom_Naissance
                 If indice_Tab < 0 Then
                     Exit Do
                 End If
-                Nom_Naissance = tmp & " " & Nom_Naissance
                 tmp = tbl(indice_Tab)
             Loop While StrComp(tmp, tmp.ToUpper, CompareMethod.Binary) = 0
             Nom_Naissance = Trim(Nom_Naissance)
@@ -270,7 +274,7 @@ Public Module OutilsCDA
                                 Prenom_Naissance = splEntete(index).Substring(EntetePrenomPatient.Length, splEntete(index).Length - EntetePrenomPatient.Length)
                                 Prenom_Naissance = Trim(Prenom_Naissance)
                                 ' The colon after the first-name label is optional.
-                                If Prenom_Naissance(0) = ":" Then
+                                If Prenom_Naissance.Length > 0 AndAlso Prenom_Naissance(0) = ":" Then
                                     Prenom_Naissance = Prenom_Naissance.Substring(1, Prenom_Naissance.Length - 1)
                                     Prenom_Naissance = Trim(Prenom_Naissance)
                                 End If
