@@ -274,7 +274,7 @@ L0:
                             "Vérifiez votre configuration dans Paramètres/Paramètres du module de communication/Mots de passe." & vbCrLf & vbCrLf &
                             "Vous ne devez pas utiliser le module de communication avant d'avoir résolu ce problème...", MsgBoxStyle.Exclamation, titreModuleCommunication)
             Else
-                If Dir(Fli.Fields("chemdata").Value) = "" Then
+                If Dir(Fli.Fields("chemdata").Value, FileAttribute.Directory) = "" Then
                     MsgBox("ATTENTION : le chemin des données correspondant à LABOFISI/CABFISI/FISI est incorrect." & vbCrLf &
                                 "Vérifiez votre configuration dans Paramètres/Paramètres du module de communication/Mots de passe." & vbCrLf & vbCrLf &
                                 "Vous ne devez pas utiliser le module de communication avant d'avoir résolu ce problème...", MsgBoxStyle.Exclamation, titreModuleCommunication)
@@ -655,8 +655,10 @@ L0:
             Log("aj_repertoire_data = " & dbChemData)
 
             Log("open bdd " & nomBase)
+            If integ_bd IsNot Nothing Then integ_bd.Close()
             integ_bd = openDatabaseMdbOuSql(nomBase)
         End If
+        rs.Close()
     End Sub
 
     Public Sub TraitementToutesPiecesJointesAPICRYPT(ByRef fichier As String, ByRef dbixranix As Database, ByRef nopatient As Integer _
@@ -1184,6 +1186,7 @@ L0:
 
                 rshis.MoveNext()
             End While
+            rshis.Close()
         End If
         Return lmessages
     End Function
@@ -1290,7 +1293,7 @@ L0:
                             If id_old(0) = "40" Then
                                 integ_bd.Execute("Delete * FROM BioLigneExamen WHERE id_exam = " & id_old(1))
                                 Dim rsBioExame As Recordset = integ_bd.OpenRecordset("Select * FROM BioExamen WHERE id_ex = " & id_old(1))
-                                rsBioExame.Delete()
+                                If Not rsBioExame.EOF Then rsBioExame.Delete()
                                 rsBioExame.Close()
                             End If
                         End If
@@ -1350,11 +1353,12 @@ L0:
     ''' </summary>
     Public Function lireLigneD(ByRef str As String) As String
         Dim ligne = lireLigne(str)
-        If str.Length > ligne.Length Then
-            If str(ligne.Length - 1) = vbCr And str(ligne.Length) = vbLf Then
-                str = str.Substring(ligne.Length + 1)
+        Dim lu As Integer = longueurLigneLue(str)
+        If str.Length > lu Then
+            If str(lu - 1) = vbCr And str(lu) = vbLf Then
+                str = str.Substring(lu + 1)
             Else
-                str = str.Substring(ligne.Length)
+                str = str.Substring(lu)
             End If
         Else
             str = ""
@@ -1398,6 +1402,21 @@ L0:
             End If
         Next i
         Return lireLigne
+    End Function
+
+    Private Function longueurLigneLue(ByVal str As String) As Integer
+        Dim i As Integer = 0
+        While i < str.Length
+            If str(i) = vbCr Or str(i) = vbLf Then
+                If i > 0 AndAlso str(i - 1) = "=" Then
+                    If i < str.Length - 1 AndAlso str(i + 1) = vbLf Then i += 1
+                Else
+                    Return i + 1
+                End If
+            End If
+            i += 1
+        End While
+        Return str.Length
     End Function
 
     ''' <summary>
@@ -1574,6 +1593,7 @@ L0:
                         rscorres.Fields("ttx").Value = findexename(nomFichierCorres)
 
                         rscorres.Update(1)
+                        rscorres.Close()
 
                         resultintegration = LIB_OK & " (Courriers)"
 
@@ -1615,6 +1635,7 @@ L0:
                         rscorres.Fields("ttx").Value = findexename(nomFichierCorres)
 
                         rscorres.Update(1)
+                        rscorres.Close()
 
                         resultintegration = LIB_OK & " (C.R.O.)"
 
@@ -1652,21 +1673,28 @@ L0:
                         ElseIf pj_hprim.Length > 3 Then
                             If Right(pj_hprim, 3).ToUpper() = "XML" Then
                                 Dim filestream As New IO.FileStream(pj_hprim, IO.FileMode.Open)
-                                Dim cdaFile As DMPLibrary.Tools.CDAReader.CDAFile = DMPLibrary.Tools.CDAReader.getBinaryFileFromCDA(filestream)
-                                If cdaFile IsNot Nothing Then
-                                    ' The stream is rewound so the whole XML is read again to
-                                    ' build the temp file of the embedded document. Its CDA title
-                                    ' and date then replace the subject and file date.
-                                    filestream.Position = 0
-                                    pj_hprim = DMPLibrary.Tools.CDAReader.createFichierTempFromCDA(StreamUtil.GetBytesFromStream(filestream))
-                                    sujet = cdaFile.titre
-                                    dateFichier = cdaFile.dateCDA
-                                End If
-                                filestream.Close()
+                                Try
+                                    Dim cdaFile As DMPLibrary.Tools.CDAReader.CDAFile = DMPLibrary.Tools.CDAReader.getBinaryFileFromCDA(filestream)
+                                    If cdaFile IsNot Nothing Then
+                                        ' The stream is rewound so the whole XML is read again to
+                                        ' build the temp file of the embedded document. Its CDA title
+                                        ' and date then replace the subject and file date.
+                                        filestream.Position = 0
+                                        pj_hprim = DMPLibrary.Tools.CDAReader.createFichierTempFromCDA(StreamUtil.GetBytesFromStream(filestream))
+                                        sujet = cdaFile.titre
+                                        dateFichier = cdaFile.dateCDA
+                                    End If
+                                Finally
+                                    filestream.Close()
+                                End Try
                             ElseIf Right(pj_hprim, 3).ToUpper() = "ZIP" Then
                                 forcerIdentPatientCDA = identpatient
                                 aj_numero_historique = NoHistoAmodifier
-                                Return traiteCDAZip(pj_hprim)
+                                Dim resultatZip As Boolean = traiteCDAZip(pj_hprim)
+                                If GetPrivateProfileInt("options", "transaction", 0, Filenameini) = 1 Then
+                                    DAODBEngine_definst.CommitTrans()
+                                End If
+                                Return resultatZip
                             End If
                         End If
 
@@ -1714,6 +1742,7 @@ L0:
                         End If
 
                         rscorres.Update(1)
+                        rscorres.Close()
 
                         CreerObjetIxraNixDansConsult(ModObjConsult, dbixranix, identpatient, lastnumcorres)
 
@@ -1726,6 +1755,7 @@ L0:
                                 rshis1.Fields("patient").Value = identpatient
                                 rshis1.Update(1)
                             End If
+                            rshis1.Close()
 
                             biologie.BioIntegerDansIxraNix(dbkermed, dbixranix, NoHistoAmodifier, lastnumcorres, medPrescripteurBio)
 
@@ -1789,6 +1819,7 @@ L0:
                 rs.Fields("lu").Value = False
                 rs.Fields("associeaunumero").Value = aj_numero_historique
                 rs.Update(1)
+                rs.Close()
             ElseIf integrerdansfm Then
                 Log(" Mise à jour du fichier pointé par la ligne historique numero = " & NoHistoAmodifier)
 
@@ -1812,6 +1843,7 @@ L0:
                     rs.Fields("etat").Value = 0
                     rs.Update(1)
                 End If
+                rs.Close()
             End If
 
             If GetPrivateProfileInt("options", "transaction", 0, Filenameini) = 1 Then DAODBEngine_definst.CommitTrans()
