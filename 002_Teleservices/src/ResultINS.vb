@@ -56,10 +56,12 @@ Public Class ResultINS
 
         Dim ancienLieu As String
         If patient.LieuNaissance <> oldINS.LieuNaissance Then
-            ancienLieu = getVilleFromCode(oldINS.LieuNaissance) & " (" & oldINS.LieuNaissance & ")"
-            If ancienLieu.Length = 0 Then
+            ancienLieu = getVilleFromCode(oldINS.LieuNaissance)
+            If videsinothing(ancienLieu).Length = 0 Then
                 ancienLieu = oldINS.LieuNaissance
                 If videsinothing(ancienLieu).Length = 0 Then ancienLieu = "Inconnu"
+            Else
+                ancienLieu = ancienLieu & " (" & oldINS.LieuNaissance & ")"
             End If
             lblAncienLieuNaiss.Text = ancienLieu
             lblAncienLieuNaiss.Visible = True
