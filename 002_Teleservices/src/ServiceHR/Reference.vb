@@ -599,7 +599,7 @@ Namespace ServiceHR
             End Set
         End Property
         
-        <System.Xml.Serialization.XmlElementAttribute(Order:=1)>  _
+        <System.Xml.Serialization.XmlElementAttribute(DataType:="date", Order:=1)>  _
         Public Property Fin() As Date
             Get
                 Return Me.finField
