@@ -283,6 +283,8 @@ Redo:
             Dim k = texte.IndexOf(carDebut, j + 1)
             If k > j Then
                 j = k
+            Else
+                j = -1
             End If
         End While
         If i < 0 Then
