@@ -261,7 +261,10 @@ Public Class TLB_IxraNix
         End If
         ' DateZeroSiNull returns the OLE zero date (30/12/1899), which is earlier than the start
         ' value, so a NULL column never replaces it.
-        DateZeroSiNull(rh.Fields("datecre"))
+        datecourante = DateZeroSiNull(rh.Fields("datecre"))
+        If datecourante > DernièreModificationDossier Then
+            DernièreModificationDossier = CDate(datecourante)
+        End If
         datecourante = DateZeroSiNull(rh.Fields("datemaj"))
         If datecourante > DernièreModificationDossier Then
             DernièreModificationDossier = datecourante
