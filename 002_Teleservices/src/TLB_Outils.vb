@@ -29,6 +29,9 @@ Public Class TLB_Outils
         <VBFixedString(128), MarshalAs(UnmanagedType.ByValArray, SizeConst:=128)> Dim szCSDVersion() As Char
         Dim wServicePackMajor As Short
         Dim wServicePackMinor As Short
+        Dim wSuiteMask As Short
+        Dim wProductType As Byte
+        Dim wReserved As Byte
     End Structure
     Private Structure PROCESSENTRY32
         Dim dwSize As Integer
@@ -210,7 +213,7 @@ CnMiscfailure:
 
         filename = Dir(path, FileAttribute.Directory)
         Do While Len(filename) > 0
-            If filename <> "." And filename <> ".." Then
+            If filename <> "." And filename <> ".." AndAlso (GetAttr(path & filename) And FileAttribute.Directory) = FileAttribute.Directory Then
                 nbrepsousrep = nbrepsousrep + 1
                 ReDim Preserve arsousrep(nbrepsousrep)
                 arsousrep(nbrepsousrep) = filename
@@ -286,6 +289,7 @@ cnerreur:
         If ret = 0 Then
             pszPath = New String(Chr(0), 512)
             ret = SHGetPathFromIDList(pidl.mkid.cb, pszPath)
+            Marshal.FreeCoTaskMem(New IntPtr(pidl.mkid.cb))
             DossierMesDocuments = Left(pszPath, InStr(pszPath, Chr(0), CompareMethod.Text) - 1)
         Else
             DossierMesDocuments = Nothing
@@ -454,10 +458,15 @@ erreur:
 
         'Ensuite, supprimer tous les fichiers du r‚pertoire en cours
         'et le r‚pertoire lui-mˆme
+        NomDossier = Dir(Dossier, FileAttribute.ReadOnly + FileAttribute.Hidden + FileAttribute.System + FileAttribute.Archive)
+        Do While Len(NomDossier) > 0
+            SetAttr(Dossier & NomDossier, FileAttribute.Normal)
+            NomDossier = Dir()
+        Loop
         If Dir(Dossier, FileAttribute.Normal) <> "" Then
             Kill(Dossier & "*.*")
-            RmDir(Dossier)
         End If
+        RmDir(Dossier)
     End Sub
 
     Function ZeroSiNull(ByVal entree) As Object
@@ -670,6 +679,7 @@ ErrorHandler:
         Else
             LireChampTable = System.DBNull.Value
         End If
+        rs.Close()
     End Function
 
     Function VersionWindows() As String
