@@ -9,9 +9,10 @@ Imports DAO
 ''' </summary>
 Public Class TableauDeBord
     ''' <summary>
-    ''' Set by every filter change and cleared once the query has run.
+    ''' Set by every filter change and cleared when the query starts.
     ''' </summary>
     Protected bSelectChange As Boolean
+    Private bRequeteEnCours As Boolean
     Public enchargement As Boolean
     'pour initialisation spécifique contenant la valeur du praticien par défaut (de formulaire)
     Protected lDefaultPrat As Integer
@@ -457,7 +458,7 @@ Public Class TableauDeBord
                 End If
             Else
                 If nomApplication <> "TELTAREX" Then
-                    s = AddWhereClause(s, "AND", "(stockage_DES.SDES_DATFSE >=#01/01/2018#)")
+                    s = AddWhereClause(s, "AND", "(identifiant_dmp >='20180101000000')")
                 End If
 
             End If
@@ -465,7 +466,7 @@ Public Class TableauDeBord
             If Len(_tdate_1.Text) > 0 And IsDate(_tdate_1.Text) Then
                 mondate = CDate(_tdate_1.Text)
                 If mondate.Year > 1900 Then
-                    s = AddWhereClause(s, "AND", "(identifiant_dmp <'" & CDate(_tdate_1.Text).ToString("yyyyMMdd") & "235959')")
+                    s = AddWhereClause(s, "AND", "(identifiant_dmp <'" & DateAdd(DateInterval.Day, 1, CDate(_tdate_1.Text)).ToString("yyyyMMdd") & "000000')")
                 End If
             End If
 
@@ -484,6 +485,8 @@ Public Class TableauDeBord
 
             s = "SELECT * FROM Elements_Dmp " & s
 
+            If dbaseDMP Is Nothing Then Exit Sub
+
             rs = dbaseDMP.OpenRecordset(s)
             While rs.EOF = False
                 ' Entries from the VSM table are never listed from Elements_Dmp.
@@ -493,6 +496,10 @@ Public Class TableauDeBord
                 End If
                 Application.DoEvents()
                 Dim infoDoc As infosDocument = teleservices_dossier_patient.getInfosDocument(rs!id_table, rs!index_dans_table)
+                If infoDoc Is Nothing Then
+                    rs.MoveNext()
+                    Continue While
+                End If
                 Dim identDmp As Date
                 ' Rows whose identifiant_dmp does not parse as exactly yyyyMMddHHmmss are dropped.
                 ' The parsed date is what the INS check uses.
@@ -578,16 +585,29 @@ Public Class TableauDeBord
     Private Sub Timer1_Tick(sender As System.Object, e As System.EventArgs) Handles Timer1.Tick
         ' Only a pending filter change triggers a reload, and the timer is stopped first so that
         ' one change gives one query.
-        If bSelectChange = True Then
+        If bSelectChange = True And Not bRequeteEnCours Then
             Timer1.Enabled = False
-            Me.Cursor = Cursors.WaitCursor
-            LoadMessages() 'charge la liste des envois selon la sélection
             bSelectChange = False
+            bRequeteEnCours = True
+            Me.Cursor = Cursors.WaitCursor
+            Try
+                LoadMessages() 'charge la liste des envois selon la sélection
+            Finally
+                bRequeteEnCours = False
+            End Try
             Me.Cursor = Cursors.Default
         End If
     End Sub
 
 #Region "sub"
+
+    Private Function champCsv(valeur As Object) As String
+        Dim texte As String = "" & valeur
+        If texte.IndexOfAny(New Char() {","c, """"c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & texte.Replace("""", """""") & """"
+        End If
+        Return texte
+    End Function
 
     Private Sub Exporter(ids As List(Of Integer))
         Dim data As String
@@ -609,7 +629,7 @@ Public Class TableauDeBord
                     If indexcol > 0 Then
                         ligne = ligne & ","
                     End If
-                    ligne = ligne & listeMessages.Rows(ids(indexligne)).Cells(indexcol).Value
+                    ligne = ligne & champCsv(listeMessages.Rows(ids(indexligne)).Cells(indexcol).Value)
                 Next
                 ligne = ligne & vbCrLf
                 data = data & ligne
