@@ -60,6 +60,8 @@ Public Module TalmeraLectureHprim
         MoveFile(s_filename & ".new", s_filename)
         Exit Sub
 CatchError:
+        FileClose(1)
+        FileClose(2)
         Dim s_Proc As String = "Remplace_Entete"
         Traite_Erreur(s_Proc)
     End Sub
