@@ -48,6 +48,10 @@ Public Class TimedMessageBox
         Me.Close()
     End Sub
 
+    Private Sub TimedMessageBox_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        Me.time.Stop()
+    End Sub
+
     Private Sub time_Tick(sender As Object, e As EventArgs) Handles time.Tick
         totalTimeMS += 1000
         ' Strictly greater, so a tempsMs of 5000 closes on the sixth tick, about 6 s, after
@@ -69,8 +73,9 @@ Public Class TimedMessageBox
     End Sub
 
     Public Shared Function afficher(title As String, texte As String, tempsMs As Integer, defaultResult As resEnum, Optional backColor As Drawing.color = Nothing) As resEnum
-        Dim messageBox As New Teleservices.TimedMessageBox(title, texte, tempsMs, defaultResult, backColor)
-        messageBox.ShowDialog()
-        Return messageBox.result
+        Using messageBox As New Teleservices.TimedMessageBox(title, texte, tempsMs, defaultResult, backColor)
+            messageBox.ShowDialog()
+            Return messageBox.result
+        End Using
     End Function
 End Class
