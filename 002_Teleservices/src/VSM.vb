@@ -534,7 +534,7 @@ Partial Public Class VSM
                     End If
 
                 Catch ex As Exception
-
+                    MessageBox.Show("Impossible d'ouvrir le fichier " & nomDoc & vbCrLf & ex.Message)
                 End Try
             End If
 
