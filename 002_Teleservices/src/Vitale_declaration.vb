@@ -198,7 +198,7 @@ Public Module Vitale_declaration
     Public Sub conversionmutuelle131140(ByRef indm As Short)
         Dim k, nbacc As Short
 
-        VITALE.cbenef(indm).nbmutuelle = VITALE.cbenef(indbvit).nbmutuelle + 1
+        VITALE.cbenef(indm).nbmutuelle = VITALE.cbenef(indm).nbmutuelle + 1
         ' ReDim Preserve keeps the existing entries and makes the upper bound equal to the new
         ' count, so the new entry sits in the last slot and index 0 is never filled here.
         ReDim Preserve VITALE.cbenef(indm).mutuelle(VITALE.cbenef(indm).nbmutuelle)
