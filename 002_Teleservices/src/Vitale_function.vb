@@ -245,7 +245,7 @@ Public Module Vitale_function
                 VITALE.cbenef(index).nbmutuelle = 0
             Next
         Next index
-        If indbvit = 0 Then
+        If indbvit > 0 Then
             vitpresente = True
         End If
         ' The first beneficiary is loaded by default; charger_donnees_vitale can be called again
@@ -435,7 +435,7 @@ Public Module Vitale_function
             res = GetPrivateProfileString("general", "resvitale", resvitale, buf, 250, Filenameini)
             If res = 0 Then
                 G_resVitale = resvitale
-                cpsNonTrouvee = False
+                vitaleNonTrouvee = False
             Else
                 G_resVitale = Left(buf, res)
                 vitaleNonTrouvee = False
@@ -633,7 +633,7 @@ Public Module Vitale_function
             ' so indmaxmut = k + (2*2+1) + 1 = k+6.
             indmaxmut = VITALE_NOMBRE_PERIODES_DROITS_AMO + (2 * (Val(VITALE.benef(indicebenef).Fields(VITALE_NOMBRE_PERIODES_DROITS_AMO))) + 1) + 1
 
-            For i = indmaxmut To indmaxmut + (2 * NBMUTUEL)
+            For i = indmaxmut To indmaxmut + (2 * NBMUTUEL) - 2 Step 2
                 If VITALE.benef(indicebenef).Fields(i) = "" Then
                 End If
 
@@ -711,7 +711,7 @@ Public Module Vitale_function
     ''' from struct140, which is 1-based, hence iIndex + 1. Once iIndex passes the last stored block
     ''' the result is -4.
     ''' </summary>
-    Public Function MyVerySpecial_RecupStruct(ByVal iIndex As Integer, ByVal pbuf As String, ByVal lbuf As Integer) As Integer
+    Public Function MyVerySpecial_RecupStruct(ByVal iIndex As Integer, ByRef pbuf As String, ByVal lbuf As Integer) As Integer
         Dim typeBloc As Integer
 
         If ModeLecteurSV = 0 Then 'mode cast simulator
@@ -761,9 +761,9 @@ Public Module Vitale_function
                         ssvblocSesam.Fields(0) = "A"
                         ssvblocSesam.Fields(2) = blocLu.Fields(7)
                         ssvblocSesam.Fields(1) = blocLu.Fields(8)
-                        ssvblocSesam.Fields(3) = Format("#0", blocLu.Fields(9))
-                        ssvblocSesam.Fields(4) = Format("##0", blocLu.Fields(10))
-                        ssvblocSesam.Fields(5) = Format("###0", blocLu.Fields(11))
+                        ssvblocSesam.Fields(3) = Format(blocLu.Fields(9), "#0")
+                        ssvblocSesam.Fields(4) = Format(blocLu.Fields(10), "##0")
+                        ssvblocSesam.Fields(5) = Format(blocLu.Fields(11), "###0")
                         ssvblocSesam.Fields(6) = blocLu.Fields(12)
                         nbstruct140 = nbstruct140 + 1
                         ReDim Preserve struct140(nbstruct140)
@@ -783,7 +783,7 @@ Public Module Vitale_function
                         ssvblocSesam.Fields(3) = Trim(Left(Trim(blocLu.Fields(3)) & " " & Trim(blocLu.Fields(4)) & " " & Trim(blocLu.Fields(5)) & " " & Trim(blocLu.Fields(6)) & " " & Trim(blocLu.Fields(7)), 160))
                         ssvblocSesam.Fields(4) = blocLu.Fields(11)
                         ssvblocSesam.Fields(5) = blocLu.Fields(12)
-                        ssvblocSesam.Fields(6) = Format("#0", blocLu.Fields(13))
+                        ssvblocSesam.Fields(6) = Format(blocLu.Fields(13), "#0")
                         ssvblocSesam.Fields(7) = "N"
                         ssvblocSesam.Fields(8) = "0"
                         ssvblocSesam.Fields(9) = ""
@@ -805,9 +805,9 @@ Public Module Vitale_function
                         ssvblocSesam.Fields(0) = blocLu.Fields(2)
                         ssvblocSesam.Fields(1) = blocLu.Fields(3)
                         ssvblocSesam.Fields(2) = blocLu.Fields(4)
-                        ssvblocSesam.Fields(3) = Format("#0", blocLu.Fields(5))
-                        ssvblocSesam.Fields(4) = Format("##0", blocLu.Fields(6))
-                        ssvblocSesam.Fields(5) = Format("###0", blocLu.Fields(7))
+                        ssvblocSesam.Fields(3) = Format(blocLu.Fields(5), "#0")
+                        ssvblocSesam.Fields(4) = Format(blocLu.Fields(6), "##0")
+                        ssvblocSesam.Fields(5) = Format(blocLu.Fields(7), "###0")
                         ssvblocSesam.Fields(6) = blocLu.Fields(8)
                         nbstruct140 = nbstruct140 + 1
                         ReDim Preserve struct140(nbstruct140)
@@ -824,7 +824,7 @@ Public Module Vitale_function
                         ssvblocSesam.Fields(3) = blocLu.Fields(3)
                         ssvblocSesam.Fields(4) = blocLu.Fields(4)
                         ssvblocSesam.Fields(5) = blocLu.Fields(5)
-                        ssvblocSesam.Fields(6) = Format("#0", blocLu.Fields(6))
+                        ssvblocSesam.Fields(6) = Format(blocLu.Fields(6), "#0")
                         ssvblocSesam.Fields(7) = "N"
                         ssvblocSesam.Fields(8) = "0"
                         ssvblocSesam.Fields(9) = ""
