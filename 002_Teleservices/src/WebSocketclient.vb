@@ -43,6 +43,8 @@ Public Class WebSocketClient
                 Else
 
                     _TcpClient.Close()
+                    RaiseEvent onClientDisconnect()
+                    Exit Sub
 
                 End If
 
@@ -58,13 +60,13 @@ Public Class WebSocketClient
             Dim stream As NetworkStream = _TcpClient.GetStream()
             Dim offset As Integer = 2
 
-            Dim bytes() As Byte = New Byte(_TcpClient.Client.Available) {}
-            stream.Read(bytes, 0, bytes.Length)
+            Dim bytes() As Byte = Nothing
 
             Dim Data As String
 
             Dim payloadStart As Integer = 2
             Try
+                bytes = LireTrame(stream)
                 Dim length As UInteger = bytes(1) - &H80
                 If length > -1 Then
                     If length = 126 Then
@@ -107,28 +109,14 @@ Public Class WebSocketClient
 
                 Dim keys As Byte() = {bytes(payloadStart), bytes(payloadStart + 1), bytes(payloadStart + 2), bytes(payloadStart + 3)}
                 Dim tIndex As Integer = 0
-                For i As Integer = payloadStart To payloadStart + length
+                For i As Integer = payloadStart + 4 To payloadStart + 3 + length
                     DecodedBytes(tIndex) = CType(bytes(i) Xor (keys(tIndex Mod 4)), Byte)
                     tIndex += 1
                 Next
 
                 Select Case ICode
                     Case (1)
-                        Dim DecodedBytesCor As Byte()
-                        ReDim DecodedBytesCor(DecodedBytes.Length)
-                        Dim z As Integer = 0
-                        While DecodedBytes(z) = 0
-                            z += 1
-                        End While
-                        Dim iCor As Integer = 0
-                        Do Until DecodedBytes(z) = 0
-                            DecodedBytesCor(iCor) = DecodedBytes(z)
-                            z += 1
-                            iCor += 1
-                        Loop
-
-                        DecodedBytesCor(iCor) = 0
-                        Data = Encoding.UTF8.GetString(DecodedBytesCor)
+                        Data = Encoding.UTF8.GetString(DecodedBytes, 0, CInt(length))
                         If Not messageReceivedHandler Is Nothing Then
                             messageReceivedHandler(Data)
 
@@ -137,8 +125,7 @@ Public Class WebSocketClient
 
                     Case (2)
                         Data = Encoding.UTF8.GetString(DecodedBytes)
-                        Dim X As Byte() = Encoding.UTF8.GetBytes("Binary Recieved")
-                        stream.Write(X, 0, X.Length)
+                        envoyerMessage("Binary Recieved")
                     Case (8)
                         _TcpClient.Close()
                         RaiseEvent onClientDisconnect()
@@ -162,7 +149,15 @@ Public Class WebSocketClient
     Public Sub envoyerMessage(ByVal message As String)
         Dim bytesMessage As Byte() = Encoding.UTF8.GetBytes(message)
         Dim hd1 As Byte = 129
-        Dim header As Byte() = New Byte() {hd1, Convert.ToByte(bytesMessage.Length)}
+        Dim header As Byte()
+        Dim lg As Integer = bytesMessage.Length
+        If lg < 126 Then
+            header = New Byte() {hd1, CByte(lg)}
+        ElseIf lg <= 65535 Then
+            header = New Byte() {hd1, 126, CByte(lg >> 8), CByte(lg And &HFF)}
+        Else
+            header = New Byte() {hd1, 127, 0, 0, 0, 0, CByte((lg >> 24) And &HFF), CByte((lg >> 16) And &HFF), CByte((lg >> 8) And &HFF), CByte(lg And &HFF)}
+        End If
 
         ' combine header and bytesMessage in buffer
         Dim messageBuffer As Byte() = New Byte(header.Length + (bytesMessage.Length - 1)) {}
@@ -174,6 +169,42 @@ Public Class WebSocketClient
 
         _TcpClient.GetStream().Write(messageBuffer, 0, messageBuffer.Length)
     End Sub
+
+    Private Shared Sub LireExactement(ByVal stream As NetworkStream, ByVal tampon As Byte(), ByVal debut As Integer, ByVal nombre As Integer)
+        While nombre > 0
+            Dim lus As Integer = stream.Read(tampon, debut, nombre)
+            If lus <= 0 Then Throw New System.IO.IOException()
+            debut += lus
+            nombre -= lus
+        End While
+    End Sub
+
+    Private Shared Function LireTrame(ByVal stream As NetworkStream) As Byte()
+        Dim entete(1) As Byte
+        LireExactement(stream, entete, 0, 2)
+        Dim lg As Integer = entete(1) And &H7F
+        Dim tailleExt As Integer = 0
+        If lg = 126 Then
+            tailleExt = 2
+        ElseIf lg = 127 Then
+            tailleExt = 8
+        End If
+        Dim ext(tailleExt - 1) As Byte
+        LireExactement(stream, ext, 0, tailleExt)
+        Dim lgPayload As Long = lg
+        If tailleExt > 0 Then
+            lgPayload = 0
+            For Each b As Byte In ext
+                lgPayload = (lgPayload << 8) Or b
+            Next
+        End If
+        Dim tailleMasque As Integer = If((entete(1) And &H80) <> 0, 4, 0)
+        Dim trame(CInt(2 + tailleExt + tailleMasque + lgPayload) - 1) As Byte
+        Buffer.BlockCopy(entete, 0, trame, 0, 2)
+        Buffer.BlockCopy(ext, 0, trame, 2, tailleExt)
+        LireExactement(stream, trame, 2 + tailleExt, trame.Length - 2 - tailleExt)
+        Return trame
+    End Function
 
     Public Delegate Sub OnClientDisconnectDelegateHandler()
 
