@@ -13,6 +13,7 @@ Public Class WebSocketServer : Inherits TcpListener
 
 
     Private _ClientCollection As List(Of WebSocketClient)
+    Private ReadOnly _ClientLock As New Object()
 
     Public Property ClientCollection() As List(Of WebSocketClient)
         Get
@@ -39,7 +40,9 @@ Public Class WebSocketServer : Inherits TcpListener
 
     End Sub
     Public Sub Client_Connected(ByVal sender As Object, ByRef client As WebSocketClient) Handles Me.OnClientConnect
-        ClientCollection.Add(client)
+        SyncLock _ClientLock
+            ClientCollection.Add(client)
+        End SyncLock
         AddHandler client.onClientDisconnect, AddressOf Client_Disconnected
         client.HandShake()
         ClientDataAvailableTimer.Start()
@@ -85,13 +88,15 @@ Public Class WebSocketServer : Inherits TcpListener
 
     Private Sub ClientDataAvailableTimer_Elapsed(sender As Object, e As System.Timers.ElapsedEventArgs) Handles ClientDataAvailableTimer.Elapsed
 
-        ClientCollection.RemoveAll(AddressOf isClientDisconnected)
-        If ClientCollection.Count < 1 Then
-            ClientDataAvailableTimer.Stop()
-        End If
-        For Each client As WebSocketClient In ClientCollection
-            client.CheckForDataAvailability2()
-        Next
+        SyncLock _ClientLock
+            ClientCollection.RemoveAll(AddressOf isClientDisconnected)
+            If ClientCollection.Count < 1 Then
+                ClientDataAvailableTimer.Stop()
+            End If
+            For Each client As WebSocketClient In ClientCollection
+                client.CheckForDataAvailability2()
+            Next
+        End SyncLock
 
     End Sub
 
