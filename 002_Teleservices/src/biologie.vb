@@ -208,5 +208,9 @@ Public Module biologie
 l0:
         Dim er As Object = "ERREUR " & Err.Number & " (" & ErrorToString() & ") pendant l'intégration dans l'écran Biologie"
         OutilsCommunication.Log(er)
+        If rsligexam IsNot Nothing Then rsligexam.Close()
+        If rsex IsNot Nothing Then rsex.Close()
+        If rseg IsNot Nothing Then rseg.Close()
+        If rshisto IsNot Nothing Then rshisto.Close()
     End Function
 End Module
