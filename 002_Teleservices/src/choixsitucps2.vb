@@ -19,7 +19,13 @@ Public Class choixsitucps2
 	Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
 		' The list is zero-based but situcps is read from index 1, hence the +1. Val turns
 		' non-numeric text in field 13 into 0.
-		If estSpecialiteValide(CInt(Val(situcps(List1.SelectedIndex + 1).Fields(13))), pourRemplacant) Then
+		Dim champSpecialite As Object
+		If situcps Is Nothing Then
+			champSpecialite = situcps2(List1.SelectedIndex + 1).Fields(13)
+		Else
+			champSpecialite = situcps(List1.SelectedIndex + 1).Fields(13)
+		End If
+		If estSpecialiteValide(CInt(Val(champSpecialite)), pourRemplacant) Then
             Dim n As Short = 1
             While n <= 5000
                 Application.DoEvents()
