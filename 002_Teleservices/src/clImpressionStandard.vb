@@ -29,12 +29,14 @@ Public Class clImpressionStandard
 		Dim pen As New Pen(col)
 		pen.Width = penWidth
 		ev.Graphics.DrawLine(pen, x, y, x2, y2)
+		pen.Dispose()
 	End Sub
 	
 	Public Sub drawRectangle(ByVal rect As Drawing.RectangleF, ByVal color1 As System.Drawing.Color, ByVal color2 As System.Drawing.Color) Implements clImpression.drawRectangle
 		' Fills with a horizontal gradient from color1 on the left to color2 on the right.
 		Dim br As New Drawing2D.LinearGradientBrush(rect, color1, color2, Drawing2D.LinearGradientMode.Horizontal)
 		ev.Graphics.FillRectangle(br, rect)
+		br.Dispose()
 	End Sub
 	
 	Public Sub setMorePage(ByVal morePage As Boolean) Implements clImpression.setMorePage
