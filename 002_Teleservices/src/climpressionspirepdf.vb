@@ -20,7 +20,7 @@ Public Class clImpressionSpirePDF
 	Public Sub drawString(ByVal str As String, ByVal ft As Font, ByVal br As clBrush, ByVal rect As RectangleF) Implements clImpression.drawString
 		Dim ratio As Single = 1.4151261F
 		Dim fts As New Spire.Pdf.Graphics.PdfTrueTypeFont(ft)
-		page.Canvas.DrawString(str, fts, br.getBrush(), New RectangleF(rect.X / ratio, rect.Y / ratio, CInt(rect.Width / ratio), CInt(rect.Height)))
+		page.Canvas.DrawString(str, fts, br.getBrush(), New RectangleF(rect.X / ratio, rect.Y / ratio, CInt(rect.Width / ratio), CInt(rect.Height / ratio)))
 	End Sub
 	
 	Public Sub drawStringPos(ByVal str As String, ByVal ft As Font, ByVal br As clBrush, ByVal x As Single, ByVal y As Single) Implements clImpression.drawStringPos
@@ -108,11 +108,13 @@ Public Class clImpressionSpirePDF
 	Public Sub drawLine(ByVal col As Color, ByVal penWidth As Integer, ByVal x As Single, ByVal y As Single, ByVal x2 As Single, ByVal y2 As Single) Implements clImpression.drawLine
 		Dim pen As New Spire.Pdf.Graphics.PdfPen(col)
 		pen.Width = penWidth
-		page.Canvas.DrawLine(pen, x, y, x2, y2)
+		Dim ratio As Single = 1.4151261F
+		page.Canvas.DrawLine(pen, x / ratio, y / ratio, x2 / ratio, y2 / ratio)
 	End Sub
 	
 	Public Sub drawRectangle(ByVal rect As Drawing.RectangleF, ByVal color1 As System.Drawing.Color, ByVal color2 As System.Drawing.Color) Implements clImpression.drawRectangle
-		page.Canvas.DrawRectangle(New Spire.Pdf.Graphics.PdfPen(color1), rect)
+		Dim ratio As Single = 1.4151261F
+		page.Canvas.DrawRectangle(New Spire.Pdf.Graphics.PdfPen(color1), New RectangleF(rect.X / ratio, rect.Y / ratio, rect.Width / ratio, rect.Height / ratio))
 	End Sub
 	
     Public Sub setMorePage(ByVal morePage As Boolean) Implements clImpression.setMorePage
