@@ -68,9 +68,9 @@ Public Module fonctionsCommunes
             ' as a negative bound, are skipped and leave the previous setting.
             On Error Resume Next
             .Minimum = 0
-            .Minimum = NumMin
             .Maximum = 1
             .Maximum = NumMax
+            .Minimum = NumMin
             .Visible = True
             .Value = .Minimum
 
@@ -257,8 +257,8 @@ Public Module fonctionsCommunes
     ' RECUP DES VALEUR DES CHAMPS SOUS TOUTES LEUR FORMES
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     Public Function remplaceChaineSiNull(ByVal champbdd As DAO.Field, ByVal ValeurSiNull As String) As String
-        ' A non-numeric value is treated like null, so a text field always returns ValeurSiNull.
-        If IsDBNull(champbdd.Value) Or Not IsNumeric(champbdd.Value) Then
+        ' Only a null value is replaced by ValeurSiNull.
+        If IsDBNull(champbdd.Value) Then
             remplaceChaineSiNull = ValeurSiNull
         Else
             remplaceChaineSiNull = CStr(champbdd.Value)
@@ -742,7 +742,7 @@ GestErr:
 
             If deb = 0 Then
                 deb = InStr(List1.Text, " : ")
-                deb = deb + 4
+                If deb > 0 Then deb = deb + 4
             End If
 
             If deb > 0 Then
