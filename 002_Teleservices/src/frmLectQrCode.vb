@@ -150,6 +150,7 @@ Public Class frmLectQrCode
             End If
             LectQrCode.lectQrCode_Instance.LireTexteQrCode(codeBarre, texte)
         Catch ex As Exception
+            LectQrCode.lectQrCode_Instance.messageErreur = ex.Message
         End Try
 
     End Sub
@@ -300,6 +301,7 @@ Public Class frmLectQrCode
             VITALE.benef(1).Fields(VITALE_QUALITE) = "0"
             indbvit = 2
         Catch ex As Exception
+            LectQrCode.lectQrCode_Instance.messageErreur = ex.Message
         End Try
     End Sub
 End Class
