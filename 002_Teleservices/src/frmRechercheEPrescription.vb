@@ -130,7 +130,7 @@ Public Class frmRechercheEPrescription
             My.Computer.FileSystem.WriteAllText(Application.StartupPath & "/TLSI/FisiADR.log", message, True)
             ' Because of Option Compare Text, this match ignores case. Other assertion errors are
             ' only logged, with no popup.
-            If ex.ToString = "Slot CPS invalide" Then
+            If ex.Message = "Slot CPS invalide" Then
                 structures_publiques_generalesVB.teleservices_librairie.afficherPopUp("Erreur de lecture de la carte CPS" & vbCrLf & vbCrLf & "Veuillez enlevez et remettre la carte CPS du lecteur" & vbCrLf & vbCrLf & "Puis appuyez sur ""OK""", PopupErreurType.TypeOk, "")
             End If
             ePrescription.logEPrescription(message, "PRODUITS_SANTE", "lire", "PR_AUT")
@@ -209,6 +209,7 @@ Public Class frmRechercheEPrescription
         Dim INFOMODIFICATION() As ePrescriptionService.INFOMODIFICATION_SE_ARCONSEPRESCR_INF_MODIF = Nothing
         Dim INFOEXECUTION() As ePrescriptionService.INFOEXECUTION_SE_ARCONSEPRESCR_INF_EXEC = Nothing
         If (ListePrescriptions.SelectedItems.Count > 0) Then
+            Try
 
             ' The selected row's index is looked up in listeEPrescriptionId, which relies on that
             ' list staying aligned with the ListView rows.
@@ -216,10 +217,12 @@ Public Class frmRechercheEPrescription
             If resConsulter = ePrescription.statutConsulterEPrescType.actionOk Then
                 Dim str As String = "PRESCRIPTION.Date = " & infoPrescription.PRESCRIPTION.Date & vbCrLf
                 ' Only the medication lines are listed, each as molecules followed by posology.
+                If infoPrescription.PRESCRIPTION.CONTENUPRESCRIPTION.LIGMEDICAMENTEUX IsNot Nothing Then
                 For i As Integer = 0 To infoPrescription.PRESCRIPTION.CONTENUPRESCRIPTION.LIGMEDICAMENTEUX.Count - 1
                     str = str & infoPrescription.PRESCRIPTION.CONTENUPRESCRIPTION.LIGMEDICAMENTEUX(i).Molecules & vbCrLf
                     str = str & infoPrescription.PRESCRIPTION.CONTENUPRESCRIPTION.LIGMEDICAMENTEUX(i).Posologie & vbCrLf
                 Next
+                End If
                 structures_publiques_generalesVB.teleservices_librairie.afficherPopUp(str, PopupErreurType.TypeOk, "")
 
             ElseIf resConsulter = ePrescription.statutConsulterEPrescType.PasDeEPrescription Then
@@ -227,6 +230,12 @@ Public Class frmRechercheEPrescription
             ElseIf resConsulter = ePrescription.statutConsulterEPrescType.EnErreurAssertion Then
                 structures_publiques_generalesVB.teleservices_librairie.afficherPopUp("Erreur dans la génération de la requète", PopupErreurType.TypeOk, "")
             End If
+            Catch ex As Exception
+                ServiceCommon.release_tlsi_mutex()
+                Dim util1 As String = "exception dans appeler ePrescription : " & ex.Message
+                OutilsCommunication.Log(util1)
+                structures_publiques_generalesVB.teleservices_librairie.afficherPopUp(util1, PopupErreurType.TypeOk, "")
+            End Try
         End If
     End Sub
 
