@@ -48,7 +48,7 @@ Partial Public Class frmTestEPrescription
             My.Computer.FileSystem.WriteAllText(Application.StartupPath + "/TLSI/FisiADR.log", message, True)
             ' Under Option Compare Text this equality is case-insensitive, but it still matches
             ' only the whole string.
-            If Aex.ToString = "Slot CPS invalide" Then
+            If Aex.Message = "Slot CPS invalide" Then
                 afficherPopUp("Erreur de lecture de la carte CPS" & vbCrLf _
                             & vbCrLf _
                             & "Veuillez enlevez et remettre la carte CPS du lecteur" & vbCrLf _
@@ -101,7 +101,7 @@ Partial Public Class frmTestEPrescription
         Catch Aex As AssertionException
             Dim message As String = Format(Now, "dd/MM/yyyy;HH:mm:ss:ff") & ";REQUETE;ERR;" & Aex.Message & " details : " & Aex.ToString & vbCrLf
             My.Computer.FileSystem.WriteAllText(Application.StartupPath + "/TLSI/FisiADR.log", message, True)
-            If Aex.ToString = "Slot CPS invalide" Then
+            If Aex.Message = "Slot CPS invalide" Then
                 afficherPopUp("Erreur de lecture de la carte CPS" & vbCrLf _
                             & vbCrLf _
                             & "Veuillez enlevez et remettre la carte CPS du lecteur" & vbCrLf _
@@ -150,12 +150,14 @@ Partial Public Class frmTestEPrescription
             Dim result As String = ""
             ListePrescriptions.Clear()
 
-            For i As Integer = 0 To tabPrescriptions.Length - 1
-                ePrescription.getDateDeIdentifiantEPrescription(tabPrescriptions(i).PRESCRIPTION.Numero)
-                result += tabPrescriptions(i).PRESCRIPTION.Numero + vbCrLf
+            If tabPrescriptions IsNot Nothing Then
+                For i As Integer = 0 To tabPrescriptions.Length - 1
+                    ePrescription.getDateDeIdentifiantEPrescription(tabPrescriptions(i).PRESCRIPTION.Numero)
+                    result += tabPrescriptions(i).PRESCRIPTION.Numero + vbCrLf
 
-                ListePrescriptions.Items.Add(tabPrescriptions(i).PRESCRIPTION.Numero)
-            Next
+                    ListePrescriptions.Items.Add(tabPrescriptions(i).PRESCRIPTION.Numero)
+                Next
+            End If
 
         Catch ex As ServiceModel.FaultException
             ServiceCommon.release_tlsi_mutex()
