@@ -46,6 +46,8 @@ Public Class frmTracesINS
         End If
         If (splLignHisto.Length >= (2 + x)) AndAlso splLignHisto(x + 1).Contains(":") Then
             itm.SubItems.Add(splLignHisto(x + 1).Trim.Split(":")(1).Trim)
+        Else
+            itm.SubItems.Add("")
         End If
         ' Field 1 holds "PRATICIEN :" followed by the identifier looked up below.
         splLignHisto(1) = splLignHisto(1).Replace("PRATICIEN :", "").Trim()
@@ -136,11 +138,12 @@ Public Class frmTracesINS
                 Dim modalite As String = splListe(i + 7).Split(":")(1).Trim()
                 Dim praticien As String = splListe(i + 5).Split(":")(1).Trim()
                 Dim modification As String = splListe(i + 3).Trim & ";" & splListe(i + 4).Trim
+                Dim champIdentite As String = splListe(i + 6)
 
                 ' A "REQUETE INS:" field shifts the record by one. After i is incremented, i+8
                 ' points at the response field.
                 If (i + 8) < splListe.Length AndAlso splListe(i + 8).Contains("REQUETE INS:") Then
-                    sDetails = splListe(i + 8).Split(":")(1).Trim()
+                    sDetails = splListe(i + 8).Split(New Char() {":"c}, 2)(1).Trim()
                     i = i + 1
                 End If
 
@@ -166,7 +169,7 @@ Public Class frmTracesINS
                         ligne = splListe(i).Replace(vbLf, "").Replace(vbCr, "")
 
                     Else
-                        Dim IdentitePatient As String = splListe(i + 6).Split(":")(1).Trim()
+                        Dim IdentitePatient As String = champIdentite.Split(":")(1).Trim()
                         If IdentitePatient.Length > 0 Then
                             ' CInt throws if the identity field is not numeric. The birth name is
                             ' preferred, with the usual name as fallback.
@@ -178,12 +181,13 @@ Public Class frmTracesINS
                                 End If
                                 prenom = infoPat.prenom
                             End If
-                            i = i + 8
-                            ligne = splListe(i).Replace(vbLf, "").Replace(vbCr, "")
-
                         End If
+                        i = i + 8
+                        ligne = splListe(i).Replace(vbLf, "").Replace(vbCr, "")
                     End If
 
+                Else
+                    i = i + 8
                 End If
 
 
