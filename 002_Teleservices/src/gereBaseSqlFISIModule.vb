@@ -56,8 +56,10 @@ Public Module gereBaseSqlFISIModule
         If database.Contains(".mdb") Or database.Contains("/") Or database.Contains("\") Then
             Dim chemin As String = IO.Path.GetDirectoryName(database).Replace("/", "\")
             If chemin.Substring(1, 1) = ":" Then
-                If dictDrives(chemin.Substring(0, 1)) <> "." Then
-                    chemin = dictDrives(chemin.Substring(0, 1)) & chemin.Substring(2)
+                Dim cleLettre As String = chemin.Substring(0, 1)
+                If Not dictDrives.ContainsKey(cleLettre) Then cleLettre = chemin.Substring(0, 2)
+                If dictDrives.ContainsKey(cleLettre) AndAlso dictDrives(cleLettre) <> "." Then
+                    chemin = dictDrives(cleLettre) & chemin.Substring(2)
                 End If
             End If
             chemin = chemin.ToUpper()
@@ -202,7 +204,7 @@ RESTORE DATABASE [{0}]
 FROM DISK = N'{1}'
 WITH MOVE '{2}' TO '{3}',
      MOVE '{4}_log' TO '{5}',
-     REPLACE;", echapperNom(dbName), echapperTexte(backupPath), echapperTexte(dbName), echapperTexte(defaultPaths.dataPath), echapperTexte(dbName), echapperTexte(defaultPaths.logPath))
+     REPLACE;", echapperNom(dbName), echapperTexte(backupPath), echapperTexte(dbName), echapperTexte(IO.Path.Combine(defaultPaths.dataPath, dbName & ".mdf")), echapperTexte(dbName), echapperTexte(IO.Path.Combine(defaultPaths.logPath, dbName & "_log.ldf")))
 
             Using cmd As New SqlCommand(sqlRestore, connection)
                 cmd.ExecuteNonQuery()
