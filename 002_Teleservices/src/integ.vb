@@ -219,6 +219,7 @@ Partial Public Class integ
         sqlstr = sqlstr & " from patient " & coutcomp & " order by nom,prenom"
 
         ' The recordset is replaced on each reload. The click handlers position this one.
+        If rspatient IsNot Nothing Then rspatient.Close()
         rspatient = integ_bd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
         Do While Not rspatient.EOF
 			coutpat = 0
@@ -226,12 +227,12 @@ Partial Public Class integ
 			
 			Liste.Rows.Add()
 			
-			If UCase(rspatient.Fields("nom").Value) = UCase(Liste.Rows(compt - 1).Cells(0).Value) Then
+			If UCase(rspatient.Fields("nom").Value) = UCase(Trim(nom.Text)) Then
 				Liste.Rows(compt - 1).Cells(0).Style.BackColor = System.Drawing.ColorTranslator.FromOle(&H80FF80) 'vert
 				coutpat = coutpat + 1
 			End If
 			Liste.Rows(compt - 1).Cells(0).Value = videsinull(rspatient.Fields("nomjf")) & "[" & videsinull(rspatient.Fields("nom")) & "]"
-            If UCase(rspatient.Fields("prenom").Value) = UCase(Liste.Rows(compt - 1).Cells(1).Value) Then
+            If UCase(rspatient.Fields("prenom").Value) = UCase(Trim(prenom.Text)) Then
                 Liste.Rows(compt - 1).Cells(1).Style.BackColor = System.Drawing.ColorTranslator.FromOle(&H80FF80) 'vert
                 coutpat = coutpat + 1
             End If
@@ -310,7 +311,7 @@ Partial Public Class integ
 		With Liste
 			ToolTip1.SetToolTip(Liste, "Sélectionné : ")
 			For i = 0 To .Columns.Count() - 1
-				If Len(.Text) Then
+				If Len(.Rows(.SelectedRows(0).Index).Cells(i).Value) Then
 					If ToolTip1.GetToolTip(Liste) <> "Sélectionné : " Then ToolTip1.SetToolTip(Liste, ToolTip1.GetToolTip(Liste) & ", ")
 					ToolTip1.SetToolTip(Liste, ToolTip1.GetToolTip(Liste) & .Rows(.SelectedRows(0).Index).Cells(i).Value)
 				End If
@@ -321,7 +322,12 @@ Partial Public Class integ
 	
 	Private Sub liste_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Liste.DoubleClick
         ' A double click asks the same confirmation as the button.
-        btninteg_Click(btninteg, New System.EventArgs())
+        If btninteg.Enabled And Liste.SelectedRows.Count > 0 Then btninteg_Click(btninteg, New System.EventArgs())
+    End Sub
+
+    Private Sub integ_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles MyBase.FormClosed
+        If rspatient IsNot Nothing Then rspatient.Close()
+        rspatient = Nothing
     End Sub
 	
 	Private Sub nom_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles nom.TextChanged
