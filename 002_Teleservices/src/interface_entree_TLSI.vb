@@ -68,6 +68,7 @@ Public Module interface_entree_TLSI
         Dim fh = New HRForm
         fh.avecAPCV = avecAPCV
         fh.ShowDialog()
+        fh.Dispose()
     End Sub
 
 #Region "initialisation"
