@@ -194,7 +194,7 @@ Public Module interface_generale
 
         If strSAM.Contains("EYHINYLESTRADIOL") Or
             strSAM.Contains("ESTRADIOL") Or
-            strSAM.Contains("VALERATE") Or
+            (strSAM.Contains("VALERATE") And strSAM.Contains("ESTRADIOL")) Or
             strSAM.Contains("HEMILHYDRATE") Then
 
             estOestrogenique = True
