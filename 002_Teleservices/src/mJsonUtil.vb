@@ -10,7 +10,7 @@ Public Module mJsonUtil
         jsonString = jsonString.Replace("{", "")
         Dim elem() As String = jsonString.Split("}")
         For i As Integer = 0 To elem.Length - 1
-            If elem(i).Length > 0 Then
+            If elem(i).Trim().Length > 0 Then
                 Dim dic As Dictionary(Of String, String) = decodeJSON(elem(i).Substring(1))
                 retour.Add(dic)
             End If
@@ -33,6 +33,7 @@ Public Module mJsonUtil
         Dim valeurCommenceParDeuxPoints As Boolean = False
         For i As Integer = 0 To elem.Length - 1
             Dim elem2 As String() = elem(i).Split("""")
+            Dim debutDansChaine As Boolean = suite
             If suite Then
                 valeur &= ","
                 If elem2.Count > 1 Then
@@ -46,23 +47,25 @@ Public Module mJsonUtil
             End If
 
             For j As Integer = 0 To elem2.Count - 1
-                If elem2(j).Length > 0 Then
+                Dim morceau As String = elem2(j)
+                If (j Mod 2 = 0) <> debutDansChaine Then morceau = morceau.Trim()
+                If morceau.Length > 0 Then
                     If valeurCommenceParDeuxPoints Then
-                        valeur &= elem2(j)
-                    ElseIf elem2(j) = ":" Then
+                        valeur &= morceau
+                    ElseIf morceau = ":" Then
                         valeurCommenceParDeuxPoints = True
                         If j + 2 >= elem2.Length Then
                             suite = True
                         End If
-                    ElseIf elem2(j)(0) = ":" Then
+                    ElseIf morceau(0) = ":" Then
                         valeurCommenceParDeuxPoints = True
-                        valeur &= elem2(j).Substring(1)
+                        valeur &= morceau.Substring(1).Trim()
                     Else
-                        variable &= elem2(j)
+                        variable &= morceau
                     End If
                 End If
             Next
-            If suite = False Then
+            If suite = False AndAlso (variable.Length > 0 OrElse valeurCommenceParDeuxPoints) Then
                 retour.Add(variable, valeur)
             End If
         Next
@@ -79,14 +82,21 @@ Public Module mJsonUtil
             If onContinue = False Then
                 retour &= ","
             End If
-            retour &= """" & kvp.Key & """:"
-            If Left(kvp.Value, 1) <> "{" Then retour &= """"
-            retour &= kvp.Value
-            If Right(kvp.Value, 1) <> "}" Then retour &= """"
+            retour &= """" & echapperJSON(kvp.Key) & """:"
+            If Left(kvp.Value, 1) = "{" AndAlso Right(kvp.Value, 1) = "}" Then
+                retour &= kvp.Value
+            Else
+                retour &= """" & echapperJSON(kvp.Value) & """"
+            End If
             onContinue = False
         Next
         retour &= " }"
         Return retour
+    End Function
+
+    Private Function echapperJSON(texte As String) As String
+        If texte Is Nothing Then Return ""
+        Return texte.Replace("\", "\\").Replace("""", "\""")
     End Function
 
 
