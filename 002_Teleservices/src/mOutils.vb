@@ -360,7 +360,7 @@ Public Module mOutils
             Dim adresse As String = ""
             ' Windows line breaks become an HL7 escape and lone line feeds are dropped, so the
             ' address cannot split the segment.
-            adresse = patientInfos.adresse.Replace(vbNewLine, "\XOD\")
+            adresse = patientInfos.adresse.Replace(vbNewLine, "\X0D\")
             adresse = adresse.Replace(Chr(10), "")
             ' The birth name is repeated with type L. A different, non-empty used name adds a
             ' second repetition with type D. This writes prenom into patientInfos.prenomUtilise
