@@ -493,7 +493,7 @@ Public Module mVSM
             ' days from now to that date; for example, a dateameno 280 days ago gives 7.
             dateAccouchement = dateAccouchement.AddDays(287)
             Dim nbjours As Long = DateDiff(DateInterval.Day, Date.Now, dateAccouchement)
-            If nbjours < 14 Then
+            If nbjours > -14 Then
                 Dim etatgr As New DMPLibrary.Tools.CDAReader.clUnePathologie
                 etatgr.nomPatho = "Statut de grossesse"
                 etatgr.codePatho = "11449-6"
@@ -790,7 +790,7 @@ Public Module mVSM
         End If
         If videsinull(table_pat.Fields("adresse")).Length = 0 Then
             If Not testCDA.patient.adresse Is Nothing Then
-                table_pat.Fields("adresse").Value = testCDA.patient.adresse.rue.Replace(vbLf, vbLf & vbCrLf)
+                table_pat.Fields("adresse").Value = testCDA.patient.adresse.rue.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)
                 table_pat.Fields("cp").Value = testCDA.patient.adresse.cp
                 table_pat.Fields("ville").Value = testCDA.patient.adresse.ville
             End If
@@ -1035,6 +1035,7 @@ Public Module mVSM
                 rsVaccin.AddNew()
                 rsVaccin.Fields("NOM_VACCIN").Value = Left(cda.vaccinations(ii).medicament, 50)
                 rsVaccin.Fields("codeCIS").Value = cda.vaccinations(ii).code
+                If cip.Length > 0 Then rsVaccin.Fields("codeCIP").Value = cip
                 rsVaccin.Update(DAO.UpdateTypeEnum.dbUpdateRegular, False)
                 rsVaccin.Close()
                 idvac = getIdentVaccinByCIS_CIP(mydbVaccin, cis, cip)
@@ -1350,7 +1351,7 @@ Public Module mVSM
 
             For Each it In cda.pathologies.signesVitaux
                 If it.codePatho = "29463-7" Then 'poids
-                    Dim datem As Date = rspat.Fields("dpoids").Value
+                    Dim datem As Date = videsinulldate(rspat.Fields("dpoids"))
                     ' Weight and height are replaced only when the incoming date is at least one
                     ' day later than the stored one.
                     If DateDiff(DateInterval.Day, datem, it.datePatho) > 0 Then
@@ -1358,7 +1359,7 @@ Public Module mVSM
                         rspat.Fields("poids").Value = it.etat
                     End If
                 ElseIf it.codePatho = "8302-2" Then 'taille
-                    Dim datem As Date = rspat.Fields("dtaille").Value
+                    Dim datem As Date = videsinulldate(rspat.Fields("dtaille"))
                     If DateDiff(DateInterval.Day, datem, it.datePatho) > 0 Then
                         rspat.Fields("dtaille").Value = it.datePatho
                         rspat.Fields("taille").Value = it.etat
@@ -1489,6 +1490,8 @@ Public Module mVSM
                 Next
                 ret_lignes.Close()
                 ret_lignes = Nothing
+                ret_type_pos.Close()
+                ret_type_pos = Nothing
 
                 rsOrdoCDA.Close()
                 rsOrdoCDA = Nothing
@@ -1502,6 +1505,7 @@ Public Module mVSM
                 Dim listeSupprimes As New List(Of String)
                 If Not dbmyVaccin Is Nothing Then
                     IntegrerVaccins_IxraNix(cda, identPatient, dbmyVaccin, dbOptions, listeSupprimes)
+                    dbmyVaccin.Close()
                 End If
 
             End If
@@ -1518,7 +1522,8 @@ Public Module mVSM
 
     ''' <summary>
     ''' These two counters persist across pages. positionVSM is the index of the next section to
-    ''' print, from 0 to 9. positionVSMInterne counts the items of the current section already
+    ''' print, from 0 to 9, or -1 while the ongoing pathologies are resumed. positionVSMInterne
+    ''' counts the items of the current section already
     ''' passed.
     ''' </summary>
     Private positionVSM As Integer = 0
@@ -1578,6 +1583,7 @@ Public Module mVSM
         End If
 
         Dim bSauterLigne As Boolean = True
+        Dim nbSautes As Integer = 0
         Dim myfont As New Font("Arial", 25)
         Dim myfontCorps As New Font("Arial", 12)
         Dim mySmallFont As New Font("Arial", 10)
@@ -1591,8 +1597,8 @@ Public Module mVSM
 
         ' positionVSM counts finished sections and keeps its value between PrintPage calls. A call
         ' that runs out of room returns early, and the next call resumes at the first section not
-        ' yet marked finished. The header and the ongoing pathologies are drawn only while it is
-        ' still 0.
+        ' yet marked finished. The header is drawn only while it is still 0, and -1 resumes the
+        ' ongoing pathologies.
         If positionVSM = 0 Then
             'impression de l'entete du VSM
             graphic.drawString("SYNTHÈSE MÉDICALE", myfont, brBlue, New RectangleF(100, 15, pagesize.Width - 100, 40))
@@ -1610,7 +1616,7 @@ Public Module mVSM
             graphic.drawString(myTexteEntete & myNomPrenoms, myfontCorps, br, New RectangleF(100, 100, pagesize.Width - 100, 40))
 
             Dim nextY As Integer = 140
-            If infosPatient.prenomUtilise.Length > 0 Or infosPatient.nomUtilise.Length > 0 And afficherNomPrenomUtilises Then
+            If (infosPatient.prenomUtilise.Length > 0 Or infosPatient.nomUtilise.Length > 0) And afficherNomPrenomUtilises Then
                 myNomPrenoms = ""
                 Dim prenom As String = infosPatient.prenomUtilise
                 If prenom.Length = 0 Then
@@ -1728,11 +1734,24 @@ Public Module mVSM
             If pathoLoc.pathologies.Count > 0 Then
                 graphic.drawString("Pathologies en cours", mypatho, brBlue, New RectangleF(80, position, pagesize.Width - 100, 25))
                 position = position + 25
+            End If
+        End If
+
+        If positionVSM <= 0 Then
+            If pathoLoc.pathologies.Count > 0 Then
+                If positionVSM < 0 Then
+                    positionVSMInterne -= 1
+                End If
                 For Each pat In pathoLoc.pathologies
+                    If bSauterLigne And nbSautes < positionVSMInterne Then
+                        nbSautes += 1
+                        Continue For
+                    End If
                     positionVSMInterne += 1
                     ' A new page is requested when fewer than 50 units remain.
                     If position + 50 > pagesize.Height Then
                         bSauterLigne = True
+                        positionVSM = -1
                         graphic.setMorePage(True)
                         Exit Sub
                     End If
@@ -1759,11 +1778,9 @@ Public Module mVSM
                     positionVSMInterne -= 1
                 End If
                 For Each pat In pathoLoc.antecedantsMedicaux
-                    ' On a resumed page, an item counted before the break is skipped instead of
-                    ' printed.
-                    If bSauterLigne And positionVSMInterne > 0 Then
-                        positionVSMInterne -= 1
-                        bSauterLigne = False
+                    ' On a resumed page, the items printed before the break are skipped.
+                    If bSauterLigne And nbSautes < positionVSMInterne Then
+                        nbSautes += 1
                         Continue For
                     End If
                     positionVSMInterne += 1
@@ -1794,9 +1811,8 @@ Public Module mVSM
                     positionVSMInterne -= 1
                 End If
                 For Each pat In pathoLoc.antecedantsChirurgicaux
-                    If bSauterLigne And positionVSMInterne > 0 Then
-                        positionVSMInterne -= 1
-                        bSauterLigne = False
+                    If bSauterLigne And nbSautes < positionVSMInterne Then
+                        nbSautes += 1
                         Continue For
                     End If
                     positionVSMInterne += 1
@@ -1827,9 +1843,8 @@ Public Module mVSM
                     positionVSMInterne -= 1
                 End If
                 For Each pat In pathoLoc.allergies
-                    If bSauterLigne And positionVSMInterne > 0 Then
-                        positionVSMInterne -= 1
-                        bSauterLigne = False
+                    If bSauterLigne And nbSautes < positionVSMInterne Then
+                        nbSautes += 1
                         Continue For
                     End If
                     positionVSMInterne += 1
@@ -1862,9 +1877,8 @@ Public Module mVSM
                     positionVSMInterne -= 1
                 End If
                 For Each pat In pathoLoc.facteursDeRisqueModeDeVie
-                    If bSauterLigne And positionVSMInterne > 0 Then
-                        positionVSMInterne -= 1
-                        bSauterLigne = False
+                    If bSauterLigne And nbSautes < positionVSMInterne Then
+                        nbSautes += 1
                         Continue For
                     End If
                     positionVSMInterne += 1
@@ -1896,9 +1910,8 @@ Public Module mVSM
                     positionVSMInterne -= 1
                 End If
                 For Each pat In pathoLoc.facteursDeRisqueProfessionnels
-                    If bSauterLigne And positionVSMInterne > 0 Then
-                        positionVSMInterne -= 1
-                        bSauterLigne = False
+                    If bSauterLigne And nbSautes < positionVSMInterne Then
+                        nbSautes += 1
                         Continue For
                     End If
                     positionVSMInterne += 1
@@ -1930,9 +1943,8 @@ Public Module mVSM
                     positionVSMInterne -= 1
                 End If
                 For Each pat In pathoLoc.antecedantsFamiliaux
-                    If bSauterLigne And positionVSMInterne > 0 Then
-                        positionVSMInterne -= 1
-                        bSauterLigne = False
+                    If bSauterLigne And nbSautes < positionVSMInterne Then
+                        nbSautes += 1
                         Continue For
                     End If
                     positionVSMInterne += 1
@@ -1963,9 +1975,8 @@ Public Module mVSM
                     positionVSMInterne -= 1
                 End If
                 For Each pat In pathoLoc.pointsDeVigilance
-                    If bSauterLigne And positionVSMInterne > 0 Then
-                        positionVSMInterne -= 1
-                        bSauterLigne = False
+                    If bSauterLigne And nbSautes < positionVSMInterne Then
+                        nbSautes += 1
                         Continue For
                     End If
                     positionVSMInterne += 1
@@ -1997,9 +2008,8 @@ Public Module mVSM
                 End If
 
                 For Each pat In pathoLoc.traitementAuLongCours
-                    If bSauterLigne And positionVSMInterne > 0 Then
-                        positionVSMInterne -= 1
-                        bSauterLigne = False
+                    If bSauterLigne And nbSautes < positionVSMInterne Then
+                        nbSautes += 1
                         Continue For
                     End If
                     positionVSMInterne += 1
@@ -2071,6 +2081,7 @@ Public Module mVSM
         Dim page As Spire.Pdf.PdfPageBase = pdfDoc.Sections.Add().Pages.Add()
         Dim graphic As clImpressionSpirePDF = New clImpressionSpirePDF
         graphic.page = page
+        positionVSM = 0
         ImprimeVSMGeneric(graphic)
 
 
