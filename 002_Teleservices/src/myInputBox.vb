@@ -15,12 +15,15 @@ Public Class myInputBox
         tmp.TextBox1.Text = DefaultResponse
         tmp.defaultRet = ""
         tmp.TopMost = True
-        tmp.ShowDialog()
-        Return tmp.TextBox1.Text
+        Dim result As String = tmp.defaultRet
+        If tmp.ShowDialog() = DialogResult.OK Then result = tmp.TextBox1.Text
+        tmp.Dispose()
+        Return result
     End Function
 
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        Me.DialogResult = DialogResult.OK
         Me.Close()
     End Sub
 
@@ -34,6 +37,7 @@ Public Class myInputBox
     ''' </summary>
     Private Sub myInputBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         If e.KeyChar = ChrW(Keys.Enter) Then
+            Me.DialogResult = DialogResult.OK
             Me.Close()
         End If
     End Sub
