@@ -49,6 +49,7 @@ Public Module structures_publiques_generalesVB
                 p.Start()
             End If
         Catch ex As Exception
+            MessageBox.Show("Impossible d'ouvrir le fichier " & file & vbCrLf & ex.Message)
         End Try
     End Sub
     Public Class parametresPositionnementTiersPayant
