@@ -70,7 +70,7 @@ Public Module traiterMessage
             Dim indexFin1, iFin As Integer
             indexFin1 = 0
             For iFin = 0 To 4 'enlever les 5 1ères lignes du fichier
-                indexFin1 = str.IndexOf(vbLf, indexFin1 + 1)
+                indexFin1 = str.IndexOf(vbLf)
                 str = str.Substring(indexFin1 + 1)
             Next
         End If
@@ -158,7 +158,9 @@ Public Module traiterMessage
         Dim result As Boolean = False
 
         Dim fichierStr As FileStream = New FileStream(fichier, FileMode.Open)
-        Dim zipStr As ZipArchive = New ZipArchive(fichierStr, ZipArchiveMode.Read)
+        Dim zipStr As ZipArchive = Nothing
+        Try
+        zipStr = New ZipArchive(fichierStr, ZipArchiveMode.Read)
 
         Dim memMetaData As MemoryStream = Nothing
         Dim memIhe_xdm As MemoryStream = Nothing
@@ -211,12 +213,16 @@ Public Module traiterMessage
         End If
 
 
-        ' The archive is disposed before the file stream it reads.
-        zipStr.Dispose()
-        zipStr = Nothing
+        Finally
+            ' The archive is disposed before the file stream it reads.
+            If zipStr IsNot Nothing Then
+                zipStr.Dispose()
+            End If
+            zipStr = Nothing
 
-        fichierStr.Close()
-        fichierStr = Nothing
+            fichierStr.Close()
+            fichierStr = Nothing
+        End Try
         Return result
 
     End Function
@@ -316,7 +322,9 @@ Public Module traiterMessage
             Else
                 If Path.GetExtension(pj).ToUpper = ".ZIP" Then
                     Dim fichierStr As FileStream = New FileStream(pj, FileMode.Open)
-                    Dim zipStr As ZipArchive = New ZipArchive(fichierStr, ZipArchiveMode.Read)
+                    Dim zipStr As ZipArchive = Nothing
+                    Try
+                    zipStr = New ZipArchive(fichierStr, ZipArchiveMode.Read)
                     ' Other archives are opened and closed without being read.
                     If avecXML And Path.GetFileName(pj).ToUpper.Contains("IHE_XDM.ZIP") Then
                         Dim memMetaData As MemoryStream = Nothing
@@ -361,7 +369,7 @@ Public Module traiterMessage
                                             infosPatient.sexe = IIf(CDAEnCours.patient.sexe = "M", "H", "F")
                                             infosPatient.LieuNaissance = fonctionsCommunes.videsinothing(CDAEnCours.patient.adresseNaissance?.lieuInsee)
                                         End If
-                                        Communication_librairie.ajouteHistoriqueCDAPatientInconnu(folderPath, lines(2), lines(1), infosPatient)
+                                        Communication_librairie.ajouteHistoriqueCDAPatientInconnu(folderPath, mssIdPatient, lines(1), infosPatient)
                                     End If
                                     memIhe_xdm.Close()
                                     If Not memMetaData Is Nothing Then
@@ -411,10 +419,16 @@ Public Module traiterMessage
                             End If
                         End Try
                     End If
-                    zipStr.Dispose()
-                    zipStr = Nothing
-                    fichierStr.Close()
-                    fichierStr = Nothing
+                    Finally
+                        If zipStr IsNot Nothing Then
+                            zipStr.Dispose()
+                        End If
+                        zipStr = Nothing
+                        If fichierStr IsNot Nothing Then
+                            fichierStr.Close()
+                        End If
+                        fichierStr = Nothing
+                    End Try
                 ElseIf lines(1).ToUpper.Contains("DGS-URGENT") Then
                     If afficheDGSUrgent Then
                         'si le fichier est de type DGS-Urgent
@@ -423,8 +437,9 @@ Public Module traiterMessage
                         ' For "A\r\nB\r\nC\r\nbody", ind3 is 7 and msgSupprEntete is
                         ' "\r\nbody". That is the text after three header lines, starting with
                         ' the third line break.
-                        Dim ind2 As Integer = message.IndexOf(vbCrLf, ind1 + 1)
-                        Dim ind3 As Integer = message.IndexOf(vbCrLf, ind2 + 1)
+                        Dim ind2 As Integer = If(ind1 < 0, -1, message.IndexOf(vbCrLf, ind1 + 1))
+                        Dim ind3 As Integer = If(ind2 < 0, -1, message.IndexOf(vbCrLf, ind2 + 1))
+                        If ind3 < 0 Then ind3 = message.Length
                         Dim msgSupprEntete = message.Substring(ind3, message.Length - ind3)
                         Try
                             Call MessageUrgent._MessageUrgent(msgSupprEntete)
