@@ -215,7 +215,7 @@ Public Module AdrService
                 messageErreur = GetMessageFault(ex, code_erreur)
 
                 messagelog = DateTime.Today.ToString("dd/MM/yyyy") + " " + DateTime.Now.TimeOfDay.ToString() + ": message id = " + contexte_LPS.Id + ": cps = " + id_National + _
-                    ": lpsInst = " + contexte_LPS.LPS.Instance + " : erreur = " + messageErreur
+                    ": lpsInst = " + contexte_LPS.LPS.Instance + " : erreur = " + messageErreur + vbCrLf
 
 
                 My.Computer.FileSystem.WriteAllText(cheminInstanceApplication + "/TLSI/FisiADR.log", messagelog, True)
@@ -271,7 +271,7 @@ Public Module AdrService
             End Try
 
 
-            messagelog = Date.Now.ToLongDateString + ": cps = " + id_National + " : erreur = " + messageCom
+            messagelog = Date.Now.ToLongDateString + ": cps = " + id_National + " : erreur = " + messageCom + vbCrLf
 
             ' This branch writes under Application.StartupPath, not cheminInstanceApplication.
             My.Computer.FileSystem.WriteAllText(Application.StartupPath + "/TLSI/FisiADR.log", messagelog, True)

@@ -156,7 +156,7 @@ Module AdrService
         adrr.BeneficiaireDeSoins.DatedeNaissance = getDateText_YYYY_MM_DD_FromXMLDate(date_Naissance)
         adrr.BeneficiaireDeSoins.SituationAdministrativeAMO = New ServiceADR.SituationAdministrativeAMO_SE_REQ_ADR
         adrr.BeneficiaireDeSoins.SituationAdministrativeAMO.RangdeNaissance = rang
-        If NIR_Beneficiaire.Length > 0 Then
+        If NIR_Beneficiaire <> "" Then
             adrr.BeneficiaireDeSoins.NIRcertifie = New ServiceADR.Matricule_SE_REQ_ADR
             adrr.BeneficiaireDeSoins.NIRcertifie.Num = NIR_Beneficiaire
             adrr.BeneficiaireDeSoins.NIRcertifie.Cle = cle_NIR_Beneficiaire
@@ -459,7 +459,7 @@ Module AdrService
                 Dim stringCode As String = ""
                 messageErreur = ServiceCommon.GetMessageFault(ex, stringCode)
 
-                messagelog = DateTime.Now.ToLongDateString() & ": message id = " & tcp.Id & ": cps = " & id_National & ": lpsInst = " & tcp.LPS.Instance & " : erreur = " & messageErreur
+                messagelog = DateTime.Now.ToLongDateString() & ": message id = " & tcp.Id & ": cps = " & id_National & ": lpsInst = " & tcp.LPS.Instance & " : erreur = " & messageErreur & vbCrLf
                 My.Computer.FileSystem.WriteAllText(Application.StartupPath & "/TLSI/FisiADR.log", messagelog, True)
 
                 ' An error file is written only for direct calls. It replaces ADRResponse.xml, so
@@ -471,7 +471,7 @@ Module AdrService
                     PrintLine(98, "<errors>")
                     PrintLine(98, "     <error>")
                     PrintLine(98, "         <code>" & stringCode & "</code>")
-                    PrintLine(98, "         <message>" & messageErreur & "</message>")
+                    PrintLine(98, "         <message>" & System.Security.SecurityElement.Escape(messageErreur) & "</message>")
                     PrintLine(98, "     </error>")
                     PrintLine(98, "</errors>")
                     FileClose(98)
@@ -500,7 +500,7 @@ Module AdrService
             Catch ex2 As Exception
                 messageErr = "Votre connection Internet semble ne pas fonctionner. Veuillez verifier vos branchements"
             End Try
-            messagelog = DateTime.Now.ToLongDateString() & ": cps = " & id_National & " : erreur = " & messageErr
+            messagelog = DateTime.Now.ToLongDateString() & ": cps = " & id_National & " : erreur = " & messageErr & vbCrLf
             My.Computer.FileSystem.WriteAllText(Application.StartupPath & "/TLSI/FisiADR.log", messagelog, True)
             If directCall Then
                 Dim encoding As UTF8Encoding = New UTF8Encoding(True)
