@@ -544,8 +544,9 @@ ErrSub:
         Exit Sub
 
 ErrSub:
-        ' Execution continues after the failing statement, so one failing file or row does not
-        ' stop the rest.
+        ' Once the recordset is open, execution continues after the failing statement, so one
+        ' failing file or row does not stop the rest.
+        If rsRSP Is Nothing Then Exit Sub
         Resume Next
     End Sub
     Public Function CompterEnregistrements(ByVal rqo As String) As Integer

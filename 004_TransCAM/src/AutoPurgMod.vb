@@ -260,6 +260,8 @@ Module AutoPurgMod
                     System.Windows.Forms.Application.DoEvents()
                     Cursor.Current = Cursors.WaitCursor
                 Loop
+                rsp.Close()
+                rsp = Nothing
                 rqo = "DELETE RECEPTION_ARL.REC_NOM_FICHIER, RECEPTION_ARL.REC_DATE_RECEPT " & _
                 "From RECEPTION_ARL WHERE (((RECEPTION_ARL.REC_NOM_FICHIER) Like 'FIC*' Or " & _
                     "(RECEPTION_ARL.REC_NOM_FICHIER) Like 'MES*' Or " & _
@@ -485,8 +487,9 @@ traiteerreur:
         base_envoi.Execute("DELETE DISTINCTROW RECEPTION_ARL.REC_NOM_FICHIER From RECEPTION_ARL WHERE (((RECEPTION_ARL.REC_NOM_FICHIER)='#SUPPRIME#'));")
         Exit Sub
 traiteerreur:
-        ' Resume Next continues after any failing statement, so a missing or locked file does not
-        ' stop the loop, and the row is still marked and removed.
+        ' Once the recordset is open, Resume Next continues after any failing statement, so a
+        ' missing or locked file does not stop the loop, and the row is still marked and removed.
+        If rsp Is Nothing Then Exit Sub
         Resume Next
     End Sub
 
@@ -550,23 +553,27 @@ traiteerreur:
         Do Until rs.EOF
             Select Case rs.Fields("ENV_ETAT").Value
                 Case 4  ' Lot clos. ENV_ACCEPTE et lot traité
-                    If NullDonneVide(rs("ENV_DATE_RECEPT_ARL")) = "" Then Return False
+                    If NullDonneVide(rs("ENV_DATE_RECEPT_ARL")) = "" Then rs.Close() : Return False
                     If rs("ENV_ACCEPTE").Value = True And rs("ENV_DATE_RECEPT_ARL").Value < refdatetxt Then
                     Else
+                        rs.Close()
                         Return False
                     End If
                 Case 7
-                    If NullDonneVide(rs("ENV_DATE_T_MANUEL")) = "" Then Return False
+                    If NullDonneVide(rs("ENV_DATE_T_MANUEL")) = "" Then rs.Close() : Return False
                     If rs("ENV_DATE_T_MANUEL").Value < refdatetxt Then
                     Else
+                        rs.Close()
                         Return False
                     End If
                 Case Else ' Lot non traité ou n'est pas accepté
 
+                    rs.Close()
                     Return False
             End Select
             rs.MoveNext()
         Loop
+        rs.Close()
 
         Return True
     End Function
@@ -643,6 +650,8 @@ traiteerreur:
                 End While
             End If
         Next i
+        rs.Close()
+        rs = Nothing
     End Sub
 
     Public Sub PurgeLog(ByVal iduree As Short)
