@@ -51,7 +51,11 @@ Friend Class CCAMdetail
         ' A valid date is rewritten in the current culture's date form before the combos are
         ' refilled.
         ref.Text = CDate(ref.Text)
+        Dim act_sel As String = activite.Text
+        Dim pha_sel As String = phase.Text
         ChargerValeursCombos()
+        If activite.Items.Contains(act_sel) Then activite.SelectedItem = act_sel
+        If phase.Items.Contains(pha_sel) Then phase.SelectedItem = pha_sel
         Timer1.Enabled = True
     End Sub
     Private Sub btnann_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnann.Click
@@ -268,7 +272,7 @@ Friend Class CCAMdetail
         ' still empty, and ChargerValeursCombos then calls setDonneesActe again with the default
         ' activity and phase.
         setDonneesGenerales(caisse.Text, ref.Text)
-        setDonneesActe(CCAM_CodeActe, activite.Text, phase.Text)
+        setDonneesActe(CCAM_CodeActe, Microsoft.VisualBasic.Left(activite.Text, 1), phase.Text)
 
         'vérification de la présence de l'acte dans le referentiel CCAM
         trouve = RechercherValeurCCAM("CCAM-1", "Existence du code de l'acte", False)
@@ -620,6 +624,7 @@ Friend Class CCAMdetail
 
     Private Sub Grid_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles Grid.CellClick
         On Error Resume Next
+        If e.RowIndex < 0 Then Exit Sub
         If Grid.Rows(e.RowIndex).Cells.Item(3).Value = "Oui" Then 'si donnee modifiable
             ' An enabled Actualiser means the grid no longer matches the settings above it.
             If actualiser.Enabled = True And Me.CCAM_bAvecModification = True Then
