@@ -9,12 +9,13 @@ Partial Friend Class CCAMdetailChamp
             'par un espace, pour que ca tienne sur 1 seule ligne
             Dim produit As String = ""
             Dim i As Short
-            ' The Short counter overflows on values over 32767 characters. Each character is
-            ' tested alone, so a CR LF pair becomes two spaces. An empty or Nothing value leaves
+            ' The Short counter overflows on values over 32767 characters. A CR LF pair
+            ' becomes one space. An empty or Nothing value leaves
             ' the title empty.
             For i = 1 To Len(Value)
                 'teste que ce soit un retour chariot
-                If Mid(Value, i, 1) = Chr(13) & Chr(10) Or Mid(Value, i, 1) = Chr(13) Or Mid(Value, i, 1) = Chr(10) Then
+                If Mid(Value, i, 2) = Chr(13) & Chr(10) Or Mid(Value, i, 1) = Chr(13) Or Mid(Value, i, 1) = Chr(10) Then
+                    If Mid(Value, i, 2) = Chr(13) & Chr(10) Then i = i + 1
                     produit = produit & " "
                 Else
                     produit = produit & (Mid(Value, i, 1))
@@ -32,8 +33,8 @@ Partial Friend Class CCAMdetailChamp
             For i = 1 To Len(Value)
                 'teste que ce soit un retour chariot
                 If Mid(Value, i, 1) = Chr(13) Or Mid(Value, i, 1) = Chr(10) Then
-                    ' CR and LF each expand separately, so "a" CR LF "b" becomes "a", two line
-                    ' breaks, "b", which shows as a blank line.
+                    ' A CR LF pair, a lone CR or a lone LF each become one line break.
+                    If Mid(Value, i, 2) = Chr(13) & Chr(10) Then i = i + 1
                     produit = produit & (Chr(13) & Chr(10))
                 Else
                     produit = produit & (Mid(Value, i, 1))
