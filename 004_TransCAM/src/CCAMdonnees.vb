@@ -69,7 +69,7 @@ Friend Class CCAMdonnees
                 End If
                 ' Marks the referential as needing to be saved.
                 structures_variables_globales_interface.CCAM_ReferentielAsauver = True
-                grid.Rows.RemoveAt(2)
+                grid.Rows.Clear()
                 Timer1_Tick(Timer1, New System.EventArgs())
             End If
         Else
@@ -483,7 +483,7 @@ Friend Class CCAMdonnees
         max = lst.Count - 1
         For i = 0 To max
             val = lst.Item(i).code & " - " & lst.Item(i).libelle
-            modif.Items.Add(val)
+            If Not modif.Items.Contains(val) Then modif.Items.Add(val)
             modifsaffectes = True
         Next
         ' Set before the first modifier is selected below. That selection therefore already runs a
@@ -499,7 +499,7 @@ Friend Class CCAMdonnees
         max = lst.Count - 1
         For i = 0 To max
             val = lst.Item(i).code & " - " & lst.Item(i).libelle
-            assoc.Items.Add(val)
+            If Not assoc.Items.Contains(val) Then assoc.Items.Add(val)
             assocsaffectes = True
         Next
         If modifsaffectes Then
@@ -600,6 +600,7 @@ Friend Class CCAMdonnees
         ' Column 3 "Oui" marks a modifiable value. While actualiser is enabled, the grid no longer
         ' matches the date and fund entered, so editing is refused. Revert is only offered when
         ' column 4 holds a modification date.
+        If e.RowIndex < 0 Then Exit Sub
         If grid.Rows(e.RowIndex).Cells(3).Value = "Oui" Then
             If actualiser.Enabled = True And CCAMrecherche.CCAM_bAvecModification = True Then
                 MsgBox("Les valeurs affichées ne correspondent pas aux spécifications d'affichage actuelles." & vbCrLf & "Vous devez appuyer sur le bouton 'Actualiser l'affichage' si vous désirez modifier cette donnée...", MsgBoxStyle.Information, "FISI - Gestion de la CCAM")
