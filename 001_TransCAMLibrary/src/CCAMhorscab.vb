@@ -236,7 +236,7 @@ Friend Class CCAMhorscab
             .FileName = "cam*.*"
             .Filter = "Fichiers CCAM|cam*.*"
             .InitialDirectory = My.Application.Info.DirectoryPath
-            .ShowDialog()
+            If .ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then Timer1.Enabled = True : Exit Sub
 
             If Err.Number = 32755 Then
                 ' Timer1 closes the form on its next tick, after Load has returned, and

@@ -51,7 +51,7 @@ Friend Class CCAMhorscab
 
                 ' An empty price is stored as "0" so the CDbl conversions below and the query
                 ' above get a number.
-                If ListView1.Items(i).SubItems(3).Text = "" Then
+                If ListView1.Items(i).SubItems.Count <= 3 OrElse ListView1.Items(i).SubItems(3).Text = "" Then
                     If ListView1.Items(i).SubItems.Count > 3 Then
                         ListView1.Items(i).SubItems(3).Text = "0"
                     Else
@@ -75,7 +75,7 @@ Friend Class CCAMhorscab
                     rs1.Fields("code_acte").Value = ListView1.Items(i).Text
                     rs1.Fields("libelle").Value = ListView1.Items(i).SubItems(1).Text
                     rs1.Fields("libelle_long").Value = ListView1.Items(i).SubItems(1).Text
-                    rs1.Fields("montant").Value = CDbl(ListView1.Items(i).SubItems(3).Text)
+                    rs1.Fields("montant").Value = CDbl(VB6.Format(CDbl(ListView1.Items(i).SubItems(3).Text), "0.00"))
                     rs1.Fields("activite").Value = "1"
                     rs1.Fields("phase").Value = "0"
                     rs1.Fields("acteperso").Value = True
@@ -100,13 +100,14 @@ Friend Class CCAMhorscab
 		If CCAM_Init(tcecini, "general", "baseccam") = False Then
 			MsgBox("Erreur d'ouverture de la base CCAM.", MsgBoxStyle.Critical + MsgBoxStyle.OKOnly, "TransCAM")
 			Me.Close()
+			Exit Sub
 		End If
 		nomfichierccam = ""
         With Me.dlgCommonDialogOpen
             .FileName = "cam*.*"
             .Filter = "Fichiers CCAM|cam*.*"
             .InitialDirectory = My.Application.Info.DirectoryPath
-            .ShowDialog()
+            If .ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then Timer1.Enabled = True : Exit Sub
             If Err().Number = 32755 Then
                 ' The timer closes the form once Load has returned, when no usable file was
                 ' chosen.
