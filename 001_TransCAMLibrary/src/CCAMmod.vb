@@ -142,10 +142,7 @@ Public Module CCAMmod
 
         ' Récupération des actes
         i = FISISV_SRT_RechercherParFiltre("")
-        If TrapSSVError(i, -1, "") <> 0 Then
-            Cursor.Current = Cursors.Default
-            Return False
-        End If
+        If TrapSSVError(i, -1, "") <> 0 Then GoTo ABANDON
         buffer = New String(" ", CCAM_TAILLE_BUFFER_LISTE_ACTE)
         i = FISISV_RecupStruct(0, buffer, CCAM_TAILLE_BUFFER_LISTE_ACTE)
         If i < 0 Then TrapSSVError(i, -1, "")
@@ -183,15 +180,9 @@ Public Module CCAMmod
             ' Every code gets a fresh input zone, so nothing from the previous code is carried
             ' into its lookups.
             i = FISISV_SRT_CommencerZoneEntree()
-            If TrapSSVError(i, -1, "") <> 0 Then
-                Cursor.Current = Cursors.Default
-                Return False
-            End If
+            If TrapSSVError(i, -1, "") <> 0 Then GoTo ABANDON
             i = FISISV_SRT_CompleterZoneEntree(structure_combo.Buffer, structure_combo.Taillebuffer)
-            If TrapSSVError(i, -1, "") <> 0 Then
-                Cursor.Current = Cursors.Default
-                Return False
-            End If
+            If TrapSSVError(i, -1, "") <> 0 Then GoTo ABANDON
             ' All lookups in the loop use today's date as the reference date.
             i = FISISV_SRT_ConsulterDonnee("CCAM-16a", VB6.Format(Now, "yyyymmdd"))
             ' When this code is returned, the code is skipped silently and no CCAM_Acte row is
@@ -199,10 +190,7 @@ Public Module CCAMmod
             If i <> &HD003 Then
                 ' Le référentiel récupéré correctement, on continue
                 ' --------------------------------------------------
-                If TrapSSVError(i, -1, "") <> 0 Then
-                    Cursor.Current = Cursors.Default
-                    Return False
-                End If
+                If TrapSSVError(i, -1, "") <> 0 Then GoTo ABANDON
                 buffer = New String(" ", CCAM_TAILLE_BUFFER_LECTURE_ACTE)
                 i = FISISV_RecupStruct(0, buffer, CCAM_TAILLE_BUFFER_LECTURE_ACTE)
                 If i < 0 Then TrapSSVError(i, -1, "")
@@ -212,10 +200,7 @@ Public Module CCAMmod
                 idcourante = CCAM_CreerArborescence(arbo, 1)
                 ' On récupère le libellé court
                 i = FISISV_SRT_ConsulterDonnee("CCAM-7", VB6.Format(Now, "yyyymmdd"))
-                If TrapSSVError(i, -1, "") <> 0 Then
-                    Cursor.Current = Cursors.Default
-                    Return False
-                End If
+                If TrapSSVError(i, -1, "") <> 0 Then GoTo ABANDON
                 buffer = New String(" ", CCAM_TAILLE_BUFFER_LECTURE_ACTE)
                 i = FISISV_RecupStruct(0, buffer, CCAM_TAILLE_BUFFER_LECTURE_ACTE)
                 If i < 0 Then TrapSSVError(i, -1, "")
@@ -223,10 +208,7 @@ Public Module CCAMmod
                 libtmp = Left(racine.Champ(0), 70) ' on limite le libellé court à 70 lettres
                 ' On récupère le libellé long
                 i = FISISV_SRT_ConsulterDonnee("CCAM-8", VB6.Format(Now, "yyyymmdd"))
-                If TrapSSVError(i, -1, "") <> 0 Then
-                    Cursor.Current = Cursors.Default
-                    Return False
-                End If
+                If TrapSSVError(i, -1, "") <> 0 Then GoTo ABANDON
                 buffer = New String(" ", CCAM_TAILLE_BUFFER_LECTURE_ACTE)
                 i = FISISV_RecupStruct(0, buffer, CCAM_TAILLE_BUFFER_LECTURE_ACTE)
                 If i < 0 Then TrapSSVError(i, -1, "")
@@ -234,10 +216,7 @@ Public Module CCAMmod
                 libtmp2 = racine.Champ(0)
                 ' On récupère le contenu de la note
                 i = FISISV_SRT_ConsulterDonnee("CCAM-11", VB6.Format(Now, "yyyymmdd"))
-                If TrapSSVError(i, -1, "") <> 0 Then
-                    Cursor.Current = Cursors.Default
-                    Return False
-                End If
+                If TrapSSVError(i, -1, "") <> 0 Then GoTo ABANDON
                 buffer = New String(" ", CCAM_TAILLE_BUFFER_LECTURE_NOTES)
                 i = FISISV_RecupStruct(0, buffer, CCAM_TAILLE_BUFFER_LECTURE_NOTES)
                 If i < 0 Then TrapSSVError(i, -1, "")
@@ -252,10 +231,10 @@ Public Module CCAMmod
         acte = New GroupeSV
         ' Keywords are read with an empty input zone.
         i = FISISV_SRT_CommencerZoneEntree()
-        TrapSSVError(i, -1, "")
+        If TrapSSVError(i, -1, "") <> 0 Then GoTo ABANDON
         acte.SupprimerChamps()
         i = FISISV_SRT_ConsulterDonnee("TB21-1", VB6.Format(Now, "yyyymmdd"))
-        TrapSSVError(i, -1, "")
+        If TrapSSVError(i, -1, "") <> 0 Then GoTo ABANDON
         ' blanc255 is reused as a 100000-character buffer here. Its initial 255 spaces play no
         ' part in this step.
         blanc255 = New String(" ", CCAM_TAILLE_BUFFER_LISTE_MC)
@@ -277,6 +256,7 @@ Public Module CCAMmod
             mc.Fields("mc").Value = Left(acte.Champ(ifin), 50)
             mc.Update()
         Next
+        mc.Close()
 
         ' The versions are written back last, which marks the index as complete.
         i = CCAM_EcrireParametre("VersionReferentiel", VersionReferentielLocale)
@@ -286,8 +266,18 @@ Public Module CCAMmod
         If bAvecFenetre Then
             laMessage.Close()
         End If
+        CCAM_arbo.Close()
+        CCAM_acte.Close()
         Cursor.Current = Cursors.Default
         Return True
+
+' A failed SESAM-Vitale call closes the progress window and the recordsets and returns False.
+ABANDON:
+        If bAvecFenetre Then laMessage.Close()
+        CCAM_arbo.Close()
+        CCAM_acte.Close()
+        Cursor.Current = Cursors.Default
+        Return False
 
 ' ERREUR0 closes the progress window and then falls through to the shared message in ERREUR1.
 ERREUR0:
@@ -478,7 +468,8 @@ erreur1:
     Private Function CCAM_LireParametre(ByRef param As String) As String
         Dim rs As Recordset
         rs = CCAM_db.OpenRecordset("select * from ccam_parametres where parametre = '" & param & "'")
-        If rs.EOF Then Return "" Else Return rs.Fields("valeur").Value
+        If rs.EOF Then CCAM_LireParametre = "" Else CCAM_LireParametre = rs.Fields("valeur").Value
+        rs.Close()
     End Function
 
     ''' <summary>
@@ -497,6 +488,7 @@ erreur1:
             rs.Fields("valeur").Value = valeur
             rs.Update()
         End If
+        rs.Close()
         Return True
     End Function
 
@@ -618,7 +610,7 @@ erreur1:
     ''' context group for pDateRef. The 3103 group is added without restarting the zone. The price
     ''' is 0 when the lookup fails or the first record is not of type 3117.
     ''' </summary>
-    Public Function CCAM_RecupMontant(ByVal acte As String, ByVal activite As String, ByVal phase As String, ByVal pDateRef As Date, ByVal outActeModifie As Boolean) As Decimal
+    Public Function CCAM_RecupMontant(ByVal acte As String, ByVal activite As String, ByVal phase As String, ByVal pDateRef As Date, ByRef outActeModifie As Boolean) As Decimal
         Dim pcr As GroupeSV, rep As Integer, pcr2 As String
         pcr = New GroupeSV
         CCAM_RecupMontant = 0
@@ -1338,17 +1330,14 @@ erreur1:
     End Function
 
     ''' <summary>
-    ''' Returns False only when VerifierDernier is set and IdPS equals the previous call's IdPS.
-    ''' Every other path returns True, whether or not a row was written.
+    ''' Returns False when VerifierDernier is set and IdPS equals the previous call's IdPS, or when
+    ''' the write fails.
     ''' </summary>
     Public Function CCAM_StockerPraticien(ByRef infosprat As CCAM_InfosPraticien, ByRef SeulementSiPasExiste As Boolean, ByRef VerifierDernier As Boolean) As Boolean
         ' stocke un praticien donnée dans ccam_praticienadapte. Renvoi TRUE si l'enregistrement doit être enregistré, FALSE sinon
         Dim rs As Recordset
-        On Error Resume Next
+        On Error GoTo ERREURSTOCKAGE
         If VerifierDernier And infosprat.IdPS = dernierIdPS Then Return False
-        ' dernierIdPS is updated before the write, so a call that fails under On Error Resume Next
-        ' still counts as the last one.
-        dernierIdPS = infosprat.IdPS
         rs = CCAM_db.OpenRecordset("select * from CCAM_InfosPraticien where idps = " & infosprat.IdPS)
         If rs.EOF Then
             rs.AddNew()
@@ -1383,7 +1372,14 @@ erreur1:
             rs.Fields("DefautPhase").Value = IIf(Trim(infosprat.DefautPhase) = "", "0", infosprat.DefautPhase)
             rs.Update()
         End If
+        rs.Close()
+        ' dernierIdPS is updated only once the row is written.
+        dernierIdPS = infosprat.IdPS
         Return True
+
+ERREURSTOCKAGE:
+        If Not rs Is Nothing Then rs.Close()
+        Return False
     End Function
 
     Private dernierIdPS As Integer
@@ -1406,6 +1402,7 @@ erreur1:
                 c.Items.Add(Trim(rs.Fields("mc").Value))
                 rs.MoveNext()
             End While
+            rs.Close()
             ' The typed text is put back after the list is rebuilt, so the user's input survives
             ' the refresh.
             c.Text = s1

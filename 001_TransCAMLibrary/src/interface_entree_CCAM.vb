@@ -946,7 +946,7 @@ Public Module interface_entree_CCAM
     ''' <param name="phase">String : n° de phase de traitement (1 caractère)</param>
     ''' <param name="pDateRef">Date : date de référence de recherche du montant</param>
     ''' <returns>Montant de l'acte</returns>
-    Public Function CCAM_RecupMontant(acte As String, activite As String, phase As String, pDateRef As Date, outActeModifie As Boolean) As Decimal
+    Public Function CCAM_RecupMontant(acte As String, activite As String, phase As String, pDateRef As Date, ByRef outActeModifie As Boolean) As Decimal
         Return CCAMmod.CCAM_RecupMontant(acte, activite, phase, pDateRef, outActeModifie)
     End Function
 

@@ -236,6 +236,7 @@ Public Function CCAM_Indexation(ByRef bForcerReindexation As Boolean, ByRef bAve
 
     If TrapSSVError(iret) Then
 
+        Call CCAM_FermerIndexation(bAvecFenetre)
         Cursor.Current = System.Windows.Forms.Cursors.Default
 
         CCAM_Indexation = False
@@ -299,6 +300,7 @@ Public Function CCAM_Indexation(ByRef bForcerReindexation As Boolean, ByRef bAve
 
         If TrapSSVError(iret) Then
 
+            Call CCAM_FermerIndexation(bAvecFenetre)
             Cursor.Current = System.Windows.Forms.Cursors.Default
             CCAM_Indexation = False
             Exit Function
@@ -309,6 +311,7 @@ Public Function CCAM_Indexation(ByRef bForcerReindexation As Boolean, ByRef bAve
 
         If TrapSSVError(iret) Then
 
+            Call CCAM_FermerIndexation(bAvecFenetre)
             Cursor.Current = System.Windows.Forms.Cursors.Default
             CCAM_Indexation = False
             Exit Function
@@ -323,6 +326,7 @@ Public Function CCAM_Indexation(ByRef bForcerReindexation As Boolean, ByRef bAve
 
             If TrapSSVError(iret) Then
 
+                Call CCAM_FermerIndexation(bAvecFenetre)
                 Cursor.Current = System.Windows.Forms.Cursors.Default
                 CCAM_Indexation = False
                 Exit Function
@@ -350,6 +354,7 @@ Public Function CCAM_Indexation(ByRef bForcerReindexation As Boolean, ByRef bAve
 
             If TrapSSVError(iret) Then
 
+                Call CCAM_FermerIndexation(bAvecFenetre)
                 Cursor.Current = System.Windows.Forms.Cursors.Default
                 CCAM_Indexation = False
                 Exit Function
@@ -376,6 +381,7 @@ Public Function CCAM_Indexation(ByRef bForcerReindexation As Boolean, ByRef bAve
 
             If TrapSSVError(iret) Then
 
+                Call CCAM_FermerIndexation(bAvecFenetre)
                 Cursor.Current = System.Windows.Forms.Cursors.Default
                 CCAM_Indexation = False
                 Exit Function
@@ -399,6 +405,7 @@ Public Function CCAM_Indexation(ByRef bForcerReindexation As Boolean, ByRef bAve
 
             If TrapSSVError(iret) Then
 
+                Call CCAM_FermerIndexation(bAvecFenetre)
                 Cursor.Current = System.Windows.Forms.Cursors.Default
                 CCAM_Indexation = False
                 Exit Function
@@ -430,13 +437,27 @@ Public Function CCAM_Indexation(ByRef bForcerReindexation As Boolean, ByRef bAve
 
     iret = FISISV_SRT_CommencerZoneEntree()
 
-    Call TrapSSVError(iret)
+    If TrapSSVError(iret) Then
+
+        Call CCAM_FermerIndexation(bAvecFenetre)
+        Cursor.Current = System.Windows.Forms.Cursors.Default
+        CCAM_Indexation = False
+        Exit Function
+
+    End If
 
     gsvMotsCles.SupprimerChamps()
 
     iret = FISISV_SRT_ConsulterDonnee("TB21-1", VB6.Format(Now, "yyyymmdd"))
 
-    Call TrapSSVError(iret)
+    If TrapSSVError(iret) Then
+
+        Call CCAM_FermerIndexation(bAvecFenetre)
+        Cursor.Current = System.Windows.Forms.Cursors.Default
+        CCAM_Indexation = False
+        Exit Function
+
+    End If
 
     gsvreference = Space$(CCAM_TAILLE_BUFFER_LISTE_MC)
     iret = FISISV_RecupStruct(0, gsvreference, CCAM_TAILLE_BUFFER_LISTE_MC)
@@ -471,11 +492,8 @@ Public Function CCAM_Indexation(ByRef bForcerReindexation As Boolean, ByRef bAve
     iret = CCAM_EcrireParametre("VersionCCAM", sVersionCCAMBin)
     iret = CCAM_EcrireParametre("DateModification", sDateModificationReferentielBin)
 
-    If bAvecFenetre Then
-
-        CCAMreindex.Close()
-
-    End If
+    rsMotsCles.Close()
+    Call CCAM_FermerIndexation(bAvecFenetre)
 
     Cursor.Current = System.Windows.Forms.Cursors.Default
 
@@ -503,6 +521,31 @@ TRAPERREUR:
     CCAM_Indexation = False
 
 End Function
+
+Private Sub CCAM_FermerIndexation(ByVal bAvecFenetre As Boolean)
+
+    ' ferme la fenetre de progression et les recordsets d'indexation
+    If bAvecFenetre Then
+
+        CCAMreindex.Close()
+
+    End If
+
+    If Not CCAM_acte Is Nothing Then
+
+        CCAM_acte.Close()
+        CCAM_acte = Nothing
+
+    End If
+
+    If Not CCAM_arbo Is Nothing Then
+
+        CCAM_arbo.Close()
+        CCAM_arbo = Nothing
+
+    End If
+
+End Sub
 
 ''' <summary>
 ''' Returns the text before the first CR or LF, without the break itself. For example, "Chirurgie"
@@ -782,6 +825,8 @@ Private Function CCAM_LireParametre(ByRef param As String) As String
 
     End If
 
+    rs.Close()
+
 End Function
 
 ''' <summary>
@@ -808,6 +853,8 @@ Private Function CCAM_EcrireParametre(ByRef param As String, ByRef valeur As Str
 
     End If
 
+
+    rs.Close()
 
     CCAM_EcrireParametre = True
 
@@ -1076,6 +1123,8 @@ Public Function CCAM_RecupMontantHR(ByVal acte As String) As Decimal
 
     End If
 
+    rs.Close()
+
 End Function
 
 Public Function CCAM_RecupLibelleHR(ByVal acte As String) As String
@@ -1119,7 +1168,7 @@ End Function
 ''' Gives the price for act, activity and phase at pDateRef, or 0 when the query fails or the first
 ''' reply is not a 3117 group. The return codes of the input-zone calls are not checked.
 ''' </summary>
-Public Function CCAM_RecupMontant(ByVal acte As String, ByVal activite As String, ByVal phase As String, ByVal pDateRef As Date, ByVal outActeModifie As Boolean) As Decimal
+Public Function CCAM_RecupMontant(ByVal acte As String, ByVal activite As String, ByVal phase As String, ByVal pDateRef As Date, ByRef outActeModifie As Boolean) As Decimal
 
     Dim sb As String
     Dim gsv As GroupeSV
@@ -2214,16 +2263,15 @@ End Function
 
 ''' <summary>
 ''' With VerifierDernier set, a call for the same IdPS as the previous call returns False without
-''' touching the table. dernierIdPS is static and is updated before the write, even if the write
-''' then fails.
+''' touching the table. dernierIdPS is static and is updated only after a successful write.
 ''' </summary>
 Public Function CCAM_StockerPraticien(ByRef infosprat As CCAM_InfosPraticien, ByRef SeulementSiPasExiste As Boolean, ByRef VerifierDernier As Boolean) As Boolean
 
     Dim rs As Recordset
     Static dernierIdPS As Integer
 
-    ' Errors are ignored, so the function returns True whether or not the row was written.
-    On Error Resume Next
+    ' An error stops the write and the function returns False.
+    On Error GoTo ERREURSTOCKAGE
 
     If VerifierDernier And infosprat.IdPS = dernierIdPS Then
 
@@ -2231,8 +2279,6 @@ Public Function CCAM_StockerPraticien(ByRef infosprat As CCAM_InfosPraticien, By
         Exit Function
 
     End If
-
-    dernierIdPS = infosprat.IdPS
 
     rs = CCAM_db.OpenRecordset("select * from CCAM_InfosPraticien where idps = " & infosprat.IdPS)
 
@@ -2284,8 +2330,14 @@ Public Function CCAM_StockerPraticien(ByRef infosprat As CCAM_InfosPraticien, By
 
     End If
 
+    dernierIdPS = infosprat.IdPS
     CCAM_StockerPraticien = True
 
+    Exit Function
+
+ERREURSTOCKAGE:
+
+    CCAM_StockerPraticien = False
 
 End Function
 
@@ -2316,6 +2368,8 @@ Public Sub CCAM_ChargerMC(ByRef c As System.Windows.Forms.ComboBox)
             rs.MoveNext()
 
         End While
+
+        rs.Close()
 
         c.Text = oldtext
 
