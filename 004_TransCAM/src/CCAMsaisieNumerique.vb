@@ -42,6 +42,7 @@ Friend Class CCAMsaisieNumerique
         ' counts as unchanged.
         If Me.valeur.Text = Me.valeur_origine Then
             Me.Close()
+            Exit Sub
         End If
         interface_entree_CCAM.miseAJourManuelleValeurCCAM(Me.code_ccam, Me.valeur.Text, Me.effet.Text)
 		CCAM_ReferentielAsauver = True

@@ -75,6 +75,7 @@ Friend Class CCAMsaisieRegroupement
         ' differs.
         If valeur = valeur_origine Then
             Me.Close()
+            Exit Sub
         Else
             Call interface_entree_CCAM.miseAJourManuelleValeurCCAM(Me.code_ccam, valeur, effet.Text)
         End If
