@@ -18,6 +18,7 @@ Friend Class CCAMsaisieRegroupement
 	End Sub
 	
 	Public Sub Afficher()
+		Combo1.Items.Clear()
 		Me.libelle.Text = libelle_origine
 		Me.effet.Text = date_effet.ToString("dd/MM/yyyy")
 		
@@ -25,8 +26,8 @@ Friend Class CCAMsaisieRegroupement
 	End Sub
 	
 	''' <summary>
-	''' The list is looked up by date_effet. Clear resets SelectedIndex to -1, so after a reload
-	''' only a code matching valeur_origine gets selected again.
+	''' The list is looked up by date_effet. After a reload the code picked before stays
+	''' selected when the list still holds it; otherwise a code matching valeur_origine is.
 	''' </summary>
 	Public Sub ChargerCombo()
         Dim i As Integer
@@ -39,6 +40,7 @@ Friend Class CCAMsaisieRegroupement
             ' Close does not end this method. Without the exit, Count on Nothing would throw.
             Exit Sub
         End If
+        Dim choix As Object = Combo1.SelectedItem
         'on commence par blanchir le combo au cas où...
         Combo1.Items.Clear()
         For i = 0 To listeGroupes.Count - 1
@@ -48,11 +50,13 @@ Friend Class CCAMsaisieRegroupement
                 Combo1.SelectedIndex = i
             End If
         Next i
+        If Not choix Is Nothing AndAlso Combo1.Items.Contains(choix) Then Combo1.SelectedItem = choix
     End Sub
 	
 	Private Sub effet_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles effet.TextChanged
 		'recuression de la liste deroulante
 		If IsDate(effet.Text) Then
+			Me.date_effet = CDate(effet.Text)
 			Call ChargerCombo()
 		End If
 		VerifSaisie()
