@@ -405,6 +405,7 @@ Public Class ErreursTrans
 
         Dim i As Short
         On Error GoTo block1
+        If Listeerreur.Rows.Count = 0 Then GoTo block1
         bARL.Enabled = True
         bCorrection.Enabled = True
 

@@ -64,6 +64,7 @@ Friend Class ErreursTrans
 L0: 
 		
 		
+		If rsListeErreur.EOF Or rsListeErreur.BOF Then Exit Sub
 		TransVisuARL(rsListeErreur.Fields("ERSP_NO_FSE").Value, Nothing)
 		
 	End Sub
@@ -397,6 +398,7 @@ L0:
 		Filtres = Filtres & " ORDER BY ERREURS_RSP.ERSP_DATE_RSP DESC , ERREURS_RSP.ERSP_NO_FSE "
 		
 		' A dynaset is needed because Command1_Click edits and updates these rows.
+		If Not rsListeErreur Is Nothing Then rsListeErreur.Close()
 		rsListeErreur = base_envoi.OpenRecordset(Filtres, DAO.RecordsetTypeEnum.dbOpenDynaset)
 		
 		
@@ -494,6 +496,7 @@ L0:
 		On Error GoTo PBerr
 		
 		'Positionner les boutons
+		If rsListeErreur.EOF And rsListeErreur.BOF Then GoTo PBerr
 		bARL.Enabled = True
 		bCorrection.Enabled = True
 		
