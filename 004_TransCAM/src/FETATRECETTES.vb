@@ -15,6 +15,8 @@ Friend Class FETATRECETTES
     ''' FETATRECETTES_Load. Every row starts unselected, with a red mark in column 0.
     ''' </summary>
     Sub selrecettes()
+        totalrecettes = 0
+        totr.text = totalrecettes.ToString("0.00")
         Dim reglements As List(Of infosReglements) = getInfosReglements(Text1.Text)
         If IsNothing(reglements) Then
             ' Pas de résultat.
@@ -78,8 +80,8 @@ Friend Class FETATRECETTES
 
         If IsDate(Text1.text) Then
             ' Reloading only happens in Text1_TextChanged, which needs a year from 1996 up to the
-            ' current year. For example, ">" on 31/12 of this year writes 01/01 of next year, but
-            ' the grid keeps the earlier day.
+            ' current year. For example, ">" on 31/12 of this year writes 01/01 of next year, so
+            ' such a day is loaded here after the text is written.
             If Year(CDate(Text1.text)) > 1990 Then
                 Select Case Index
                     Case 0
@@ -93,6 +95,7 @@ Friend Class FETATRECETTES
                     Case 3
                         Text1.text = Now.ToString("dd/MM/yyyy")
                 End Select
+                If (Year(CDate(Text1.text)) <= 1995) Or (Year(CDate(Text1.text)) > Year(Now)) Then Call selrecettes()
             End If
         End If
     End Sub
