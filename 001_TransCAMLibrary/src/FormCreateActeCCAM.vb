@@ -54,6 +54,10 @@ Partial Public Class FormCreateActeCCAM
     End Sub
     Private Sub btnSupprimer_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnSupprimer.Click
         If MsgBox("Etes-vous sûr de vouloir supprimer le code acte '" & cbCodeActe.Text & "' ?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "TransCAM") = MsgBoxResult.Yes Then
+            If Not IsNumeric(tbPU.Text) Then
+                MsgBox("Le prix unitaire est invalide", MsgBoxStyle.Exclamation, "TransCAM")
+                Exit Sub
+            End If
             supprimerActePersoCCAMPraticien(cbCodeActe.Text, VB6.Format(tbPU.Text, "0.00"))
             annuler()
         End If

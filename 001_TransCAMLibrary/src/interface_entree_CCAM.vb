@@ -1337,7 +1337,7 @@ Public Module interface_entree_CCAM
     ''' <param name="montant"></param>
     Public Sub supprimerActePersoCCAMPraticien(codeActe As String, montant As Decimal)
         'Actes frequents
-        rs_acte_ccam.Delete()
+        If Not rs_acte_ccam.EOF Then rs_acte_ccam.Delete()
 
         'Actes personnels
         rs_ccam = base_ccam.OpenRecordset("select * from CCAM_Praticien where idps = " & identtableprat & " and code_acte = '" & echapperSQL(codeActe) & "' and montant = " & Mt2SQl(montant) & " and activite = '1' and phase = '0' ")

@@ -83,7 +83,11 @@ Partial Friend Class FormCreateActeCCAM
         Dim Resp As MsgBoxResult
         Resp = MsgBox("Etes-vous sûr de vouloir supprimer le code acte '" & cbCodeActe.Text & "' ?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "TransCAM")
         If Resp = MsgBoxResult.Yes Then
-            rs.Delete()
+            If Not IsNumeric(tbPU.Text) Then
+                MsgBox("Le prix unitaire est invalide", MsgBoxStyle.Exclamation, "TransCAM")
+                Exit Sub
+            End If
+            If Not rs.EOF Then rs.Delete()
             ' This search uses the price currently in tbPU, so only a row with that exact amount
             ' is deleted.
             rs_ccam = base_ccam.OpenRecordset("select * from CCAM_Praticien where idps = " & identtableprat & _
@@ -257,6 +261,7 @@ Partial Friend Class FormCreateActeCCAM
             End If
             rs_ccam.MoveNext()
         Loop
+        rs_ccam.Close()
     End Sub
 
     Private Sub ChargerRegroup()
@@ -324,6 +329,9 @@ Partial Friend Class FormCreateActeCCAM
             retour = WritePrivateProfileString(Me.Name, "top", Trim(Str(VB6.PixelsToTwipsY(Me.Top))), tcecini)
             retour = WritePrivateProfileString(Me.Name, "left", Trim(Str(VB6.PixelsToTwipsX(Me.Left))), tcecini)
         End If
+        If Not rs Is Nothing Then rs.Close()
+        If Not rs_ccam Is Nothing Then rs_ccam.Close()
+        If Not base_ccam Is Nothing Then base_ccam.Close()
     End Sub
 
 End Class
