@@ -169,7 +169,7 @@ Partial Public Class FormDiag
         If Dir(rep_TransCAM & "Diag\*.cab", FileAttribute.Normal) <> "" Then Kill(rep_TransCAM & "Diag\*.cab")
 
         ' Entries are joined with single spaces into one command line; those under the program
-        ' folder are quoted.
+        ' and mailbox folders are quoted.
         liste_fichiers = liste_fichiers & """" & rep_TransCAM & "Diag\*.log"" "
         If Dir(fisisoinini, FileAttribute.Normal) <> "" Then liste_fichiers = liste_fichiers & fisisoinini & " "
         ' The bare name TCSOIN.INI is taken from the Windows folder. Any other value is used as
@@ -188,7 +188,7 @@ Partial Public Class FormDiag
         If Dir(rep_windows & "flic32c.ini", FileAttribute.Normal) <> "" Then liste_fichiers = liste_fichiers & rep_windows & "flic32c.ini" & " "
 
         ' DefaultButton2 makes "No" the default, so the mailbox folder is left out unless chosen.
-        If MsgBox("Désirez-vous inclure le répertoire des boites aux lettres TransCAM (" & rep_box & ") ?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "TransCAM") = MsgBoxResult.Yes Then liste_fichiers = liste_fichiers & rep_box & "*.* "
+        If MsgBox("Désirez-vous inclure le répertoire des boites aux lettres TransCAM (" & rep_box & ") ?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "TransCAM") = MsgBoxResult.Yes Then liste_fichiers = liste_fichiers & """" & rep_box & "*.*"" "
 
         If Dir(repPakZIP_decomp_exe, FileAttribute.Normal) = "" Then
             MsgBox("Impossible de générer le dossier : outil de compression " & repPakZIP_decomp_exe & " non trouvé", MsgBoxStyle.Critical, "TransCAM")

@@ -877,8 +877,14 @@ L0:
 
         ipsocket.ReceiveTimeout = 10000
 
-        ' Connect is not inside a Try, so a refused connection reaches the caller as an exception.
-        ipsocket.Connect(ipEndPoint)
+        Try
+            ipsocket.Connect(ipEndPoint)
+        Catch ex As Exception
+            DiagLog(False, "ERREUR : Impossible de se connecter au serveur " & smtpserveur & vbCrLf & ex.Message, True)
+            ipsocket.Close()
+            DiagPOP = False
+            Exit Function
+        End Try
 
         System.Windows.Forms.Application.DoEvents()
 

@@ -140,7 +140,7 @@ Friend Class FormDiag
 		End If
         ' Every entry in the list ends with a space, because the list is appended as-is to the
         ' CABARC command line.
-        listefichiers = listefichiers & tcam & "Diag\*.log "
+        listefichiers = listefichiers & Chr(34) & tcam & "Diag\*.log" & Chr(34) & " "
         If Dir(fisisoinini) <> "" Then listefichiers = listefichiers & fisisoinini & " "
         ' The comparison is case-insensitive (Option Compare Text). Only the bare name TCSOIN.INI
         ' is taken from the Windows folder, and without an existence check.
@@ -151,15 +151,15 @@ Friend Class FormDiag
         End If
         If Dir(wd & "galss.ini") <> "" Then listefichiers = listefichiers & wd & "galss.ini "
         If Dir(wd & "rss.ini") <> "" Then listefichiers = listefichiers & wd & "rss.ini "
-        If Dir(tcam & "transcam.log") <> "" Then listefichiers = listefichiers & tcam & "transcam.log "
-        If Dir(tcam & "FISIcopy.log") <> "" Then listefichiers = listefichiers & tcam & "FISIcopy.log "
-        If Dir(tcam & "FISImaj.log") <> "" Then listefichiers = listefichiers & tcam & "FISImaj.log "
+        If Dir(tcam & "transcam.log") <> "" Then listefichiers = listefichiers & Chr(34) & tcam & "transcam.log" & Chr(34) & " "
+        If Dir(tcam & "FISIcopy.log") <> "" Then listefichiers = listefichiers & Chr(34) & tcam & "FISIcopy.log" & Chr(34) & " "
+        If Dir(tcam & "FISImaj.log") <> "" Then listefichiers = listefichiers & Chr(34) & tcam & "FISImaj.log" & Chr(34) & " "
         If Dir(wd & "fisisv32.ini") <> "" Then listefichiers = listefichiers & wd & "fisisv32.ini "
         If Dir(wd & "flic32c.ini") <> "" Then listefichiers = listefichiers & wd & "flic32c.ini "
 		Dim respfich As Boolean
 		' The default button is No, so pressing Enter leaves the mailbox folder out.
 		respfich = (MsgBox("Désirez-vous inclure le répertoire des boites aux lettres TransCAM (" & chemin & ") ?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "TransCAM") = MsgBoxResult.Yes)
-        If respfich Then listefichiers = listefichiers & chemin & "*.* "
+        If respfich Then listefichiers = listefichiers & Chr(34) & chemin & "*.*" & Chr(34) & " "
         If Dir(s) = "" Then
 			MsgBox("Impossible de générer le dossier : outil de compression " & s & " non trouvé", MsgBoxStyle.Critical, "TransCAM")
 			Exit Sub
@@ -167,7 +167,7 @@ Friend Class FormDiag
             ' Shell returns as soon as CABARC starts. The message box can appear before the
             ' archive is complete. In the options, n builds a new archive, -r recurses and -p
             ' keeps the path names.
-            Shell(s & " -p -r n " & nomfichier & " " & listefichiers, AppWinStyle.NormalFocus)
+            Shell(Chr(34) & s & Chr(34) & " -p -r n " & Chr(34) & nomfichier & Chr(34) & " " & listefichiers, AppWinStyle.NormalFocus)
             MsgBox("Le Dossier de diagnostic est stocké dans le fichier compressé suivant : " & vbCrLf & vbCrLf & nomfichier & vbCrLf & vbCrLf & vbCrLf & "Vous pouvez transmettre ce fichier au Support Technique DALNERIA " & vbCrLf & "par le moyen de votre choix (Message électronique à 'support@support.example', " & vbCrLf & "disquettes, disque ZIP, CD-ROM, ...)" & vbCrLf & vbCrLf, MsgBoxStyle.Information, "TransCAM")
 		End If
     End Sub
@@ -177,7 +177,7 @@ Friend Class FormDiag
 		Dim Index As Short
 		' With no matching row, the number and key stay empty. The INI section is then "0" and the
 		' logs are named Diag<test>.log.
-		Rs = bdd.OpenRecordset("select * from praticien where idps = " & CStr(identtableprat) & " and noidentfac <> null and cleidentfac <> null")
+		Rs = bdd.OpenRecordset("select * from praticien where idps = " & CStr(identtableprat) & " and noidentfac is not null and cleidentfac is not null")
 		If Not Rs.EOF Then
 			If iprotocole = 1 Then
 				' With iprotocole 1 the last character of noidentnat is dropped. For example,
@@ -320,7 +320,7 @@ Friend Class FormDiag
         ' The port and the EHLO/ENVID/NOTIFY switches always come from fisisv32.ini, even under
         ' TCS, where the server and address come from rss.ini. A missing port defaults to 25.
         ipEndPoint = New System.Net.IPEndPoint(ipAddress, GetPrivateProfileint(cmdl, "smtpport", 25, "fisisv32.ini"))
-        ipsocket = New System.Net.Sockets.Socket(Net.Sockets.AddressFamily.InterNetwork, Net.Sockets.SocketType.Stream, Net.Sockets.ProtocolType.Tcp)
+        ipsocket = New System.Net.Sockets.Socket(ipAddress.AddressFamily, Net.Sockets.SocketType.Stream, Net.Sockets.ProtocolType.Tcp)
         ' Every SMTPResponse blocks for at most 10 000 ms. After that the receive fails and the
         ' socket is closed.
         ipsocket.ReceiveTimeout = 10000
@@ -328,6 +328,7 @@ Friend Class FormDiag
             ipsocket.Connect(ipEndPoint)
         Catch ex As Exception
             DiagLog(False, "ERREUR : Impossible de se connecter au serveur " & serveurmel & vbCrLf & ex.Message, True)
+            ipsocket.Close()
             DiagSMTP = False
             Exit Function
         End Try
@@ -617,7 +618,14 @@ Friend Class FormDiag
             ipsocket = New System.Net.Sockets.Socket(Net.Sockets.AddressFamily.InterNetworkV6, Net.Sockets.SocketType.Stream, Net.Sockets.ProtocolType.Tcp)
         End If
         ipsocket.ReceiveTimeout = 10000
-        ipsocket.Connect(ipEndPoint)
+        Try
+            ipsocket.Connect(ipEndPoint)
+        Catch ex As Exception
+            DiagLog(False, "ERREUR : Impossible de se connecter au serveur " & popserveur & vbCrLf & ex.Message, True)
+            ipsocket.Close()
+            DiagPOP = False
+            Exit Function
+        End Try
         System.Windows.Forms.Application.DoEvents()
         If Not ipsocket.Connected Then
             DiagLog(False, "ERREUR : Impossible de se connecter au serveur (non connecte) " & popserveur, True)
@@ -627,7 +635,7 @@ Friend Class FormDiag
         SMTPResponse()
         If DiagEtat <> 0 Then 'étape de la connexion 
             DiagLog(False, "ERREUR : Impossible de se connecter au serveur " & popserveur, True)
-            ipsocket.Shutdown(Net.Sockets.SocketShutdown.Both)
+            If ipsocket.Connected Then ipsocket.Shutdown(Net.Sockets.SocketShutdown.Both)
             ipsocket.Close()
             DiagPOP = False
             Exit Function
@@ -637,7 +645,7 @@ Friend Class FormDiag
         SMTPSend("USER " & poplogin & vbCrLf)
         SMTPResponse() 'attendre la reponse à la commande 'USER'
         If DiagEtat <> 1 Then 'étape de la connexion 
-            ipsocket.Shutdown(Net.Sockets.SocketShutdown.Both)
+            If ipsocket.Connected Then ipsocket.Shutdown(Net.Sockets.SocketShutdown.Both)
             ipsocket.Close()
             DiagPOP = False
             Exit Function
@@ -647,7 +655,7 @@ Friend Class FormDiag
         SMTPSend("PASS " & poppassword & vbCrLf)
         SMTPResponse()
         If DiagEtat <> 2 Then 'étape de la connexion 
-            ipsocket.Shutdown(Net.Sockets.SocketShutdown.Both)
+            If ipsocket.Connected Then ipsocket.Shutdown(Net.Sockets.SocketShutdown.Both)
             ipsocket.Close()
             DiagPOP = False
             Exit Function
@@ -663,7 +671,7 @@ Friend Class FormDiag
             i = i + 1
         Loop
         If DiagEtat <> 3 Then 'étape de la connexion
-            ipsocket.Shutdown(Net.Sockets.SocketShutdown.Both)
+            If ipsocket.Connected Then ipsocket.Shutdown(Net.Sockets.SocketShutdown.Both)
             ipsocket.Close()
             DiagPOP = False
             Exit Function
@@ -678,7 +686,7 @@ Friend Class FormDiag
             SMTPSend("RETR " & i & vbCrLf)
             SMTPResponse()
             If DiagEtat <> 4 Then 'étape de la connexion
-                ipsocket.Shutdown(Net.Sockets.SocketShutdown.Both)
+                If ipsocket.Connected Then ipsocket.Shutdown(Net.Sockets.SocketShutdown.Both)
                 ipsocket.Close()
                 DiagPOP = False
                 Exit Function
@@ -1125,7 +1133,7 @@ Friend Class FormDiag
             ' On a timeout or socket error the socket is closed and DiagEtat is left unchanged.
             ' The caller's next step check therefore fails.
             DiagLog(False, "SMTPResponse Error: " & ex.ToString, True)
-            ipsocket.Shutdown(Net.Sockets.SocketShutdown.Both)
+            If ipsocket.Connected Then ipsocket.Shutdown(Net.Sockets.SocketShutdown.Both)
             ipsocket.Close()
             Exit Sub
         End Try
