@@ -150,6 +150,8 @@ Partial Friend Class Formcreateacte
         rsnum = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
         ' New tariff rows take the next number after the current maximum of the prixprest table.
         Dim num As Integer = rsnum.Fields("maxnum").Value
+        rsnum.Close()
+        rsnum = Nothing
 
         If Not (rsts.EOF And rsts.BOF) Then
             ' When the period starts today, prices are overwritten in place and no history row is
