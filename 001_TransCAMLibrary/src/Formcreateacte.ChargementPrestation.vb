@@ -99,12 +99,14 @@ Partial Friend Class Formcreateacte
         ' Here the specialty is compared as a quoted text value, unlike the numeric specia in
         ' prixprest.
         sqlstr = "select * from saisie_actes" & posteuro & " where specialite='" & VB6.Format(Val(situcps(situec).Fields(13)), "#0") & "' and acte_saisi='" & Replace(Trim(Text1.Text), "'", "''") & "'"
+        If Not rspe Is Nothing Then rspe.Close()
         rspe = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
         If Not (rspe.EOF And rspe.BOF) Then
         Else
         End If
 
         sqlstr = "select * from prestations where code='" & Replace(Trim(Text1.Text), "'", "''") & "'"
+        If Not rspr Is Nothing Then rspr.Close()
         rspr = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
         If Not (rspr.EOF And rspr.BOF) Then
             Text2.Text = videsinull(rspr.Fields("libelle"))
@@ -182,6 +184,7 @@ Partial Friend Class Formcreateacte
         End If
 
         sqlstr = "select * from prestadiv where codeprestation='" & Replace(Trim(Text1.Text), "'", "''") & "'"
+        If Not rspd Is Nothing Then rspd.Close()
         rspd = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
         If Not (rspd.EOF And rspd.BOF) Then
             Checksmg.CheckState = unsitrue(rspd.Fields("actnatassmg"))
@@ -235,10 +238,12 @@ Partial Friend Class Formcreateacte
                 Text7.Text = ""
                 Text8.Text = ""
             End If
-            ' CBool throws on a null field, so SDSMG must hold a value. Check27 is only ever set
-            ' here, so when SDSMG is false or no prestadiv row exists it keeps its previous state.
+            ' CBool throws on a null field, so SDSMG must hold a value. Check27 is unchecked
+            ' when SDSMG is false or no prestadiv row exists.
             If CBool(rspd.Fields("SDSMG").Value) Then
                 Check27.CheckState = System.Windows.Forms.CheckState.Checked
+            Else
+                Check27.CheckState = System.Windows.Forms.CheckState.Unchecked
             End If
         Else
             ' With no prestadiv row, the rates default to 70 and 85 when typps is "R", otherwise
@@ -258,8 +263,11 @@ Partial Friend Class Formcreateacte
             Check1.CheckState = System.Windows.Forms.CheckState.Unchecked
             Check6.CheckState = System.Windows.Forms.CheckState.Unchecked
             Check5.CheckState = System.Windows.Forms.CheckState.Unchecked
+            Text7.Enabled = False
+            Text8.Enabled = False
             Text7.Text = ""
             Text8.Text = ""
+            Check27.CheckState = System.Windows.Forms.CheckState.Unchecked
             If typps = "A" Then
                 Option1.Checked = True
             Else
@@ -268,6 +276,7 @@ Partial Friend Class Formcreateacte
         End If
 
         sqlstr = "select * from prestaqual where codeprestation='" & Replace(Trim(Text1.Text), "'", "''") & "'"
+        If Not rspq Is Nothing Then rspq.Close()
         rspq = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
         If Not (rspq.EOF And rspq.BOF) Then
             ' The field text is converted to Boolean implicitly, so it must read "True"/"False" or

@@ -49,4 +49,42 @@ Public Class FormcreateacteTests
             Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A code loaded after one whose prestadiv row has SDSMG set, then saved, is stored without
+    ''' SDSMG: loading a code sets the box from its own row, or clears it when it has none.
+    ''' </summary>
+    <Fact>
+    Public Sub TheNextCodeLoadedDoesNotTakeThePreviousCodesSdsmg()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
+        Try
+            Using base As New BaseDeTest()
+                structures_publiques_librairie.tcecini = IO.Path.Combine(base.Dossier, "tcsoin.ini")
+                structures_publiques_cps.situec = 1
+                structures_publiques_cps.situcps(1).Fields = New String(20) {}
+                structures_publiques_cps.situcps(1).Fields(12) = "1"
+                structures_publiques_cps.situcps(1).Fields(13) = "01"
+                structures_publiques_cps.situcps(1).Fields(14) = "10"
+                SPrestLib.SP_Rs = bdd.OpenRecordset("select * from prestations", DAO.RecordsetTypeEnum.dbOpenSnapshot)
+                declare32.posteuro = "e"
+                bdd.Execute("INSERT INTO prestadiv (codeprestation, SDSMG) VALUES ('ZZB', True)")
+                Dim prive = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+                Using fenetre As New Formcreateacte()
+                    fenetre.Show()
+                    For Each code In {"ZZB", "ZZA"}
+                        fenetre.Text1.Text = code
+                        GetType(Formcreateacte).GetMethod("Text1_Leave", prive).Invoke(fenetre, {Nothing, EventArgs.Empty})
+                    Next
+                    fenetre.Text2.Text = "Acte d'essai"
+                    fenetre.Text3.Text = "12,50"
+                    GetType(Formcreateacte).GetMethod("Command1_Click", prive).Invoke(fenetre, {Nothing, EventArgs.Empty})
+                End Using
+                Dim rs = bdd.OpenRecordset("select * from prestadiv where codeprestation='ZZA'")
+                Assert.False(CBool(rs.Fields("SDSMG").Value))
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
 End Class
