@@ -61,7 +61,7 @@ Partial Friend Class Formsoin
 
         ' The previous line has to be closed and recalculated before cpencours moves to the
         ' clicked row. A value of -1 means no row is current yet.
-        If cpencours <> -1 Then cp_LostFocus(eventSender, eventArgs)
+        If cpencours <> -1 Then cp_LostFocus(tableaucp(cpencours), eventArgs)
         cpencours = eventSender.tag
 
         structures_publiques_librairie.lostFocus = True
