@@ -9,9 +9,9 @@ Partial Friend Class Formsoin
 	Inherits System.Windows.Forms.Form
     Public WithEvents _combosaiprescripteur_1 As System.Windows.Forms.ComboBox
     Public Sub enregreg_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles enregreg.Click
-        ' With Option Strict Off the text is converted to a number here. A zero amount skips the
-        ' payment-mode check; any other amount needs a mode selected before anything is saved.
-        If Montantregle.Text = 0 Then
+        ' With Option Strict Off the text is converted to a number here. A zero or empty amount
+        ' skips the payment-mode check; any other amount needs a mode selected before anything is saved.
+        If Montantregle.Text = "" OrElse Montantregle.Text = 0 Then
         ElseIf Comboreglement.SelectedIndex = -1 Then
             MsgBox("Choisissez un mode de règlement")
             Exit Sub
@@ -488,13 +488,16 @@ Partial Friend Class Formsoin
         With Me
             Dim originalTop As Integer
             Dim originalLeft As Integer
-            ' Skipped while loading. The form is moved to 0,0 before the layout is recalculated.
+            ' Skipped while loading. The form is moved to 0,0 before the layout is recalculated
+            ' and moved back afterwards.
             If Not structures_publiques_librairie.inload Then
                 originalTop = Me.Top
                 originalLeft = Me.Left
                 Me.Top = 0 ' Set top of form to zero to reduce calculation error.
                 Me.Left = 0 ' Set left of form to zero to reduce calculation error.
                 initialisation_feuille_de_soins()
+                Me.Top = originalTop
+                Me.Left = originalLeft
                 Me.Refresh()
             End If
         End With
