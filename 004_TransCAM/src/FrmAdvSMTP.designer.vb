@@ -104,7 +104,7 @@ Partial Class FrmAdvSMTP
 		'
 		'FrmAdvSMTP
 		'
-		Me.AcceptButton = Me.Command2
+		Me.AcceptButton = Me.Command1
 		Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
 		Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
 		Me.BackColor = System.Drawing.SystemColors.Control
