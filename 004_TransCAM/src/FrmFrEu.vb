@@ -155,7 +155,7 @@ Friend Class FrmFrEu
         TxtMonDon(Index).SelectionStart = Len(TxtMonDon(Index).Text)
         TxtMonDon(Index).Focus()
       End If
-      If IsNumeric(TxtMonDon(Index).Text) Then
+      If IsNumeric(TxtMonFac(0).Text) And IsNumeric(TxtMonDon(1).Text) Then
         CmdCalcul.Enabled = True
         CmdCalcul_Click(CmdCalcul, New System.EventArgs())
       Else
@@ -174,7 +174,7 @@ Friend Class FrmFrEu
         TxtMonFac(Index).SelectionStart = Len(TxtMonFac(Index).Text)
         TxtMonFac(Index).Focus()
       End If
-      If IsNumeric(TxtMonFac(Index).Text) Then
+      If IsNumeric(TxtMonFac(0).Text) And IsNumeric(TxtMonDon(1).Text) Then
         CmdCalcul.Enabled = True
         CmdCalcul_Click(CmdCalcul, New System.EventArgs())
       Else
