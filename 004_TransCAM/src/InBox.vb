@@ -301,6 +301,7 @@ Friend Class InBox
         Requete = Requete & " ORDER by ENV_CODE"
 
         ' The new dynaset replaces the one held in rsListeLot.
+        If rsListeLot IsNot Nothing Then rsListeLot.Close()
         rsListeLot = base_envoi.OpenRecordset(Requete, RecordsetTypeEnum.dbOpenDynaset, dbOptions)
         iLigne = 1
 
@@ -532,6 +533,8 @@ Friend Class InBox
 
         End If
 
+        rs.Close()
+
     End Sub
 
     ''' <summary>
@@ -600,8 +603,11 @@ Friend Class InBox
             ' Par défaut dans la corbeilleAR, on selectionne la tranche FSE.
             frmDetail.Ckfs1.Checked = True
             frmDetail.ShowDialog()
+            frmDetail.Dispose()
             frmDetail = Nothing
 
+        Else
+            frmDetail.Dispose()
         End If
     End Sub
 
