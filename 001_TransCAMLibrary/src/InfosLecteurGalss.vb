@@ -34,6 +34,7 @@ Module InfosLecteurGalss
         Dim cps_ouvert As Boolean
         Dim ResString As String
 		Dim adresse As String
+		Dim canal_pcsc As Boolean
 
 
 		' The buffer is 256 wide but only 255 is passed. L is the length actually copied, so
@@ -69,10 +70,12 @@ Module InfosLecteurGalss
 				If zonelue = resCPS Then
 					readcartecps = True
 					canal_cps_id = i
+					canal_pcsc = True
 					identifiantActuelCPS = zonelue
 				ElseIf zonelue = resVitale Then
 					readcartevitale = True
 					canal_vitale_id = i
+					canal_pcsc = True
 					identifiantActuelVitale = zonelue
 				End If
 			End If
@@ -99,6 +102,7 @@ Module InfosLecteurGalss
 						If zonelue = resCPS Then
 							readcartecps = True
 							canal_cps_id = i
+							canal_pcsc = False
 							' For non-PC/SC channels the identifier is the channel's index key,
 							' not the LAD name.
 							L = GetPrivateProfileString(nompro, "index", "", ResString, 255, "galss.ini")
@@ -106,6 +110,7 @@ Module InfosLecteurGalss
 						ElseIf zonelue = resVitale Then
 							readcartevitale = True
 							canal_vitale_id = i
+							canal_pcsc = False
 							L = GetPrivateProfileString(nompro, "index", "", ResString, 255, "galss.ini")
 							identifiantActuelVitale = Left(ResString, L)
 						End If
@@ -114,20 +119,20 @@ Module InfosLecteurGalss
 
 			Next j
 
-			' After each non-PC/SC channel, having found exactly one of the two cards so far fails
-			' the whole call.
-			If (readcartevitale = True And readcartecps = False) Or (readcartevitale = False And readcartecps = True) Then
-				If cps_ouvert = False Then
-					If showError Then MessageBox.Show("cAs non géré dans le fichier Galls.ini")
-					getCanal = False
-					Exit Function
-				End If
-			End If
-
 		Next i
 
+		' Once every channel is read, having found exactly one of the two cards fails the whole
+		' call, unless that card's channel is PC/SC.
+		If (readcartevitale = True And readcartecps = False) Or (readcartevitale = False And readcartecps = True) Then
+			If canal_pcsc = False Then
+				If showError Then MessageBox.Show("cAs non géré dans le fichier Galls.ini")
+				getCanal = False
+				Exit Function
+			End If
+		End If
 
-		getCanal = True
+		' Neither card found fails too; the ids are then left untouched.
+		If readcartevitale = True Or readcartecps = True Then getCanal = True
 
 
 

@@ -47,6 +47,7 @@ Module InfosLecteurGalss
         Dim monLad As String
         Dim monLadNom As String
         Dim UtilCPS As Boolean
+        Dim CPSpcsc As Boolean
 
         getCanal = False
 
@@ -78,6 +79,7 @@ Module InfosLecteurGalss
                 monNom = Left(s, returnString)
                 If monNom = resCPS Then
                     CPSok = True
+                    CPSpcsc = True
                     canal_cps_id = i
                     identifiantActuelCPS = monNom
                 ElseIf monNom = resVitale Then
@@ -109,6 +111,7 @@ Module InfosLecteurGalss
                         monLadNom = Left(s, returnString)
                         If monLadNom = resCPS Then
                             CPSok = True
+                            CPSpcsc = False
                             canal_cps_id = i
                             returnString = declare32.GetPrivateProfileString(monApp, "index", "", s, 255, "galss.ini")
                             identifiantActuelCPS = Left(s, returnString)
@@ -121,17 +124,16 @@ Module InfosLecteurGalss
                     Next
                 End If
             Next
-            ' This runs after every channel, not once at the end. A Vitale reader found before any
-            ' CPS reader fails at once. A CPS reader without a Vitale reader passes only while the
-            ' current channel is PCSC.
-            If (VITALEok = True And CPSok = False) Or (CPSok = True And VITALEok = False And UtilCPS = False) Then
-                ' N°6501:Gestion vitale 2 et CPS
-                If showError Then MessageBox.Show("cAs non géré dans le fichier Galls.ini")
-                Return False
-            End If
         Next
-        ' Reached only when no channel failed. It returns true even when neither reader matched,
-        ' and the ids are then left untouched.
+        ' This runs once after all channels. A Vitale reader without a CPS reader fails. A CPS
+        ' reader without a Vitale reader passes only when the CPS channel is PCSC.
+        If (VITALEok = True And CPSok = False) Or (CPSok = True And VITALEok = False And CPSpcsc = False) Then
+            ' N°6501:Gestion vitale 2 et CPS
+            If showError Then MessageBox.Show("cAs non géré dans le fichier Galls.ini")
+            Return False
+        End If
+        ' Fails when neither reader matched; the ids are then left untouched.
+        If CPSok = False And VITALEok = False Then Return False
         Return True
     End Function
 
