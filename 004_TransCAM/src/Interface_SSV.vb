@@ -160,10 +160,10 @@ Public Sub CréerFichierConfiguration(ByRef pFileName As String)
          ' When Fields(4) is zero, the loop does not run, and the name and expertise stay as 30
          ' and 5 spaces.
          For vIdx = 1 To Val(vSSVBloc.Fields(4))
-            ' Only an entry whose Fields(5) starts with "EI", in any case, is kept.
-            If Left(UCase(vSSVBloc.Fields(5)), 2) = "EI" Then
-               vNomComplet.Value = vSSVBloc.Fields(5)
-               vExpertiseComplementaire.Value = Left$(vSSVBloc.Fields(6), 2) & "." & Right$(vSSVBloc.Fields(6), 2)
+            ' Only an entry whose name starts with "EI", in any case, is kept.
+            If Left(UCase(vSSVBloc.Fields(3 + 2 * vIdx)), 2) = "EI" Then
+               vNomComplet.Value = vSSVBloc.Fields(3 + 2 * vIdx)
+               vExpertiseComplementaire.Value = Left$(vSSVBloc.Fields(4 + 2 * vIdx), 2) & "." & Right$(vSSVBloc.Fields(4 + 2 * vIdx), 2)
                Exit For
             End If
          Next
@@ -249,9 +249,9 @@ Public Sub CréerFichierMIF(ByRef pFileName As String)
          vNomComplet.Value = ""
          vExpertiseComplementaire.Value = ""
          For vIdx = 1 To Val(vSSVBloc.Fields(4))
-            If Left(UCase(vSSVBloc.Fields(5)), 2) = "EI" Then
-               vNomComplet.Value = vSSVBloc.Fields(5)
-               vExpertiseComplementaire.Value = Left$(vSSVBloc.Fields(6), 2) & "." & Right$(vSSVBloc.Fields(6), 2)
+            If Left(UCase(vSSVBloc.Fields(3 + 2 * vIdx)), 2) = "EI" Then
+               vNomComplet.Value = vSSVBloc.Fields(3 + 2 * vIdx)
+               vExpertiseComplementaire.Value = Left$(vSSVBloc.Fields(4 + 2 * vIdx), 2) & "." & Right$(vSSVBloc.Fields(4 + 2 * vIdx), 2)
                Exit For
             End If
          Next
