@@ -905,7 +905,9 @@ Public Class Interface_pour_library_transCAM_entree
         Dim dyna As DAO.Recordset = TransCAM_Library.patient_base.base_patient.OpenRecordset("select * from patient where secuassu = '" & Replace(numSecu, "'", "''") & "' and datelunaire = '" & Replace(dateNaissance, "'", "''") & "' and ranggem = '" & Replace(rang, "'", "''") & "'", _
                                                                                          DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
 
-        Return TransCAM_Library.patient_base.getInfosPatientBase(dyna)
+        Dim infos As donnpatass = TransCAM_Library.patient_base.getInfosPatientBase(dyna)
+        dyna.Close()
+        Return infos
     End Function
     Public Function getLibelleRegimePatient(ByVal identPatient As String) As String Implements TransCAM_Library.Formsoin_interface.getLibelleRegimePatient
         Dim laCaisse As String = ""
@@ -923,6 +925,7 @@ Public Class Interface_pour_library_transCAM_entree
                                                                       videsinull(dynapat.Fields("centregest")), _
                                                                       True)
         End If
+        dynapat.Close()
         Return laCaisse
     End Function
     ''' <summary>
@@ -1323,6 +1326,7 @@ Public Class Interface_pour_library_transCAM_entree
                     ' The sender number is the identifier followed by its key.
                     sto_fse.noemetteur = sto_fse.identps & sto_fse.cleidentps
                 End If
+                rstInfosPrat.Close()
             End If
         End If
 
