@@ -234,9 +234,9 @@ Module Interface_pour_library_transCAM_sortie
         TransCAM_Library.Strfse.facfse.ident.nom_assure = Formsoin.FormSoin_Instance.nomass.Text
         TransCAM_Library.Strfse.facfse.ident.nomOriente = Formsoin.FormSoin_Instance.nomoriente.Text
         TransCAM_Library.Strfse.facfse.ident.prenomOriente = Formsoin.FormSoin_Instance.prenomoriente.Text
-        ' The dot is turned into a comma so an amount such as "12.50" converts as 12.5 under a
-        ' comma-decimal culture. Non-numeric text throws.
-        TransCAM_Library.Strfse.facfse.ident.mttotal = CType(Formsoin.FormSoin_Instance.c(5).Text.Replace(".", ","), Double)
+        ' Dots and commas are turned into the current culture's decimal separator so an amount
+        ' such as "12.50" or "12,50" converts as 12.5. Non-numeric text throws.
+        TransCAM_Library.Strfse.facfse.ident.mttotal = CType(Formsoin.FormSoin_Instance.c(5).Text.Replace(",", ".").Replace(".", System.Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator), Double)
         ' Boxes S0 to S15 map one to one onto indices 0 to 15.
         TransCAM_Library.Strfse.facfse.ident.croix_a_imprimer(0) = Formsoin.FormSoin_Instance.S0.Checked
         TransCAM_Library.Strfse.facfse.ident.croix_a_imprimer(1) = Formsoin.FormSoin_Instance.S1.Checked
