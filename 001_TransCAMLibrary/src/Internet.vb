@@ -135,6 +135,7 @@ Public Module Internet
                     TransEcrireResultat()
                     Log("Erreur de connexion POP, login=" & RecupRSSid(identifiant))
                     INTERNETTransferts = False
+                    item.Close()
                     Exit Function
                 End If ' Pbme de connexion POP
                 ' Re/connexion à la POP OK
@@ -535,7 +536,7 @@ Public Module Internet
                 fichbal = item("ENV_BAL").Value
                 fichfichier = item("ENV_FICHIER").Value
                 Log("envoi du fichier " & fichfichier & " de la bal " & fichbal)
-                If item("ENV_TYPE_FACTURE").Value = 1 Or IsDBNull(item("ENV_TYPE_FACTURE").Value) Then
+                If IsDBNull(item("ENV_TYPE_FACTURE").Value) OrElse item("ENV_TYPE_FACTURE").Value = 1 Then
                     ' Adressage et sujet du message par defaut
                     ' à cause des fse adherent : les entetes du fichier NON ANONYME SONT FAUSSES !!!!!!!!!
                     ' deux methodes : on lit dans le nom de fichier : le nom du regime = destinataire
@@ -794,6 +795,8 @@ Public Module Internet
                         Cursor.Current = Cursors.Default
                         TransEcrireResultat()
                         Stream.Close()
+                        exped.Close()
+                        item.Close()
                         Exit Function
                     End If
                     Stream.Close()
@@ -812,6 +815,8 @@ Public Module Internet
                             Ret = FISISV_INTERNETclose()
                             Cursor.Current = Cursors.Default
                             TransEcrireResultat()
+                            exped.Close()
+                            item.Close()
                             Exit Function
                         End If
                     Else
@@ -917,6 +922,7 @@ ErreurInternet:
         TransEcrireResultat()
         Log("ERREUR programme : " & ErrorToString())
         Cursor.Current = Cursors.Default
+        Ret = FISISV_INTERNETclose()
         annulerTransaction()
 
         '=========================================================================================================

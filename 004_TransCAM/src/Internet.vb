@@ -127,6 +127,7 @@ Module Internet
                         TransEcrireResultat()
                         Mmain.Log("Erreur de connexion POP, login=" & RecupRSSid(nocps))
                         INTERNETTransferts = 0
+                        rs_cps.Close()
                         Exit Function
                     End If
 
@@ -172,6 +173,7 @@ Module Internet
 
                                 Mmain.Log("Erreur de connexion SMTP, login=" & RecupRSSid(nocps))
                                 INTERNETTransferts = 0
+                                rs_cps.Close()
                                 Exit Function
                             End If
                         Else
@@ -185,6 +187,7 @@ Module Internet
 
                                 Mmain.Log("Erreur de connexion SMTP, login=" & RecupRSSid(nocps))
                                 INTERNETTransferts = 0
+                                rs_cps.Close()
                                 Exit Function
                             End If
                         End If
@@ -213,6 +216,7 @@ Module Internet
                                 retour = FISISV_INTERNETlogoutSMTP()
                             End If
                             If Not bOuvertInternet Then retour = FISISV_INTERNETclose()
+                            rs_cps.Close()
                             Exit Function
                         End If
 
@@ -232,6 +236,7 @@ Module Internet
                         INTERNETTransferts = 0
                         retour = FISISV_INTERNETlogoutPOP()
                         If Not bOuvertInternet Then retour = FISISV_INTERNETclose()
+                        rs_cps.Close()
                         Exit Function
                     End If
 
@@ -247,9 +252,9 @@ Module Internet
                     Transmit.transvoirfichiersamettreajour()
 
                     If Not bOuvertInternet Then retour = FISISV_INTERNETclose()
-                Else
-                    AucunCpsInternet = False
                 End If
+            Else
+                AucunCpsInternet = False
             End If
 
             rs_cps.MoveNext()
@@ -421,7 +426,7 @@ Module Internet
                 ' Type 1 or Null is an FSE batch, whose address is looked up from characters 17-18
                 ' and 21-23 of ENV_REGROUP_FIC. Any other type is a DRE batch sent to
                 ' ENV_DRE_ADRESSE@ENV_DRE_DOMAINE.
-                If rs_lot.Fields("ENV_TYPE_FACTURE").Value = 1 Or IsDBNull(rs_lot.Fields("ENV_TYPE_FACTURE").Value) Then
+                If IsDBNull(rs_lot.Fields("ENV_TYPE_FACTURE").Value) OrElse rs_lot.Fields("ENV_TYPE_FACTURE").Value = 1 Then
                     DreOuDro2 = Mid(rs_lot.Fields("ENV_REGROUP_FIC").Value, 17, 2)
                     typeflux = Mid(rs_lot.Fields("ENV_REGROUP_FIC").Value, 21, 3)
                     'récupération des adresses des distributeurs : FSE et AMC
@@ -557,6 +562,8 @@ Module Internet
                         Cursor.Current = Cursors.Default
                         TransEcrireResultat()
                         INTERNETEnvoyerFichiers = 0
+                        rs_lot2.Close()
+                        rs_lot.Close()
                         Exit Function
                     End If
                 Else
@@ -576,6 +583,8 @@ Module Internet
                         Cursor.Current = Cursors.Default
                         TransEcrireResultat()
                         INTERNETEnvoyerFichiers = 0
+                        rs_lot2.Close()
+                        rs_lot.Close()
                         Exit Function
                     End If
                 End If
@@ -625,6 +634,7 @@ Erreur:
 
         Mmain.Log("ERREUR programme : " & ErrorToString())
         Cursor.Current = Cursors.Default
+        retour = FISISV_INTERNETclose()
         DAODBEngine_definst.Rollback()
         INTERNETEnvoyerFichiers = 0
 
