@@ -498,10 +498,11 @@ L0:
         Defaut_Activite = "1"
         Defaut_Phase = "0"
 
-        ' On failure the form is hidden, but loading continues.
+        ' On failure the form is hidden and loading stops.
         If Not interface_entree_CCAM.initialiserCCAM() Then
             MsgBox("Erreur d'ouverture de la base CCAM.", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "TransCAM")
             Me.Visible = False
+            Exit Sub
         End If
 
         Dim x As Short
@@ -555,7 +556,7 @@ L0:
     End Sub
 
     Private Sub ListeActes_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Resize
-        Dim nh, nw As Short
+        Dim nh, nw As Integer
         nw = ImprimanteUtil._PixelsToTwipsX(ClientSize.Width) - MIN_WIDTH
         nh = ImprimanteUtil._PixelsToTwipsY(ClientSize.Height) - MIN_HEIGHT
 
@@ -717,15 +718,15 @@ L0:
 
         End If
 
-        ' Alt+P, Alt+C and Alt+S all select the first tab.
+        ' Alt+P, Alt+C and Alt+S select the first, second and third tab.
         If KeyCode = System.Windows.Forms.Keys.P And Shift = 4 Then 'P et alt
             Tabstrip1.SelectedIndex = 0 'passage sur page actes personnels
         Else
             If KeyCode = System.Windows.Forms.Keys.C And Shift = 4 Then 'P et alt
-                Tabstrip1.SelectedIndex = 0 'passage sur page actes personnels
+                Tabstrip1.SelectedIndex = 1 'passage sur page actes CCAM
             Else
                 If KeyCode = System.Windows.Forms.Keys.S And Shift = 4 Then 'P et alt
-                    Tabstrip1.SelectedIndex = 0 'passage sur page actes personnels
+                    Tabstrip1.SelectedIndex = 2 'passage sur page saisies enregistrees
                 End If
             End If
         End If
@@ -1190,6 +1191,7 @@ L0:
                 r.MoveNext()
             Loop Until r.EOF
         End If
+        r.Close()
         ' The "+" page is always added last, so TabCount - 1 is the list-management tab everywhere
         ' else in this form.
         Tabstrip1.TabPages.Add("+")
@@ -1234,9 +1236,13 @@ L0:
                     End If
 
                     r.Close()
+                Else
+                    r.Close()
                 End If
                 chargerListes()
                 lblGras(0)
+            Else
+                r.Close()
             End If
         Else
             ' Bolds the deletion hint in lbl3.
