@@ -3,8 +3,8 @@ Option Explicit On
 Imports Microsoft.VisualBasic.Compatibility
 Public Module MDetail
 	''' <summary>
-	''' One service code to check, with a flag set when the code is unknown or clashes with a code
-	''' placed after it.
+	''' One service code to check, with a flag set when the code is unknown or its incompatible list
+	''' holds a code of the sheet.
 	''' </summary>
 	Structure tableaupresta
 		Dim code As String
@@ -45,9 +45,8 @@ Public Module MDetail
 
     ''' <summary>
     ''' l_Tab(0).code holds the number of entries, which run from 1. An unknown code flags its
-    ''' entry. Otherwise the entry's incompatible list is searched for its own code and every later
-    ''' one, formatted to four digits (12 becomes "0012"). The flag goes on the earlier entry of a
-    ''' clashing pair.
+    ''' entry. Otherwise the entry's incompatible list is searched for every entry's code, formatted
+    ''' to four digits (12 becomes "0012"). The flag goes on the entry whose list holds the code.
     ''' </summary>
     Public Function EstCeIncompatible(ByRef l_Tab() As tableaupresta, ByRef Based As DAO.Database) As Boolean
         Dim l_lerecordset As DAO.Recordset
@@ -67,7 +66,7 @@ Public Module MDetail
             Else
                 Codesincompatible = l_lerecordset.Fields("codesincompatibles").Value
             End If
-            For l_y = I To l_x
+            For l_y = 1 To l_x
                 l_Z = VB6.Format(Val(l_Tab(l_y).code), "0000")
                 If InStr(1, Codesincompatible, CStr(l_Z)) <> 0 Then EstCeIncompatible = True : l_Tab(I).incompatibilite = True
             Next l_y

@@ -43,6 +43,7 @@ Module MDetail
         If ((rs.EOF) And (rs.BOF)) Then
             controleexistetnb = False
         End If
+        rs.Close()
     End Function
 
     Function EstCeIncompatible(ByRef l_Tab() As tableaupresta, ByRef Based As DAO.Database) As Boolean
@@ -70,7 +71,7 @@ Module MDetail
                     l_InCodes = ""
                 Else
                     l_InCodes = l_RsTnb.Fields("codesincompatibles").Value
-                    For j = i To l_max
+                    For j = 1 To l_max
                         ' Codes are padded to four digits, so 12 becomes "0012", and are searched
                         ' as substrings. Only entry i is flagged.
                         l_LaValeur = VB6.Format(Val(l_Tab(j).code), "0000")
@@ -83,6 +84,7 @@ Module MDetail
                     Next
                 End If
             End If
+            l_RsTnb.Close()
         Next
         Return l_Bool
     End Function
