@@ -60,14 +60,14 @@ Public Module Mbaseremb
             End If
 
             ' "A" and "B" share the auxiliary path, but only "A" multiplies the quantity by the
-            ' count. "H" reports success without computing a base.
+            ' count. "H" takes the fee charged as the base.
             Select Case typrof1
                 Case "R"
                     baseremb = baserembpres(dateact1, datderpreta1, datbas1, datinstal1, typrof1, speciaps1, codconvent1, codpresta1, coefK1, cprestacompl1, clasapar1, zonetarif1, zonimplant1, numexam1, prixuni1, qte1, monthono1, natmajo1, Majo7, Majo8, Majo9, Majo10, Majo11, Majo12, majorfin, base1)
                 Case "A"
                     baseremb = baserembaux(dateact1, datbas1, speciaps1, codconvent1, codpresta1, coefK1, cprestacompl1, zonetarif1, prixuni1, qte1 * denombrement1, monthono1, natmajo1, Majo8, Majo11, majorfin, base1)
                 Case "H"
-                    baseremb = monthono1
+                    base1 = monthono1
                     baseremb = 1
                 Case "B"
                     baseremb = baserembaux(dateact1, datbas1, speciaps1, codconvent1, codpresta1, coefK1, cprestacompl1, zonetarif1, prixuni1, qte1, monthono1, natmajo1, Majo8, Majo11, majorfin, base1)
@@ -565,7 +565,7 @@ suite_R_chgt_cont:
             If (snapsca.EOF And snapsca.BOF) = False Then
                 snapsca.MoveFirst()
 
-                If DateDiff(DateInterval.Year, Now, datinstalB4) < 7 Then
+                If DateDiff(DateInterval.Year, datinstalB4, Now) < 7 Then
                     FTN = snapsca.Fields("FTN").Value
                 Else
                     FTN = snapsca.Fields("FTR").Value

@@ -48,7 +48,7 @@ Module Mbaseremb
 
 
         ' Valid specialties are 1 to 80.
-        If speciaps1 = 0 Or speciaps1 > 80 Then
+        If Not IsNumeric(speciaps1) OrElse (speciaps1 = 0 Or speciaps1 > 80) Then
             baseremb = -6
             Exit Function
         End If
@@ -140,7 +140,7 @@ Module Mbaseremb
 
                 'traitement des honoaire
             Case "H"
-                baseremb = monthono1
+                base1 = monthono1
                 baseremb = 1
 
             Case "B"
@@ -378,8 +378,16 @@ Module Mbaseremb
                     resul8 = 0
 
                     resul8 = traitB8(mdatebase, mspecia, mconvent, mpresta, mzontarif, majob8)
+                    If resul8 < 0 Then
+                        majoration = resul8
+                        Exit Function
+                    End If
                 Case "F"
                     resul = traitB8(mdatebase, mspecia, mconvent, mpresta, mzontarif, majob8)
+                    If resul < 0 Then
+                        majoration = resul
+                        Exit Function
+                    End If
             End Select
 
             resul = traitB9(prixumaj, natmaj, majob7, majob8, MajoB9)
@@ -402,8 +410,16 @@ Module Mbaseremb
                     resul11 = 0
 
                     resul11 = traitB11(mdatebase, mspecia, mconvent, mpresta, mzontarif, MajoB11)
+                    If resul11 < 0 Then
+                        majoration = resul11
+                        Exit Function
+                    End If
                 Case "F"
                     resul = traitB11(mdatebase, mspecia, mconvent, mpresta, mzontarif, MajoB11)
+                    If resul < 0 Then
+                        majoration = resul
+                        Exit Function
+                    End If
             End Select
 
             resul = traitB12(prixumaj, natmaj, MajoB10, MajoB11, MajoB12)
@@ -660,6 +676,10 @@ traitB11Exit:
 
         'appel du calcul de Tarif Majoration
         resulB14 = liretarifss(datebase2, speciab, conventab, zonetarifab, prestabas, prixuB2, 0, 0)
+        If resulB14 < 0 Then
+            traitB14 = resulB14
+            Exit Function
+        End If
         prixuB2 = prixuB2 + Majofin
         ' Unlike traitB13, a fee of 0 is not skipped here, so the base becomes 0.
         If prixuB2 < honorB14 Then
@@ -735,7 +755,7 @@ traitB11Exit:
 
         ' Before the threshold date, the row is matched on class alone. After it, class and zone
         ' must both match, and FTR is used when the exam count exceeds seuil, otherwise FTN.
-        If datinstalB4 < DateTime.FromOADate(1 / 8 / 1991) Then
+        If datinstalB4 < #8/1/1991# Then
 
 
             resul4 = (" select * from APPAREILS where classe = '" & Trim(Replace(CStr(clasaparB4), "'", "''")) & "'")
@@ -745,7 +765,7 @@ traitB11Exit:
             If Not (snapsca.EOF And snapsca.BOF) Then
                 snapsca.MoveFirst()
 
-                If DateDiff(DateInterval.Year, Now, datinstalB4) < 7 Then
+                If DateDiff(DateInterval.Year, datinstalB4, Now) < 7 Then
                     base4 = snapsca.Fields("FTN").Value
                 Else
                     base4 = snapsca.Fields("FTR").Value
