@@ -672,20 +672,19 @@ Public Module modimp
 
             structures_publiques_librairie.interface_librairie.avant_reimpression_fse()
 
-            ' Type 2 prints headings through the Printer object and the complementary-cover data;
-            ' other types print neither.
+            ' Type 2 prints headings and the complementary-cover data; other types print neither.
             If rsdes.Fields("SDES_TYPE_FACTURE").Value = 2 Then
-                Call imprimer_zone_de_titre(34, "Date Facture")
+                Call imprimer_zone_de_titre(34, "Date Facture", e)
                 '*************entete de colonne******************
-                Call imprimer_zone_de_titre(0, "No SS Assure")
-                Call imprimer_zone_de_titre(10, "Nom et prénom du malade")
-                Call imprimer_zone_de_titre(14, "Régime/caisse")
+                Call imprimer_zone_de_titre(0, "No SS Assure", e)
+                Call imprimer_zone_de_titre(10, "Nom et prénom du malade", e)
+                Call imprimer_zone_de_titre(14, "Régime/caisse", e)
 
-                Call imprimer_zone_de_titre(40, "Données remboursement complémentaire")
+                Call imprimer_zone_de_titre(40, "Données remboursement complémentaire", e)
                 '*************entete de colonne******************
-                Call imprimer_zone_de_titre_c(0, "Dates des actes")
-                Call imprimer_zone_de_titre_c(1, "Actes effectués")
-                Call imprimer_zone_de_titre_c(2, "Montants facturés")
+                Call imprimer_zone_de_titre_c(0, "Dates des actes", e)
+                Call imprimer_zone_de_titre_c(1, "Actes effectués", e)
+                Call imprimer_zone_de_titre_c(2, "Montants facturés", e)
 
 
                 Call imprimer_zone_de_texte_new(40, "CONTRAT : " & Strfse.facfse.ident.cc.contrat, e)
@@ -969,11 +968,9 @@ Public Module modimp
     End Function
 
     ''' <summary>
-    ''' Prints a heading through a separate Printer object, not e.Graphics, 200 above the position
-    ''' of the same r key.
+    ''' Draws a heading on the page, 200 twips above the position of the same r key.
     ''' </summary>
-    Public Sub imprimer_zone_de_titre(ByRef numero As Object, ByRef Texte As Object)
-        Dim fareaimp As New Printer
+    Public Sub imprimer_zone_de_titre(ByRef numero As Object, ByRef Texte As Object, ByRef e As PrintPageEventArgs)
 
         Dim Waltere As String
 
@@ -986,9 +983,7 @@ Public Module modimp
             varint = InStr(Waltere, ",")
             If Waltere <> "" Then
                 If GetPrivateProfileint("impressions", "apercu", 0, tcecini) <> 1 Then
-                    fareaimp.CurrentX = VB.Left(Waltere, varint - 1) + vmargeg
-                    fareaimp.CurrentY = VB.Right(Waltere, Len(Waltere) - varint) + vmargeh - 200
-                    fareaimp.Print(Texte)
+                    e.Graphics.DrawString(Texte, wfont, wpen.Brush, printer_X("r" & numero, 0), printer_Y("r" & numero, 0) - 200 / rapportimpression)
                 End If
             End If
         End If
@@ -998,8 +993,7 @@ Public Module modimp
     ''' <summary>
     ''' Same as imprimer_zone_de_titre, but for column key c&lt;numero&gt;.
     ''' </summary>
-    Public Sub imprimer_zone_de_titre_c(ByRef numero As Object, ByRef Texte As Object)
-        Dim fareaimp As New Printer
+    Public Sub imprimer_zone_de_titre_c(ByRef numero As Object, ByRef Texte As Object, ByRef e As PrintPageEventArgs)
 
         Dim Waltere As String
 
@@ -1012,9 +1006,7 @@ Public Module modimp
             varint = InStr(Waltere, ",")
             If Waltere <> "" Then
                 If GetPrivateProfileint("impressions", "apercu", 0, tcecini) <> 1 Then
-                    fareaimp.CurrentX = VB.Left(Waltere, varint - 1) + vmargeg
-                    fareaimp.CurrentY = VB.Right(Waltere, Len(Waltere) - varint) + vmargeh - 200
-                    fareaimp.Print(Texte)
+                    e.Graphics.DrawString(Texte, wfont, wpen.Brush, printer_X("c" & numero, 0), printer_Y("c" & numero, 0) - 200 / rapportimpression)
                 End If
             End If
         End If
