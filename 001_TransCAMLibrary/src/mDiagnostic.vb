@@ -34,8 +34,8 @@ Module mDiagnostic
     ''' <summary>
     ''' Recursively adds the files under p to nbfic and its subfolders to nbdir. Both are running
     ''' totals, so the caller must zero them first. A path that is a file, lists nothing or raises
-    ''' error 52 takes one off nbdir. A top-level call on such a path therefore returns nbdir = -1
-    ''' when started at 0. Any other error leaves the totals as they stood.
+    ''' an error takes one off nbdir. A top-level call on such a path therefore returns nbdir = -1
+    ''' when started at 0.
     ''' </summary>
     Public Sub CompterFichiers(ByRef p As String, ByRef nbfic As Integer, ByRef nbdir As Integer)
 
@@ -109,10 +109,7 @@ Module mDiagnostic
         Exit Sub
 
 L2:
-        If Err.Number = 52 Then
-            nbdir = nbdir - 1
-            Exit Sub
-        End If
+        nbdir = nbdir - 1
 
     End Sub
 
@@ -137,9 +134,8 @@ L2:
             Print(1, msg)
         End If
 
-        FileClose(1)
-
 L0:
+        FileClose(1)
 
     End Sub
 

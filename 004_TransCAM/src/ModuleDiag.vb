@@ -35,6 +35,7 @@ Module ModuleDiag
 ' goes to Debug output instead.
 debugexceptionhandler:
         Debug.Print(Today & " " & TimeOfDay & " :  " & Trim(msg))
+        FileClose(1)
 
     End Sub
 
@@ -107,9 +108,7 @@ debugexceptionhandler:
         Exit Sub
 
 GestionErreurs:
-        If Err.Number = 52 Then
-            nbdir = nbdir - 1
-        End If
+        nbdir = nbdir - 1
 
 
     End Sub
