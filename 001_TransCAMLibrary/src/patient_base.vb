@@ -1972,6 +1972,7 @@ Public Module patient_base
                 End If
             End If
         End If
+        If sc_praticien IsNot Nothing Then sc_praticien.Close()
     End Sub
 
     Public Sub SetPeriodesMutuelleDeBasePatient(index_beneficiaire As Integer, contrat_vitale_sans_date_de_validite As Boolean)

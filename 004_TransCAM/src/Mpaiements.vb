@@ -323,19 +323,20 @@ Dim nbpaitp As Short
             '
             dnr.AddNew()
             '
-            dnr.Fields("nofse").Value = facfse.ident.nofse(1)
+            dnr.Fields("nofse").Value = facfse.ident.nofse(indicefse)
             'montant verse
             dnr.Fields("montantpaye").Value = 0
             'montant du
             dnr.Fields("montantdu").Value = montantc1910
             'montant total de la facture
             dnr.Fields("montanttotal").Value = facfse.ident.mttotal
-            dnr.Fields("novisite").Value = facfse.ident.nofse(1)
+            dnr.Fields("novisite").Value = facfse.ident.nofse(indicefse)
             dnr.Fields("patient").Value = Left(Trim(Formsoin.t(2).Text) & " " & Trim(Formsoin.t(3).Text), 50)
             'cmu
             dnr.Fields("hp").Value = ""
             'praticien
             dnr.Fields("identps").Value = identtableprat
+            dnr.Fields("identpatient").Value = identpatient
             'date de paiement
             dnr.Fields("datefds").Value = Formsoin.datefds.Text
             dnr.Fields("datepaiement").Value = Formsoin.datefds.Text
@@ -384,15 +385,15 @@ Dim xx As Integer
     rdf = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
     If rdf.EOF And rdf.BOF Then Exit Sub
     rdf.MoveFirst()
-    If videsinull(rdf.Fields("chefini")) = "" Then Exit Sub
-    If Dir(videsinull(rdf.Fields("chefini")), FileAttribute.Normal) = "" Then Exit Sub
+    If videsinull(rdf.Fields("chefini")) = "" Then rdf.Close() : Exit Sub
+    If Dir(videsinull(rdf.Fields("chefini")), FileAttribute.Normal) = "" Then rdf.Close() : Exit Sub
     Dim cb As String
     cb = Space(255)
     ' xx is the number of characters copied into the 255-character buffer, and Left(cb, xx) drops
     ' the padding.
     xx = GetPrivateProfileString("path", "mdb", "", cb, 255, rdf.Fields("chefini").Value)
-    If Left(cb, xx) = "" Then Exit Sub
-    If Dir(Left(cb, xx), FileAttribute.Normal) = "" Then Exit Sub
+    If Left(cb, xx) = "" Then rdf.Close() : Exit Sub
+    If Dir(Left(cb, xx), FileAttribute.Normal) = "" Then rdf.Close() : Exit Sub
     ' The database is opened non-exclusive and writable, because the consultation is edited.
     bdf = DAODBEngine_definst.OpenDatabase(Left(cb, xx), False, False)
     sqlstr = ""
@@ -486,7 +487,7 @@ Dim xx As Integer
     End If
     rdf.Close()
     rdf = Nothing
-    If nodossier <= 0 Then Exit Sub
+    If nodossier <= 0 Then bdf.Close() : Exit Sub
     ' Only a consultation already dated today is updated; none is created. If several match, only
     ' the first returned is edited.
     sqlstr = "select * from consultation where identifiant=" & VB6.Format(nodossier, "#######0") & " and cdate(date)=datevalue('" & VB6.Format(Now, "dd/mm/yyyy") & "')"
