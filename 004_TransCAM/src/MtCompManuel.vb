@@ -16,6 +16,7 @@ Friend Class MtCompManuel
 	Dim mtcorres(201) As Double
 	Dim mtcorresforce(201) As Boolean
 	Dim cur_index As Short
+	Dim dejaCharge As Boolean
 	
 	Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
 		' Runs the validation and storage of the typed amount first, because Enter triggers
@@ -30,16 +31,21 @@ Friend Class MtCompManuel
 	End Sub
 	
 	''' <summary>
-	''' Activated fires every time the form regains focus, so the list and amounts are rebuilt from
-	''' facfse each time.
+	''' Activated fires every time the form regains focus, so the list and amounts are built from
+	''' facfse only on the first activation after the form is shown.
 	''' </summary>
 	Private Sub MtCompManuel_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Activated
+		If dejaCharge Then Exit Sub
+		dejaCharge = True
 		chargerFacture()
 		If Lactes.Items.Count > 0 Then
 			Lactes.SelectedIndex = 0
 			' List index 0 maps to slot 1.
 			cur_index = 1
 		End If
+	End Sub
+	Private Sub MtCompManuel_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+		dejaCharge = False
 	End Sub
 	Private Sub chargerFacture()
 		Dim cptsaisiefse, cptprestfac As Short
