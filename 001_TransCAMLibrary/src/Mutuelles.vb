@@ -1477,11 +1477,9 @@ suite:
                 End If
             End If
 
-            ' The argument order differs between steps. At the regime step a '?' is honoured only
-            ' in the caller's regime. At the caisse and centre steps it is honoured only in the
-            ' stored pattern. So "01???????" matches regime "01" with any three-character caisse
-            ' and any four-character centre.
-            If compinterro(Left(regcaicen, 2), reg) Then
+            ' A '?' in the stored pattern matches any character. So "01???????" matches regime
+            ' "01" with any three-character caisse and any four-character centre.
+            If compinterro(reg, Left(regcaicen, 2)) Then
                 If compinterro(wcaitab, Mid(regcaicen, 3, 3)) Then
 
                     If compinterro(cen, Mid(regcaicen, 6, 4)) Then

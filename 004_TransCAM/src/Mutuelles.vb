@@ -566,6 +566,7 @@ Module Mutuelles
                     tauxlim = 0
                     contp.typecontrat = 0
                 End If
+                dynsoc.Close()
             Case Else
                 ls1 = "select * from mutuelles4 where numcontrat='" & quotesql(contp.nocontrat) & "' and (convent is null or convent='" & quotesql(situcps(situec).Fields(12)) & "') and (typepresta is null or typePresta='" & quotesql(typresta) & "') and (presta is null or presta='" & quotesql(presta) & "')"
                 If GetPrivateProfileint("options", "transfertversoct", 0, tcecini) = 1 Then
@@ -587,6 +588,7 @@ Module Mutuelles
                             lim1 = dynsoc.Fields!limite1.Value
                             lim2 = dynsoc.Fields!limforfait.Value
                             contp.typecontrat = zerosinull(dynsoc.Fields!typecontrat)
+                            dynsoc.Close()
                             Exit Function
                         End If
                         dynsoc.MoveNext()
@@ -604,7 +606,9 @@ Module Mutuelles
                         lim2 = zerosinull(dynsoc2.Fields!limforfait)
                         contp.typecontrat = zerosinull(dynsoc2.Fields!typecontrat)
                     End If
+                    dynsoc2.Close()
                 End If
+                dynsoc.Close()
         End Select
     End Function
 
@@ -886,6 +890,7 @@ Module Mutuelles
                 End If
             End If
         End If
+        If dynsoc IsNot Nothing Then dynsoc.Close()
     End Function
 
     Public Function miseninter(ByRef mut) As String
@@ -1084,6 +1089,8 @@ Module Mutuelles
                 Loop While Not dynsoc.EOF
             End If
             modegestion = 1
+            dynsoc.Close()
+            dynsoc = Nothing
         End If
     End Function
 
@@ -1181,6 +1188,7 @@ Module Mutuelles
                     dynsoc.MoveNext()
                 Loop While Not dynsoc.EOF
             End If
+            dynsoc.Close()
             If nbregroup = 0 And wcontrat = "" Then
                 recherche_OC_separee = False
                 numOC = ""
@@ -1269,6 +1277,7 @@ Module Mutuelles
                     ' whereas recherche_OC_unique sets 1.
                     modegestion = 2
                 End If
+                dynsoc.Close()
             End If
         End If
     End Function
@@ -1297,7 +1306,7 @@ Module Mutuelles
             If reg = "02" Then
                 If Right(wcai, 1) = "5" Then wcai = Left(wcai, 2) & "1"
             End If
-            If compinterro(Left(regcaicen, 2), reg) Then
+            If compinterro(reg, Left(regcaicen, 2)) Then
                 If compinterro(wcai, Mid(regcaicen, 3, 3)) Then
                     If compinterro(cen, Mid(regcaicen, 6, 4)) Then okcorreg = True
                 End If

@@ -25,4 +25,13 @@ Public Class ComplementaireTests
         Mutuelles.voirlimite(50, 30, 70, 1, 1, 6, 80, 0, 0, limite)
         Assert.Equal(16.8, CDbl(limite), 6)
     End Sub
+
+    ''' <summary>
+    ''' A convention's secondary criterion "0?7510000" stands for any regime 0x of caisse 751,
+    ''' centre 0000: regime 01 meets it.
+    ''' </summary>
+    <Fact>
+    Public Sub AQuestionMarkInTheCriterionsRegimeMatchesAnyDigit()
+        Assert.True(Mutuelles.okcorreg("01", "751", "0000", "0?7510000"))
+    End Sub
 End Class
