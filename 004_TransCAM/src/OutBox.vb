@@ -288,7 +288,7 @@ label_err:
 	End Sub
 	
 	Private Sub BtnAccepter_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BtnAccepter.Click
-		On Error GoTo label_trans
+		On Error GoTo label_err
 		Dim SQL_envoi As String
 		Dim rsEnvoi As DAO.Recordset
 		Dim sMsg As String
@@ -314,7 +314,7 @@ label_err:
 
             If iRetour = MsgBoxResult.Yes Then
                 ' Passage du lot à l'état lot traité manuellement
-                On Error GoTo label_trans
+                On Error GoTo label_err
                 rsListeLot.Edit()
                 rsListeLot.Fields("ENV_ETAT").Value = 6
                 rsListeLot.Update()
@@ -373,6 +373,7 @@ label_err:
 
 label_trans:
         DAODBEngine_definst.Rollback()
+label_err:
         erreur("")
     End Sub
 	
