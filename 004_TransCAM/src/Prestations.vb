@@ -192,6 +192,8 @@ Module SPrest
 
 
         pBox.SelectionStart = saisiePrestation.SP_posCurseur
+        Font.Dispose()
+        pen.Dispose()
 
     End Sub
 
@@ -205,6 +207,7 @@ Module SPrest
         If KeyAscii = Asc("ç") Then conv_keyascii2 = 57
         If KeyAscii = Asc("_") Then conv_keyascii2 = 56
         If KeyAscii = Asc("è") Then conv_keyascii2 = 55
+        If KeyAscii = Asc("-") Then conv_keyascii2 = 54
         If KeyAscii = Asc("(") Then conv_keyascii2 = 53
         If KeyAscii = Asc("'") Then conv_keyascii2 = 52
         If KeyAscii = Asc("""") Then conv_keyascii2 = 51
