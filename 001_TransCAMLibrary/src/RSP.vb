@@ -150,10 +150,10 @@ Public Module RSP
         rs.Close()
         rs = Nothing
         Exit Sub
-' On any error the row is not saved. The file date is replaced by the current time, so every later
-' row of the file is stamped with that time instead of the file date.
+' On any error the row is not saved. The error is logged and the recordset is closed.
 erreurdttmodbd198:
-        datefic = Now
+        Log("Erreur " & Err.Number & " (" & ErrorToString() & ") ligne 198 non enregistrée")
+        If Not rs Is Nothing Then rs.Close()
     End Sub
     ''' <summary>
     ''' Writes one AMC line of a 580 file, with the AMC recipient at 24 and its identifier at 34.
@@ -215,9 +215,9 @@ erreurdttmodbd198:
         rs = Nothing
         Exit Sub
 erreurdttmodbd199:
-        ' Same handling as in updbdm198: the row is dropped and datefic is overwritten for the
-        ' rest of the file.
-        datefic = Now
+        ' Same handling as in updbdm198.
+        Log("Erreur " & Err.Number & " (" & ErrorToString() & ") ligne 199 non enregistrée")
+        If Not rs Is Nothing Then rs.Close()
     End Sub
     ''' <summary>
     ''' Completes the row written by the last 261 line with its label and period. It does nothing
@@ -252,8 +252,9 @@ erreurdttmodbd199:
         rs = Nothing
         Exit Sub
 erreurdttmaj262:
-        ' Same handling: the 261 row keeps its state and datefic becomes the current time.
-        datefic = Now
+        ' Same handling: the 261 row keeps its state.
+        Log("Erreur " & Err.Number & " (" & ErrorToString() & ") ligne 262 non enregistrée")
+        If Not rs Is Nothing Then rs.Close()
     End Sub
     ''' <summary>
     ''' Returns "" for any code not listed. Matching is case-sensitive.
@@ -389,7 +390,9 @@ erreurdttmaj262:
                 rs.Fields("remarques").Value = stri
                 rs.Update(UpdateTypeEnum.dbUpdateRegular)
             Catch ex As Exception
-
+                Log("Erreur (" & ex.Message & ") ligne 261 non enregistrée")
+                rs.Close()
+                Exit Sub
             End Try
             ' The recordset is append-only, so the only row it holds is the one just added. Its
             ' ident is kept in RSPident261 so that the following 262 line can update the same row.
@@ -398,8 +401,7 @@ erreurdttmaj262:
             rs.Close()
             rs = Nothing
         Catch ex As Exception
-            ' As in updbdm250, a failed insert is swallowed, and only a failure to open or read
-            ' the recordset resets datefic.
+            ' A failure to open or read the recordset resets datefic.
             datefic = Now
         End Try
     End Sub
@@ -408,8 +410,8 @@ erreurdttmaj262:
     ''' of the line.
     ''' </summary>
     Public Sub updbdm(ByVal sup As String, ByVal montant As Double, ByVal nofacture As Integer, ByVal stri As String, ByVal ident_rsp As Integer)
+        Dim rs As Recordset = Nothing
         Try
-            Dim rs As Recordset
             rs = base_envoi.OpenRecordset("select * from retourpaiements", RecordsetTypeEnum.dbOpenDynaset, RecordsetOptionEnum.dbAppendOnly)
             rs.AddNew()
             rs.Fields("devise").Value = rsp_courant.RSPdevise
@@ -509,9 +511,9 @@ erreurdttmaj262:
             rs.Close()
             rs = Nothing
         Catch ex As Exception
-            ' Any failure here drops the whole row and replaces the file date with the current
-            ' time for later rows.
-            datefic = Now
+            ' Any failure here drops the whole row; the error is logged.
+            Log("Erreur (" & ex.Message & ") ligne de paiement non enregistrée")
+            If Not rs Is Nothing Then rs.Close()
         End Try
     End Sub
     ''' <summary>

@@ -162,9 +162,9 @@ Module RSP
         rs = Nothing
         Exit Sub
 
-' Any error drops this row and resets datefic to Now. Rows written later from the same file then
-' take today's date as their creation date.
-L1:     datefic = Now
+' Any error drops this row. The error is logged and the recordset is closed.
+L1:     Mmain.Log("Erreur " & Err.Number & " (" & ErrorToString() & ") ligne 198 non enregistrée")
+        If Not rs Is Nothing Then rs.Close()
     End Sub
 
     'Creation : 19 Fevrier 2005
@@ -228,7 +228,8 @@ L1:     datefic = Now
         rs = Nothing
         Exit Sub
 
-L0:     datefic = Now
+L0:     Mmain.Log("Erreur " & Err.Number & " (" & ErrorToString() & ") ligne 199 non enregistrée")
+        If Not rs Is Nothing Then rs.Close()
     End Sub
 
     'Creation : 19 Fevrier 2005
@@ -270,7 +271,8 @@ L0:     datefic = Now
         rs = Nothing
         Exit Sub
 
-L0:     datefic = Now
+L0:     Mmain.Log("Erreur " & Err.Number & " (" & ErrorToString() & ") ligne 262 non enregistrée")
+        If Not rs Is Nothing Then rs.Close()
     End Sub
 
     Public Sub updbdm250(ByRef sup As String, ByRef montant As Double, ByRef nofacture As Integer, ByRef stri As String, ByRef ident_rsp As Integer)
@@ -333,6 +335,10 @@ L0:     datefic = Now
 
                 rs.Update(DAO.UpdateTypeEnum.dbUpdateRegular, False)
             Catch ex As Exception
+                Mmain.Log("Erreur (" & ex.Message & ") ligne 261 non enregistrée")
+                rs.Close()
+                rs = Nothing
+                Exit Sub
             End Try
             ' The recordset is append-only, so it holds only the row just added. MoveFirst reaches
             ' that row, and its ident is kept for the following 262 line.
@@ -447,7 +453,8 @@ L0:     datefic = Now
             rs.Close()
             rs = Nothing
         Catch ex2 As Exception
-            datefic = Now
+            Mmain.Log("Erreur (" & ex2.Message & ") ligne de paiement non enregistrée")
+            If Not rs Is Nothing Then rs.Close()
         End Try
 
     End Sub
@@ -477,7 +484,7 @@ L0:     datefic = Now
         'ajout le 07/07/2006 recupération du numéro d'IRSP remontant dans la table de renvoi
         Dim rs As DAO.Recordset
         rs = base_envoi.OpenRecordset("select max(REC_CODE) as [maxcode] from reception_arl", DAO.RecordsetTypeEnum.dbOpenSnapshot)
-        If rs.EOF And rs.BOF Then
+        If (rs.EOF And rs.BOF) OrElse IsDBNull(rs.Fields("maxcode").Value) Then
             widentnew = 0
         Else
             widentnew = rs.Fields("maxcode").Value
@@ -921,32 +928,32 @@ L1:
     ''' <summary>
     ''' This compares the sum of the stored amounts for this RSP with the file total. On a mismatch
     ''' it appends one correction row holding the difference. For example, stored rows of 1250.40
-    ''' against a total of 1250.00 add a row with montantact 0.40.
+    ''' against a total of 1250.00 add a row with montantact -0.40.
     ''' </summary>
     Public Sub updbdtotal(ByVal norsp As Long, ByVal montant As String)
         'modif le 17/02/2009 : mise en commentaire du code
         'modif réactivation code (c'est le tableau final qui était faux par rapport à Muto)
         Dim rs As DAO.Recordset = Nothing
         Dim rs1 As DAO.Recordset
-        Dim montantdetermine As Single = 0
+        Dim montantdetermine As Decimal = 0
 
         rs1 = base_envoi.OpenRecordset("select * from retourpaiements where identrsp=" & norsp, DAO.RecordsetTypeEnum.dbOpenSnapshot)
         Do Until rs1.EOF
             ' zerorsinull turns Null columns into 0, so rows that hold only montantsup or only
             ' mtcomp still add up correctly.
-            montantdetermine = montantdetermine + zerorsinull(rs1.Fields("montantact")) + zerorsinull(rs1.Fields("mtcomp")) + zerorsinull(rs1.Fields("mtalsace")) + zerorsinull(rs1.Fields("montantsup"))
+            montantdetermine = montantdetermine + CDec(zerorsinull(rs1.Fields("montantact"))) + CDec(zerorsinull(rs1.Fields("mtcomp"))) + CDec(zerorsinull(rs1.Fields("mtalsace"))) + CDec(zerorsinull(rs1.Fields("montantsup")))
             rs1.MoveNext()
         Loop
         rs1.Close()
         rs1 = Nothing
         Dim sig As String
-        ' Both sides are compared as Single, which has about seven significant digits.
-        If montantdetermine = CSng(montant) Then
+        ' Both sides are compared as Decimal.
+        If montantdetermine = CDec(montant) Then
             sig = "RSP : " & norsp & " montants unitaires et total identiques "
             Mmain.Log(sig)
         Else
 
-            sig = "RSP : " & norsp & " montants unitaires et total différents on corrige de " & Format((montantdetermine - CSng(montant)), "######0.00")
+            sig = "RSP : " & norsp & " montants unitaires et total différents on corrige de " & Format((CDec(montant) - montantdetermine), "######0.00")
             Mmain.Log(sig)
 
             rs = base_envoi.OpenRecordset("select * from retourpaiements where identrsp=" & norsp, DAO.RecordsetTypeEnum.dbOpenDynaset, DAO.RecordsetOptionEnum.dbAppendOnly)
@@ -963,7 +970,7 @@ L1:
             rs.Fields("mtcomp").Value = 0
             rs.Fields("basecomp").Value = 0
 
-            rs.Fields("montantact").Value = montantdetermine - CSng(montant)
+            rs.Fields("montantact").Value = CDbl(CDec(montant) - montantdetermine)
             rs.Fields("depense").Value = 0
             rs.Fields("tcalsace").Value = "0"
             rs.Fields("mtalsace").Value = 0
@@ -992,6 +999,8 @@ L1:
             rs.Fields("ERSP_REMARQUES").Value = compl & mess
             rs.Update(DAO.UpdateTypeEnum.dbUpdateRegular, False)
         End If
+        rs.Close()
+        rs = Nothing
     End Sub
 
 
