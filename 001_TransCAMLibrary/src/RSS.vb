@@ -50,6 +50,7 @@ Public Module RSS
 	
 	Public Function RSSEnvoyerFichiers(ByRef nocps As String, ByRef noadeli As String, ByRef bJeCause As Short) As Short
 		Dim res As Integer
+		Dim enTransaction As Boolean
 		Dim adressedest As String
 		Dim soussujet As String
 		Dim typeflux As String
@@ -215,6 +216,7 @@ Public Module RSS
 				' Every row of the pair is marked sent in one transaction, and an error rolls it
 				' back in FSess. trans_nblots goes up once per row, not once per message.
 				DAODBEngine_definst.BeginTrans()
+				enTransaction = True
 				On Error GoTo FSess
 				rs2.MoveFirst()
 				Do While Not rs2.EOF
@@ -231,6 +233,7 @@ Public Module RSS
 					rs2.MoveNext()
 				Loop 
 				DAODBEngine_definst.CommitTrans()
+				enTransaction = False
 				rs2.Close()
 				rs2 = Nothing
 			End If
@@ -260,7 +263,7 @@ FSess:
 		System.Windows.Forms.Cursor.Current = vbnormal
 		If Not rs2 Is Nothing Then rs2.Close()
 		If Not rs Is Nothing Then rs.Close()
-		DAODBEngine_definst.Rollback()
+		If enTransaction Then DAODBEngine_definst.Rollback()
 	End Function
 	
 	

@@ -34,6 +34,7 @@ Module RSS
 
             'sinon double parametrage
 
+            LongueurRetour = declare32.GetPrivateProfileString("0" & noidentnat, "Pop3Login", "", Chaine2, 255, "rss.ini")
             LongueurRetour = declare32.WritePrivateProfileString("0" & noRPPS, "Pop3Login", Chaine2, "rss.ini")
             LongueurRetour = declare32.GetPrivateProfileString("0" & noidentnat, "Pop3Password", "", Chaine2, 255, "rss.ini")
             LongueurRetour = declare32.WritePrivateProfileString("0" & noRPPS, "Pop3Password", Chaine2, "rss.ini")
@@ -83,6 +84,7 @@ Module RSS
         Dim fam_doss, request As String
         Dim rstbal As Recordset
         Dim typeps, TYPEFACT As String
+        Dim bTransOuverte As Boolean = False
 
         bal = ""
         fichier = ""
@@ -257,6 +259,8 @@ Module RSS
                     ResultatTransecInt = 0
                     reponse = FISISV_RSSlogout()
                     reponse = FISISV_RSSclose()
+                    rstbal.Close()
+                    Rs.Close()
                     System.Windows.Forms.Cursor.Current = vbnormal
                     TransEcrireResultat()
                     Return 0
@@ -265,6 +269,7 @@ Module RSS
                 ' Marking the group is done in one transaction. An error from here on jumps to
                 ' erreur, which rolls it back.
                 DAODBEngine_definst.BeginTrans()
+                bTransOuverte = True
                 On Error GoTo erreur
                 rstbal.MoveFirst()
 
@@ -289,11 +294,13 @@ Module RSS
 
                 Loop
                 DAODBEngine_definst.CommitTrans()
+                bTransOuverte = False
                 rstbal.Close()
             End If
             Rs.MoveNext()
 
         Loop
+        Rs.Close()
 
         System.Windows.Forms.Cursor.Current = vbnormal
         ResultatTransec = "Transmission effectuée correctement"
@@ -309,7 +316,8 @@ erreur:
         TransEcrireResultat()
         Log("ERREUR programme : " & ErrorToString)
         System.Windows.Forms.Cursor.Current = vbnormal
-        DAODBEngine_definst.Rollback()
+        If bTransOuverte Then DAODBEngine_definst.Rollback()
+        Rs.Close()
         Return (0)
     End Function
     ''' <summary>
@@ -345,9 +353,9 @@ erreur:
         ' (identtableprat) is handled. With 0, every practitioner with a billing identifier is
         ' handled.
         If GetPrivateProfileint("ParamEnv", "situationcourante", 1, tcecini) Then
-            rstvar = bdd.OpenRecordset("select * from praticien where idps = " & identtableprat & " and noidentfac <> null and cleidentfac <> null")
+            rstvar = bdd.OpenRecordset("select * from praticien where idps = " & identtableprat & " and noidentfac is not null and cleidentfac is not null")
         Else
-            rstvar = bdd.OpenRecordset("select * from praticien where noidentfac <> null and cleidentfac <> null")
+            rstvar = bdd.OpenRecordset("select * from praticien where noidentfac is not null and cleidentfac is not null")
         End If
 
 
@@ -363,6 +371,7 @@ erreur:
                 ResultatTransecInt = 0
                 System.Windows.Forms.Cursor.Current = vbnormal
                 TransEcrireResultat()
+                rstvar.Close()
                 Return 0
             End If
             typeident = rstvar.Fields("noidentnat").Value
@@ -378,7 +387,7 @@ erreur:
                     sNoCpsEditeur = "8" & typeident
                 End If
             End If
-            If Lfonction And garanty Then
+            If Lfonction <> 0 And garanty <> 0 Then
 
                 bConnexionOk = True
                 Lfonction = InsererCPS_v2(typeident, rstvar.Fields("nomps").Value & " " & rstvar.Fields("prenomps").Value)
@@ -404,6 +413,7 @@ erreur:
                                 ResultatTransecInt = 0
                                 System.Windows.Forms.Cursor.Current = vbnormal
                                 TransEcrireResultat()
+                                rstvar.Close()
                                 Return 0
                         End Select
 
@@ -420,6 +430,7 @@ erreur:
                         System.Windows.Forms.Cursor.Current = vbnormal
                         TransEcrireResultat()
                         Log("Erreur de connexion, login=" & RecupRSSid(nocpsdest))
+                        rstvar.Close()
                         Return 0
                     End If
 
@@ -441,7 +452,8 @@ erreur:
                             Log("Erreur d'envoi des fichiers : no de cps = " & nocpsdest)
                             RSSTransferts = 0
                             Lfonction = FISISV_RSSlogout()
-                            If Not icconnexion Then Lfonction = FISISV_RSSclose()
+                            If icconnexion Then Lfonction = FISISV_RSSclose()
+                            rstvar.Close()
                             Exit Function
                         End If
                         Lfonction = TransTraiterLotsPraticienSansARL(nocpsdest)
@@ -454,6 +466,7 @@ erreur:
                         RSSTransferts = 0
                         Lfonction = FISISV_RSSlogout()
                         If Not icconnexion Then Lfonction = FISISV_RSSclose()
+                        rstvar.Close()
                         Exit Function
                     End If
                     transvoirfichiersamettreajour()
