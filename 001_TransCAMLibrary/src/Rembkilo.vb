@@ -212,8 +212,8 @@ Public Module Rembkilo
     Public Function traitF4(ByRef datekmF4, ByRef conventF4, ByRef speciapsF4, ByRef zontarifF4, ByRef typindemkm4,
                             ByRef nbrkm4, ByRef montindemF4, ByRef rembkm4) As Object
         'remboursement IK
-        Dim montkmT As Single = 0
-        Dim rembkmT As Single = 0
+        Dim montkmT As Double = 0
+        Dim rembkmT As Double = 0
         Dim requete As String
 
         ' Jet date literals between # are read month first whatever the locale, hence the fixed
@@ -255,9 +255,9 @@ Public Module Rembkilo
         End If
         snapikm.Close()
 
-        ' Single precision. Example: prixik 0.50 and 20 km give 10.00; charged 12 pays 10.00,
-        ' charged 8 pays 8. A tie pays the charged amount.
-        rembkmT = montkmT * nbrkm4
+        ' Rounded to cents by donfds.arrondi1. Example: prixik 0.50 and 20 km give 10.00; charged
+        ' 12 pays 10.00, charged 8 pays 8. A tie pays the charged amount.
+        rembkmT = donfds.arrondi1(montkmT * nbrkm4)
         If rembkmT < montindemF4 Then
             rembkm4 = rembkmT
 

@@ -110,6 +110,8 @@ Module Rembkilo
                     rembdeplace1 = 0
                     traitF1 = CShort(-18) 'prix non trouve
                 End If
+                snapdepla.Close()
+                snapdepla = Nothing
             ' Agreement 0 counts as success with nothing paid.
             Case 0
                 'b1
@@ -186,11 +188,13 @@ Module Rembkilo
             'recordset vid, pas de ligne dans la grille 
             traitF3 = CShort(-18)
         End If
+        snapdepla.Close()
+        snapdepla = Nothing
 
     End Function
     Function traitF4(ByRef datekmF4, ByRef conventF4, ByRef speciapsF4, ByRef zontarifF4, ByRef typindemkm4, ByRef nbrkm4, ByRef montindemF4, ByRef rembkm4) As Object
         ' frais reels km parcourus 4 cas
-        Dim tauxikm As Single = 0, montikm As Single = 0, LigneGrille As String
+        Dim tauxikm As Double = 0, montikm As Double = 0, LigneGrille As String
         ' Unlike traitF1 and traitF2, there is no agreement 0 case; the agreement value goes
         ' straight into the query.
         LigneGrille = " select * from PRIXDEP" & posteuro & " where specia =" & NombreSql(speciapsF4) & " AND zonetarif =" & NombreSql(zontarifF4) & " and convention = " & NombreSql(conventF4) & " and debutvalid <= #" & VB6.Format(datekmF4, "mm/dd/yyyy") & "# and finvalid >= #" & VB6.Format(datekmF4, "mm/dd/yyyy") & "#"
@@ -209,15 +213,21 @@ Module Rembkilo
                     tauxikm = snapikm.Fields("prixiks").Value
                 Case Else
                     'erreur
+                    snapikm.Close()
+                    snapikm = Nothing
                     Return CShort(-18)
             End Select
 
         Else
+            snapikm.Close()
+            snapikm = Nothing
             Return CShort(-18) 'vide
         End If
-        ' Single arithmetic with no rounding. Example: rate 0.35 × 20 km = 7.00; with a claim of 6
+        snapikm.Close()
+        snapikm = Nothing
+        ' Double arithmetic rounded through arrondi1. Example: rate 0.35 × 20 km = 7.00; with a claim of 6
         ' the payout is 6.
-        montikm = tauxikm * nbrkm4
+        montikm = arrondi1(tauxikm * nbrkm4)
         If montikm < montindemF4 Then
             rembkm4 = montikm
             traitF4 = CShort(1)

@@ -137,4 +137,19 @@ Public Class TarifsTests
             Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Kilometre allowances are paid at the rate times the distance, to the cent: 0.61 for 10 km
+    ''' gives 6.10 when the charge is higher.
+    ''' </summary>
+    <Fact>
+    Public Sub KilometreAllowanceIsPaidToTheCent()
+        Using base As New BaseDeTest()
+            accesbd32.bdd.Execute("insert into PRIXdep (convention, debutvalid, finvalid, prixik, specia, zonetarif) values (1, #01/01/2020#, #12/31/2030#, 0.61, 1, 1)")
+            declare32.posteuro = ""
+            Dim remb As Object = 0
+            Assert.Equal(1S, CShort(Rembkilo.traitF4(#6/1/2024#, 1, 1, 1, "IK", 10, 100.0, remb)))
+            Assert.Equal(6.1, CDbl(remb))
+        End Using
+    End Sub
 End Class
