@@ -871,6 +871,7 @@ sortie:
                 End If
 
                 ' Recup DRE par son identifiant
+                If Not provig Is Nothing Then provig.Close()
                 provig = bdd.OpenRecordset("select * from stockage_des where sdes_code = " & Val(idsaisie), DAO.RecordsetTypeEnum.dbOpenDynaset)
 
                 If provig.EOF Then
@@ -954,6 +955,7 @@ sortie:
                             If MsgBox("Confirmez-vous la création d'une DRE d'annulation de la DRE numéro " & Val(idsaisie) & " ?", vbQuestion + vbYesNo + vbDefaultButton2, "TransCAM") = vbNo Then SupprimerStockage(bdd, "stockage", fact) : Exit Sub
 
                             ' Creation de l'annulation
+                            provig.Close()
                             provig = bdd.OpenRecordset("select * from stockage_des where sdes_code = " & fact, DAO.RecordsetTypeEnum.dbOpenDynaset)
 
                             ' Modif des datas
@@ -980,6 +982,7 @@ sortie:
                             provig.Update(1)
 
                             ' Modif des datas des actes de l'annulation
+                            provig.Close()
                             provig = bdd.OpenRecordset("select * from stockage_fse where SFSE_CODE_STOCK = " & fact, DAO.RecordsetTypeEnum.dbOpenDynaset)
 
                             Do Until provig.EOF
@@ -1021,6 +1024,8 @@ sortie:
                 End If
             Loop Until interaction
         End If
+        If Not provig Is Nothing Then provig.Close()
+        iddenouveauprat.Close()
 
     End Sub
 

@@ -932,6 +932,7 @@ Module STS
                     Exit Do
                 Else
                     'Rechercher la DRE concernée.
+                    FermerRecordset(rs4)
                     rs4 = bdd.OpenRecordset("select * from stockage_des where sdes_code = " & Val(Rep), DAO.RecordsetTypeEnum.dbOpenDynaset)
                     If rs4.EOF Then
                         MsgBox("ERREUR : La DRE numéro " & Val(Rep) & " n'a pas été trouvée.", MsgBoxStyle.Exclamation, "TransCAM")
@@ -970,6 +971,7 @@ Module STS
                                 Case "D", "S"
 
                                     'Creer une nouvelle facture ayant les entetes de la dre originelle
+                                    FermerRecordset(rs5)
                                     rs5 = bdd.OpenRecordset("select * from stockage_fse where SFSE_SIGNEE = FALSe and SFSE_CODE_STOCK = " & Val(Rep), DAO.RecordsetTypeEnum.dbOpenDynaset)
                                     bl = False
                                     While Not rs5.EOF
@@ -996,6 +998,7 @@ Module STS
                                                 Exit Do
                                             End If
 
+                                            FermerRecordset(rscte)
                                             rscte = bdd.OpenRecordset("select * from mutuelles4 where numero = " & numutsec & "", DAO.RecordsetTypeEnum.dbOpenDynaset)
                                             ' Only "N", in any case, refuses. Any other value
                                             ' allows the cancellation.
@@ -1031,6 +1034,7 @@ Module STS
                                     Else
 
                                         'On prend la main sur la DRE d'annulation
+                                        FermerRecordset(rs4)
                                         rs4 = bdd.OpenRecordset("select * from stockage_des where sdes_code = " & num_orig, DAO.RecordsetTypeEnum.dbOpenDynaset)
                                         ' The copy inherits the original's state, which is reset
                                         ' here so it appears again as unsigned and untransmitted
@@ -1059,6 +1063,7 @@ Module STS
 
 
                                         'On met a jour la SFSE_SSVBLOC pour faire passer le type lot à 2
+                                        FermerRecordset(rs4)
                                         rs4 = bdd.OpenRecordset("select * from stockage_fse where SFSE_CODE_STOCK = " & num_orig, DAO.RecordsetTypeEnum.dbOpenDynaset)
                                         Do While Not rs4.EOF
                                             GR.Buffer = CStr(rs4.Fields("SFSE_SSVBLOC").Value)
@@ -1112,7 +1117,16 @@ Module STS
             Loop Until bl2
 
         End If
+        FermerRecordset(rs4)
+        FermerRecordset(rs5)
+        FermerRecordset(rscte)
+        FermerRecordset(rssd1)
 
+    End Sub
+
+    Private Sub FermerRecordset(ByRef r As DAO.Recordset)
+        If r IsNot Nothing Then r.Close()
+        r = Nothing
     End Sub
 
     ''' <summary>
@@ -1217,6 +1231,7 @@ Module STS
                     rs.Update()
                 End If
             Next i
+            rs.Close()
         End If
 
     End Sub
