@@ -50,8 +50,12 @@ Public Module ServiceCommon
                         ' line breaks, then "Carte absente".
                         Dim DetailMessage As String = code & ")" & System.Environment.NewLine & System.Environment.NewLine & reader.ReadElementString
                         ' Entries are keyed by element local name. A second element with the same
-                        ' name makes Add throw ArgumentException.
-                        logicalErrors.Add(KeyInfo, DetailMessage)
+                        ' name is appended to the existing entry.
+                        If logicalErrors.ContainsKey(KeyInfo) Then
+                            logicalErrors(KeyInfo) = logicalErrors(KeyInfo) & System.Environment.NewLine & DetailMessage
+                        Else
+                            logicalErrors.Add(KeyInfo, DetailMessage)
+                        End If
                     Else
                         reader.ReadEndElement()
                     End If
@@ -71,13 +75,13 @@ Public Module ServiceCommon
             End If
             returnMessage = "erreur lors de l'appel : (" & CodeLibelleErreur & ", " & vbNewLine & "reason = " & messageFault.Reason.ToString & ","
         Else
-            returnMessage = errornameSpace & vbNewLine & errorName & vbNewLine & messageError & vbNewLine & "erreur lors de l'appel : (" & messageFault.Code.SubCode.Name & ")" & vbNewLine & "reason = " & messageFault.Reason.ToString() & vbNewLine
+            returnMessage = errornameSpace & vbNewLine & errorName & vbNewLine & messageError & vbNewLine & "erreur lors de l'appel : (" & If(messageFault.Code.SubCode Is Nothing, "erreur inconnue", messageFault.Code.SubCode.Name) & ")" & vbNewLine & "reason = " & messageFault.Reason.ToString() & vbNewLine
         End If
 
         For Each detailEnumerator As KeyValuePair(Of String, String) In logicalErrors
             returnMessage = returnMessage + detailEnumerator.Value + System.Environment.NewLine
         Next
-        returnCode = messageFault.Code.SubCode.Name
+        returnCode = If(messageFault.Code.SubCode Is Nothing, messageFault.Code.Name, messageFault.Code.SubCode.Name)
         Return returnMessage
 
     End Function

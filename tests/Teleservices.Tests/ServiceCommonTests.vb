@@ -37,4 +37,13 @@ Public Class ServiceCommonTests
         Assert.Contains("CODE NAME        : Sender", message)
         Assert.Contains("reason = refus", message)
     End Sub
+
+    ' A fault may carry several detail entries of one name: each is shown.
+    <Fact>
+    Public Sub FaultWithTwoDetailsOfOneNameGivesBoth()
+        Dim code As String = ""
+        Dim message = ServiceCommon.GetMessageFault(faute("<e:Detail><erreur xmlns=""urn:siram"" code=""E12"">Carte absente</erreur><erreur xmlns=""urn:siram"" code=""E13"">Carte illisible</erreur></e:Detail>"), code)
+        Assert.Contains("E12)" & Environment.NewLine & Environment.NewLine & "Carte absente", message)
+        Assert.Contains("E13)" & Environment.NewLine & Environment.NewLine & "Carte illisible", message)
+    End Sub
 End Class
