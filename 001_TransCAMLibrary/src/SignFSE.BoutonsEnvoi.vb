@@ -326,6 +326,7 @@ pas_de_facture:
     Function EnvoyerFseSelection() As Boolean
         Dim rs As DAO.Recordset
         Dim lcerreur As String
+        Dim ancienTimeout As Integer = bdd.QueryTimeout
         ' Every early exit returns False.
         EnvoyerFseSelection = False
 
@@ -335,7 +336,8 @@ pas_de_facture:
 
         Try
             lcerreur = "Début Envoyerfseselection"
-            ' Sets a 600-second query timeout on the database for the batch queries that follow.
+            ' Sets a 600-second query timeout on the database for the batch queries that follow;
+            ' the previous timeout is put back on every way out.
             bdd.QueryTimeout = 600
             lcerreur = "Envoyerfseselection : AVANT UPDATE TRANS EN COURS, apres set querytimeout"
             mGestionFse.miseAJourTransEnCours()
@@ -345,6 +347,7 @@ pas_de_facture:
             ' A PIN of Chr(0) ends the send before any claim is flagged.
             If codepinFSE = Chr(0) Then
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
+                bdd.QueryTimeout = ancienTimeout
                 Exit Function
             End If
             lcerreur = "APRES CODE PIN AVANT FORMATTENTE"
@@ -381,12 +384,14 @@ pas_de_facture:
             interface_librairie.montrerMessageAttente(False)
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             Log("Erreur EnvoyerfseSelection : " & lcerreur & "   " & sException)
+            bdd.QueryTimeout = ancienTimeout
             Exit Function
         End Try
 
 
         ' This call is outside the Try, so its exceptions are not handled here.
         Dim envoicorrect As Boolean = EnvoyerFSE(rs)
+        bdd.QueryTimeout = ancienTimeout
         interface_librairie.montrerMessageAttente(False)
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default

@@ -45,6 +45,7 @@ Partial Friend Class SignFSE
         Dim Lg2 As Integer
         Dim bb12 As Integer
         Dim retour As Integer
+        Dim LotsTermines As Boolean = False
         rsenv = Nothing
         rsslot = Nothing
         RSIdent = ""
@@ -127,6 +128,7 @@ Partial Friend Class SignFSE
             If codepinFSE = vbNullChar Then
                 Me.Cursor = System.Windows.Forms.Cursors.Default
                 EnvoyerFSESelection = 0
+                accesbd32.bdd.QueryTimeout = lRecordAffected
                 Exit Function
             End If
             ErrContexte = "APRES CODE PIN AVANT FORMATTENTE"
@@ -584,6 +586,7 @@ Partial Friend Class SignFSE
                 ' At EOF the block above has already closed the last batch, so leaving here loses
                 ' no claim.
                 If Rs2.EOF Or rsfse.BOF Then
+                    LotsTermines = True
                     Exit Do
                 End If
                 ' Opens a new batch. This is also true on the first row, because vtraces starts
@@ -953,6 +956,10 @@ Partial Friend Class SignFSE
         Catch ex As Exception
             CodeErreur = ex.Message
             GoTo FinEnvoiLot
+        Finally
+            If Not LotsTermines Then
+                FermerRecordsetsEnvoi(Rs2, Rslot, rsslot, lRecordAffected)
+            End If
         End Try
         Formattente.Hide()
         Me.Cursor = System.Windows.Forms.Cursors.Default
@@ -965,6 +972,7 @@ Partial Friend Class SignFSE
             rsslot.Close()
             rsslot = Nothing
         End If
+        accesbd32.bdd.QueryTimeout = lRecordAffected
         If GetPrivateProfileint("options", "debuglog", 0, tcecini) = 1 Then
             Log("Fin Envoyerfseselection")
         End If
@@ -989,6 +997,7 @@ FinEnvoiLot:
         End If
 ' Also reached by falling through from FinEnvoiLot.
 FinEnvoi:
+        FermerRecordsetsEnvoi(Rs2, Rslot, rsslot, lRecordAffected)
         Formattente.Hide()
         Me.Cursor = System.Windows.Forms.Cursors.Default
         EnvoyerFSESelection = 0
@@ -1005,4 +1014,24 @@ FinErreurLot:
         Me.Cursor = System.Windows.Forms.Cursors.Default
         EnvoyerFSESelection = 0
     End Function
+    ' Closes the recordsets still open after an interrupted run and puts back the previous
+    ' query timeout.
+    Private Sub FermerRecordsetsEnvoi(ByRef Rs2 As DAO.Recordset, ByRef Rslot As DAO.Recordset, ByRef rsslot As DAO.Recordset, ByVal AncienTimeout As Integer)
+        If Not Rslot Is Nothing Then
+            If Rslot.EditMode <> DAO.EditModeEnum.dbEditNone Then
+                Rslot.CancelUpdate()
+            End If
+            Rslot.Close()
+            Rslot = Nothing
+        End If
+        If Not Rs2 Is Nothing Then
+            Rs2.Close()
+            Rs2 = Nothing
+        End If
+        If Not rsslot Is Nothing Then
+            rsslot.Close()
+            rsslot = Nothing
+        End If
+        accesbd32.bdd.QueryTimeout = AncienTimeout
+    End Sub
 End Class
