@@ -197,6 +197,7 @@ ERR_Renamed:
 
 
 ERR_Renamed:
+        If Not rsNumlot Is Nothing Then rsNumlot.Close()
         erreur("Erreur dans la fonction RecupNoLotDRE")
         ' An empty result marks the failure for creationLotDRE.
         RecupNoLotDRE = ""
@@ -1121,7 +1122,7 @@ ERR_Renamed:
         bufferretour = Mid(entree, debut, lentree)
         ' Only a warning is shown when the last four characters are not "<#F>". The substring is
         ' returned either way. Called with the full length, it returns the whole string.
-        If InStr(Mid(bufferretour, Len(bufferretour) - 3, 4), "<#F>") = 0 Then
+        If InStr(Right(bufferretour, 4), "<#F>") = 0 Then
             MsgBox("Erreur dans la facture pas de #F a la fin : " & entree)
         End If
         midjc = bufferretour

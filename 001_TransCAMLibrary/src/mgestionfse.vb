@@ -226,6 +226,7 @@ Module mGestionFse
         Dim strTitre As String
         Dim strMessage As Object
         Dim nSignatureOK As Boolean
+        Dim autreOK As Boolean
         Dim rsautres As DAO.Recordset
         Dim sreq As String
         Dim nTempoSignatureFse As Integer
@@ -275,8 +276,7 @@ Module mGestionFse
                 End If
 
                 ' Each other signed D claim of the same practitioner is secured, followed by its
-                ' linked claim. formerTypeOK ends with the result of the last call made, so the
-                ' outcome reported below reflects the last claim handled.
+                ' linked claim. Their results do not change the outcome reported for this claim.
                 If proposerSignerToutes Then
                     Dim sselect As String
                     sselect = "select * from Stockage_DES where SDES_FSE_SIGNEE=true AND SDES_TYPE_FSE='D' AND SDES_CODE_PRATICIEN=" & Trim(Str(rsfse.Fields("SDES_CODE_PRATICIEN").Value))
@@ -297,8 +297,8 @@ Module mGestionFse
 
 
                                 numFseEnCours = rsautres.Fields("SDES_CODE").Value
-                                formerTypeOK = SecuriserFactureStockee(bdd, "stockage", rsautres.Fields("SDES_CODE").Value)
-                                If formerTypeOK Then
+                                autreOK = SecuriserFactureStockee(bdd, "stockage", rsautres.Fields("SDES_CODE").Value)
+                                If autreOK Then
                                     numFseEnCours = 0
                                     If NullDonneZero(rsautres.Fields("SDES_NO_FSE_ASSOCIEE")) <> 0 Then
                                         numFseEnCours = NullDonneZero(rsautres.Fields("SDES_NO_FSE_ASSOCIEE"))
@@ -311,7 +311,7 @@ Module mGestionFse
                                         rs = bdd.OpenRecordset("select SDES_CODE, SDES_TYPE_FSE, SDES_FSE_SIGNEE from Stockage_DES where SDES_CODE=" & numFseEnCours, DAO.RecordsetTypeEnum.dbOpenSnapshot)
                                         If Not rs.EOF Then
                                             If rs.Fields("SDES_FSE_SIGNEE").Value And rs.Fields("SDES_TYPE_FSE").Value = "D" Then
-                                                formerTypeOK = SecuriserFactureStockee(bdd, "stockage", numFseEnCours)
+                                                autreOK = SecuriserFactureStockee(bdd, "stockage", numFseEnCours)
                                             End If
                                         End If
                                         rs.Close()

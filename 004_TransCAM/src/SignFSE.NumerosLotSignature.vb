@@ -10,7 +10,7 @@ Partial Class SignFSE
         midjc = Mid(entree, debut, lentree)
         ' The last four characters of the extracted piece must be <#F>, compared without regard to
         ' case. The piece is returned whether or not the marker is present.
-        If InStr(Mid(midjc, Len(midjc) - 3, 4), "<#F>", CompareMethod.Text) = 0 Then
+        If InStr(Strings.Right(midjc, 4), "<#F>", CompareMethod.Text) = 0 Then
             MsgBox("Erreur dans la facture pas de #F a la fin : " & entree)
             Return midjc
         End If
@@ -97,6 +97,7 @@ L0:
         rs = Nothing
         Exit Function
 L0:
+        If Not rs Is Nothing Then rs.Close()
         erreur("Erreur dans la fonction RecupNoLotDRE")
     End Function
 
@@ -140,6 +141,7 @@ L0:
 
         On Error GoTo L0
         Dim asignerstocke As Boolean
+        Dim autresigne As Boolean
         Dim rssigne As DAO.Recordset
         Dim rsassocie As DAO.Recordset
         Dim numfse As Integer
@@ -206,8 +208,8 @@ L0:
                             numfse = rssigne("SDES_CODE").Value
 
                             'facture stockee
-                            asignerstocke = SecuriserFactureStockee(bdd, "stockage", rssigne("SDES_CODE").Value)
-                            If asignerstocke Then
+                            autresigne = SecuriserFactureStockee(bdd, "stockage", rssigne("SDES_CODE").Value)
+                            If autresigne Then
                                 numfse = 0
                                 If NullDonneZero(rssigne("SDES_NO_FSE_ASSOCIEE")) <> 0 Then
                                     numfse = NullDonneZero(rssigne("SDES_NO_FSE_ASSOCIEE"))
@@ -221,10 +223,12 @@ L0:
                                     If Not rsassocie.EOF Then
                                         If rsassocie("SDES_FSE_SIGNEE").Value And rsassocie("SDES_TYPE_FSE").Value = "D" Then
                                             ' ET LA DRE AUSSI
-                                            asignerstocke = SecuriserFactureStockee(bdd, "stockage", numfse)
+                                            autresigne = SecuriserFactureStockee(bdd, "stockage", numfse)
                                         End If
 
                                     End If
+                                    rsassocie.Close()
+                                    rsassocie = Nothing
 
                                 End If
                             End If
