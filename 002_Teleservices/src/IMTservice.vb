@@ -66,6 +66,7 @@ Public Module IMTservice
     End Function
 
     Public Sub interrogerMedecin(Optional ByVal methode As Structures_publiques_services.BasicCallbackMethode = Nothing, Optional ByVal frmSync As System.Windows.Forms.Form = Nothing)
+        If frmSync IsNot Nothing Then IMTservice.frmSync = frmSync
         Try
             Dim path_dl As String = My.Application.Info.DirectoryPath & "\TLSI\Reponses_IMT\"
 
@@ -218,13 +219,15 @@ Public Module IMTservice
                     PrintLine(98, "     </error>")
                     PrintLine(98, "</errors>")
                     FileClose(98)
-                    medecinIMT.message = errmsg
-                    gereErreur(methode)
                 End If
+                medecinIMT.message = errmsg
+                gereErreur(methode)
 
                 Exit Sub
             End Try
         Catch ex1 As System.ServiceModel.CommunicationObjectAbortedException
+            medecinIMT.message = ex1.Message
+            gereErreur(methode)
         Catch ex As CommunicationException
             Dim MsgErr As String = ex.Message
             ' A 500 ms ping tells a network outage apart from a service problem. A failed or
@@ -252,7 +255,7 @@ Public Module IMTservice
                 PrintLine(98, "</errors>")
                 FileClose(98)
             End If
-            ' Unlike the fault path, the callback always runs here, whatever directCall is.
+            ' As on the fault path, the callback always runs here, whatever directCall is.
             medecinIMT.message = MsgErr
             gereErreur(methode)
         Catch ex As ThreadAbortException
@@ -289,8 +292,8 @@ Public Module IMTservice
                     System.Threading.Thread.Sleep(200)
                 End While
             End If
-            ' This is the module-level frmSync; the parameter of the same name in
-            ' interrogerMedecin never reaches it. Invoke runs the callback on that form's thread
+            ' This is the module-level frmSync, which interrogerMedecin sets from its parameter
+            ' of the same name when one is given. Invoke runs the callback on that form's thread
             ' and waits for it.
             If frmSync Is Nothing Then
                 methode()
