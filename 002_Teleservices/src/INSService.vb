@@ -589,6 +589,7 @@ Public Module INSservice
                             beneficiaire = Create_beneficiaireINS(ServiceCommon.nom_usuel)
 
                             rech = New rechercherInsAvecCarteVitale(assertions, lps, ServiceCommon.CreateMessageID(), bam, beneficiaire)
+                            newContentINS = ServiceCommon.SerializeContenuToString(rech.RECVITALE, "https://qualiflps.services-ps.ameli.fr/lps")
                             If DeclareCS32.GetPrivateProfileInt("agrement", "injectionINS2", 0, tcecini) = 1 Then
                                 Try
                                     service.rechercherInsAvecCarteVitale(rech)
@@ -1082,6 +1083,7 @@ Public Module INSservice
 
                 If annee = "" Or Not IsNumeric(annee) Then
                     teleservices_librairie.afficherPopUp("Annee de naissance obligatoire ou incorrect ")
+                    annee = ""
                 End If
 
             Loop
@@ -1092,11 +1094,12 @@ Public Module INSservice
         ' Unknown month and day give 31 December.
         If tabDate(1) = "00" And tabDate(2) = "00" Then ' mois inconnu, jour 31 mois encours
             mois = "12"
-            jour = "31 "
+            jour = "31"
         ElseIf tabDate(1) = "00" Then 'mois inconnu
             mois = "01"
-
+            jour = tabDate(2)
         ElseIf tabDate(2) = "00" Then 'jour inconnu
+            mois = tabDate(1)
             jour = "01"
         Else
             mois = tabDate(1)
