@@ -303,6 +303,11 @@ Public Module accesAdr
         'initialisation des infos utiles:
 
         ADR_infos.codeSituationParticuliere = ""
+        ADR_infos.codeSituation = ""
+        ADR_infos.codeAld = ""
+        ADR_debutCouverture = ""
+        ADR_finCouverture = ""
+        ADR_infosComplementaires.PieceJustificative = ""
         ADR_infosComplementaires.Num_OrganismeComplementaire = ""
         ADR_infosComplementaires.ServiceSTS = ""
         ADR_infosComplementaires.Mode_AMC = ""
@@ -559,10 +564,14 @@ Public Module accesAdr
                         ' 15/03/2024, a period from 01/03/2024 to 15/03/2024 is current. When
                         ' several periods are current, the last one in the document wins.
                         If DateDiff(DateInterval.Day, ADR_refDate, DateDebut) <= 0 AndAlso DateDiff(DateInterval.Day, ADR_refDate, DateFin) >= 0 Then
-                            ' PadLeft turns "1" into "01" and an empty code into "00". Only the
-                            ' codes listed in situationParticuliereValide pass the check at the
-                            ' end.
-                            ADR_infos.codeSituationParticuliere = codeSitPart.PadLeft(2, "0")
+                            ' PadLeft turns "1" into "01". An empty or zero code, which means no
+                            ' situation, is stored as "". Only the codes listed in
+                            ' situationParticuliereValide pass the check at the end.
+                            If getSituationParticuliereText(codeSitPart) = "aucune" Then
+                                ADR_infos.codeSituationParticuliere = ""
+                            Else
+                                ADR_infos.codeSituationParticuliere = codeSitPart.PadLeft(2, "0")
+                            End If
                         End If
 
                     ElseIf champsCumules = "PERIODESDROITSAMO" Then
@@ -1231,6 +1240,17 @@ Public Module accesAdr
                 Log("exception dans la appeler ADR  : " & ex1.Message & " " & ex1.InnerException.Message & " " & ex1.StackTrace)
                 message = "exception dans la appeler ADR  : " & ex1.Message & " " & ex1.InnerException.Message & " " & ex1.StackTrace
             End If
+            statutAdr = statutAdrType.EnErreur
+            Structures_publiques_services.erreurAdr = adrErreurType.ErreurDeCommunication
+            Structures_publiques_services.texteErreurADR = message
+            If synchronizingObject Is Nothing Then
+                If methode IsNot Nothing Then
+                    methode()
+                End If
+            Else
+                adr_thread_exited_on_form_thread_callback = New BasicCallbackMethode(AddressOf adr_thread_exited_on_form_thread_Erreur)
+                synchronizingObject.Invoke(adr_thread_exited_on_form_thread_callback)
+            End If
             Exit Sub
 
         End Try
@@ -1298,6 +1318,7 @@ Public Module accesAdr
 
                 ' The exit handler is only wired for the asynchronous path. The synchronous path
                 ' parses the response itself after Join.
+                RemoveHandler AdrService.adr_exit, AddressOf adr_thread_exited
                 AddHandler AdrService.adr_exit, AddressOf adr_thread_exited
                 synchronizingObject = parametresAdr.synchronizingObject
 
