@@ -207,19 +207,20 @@ Public Module CryptoUtil
         CreateKeyAndIV_From_PublicKey(algorithm, publicKey, key, IV)
 
         'Chiffrement
-        Dim encryptor As ICryptoTransform = algorithm.CreateEncryptor(key, IV)
+        Dim encryptor As ICryptoTransform = algorithm.CreateEncryptor(algorithm.Key, IV)
         Dim encrypted_data As Byte() = EncryptBytes(data, encryptor)
 
         'On prépare la longueur totale du tableau final.
         Dim total_milange_salt_donnees_chiffrees As Byte() =
-            New Byte(IV.Length + encrypted_data.Length - 1) {}
+            New Byte(key.Length + IV.Length + encrypted_data.Length - 1) {}
 
         'On mélange le tout :
         'Si vous avez bien compris la structure du résultat que vous visez,
         'lisez ceci :
 
-        System.Buffer.BlockCopy(IV, 0, total_milange_salt_donnees_chiffrees, 0, IV.Length)
-        System.Buffer.BlockCopy(encrypted_data, 0, total_milange_salt_donnees_chiffrees, IV.Length, encrypted_data.Length)
+        System.Buffer.BlockCopy(key, 0, total_milange_salt_donnees_chiffrees, 0, key.Length)
+        System.Buffer.BlockCopy(IV, 0, total_milange_salt_donnees_chiffrees, key.Length, IV.Length)
+        System.Buffer.BlockCopy(encrypted_data, 0, total_milange_salt_donnees_chiffrees, key.Length + IV.Length, encrypted_data.Length)
 
         Return total_milange_salt_donnees_chiffrees
         'fonction renvoyant le tableau d'octets final qui servira à stocker le tout.
@@ -333,8 +334,13 @@ Public Module CryptoUtil
         Dim length As Integer = passphrase.Length
         Dim passwd(length - 1) As Byte
         passwd = New Byte(length) {}
-        Marshal.Copy(Marshal.SecureStringToGlobalAllocAnsi(passphrase), passwd, 0, length)
-        DeriveKeyAndIV_MD5(passwd, salt, key, iv)
+        Dim ptr As IntPtr = Marshal.SecureStringToGlobalAllocAnsi(passphrase)
+        Try
+            Marshal.Copy(ptr, passwd, 0, length)
+            DeriveKeyAndIV_MD5(passwd, salt, key, iv)
+        Finally
+            Marshal.ZeroFreeGlobalAllocAnsi(ptr)
+        End Try
     End Sub
 
     Private Sub DeriveKeyAndIV_MD5(password() As Byte, salt() As Byte, ByRef key As Byte(), ByRef iv As Byte())
