@@ -303,7 +303,7 @@ Public Module SMTPUtil
             OutilsCommunication.Log("RemoteCertificateNameMismatch " + certificate.Subject)
             Return False
         End If
-        If sender.host.contains("mssante.fr") Then
+        If sender.host.contains("mssante.fr") And erreursSsl = SslPolicyErrors.RemoteCertificateChainErrors Then
             Return True
         End If
         If erreursSsl = SslPolicyErrors.RemoteCertificateChainErrors Then
@@ -417,6 +417,7 @@ Public Module SMTPUtil
             If parametresSmtp.piecesJointes IsNot Nothing Then
                 For i = 0 To parametresSmtp.piecesJointes.Count - 1
                     If Not addAttachment(m, parametresSmtp.piecesJointes(i), parametresSmtp, compresseRequis) Then
+                        m.Dispose()
                         Return False
                     End If
                 Next
@@ -425,7 +426,10 @@ Public Module SMTPUtil
                 parametresSmtp.fluxATransmettre.Position = 0
                 Dim fichierJoint As New accesMSSante.pieceJointe With {.nomPiece = parametresSmtp.nomFichierJoint,
                     .contenu = StreamUtil.GetBytesFromStream(parametresSmtp.fluxATransmettre)}
-                If Not addAttachment(m, fichierJoint, parametresSmtp, compresseRequis) Then Return False
+                If Not addAttachment(m, fichierJoint, parametresSmtp, compresseRequis) Then
+                    m.Dispose()
+                    Return False
+                End If
             End If
 
             m.Subject = parametresSmtp.sujetMessage
@@ -446,9 +450,11 @@ Public Module SMTPUtil
             If parametresSmtp.accuseDeReception Then m.Headers.Add("Disposition-Notification-To", adresseExpediteur)
 
 
-            client.Send(m)
-
-            m.Dispose()
+            Try
+                client.Send(m)
+            Finally
+                m.Dispose()
+            End Try
             Return True
 
         Catch ex As Exception
@@ -456,7 +462,7 @@ Public Module SMTPUtil
                 ex.Message.Contains("Message submission rate for this client has exceeded the configured limit")) And allowRetry Then
                 'réinitialisation du ClientSMTP
                 initialiserClientSMTP(client.Host, client.Port, adresseExpediteur, client.Credentials, client.EnableSsl)
-                Return envoyerSMTP(parametresSmtp, False)
+                Return envoyerSMTP(parametresSmtp, False, afficherMessages)
             End If
             Dim str As String
             If ex.InnerException Is Nothing Then
