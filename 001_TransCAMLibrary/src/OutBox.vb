@@ -901,9 +901,9 @@ err_ppositionbouton:
             li = e.RowIndex
             rsListeLot.FindFirst("env_code = " + Format(Val(Listelot.Rows(e.RowIndex).Cells(0).Value), "0"))
             signfse = New SignFSE
-            ' Show loads the form before its fields are set. It is hidden again because ShowDialog
-            ' cannot open a form that is already visible.
-            signfse.Show()
+            ' The fields are set before ShowDialog loads the form; its Load ticks Ckfs1 in this
+            ' mode. (Showing it first and hiding it again left it disabled by its own ShowDialog
+            ' under Mono.)
             signfse.ModeRechercheLot = 1
             signfse.cNoLot.Text = rsListeLot.Fields("ENV_CODE").Value
             signfse.cDateFSE.Text = ""
@@ -911,8 +911,6 @@ err_ppositionbouton:
             signfse.cNoSS.Text = ""
             signfse.cPatient.Text = ""
 
-            signfse.Ckfs1.Checked = True
-            signfse.Hide()
             signfse.ShowDialog()
             signfse = Nothing
         End If

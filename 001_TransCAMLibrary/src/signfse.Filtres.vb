@@ -323,9 +323,10 @@ Partial Class SignFSE
         Call LoadPraticien()
         Call LoadFS()
 
-        ' In batch search mode the first practitioner entry is selected.
+        ' In batch search mode the first practitioner entry is selected and every state shown.
         If ModeRechercheLot = 1 Then
             comboPrat.SelectedIndex = 0
+            Ckfs1.Checked = True
         End If
 
         ' Automatic selection runs at load unless selectauto is 0. Any nonzero value counts as
