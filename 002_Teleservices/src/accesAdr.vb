@@ -988,6 +988,24 @@ Public Module accesAdr
 
     End Sub
 
+    ''' <summary>
+    ''' A call that stops before the service is asked: the error is written to the status fields
+    ''' and the caller is called back, on the form's own thread when one was given.
+    ''' </summary>
+    Private Sub signalerErreurAppel(ByVal message As String)
+        statutAdr = statutAdrType.EnErreur
+        Structures_publiques_services.erreurAdr = adrErreurType.ErreurDeCommunication
+        Structures_publiques_services.texteErreurADR = message
+        If synchronizingObject Is Nothing Then
+            If methode IsNot Nothing Then
+                methode()
+            End If
+        Else
+            adr_thread_exited_on_form_thread_callback = New BasicCallbackMethode(AddressOf adr_thread_exited_on_form_thread_Erreur)
+            synchronizingObject.Invoke(adr_thread_exited_on_form_thread_callback)
+        End If
+    End Sub
+
     Public Sub adr_thread_exited_on_form_thread()
         adrTimeOutTimer.Stop()
 
@@ -1209,19 +1227,8 @@ Public Module accesAdr
             ' notified without parsing. Invoke from the form's own thread runs the callback
             ' directly.
             If Trim(NIR_Assure) = "" Then
-                statutAdr = statutAdrType.EnErreur
-                Structures_publiques_services.erreurAdr = adrErreurType.ErreurDeCommunication
-                Structures_publiques_services.texteErreurADR = "Impossible d'appeler le service ADR : Nir assure non renseigné"
                 Log("Impossible d'appeler le service ADR : Nir assure non renseigné")
-                If synchronizingObject Is Nothing Then
-                    If methode IsNot Nothing Then
-                        methode()
-                    End If
-                Else
-
-                    adr_thread_exited_on_form_thread_callback = New BasicCallbackMethode(AddressOf adr_thread_exited_on_form_thread_Erreur)
-                    synchronizingObject.Invoke(adr_thread_exited_on_form_thread_callback)
-                End If
+                signalerErreurAppel("Impossible d'appeler le service ADR : Nir assure non renseigné")
 
                 Exit Sub
 
@@ -1240,17 +1247,7 @@ Public Module accesAdr
                 Log("exception dans la appeler ADR  : " & ex1.Message & " " & ex1.InnerException.Message & " " & ex1.StackTrace)
                 message = "exception dans la appeler ADR  : " & ex1.Message & " " & ex1.InnerException.Message & " " & ex1.StackTrace
             End If
-            statutAdr = statutAdrType.EnErreur
-            Structures_publiques_services.erreurAdr = adrErreurType.ErreurDeCommunication
-            Structures_publiques_services.texteErreurADR = message
-            If synchronizingObject Is Nothing Then
-                If methode IsNot Nothing Then
-                    methode()
-                End If
-            Else
-                adr_thread_exited_on_form_thread_callback = New BasicCallbackMethode(AddressOf adr_thread_exited_on_form_thread_Erreur)
-                synchronizingObject.Invoke(adr_thread_exited_on_form_thread_callback)
-            End If
+            signalerErreurAppel(message)
             Exit Sub
 
         End Try
