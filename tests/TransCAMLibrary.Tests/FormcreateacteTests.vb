@@ -14,16 +14,7 @@ Public Class FormcreateacteTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
         Try
             Using base As New BaseDeTest()
-                structures_publiques_librairie.tcecini = IO.Path.Combine(base.Dossier, "tcsoin.ini")
-                ' The CPS's situation: convention 1, specialty 01, zone 10.
-                structures_publiques_cps.situec = 1
-                structures_publiques_cps.situcps(1).Fields = New String(20) {}
-                structures_publiques_cps.situcps(1).Fields(12) = "1"
-                structures_publiques_cps.situcps(1).Fields(13) = "01"
-                structures_publiques_cps.situcps(1).Fields(14) = "10"
-                SPrestLib.SP_Rs = bdd.OpenRecordset("select * from prestations", DAO.RecordsetTypeEnum.dbOpenSnapshot)
-                ' The euro price tables, as the library's start chooses them by default (devisetrans 2).
-                declare32.posteuro = "e"
+                PreparerLaSaisie(base)
                 Dim prive = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
                 Using fenetre As New Formcreateacte()
                     fenetre.Show()
@@ -60,14 +51,7 @@ Public Class FormcreateacteTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
         Try
             Using base As New BaseDeTest()
-                structures_publiques_librairie.tcecini = IO.Path.Combine(base.Dossier, "tcsoin.ini")
-                structures_publiques_cps.situec = 1
-                structures_publiques_cps.situcps(1).Fields = New String(20) {}
-                structures_publiques_cps.situcps(1).Fields(12) = "1"
-                structures_publiques_cps.situcps(1).Fields(13) = "01"
-                structures_publiques_cps.situcps(1).Fields(14) = "10"
-                SPrestLib.SP_Rs = bdd.OpenRecordset("select * from prestations", DAO.RecordsetTypeEnum.dbOpenSnapshot)
-                declare32.posteuro = "e"
+                PreparerLaSaisie(base)
                 bdd.Execute("INSERT INTO prestadiv (codeprestation, SDSMG) VALUES ('ZZB', True)")
                 Dim prive = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
                 Using fenetre As New Formcreateacte()
@@ -86,5 +70,21 @@ Public Class FormcreateacteTests
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The state the act window reads: the base's ini file, the CPS's situation (convention 1,
+    ''' specialty 01, zone 10), the act list and the euro price tables, as the library's start
+    ''' chooses them by default (devisetrans 2).
+    ''' </summary>
+    Private Shared Sub PreparerLaSaisie(base As BaseDeTest)
+        structures_publiques_librairie.tcecini = IO.Path.Combine(base.Dossier, "tcsoin.ini")
+        structures_publiques_cps.situec = 1
+        structures_publiques_cps.situcps(1).Fields = New String(20) {}
+        structures_publiques_cps.situcps(1).Fields(12) = "1"
+        structures_publiques_cps.situcps(1).Fields(13) = "01"
+        structures_publiques_cps.situcps(1).Fields(14) = "10"
+        SPrestLib.SP_Rs = bdd.OpenRecordset("select * from prestations", DAO.RecordsetTypeEnum.dbOpenSnapshot)
+        declare32.posteuro = "e"
     End Sub
 End Class
