@@ -67,9 +67,9 @@ Partial Public Class SignFSE
             End If
 
             PrintLine(1, vbCrLf & "Praticien")
-            PrintLine(1, "     Praticien : " & Trim(rechercheFSE.Fields("nomps").Value) & " " & Trim(rechercheFSE.Fields("prenomps").Value))
-            PrintLine(1, "     No praticien : " & Trim(rechercheFSE.Fields("noidentnat").Value))
-            PrintLine(1, "     No de facturation praticien : " & Trim(rechercheFSE.Fields("noidentfac").Value) & Trim(rechercheFSE.Fields("cleidentfac").Value))
+            PrintLine(1, "     Praticien : " & Trim(NullDonneVide(rechercheFSE.Fields("nomps"))) & " " & Trim(NullDonneVide(rechercheFSE.Fields("prenomps"))))
+            PrintLine(1, "     No praticien : " & Trim(NullDonneVide(rechercheFSE.Fields("noidentnat"))))
+            PrintLine(1, "     No de facturation praticien : " & Trim(NullDonneVide(rechercheFSE.Fields("noidentfac"))) & Trim(NullDonneVide(rechercheFSE.Fields("cleidentfac"))))
 
             PrintLine(1, vbCrLf & "Facture  ")
             ' A nonzero FSE batch number takes precedence over a DRE batch number. When neither is

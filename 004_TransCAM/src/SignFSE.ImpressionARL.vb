@@ -61,9 +61,9 @@ Partial Friend Class SignFSE
                 End Select
             End If
             PrintLine(1, vbNewLine & "Praticien")
-            PrintLine(1, "     " & "Praticien : " & Trim(rs2.Fields("nomps").Value) & " " & Trim(rs2.Fields("prenomps").Value))
-            PrintLine(1, "     " & "No praticien : " & Trim(rs2.Fields("noidentnat").Value))
-            PrintLine(1, "     " & "No de facturation praticien : " & Trim(rs2.Fields("noidentfac").Value) & Trim(rs2.Fields("cleidentfac").Value))
+            PrintLine(1, "     " & "Praticien : " & Trim(NullDonneVide(rs2.Fields("nomps"))) & " " & Trim(NullDonneVide(rs2.Fields("prenomps"))))
+            PrintLine(1, "     " & "No praticien : " & Trim(NullDonneVide(rs2.Fields("noidentnat"))))
+            PrintLine(1, "     " & "No de facturation praticien : " & Trim(NullDonneVide(rs2.Fields("noidentfac"))) & Trim(NullDonneVide(rs2.Fields("cleidentfac"))))
             PrintLine(1, vbNewLine & "Facture  ")
             ' A nonzero FSE batch number marks an FSE; otherwise a non-empty DRE batch number
             ' marks a DRE. With neither, no Type line is printed.
@@ -228,17 +228,17 @@ Partial Friend Class SignFSE
             ' FISIpad.exe in the application folder takes precedence over Notepad. Window style 3
             ' opens the editor maximized with focus.
             If Dir(My.Application.Info.DirectoryPath & "\" & "FISIpad.exe", vbNormal) <> "" Then
-                Call Shell(My.Application.Info.DirectoryPath & "\" & "FISIpad.exe " & strrep & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", 3)
+                Call Shell("""" & My.Application.Info.DirectoryPath & "\" & "FISIpad.exe"" """ & strrep & "\ARL_" & VB6.Format(nofse, "00000000") & ".log""", 3)
             Else
-                Call Shell("notepad.exe " & strrep & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", 3)
+                Call Shell("notepad.exe """ & strrep & "\ARL_" & VB6.Format(nofse, "00000000") & ".log""", 3)
             End If
         Else
             ' With no matching row, a report left by an earlier run is still shown if it exists.
             If Dir(strrep & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", vbNormal) <> "" Then
                 If Dir(My.Application.Info.DirectoryPath & "\" & "FISIpad.exe", vbNormal) <> "" Then
-                    Call Shell(My.Application.Info.DirectoryPath & "\" & "FISIpad.exe " & strrep & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", 3)
+                    Call Shell("""" & My.Application.Info.DirectoryPath & "\" & "FISIpad.exe"" """ & strrep & "\ARL_" & VB6.Format(nofse, "00000000") & ".log""", 3)
                 Else
-                    Call Shell("notepad.exe " & strrep & "\ARL_" & VB6.Format(nofse, "00000000") & ".log", 3)
+                    Call Shell("notepad.exe """ & strrep & "\ARL_" & VB6.Format(nofse, "00000000") & ".log""", 3)
                 End If
             Else
                 ' A nonzero invoice number means the invoice was removed from the database. Zero

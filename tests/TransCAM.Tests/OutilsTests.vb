@@ -171,7 +171,7 @@ Public Class OutilsTests
     End Sub
 
     ''' <summary>The process whose command line fits, once it has started (Nothing after 5 s).</summary>
-    Private Shared Function Attendre(convient As Func(Of String, Boolean)) As Process
+    Friend Shared Function Attendre(convient As Func(Of String, Boolean)) As Process
         Dim trouve As Process = Nothing
         For i = 1 To 50
             trouve = Process.GetProcesses().FirstOrDefault(Function(p) convient(LigneDeCommande(p)))

@@ -68,6 +68,23 @@ Public Class TransmissionTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Impression ARL of an invoice whose practitioner the base no longer holds writes its report
+    ''' with the practitioner's lines, blank, and opens it in the viewer beside the program.
+    ''' </summary>
+    <Fact>
+    Public Sub TheArlReportKeepsThePractitionerLinesOfAnInvoiceWithoutOne()
+        Using base As New BaseDeTest(), ecran As New SignFSE()
+            Dim no = Stockage.CreerStockage(accesbd32.bdd, "stockage", New Stockage.descsto With {.datfse = #1/10/2026#, .nompatient = "DURAND", .typefs = "E"})
+            ecran.ImprimerARL(no)
+            Dim dossier = IO.Path.GetDirectoryName(GetType(SignFSE).Assembly.Location)
+            Dim visionneuse = OutilsTests.Attendre(Function(ligne) ligne.Contains("FISIpad.exe" & vbNullChar & dossier & "\Log\ARL_" & no.ToString("00000000") & ".log"))
+            Assert.NotNull(visionneuse)
+            visionneuse.Kill()
+            Assert.Contains("No de facturation praticien : " & vbCrLf, IO.File.ReadAllText(IO.Path.Combine(dossier, "Log", "ARL_" & no.ToString("00000000") & ".log")))
+        End Using
+    End Sub
+
     ' The library's host: the program's own for the ARL's screen; the other calls are only noted.
     Private Class HoteDesArl
         Inherits HoteDeTest
