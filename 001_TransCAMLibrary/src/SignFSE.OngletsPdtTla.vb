@@ -228,8 +228,7 @@ Partial Public Class SignFSE
 
     Private Sub Fisigrille1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ListeFS.KeyPress
         Static AnnulerSup As String
-        ' Any error here, such as no selected cell or an empty recordset, jumps to the end without
-        ' a message.
+        ' Any error here, such as no selected cell or an empty recordset, ends with a message.
         On Error GoTo 1
 
         ' AnnulerSup is Static, so keystrokes build up across calls. Only the last 9 characters
@@ -246,7 +245,9 @@ Partial Public Class SignFSE
             rsfse.Fields("SDES_ANNULEE").Value = True
             rsfse.Update(1, False)
         End If
+        Exit Sub
 1:
+        MsgBox("La facture n'a pas pu être annulée." & vbCrLf & Err.Description, MsgBoxStyle.Exclamation, "TransCAM")
     End Sub
 
     Private Sub listefs_RowColChange(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -294,6 +294,7 @@ Partial Friend Class SignFSE
         End If
         Exit Sub
 eericas:
+        MsgBox("La facture n'a pas pu être annulée." & vbCrLf & Err.Description, MsgBoxStyle.Exclamation, "TransCAM")
     End Sub
 	
 	Private Sub listefs_RowColChange(ByVal sender As System.Object, ByVal e As System.EventArgs)
