@@ -226,10 +226,10 @@ pas_de_facture:
                 bSelectChange = False
                 Call LoadFS()
                 ListeFS.ClearSelection()
-                Call PositionnerBoutons(False)
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
             End If
         End If
+        Call PositionnerBoutons(False)
 
     End Sub
 

@@ -2001,7 +2001,7 @@ erreur:
         If typeTLA = eConfigTLA.eConfigTLA_130 Then
             For pointeur_facture = 0 To listeSelected.Count - 1
                 If listeSelected(pointeur_facture) = True Then
-                    If rsfse.Fields("SDES_TYPE_FACTURE").Value = 2 Then
+                    If rsfse.Fields("SDES_TYPE_FACTURE").Value = 2 Or NullDonneZero(rsfse.Fields("SDES_NO_DRE_ASSOCIEE")) <> 0 Then
                         MsgBox("Le TLA connecté est un TLA 1.3x et ne permet pas de charger des DRE." & vbCrLf & vbCrLf & _
                                "Vous devez désélectionner les FSE+DRE et les DRE seules pour effectuer le chargement.", MsgBoxStyle.Exclamation, "TransCAM")
                         Exit Sub
@@ -2095,6 +2095,10 @@ erreur:
                             LaDre.Update()
                         End If
                     End If
+                    LaDre.Close()
+                    LaDre = Nothing
+                    stockagedesRs.Close()
+                    stockagedesRs = Nothing
                 ElseIf (rsfse.Fields("SDES_TYPE_FACTURE").Value = 1 And NullDonneZero(rsfse.Fields("SDES_NO_DRE_ASSOCIEE")) = 0) _
                 Or (rsfse.Fields("SDES_TYPE_FACTURE").Value = 2 And NullDonneZero(rsfse.Fields("SDES_NO_FSE_ASSOCIEE")) = 0) Then
                     'FSE-ou-DRE sans association
@@ -2126,6 +2130,10 @@ erreur:
                             End If
                         End If
                     End If
+                End If
+                If stockagefseRs IsNot Nothing Then
+                    stockagefseRs.Close()
+                    stockagefseRs = Nothing
                 End If
             End If
             rsfse.MoveNext()
@@ -2230,10 +2238,12 @@ erreur:
         Select Case EchangeCPSok()
             Case -1
                 MsgBox("Vous devez insérer votre CPS avant de lancer ce traitement", MsgBoxStyle.Exclamation, "TransCAM")
+                rpraticien.Close()
                 Exit Function
             Case -2
                 MsgBox("Impossible de prendre en compte le changement de CPS :" & vbCrLf & _
                        "vous devez saisir un code porteur valide", MsgBoxStyle.Exclamation, "TransCAM")
+                rpraticien.Close()
                 Exit Function
         End Select
 
@@ -2242,6 +2252,7 @@ erreur:
             ' The terminal is verified here, so an unregistered or changed terminal stops the
             ' process.
             MsgBox("Le TLA connecté ne permet pas d'effectuer cette opération.", MsgBoxStyle.Exclamation, "TransCAM")
+            rpraticien.Close()
             Exit Function
         End If
 

@@ -1205,7 +1205,7 @@ Public Module Interface_entree_cps
 
                 If typeTLA = TLAmod.eConfigTLA.eConfigTLA_130 Then
                     ' With TLA 1.30 only invoices of type 1 with no associated DRE are listed.
-                    If rsfse.Fields.Item("SDES_TYPE_FACTURE").Value = 1 And rsfse.Fields.Item("SDES_NO_DRE_ASSOCIEE").Value = 0 Then  ' uniquement les non dre de la TLA 1.30
+                    If rsfse.Fields.Item("SDES_TYPE_FACTURE").Value = 1 And interface_entree_generale_librairie.NullDonneZero(rsfse.Fields.Item("SDES_NO_DRE_ASSOCIEE")) = 0 Then  ' uniquement les non dre de la TLA 1.30
 
                         listeFseTLA.Add(i)
 

@@ -23,7 +23,7 @@ Partial Friend Class SignFSE
 			' On a 1.3x terminal, a claim must also be type 1 with no associated DRE.
 			If NullDonneZero(rsfse.Fields("SDES_ETAT_TLA")) = 0 And Not rsfse.Fields("SDES_ANNULEE").Value Then
 				If typeTLA = eConfigTLA.eConfigTLA_130 Then
-					If (rsfse.Fields("SDES_TYPE_FACTURE").Value = 1 And rsfse.Fields("SDES_NO_DRE_ASSOCIEE").Value = 0) Then
+					If (rsfse.Fields("SDES_TYPE_FACTURE").Value = 1 And NullDonneZero(rsfse.Fields("SDES_NO_DRE_ASSOCIEE")) = 0) Then
 						ListeFS.Rows(comptefse).Cells(7).Value = "Oui"
 						ListeFS.Rows(comptefse).Cells(7).Style.BackColor = Color.LightGreen
 					End If
@@ -86,15 +86,24 @@ Partial Friend Class SignFSE
 			Select Case resultatechangecps
 				Case -1
 					MsgBox("Vous devez insérer votre CPS avant de lancer ce traitement", MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "TransCAM")
+					rs.Close()
+					rs = Nothing
+					PositionnerBoutons(False)
 					Exit Sub
 				Case -2
 					MsgBox("Impossible de prendre en compte le changement de CPS :" & vbNewLine & "vous devez saisir un code porteur valide", MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "TransCAM")
+					rs.Close()
+					rs = Nothing
+					PositionnerBoutons(False)
 					Exit Sub
 			End Select
 
 			'V1.16 : on vérifie que le TLA permet de lire le praticien courant
 			If TLA_FonctionsAutorisees(rsPraticien.Fields("idps").Value, True, True) < 1 Then
 				MsgBox("Le TLA connecté ne permet pas d'effectuer cette opération.", MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "TransCAM")
+				rs.Close()
+				rs = Nothing
+				PositionnerBoutons(False)
 				Exit Sub
 			End If
 			'Sauf si v1.3x, on vérifie que le praticien connecté permet d'accéder aux données du praticien demandé
@@ -110,6 +119,7 @@ Partial Friend Class SignFSE
 					If MsgBox(ss, vbQuestion + vbYesNo, "TransCAM") = vbNo Then
 						rs.Close()
 						rs = Nothing
+						PositionnerBoutons(False)
 						Exit Sub
 					End If
 				End If
@@ -176,7 +186,7 @@ Partial Friend Class SignFSE
 			If typeTLA = eConfigTLA.eConfigTLA_130 Then
 				For parcoursfse = 0 To ListeFS.Rows.Count - 1 Step 1 'on scanne les factures choisies
 					If ListeFS.Rows(parcoursfse).Cells(7).Value = "Oui" Then 'pour chaque facture  sélectionnée
-						If rsfse.Fields("SDES_TYPE_FACTURE").Value = 2 Then 'l'électeur a choisi une DRE
+						If rsfse.Fields("SDES_TYPE_FACTURE").Value = 2 Or NullDonneZero(rsfse.Fields("SDES_NO_DRE_ASSOCIEE")) <> 0 Then 'l'électeur a choisi une DRE
 							MsgBox("Le TLA connecté est un TLA 1.3x et ne permet pas de charger des DRE." & vbNewLine & vbNewLine & "Vous devez désélectionner les FSE+DRE et les DRE seules pour effectuer le chargement.", MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "TransCAM")
 							Exit Sub
 						End If
@@ -287,6 +297,12 @@ Partial Friend Class SignFSE
 							End If
 
 						End If
+						val0.Close()
+						val0 = Nothing
+						val1.Close()
+						val1 = Nothing
+						val2.Close()
+						val2 = Nothing
 
 					ElseIf (rsfse.Fields("SDES_TYPE_FACTURE").Value = 1 And NullDonneZero(rsfse.Fields("SDES_NO_DRE_ASSOCIEE")) = 0) _
 						Or _
@@ -340,6 +356,8 @@ Partial Friend Class SignFSE
 							End If
 
 						End If
+						val0.Close()
+						val0 = Nothing
 					End If
 				End If
 				rsfse.MoveNext()
@@ -355,6 +373,7 @@ Partial Friend Class SignFSE
 				val2.Close()
 				val2 = Nothing
 			End If
+			Me.Cursor = System.Windows.Forms.Cursors.Default
 
 			If typeTLA = eConfigTLA.eConfigTLA_130 Then
 				MsgBox("ATTENTION : Le TLA connecté est un TLA 1.3x : " & vbNewLine & vbNewLine & "Le chargement s'est effectué correctement mais certaines données confidentielles n'ont pas pu être chiffrées.", MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "TransCAM")
@@ -390,9 +409,11 @@ Partial Friend Class SignFSE
 			Select Case resultatechangecps
 				Case -1
 					MsgBox("Vous devez insérer votre CPS avant de lancer ce traitement", MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "TransCAM")
+					PositionnerBoutons(False)
 					Exit Sub
 				Case -2
 					MsgBox("Impossible de prendre en compte le changement de CPS :" & vbNewLine & "vous devez saisir un code porteur valide", MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "TransCAM")
+					PositionnerBoutons(False)
 					Exit Sub
 			End Select
 
@@ -414,6 +435,8 @@ Partial Friend Class SignFSE
 
 			Cursor.Current = System.Windows.Forms.Cursors.Default
 		End If
+
+		PositionnerBoutons(False)
 
 	End Sub
 
