@@ -255,6 +255,7 @@ pas_de_facture:
 
                     Next
                     TLAmod.chargerDansSimulateurTLA(rsfse, LignesCochees)
+                    Me.Cursor = Cursors.Default
                     bSelectChange = True
                 End If 'Sélection vide
 
@@ -460,8 +461,8 @@ pas_de_facture:
         If Not (GetPrivateProfileint("actualites", "aucune", 0, tcecini) = 1) Then
 
             ' The news page opens only when [actualites] dejavu is below the current year-week
-            ' value, formatted with "yyyyww".
-            If Not (GetPrivateProfileint("actualites", "dejavu", 0, tcecini) >= VB.Val(Microsoft.VisualBasic.Compatibility.VB6.Format(Now, "yyyyww"))) Then
+            ' value, formatted with "yyyyww"; both are compared with the week on two digits.
+            If Not (SemaineNormalisee(GetPrivateProfileint("actualites", "dejavu", 0, tcecini)) >= SemaineNormalisee(VB.Val(Microsoft.VisualBasic.Compatibility.VB6.Format(Now, "yyyyww")))) Then
                 pasactualites = False
 
                 Try

@@ -50,11 +50,11 @@ Partial Class SignFSE
         Dim X As Single = CSng(mimpgrid._PixelsToTwipsX(eventArgs.X))
         Dim Y As Single = CSng(mimpgrid._PixelsToTwipsY(eventArgs.Y))
 
-        Dim Dialog As New paramSelections
         ' Only a right-click opens the selection settings dialog. The TLA or PDT mode follows the
         ' active tab. Both first-init flags are then cleared so Initselect rebuilds the selection
         ' for both tabs.
         If Button = 2 Then
+            Dim Dialog As New paramSelections
             If InStr(1, Tabstrip1.SelectedTab.Text, "TLA") Then
                 Dialog.Mode = paramSelections.e_Mode.FACT_TLA
             Else
@@ -229,6 +229,12 @@ Partial Class SignFSE
         Timer1.Enabled = True
         bSelectChange = True
     End Sub
+
+    ' Ramène un tampon annee+semaine sur six chiffres (semaine sur deux chiffres).
+    Private Function SemaineNormalisee(ByVal tampon As Integer) As Integer
+        If tampon < 100000 Then Return (tampon \ 10) * 100 + (tampon Mod 10)
+        Return tampon
+    End Function
 
     Private Sub SignFSE_DoubleClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.DoubleClick
         Call WebBrowser1.Navigate(New System.Uri("http://www.actualites.example/" & VB6.Format(Now, "yyyyww") & ".htm"))

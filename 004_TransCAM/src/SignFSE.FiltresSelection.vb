@@ -152,6 +152,8 @@ Partial Friend Class SignFSE
                 rsfse.MoveNext()
             Next
 
+            Me.Cursor = System.Windows.Forms.Cursors.Default
+
             ' True is -1 in VB, the same value the date and Ckfs1 handlers assign.
             bSelectChange = True
         End If
@@ -226,10 +228,12 @@ Partial Friend Class SignFSE
         LoadFS()
         Me.ListeFS.ClearSelection()
         Call PositionnerBoutons(False)
+        Timer1.Enabled = True
+        bTrans.Enabled = True
         If GetPrivateProfileint("actualites", "aucune", 0, donfds.tcecini) = 1 Then Exit Sub ' si pas de verif site
         ' The stamp is the four-digit year followed by the week number, read as a number. The news
         ' is skipped while the stored dejavu value is at least the current stamp.
-        If GetPrivateProfileint("actualites", "dejavu", 0, donfds.tcecini) >= Val(VB6.Format(Now, "yyyyww")) Then Exit Sub 'pas plus d'une fois par semaine
+        If SemaineNormalisee(GetPrivateProfileint("actualites", "dejavu", 0, donfds.tcecini)) >= SemaineNormalisee(Val(VB6.Format(Now, "yyyyww"))) Then Exit Sub 'pas plus d'une fois par semaine
 
 
         ' Chargement des news
@@ -324,6 +328,7 @@ Partial Friend Class SignFSE
             End If
             fenprefs.ShowDialog()
 
+            fenprefs.Dispose()
             fenprefs = Nothing
 
             ' Both flags are reset, whichever tab opened the dialog, before Initselect runs.
@@ -333,6 +338,7 @@ Partial Friend Class SignFSE
 
             Initselect()
         End If
+        If Not fenprefs Is Nothing Then fenprefs.Dispose()
 
     End Sub
 
@@ -508,6 +514,12 @@ Partial Friend Class SignFSE
 		bSelectChange = True
 	End Sub
 	
+	' Ramène un tampon annee+semaine sur six chiffres (semaine sur deux chiffres).
+	Private Function SemaineNormalisee(ByVal tampon As Integer) As Integer
+		If tampon < 100000 Then Return (tampon \ 10) * 100 + (tampon Mod 10)
+		Return tampon
+	End Function
+
 	Private Sub SignFSE_DoubleClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.DoubleClick
 		WebBrowser1.Navigate(New Uri("http://www.actualites.example/" & VB6.Format(Now, "yyyyww") & ".htm"))
 	End Sub
