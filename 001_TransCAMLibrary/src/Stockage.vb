@@ -135,12 +135,13 @@ Public Module Stockage
             rs.Close()
             rs = Nothing
             CreerStockage = retour
-            ' The row has already been written when this check runs. The caller only receives 0
-            ' instead of the code.
+            ' The row has already been written when this check runs, so it is deleted again and
+            ' the caller receives 0 instead of the code.
             If retour > 999999999 Then
                 MsgBox("Impossible de stocker la feuille de soins : numéro de FSE supérieur à 999999999." & vbCrLf &
                        "Vous devez créer une deuxième base de données TransCAM.", vbCritical, "TransCAM")
                 CreerStockage = 0
+                SupprimerStockage(db, racine_table, retour)
             End If
         Catch ex As Exception
             erreur("Erreur dans la fonction CreerStockage " & ex.ToString & vbCrLf & ex.StackTrace)
@@ -435,6 +436,9 @@ errsecurfacstock:
                 rs = Nothing
                 Exit Function
             End If
+            rs.Close()
+            rs = Nothing
+        Else
             rs.Close()
             rs = Nothing
         End If
@@ -890,6 +894,7 @@ changer_type_fse:
                         Try
                             DAODBEngine_definst.CommitTrans()
                         Catch
+                            GoTo erreur_base
                         End Try
                     End If
                 End If

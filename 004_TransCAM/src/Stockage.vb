@@ -156,11 +156,12 @@ Module Stockage
         t_des.Close()
         t_des = Nothing
         CreerStockage = tr
-        ' This check runs after Update, so the header row is already in the table when 0 is
+        ' This check runs after Update, so the header row is removed again before 0 is
         ' returned here.
         If tr > 999999999 Then
             MsgBox("Impossible de stocker la feuille de soins : numéro de FSE supérieur à 999999999." & vbCrLf & "Vous devez créer une deuxième base de données TransCAM.", MsgBoxStyle.Critical, "TransCAM")
             CreerStockage = 0
+            SupprimerStockage(db, racine_table, tr)
             Exit Function
         End If
         Exit Function
@@ -269,6 +270,8 @@ L0:
         t_prat = bdd.OpenRecordset("select * from praticien where idps = " & identtableprat, DAO.RecordsetTypeEnum.dbOpenDynaset)
         If t_prat.EOF Then
             MsgBox("Fonction SecuriserFactureStockee: enregistrement praticien courant non trouvé", MsgBoxStyle.Critical, "TransCAM")
+            t_prat.Close()
+            t_prat = Nothing
             Return False
         End If
         t_des = db.OpenRecordset("select * from " & racine_table & "_DES where SDES_CODE = " & no, DAO.RecordsetTypeEnum.dbOpenDynaset)
@@ -276,6 +279,13 @@ L0:
         If t_des.EOF Or t_sfse.EOF Then
             MsgBox("Fonction SecuriserFactureStockee: Impossible de trouver la facture à sécuriser dans le stockage", MsgBoxStyle.Critical, "TransCAM")
             SecuriserFactureStockee = False
+            t_prat.Close()
+            t_prat = Nothing
+            t_des.Close()
+            t_des = Nothing
+            t_sfse.Close()
+            t_sfse = Nothing
+            Exit Function
         End If
         ' The reader calls must run in this order: open the input zone, add the stored signed
         ' block, secure the invoice, wait, then read the result structure.
@@ -335,6 +345,13 @@ L0:
         If RepCalc <> 150 And RepCalc <> 160 Then
             MsgBox("Structure récupérée différente de 150 ou 160 dans SecuriserFactureStockee()", MsgBoxStyle.Critical, "Erreur RecupStruct")
             SecuriserFactureStockee = False
+            t_prat.Close()
+            t_prat = Nothing
+            t_des.Close()
+            t_des = Nothing
+            t_sfse.Close()
+            t_sfse = Nothing
+            Exit Function
         End If
         DAODBEngine_definst.BeginTrans()
         ' No On Error handler is active before this line. Errors raised earlier in the function
@@ -411,6 +428,9 @@ L0:
             End If
             tb.Close()
             tb = Nothing
+        Else
+            tb.Close()
+            tb = Nothing
         End If
         Return acteOriginal
     End Function
@@ -430,8 +450,8 @@ L0:
 
 
     ''' <summary>
-    ''' Returns -1 at the normal end and after the "not stored" warnings. Returns 0 when the reader
-    ''' call, the structure check or the save fails.
+    ''' Returns -1 at the normal end and after the FSE's "not stored" warning. Returns 0 when the
+    ''' reader call, the structure check, the DRE's copy or the save fails.
     ''' </summary>
     Function SignerFSEStockee(ByRef db As DAO.Database, ByVal racine_table As String, ByVal no As Integer) As Short
 
@@ -471,6 +491,10 @@ SignerFacture1:
         ss = FISISV_CommencerFSE()
         If TrapSSVError(ss, -1, "") Then
             SignerFSEStockee = 0
+            t_des.Close()
+            t_des = Nothing
+            t_sfse.Close()
+            t_sfse = Nothing
             Exit Function
         End If
         Do While Not t_sfse.EOF
@@ -617,7 +641,7 @@ SignerFacture1:
         If Not recsfse2.EOF Then
             While Not recsfse2.EOF
                 recsfse2.Delete()
-                recsfse2.MoveFirst()
+                recsfse2.MoveNext()
             End While
         End If
         recsfse2.Close()
@@ -639,6 +663,8 @@ SignerFacture1:
             MsgBox("Structure récupérée différente de 150, 151, 152, 160, 161 ou 162 dans SignerFSEStockee()", MsgBoxStyle.Critical, "Erreur RecupStruct")
             Log("Structure récupérée différente de 150, 151, 152, 160, 161 ou 162 dans SignerFSEStockee()")
             SignerFSEStockee = 0
+            t_des.Close()
+            t_des = Nothing
             GoTo SortieSignerStockee
         End If
 
@@ -715,6 +741,10 @@ SignerFacture1:
                         End If
                         MsgBox("Structure récupérée différente de 160, 161 ou 162 dans SignerFSEStockee()", MsgBoxStyle.Critical, "Erreur RecupStruct")
                         SignerFSEStockee = 0
+                        recsfse2.Close()
+                        recsfse2 = Nothing
+                        t_des.Close()
+                        t_des = Nothing
                         GoTo SortieSignerStockee
                     End If
                     ceriSTRUCT = InterfaceSSV.SSVBuffer2Bloc(resstr.Value)
@@ -733,11 +763,18 @@ SignerFacture1:
                         style = MsgBoxStyle.Exclamation
                         message = "La DRE N° " & No_DRE & " n'a pas été stockée. Cette DRE ne peut pas être signée. Il est conseillé de la supprimer."
                         reponse = MsgBox(message, style, titre)
-                        SignerFSEStockee = -1
+                        SignerFSEStockee = 0
                         RecTD.Close()
                         RecTD = Nothing
                         RecsfseTD.Close()
                         RecsfseTD = Nothing
+                        If GetPrivateProfileint("TRANSACTIONS", "Signerfsestockee", 1, tcecini) = 1 Then
+                            DAODBEngine_definst.Rollback()
+                        End If
+                        recsfse2.Close()
+                        recsfse2 = Nothing
+                        t_des.Close()
+                        t_des = Nothing
                         Exit Function
                     End If
                     RecTD.Edit()
@@ -762,6 +799,7 @@ SignerFacture1:
                         Try
                             DAODBEngine_definst.CommitTrans()
                         Catch ex As Exception
+                            GoTo ErrorHandlerSignerFSEStockée
                         End Try
                     End If
                     RecsfseTD.Close()
@@ -773,6 +811,7 @@ SignerFacture1:
                         Try
                             DAODBEngine_definst.CommitTrans()
                         Catch ex As Exception
+                            GoTo ErrorHandlerSignerFSEStockée
                         End Try
                     End If
                 End If
@@ -958,6 +997,7 @@ ErrorHandlerSignerFSEStockée:
         If dupliquer_blocs_signes Then
             MsgBox("ERREUR GRAVE dans la fonction DupliquerStockage : on ne peut dupliquer vers dégradé que si pas signé", MsgBoxStyle.Critical, "TransCAM")
             DupliquerStockageversdegrade = 0
+            Exit Function
         End If
         t_orig = db.OpenRecordset("select * from " & racine_table & "_DES where SDES_CODE = " & no_origine, DAO.RecordsetTypeEnum.dbOpenSnapshot)
         If t_orig.EOF Then

@@ -74,6 +74,21 @@ Public Class OutilsTests
     End Sub
 
     ''' <summary>
+    ''' Past the last invoice number a base takes (999999999), the sheet is refused and no row of it
+    ''' stays.
+    ''' </summary>
+    <Fact>
+    Public Sub AnInvoicePastTheLastNumberLeavesNoRow()
+        Using base As New BaseDeTest()
+            Choisir(Sub(f) f.mdecalage.PerformClick(), Saisir("1000000000", "OK"))
+            Dim numero = -1
+            Choisir(Sub(f) numero = TransCAM_Library.Stockage.CreerStockage(TransCAM_Library.accesbd32.bdd, "stockage", New TransCAM_Library.Stockage.descsto With {.datfse = #1/10/2026#, .typefs = "N"}), Bouton("OK"))
+            Assert.Equal(0, numero)
+            Assert.Empty(Lire("select SDES_CODE from stockage_DES"))
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Simplifying prixprestE removes the prices that repeat an earlier one and keeps the others.
     ''' </summary>
     <Fact>
