@@ -53,7 +53,7 @@ Partial Module Tauremb
             If facfse.ident.fsesansvitale Or Formsoin.mdfse(2).Checked Then
                 ' The rate is forced to 100 with justification 5 only when libellecartevitale is
                 ' 28. Otherwise the incoming rate is left unchanged.
-                If Not dyna_patient.EOF And dyna_patient.BOF Then
+                If Not dyna_patient.EOF And Not dyna_patient.BOF Then
                     If dyna_patient.Fields("libellecartevitale").Value = 28 Then
                         tauxindividus = 100
                         justindividus = 5
