@@ -334,10 +334,12 @@ Public Module TLAmod
                     MsgBox("Le logiciel lecteur de ce TLA a changé." & vbCrLf & _
                            "Vous devez supprimer l'ancien TLA de votre système " & vbCrLf & _
                            "avant d'ajouter le nouveau.", MsgBoxStyle.Exclamation, TLA_TITRE)
+                    TLArs.Close()
                     TLA_CreerNouveau = 5
                     Exit Function
                 Else
                     MsgBox("Un TLA avec le même numéro de série (" & donn(2) & ") a déjà été configuré.", MsgBoxStyle.Exclamation, TLA_TITRE)
+                    TLArs.Close()
                     TLA_CreerNouveau = 1
                     Exit Function
                 End If
@@ -345,11 +347,13 @@ Public Module TLAmod
                 Dim noEnteteFse As String = Val(Trim(donn(4)))
                 ' Unlike the serial check, this one includes deleted terminals, so a range stays
                 ' reserved after TLA_Supprimer.
+                TLArs.Close()
                 TLArs = bdd.OpenRecordset("select * from TLA where enteteNumeroFse = " & noEnteteFse)
                 If TLArs.EOF = False Then
                     MsgBox("Impossible de prendre en compte ce TLA : " & vbCrLf & _
                            "La tranche de numérotation [" & VB6.Format(noEnteteFse, "000") & "000001-" & VB6.Format(noEnteteFse, "000") & "999999]" & vbCrLf & _
                            "est déjà utilisée par un autre TLA.", MsgBoxStyle.Exclamation, TLA_TITRE)
+                    TLArs.Close()
                     TLA_CreerNouveau = 4
                     Exit Function
                 End If
@@ -358,6 +362,7 @@ Public Module TLAmod
                 If Left(donn(0), 4) < "SV13" Then
                     MsgBox("Impossible de prendre en compte ce TLA : " & vbCrLf & _
                            "Cette version de TransCAM nécessite un TLA de version 1.40 ou supérieure.", MsgBoxStyle.Exclamation, TLA_TITRE)
+                    TLArs.Close()
                     TLA_CreerNouveau = 6
                     Exit Function
                 End If
@@ -934,8 +939,8 @@ erreur:
                                 ' Dans tous les cas (création ou mise à jour), les données complémentaires TLA sont prises en compte ici
                                 VITALE_MODE_TLA = False
                                 Call interface_librairie.TLA_MAJ_DonneesComp(donneesCompTLA, nbPB)
-                                On Error GoTo errBeneficiaire
                             End If
+                            On Error GoTo errBeneficiaire
                         Next
                     End If
                     ' Counted for every 101/40 block, even when TLA_TraiterUnBeneficiaire fails.
@@ -1124,12 +1129,13 @@ errBeneficiaire:
                     Else
                         ' An unload failure aborts everything done so far for every invoice, not
                         ' just the current one.
-                        DAODBEngine_definst.Rollback()
-                        Exit Sub
+                        GoTo errPdT
                     End If
                 End If
                 stockagedesRs2.MoveNext()
             End While
+            stockagedesRs2.Close()
+            stockagedesRs2 = Nothing
             stockagefseRs.MoveNext()
         End While
 
@@ -1512,6 +1518,7 @@ errPdT:
             stockagedesRs2.Close()
             stockagedesRs2 = Nothing
         Next
+        stockagefseRs.Close()
     End Sub
 
     ''' <summary>
@@ -1537,6 +1544,7 @@ errPdT:
                 stockagefseRs.Update()
             Next nGroupe
         Next nFse
+        stockagefseRs.Close()
     End Sub
 
     ''' <summary>
@@ -1831,6 +1839,7 @@ erreur:
             If Left(UCase(pasrs.Fields("identtla").Value), 4) = "SV14" Then tla140 = True
             pasrs.MoveNext()
         End While
+        pasrs.Close()
 
         If tla130 = True And tla140 = False Then
             TLA_Config = eConfigTLA.eConfigTLA_130
@@ -1968,6 +1977,7 @@ erreur:
                 Else
                     compteOK = True 'CPS reconnue pour un praticien existant
                 End If
+                rspraticien.Close()
             End If
         Else
             compteOK = False ' mauvaise carte pour un TLA ou autre

@@ -367,13 +367,16 @@ Module TLAmod
                      & "Vous devez supprimer l'ancien TLA de votre système " & vbCrLf _
                      & "avant d'ajouter le nouveau.", _
                            MsgBoxStyle.Exclamation, TLA_TITRE)
+                rs.Close()
                 Return 5
             Else
                 MsgBox("Un TLA avec le même numéro de série (" & IdentTLA.Champ(2) & ") a déjà été configuré.", _
                        MsgBoxStyle.Exclamation, TLA_TITRE)
+                rs.Close()
                 Return 1
             End If
         End If
+        rs.Close()
 
         'verifier si le no d'entete fse n'est pas déja utilisé
         zz = Val(Trim(IdentTLA.Champ(4)))
@@ -384,6 +387,7 @@ Module TLAmod
             MsgBox("Impossible de prendre en compte ce TLA : " & vbCrLf _
                  & "La tranche de numérotation [" & VB6.Format(zz, "000") & "000001-" & VB6.Format(zz, "000") & "999999]" & vbCrLf _
                  & "est déjà utilisée par un autre TLA.", vbExclamation, TLA_TITRE)
+            rs.Close()
             Return 4
         End If
 
@@ -394,6 +398,7 @@ Module TLAmod
             MsgBox("Impossible de prendre en compte ce TLA : " & vbCrLf _
                  & "Cette version de TransCAM nécessite un TLA de version 1.40 ou supérieure.", _
                    MsgBoxStyle.Exclamation, TLA_TITRE)
+            rs.Close()
             Return 6
         End If
 
@@ -1066,8 +1071,8 @@ Bug:
 
                                     'maj donneescomp
                                     TLA_MAJ_DonneesComp(donneesCompTLA, ind)
-                                    On Error GoTo Bug
                                 End If
+                                On Error GoTo Bug
                             Next
 
                         End If
@@ -1412,14 +1417,15 @@ Bug:
                         End If
 
                     Else
-                        DAODBEngine_definst.Rollback()
-                        Exit Sub
+                        GoTo Bug
                     End If
 
                 End If
 
                 rsstockagefse.MoveNext()
             Loop
+            rsstockagefse.Close()
+            rsstockagefse = Nothing
 
             rsstockage.MoveNext()
         Loop
@@ -1839,9 +1845,7 @@ Bug:
                         ' Erreur de décodage des données récupérées
                         Log("Erreur retour de traduirefse : " & ret)
                         ' Nothing of this run is kept, and the reader is left untouched.
-                        TLA_RetourVisite_fse_tla_secur = 0
-                        DAODBEngine_definst.Rollback()
-                        Exit Sub
+                        GoTo Bug
 
                     End If
 
@@ -1855,7 +1859,6 @@ Bug:
         Else
             Log("Erreur retour de FISISV_TLA_DechargerFseTLA : " & ret)
             TLA_RetourVisite_fse_tla_secur = 0
-            DAODBEngine_definst.Rollback()
             Exit Sub
         End If
 
@@ -1952,6 +1955,10 @@ Bug:
             rsadestinataire.Close()
             rsadestinataire = Nothing
         End If
+        If Not (rsstockagefse Is Nothing) Then
+            rsstockagefse.Close()
+            rsstockagefse = Nothing
+        End If
 
         Exit Sub
 Bug:
@@ -1959,6 +1966,10 @@ Bug:
             Erreur("Erreur rencontrée dans la fonction TLA_DechargerFacturesTLA")
         End If
 
+        If Not (rsstockagefse Is Nothing) Then
+            rsstockagefse.Close()
+            rsstockagefse = Nothing
+        End If
         DAODBEngine_definst.Rollback()
         TLA_RetourVisite_fse_tla_secur = 0
         TLA_RetourVisite_dre_tla_secur = 0
@@ -2043,7 +2054,7 @@ Bug:
 
             For ir = 1 To nbfses
 
-                For ir2 = 1 To 100
+                For ir2 = 1 To 1
 
                     'recupérer les no d'identification du facurier
                     fseSSV.Buffer = nofses(ir)
@@ -2181,6 +2192,7 @@ Bug:
 
 
                                     ' STOCKER DANS LA BDD suivi fse et lot
+                                    If Not (rsstockagefse Is Nothing) Then rsstockagefse.Close()
                                     rsstockagefse = bdd.OpenRecordset("select * from stockage_fse where SFSE_CODE = 0", DAO.RecordsetTypeEnum.dbOpenDynaset)
 
                                     If ret = 6 Then
@@ -2228,6 +2240,8 @@ Bug:
                             ' La fse a déjà été déchargée sur ce poste de travail :
                             ' Simplement ignorée.
                         End If
+                        rsadestinataire.Close()
+                        rsadestinataire = Nothing
                     Else
                         ' Erreur de décodage des données récupérées
                         TLA_RetourVisite_fse_tla_secur = 0
@@ -2311,6 +2325,7 @@ Bug:
         Else
             Log("ATTENTION : Pas d'effacement du TLA dans JCTLA_DechargerFacturesTLA")
             MsgBox("ATTENTION : Pas d'effacement du TLA dans TLA_DechargerFacturesTLA")
+            DAODBEngine_definst.Rollback()
 
         End If
 
@@ -2533,6 +2548,8 @@ Bug:
             End If
             rs.MoveNext()
         Loop
+        rs.Close()
+        rs = Nothing
 
         If config130 And Not config140 Then
             Return eConfigTLA.eConfigTLA_130
@@ -2654,7 +2671,7 @@ Bug:
         End If
         If retour = 1024 Then
             Wait(tempsattentelongapreslecteur)
-            FISISV_LireCartePS(G_resCPS, G_resVitale, CStr(codepin2))
+            retour = FISISV_LireCartePS(G_resCPS, G_resVitale, CStr(codepin2))
             lireCartePS(G_resCPS, G_resVitale, CStr(codepin2))
         End If
 
@@ -2704,6 +2721,8 @@ Bug:
                 Else
                     CPS_Praticiens_OK = True
                 End If
+                rsadestinataire.Close()
+                rsadestinataire = Nothing
 
             End If
 
