@@ -221,6 +221,8 @@ Partial Module trfsexml
             ' Both EOF and BOF true means no row matched the label.
             If libellevitalerec.EOF And libellevitalerec.BOF Then
                 MsgBox(" libellé vitale inconnu en mode sans VITALE")
+                libellevitalerec.Close()
+                libellequery.Close()
                 Return -1
             End If
 
@@ -234,6 +236,8 @@ Partial Module trfsexml
                                         & Support.Format(VITALE.assure.Fields(VITALE_CODE_REGIME), "00") _
                                         & Right(Support.Format(libellevitalerec.Fields("couvertequiv").Value, "00000"), 2)
             End If
+            libellevitalerec.Close()
+            libellequery.Close()
         End If
         ' When attcmu is set, the combo is left as it is. Otherwise index 3 is forced, which needs
         ' at least four items in the list.
