@@ -1350,6 +1350,7 @@ Public Module patient_base
             sc_patient.MoveFirst()
             idpat = sc_patient.Fields("maxid").Value + 1
         End If
+        sc_patient.Close()
         dbsql1 = "select * from patient where identifiant=" & Microsoft.VisualBasic.Trim(Str(idpat))
         db_dyna_patient(dbsql1)
         If dyna_patient.EOF And dyna_patient.BOF Then
@@ -1365,9 +1366,14 @@ Public Module patient_base
             dyna_patient.Fields("fctelp").Value = -2147483640
             dyna_patient.Fields("fcsecu").Value = -2147483640
             dyna_patient.Fields("fcdnaiss").Value = -2147483640
-            maj_donnees_patient_xml(patientnvxml)
-            dyna_patient.Update(DAO.UpdateTypeEnum.dbUpdateRegular)
-            DAODBEngine_definst.CommitTrans()
+            Try
+                maj_donnees_patient_xml(patientnvxml)
+                dyna_patient.Update(DAO.UpdateTypeEnum.dbUpdateRegular)
+                DAODBEngine_definst.CommitTrans()
+            Catch
+                DAODBEngine_definst.Rollback()
+                Throw
+            End Try
             dbsql1 = "select * from patient where identifiant=" & Microsoft.VisualBasic.Trim(Str(idpat))
             Call db_dyna_patient(dbsql1)
         End If

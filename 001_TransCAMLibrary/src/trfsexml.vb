@@ -47,7 +47,7 @@ Partial Module trfsexml
         End If
         ' For regime 3 a 3-character centre gets a trailing zero, so "123" becomes "1230".
         If Val(patientnvxml.assureregime) = 3 And Len(patientnvxml.assurecentre) = 3 Then patientnvxml.assurecentre = patientnvxml.assurecentre & "0"
-        If patientnvxml.assurenom = "" Then
+        If patientnvxml.beneficiairenom = "" Then
             Log("Nom du patient obligatoire")
             controle_patient_xml = -1
             Exit Function
@@ -247,7 +247,7 @@ Partial Module trfsexml
         structures_publiques_cartevitale.enlecturevit = True
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-        If encoursagrement <> 0 Then
+        If encoursagrement <> 0 AndAlso IsDate(parametresExportXML.datefds) Then
             test = parametresExportXML.datefds
         Else
             test = Now 'la date prise en compte pour la lecture

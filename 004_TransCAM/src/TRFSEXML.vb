@@ -160,6 +160,7 @@ Partial Module trfsexml
             rs.MoveFirst()
             numpat = rs.Fields("maxid").Value + 1
         End If
+        rs.Close()
         'On ajoute un nouveau patient dans la base patient
         sqlstr = "select * from patient where identifiant=" & Trim(Str(numpat)) & ""
         db_dyna_patient(sqlstr)
@@ -182,11 +183,16 @@ Partial Module trfsexml
             dyna_patient.Fields("fcdnaiss").Value = &H80000008
 
             'on met à jour les données avec les données du patient
-            maj_donnees_patient_xml()
+            Try
+                maj_donnees_patient_xml()
 
-            ' 1 is DAO's regular, non-batch update.
-            dyna_patient.Update(1)
-            DAODBEngine_definst.CommitTrans()
+                ' 1 is DAO's regular, non-batch update.
+                dyna_patient.Update(1)
+                DAODBEngine_definst.CommitTrans()
+            Catch
+                DAODBEngine_definst.Rollback()
+                Throw
+            End Try
 
             'associer les données crées avec le patient dynaset
             sqlstr = "select * from patient where identifiant=" & Trim(Str(numpat)) & ""
@@ -268,7 +274,7 @@ Partial Module trfsexml
         End If
 
         '1 Nom du patient obligatoire
-        If patientnvxml.assurenom = "" Then
+        If patientnvxml.beneficiairenom = "" Then
             Log("Nom du patient obligatoire")
             Return -1
         End If
@@ -348,7 +354,7 @@ Partial Module trfsexml
         Dim datelecturevit As Date
         Dim retlec As Integer
         Dim i As Integer
-        If encoursagrement Then d = CDate(Formsoin.datefds.Text) Else d = Now
+        If encoursagrement AndAlso IsDate(Formsoin.datefds.Text) Then d = CDate(Formsoin.datefds.Text) Else d = Now
         ' The series checkbox comes from the XML invoice, so the next check follows facxml, not
         ' the user.
         If facxml.ident.actserie Then Formsoin.actserie.CheckState = CheckState.Checked Else Formsoin.actserie.CheckState = CheckState.Unchecked

@@ -117,4 +117,24 @@ Public Class CarteVitaleTests
             Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
+
+    ''' <summary>
+    ''' In approval mode, the XML import's card read refuses a care sheet date that is no date with its
+    ''' message, and the card can be read again afterwards.
+    ''' </summary>
+    <Fact>
+    Public Sub TheXmlCardReadRefusesASheetDateThatIsNoDate()
+        Dim fermer As New Windows.Forms.Timer With {.Interval = 300}
+        AddHandler fermer.Tick, Sub() Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList().ForEach(Sub(f) f.Close())
+        fermer.Start()
+        lib_.encoursagrement = 1
+        Try
+            trfsexml.lire_carte_vitale_xml(New structures_publiques_xml.parametresExportXMLStr With {.dateFds = "31/02/2026"})
+            Assert.False(cv.enlecturevit)
+        Finally
+            lib_.encoursagrement = 0
+            cv.enlecturevit = False
+            fermer.Dispose()
+        End Try
+    End Sub
 End Class
