@@ -17,7 +17,7 @@ Partial Module Tauremb
 
         ' Path for an edited justification code. Without a forced base, a nonzero code keeps the
         ' caller's rate and returns 1. Code "0" takes the rate from the regroupement and returns
-        ' 0.
+        ' 1, or 0 when the regroupement is not recognised.
         If prestaCCAM = True Then
             If codeJustifModifie = True And CCAMmod.CCAM_ActeExiste(CDate(remdatexec), prestaremb) = True Then
                 If codjustifCCAM <> "0" Then
@@ -40,7 +40,7 @@ Partial Module Tauremb
                         taux = ajoutetauxCRPCEN(taux, Trim(regroupementCCAM))
                     End If
                 End If
-                tauxrembCCAM = 0
+                If res = -8 Then tauxrembCCAM = 0 Else tauxrembCCAM = 1
                 Exit Function
 
             End If

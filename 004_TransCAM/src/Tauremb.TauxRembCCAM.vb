@@ -101,7 +101,7 @@ Partial Module Tauremb
                     If regimepatient = 10 Then
                         taux = ajoutetauxCRPCEN(taux, Trim(regroupementCCAM))
                     End If
-                    Exit Function
+                    tauxrembCCAM = 1 : Exit Function
                 End If
             End If
         End If
