@@ -96,8 +96,7 @@ Public Partial Module Tauremb
             Case "H"
                 Select Case rdregimepat
                     Case 3
-                        ' Unlike the "R"/"A" case, the execution date is taken here without an
-                        ' IsDate check.
+                        If Not IsDate(date_execution) Then Return -3
                         dateref = date_execution
                     Case Else
                         If IsDate(date_de_prescription) Then
@@ -153,6 +152,8 @@ Public Partial Module Tauremb
                         selprest = "select * from tauremb1 where codecouverture='" & Replace(Trim(t81couv), "'", "''") & "'" & " AND typeps='" & Replace(Trim(t81typresc), "'", "''") & "' "
                         snapncf = bdd.OpenRecordset(selprest, DAO.RecordsetTypeEnum.dbOpenSnapshot)
                         If snapncf.EOF And snapncf.BOF Then
+                            snapncf.Close() : snapncf = Nothing
+                            snapspec.Close() : snapspec = Nothing
                         Else
                             snapncf.MoveFirst()
                             t81taux = snapncf.Fields("tauxremb").Value
@@ -186,6 +187,10 @@ Public Partial Module Tauremb
                         snapncf = bdd.OpenRecordset(selprest, DAO.RecordsetTypeEnum.dbOpenSnapshot)
 
                         If snapncf.EOF And snapncf.BOF Then
+                            snapncf.Close() : snapncf = Nothing
+                            snapspec.Close() : snapspec = Nothing
+                            t81taux = 0 : t81just = 0
+                            selectt81 = -9
                         Else
                             snapncf.MoveFirst()
                             t81taux = snapncf.Fields("tauxremb").Value
@@ -201,7 +206,7 @@ Public Partial Module Tauremb
                     End If
                 Case Else
 
-                    selprest = "select * from tauremb1 where codecouverture='" & Replace(Trim(t81couv), "'", "''") & "'" & " AND typeps='" & Replace(Trim(t81typresc), "'", "''") & "'" & " AND prest=NULL"
+                    selprest = "select * from tauremb1 where codecouverture='" & Replace(Trim(t81couv), "'", "''") & "'" & " AND typeps='" & Replace(Trim(t81typresc), "'", "''") & "'" & " AND prest is null"
                     snapncf = bdd.OpenRecordset(selprest, DAO.RecordsetTypeEnum.dbOpenSnapshot)
                     If Not (snapncf.EOF And snapncf.BOF) Then
                         snapncf.MoveFirst()
@@ -306,6 +311,12 @@ Public Partial Module Tauremb
                 Case Else
                     retcod = traitt5(codregim, txpps, txpcc, txpdater, txppresta, txpactexo, txptraitexo, tauxprestax, justprestax)
             End Select
+            If retcod < 0 Then
+                tauxauxphar = retcod
+                If tauxprestax = 100 Then tauxauxphar = 1
+            Else
+                tauxauxphar = 1
+            End If
         Else
             ' This tests the retcod left by the insurance step above, or 0 if that step did not
             ' run. Nothing in this branch has set it yet.

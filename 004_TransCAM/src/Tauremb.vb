@@ -122,6 +122,7 @@ Partial Module Tauremb
                 ' Hospital acts follow the same rule: scheme 3 takes the execution date, and other
                 ' schemes need a readable prescription date.
                 If rdregimepat = 3 Then
+                    If Not IsDate(date_execution) Then Return -3
                     dateref = date_execution
                 Else
                     If Not IsDate(date_de_prescription) Then Return -3
@@ -194,6 +195,10 @@ Partial Module Tauremb
                         ' t81taux and t81just unchanged.
                         Exit Function
                     End If
+                    snapncf.Close()
+                    snapncf = Nothing
+                    snapspec.Close()
+                    snapspec = Nothing
                 End If
             Case "PH7" 'medicament précialisés
                 nomtempo = "select * from tauremb1 where codecouverture='" & Replace(Trim(t81couv), "'", "''") & "' AND typeps='" & Replace(Trim(t81typresc), "'", "''") & "' AND prest='PH7'"
@@ -224,9 +229,16 @@ Partial Module Tauremb
                         snapspec = Nothing
                         Exit Function
                     End If
+                    snapncf.Close()
+                    snapncf = Nothing
+                    snapspec.Close()
+                    snapspec = Nothing
+                    t81taux = 0
+                    t81just = 0
+                    selectt81 = -9
                 End If
             Case Else
-                nomtempo = "select * from tauremb1 where codecouverture='" & Replace(Trim(t81couv), "'", "''") & "' AND typeps='" & Replace(Trim(t81typresc), "'", "''") & "' AND prest=NULL"
+                nomtempo = "select * from tauremb1 where codecouverture='" & Replace(Trim(t81couv), "'", "''") & "' AND typeps='" & Replace(Trim(t81typresc), "'", "''") & "' AND prest is null"
                 snapncf = bdd.OpenRecordset(nomtempo, RecordsetTypeEnum.dbOpenSnapshot)
                 If Not (snapncf.EOF And snapncf.BOF) Then
                     snapncf.MoveFirst()
@@ -402,8 +414,16 @@ Partial Module Tauremb
 
             End Select
             ' Exempt claims return here, so the long-term and theoretical steps below never run
-            ' for them. The value returned is resultf as the maternity step left it (0 if that
-            ' step did not set it), not the exemption lookup result.
+            ' for them. A negative exemption lookup result is returned unless it produced a full
+            ' 100% rate; anything else returns 1.
+            If resul < 0 Then
+                resultf = resul
+                If tauxprestax = 100 Then
+                    resultf = 1
+                End If
+            Else
+                resultf = 1
+            End If
             Return resultf
 
         End If
