@@ -73,6 +73,13 @@ Module ToolStripButton_Module
 
         ' Items are cleared only after the file is known to exist, so a failed lookup above keeps
         ' the previous buttons.
+        For k As Integer = my_toolstrip.Items.Count - 1 To 0 Step -1
+            Dim old_item As ToolStripItem = my_toolstrip.Items(k)
+            Dim old_image As Image = old_item.Image
+            old_item.Image = Nothing
+            old_item.Dispose()
+            If old_image IsNot Nothing Then old_image.Dispose()
+        Next
         my_toolstrip.Items.Clear()
 
         ' Only 32 and 48 are honoured; every other value, including a missing key, gives 16. The
@@ -212,16 +219,24 @@ Module ToolStripButton_Module
                         Tool_DropDownButton.DisplayStyle = ToolStripItemDisplayStyle.ImageAndText
                     End If
 
-                    lpStr2 = VB.Space(255)
-                    lReturnCode = GetPrivateProfileString("strip" & clef, "items", "", lpStr2, 250, lpStr1)
+                    Dim taille_items As Integer = 255
+                    lpStr2 = VB.Space(taille_items)
+                    lReturnCode = GetPrivateProfileString("strip" & clef, "items", "", lpStr2, taille_items, lpStr1)
+                    Do While lReturnCode >= taille_items - 1
+                        taille_items = taille_items * 2
+                        lpStr2 = VB.Space(taille_items)
+                        lReturnCode = GetPrivateProfileString("strip" & clef, "items", "", lpStr2, taille_items, lpStr1)
+                    Loop
                     Dim ListeDesItems As String()
                     Dim ItemDropDown
                     ' Drop-down entries are stored as a single comma-separated list, so an entry's
                     ' text cannot contain a comma.
                     ListeDesItems = Split(VB.Left(lpStr2, CInt(lReturnCode)), ",")
-                    For Each ItemDropDown In ListeDesItems
-                        Tool_DropDownButton.DropDownItems.Add(ItemDropDown)
-                    Next
+                    If lReturnCode > 0 Then
+                        For Each ItemDropDown In ListeDesItems
+                            Tool_DropDownButton.DropDownItems.Add(ItemDropDown)
+                        Next
+                    End If
 
                     my_toolstrip.Items.Add(Tool_DropDownButton)
 
