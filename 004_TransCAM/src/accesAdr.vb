@@ -593,7 +593,7 @@ Module accesAdr
                             ' and endNb is 5, so the postal code is "75001" and the town starts at
                             ' character 7, skipping the one separator after the digits.
                             If endNb - firstNb = 5 Then
-                                ADR_codePostal = Mid(ADR_ville, firstNb + 1, endNb)
+                                ADR_codePostal = Mid(ADR_ville, firstNb + 1, endNb - firstNb)
                                 ADR_ville = Mid(ADR_ville, endNb + 2, ADR_ville.Length)
                             End If
 
@@ -928,7 +928,7 @@ Module accesAdr
                                 If regime = "08" And centre = "0000" Then
                                     ADR_accidentTravail.Fields(((ADR_nbAt + 1) * 3) + 1) = ""
                                     ADR_accidentTravail.Fields(((ADR_nbAt + 1) * 3) + 2) = ""
-                                    ADR_accidentTravail.Fields(((ADR_nbAt + 1) * 3) + 3) = ""
+                                    ADR_accidentTravail.Fields(((ADR_nbAt + 1) * 3)) = ""
                                 End If
 
                             End If
@@ -1138,6 +1138,8 @@ Module accesAdr
                 End If
                 statutAdr = statutAdrType.Succès
             End If
+            rs.Close()
+            rs = Nothing
         End If
 
     End Sub
@@ -1206,7 +1208,7 @@ Module accesAdr
             Return False
         End If
 
-        Dim dateAssertion As Date = Convert.ToDateTime(date_text)
+        Dim dateAssertion As Date = Convert.ToDateTime(date_text).ToUniversalTime()
         ' The PS assertion expires DELAI_VALIDITE_ASSERTION_PS seconds (one hour) after
         ' IssueInstant. An unreadable file, a missing attribute or a non-date value all count as
         ' invalid.
@@ -1242,6 +1244,7 @@ Module accesAdr
     ''' update controls.
     ''' </summary>
     Public Sub adr_thread_exited_on_form_thread()
+        adrTimeOutTimer.Stop()
         handle_Adr_Response()
         If methode IsNot Nothing Then
             methode()
@@ -1458,13 +1461,13 @@ Module accesAdr
 
         If parametresAdr.useVitale Then
             Try
-                ' A failed card initialisation stops the call. An exception raised by it is
-                ' swallowed and the call continues.
+                ' A failed card initialisation stops the call. An exception raised by it also
+                ' stops the call.
                 If Not initialiser_carte_vitale(Mmain.G_resVitale, CVcompteur) Then
                     Exit Sub
                 End If
             Catch e As Exception
-
+                Exit Sub
             End Try
         End If
 
@@ -1609,6 +1612,7 @@ Module accesAdr
 
                 assertionPsValide = isAssertionPsValide(bloc1cps.Fields(1) & bloc1cps.Fields(2))
 
+                RemoveHandler AdrService.adr_exit, AddressOf adr_thread_exited
                 AddHandler AdrService.adr_exit, AddressOf adr_thread_exited
                 synchronizingObject = parametresAdr.synchronizingObject
                 adr_thread.Start()
