@@ -62,7 +62,7 @@ Public Module accesbd32
     Function DateSSV2Date(ByRef d As String)
         If Len(Trim(d)) = 0 Then
             DateSSV2Date = System.DBNull.Value
-        ElseIf Trim(d) = "000000000000" Then
+        ElseIf Trim(d) = "00000000" Or Trim(d) = "000000000000" Then
             DateSSV2Date = System.DBNull.Value
         Else
             DateSSV2Date = Mid(d, 7, 2) & "/" & Mid(d, 5, 2) & "/" & Mid(d, 1, 4)

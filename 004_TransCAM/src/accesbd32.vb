@@ -68,7 +68,7 @@ Module accesbd32
         Dim tabData() As String
         If (Len(Trim(d)) = 0) Then
             DateSSV2Date = DBNull.Value
-        ElseIf (Trim(d) = "000000000000") Then
+        ElseIf (Trim(d) = "00000000") Or (Trim(d) = "000000000000") Then
             DateSSV2Date = DBNull.Value
         Else
             tabData = New String() {Mid(d, 7, 2), "/", Mid(d, 5, 2), "/", Mid(d, 1, 4)}
