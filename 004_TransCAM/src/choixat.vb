@@ -75,6 +75,7 @@ Friend Class choixat
             Else
                 Formsoin.dateacc.Text = Mid(VB6.Format(vbcartevitale.VITALE.accidenttravail.Fields(8), "000000"), 7, 2) & "/" & Mid(VB6.Format(vbcartevitale.VITALE.accidenttravail.Fields(8), "000000"), 5, 2) & "/" & Strings.Left(VB6.Format(vbcartevitale.VITALE.accidenttravail.Fields(8), "000000"), 4)
                 Formsoin.dateacc.Text = VB6.Format(Formsoin.dateacc.Text, "dd/mm/yyyy")
+                If IsDate(Formsoin.dateacc.Text) = False Then Formsoin.dateacc.Text = ""
             End If
 		End If
 		
