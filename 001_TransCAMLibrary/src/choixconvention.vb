@@ -126,6 +126,7 @@ Public Class choixconvention
             Exit Sub
         End If
         selindex = lv1.SelectedItems.Item(0).Index
+        If Not lv1.FocusedItem Is Nothing Then selindex = lv1.FocusedItem.Index
         ' Row index is 0-based while tableaumemo starts at 1, hence the + 1.
         windicechoixcomp = tableaumemo(selindex + 1)
         ' Only the column 4 contract number is kept. The focused row takes precedence over the
