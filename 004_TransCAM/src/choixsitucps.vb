@@ -152,7 +152,7 @@ Friend Class choixsitucps
         Text1.Text = Text1.Text & vbCrLf & "Mode d'exercice : " & situcps(List1.SelectedIndex + 1).Fields(1)
         Text1.Text = Text1.Text & vbCrLf & "Statut d'exercice : " & situcps(List1.SelectedIndex + 1).Fields(2)
         Text1.Text = Text1.Text & vbCrLf & "Secteur d'activité : " & situcps(List1.SelectedIndex + 1).Fields(3)
-        Text1.Text = Text1.Text & vbCrLf & "Identifiant structure : " & situcps(List1.SelectedIndex + 1).Fields(4)
+        Text1.Text = Text1.Text & vbCrLf & "Type d'identifiant structure : " & situcps(List1.SelectedIndex + 1).Fields(4)
         Text1.Text = Text1.Text & vbCrLf & "Identifiant structure : " & situcps(List1.SelectedIndex + 1).Fields(5)
         Text1.Text = Text1.Text & vbCrLf & "Clé identifiant structure : " & situcps(List1.SelectedIndex + 1).Fields(6)
         Text1.Text = Text1.Text & vbCrLf & "Raison sociale structure : " & situcps(List1.SelectedIndex + 1).Fields(7)
