@@ -252,9 +252,10 @@ Public Module patient_base
         '-------------------------------------------------------
         Teleservices.Vitale_declaration.dyna_patient.Fields("secuassu").Value = VITALE.assure.Fields(VITALE_NUMERO_IMMAT)
         Teleservices.Vitale_declaration.dyna_patient.Fields("serievitale").Value = VITALE.assure.Fields(VITALE_NUMERO_SERIE)
-        ' Sex is filled only while still Null, from the first character of the insured's number:
-        ' "1" gives H, anything else gives F. A stored sex is never changed here.
-        If IsDBNull(Teleservices.Vitale_declaration.dyna_patient.Fields("sEXE").Value) Then
+        ' Sex is filled only while still Null and for the insured (qualité "00"), from the first
+        ' character of the insured's number: "1" gives H, anything else gives F. A stored sex is
+        ' never changed here.
+        If IsDBNull(Teleservices.Vitale_declaration.dyna_patient.Fields("sEXE").Value) And VITALE.benef(indpati).Fields(VITALE_QUALITE) = "00" Then
             If Left(VITALE.assure.Fields(VITALE_NUMERO_IMMAT), 1) = "1" Then
                 Teleservices.Vitale_declaration.dyna_patient.Fields("sEXE").Value = "H"
             Else
@@ -339,6 +340,7 @@ Public Module patient_base
                         snap_perioc.Fields("codesitu").Value = VITALE.cbenef(indpati).percc(compteur).Fields(3)
                         snap_perioc.Update(DAO.UpdateTypeEnum.dbUpdateRegular)
                     Next
+                    snap_perioc.Close()
                 End If
             End If
 

@@ -142,8 +142,8 @@ Module donnpatient
                 sqlstr = "select * from patient where nom like '" & _
                         trtaccentforlike(normalizenomprenom(VITALE.benef(indvitale).Fields(VITALE_NOM_PATRO))) & _
                         "' and prenom like '" & trtaccentforlike(normalizenomprenom(VITALE.benef(indvitale).Fields(VITALE_PRENOM))) & _
-                        "' and dnaiss=#" & Mid(VITALE.benef(indvitale).Fields(VITALE_DATE_NAISSANCE), 7, 2) & "/" & _
-                        Mid(VITALE.benef(indvitale).Fields(VITALE_DATE_NAISSANCE), 5, 2) & _
+                        "' and dnaiss=#" & Mid(VITALE.benef(indvitale).Fields(VITALE_DATE_NAISSANCE), 5, 2) & "/" & _
+                        Mid(VITALE.benef(indvitale).Fields(VITALE_DATE_NAISSANCE), 7, 2) & _
                         "/" & Mid(VITALE.benef(indvitale).Fields(VITALE_DATE_NAISSANCE), 1, 4) & "#"
             Else
 
@@ -250,9 +250,9 @@ Module donnpatient
             .Fields("secuassu").Value = VITALE.assure.Fields(VITALE_NUMERO_IMMAT)
             .Fields("serievitale").Value = VITALE.assure.Fields(VITALE_NUMERO_SERIE)
 
-            ' Sex is derived only when the field is empty, from the first NIR digit: 1 gives H,
-            ' anything else F. A stored value is never overwritten.
-            If IsDBNull(.Fields("sEXE").Value) Then
+            ' Sex is derived only when the field is empty and this beneficiary is the insured, from
+            ' the first NIR digit: 1 gives H, anything else F. A stored value is never overwritten.
+            If IsDBNull(.Fields("sEXE").Value) And VITALE.benef(indpati).Fields(VITALE_QUALITE) = "00" Then
                 If Left(VITALE.assure.Fields(VITALE_NUMERO_IMMAT), 1) = "1" Then
 
                     .Fields("sEXE").Value = "H"
@@ -315,7 +315,7 @@ Module donnpatient
                         rstccv = base_patient.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
                         Do Until rstccv.EOF
                             rstccv.Delete()
-                            rstccv.MoveFirst()
+                            rstccv.MoveNext()
                         Loop
                         For c = 1 To VITALE.cbenef(indpati).nbpercc
                             rstccv.AddNew()
@@ -336,6 +336,7 @@ Module donnpatient
                             rstccv.Fields("codesitu").Value = VITALE.cbenef(indpati).percc(c).Fields(3)
                             rstccv.Update()
                         Next c
+                        rstccv.Close()
 
                     End If
                 End If
@@ -790,8 +791,7 @@ Module donnpatient
             exportdonneeini(strsec, "c_id_nircertifie", tohexasigems(VITALE.benef(beneficiaire).Fields(VITALE_NIR_CERTIFIE) & " " & _
                                                      VITALE.benef(beneficiaire).Fields(VITALE_CLE_NIR_CERTIFIE)), dossiertemp & fichier)
 
-            exportdonneeini(strsec, "c_id_datecertification", cvdateaaaammjjtiret(VITALE.benef(beneficiaire).Fields(VITALE_DATE_NIR_CERTIFIE) & _
-                                                             " " & VITALE.benef(beneficiaire).Fields(VITALE_CLE_NIR_CERTIFIE)), dossiertemp & fichier)
+            exportdonneeini(strsec, "c_id_datecertification", cvdateaaaammjjtiret(VITALE.benef(beneficiaire).Fields(VITALE_DATE_NIR_CERTIFIE)), dossiertemp & fichier)
         End If
         exportdonneeini(strsec, "c_id_adresse", tohexasigems(VITALE.benef(beneficiaire).Fields(VITALE_ADRESSE)), dossiertemp & fichier)
         exportdonneeini(strsec, "c_amo_codeservice", tohexasigems(VITALE.benef(beneficiaire).Fields(VITALE_SERVICE_AMO)), dossiertemp & fichier)

@@ -389,4 +389,17 @@ Public Class FeuilleDeSoinsTests
         Loop
         Assert.Equal({"0001 A", "0001 5", "0002 A"}, forcages)
     End Sub
+
+    ''' <summary>
+    ''' The beneficiary chosen (the insured's daughter) made a patient of the base, as the program does
+    ''' it for the library: she is not given the sex of the insured's number.
+    ''' </summary>
+    <Fact>
+    Public Sub TheBeneficiaryMadeAPatientIsNotGivenTheInsuredsSex()
+        TransCAM_Library.patient_base.base_patient = TransCAM_Library.accesbd32.bdd
+        Teleservices.Vitale_declaration.dyna_patient = TransCAM_Library.accesbd32.bdd.OpenRecordset("patient", DAO.RecordsetTypeEnum.dbOpenDynaset)
+        Call New TransCAM.Interface_pour_library_transCAM_entree().creer_patient(2)
+        Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset("select prenom, sEXE from patient")
+        Assert.Equal({"Claire", ""}, {CStr(rs.Fields("prenom").Value), Teleservices.fonctionsCommunes.videsinull(rs.Fields("sEXE"))})
+    End Sub
 End Class
