@@ -91,6 +91,9 @@ Public Module donnps
                                 cstrcle = cstrcle + "8"
                             Case "I"
                                 cstrcle = cstrcle + "9"
+                            Case Else
+                                controlecle = -1
+                                Exit Function
 
                         End Select
                     End If
@@ -101,8 +104,8 @@ Public Module donnps
                 cstrcle = idpr
 
             End If
-            ' Rejects 11-character input holding non-digits, and 9-character input left empty by
-            ' the mapping.
+            ' Rejects 11-character input holding non-digits; 9-character input holding anything
+            ' but digits and A to I was refused above.
             If Not IsNumeric(cstrcle) Then
                 controlecle = -1
                 Exit Function

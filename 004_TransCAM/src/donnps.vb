@@ -75,8 +75,8 @@ Module donnps
         '--- Si matricule type lettre -> type numerique
 
         If Len(idpr) = 9 Then
-            ' Under Option Compare Text, lowercase a to i match too. Letters J to Z append
-            ' nothing, which makes Newidpr shorter than idpr.
+            ' Under Option Compare Text, lowercase a to i match too. Any other character
+            ' makes the number non conforming.
             For i = 1 To 9
                 If IsNumeric(Mid(idpr, i, 1)) Then
                     Newidpr = Newidpr & Mid(idpr, i, 1)
@@ -100,6 +100,9 @@ Module donnps
                             Newidpr = Newidpr & "8"
                         Case "I"
                             Newidpr = Newidpr & "9"
+                        Case Else
+                            controlecle = -1
+                            Exit Function
                     End Select
                 End If
             Next

@@ -41,4 +41,14 @@ Public Class CarteCpsTests
             Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A practitioner's number is checked on its key: a letter past I, which stands for no digit,
+    ''' makes it invalid even where the key fits the other digits.
+    ''' </summary>
+    <Fact>
+    Public Sub APractitionerNumberWithALetterPastIIsRefused()
+        Assert.Equal(0, CInt(Interface_entree_cps.controlecle("123456782")))
+        Assert.Equal(-1, CInt(Interface_entree_cps.controlecle("12J456781")))
+    End Sub
 End Class
