@@ -84,7 +84,9 @@ Friend Class ErreurCorrection
                             LibRegime = Interface_entree_librairie.get_libelle_regime(fonctionsCommunes.videsinull(Rsdos.Fields("regime")), fonctionsCommunes.zerosinull(Rsdos.Fields("caissegest")), fonctionsCommunes.videsinull(Rsdos.Fields("centregest")), True)
                             Label6.Text = LibRegime
                         End If
+                        Rsdos.Close()
                     End If
+                    Rs.Close()
                 End If
             End If
             Label2.Text = Label2.Text & erreurstrans.getListeErreur.SelectedRows(0).Cells(1).Value
@@ -101,6 +103,7 @@ Friend Class ErreurCorrection
                     cCorr.Text = "Corrigée"
                 Else
                     cCorr.Text = "Corrigée le " & erreurstrans.getListeErreur.SelectedRows(0).Cells(4).Value
+                    Date.TryParse(CStr(erreurstrans.getListeErreur.SelectedRows(0).Cells(4).Value), PDateCorr)
                 End If
             End If
             If (Not erreurstrans.getListeErreur.SelectedRows(0).Cells(5).Value Is Nothing) Then
