@@ -52,9 +52,9 @@ Friend Class fenetrelog
 				Do While ((logfenvalide = False) And (logfenaffichee = True))
                     System.Windows.Forms.Application.DoEvents()
 				Loop 
+				logfenvalide = False
 			Else
-				' Only a call without validation clears the flag, so another validating call
-				' returns at once until then.
+				' A call without validation also clears the flag.
 				logfenvalide = False
 			End If
 		Else
