@@ -81,11 +81,15 @@ Partial Public Module Fisisv32
     Declare Function FISISV_ZLIB_Compresser_GZIP Lib "FISISV32.DLL" Alias "FISISV_ZLIB_Compresser_GZIP" (ByVal pFile As String, ByVal outFile As String) As Integer
 
     ''' <summary>
-    ''' Declared As Long, which is 64 bits in VB.NET, while every other entry in this module returns
-    ''' a 32-bit Integer. Keep that width in mind when testing the result for 0, a negative error or
+    ''' Returns Long, which is 64 bits in VB.NET, while the native entry returns a 32-bit Integer that
+    ''' is read at its own width and then widened. Test the result for 0, a negative error or
     ''' a positive warning.
     ''' </summary>
-    Declare Function FISISV_ZLIB_Decompresser_GZIP Lib "FISISV32.DLL" Alias "FISISV_ZLIB_Decompresser_GZIP" (ByVal pZipFile As String) As Long
+    Public Function FISISV_ZLIB_Decompresser_GZIP(ByVal pZipFile As String) As Long
+        Return FISISV_ZLIB_Decompresser_GZIP_Natif(pZipFile)
+    End Function
+
+    Private Declare Function FISISV_ZLIB_Decompresser_GZIP_Natif Lib "FISISV32.DLL" Alias "FISISV_ZLIB_Decompresser_GZIP" (ByVal pZipFile As String) As Integer
 
     ''' <summary>
     ''' A result of 0 means success. A negative value is an error whose text is available after the
