@@ -16,8 +16,8 @@ Module fisuti32DLL
     Function fu32_TaskList() As Integer
         Dim sBuf As New VB6.FixedLengthString(60000)
         Dim value As Integer
-        Dim p1 As Short
-        Dim P2 As Short
+        Dim p1 As Integer
+        Dim P2 As Integer
         Dim indexTask As Short
         Dim numTache As Short
 
