@@ -212,11 +212,15 @@ Public Class frmDifferencesAdr
             GeneralesLbl.BackColor = Color.Green
             ' The rectangle is 3 px smaller than the label, for example 125 x 39 for a 128 x 42
             ' label, so its right and bottom edges stay inside the label.
-            g.DrawRectangle(New Pen(Color.Green, borderWidth), 0, 0, GeneralesLbl.Width - 3, GeneralesLbl.Height - 3)
+            Using p As New Pen(Color.Green, borderWidth)
+                g.DrawRectangle(p, 0, 0, GeneralesLbl.Width - 3, GeneralesLbl.Height - 3)
+            End Using
         Else
 
             GeneralesLbl.BackColor = Color.Silver
-            g.DrawRectangle(New Pen(Color.Black, borderWidth), 0, 0, GeneralesLbl.Width - 3, GeneralesLbl.Height - 3)
+            Using p As New Pen(Color.Black, borderWidth)
+                g.DrawRectangle(p, 0, 0, GeneralesLbl.Width - 3, GeneralesLbl.Height - 3)
+            End Using
         End If
         g = Nothing
     End Sub
@@ -226,10 +230,14 @@ Public Class frmDifferencesAdr
         Dim g As Graphics = e.Graphics
         If (useDifferencesAt) Then
             ATLbl.BackColor = Color.Green
-            g.DrawRectangle(New Pen(Color.Green, borderWidth), 0, 0, ATLbl.Width - 3, ATLbl.Height - 3)
+            Using p As New Pen(Color.Green, borderWidth)
+                g.DrawRectangle(p, 0, 0, ATLbl.Width - 3, ATLbl.Height - 3)
+            End Using
         Else
             ATLbl.BackColor = Color.Silver
-            g.DrawRectangle(New Pen(Color.Black, borderWidth), 0, 0, ATLbl.Width - 3, ATLbl.Height - 3)
+            Using p As New Pen(Color.Black, borderWidth)
+                g.DrawRectangle(p, 0, 0, ATLbl.Width - 3, ATLbl.Height - 3)
+            End Using
         End If
         g = Nothing
     End Sub
@@ -239,10 +247,14 @@ Public Class frmDifferencesAdr
         Dim g As Graphics = e.Graphics
         If (useDifferencesAssuranceMaladie) Then
             AMLbl.BackColor = Color.Green
-            g.DrawRectangle(New Pen(Color.Green, borderWidth), 0, 0, AMLbl.Width - 3, AMLbl.Height - 3)
+            Using p As New Pen(Color.Green, borderWidth)
+                g.DrawRectangle(p, 0, 0, AMLbl.Width - 3, AMLbl.Height - 3)
+            End Using
         Else
             AMLbl.BackColor = Color.Silver
-            g.DrawRectangle(New Pen(Color.Black, borderWidth), 0, 0, AMLbl.Width - 3, AMLbl.Height - 3)
+            Using p As New Pen(Color.Black, borderWidth)
+                g.DrawRectangle(p, 0, 0, AMLbl.Width - 3, AMLbl.Height - 3)
+            End Using
         End If
         g = Nothing
     End Sub
@@ -252,10 +264,14 @@ Public Class frmDifferencesAdr
         Dim g As Graphics = e.Graphics
         If (useDifferencesCouverture) Then
             CouvertureLbl.BackColor = Color.Green
-            g.DrawRectangle(New Pen(Color.Green, borderWidth), 0, 0, CouvertureLbl.Width - 3, CouvertureLbl.Height - 3)
+            Using p As New Pen(Color.Green, borderWidth)
+                g.DrawRectangle(p, 0, 0, CouvertureLbl.Width - 3, CouvertureLbl.Height - 3)
+            End Using
         Else
             CouvertureLbl.BackColor = Color.Silver
-            g.DrawRectangle(New Pen(Color.Black, borderWidth), 0, 0, CouvertureLbl.Width - 3, CouvertureLbl.Height - 3)
+            Using p As New Pen(Color.Black, borderWidth)
+                g.DrawRectangle(p, 0, 0, CouvertureLbl.Width - 3, CouvertureLbl.Height - 3)
+            End Using
         End If
         g = Nothing
     End Sub
@@ -265,10 +281,14 @@ Public Class frmDifferencesAdr
         Dim g As Graphics = e.Graphics
         If (useDifferencesMutuelle) Then
             MutuelleLbl.BackColor = Color.Green
-            g.DrawRectangle(New Pen(Color.Green, borderWidth), 0, 0, MutuelleLbl.Width - 3, MutuelleLbl.Height - 3)
+            Using p As New Pen(Color.Green, borderWidth)
+                g.DrawRectangle(p, 0, 0, MutuelleLbl.Width - 3, MutuelleLbl.Height - 3)
+            End Using
         Else
             MutuelleLbl.BackColor = Color.Silver
-            g.DrawRectangle(New Pen(Color.Black, borderWidth), 0, 0, MutuelleLbl.Width - 3, MutuelleLbl.Height - 3)
+            Using p As New Pen(Color.Black, borderWidth)
+                g.DrawRectangle(p, 0, 0, MutuelleLbl.Width - 3, MutuelleLbl.Height - 3)
+            End Using
         End If
         g = Nothing
     End Sub
@@ -382,11 +402,11 @@ Public Class frmDifferencesAdr
     End Sub
 
     ''' <summary>
-    ''' Flips the flag instead of reading Checked, so it stays in step with the box only if
-    ''' useDifferencesMutuelle matched the box before the change.
+    ''' Copies the flag from Checked, so it stays in step with the box whatever its value
+    ''' before the change.
     ''' </summary>
     Private Sub Mutuelle_CB_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Mutuelle_CB.CheckedChanged
-        useDifferencesMutuelle = Not useDifferencesMutuelle
+        useDifferencesMutuelle = Mutuelle_CB.Checked
 
         miseAJourComplementaireSante(useDifferencesMutuelle)
         If (useDifferencesMutuelle) Then
@@ -420,7 +440,7 @@ Public Class frmDifferencesAdr
     End Sub
 
     ''' <summary>
-    ''' Unlike the Mutuelle box, the flag is copied from Checked, so repeated events cannot make it
+    ''' Like the Mutuelle box, the flag is copied from Checked, so repeated events cannot make it
     ''' drift.
     ''' </summary>
     Private Sub AMO_CB_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AMO_CB.CheckedChanged
