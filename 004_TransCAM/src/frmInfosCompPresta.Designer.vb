@@ -50,6 +50,7 @@ Partial Class frmInfosCompPresta
 		Me.SuspendLayout()
 		Me.Command2.BackColor = System.Drawing.SystemColors.Control
 		Me.Command2.Cursor = System.Windows.Forms.Cursors.Default
+		Me.Command2.DialogResult = System.Windows.Forms.DialogResult.Cancel
 		Me.Command2.ForeColor = System.Drawing.SystemColors.ControlText
 		Me.Command2.Location = New System.Drawing.Point(329, 282)
 		Me.Command2.Name = "Command2"
@@ -61,7 +62,6 @@ Partial Class frmInfosCompPresta
 		Me.Timer1.Interval = 2000
 		Me.Cmdplus.BackColor = System.Drawing.SystemColors.Control
 		Me.Cmdplus.Cursor = System.Windows.Forms.Cursors.Default
-		Me.Cmdplus.DialogResult = System.Windows.Forms.DialogResult.Cancel
 		Me.Cmdplus.ForeColor = System.Drawing.SystemColors.ControlText
 		Me.Cmdplus.Location = New System.Drawing.Point(408, 35)
 		Me.Cmdplus.Name = "Cmdplus"
@@ -165,7 +165,7 @@ Partial Class frmInfosCompPresta
 		Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
 		Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
 		Me.BackColor = System.Drawing.SystemColors.Control
-		Me.CancelButton = Me.Cmdplus
+		Me.CancelButton = Me.Command2
 		Me.ClientSize = New System.Drawing.Size(527, 310)
 		Me.ControlBox = False
 		Me.Controls.Add(Me.lblTauxAbat)
