@@ -25,8 +25,12 @@ Partial Class frmMain
         base2 = Microsoft.VisualBasic.Left(Appel, Longueur)
         ' base1 is the configured path without its last three characters, so the backup name
         ' replaces the extension with the number. Example: "C:\TC\transcam.ini" gives base1
-        ' "C:\TC\transcam.". The stored value must be at least three characters long, or Left is
-        ' given a negative length.
+        ' "C:\TC\transcam.". A stored value shorter than three characters ends the handler with
+        ' the no-backup message.
+        If Len(base2) < 3 Then
+            MsgBox("Aucun fichier de sauvegarde du transcam.ini n'a été trouvé.", MsgBoxStyle.Exclamation, "TransCAM")
+            Exit Sub
+        End If
         base1 = Microsoft.VisualBasic.Left(base2, Len(base2) - 3)
         ' Probe numbered backups base1 & "001", "002", … while they exist. A hit moves z up and
         ' the first miss steps z back to the last hit. Example: if transcam.001 and transcam.002
