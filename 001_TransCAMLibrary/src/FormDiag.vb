@@ -307,7 +307,7 @@ Partial Public Class FormDiag
         ' Viewer order: FISIpad.exe in the program folder, then the fixed path, then Notepad. Only
         ' the first two check that the log exists.
         If Dir(DalneriaPADprogram, FileAttribute.Normal) <> "" Then
-            If Dir(DiagFile, FileAttribute.Normal) <> "" Then Call Shell(DalneriaPADprogram & " """ & DiagFile & """", AppWinStyle.MaximizedFocus)
+            If Dir(DiagFile, FileAttribute.Normal) <> "" Then Call Shell("""" & DalneriaPADprogram & """ """ & DiagFile & """", AppWinStyle.MaximizedFocus)
         Else
             If Dir("c:\transCAM\fisipad.exe", FileAttribute.Normal) <> "" Then
                 If Dir(DiagFile, FileAttribute.Normal) <> "" Then Call Shell("c:\transCAM\fisipad.exe """ & DiagFile & """", AppWinStyle.MaximizedFocus)

@@ -307,12 +307,12 @@ Partial Friend Class frmMain
 	End Sub
 
     Public Sub mnuderrecu_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles mnuderrecu.Click
-        ' When fisipad.exe is present, the last receipt opens in it maximised, with the path
-        ' quoted in case it contains spaces. Otherwise the receipt goes to executefichier with an
+        ' When fisipad.exe is present, the last receipt opens in it maximised, with both paths
+        ' quoted in case they contain spaces. Otherwise the receipt goes to executefichier with an
         ' empty program path.
         If Dir(My.Application.Info.DirectoryPath & "\recu.rtf", FileAttribute.Normal) <> "" Then
             If Dir(My.Application.Info.DirectoryPath & "\fisipad.exe", FileAttribute.Normal) <> "" Then 'si PAD utilisé
-                Dim iRetor1 As Integer = Shell(My.Application.Info.DirectoryPath & "\fisipad.exe """ & My.Application.Info.DirectoryPath & "\recu.rtf""", AppWinStyle.MaximizedFocus)
+                Dim iRetor1 As Integer = Shell("""" & My.Application.Info.DirectoryPath & "\fisipad.exe"" """ & My.Application.Info.DirectoryPath & "\recu.rtf""", AppWinStyle.MaximizedFocus)
             Else 'editeur normal
                 Dim srout, snomp As String
                 srout = "" 'pour slection pdf

@@ -215,9 +215,9 @@ Partial Friend Class frmMain
         ' The folder of the running application is tried first, then the fixed folder. If neither
         ' file exists, nothing happens and no message is shown.
         If Dir(chemin & "FISIpad.exe", FileAttribute.Normal) <> "" Then
-            Shell(chemin & "FISIpad.exe " & chemin & "TransCAM.log", AppWinStyle.MaximizedFocus, False, -1)
+            Shell("""" & chemin & "FISIpad.exe"" """ & chemin & "TransCAM.log""", AppWinStyle.MaximizedFocus, False, -1)
         ElseIf Dir("c:\transCAM\fisipad.exe", FileAttribute.Normal) <> "" Then
-            Shell("c:\transcam\FISIpad.exe " & chemin & "TransCAM.log", AppWinStyle.MaximizedFocus, False, -1)
+            Shell("""c:\transcam\FISIpad.exe"" """ & chemin & "TransCAM.log""", AppWinStyle.MaximizedFocus, False, -1)
         End If
         Exit Sub
 ' Reached only when Dir or Shell raises an error.
@@ -348,10 +348,18 @@ erreur:
     End Sub
 
     Private Sub ToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem1.Click
+        If Dir(My.Application.Info.DirectoryPath & "\recu.rtf", FileAttribute.Normal) = "" Then
+            MsgBox("Dernier reçu non trouvé !", MsgBoxStyle.Information, "TransCAM")
+            Exit Sub
+        End If
         Dim PrintDoc As New Printing.PrintDocument
+        Dim Recu As New RichTextBox
+        Recu.LoadFile(My.Application.Info.DirectoryPath & "\recu.rtf")
         PrintDoc.DocumentName = My.Application.Info.DirectoryPath & "\recu.rtf"
+        AddHandler PrintDoc.PrintPage, Sub(s As Object, ev As Printing.PrintPageEventArgs) ev.Graphics.DrawString(Recu.Text, Recu.Font, Brushes.Black, ev.MarginBounds)
         PrintDoc.Print()
         PrintDoc.Dispose()
+        Recu.Dispose()
     End Sub
 
 
@@ -388,7 +396,7 @@ erreur:
             End If
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "TransCAM")
         End Try
     End Sub
 
