@@ -78,7 +78,9 @@ Partial Friend Class frmOptions
 
         ' The amount is reformatted to two decimals before the check below, in the current
         ' culture. Under French settings, 18 becomes "18,00".
-        montantPAV.Text = CDbl(TransCAM_Library.interface_entree_generale_librairie.MontantPoint2Virgule(montantPAV.Text)).ToString("0.00")
+        If IsNumeric(TransCAM_Library.interface_entree_generale_librairie.MontantPoint2Virgule(montantPAV.Text)) Then
+            montantPAV.Text = CDbl(TransCAM_Library.interface_entree_generale_librairie.MontantPoint2Virgule(montantPAV.Text)).ToString("0.00")
+        End If
 
         '----------Contrôle du montant de la participation assuré en ville-------------
         If Not montantPAV.Text = "" Then

@@ -182,8 +182,8 @@ Public Class ParametresTests
     End Sub
 
     ''' <summary>
-    ''' Options...: the options changed (Tiers payant AMO by default, the overrun allowed) and OK are kept in
-    ''' the ini, where the options opened again read them back.
+    ''' Options...: the options changed (Tiers payant AMO by default, the overrun allowed, no town
+    ''' participation amount) and OK are kept in the ini, where the options opened again read them back.
     ''' </summary>
     <Fact>
     Public Sub TheOptionsChangedAreKeptInTheIniAndReadBack()
@@ -206,12 +206,14 @@ Public Class ParametresTests
                         Sub(f)
                             DirectCast(f, frmOptions).tpamo.Checked = True
                             DirectCast(f, frmOptions).depass.Text = "150"
+                            DirectCast(f, frmOptions).montantPAV.Text = ""
                             DirectCast(f, frmOptions).cmdOK.PerformClick()
                         End Sub)
                 Dim relues = ""
                 Choisir(Sub(f) f.mnuViewOptions.PerformClick(),
                         Sub(f) relues = DirectCast(f, frmOptions).tpamo.Checked & " " & DirectCast(f, frmOptions).depass.Text)
                 Assert.Equal({"depass=150", "tpamo=1"}, File.ReadAllLines(Path.Combine(base.Dossier, "tcsoin.ini")).Where(Function(l) l.StartsWith("depass=") Or l.StartsWith("tpamo=")))
+                Assert.Contains("montantPAV=", File.ReadAllLines(Path.Combine(base.Dossier, "tcsoin.ini")))
                 Assert.Equal("True 150", relues)
             Finally
                 Environment.SetEnvironmentVariable("TRANSCAM_WINDOWS", Nothing)
