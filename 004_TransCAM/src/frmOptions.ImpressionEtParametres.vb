@@ -507,10 +507,11 @@ Partial Class frmOptions
                 System.IO.File.Delete(My.Application.Info.DirectoryPath + "\" + nomserveurOptr + "signature.bmp")
             Catch ex As Exception 'non bloquant
             End Try
-            ' If the old file could not be deleted, Move throws. The outer Catch then swallows the
+            ' If the old file could not be deleted, Move throws. The outer Catch then reports the
             ' error and the old signature stays.
             System.IO.File.Move(My.Application.Info.DirectoryPath + "\" + nomserveurOptr + "signature.bmp.tmp", My.Application.Info.DirectoryPath + "\" + nomserveurOptr + "signature.bmp")
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "TransCAM")
         End Try
     End Sub
 
