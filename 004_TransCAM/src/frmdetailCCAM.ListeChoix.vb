@@ -98,8 +98,9 @@ Partial Friend Class frmdetailCCAM
         listeOptions.Items.Clear()
         retourneur = False
 
-        ' Only names ending in _0 are matched; any other control shows a message and no list.
-        Select Case UCase(c.Name)
+        ' The field is named by its array's name up to the second "_" (a loaded row's control is
+        ' named after row 0's, "_act_0_3"); an unknown control shows a message and no list.
+        Select Case UCase(Microsoft.VisualBasic.Left(c.Name, InStr(2, c.Name, "_")) & "0")
             Case "_RE_0"
                 types = typeChoixDetails.REMBOURSEMENT_EXCEPTIONNEL
                 largeurListe = _TwipsToPixelsX(1500)
