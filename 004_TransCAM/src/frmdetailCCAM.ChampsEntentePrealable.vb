@@ -113,7 +113,11 @@ Partial Friend Class frmdetailCCAM
         ' × 3 = 30. This reads the old wdenombrement, so it must run before the count is stored
         ' below.
         If arrondi1_lib(Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye) = arrondi1_lib((Strfse.facfse.prest(detpremlig + Index + 1).prixunitaire * Strfse.facfse.prest(detpremlig + Index + 1).quantite * Strfse.facfse.prest(detpremlig + Index + 1).coefficient * Strfse.facfse.wprest(detpremlig + Index + 1).wdenombrement) / (Strfse.facfse.prest(detpremlig + Index + 1).diviseur)) Then
-            Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye = Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye / Strfse.facfse.wprest(detpremlig + Index + 1).wdenombrement * CDbl(denombrement(Index).Text)
+            If Strfse.facfse.wprest(detpremlig + Index + 1).wdenombrement <> 0 Then
+                Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye = Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye / Strfse.facfse.wprest(detpremlig + Index + 1).wdenombrement * CDbl(denombrement(Index).Text)
+            Else
+                Strfse.facfse.wprest(detpremlig + Index + 1).wmontantpaye = (Strfse.facfse.prest(detpremlig + Index + 1).prixunitaire * Strfse.facfse.prest(detpremlig + Index + 1).quantite * Strfse.facfse.prest(detpremlig + Index + 1).coefficient * CDbl(denombrement(Index).Text)) / (Strfse.facfse.prest(detpremlig + Index + 1).diviseur)
+            End If
         End If
 
         Strfse.facfse.wprest(detpremlig + Index + 1).wdenombrement = CShort(denombrement(Index).Text)
