@@ -132,8 +132,8 @@ Partial Friend Class frmdetailCCAM
                                 facfse.wprestCCAM(indexWork + Index).wdonneeforcee(0) = True
                                 reponse = MsgBox("Forçage exonération ticket modérateur : voulez-vous forcer le taux de remboursement à 80%?", MsgBoxStyle.YesNo)
                                 If reponse = MsgBoxResult.Yes Then
-                                    tauxrccam(Index).Text = "100.00"
-                                    facfse.wprestCCAM(indexWork + Index).wtauxremb = 100
+                                    tauxrccam(Index).Text = "80.00"
+                                    facfse.wprestCCAM(indexWork + Index).wtauxremb = 80
                                 End If
                             Case Else
                                 facfse.wprestCCAM(indexWork + Index).wdonneeforcee(0) = True
@@ -292,15 +292,16 @@ Partial Friend Class frmdetailCCAM
         FormInfoscomppresta.typepresta = TransCAM_Library.structures_publiques_librairie.eTypePresta.modeccam
         FormInfoscomppresta.ligneWork = indexWork + Index
         FormInfoscomppresta.ShowDialog()
+        FormInfoscomppresta.Dispose()
         FormInfoscomppresta = Nothing
 
         ' Forced data flag 4 shows the button in bold red, otherwise plain black.
         If Strfse.facfse.wprestCCAM(indexWork + Index).wdonneeforcee(4) Then
-            PlusCCAM(indexWork + Index - 1).ForeColor = System.Drawing.Color.Red
-            PlusCCAM(indexWork + Index - 1).Font = Compatibility.VB6.FontChangeBold(PlusCCAM(indexWork + Index - 1).Font, True)
+            PlusCCAM(Index).ForeColor = System.Drawing.Color.Red
+            PlusCCAM(Index).Font = Compatibility.VB6.FontChangeBold(PlusCCAM(Index).Font, True)
         Else
-            PlusCCAM(indexWork + Index - 1).ForeColor = System.Drawing.Color.Black
-            PlusCCAM(indexWork + Index - 1).Font = Compatibility.VB6.FontChangeBold(PlusCCAM(indexWork + Index - 1).Font, False)
+            PlusCCAM(Index).ForeColor = System.Drawing.Color.Black
+            PlusCCAM(Index).Font = Compatibility.VB6.FontChangeBold(PlusCCAM(Index).Font, False)
         End If
     End Sub
 
@@ -321,6 +322,7 @@ Partial Friend Class frmdetailCCAM
         FormInfoscomppresta.typepresta = TransCAM_Library.structures_publiques_librairie.eTypePresta.ModeNGAP
         FormInfoscomppresta.ligneWork = indexWork + Index
         FormInfoscomppresta.ShowDialog(Me)
+        FormInfoscomppresta.Dispose()
 
         ' Any forcing turns the button red. The font is first reset to regular so that bold
         ' appears only when one of the forcing codes, read from 1 to nbforcageacteNGAP, is "5".
