@@ -220,9 +220,10 @@ Partial Friend Class frmdetailCCAM
     Dim Index As Short = mtccam.GetIndex(eventSender)
 
     ' Text that is already numeric is kept as typed. Other text is converted point to comma and
-    ' formatted with two decimals.
+    ' formatted with two decimals; text that is still not numeric, such as an emptied field, is
+    ' left as it is.
     If IsNumeric(mtccam(Index).Text) = True Then
-    Else
+    ElseIf IsNumeric(interface_entree_generale_librairie.MontantPoint2Virgule(mtccam(Index).Text)) = True Then
       mtccam(Index).Text = CDbl(interface_entree_generale_librairie.MontantPoint2Virgule(mtccam(Index).Text)).ToString("0.00")
     End If
     DETCCAM_MAJwork(Index, indexWork + Index, False, False)
