@@ -461,7 +461,7 @@ Partial Friend Class frmdetailCCAM
             ' Same sizing rule as NGAP, using the CCAM frame and row 0 of the CCAM rows.
             TailleAvail = ImprimanteUtil._PixelsToTwipsY(FrameCCAM.Height) - (ImprimanteUtil._PixelsToTwipsY(ccam(0).Top) + ImprimanteUtil._PixelsToTwipsY(ccam(0).Height)) - 100
             count = 1
-            While TailleAvail > ImprimanteUtil._PixelsToTwipsY(presta(0).Height)
+            While ccam(0).Height > 0 AndAlso TailleAvail > ImprimanteUtil._PixelsToTwipsY(ccam(0).Height)
                 TailleAvail = TailleAvail - ImprimanteUtil._PixelsToTwipsY(ccam(0).Height)
                 count = count + 1
             End While
