@@ -68,6 +68,7 @@ Partial Friend Class frmdetailCCAM
             Defaut_Activite = "1"
             Defaut_Phase = "0"
         End If
+        rsTemp.Close()
     End Sub
 
 
