@@ -32,10 +32,10 @@ Friend Class frmimptab
 		If MsgBox("Confirmez-vous la mise à jour complète de la table ?", MsgBoxStyle.Question + MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
 			' Every row is checked first so the shared update routine treats the whole table as
 			' selected.
-			Do 
+			Do While i < ListView1.Items.Count - 1
 				i = i + 1
 				ListView1.Items(i).Checked = True
-			Loop Until i = ListView1.Items.Count - 1
+			Loop
 			Select Case Me.Tag
 				Case "1"
 					interface_entree_reglement.traiteMAJconventionsGIE(lignesSelectionnees())
@@ -125,6 +125,8 @@ Friend Class frmimptab
 			truc = WritePrivateProfileString("imptab", "col5width" & Me.Tag, chaine, tcecini)
 			chaine = Trim(Str(VB6.PixelsToTwipsX(ListView1.Columns.Item(5).Width)))
 			truc = WritePrivateProfileString("imptab", "col6width" & Me.Tag, chaine, tcecini)
+			chaine = Trim(Str(VB6.PixelsToTwipsX(ListView1.Columns.Item(6).Width)))
+			truc = WritePrivateProfileString("imptab", "col7width" & Me.Tag, chaine, tcecini)
 		End If
 	End Sub
 	
