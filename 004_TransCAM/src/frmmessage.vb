@@ -42,6 +42,7 @@ Friend Class frmmessage
         Dim mafont As Font
         mafont = New Font("Arial", 10)
         e.Graphics.DrawString(Me.Text + ControlChars.CrLf + ControlChars.CrLf + Me.Text1.Text, mafont, Brushes.Black, mimpgrid.mi_margegauche + 10, mimpgrid.mi_nlpage + 10)
+        mafont.Dispose()
     End Sub
 
     Private Sub frmmessage_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
