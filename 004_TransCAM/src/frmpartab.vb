@@ -75,8 +75,9 @@ Friend Class frmpartab
     End Sub
 
     Private Sub frmpartab_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        ' Any failure from here on is skipped silently. If typpar matches no case, m_da stays
-        ' Nothing, Fill fails and the window opens with an empty grid.
+        ' Failures from here on do not stop the load; a failure while opening or reading the table
+        ' is reported after Fill. If typpar matches no case, m_da stays Nothing, Fill fails and the
+        ' window opens with an empty grid.
         On Error Resume Next
         Dim i As Short
 
@@ -87,6 +88,7 @@ Friend Class frmpartab
         Me.Left = GetPrivateProfileint("partab", "leftn", 0, tcecini)
 
         dbgrid1.AutoGenerateColumns = True
+        Err.Clear()
         ' Each typpar value selects a database file (basefactu, baseenvoi, basetnb or basepatient)
         ' and a query. The order by clauses only set the initial row order shown.
         Select Case typpar
@@ -298,6 +300,11 @@ Friend Class frmpartab
         ' m_base was opened explicitly, so Fill leaves it open. It stays open until OK succeeds or
         ' Annuler is pressed.
         m_da.Fill(m_dt)
+        If Err.Number <> 0 Then
+            MsgBox(Err.Description)
+            dbgrid1.Enabled = False
+            Command1.Enabled = False
+        End If
         dbgrid1.DataSource = m_dt
         dbgrid1.Refresh()
         ' Lets pending messages, such as the grid's painting, run before Load returns.
@@ -307,8 +314,8 @@ Friend Class frmpartab
     End Sub
 
     ''' <summary>
-    ''' Closing from the title bar runs only this handler. Edits are not saved and m_base is not
-    ''' closed.
+    ''' Closing from the title bar runs only this handler. Edits are not saved and m_base is
+    ''' closed if still open.
     ''' </summary>
     Private Sub frmpartab_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         Dim Cancel As Boolean = eventArgs.Cancel
@@ -328,6 +335,11 @@ Friend Class frmpartab
             rep = WritePrivateProfileString("partab", "topn", BufferS, tcecini)
             BufferS = Trim(Str(Me.Left))
             rep = WritePrivateProfileString("partab", "leftn", BufferS, tcecini)
+        End If
+
+        If Not m_base Is Nothing Then
+            m_base.Close()
+            m_base = Nothing
         End If
 
         ' Cancel is copied back unchanged, so closing is never blocked here.
@@ -351,9 +363,8 @@ Friend Class frmpartab
         Dim resultat As Boolean
         Dim nomfich2 As String
         nomfich2 = ""
-        ' hh is the 12-hour clock, so exports at 02:05 and 14:05 propose the same name ending in
-        ' 0205.csv.
-        SaveFileDialog1.FileName = "Exporttable" + Format(Now(), "yyyyMMddhhmm") + ".csv"
+        ' HH is the 24-hour clock, so exports at 02:05 and 14:05 propose different names.
+        SaveFileDialog1.FileName = "Exporttable" + Format(Now(), "yyyyMMddHHmm") + ".csv"
         SaveFileDialog1.Filter = ("Fichier csv|*.csv")
         retour = SaveFileDialog1.ShowDialog
         ' Only Cancel and Abort stop the export. Any other result exports to the chosen name.
