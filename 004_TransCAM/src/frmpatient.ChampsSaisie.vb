@@ -49,8 +49,6 @@ Partial Friend Class frmpatient
 	Public WithEvents _Label2_1 As System.Windows.Forms.Label
 	Public WithEvents _Label2_5 As System.Windows.Forms.Label
     Private Sub Text_Renamed_KeyPress(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles Text_Renamed.KeyPress
-        conv_keyascii(eventArgs)
-        eventSender.text = trtpmdate(eventSender, eventArgs)
         Dim keyascii As Short = Asc(eventArgs.KeyChar)
         Dim Index As Short = Text_Renamed.GetIndex(eventSender)
         Select Case Index
@@ -364,6 +362,8 @@ Partial Friend Class frmpatient
         End If
     End Sub
 
+    Private tooltipNirFictif As New ToolTip
+
     Private Sub ProgressADR_VisibleChanged(sender As Object, e As EventArgs)
 
     End Sub
@@ -376,12 +376,13 @@ Partial Friend Class frmpatient
     ''' </summary>
     Private Sub cbNirFictif_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbNirFictif.SelectedIndexChanged
         If cbNirFictif.SelectedIndex >= 0 Then
-            Dim tooltip1 As New ToolTip
+            Dim tooltip1 As ToolTip = tooltipNirFictif
             tooltip1.AutoPopDelay = 0
             tooltip1.InitialDelay = 0
             tooltip1.ReshowDelay = 0
             tooltip1.ShowAlways = True
             tooltip1.SetToolTip(cbNirFictif, cbNirFictif.Items.Item(cbNirFictif.SelectedIndex).ToString)
+            If cbNirFictif.SelectedIndex <> 5 Then _Text_8.Text = dateNaissanceOriginalPatient
             Select Case cbNirFictif.SelectedIndex
                 Case 0 To 2
                     ' Keeps the first digit already in the number and builds the rest from the
@@ -409,8 +410,10 @@ Partial Friend Class frmpatient
             _Text_16.Enabled = False
             _Text_18.Text = getCaisseExecutant()
         Else
+            tooltipNirFictif.SetToolTip(cbNirFictif, "")
             _Text_15.Text = nirOriginalPatient
             _Text_16.Text = cleNirOriginalPatient
+            _Text_8.Text = dateNaissanceOriginalPatient
             _Text_15.ForeColor = Color.Black
             _Text_16.ForeColor = Color.Black
             _Text_15.Enabled = True

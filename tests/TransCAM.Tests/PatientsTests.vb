@@ -48,6 +48,33 @@ Public Class PatientsTests
     End Sub
 
     ''' <summary>
+    ''' Fichier > Patients: a key typed in the first name's box stays as typed (a hyphen is no digit
+    ''' there), and "+" in the birth date's box moves the date on by one day.
+    ''' </summary>
+    <Fact>
+    Public Sub KeysTypedInThePatientsBoxesAreTakenOnce()
+        Using base As New BaseDeTest()
+            TransCAM_Library.patient_base.base_patient = TransCAM_Library.accesbd32.bdd
+            TransCAM_Library.structures_publiques_librairie.tcecini = Path.Combine(base.Dossier, "tcsoin.ini")
+            TransCAM_Library.structures_publiques_librairie.interface_librairie = New Interface_pour_library_transCAM_entree()
+            structures_publiques_cps.bloc1cps.Fields = Enumerable.Repeat("", 8).ToArray()
+            Dim fiche = TransCAM.My.MyProject.Forms.frmpatient
+            fiche.Show()
+            ' The key as the box receives it.
+            Dim taper = Function(boite As TextBox, touche As Char)
+                            Dim e As New KeyPressEventArgs(touche)
+                            GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(boite, {e})
+                            Return e.KeyChar
+                        End Function
+            Assert.Equal("-"c, taper(fiche.Text_Renamed(4), "-"c))
+            fiche.Text_Renamed(8).Text = "15/05/1985"
+            taper(fiche.Text_Renamed(8), "+"c)
+            Assert.Equal("16/05/1985", fiche.Text_Renamed(8).Text)
+            fiche.Close()
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Importer les confrères from another base: each doctor that the patients' base lacks is added
     ''' once, in capitals.
     ''' </summary>
