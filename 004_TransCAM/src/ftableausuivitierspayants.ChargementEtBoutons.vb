@@ -42,7 +42,7 @@ Partial Friend Class ftableausuivitierspayants
 	Private Sub Command6_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command6.Click
 		Dim texte As String
 		texte = Listefs.Columns(1).HeaderText
-		texte = Listefs.Rows(0).Cells(1).Value
+		If Listefs.RowCount > 0 Then texte = Listefs.Rows(0).Cells(1).Value
 		' This prints every row, whatever the selection.
 		Listefs.imprimergrille((New String() {"Suivi des Tiers payants à recevoir au : %date                                            page : %page / %totalpages", ""}), 60, 45, "Arial", 10, FisiGrille.Fisigrille.typeselectionexport.export_tous, Nothing)
 	End Sub
@@ -127,6 +127,7 @@ Partial Friend Class ftableausuivitierspayants
 		If e.RowIndex = -1 Then Exit Sub
 		texte = Listefs.Rows(e.RowIndex).Cells(1).Value
 		numdois = InStr(texte, "/")
+		If numdois < 2 Then Exit Sub
 		numfse = 0
 		nummois = VB.Left(texte, numdois - 1)
 		' Column 1 holds a number before "/", optionally ending in "T". For example, "1234T/05"
