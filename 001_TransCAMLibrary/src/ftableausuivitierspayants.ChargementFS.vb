@@ -331,7 +331,7 @@ Partial Public Class ftableausuivitierspayants
                             Listefs.Rows(i).Cells(8).ToolTipText = "Fse rapprochée manuellement"
                             Listefs.Rows(i).Cells(9).ToolTipText = "Fse rapprochée manuellement"
                             Listefs.Rows(i).Cells(10).ToolTipText = "Fse rapprochée manuellement"
-                        ElseIf montantregle1 = 0 And montantregle2 = 0 And montanttotalFSE > 0 And DateDiff(DateInterval.Day, CDate(rsfse("SDES_DATFSE").Value), Now) < 8 Then
+                        ElseIf montantregle1 = 0 And montantregle2 = 0 And montanttotalFSE > 0 AndAlso Not IsDBNull(rsfse("SDES_DATFSE").Value) AndAlso DateDiff(DateInterval.Day, CDate(rsfse("SDES_DATFSE").Value), Now) < 8 Then
                             Listefs.Rows(i).Cells(7).Style.BackColor = colorlightyellow
                             Listefs.Rows(i).Cells(8).Style.BackColor = colorlightyellow
                             Listefs.Rows(i).Cells(9).Style.BackColor = Gold

@@ -74,7 +74,7 @@ Partial Friend Class ftableausuivitierspayants
         Dim whereclause As String
 
         whereclause = ""
-        strsql = "SELECT DISTINCT stockage_DES.*, praticien.noidentfac, praticien.cleidentfac, praticien.nomps, praticien.prenomps, retourpaiements.retourtraite FROM (stockage_DES INNER JOIN praticien ON stockage_DES.SDES_CODE_PRATICIEN = praticien.idps) LEFT JOIN retourpaiements ON stockage_DES.SDES_CODE = retourpaiements.FSECREATION "
+        strsql = "SELECT DISTINCT stockage_DES.*, praticien.noidentfac, praticien.cleidentfac, praticien.nomps, praticien.prenomps, retourpaiements.retourtraite FROM ((stockage_DES INNER JOIN praticien ON stockage_DES.SDES_CODE_PRATICIEN = praticien.idps) LEFT JOIN retourpaiements ON stockage_DES.SDES_CODE = retourpaiements.FSECREATION) LEFT JOIN ENVOI_LOT ON stockage_DES.SDES_NO_LOT = ENVOI_LOT.ENV_CODE "
         ' Combo index 0 means every practitioner. Index n maps to record n-1 of rsPraticien, so
         ' the combo entries must be listed in the same order as the recordset.
         If comboPrat.SelectedIndex > 0 Then
@@ -390,7 +390,7 @@ Partial Friend Class ftableausuivitierspayants
                 Listefs.Rows(i).Cells(8).ToolTipText = "Fse rapprochée manuellement"
                 Listefs.Rows(i).Cells(9).ToolTipText = "Fse rapprochée manuellement"
                 Listefs.Rows(i).Cells(10).ToolTipText = "Fse rapprochée manuellement"
-            ElseIf TierspayeAmo = 0 And TierspayeComp = 0 And TotalMontant > 0 And DateDiff(VB.DateInterval.Day, rsfse.Fields("SDES_DATFSE").Value, Now) < 8 Then
+            ElseIf TierspayeAmo = 0 And TierspayeComp = 0 And TotalMontant > 0 AndAlso Not IsDBNull(rsfse.Fields("SDES_DATFSE").Value) AndAlso DateDiff(VB.DateInterval.Day, rsfse.Fields("SDES_DATFSE").Value, Now) < 8 Then
                 Listefs.Rows(i).Cells(7).Style.BackColor = colorlightyellow
                 Listefs.Rows(i).Cells(8).Style.BackColor = colorlightyellow
                 Listefs.Rows(i).Cells(9).Style.BackColor = Color.Gold
