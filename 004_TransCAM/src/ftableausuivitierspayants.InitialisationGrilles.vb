@@ -299,27 +299,27 @@ Partial Friend Class ftableausuivitierspayants
             i = 0
             ''Colonne0:
             .Columns.Add("Col" & Trim(Str(i)), "Date Envoi")
-            .Columns(i).Width = GetPrivateProfileint("tableausuivitierspayants", "Nonaffectescolwidthn" & CStr(i), 71, tcecini)
+            .Columns(i).Width = GetPrivateProfileint("tableausuivitierspayants", "RapportsDeReclamationcolwidthn" & CStr(i), 71, tcecini)
             i = i + 1
             ''Colonne1:
             .Columns.Add("Col" & Trim(Str(i)), "Libellé")
-            .Columns(i).Width = GetPrivateProfileint("tableausuivitierspayants", "Nonaffectescolwidthn" & CStr(i), 150, tcecini)
+            .Columns(i).Width = GetPrivateProfileint("tableausuivitierspayants", "RapportsDeReclamationcolwidthn" & CStr(i), 150, tcecini)
             .Columns(i).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleRight
             i = i + 1
             ''Colonne2:
             .Columns.Add("Col" & Trim(Str(i)), "Etat")
-            .Columns(i).Width = GetPrivateProfileint("tableausuivitierspayants", "Nonaffectescolwidthn" & CStr(i), 100, tcecini)
+            .Columns(i).Width = GetPrivateProfileint("tableausuivitierspayants", "RapportsDeReclamationcolwidthn" & CStr(i), 100, tcecini)
             i = i + 1
             ' This column is index 3, between "Etat" and "Retour". Its width key is built from
             ' that index like the others.
             .Columns.Add("Col" & Trim(Str(i)), "Date Retour")
-            .Columns(i).Width = GetPrivateProfileint("tableausuivitierspayants", "Nonaffectescolwidthn" & CStr(i), 71, tcecini)
+            .Columns(i).Width = GetPrivateProfileint("tableausuivitierspayants", "RapportsDeReclamationcolwidthn" & CStr(i), 71, tcecini)
             i = i + 1
             .Columns.Add("Col" & Trim(Str(i)), "Retour")
-            .Columns(i).Width = GetPrivateProfileint("tableausuivitierspayants", "Nonaffectescolwidthn" & CStr(i), 120, tcecini)
+            .Columns(i).Width = GetPrivateProfileint("tableausuivitierspayants", "RapportsDeReclamationcolwidthn" & CStr(i), 120, tcecini)
             i = i + 1
             .Columns.Add("Col" & Trim(Str(i)), "Erreur")
-            .Columns(i).Width = GetPrivateProfileint("tableausuivitierspayants", "Nonaffectescolwidthn" & CStr(i), 160, tcecini)
+            .Columns(i).Width = GetPrivateProfileint("tableausuivitierspayants", "RapportsDeReclamationcolwidthn" & CStr(i), 160, tcecini)
             i = i + 1
 
         End With
