@@ -112,7 +112,7 @@ Partial Friend Class ftableausuivitierspayants
     ''' and a result of 35.
     ''' </summary>
     Public Function montanttotalregle(ByVal nofact As Long, ByRef regleamo As Single, ByRef reglecomp As Single, ByRef reglesup As Single, ByRef reglealsace As Single, _
-     ByRef rejetamo As Boolean, ByRef rejetcomp As Boolean, ByRef differeamo As Boolean, ByVal differecomp As Boolean, ByRef regulAMO As Double, ByRef regulcomp As Double, _
+     ByRef rejetamo As Boolean, ByRef rejetcomp As Boolean, ByRef differeamo As Boolean, ByRef differecomp As Boolean, ByRef regulAMO As Double, ByRef regulcomp As Double, _
     ByRef ilyarspamo As Boolean, ByRef ilyarspcomp As Boolean, ByRef amcdest As String, ByRef anoamo As Boolean) As Single
         Dim Rst As DAO.Recordset
         Dim vsup As Double
