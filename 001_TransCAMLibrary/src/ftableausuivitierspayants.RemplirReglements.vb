@@ -159,9 +159,9 @@ Partial Public Class ftableausuivitierspayants
             Do Until rstr.EOF
                 If rstr.Fields("montantsup").Value <> 0 Then
                     For j = 0 To UBound(ListeDep)
-                        ' Rows are matched on the trimmed label. One row is added per matching
-                        ' entry, so a label recorded twice produces two rows.
-                        If Trim(ListeDep(j)) = Trim(videsinull(rstr.Fields("detlibelle"))) Then
+                        ' Rows are matched on the trimmed label and the payment id recorded with
+                        ' it, and are added once at most, even when a label was recorded twice.
+                        If Trim(ListeDep(j)) = Trim(videsinull(rstr.Fields("detlibelle"))) And ListeID(j) = rstr.Fields("identrsp").Value Then
                             Listereglements.Rows.Add()
                             ' i carries on from the first pass, so these rows are appended after
                             ' this invoice's own returns.
@@ -228,6 +228,7 @@ Partial Public Class ftableausuivitierspayants
                             End If
 
                             i = i + 1
+                            Exit For
                         End If
                     Next
                 End If

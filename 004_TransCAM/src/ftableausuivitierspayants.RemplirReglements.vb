@@ -165,9 +165,9 @@ Partial Class ftableausuivitierspayants
                 If rs1.Fields("montantsup").Value <> 0 Then
                     For ish = 0 To UBound(tlibellesval)
                         ' Option Compare Text makes this comparison ignore case. A row is matched
-                        ' on its label alone. It is added once for every collected label it
-                        ' equals, so a label collected twice adds the row twice.
-                        If Trim(tlibellesval(ish)) = Trim(videsinull(rs1.Fields("detlibelle"))) Then
+                        ' on its label and the settlement id paired with it, and is added once at
+                        ' most, even when the same label was collected twice.
+                        If Trim(tlibellesval(ish)) = Trim(videsinull(rs1.Fields("detlibelle"))) And tindicesval(ish) = rs1.Fields("identrsp").Value Then
                             Listereglements.Rows.Add()
                             Listereglements.Rows(index).Cells(0).Value = Format(rs1.Fields("datecomptable").Value, "dd/MM/yyyy")
 
@@ -222,6 +222,7 @@ Partial Class ftableausuivitierspayants
                             End If
                             Listereglements.Rows(index).Cells(9).Value = videsinull(rs1.Fields("detlibelle"))
                             index = index + 1
+                            Exit For
                         End If
                     Next ish
                 End If
