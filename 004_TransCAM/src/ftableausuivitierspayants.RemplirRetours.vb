@@ -83,6 +83,7 @@ Partial Class ftableausuivitierspayants
                     mt3 = 0
                     mt4 = 0
                     mt1 = 0
+                    chargefaitcomp = False
 
                     'Somme des lignes de fonctionnement par fsecreation
                     rdo3 = bdd.OpenRecordset("select * from retourpaiements where identrsp = " & rdotraites.Fields("identrsp").Value & " and fsecreation=" & rdotraites.Fields("fsecreation").Value & " order by ident", DAO.RecordsetTypeEnum.dbOpenSnapshot)
@@ -320,10 +321,16 @@ Partial Class ftableausuivitierspayants
                     Select Case presrefus
                         Case "F"
                             presrefus = "Facture"
-                            rejet = tab(0) & "/" & tab(1) & " " & tab(3)
+                            rejet = tab(0) & "/" & tab(1)
+                            If UBound(tab) > 2 Then
+                                rejet = rejet & " " & tab(3)
+                            End If
                         Case "L"
                             presrefus = "Ligne de prestation"
-                            rejet = tab(0) & "/" & tab(1) & "/" & tab(3)
+                            rejet = tab(0) & "/" & tab(1)
+                            If UBound(tab) > 2 Then
+                                rejet = rejet & "/" & tab(3)
+                            End If
                             If UBound(tab) > 3 Then
                                 rejet = rejet & " " & tab(4)
                             End If
@@ -345,6 +352,8 @@ Partial Class ftableausuivitierspayants
                             If UBound(tab) > 6 Then
                                 rejet = rejet & " " & tab(7)
                             End If
+                        Case Else
+                            rejet = videsinull(rdo.Fields("ersp_libelle"))
 
                     End Select
                 End If
