@@ -49,6 +49,7 @@ Partial Class ftableausuivitierspayants
                 Else
                     If erreurr.Fields("fsecreation").Value = mindatear Then
                     Else
+                        mindatear = erreurr.Fields("fsecreation").Value
                         mtactr = 0 : mtalstr = 0 : mtadtr = 0 : mtalcar = 0 : mtrc = 0 : mttr = 0 : mttc = 0 : mtrt = 0
                         regle = False : differe = False : differetout = False : critiqueamo = False
                         ' Selected by FSE only, not by RSP, so payments for this FSE that came in
@@ -284,6 +285,8 @@ Partial Class ftableausuivitierspayants
                                 & " (" & objetrs.Fields("sdes_nom_prat").Value & ")" & Chr(13) & Chr(10) & Chr(13) & Chr(10) & _
                                               "Voulez-vous créer la DRE d'annulation ou de rectification en mode désynchronisé ?", _
                                MsgBoxStyle.Exclamation Or MsgBoxStyle.YesNo, "TransCAM") = MsgBoxResult.No Then
+                    objetrs.Close()
+                    prat.Close()
                     Exit Sub
                 End If
                 certifie = True
@@ -297,6 +300,8 @@ Partial Class ftableausuivitierspayants
                 ' is non-zero.
                 If objetrs.Fields("sdes_transmise").Value = False And GetPrivateProfileint("FORCAGE_DEBUG", "DRE_RA_NE", 0, tcecini) = 0 Then
                     MsgBox("ERREUR : La DRE numéro " & Val(Laterre) & " n'a pas été transmise.", MsgBoxStyle.Exclamation, "TransCAM")
+                    objetrs.Close()
+                    prat.Close()
                     Exit Sub
                 End If
                 ' Returns the code of the new stored copy. 0 means nothing was created, and the
@@ -304,9 +309,14 @@ Partial Class ftableausuivitierspayants
                 foncrendu = Stockage.DupliquerStockageversdegrade(bdd, "stockage", Val(Laterre), True, False)
 
                 resultat = foncrendu
-                If resultat = 0 Then Exit Sub
+                If resultat = 0 Then
+                    objetrs.Close()
+                    prat.Close()
+                    Exit Sub
+                End If
 
                 'Resigner la DRE en correction de l'annulation
+                objetrs.Close()
                 objetrs = bdd.OpenRecordset("select * from stockage_des where sdes_code = " & resultat, 2)
                 ' The copy starts unsigned, out of any lot and untransmitted, with no links to
                 ' other DREs or invoices, and is typed "G". Otherwise it would inherit the
@@ -371,5 +381,8 @@ Partial Class ftableausuivitierspayants
 
             End If
         End If
+        If Not objetrs Is Nothing Then objetrs.Close()
+        prat.Close()
+        prat = Nothing
     End Sub
 End Class
