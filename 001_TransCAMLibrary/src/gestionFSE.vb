@@ -448,12 +448,12 @@ Public Class gestionFSE
 		lplong = GetPrivateProfileString("specia" & wspecia, "couleurpg", "0", zr, 250, fisisoinini)
 		Listefs.BackColor = System.Drawing.ColorTranslator.FromOle(CInt(VB.Left(zr, lplong)))
 
-		' Size and position are stored in twips. At 96 DPI (15 twips per pixel) the default 9435 x
-		' 6060 gives 629 x 404 pixels.
-		Me.Width = mimpgrid._TwipsToPixelsX(GetPrivateProfileint("gestionfse", "width", 9435, tcecini))
-		Me.Height = mimpgrid._TwipsToPixelsY(GetPrivateProfileint("gestionfse", "height", 6060, tcecini))
-		Me.Top = mimpgrid._TwipsToPixelsY(GetPrivateProfileint("gestionfse", "top", 0, tcecini))
-		Me.Left = mimpgrid._TwipsToPixelsX(GetPrivateProfileint("gestionfse", "left", 0, tcecini))
+		' Size and position are read from the pixel keys saved on close, else from the keys in
+		' twips. At 96 DPI (15 twips per pixel) the default 9435 x 6060 gives 629 x 404 pixels.
+		Me.Width = GetPrivateProfileint("gestionfse", "widthn", mimpgrid._TwipsToPixelsX(GetPrivateProfileint("gestionfse", "width", 9435, tcecini)), tcecini)
+		Me.Height = GetPrivateProfileint("gestionfse", "heightn", mimpgrid._TwipsToPixelsY(GetPrivateProfileint("gestionfse", "height", 6060, tcecini)), tcecini)
+		Me.Top = GetPrivateProfileint("gestionfse", "topn", mimpgrid._TwipsToPixelsY(GetPrivateProfileint("gestionfse", "top", 0, tcecini)), tcecini)
+		Me.Left = GetPrivateProfileint("gestionfse", "leftn", mimpgrid._TwipsToPixelsX(GetPrivateProfileint("gestionfse", "left", 0, tcecini)), tcecini)
 
 		' A stored position beyond the primary screen's bottom or right edge is reset to 0 so the
 		' window stays reachable.

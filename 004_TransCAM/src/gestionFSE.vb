@@ -190,6 +190,7 @@ Friend Class gestionFSE
             CkFS9.Enabled = True
         End If
         bSelectChange = -1
+        Timer1.Enabled = True
     End Sub
 
     ''' <summary>
@@ -215,6 +216,7 @@ Friend Class gestionFSE
 
     Private Sub CkFS2_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CkFS2.CheckStateChanged
         bSelectChange = -1
+        Timer1.Enabled = True
     End Sub
 
     ''' <summary>
@@ -231,6 +233,7 @@ Friend Class gestionFSE
 
     Private Sub CkFS3_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CkFS3.CheckStateChanged
         bSelectChange = -1
+        Timer1.Enabled = True
     End Sub
 
     Private Sub CkFS3_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles CkFS3.MouseDown
@@ -243,6 +246,7 @@ Friend Class gestionFSE
 
     Private Sub CkFS4_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CkFS4.CheckStateChanged
         bSelectChange = -1
+        Timer1.Enabled = True
     End Sub
 
     Private Sub CkFS4_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles CkFS4.MouseDown
@@ -255,6 +259,7 @@ Friend Class gestionFSE
 
     Private Sub ckFS5_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ckFS5.CheckStateChanged
         bSelectChange = -1
+        Timer1.Enabled = True
     End Sub
 
     Private Sub ckFS5_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles ckFS5.MouseDown
@@ -267,6 +272,7 @@ Friend Class gestionFSE
 
     Private Sub Ckfs6_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Ckfs6.CheckStateChanged
         bSelectChange = -1
+        Timer1.Enabled = True
     End Sub
 
     Private Sub Ckfs6_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles Ckfs6.MouseDown
@@ -279,6 +285,7 @@ Friend Class gestionFSE
 
     Private Sub CkFS7_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CkFS7.CheckStateChanged
         bSelectChange = -1
+        Timer1.Enabled = True
     End Sub
 
     Private Sub CkFS7_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles CkFS7.MouseDown
@@ -291,6 +298,7 @@ Friend Class gestionFSE
 
     Private Sub CkFS8_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CkFS8.CheckStateChanged
         bSelectChange = -1
+        Timer1.Enabled = True
     End Sub
 
     Private Sub CkFS8_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles CkFS8.MouseDown
@@ -303,6 +311,7 @@ Friend Class gestionFSE
 
     Private Sub CkFS9_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CkFS9.CheckStateChanged
         bSelectChange = -1
+        Timer1.Enabled = True
     End Sub
 
     Private Sub CkFS9_MouseDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles CkFS9.MouseDown
@@ -340,6 +349,7 @@ Friend Class gestionFSE
 
     Private Sub comboPrat_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles comboPrat.SelectedIndexChanged
         bSelectChange = -1
+        Timer1.Enabled = True
     End Sub
 
     Private Sub Command1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Command1.Click
@@ -358,6 +368,7 @@ Friend Class gestionFSE
         End If ' si la grille est vide ou a un enregistrement
 
         Dim nbligne_i As Int16
+        ReDim seliris(Listefs.Rows.Count)
         For nbligne_i = 0 To Listefs.Rows.Count - 1
             If Listefs.Rows(nbligne_i).Cells(11).Value = "Oui" Then
                 seliris(nbligne_i) = True
@@ -498,12 +509,12 @@ Friend Class gestionFSE
         Me.BackColor = Formsoin.Labpres(0).BackColor
         Listefs.BackColor = Formsoin.t1(0).BackColor
 
-        ' Size and position are stored in twips. At 15 twips per pixel, the default width of 9435
-        ' gives 629 pixels.
-        Me.Width = VB6.TwipsToPixelsX(GetPrivateProfileint("gestionfse", "width", 9435, tcecini))
-        Me.Height = VB6.TwipsToPixelsY(GetPrivateProfileint("gestionfse", "height", 6060, tcecini))
-        Me.Top = VB6.TwipsToPixelsY(GetPrivateProfileint("gestionfse", "top", 0, tcecini))
-        Me.Left = VB6.TwipsToPixelsX(GetPrivateProfileint("gestionfse", "left", 0, tcecini))
+        ' Size and position are read from the pixel keys saved on close, else from the keys in
+        ' twips. At 15 twips per pixel, the default width of 9435 gives 629 pixels.
+        Me.Width = GetPrivateProfileint("gestionfse", "widthn", VB6.TwipsToPixelsX(GetPrivateProfileint("gestionfse", "width", 9435, tcecini)), tcecini)
+        Me.Height = GetPrivateProfileint("gestionfse", "heightn", VB6.TwipsToPixelsY(GetPrivateProfileint("gestionfse", "height", 6060, tcecini)), tcecini)
+        Me.Top = GetPrivateProfileint("gestionfse", "topn", VB6.TwipsToPixelsY(GetPrivateProfileint("gestionfse", "top", 0, tcecini)), tcecini)
+        Me.Left = GetPrivateProfileint("gestionfse", "leftn", VB6.TwipsToPixelsX(GetPrivateProfileint("gestionfse", "left", 0, tcecini)), tcecini)
         ' A saved position beyond the primary screen's size is moved back to 0.
         If VB6.PixelsToTwipsY(Me.Top) > VB6.PixelsToTwipsY(Screen.PrimaryScreen.Bounds.Height) Then Me.Top = 0
         If VB6.PixelsToTwipsX(Me.Left) > VB6.PixelsToTwipsX(Screen.PrimaryScreen.Bounds.Width) Then Me.Left = 0
@@ -771,7 +782,10 @@ Friend Class gestionFSE
             End If
         End If
 
+        rs2 = rsfse
         rsfse = bdd.OpenRecordset(Strsql)
+        If Not rs2 Is Nothing Then rs2.Close()
+        rs2 = Nothing
 
         Indiceligne = 0
 
@@ -1085,7 +1099,7 @@ Friend Class gestionFSE
     End Sub
 
     ''' <summary>
-    ''' After a reload the timer turns itself off. The text boxes turn it back on.
+    ''' After a reload the timer turns itself off. Filter changes turn it back on.
     ''' </summary>
     Private Sub Timer1_Tick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Timer1.Tick
         If bSelectChange = 0 Then Exit Sub
@@ -1207,9 +1221,11 @@ err_renamed:
             RecupNoLot = rsnolot.Fields("derniernolot").Value
             rsnolot.Update()
         End If
+        rsnolot.Close()
         Exit Function
 err_recupNoLot:
         erreur("Erreur dans la fonction RecupNoLot")
+        If Not rsnolot Is Nothing Then rsnolot.Close()
     End Function
 
     Private Sub Listefs_CellClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles Listefs.CellClick
