@@ -338,11 +338,11 @@ err_edit_rtf:
 
                 nametitre = findexename(repertoiredest)
                 If Dir(nametitre) <> "" Then
-                    pc = Shell(nametitre & " " & repertoiredest, AppWinStyle.MaximizedFocus)
+                    pc = Shell(Chr(34) & nametitre & Chr(34) & " " & Chr(34) & repertoiredest & Chr(34), AppWinStyle.MaximizedFocus)
                 End If
             Else
                 If Dir(My.Application.Info.DirectoryPath & "\fisipad.exe") = "" Then
-                    pc = Shell("c:\Transcam\fisipad.exe " & repertoiredest, AppWinStyle.MaximizedFocus)
+                    pc = Shell("c:\Transcam\fisipad.exe " & Chr(34) & repertoiredest & Chr(34), AppWinStyle.MaximizedFocus)
                 Else
                     pc = Shell(Chr(34) & My.Application.Info.DirectoryPath & "\fisipad.exe" & Chr(34) & " " & Chr(34) & repertoiredest & Chr(34), AppWinStyle.MaximizedFocus)
                 End If
@@ -374,6 +374,7 @@ err_edit_rtf:
 
         Exit Sub
 err_open:
+        MsgBox(Err.Description)
     End Sub
 
     ''' <summary>
@@ -415,6 +416,7 @@ err_open:
 
         Exit Sub
 err_non_edit_rtf:
+        MsgBox(Err.Description)
     End Sub
 
     ''' <summary>

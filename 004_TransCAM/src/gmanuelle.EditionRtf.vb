@@ -10,8 +10,7 @@ Partial Module gmanuelle
         Dim l As Object
         Dim p As String
 
-        ' Any error, including a database or file failure, ends the sub silently with nothing
-        ' reported.
+        ' Any error, including a database or file failure, ends the sub with its message.
         On Error GoTo L0
         Dim inifile As String
         Dim NomFichierMofid As String
@@ -49,13 +48,13 @@ Partial Module gmanuelle
             If GetPrivateProfileint("options", "utittx", 0, tcecini) = 1 Then
                 NomFichierMofid = findexename(nomfichier)
                 If Dir(NomFichierMofid) <> "" Then
-                    l = Shell(NomFichierMofid & " " & inifile, AppWinStyle.MaximizedFocus)
+                    l = Shell(Chr(34) & NomFichierMofid & Chr(34) & " " & Chr(34) & inifile & Chr(34), AppWinStyle.MaximizedFocus)
                 End If
             Else
                 If Dir(My.Application.Info.DirectoryPath & "\fisipad.exe") = "" Then
-                    l = Shell("c:\Transcam\fisipad.exe " & inifile, AppWinStyle.MaximizedFocus)
+                    l = Shell("c:\Transcam\fisipad.exe " & Chr(34) & inifile & Chr(34), AppWinStyle.MaximizedFocus)
                 Else
-                    l = Shell(My.Application.Info.DirectoryPath & "\fisipad.exe " & inifile, AppWinStyle.MaximizedFocus)
+                    l = Shell(Chr(34) & My.Application.Info.DirectoryPath & "\fisipad.exe" & Chr(34) & " " & Chr(34) & inifile & Chr(34), AppWinStyle.MaximizedFocus)
                 End If
             End If
         Else
@@ -84,6 +83,9 @@ Partial Module gmanuelle
             Dim p2 As Process = Process.Start(start_info)
         End If
 L0:
+        If Err.Number <> 0 Then
+            MsgBox(Err.Description)
+        End If
     End Sub
 
     Public Sub non_edit_rtf(ByRef nommodele As String, ByRef nomfichier As String)
@@ -101,6 +103,8 @@ L0:
         If Len(noidentfac) < 9 Then
             noidentfac = ""
         End If
+        rsprat.Close()
+        rsprat = Nothing
         inifile = My.Application.Info.DirectoryPath & "\"
         inifile = inifile & noidentfac & nommodele
         If Dir(inifile) = "" Then
@@ -114,6 +118,9 @@ L0:
         End If
         replace_rtf(inifile, nomfichier, "")
 L0:
+        If Err.Number <> 0 Then
+            MsgBox(Err.Description)
+        End If
     End Sub
 
 End Module
