@@ -520,6 +520,7 @@ err_non_edit_rtf:
                                 Case "PRESCRIPTEUR" : car = facfse.ident.nomprescrip
                                 Case "NUMPRESCRIPTEUR" : car = facfse.ident.idprescripteur
                                 Case "ACTES"
+                                    car = ""
                                     For ii = 0 To 200
                                         ' Reads up to 201 entries and stops at the first empty
                                         ' one. Entries are joined with an RTF paragraph break and
@@ -554,42 +555,41 @@ err_non_edit_rtf:
                                 Case "DATJOUR" : car = Format(Now, "dd mmm yyyy")
                                 Case "RGEM" : car = Format(VITALE.benef(benec).Fields(VITALE_RANG_GEMELLAIRE), "0")
 
-                                ' With benec 0 or less car is left as it is, so the uppercased
-                                ' token name without its "%" is written.
-                                Case "NOIMMAT" : If benec <= 0 Then Exit Select
+                                ' With benec 0 or less the token is replaced by nothing.
+                                Case "NOIMMAT" : If benec <= 0 Then car = "" : Exit Select
                                     car = VITALE.assure.Fields(VITALE_NUMERO_IMMAT)
-                                Case "NUMSECU" : If benec <= 0 Then Exit Select
+                                Case "NUMSECU" : If benec <= 0 Then car = "" : Exit Select
                                     car = VITALE.assure.Fields(VITALE_NUMERO_IMMAT)
-                                Case "CLEIMMAT" : If benec <= 0 Then Exit Select
+                                Case "CLEIMMAT" : If benec <= 0 Then car = "" : Exit Select
                                     car = VITALE.assure.Fields(VITALE_CLE_MATRICULE)
-                                Case "CLESECU" : If benec <= 0 Then Exit Select
+                                Case "CLESECU" : If benec <= 0 Then car = "" : Exit Select
                                     car = VITALE.assure.Fields(VITALE_CLE_MATRICULE)
-                                Case "REGIME" : If benec <= 0 Then Exit Select
+                                Case "REGIME" : If benec <= 0 Then car = "" : Exit Select
                                     car = VITALE.assure.Fields(VITALE_CODE_REGIME)
-                                Case "CAISSE" : If benec <= 0 Then Exit Select
+                                Case "CAISSE" : If benec <= 0 Then car = "" : Exit Select
                                     car = VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE)
-                                Case "CENTRE" : If benec <= 0 Then Exit Select
+                                Case "CENTRE" : If benec <= 0 Then car = "" : Exit Select
                                     car = VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE)
-                                Case "NOM" : If benec <= 0 Then Exit Select
+                                Case "NOM" : If benec <= 0 Then car = "" : Exit Select
                                     car = Trim(VITALE.benef(benec).Fields(VITALE_NOM_PATRO))
                                 Case "NOMPS" : car = bloc1cps.Fields(5)
                                 Case "PRENOMPS" : car = bloc1cps.Fields(6)
                                 Case "ADRESSEPS" : car = ""
                                 Case "TITRE" : car = ""
-                                Case "NOMPATIENT" : If benec <= 0 Then Exit Select
+                                Case "NOMPATIENT" : If benec <= 0 Then car = "" : Exit Select
                                     car = Trim(VITALE.benef(benec).Fields(VITALE_NOM_PATRO))
 
-                                Case "PRENOM" : If benec <= 0 Then Exit Select
+                                Case "PRENOM" : If benec <= 0 Then car = "" : Exit Select
                                     car = Trim(VITALE.benef(benec).Fields(VITALE_PRENOM))
-                                Case "PRENOMPATIENT" : If benec <= 0 Then Exit Select
+                                Case "PRENOMPATIENT" : If benec <= 0 Then car = "" : Exit Select
                                     car = Trim(VITALE.benef(benec).Fields(VITALE_PRENOM))
 
-                                Case "DATNAIS" : If benec <= 0 Then Exit Select
+                                Case "DATNAIS" : If benec <= 0 Then car = "" : Exit Select
                                     ' Birth dates are stored as yyyymmdd and printed as
                                     ' dd/mm/yyyy.
                                     car = Mid(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE), 7, 2) & "/" & Mid(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE), 5, 2) & "/" & _
                                     Mid(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE), 1, 4)
-                                Case "DATE_DE_NAISSANCE" : If benec <= 0 Then Exit Select
+                                Case "DATE_DE_NAISSANCE" : If benec <= 0 Then car = "" : Exit Select
                                     car = Mid(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE), 7, 2) & "/" & Mid(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE), 5, 2) & "/" & _
                                     Mid(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE), 1, 4)
                                 Case "SOINSACCIDENT1" : If facfse.ident.accfse = "O" Then
@@ -655,10 +655,11 @@ err_non_edit_rtf:
                                 Case "TOTALASS" : car = Format(ssvfse.montanta1910, "#######0.00")
                                 Case "TOTALAMC1" : car = Format(ssvfse.montantc1910, "#######0.00")
                                 Case "TOTALAMC2" : car = Format(ssvfse.montantc1910, "#######0.00")
-                                ' Other tokens are looked up in the patient data. Unresolved ones
-                                ' get their "%" back and pass through, now in upper case.
+                                ' Other tokens are looked up in the patient data; a known one with
+                                ' no patient data gives nothing. Unresolved ones get their "%" back
+                                ' and pass through, now in upper case.
                                 Case Else
-                                    Dim info As String = car
+                                    Dim info As String = ""
                                     If interface_librairie.getInfoRtfDeBasePatient(car, info) Then
                                         car = info
                                     Else

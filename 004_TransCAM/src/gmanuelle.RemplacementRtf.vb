@@ -21,9 +21,9 @@ Partial Module gmanuelle
         Cursor.Current = Cursors.WaitCursor
         ' File numbers 1 and 2 are fixed. Opening them while another routine holds either number
         ' raises an error.
+        On Error GoTo err_open
         FileOpen(1, namefichier, OpenMode.Input, , , 255)
         FileOpen(2, namefichierd, OpenMode.Output) ' Open file.
-        On Error GoTo err_open
         strexport = ""
         Do While Not EOF(1)
             caractere = InputString(1, 1)
@@ -98,8 +98,8 @@ Partial Module gmanuelle
 
                     Else
                         ' A case that assigns nothing leaves carrentcode holding the code without
-                        ' its "%". This happens for the patient fields when benec is 0 or the
-                        ' patient recordset is at BOF or EOF, so "%VILLE," prints "VILLE,".
+                        ' its "%". The patient fields are cleared first, so when benec is 0 or the
+                        ' patient recordset is at BOF or EOF, "%VILLE," prints ",".
                         Select Case carrentcode
 
                             Case "NOMPS"
@@ -128,6 +128,7 @@ Partial Module gmanuelle
                             Case "DATJOUR"
                                 carrentcode = VB6.Format(Now, "dd mmm yyyy")
                             Case "ADRESSEASSU"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     If Not accesbd32.dyna_patient.EOF And Not accesbd32.dyna_patient.BOF Then
                                         carrentcode = videsinull(accesbd32.dyna_patient.Fields("adresseassu"))
@@ -138,6 +139,7 @@ Partial Module gmanuelle
 
                                 End If
                             Case "CPASSU"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     If Not accesbd32.dyna_patient.EOF And Not accesbd32.dyna_patient.BOF Then
                                         carrentcode = videsinull(accesbd32.dyna_patient.Fields("cpassu"))
@@ -148,6 +150,7 @@ Partial Module gmanuelle
 
                                 End If
                             Case "VILLEASSU"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     If Not accesbd32.dyna_patient.EOF And Not accesbd32.dyna_patient.BOF Then
                                         carrentcode = videsinull(accesbd32.dyna_patient.Fields("villeassu"))
@@ -159,6 +162,7 @@ Partial Module gmanuelle
                                 End If
 
                             Case "CP", "CPPATIENT"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     If Not accesbd32.dyna_patient.EOF And Not accesbd32.dyna_patient.BOF Then
                                         carrentcode = videsinull(accesbd32.dyna_patient.Fields("cp"))
@@ -169,6 +173,7 @@ Partial Module gmanuelle
 
                                 End If
                             Case "VILLE", "VILLEPATIENT"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     If Not accesbd32.dyna_patient.EOF And Not accesbd32.dyna_patient.BOF Then
                                         carrentcode = videsinull(accesbd32.dyna_patient.Fields("ville"))
@@ -179,6 +184,7 @@ Partial Module gmanuelle
 
                                 End If
                             Case "ADRESSE", "ADRESSEPATIENT"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     If Not accesbd32.dyna_patient.EOF And Not accesbd32.dyna_patient.BOF Then
                                         carrentcode = videsinull(accesbd32.dyna_patient.Fields("adresse"))
@@ -189,6 +195,7 @@ Partial Module gmanuelle
 
                                 End If
                             Case "LIBELLECV"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     If Not accesbd32.dyna_patient.EOF And Not accesbd32.dyna_patient.BOF Then
                                         carrentcode = videsinull(accesbd32.dyna_patient.Fields("libellecartevitale"))
@@ -203,30 +210,35 @@ Partial Module gmanuelle
                                 ' benec > 0 test.
                                 carrentcode = VB6.Format(VITALE.benef(benec).Fields(VITALE_RANG_GEMELLAIRE), "0")
                             Case "NOIMMAT", "NUMSECU"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     carrentcode = VITALE.assure.Fields(VITALE_NUMERO_IMMAT)
                                 Else
 
                                 End If
                             Case "CLEIMMAT", "CLESECU"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     carrentcode = VITALE.assure.Fields(VITALE_CLE_MATRICULE)
                                 Else
 
                                 End If
                             Case "REGIME"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     carrentcode = VITALE.assure.Fields(VITALE_CODE_REGIME)
                                 Else
 
                                 End If
                             Case "CAISSE"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     carrentcode = VITALE.assure.Fields(VITALE_CAISSE_GESTIONNAIRE)
                                 Else
 
                                 End If
                             Case "CENTRE"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     carrentcode = VITALE.assure.Fields(VITALE_CENTRE_GESTIONNAIRE)
                                 Else
@@ -234,6 +246,7 @@ Partial Module gmanuelle
                                 End If
 
                             Case "NOM", "NOMPATIENT"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     carrentcode = Trim(VITALE.benef(benec).Fields(VITALE_NOM_PATRO))
                                 Else
@@ -242,6 +255,7 @@ Partial Module gmanuelle
                             Case "TITRE"
                                 carrentcode = ""
                             Case "PRENOM", "PRENOMPATIENT"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     carrentcode = Trim(VITALE.benef(benec).Fields(VITALE_PRENOM))
                                 Else
@@ -249,6 +263,7 @@ Partial Module gmanuelle
                                 End If
 
                             Case "DATNAIS"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     ' The stored value is rearranged by position, so "19840315"
                                     ' becomes "15/03/1984".
@@ -257,6 +272,7 @@ Partial Module gmanuelle
 
                                 End If
                             Case "DATE_DE_NAISSANCE"
+                                carrentcode = ""
                                 If benec > 0 Then
                                     carrentcode = Mid(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE), 7, 2) & "/" & Mid(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE), 5, 2) & "/" & Mid(VITALE.benef(benec).Fields(VITALE_DATE_NAISSANCE), 1, 4)
                                 Else
@@ -352,8 +368,9 @@ Partial Module gmanuelle
 
                             ' At most 201 entries are read, stopping at the first empty
                             ' prestasaisie, and they are joined by the RTF paragraph break "\par
-                            ' ". If the first entry is empty the output is the bare code "ACTES".
+                            ' ". If the first entry is empty the output is empty.
                             Case "ACTES"
+                                carrentcode = ""
                                 For conut = 0 To 200
                                     If saisiefse(conut).prestasaisie = "" Then
                                         Exit For
