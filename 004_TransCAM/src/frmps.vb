@@ -242,6 +242,8 @@ Friend Class frmps
                 nn = WritePrivateProfileString("general", videsinull(recpr.Fields("noidentfac")) & "desactivee", "0", tcecini)
             End If
         End If
+        recpr.Close()
+        recpr = Nothing
     End Sub
 
     Sub chargercomboprati()
@@ -359,8 +361,12 @@ Friend Class frmps
             Else
                 MsgBox("Praticien déjà présent")
                 controleprati = False
+                recprat.Close()
+                recprat = Nothing
                 Exit Function
             End If
+            recprat.Close()
+            recprat = Nothing
         End If
         If Me.Check2.CheckState = CheckState.Checked Then
             If Not IsDate(Me.Text1.Text) Then

@@ -151,6 +151,8 @@ Partial Module gmanuelle
                 nn = WritePrivateProfileString("general", videsinull(recpr.Fields("noidentfac")) & "desactivee", "0", tcecini)
             End If
         End If
+        recpr.Close()
+        recpr = Nothing
     End Sub
 
     Sub chargercomboprati()
@@ -320,8 +322,12 @@ Partial Module gmanuelle
             Else
                 MsgBox("Praticien déjà présent")
                 controleprati = False
+                recprat.Close()
+                recprat = Nothing
                 Exit Function
             End If
+            recprat.Close()
+            recprat = Nothing
         End If
         If frmps.Check2.CheckState = CheckState.Checked Then
             If Not IsDate(frmps.Text1.Text) Then
