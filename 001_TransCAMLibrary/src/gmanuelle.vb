@@ -815,7 +815,7 @@ erregister:
         situcps(indfsem).Fields(15) = videsinull(snappass!zoneik)
         situcps(indfsem).Fields(16) = videsinull(snappass!agrement1)
         situcps(indfsem).Fields(17) = videsinull(snappass!agrement2)
-        situcps(indfsem).Fields(18) = videsinull(snappass!agrement2)
+        situcps(indfsem).Fields(18) = videsinull(snappass!agrement3)
         situcps(indfsem).Fields(19) = videsinull(snappass!habfse)
         situcps(indfsem).Fields(20) = videsinull(snappass!hablot)
         ' This also reads snappass, so it must run before snappass is closed.

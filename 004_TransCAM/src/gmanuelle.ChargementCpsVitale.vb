@@ -45,7 +45,7 @@ Partial Module gmanuelle
 		vbcartecps.situcps(indfsem).Fields(15) = videsinull(snappass.Fields("zoneik")) 'zoneik
 		vbcartecps.situcps(indfsem).Fields(16) = videsinull(snappass.Fields("agrement1")) 'agrement1
 		vbcartecps.situcps(indfsem).Fields(17) = videsinull(snappass.Fields("agrement2")) 'agrement2
-		vbcartecps.situcps(indfsem).Fields(18) = videsinull(snappass.Fields("agrement2")) 'agrement3
+		vbcartecps.situcps(indfsem).Fields(18) = videsinull(snappass.Fields("agrement3")) 'agrement3
 		
 		vbcartecps.situcps(indfsem).Fields(19) = videsinull(snappass.Fields("habfse")) 'habfse
 		vbcartecps.situcps(indfsem).Fields(20) = videsinull(snappass.Fields("hablot")) 'hablot

@@ -51,4 +51,21 @@ Public Class CarteCpsTests
         Assert.Equal(0, CInt(Interface_entree_cps.controlecle("123456782")))
         Assert.Equal(-1, CInt(Interface_entree_cps.controlecle("12J456781")))
     End Sub
+
+    ''' <summary>
+    ''' A practitioner taken without a card (found by his name and password, then loaded by
+    ''' gmanuelle.charger_cps_manuelle) keeps his own third approval in his situation.
+    ''' </summary>
+    <Fact>
+    Public Sub APractitionerWithoutACardKeepsHisThirdApproval()
+        Using base As New BaseDeTest()
+            BaseDeTest.AjouterPraticien(accesbd32.bdd)
+            accesbd32.bdd.Execute("update praticien set agrement3 = '2'")
+            structures_publiques_librairie.tcecini = IO.Path.Combine(base.Dossier, "tcsoin.ini")
+            accesbd32.recherche_ps_manuel("DUPONT", "secret")
+            gmanuelle.charger_cps_manuelle(1)
+
+            Assert.Equal("2", cps.situcps(1).Fields(18))
+        End Using
+    End Sub
 End Class
