@@ -85,6 +85,7 @@ Partial Module gmanuelle
                 Do While Not dyna_patient.EOF
                     Dim lnom As Integer
                     Dim cnom As String
+                    Dim dtns As String
                     lnom = Len(dyna_patient.Fields("nom").Value)
                     If lnom = 0 Then
                         cnom = Space(35)
@@ -95,7 +96,16 @@ Partial Module gmanuelle
                     Else
                         cnom = ""
                     End If
-                    frmpatient.lispat.Items.Add(VB6.Format(dyna_patient.Fields("dnaiss").Value, "dd/mm/yyyy") & Space(4) & dyna_patient.Fields("nom").Value & cnom & Chr(9) & dyna_patient.Fields("prenom").Value)
+                    If Len(videsinull(dyna_patient.Fields("dnaiss"))) = 0 Or Not IsDate(videsinull(dyna_patient.Fields("dnaiss"))) Then
+                        If Len(videsinull(dyna_patient.Fields("datelunaire"))) = 8 Then
+                            dtns = Mid(dyna_patient.Fields("datelunaire").Value, 7, 2) & "/" & Mid(dyna_patient.Fields("datelunaire").Value, 5, 2) & "/" & Left(dyna_patient.Fields("datelunaire").Value, 4)
+                        Else
+                            dtns = "??/??/????"
+                        End If
+                    Else
+                        dtns = VB6.Format(dyna_patient.Fields("dnaiss").Value, "dd/mm/yyyy")
+                    End If
+                    frmpatient.lispat.Items.Add(dtns & Space(4) & dyna_patient.Fields("nom").Value & cnom & Chr(9) & dyna_patient.Fields("prenom").Value)
                     VB6.SetItemData(frmpatient.lispat, frmpatient.lispat.Items.Count - 1, Str(dyna_patient.Fields("identifiant").Value))
                     dyna_patient.MoveNext()
                 Loop

@@ -515,6 +515,7 @@ EventExitSub:
                 Do While Not Vitale_declaration.dyna_patient.EOF
                     Dim lnom As Integer
                     Dim cnom As String
+                    Dim dtns As String
                     lnom = Len(Vitale_declaration.dyna_patient.Fields("nom").Value)
                     If lnom = 0 Then
                         cnom = Space(35)
@@ -525,7 +526,16 @@ EventExitSub:
                     Else
                         cnom = ""
                     End If
-                    Me.lispat.Items.Add(VB6.Format(Vitale_declaration.dyna_patient.Fields("dnaiss").Value, "dd/mm/yyyy") & Space(4) & Vitale_declaration.dyna_patient.Fields("nom").Value & cnom & Chr(9) & Vitale_declaration.dyna_patient.Fields("prenom").Value)
+                    If Len(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("dnaiss"))) = 0 Or Not IsDate(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("dnaiss"))) Then
+                        If Len(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("datelunaire"))) = 8 Then
+                            dtns = Mid(Vitale_declaration.dyna_patient.Fields("datelunaire").Value, 7, 2) & "/" & Mid(Vitale_declaration.dyna_patient.Fields("datelunaire").Value, 5, 2) & "/" & Microsoft.VisualBasic.Left(Vitale_declaration.dyna_patient.Fields("datelunaire").Value, 4)
+                        Else
+                            dtns = "??/??/????"
+                        End If
+                    Else
+                        dtns = VB6.Format(Vitale_declaration.dyna_patient.Fields("dnaiss").Value, "dd/mm/yyyy")
+                    End If
+                    Me.lispat.Items.Add(dtns & Space(4) & Vitale_declaration.dyna_patient.Fields("nom").Value & cnom & Chr(9) & Vitale_declaration.dyna_patient.Fields("prenom").Value)
                     VB6.SetItemData(Me.lispat, Me.lispat.Items.Count - 1, Str(Vitale_declaration.dyna_patient.Fields("identifiant").Value))
                     Vitale_declaration.dyna_patient.MoveNext()
                 Loop
