@@ -39,7 +39,7 @@ Partial Module gmanuelle
                 End If
             End If
 
-            If dyna_patient.Fields("secuassu").Value <> frmpatient._Text_15.Text Then
+            If dyna_patient.Fields("secuassu").Value <> frmpatient._Text_15.Text.Replace(" ", "") Then
                 modifs = True
             End If
             If dyna_patient.Fields("clesecuassu").Value <> frmpatient._Text_16.Text Then

@@ -701,7 +701,7 @@ EventExitSub:
                 End If
             End If
 
-            If Vitale_declaration.dyna_patient.Fields("secuassu").Value <> Me._Text_15.Text Then
+            If Vitale_declaration.dyna_patient.Fields("secuassu").Value <> Me._Text_15.Text.Replace(" ", "") Then
                 modifs = True
             End If
             If Vitale_declaration.dyna_patient.Fields("clesecuassu").Value <> Me._Text_16.Text Then
