@@ -224,11 +224,11 @@ controlecle:
             If GetPrivateProfileint("options", "utittx", 0, tcecini) = 1 Then
                 nametitre = findexename(repertoiredest)
                 If Dir(nametitre) <> "" Then
-                    pc = Shell(nametitre & " " & repertoiredest, AppWinStyle.MaximizedFocus)
+                    pc = Shell(Chr(34) & nametitre & Chr(34) & " " & Chr(34) & repertoiredest & Chr(34), AppWinStyle.MaximizedFocus)
                 End If
             Else
                 If Dir(My.Application.Info.DirectoryPath & "\fisipad.exe") = "" Then
-                    pc = Shell("c:\Transcam\fisipad.exe " & repertoiredest, AppWinStyle.MaximizedFocus)
+                    pc = Shell("c:\Transcam\fisipad.exe " & Chr(34) & repertoiredest & Chr(34), AppWinStyle.MaximizedFocus)
                 Else
                     pc = Shell(Chr(34) & My.Application.Info.DirectoryPath & "\fisipad.exe" & Chr(34) & " " & Chr(34) & repertoiredest & Chr(34), AppWinStyle.MaximizedFocus)
                 End If
@@ -257,11 +257,11 @@ controlecle:
         If GetPrivateProfileint("options", "utittx", 0, tcecini) = 1 Then
             nametitre = findexename(nomfichier)
             If Dir(nametitre) <> "" Then
-                pc = Shell(nametitre & " " & nomfichier, AppWinStyle.MaximizedFocus)
+                pc = Shell(Chr(34) & nametitre & Chr(34) & " " & Chr(34) & nomfichier & Chr(34), AppWinStyle.MaximizedFocus)
             End If
         Else
             If Dir(My.Application.Info.DirectoryPath & "\fisipad.exe") = "" Then
-                pc = Shell("c:\Transcam\fisipad.exe " & nomfichier, AppWinStyle.MaximizedFocus)
+                pc = Shell("c:\Transcam\fisipad.exe " & Chr(34) & nomfichier & Chr(34), AppWinStyle.MaximizedFocus)
             Else
                 pc = Shell(Chr(34) & My.Application.Info.DirectoryPath & "\fisipad.exe" & Chr(34) & " " & Chr(34) & nomfichier & Chr(34), AppWinStyle.MaximizedFocus)
             End If
@@ -283,6 +283,7 @@ controlecle:
         Loop While callretour <> 0
         Exit Sub
 err_edit_rtf:
+        MsgBox("Erreur lors de l'édition du reçu : " & Err.Description)
     End Sub
 
     ''' <summary>

@@ -314,7 +314,7 @@ Partial Module gmanuelle
         Dim idfac As String
         Dim cheminkine As String
         Dim tche As New VB6.FixedLengthString(30000)
-        ' Any runtime error jumps to the end and the sub exits with no message.
+        ' Any runtime error jumps to the end, where a message is shown.
         On Error GoTo ERREUR
 
         Dim titrefen, lpapp As String
@@ -325,6 +325,7 @@ Partial Module gmanuelle
         Else
             idfac = ""
         End If
+        dyn.Close()
         If Len(idfac) < 9 Then
             idfac = ""
         End If
@@ -352,14 +353,14 @@ Partial Module gmanuelle
         If EditerModele Then
             If GetPrivateProfileint("options", "utittx", 0, tcecini) = 1 Then
                 lpapp = findexename(cheminkine)
-                If Dir(lpapp) <> "" Then taille = Shell(lpapp & " " & cheminkine, AppWinStyle.MaximizedFocus)
+                If Dir(lpapp) <> "" Then taille = Shell("""" & lpapp & """ """ & cheminkine & """", AppWinStyle.MaximizedFocus)
             Else
                 ' When fisipad.exe is not in the application folder, the fixed install path is
                 ' tried instead.
                 If Dir(My.Application.Info.DirectoryPath & "\fisipad.exe") = "" Then
-                    taille = Shell("c:\Transcam\fisipad.exe " & cheminkine, AppWinStyle.MaximizedFocus)
+                    taille = Shell("c:\Transcam\fisipad.exe """ & cheminkine & """", AppWinStyle.MaximizedFocus)
                 Else
-                    taille = Shell(My.Application.Info.DirectoryPath & "\fisipad.exe " & cheminkine, AppWinStyle.MaximizedFocus)
+                    taille = Shell("""" & My.Application.Info.DirectoryPath & "\fisipad.exe"" """ & cheminkine & """", AppWinStyle.MaximizedFocus)
                 End If
             End If
         Else
@@ -382,12 +383,12 @@ Partial Module gmanuelle
 
             If GetPrivateProfileint("options", "utittx", 0, tcecini) = 1 Then
                 lpapp = findexename(nomfichier)
-                If Dir(lpapp) <> "" Then taille = Shell(lpapp & " " & nomfichier, AppWinStyle.MaximizedFocus)
+                If Dir(lpapp) <> "" Then taille = Shell("""" & lpapp & """ """ & nomfichier & """", AppWinStyle.MaximizedFocus)
             Else
                 If Dir(My.Application.Info.DirectoryPath & "\fisipad.exe") = "" Then
-                    taille = Shell("c:\Transcam\fisipad.exe " & nomfichier, AppWinStyle.MaximizedFocus)
+                    taille = Shell("c:\Transcam\fisipad.exe """ & nomfichier & """", AppWinStyle.MaximizedFocus)
                 Else
-                    taille = Shell(My.Application.Info.DirectoryPath & "\fisipad.exe " & nomfichier, AppWinStyle.MaximizedFocus)
+                    taille = Shell("""" & My.Application.Info.DirectoryPath & "\fisipad.exe"" """ & nomfichier & """", AppWinStyle.MaximizedFocus)
                 End If
             End If
             For Ik = 1 To 10
@@ -412,6 +413,8 @@ Partial Module gmanuelle
 
             Loop While sindex <> 0
         End If
+        Exit Sub
 ERREUR:
+        MsgBox("Erreur lors de l'édition du reçu : " & Err.Description)
     End Sub
 End Module
