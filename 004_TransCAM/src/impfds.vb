@@ -296,8 +296,8 @@ initliste2:
                 j = GetPrivateProfileint(nomliste, "colnb", 1, fichini)
             End If
             For ligne = 1 To j
-                e = colaffa.colno(ligne)
-                If Ch.chnom(e) <> "" Then
+                e = champdelacolonne(colaffa, ligne)
+                If e > 0 AndAlso Ch.chnom(e) <> "" Then
                     If ligne = 1 Then
                         ' The pseudo-field numéroligne shows the 1-based row number instead of a
                         ' recordset value, and it is honoured only in the first column.
@@ -316,11 +316,13 @@ initliste2:
                         If rsa.Fields(Ch.chnom(e)).Type = 0 Then
                             listitem.SubItems(ligne - 1) = VB6.Format(zerosinull(rsa.Fields(Ch.chnom(e))), Ch.chfmt(e))
                         ElseIf rsa.Fields(Ch.chnom(e)).Type = 8 Then
-                            listitem.SubItems(ligne - 1) = VB6.Format(rsa.Fields(Ch.chnom(e)).Value, Ch.chfmt(e))
+                            listitem.SubItems(ligne - 1).Text = VB6.Format(rsa.Fields(Ch.chnom(e)).Value, Ch.chfmt(e))
                         Else
                             listitem.SubItems(ligne - 1).text = VB6.Format(videsinull(rsa.Fields(Ch.chnom(e))), Ch.chfmt(e))
                         End If
                     End If
+                ElseIf ligne > 1 Then
+                    listitem.subitems.add("")
                 End If
             Next
             rsa.MoveNext()
