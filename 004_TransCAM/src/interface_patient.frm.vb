@@ -257,9 +257,9 @@ EventExitSub:
 
         Dim variable As Object
 
-        ' Only boxes 0 to 24 are cleared. Higher boxes keep the previous patient's content unless
-        ' they are set below.
-        For variable = 0 To 24
+        ' Boxes 0 to 31 are cleared, so nothing of the previous patient is kept unless it is set
+        ' below.
+        For variable = 0 To 31
             Text_Renamed(variable).Text = ""
         Next
 
@@ -354,6 +354,8 @@ EventExitSub:
             ' mettreAJourInformationsPatientsAvecAdr also sets.
             _Text_26.Text = "A"
         End If
+
+        FrmNouveauPatientAdr.Dispose()
 
     End Sub
 

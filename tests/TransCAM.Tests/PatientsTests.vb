@@ -75,6 +75,33 @@ Public Class PatientsTests
     End Sub
 
     ''' <summary>
+    ''' Nouveau after a patient was shown, the insured's rights not asked of ADR (its dialog closed):
+    ''' none of the shown patient's boxes stay, such as its member and AMC numbers.
+    ''' </summary>
+    <Fact>
+    Public Sub ANewPatientKeepsNothingOfTheOneShown()
+        Using base As New BaseDeTest(), fermer As New Timer With {.Interval = 200}
+            TransCAM_Library.patient_base.base_patient = TransCAM_Library.accesbd32.bdd
+            TransCAM_Library.structures_publiques_librairie.tcecini = Path.Combine(base.Dossier, "tcsoin.ini")
+            TransCAM_Library.structures_publiques_librairie.interface_librairie = New Interface_pour_library_transCAM_entree()
+            ' The dialog takes its colour from the care sheet, which shows the main window: its Load
+            ' (the library's start from the command line's ini) left out.
+            Dim principal = TransCAM.My.MyProject.Forms.frmMain
+            RemoveHandler principal.Load, CType([Delegate].CreateDelegate(GetType(EventHandler), principal, "frmMain_Load"), EventHandler)
+            Dim fiche = TransCAM.My.MyProject.Forms.frmpatient
+            fiche.Show()
+            fiche.Text_Renamed(25).Text = "ADH42"
+            fiche.Text_Renamed(31).Text = "AMC42"
+            AddHandler fermer.Tick, Sub() Application.OpenForms.OfType(Of FrmNouveauPatientAdr)().ToList().ForEach(Sub(f) f.Close())
+            fermer.Start()
+            fiche.nouveau.PerformClick()
+            Assert.Equal({"", ""}, {fiche.Text_Renamed(25).Text, fiche.Text_Renamed(31).Text})
+            fiche.Close()
+            TransCAM.My.MyProject.Forms.frmMain = Nothing
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Importer les confrères from another base: each doctor that the patients' base lacks is added
     ''' once, in capitals.
     ''' </summary>
