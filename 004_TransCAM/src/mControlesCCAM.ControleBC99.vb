@@ -315,7 +315,6 @@ Partial Module mControlesCCAM
         Else
             BC99 = True
         End If
-        BC99 = False
     End Function
 
 End Module
