@@ -322,6 +322,7 @@ Partial Module mControlesCCAM
             End If
             cpt += 1
         Loop While cpt <= 201
+        TC4TC5 = False
         ' With no CCAM line sent, the exemption rule is not applied and no reply is read.
         If nact > 0 Then
             s = "C-exofacture" 'lancement du controle de l'exoneration
@@ -378,6 +379,5 @@ Partial Module mControlesCCAM
             TC4TC5 = True
         End If
 
-        TC4TC5 = False
     End Function
 End Module
