@@ -50,11 +50,13 @@ Partial Module mControlesCCAM
 					If codedeplacement = "IK" Then
 						Return False
 					Else
+						Return True
 					End If
 				Case "C"
 					If codedeplacement = "ID" Then
 						Return False
 					Else
+						Return True
 					End If
 				Case Else
 			End Select
