@@ -427,9 +427,9 @@ Partial Module mControlesCCAM
             gsvmotcle.Buffer = ltreponse.Value
             If gsvmotcle.TypeDeGroupe = 3117 Then
 
-                ' Val stops at the comma, so "0,00" gives 0. Any nonzero amount passes, and so
-                ' does "12,50", which gives 12.
-                If Val(gsvmotcle(idataccam)) = 0 Then
+                ' The decimal comma is read as a point, so "0,00" gives 0 and "0,50" gives 0.5.
+                ' Any nonzero amount passes.
+                If Val(Replace(gsvmotcle(idataccam), ",", ".")) = 0 Then
 
                     ' False is returned only when the amount is zero and SC is not "C". A missing
                     ' row or a failed lookup is accepted.
