@@ -388,18 +388,18 @@ Partial Module mControlesCCAM
                             'TEO Stricte (_USITEO)
                         Case 25
                             Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = True
-                            ' This scans every pair of lines that share a non-blank modifier,
-                            ' whatever the value of i. RC18 decides whether the same modifier may
-                            ' appear on two acts, and a failure marks line p.
-                            For o = 1 To wmaxLignCCAM 'Croiser chaque ligne de CCAM
-                                For p = o To wmaxLignCCAM
+                            ' This compares the modifiers of line i with those of every other
+                            ' line. RC18 decides whether the same modifier may appear on two acts,
+                            ' and a failure marks line i.
+                            For o = i To i 'Croiser chaque ligne de CCAM
+                                For p = 1 To wmaxLignCCAM
                                     If o <> p Then
                                         For m = 1 To 4 'avec chacun des 4 modificateurs
                                             For n = 1 To 4 'Vérifier les 4 modificateurs du deuxième acte
                                                 If Trim(Strfse.facfse.wprestCCAM(o).wmodCCAM.modAMO(m)) <> "" And Trim(Strfse.facfse.wprestCCAM(p).wmodCCAM.modAMO(n)) <> "" Then
                                                     If (Strfse.facfse.wprestCCAM(o).wmodCCAM.modAMO(m) = Strfse.facfse.wprestCCAM(p).wmodCCAM.modAMO(n)) Then
                                                         If Not RC18(date_prestation, Strfse.facfse.wprestCCAM(o).wmodCCAM.modAMO(m)) Then
-                                                            Strfse.facfse.wprestCCAM(p).tControles_Renamed(j).ok = False
+                                                            Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = False
                                                             AjouterForcage(Strfse.facfse.wprestCCAM(o).wmodCCAM.modAMO(m), i, j, "")
                                                         End If
                                                     End If
@@ -459,8 +459,8 @@ Partial Module mControlesCCAM
                             Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = True
                             ' CC11 returns 1 for a reimbursable act and 2 for a non-reimbursable
                             ' one. With either result, "O" or "N" in the RE column is flagged.
-                            ' With 3, only a value of exactly one space counts as not filled. Any
-                            ' other return adds nothing.
+                            ' With 3, an empty value or spaces count as not filled. Any other
+                            ' return adds nothing.
                             Select Case CC11(date_prestation, Strfse.facfse.wprestCCAM(i).wacteCCAM) '260517
                                 Case 1
                                     If Strfse.facfse.wprestCCAM(i).wremboursementexceptionnelCCAM = "O" Or Strfse.facfse.wprestCCAM(i).wremboursementexceptionnelCCAM = "N" Then
@@ -476,7 +476,7 @@ Partial Module mControlesCCAM
                                     End If
                                 Case 3
                                     'Acte remboursable selon circonstance
-                                    If Strfse.facfse.wprestCCAM(i).wremboursementexceptionnelCCAM = " " Then
+                                    If Trim(Strfse.facfse.wprestCCAM(i).wremboursementexceptionnelCCAM) = "" Then
                                         Strfse.facfse.wprestCCAM(i).tControles_Renamed(j).ok = False
                                         AjouterForcage("", i, j, "L'acte CCAM " & Strfse.facfse.wprestCCAM(i).wacteCCAM & " est remboursable selon circonstances, indiquez O ou N dans la colonne Remboursement Exceptionnel (RE)")
                                     End If

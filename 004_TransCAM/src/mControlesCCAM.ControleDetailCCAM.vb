@@ -252,7 +252,6 @@ Partial Module mControlesCCAM
                                         End If
                                     End If
                                 Next
-                                .tControles_Renamed(i).ok = True
                             Case 16
                                 ' A prior-approval code is required only for acts RC7 accepts; for
                                 ' other acts ok keeps its default True.
@@ -332,12 +331,11 @@ saut7:
                                 .tControles_Renamed(i).ok = RC14(frmdetailCCAM.datprest(0), wic)
                             Case 25
                                 .tControles_Renamed(i).ok = True
-                                ' This compares modifiers across every pair of CCAM lines, j
-                                ' before x, not only line wic. A repeated modifier refused by RC18
-                                ' fails line x, but its forcing entry is filed under the current
-                                ' line wic.
-                                For j = 1 To wmaxLignCCAM
-                                    For x = j To wmaxLignCCAM
+                                ' This compares the modifiers of line wic with those of every
+                                ' other CCAM line. A repeated modifier refused by RC18 fails line
+                                ' wic, and its forcing entry is filed under line wic.
+                                For j = wic To wic
+                                    For x = 1 To wmaxLignCCAM
                                         If j <> x Then
                                             For k = 1 To 4
                                                 For p = 1 To 4
@@ -347,7 +345,7 @@ saut7:
                                                         If facfse.wprestCCAM(j).wmodCCAM.modAMO(k) = facfse.wprestCCAM(x).wmodCCAM.modAMO(p) Then
                                                             'executer RC18
                                                             If RC18(frmdetailCCAM.datprest(0), facfse.wprestCCAM(j).wmodCCAM.modAMO(k)) = False Then
-                                                                facfse.wprestCCAM(x).tControles_Renamed(i).ok = False
+                                                                facfse.wprestCCAM(wic).tControles_Renamed(i).ok = False
                                                                 AjouterForcage(facfse.wprestCCAM(j).wmodCCAM.modAMO(k), wic, i, "")
                                                             End If
                                                         End If
@@ -408,9 +406,9 @@ saut13:
                                             AjouterForcage("", wic, i, "L'acte " & .wacteCCAM & " n'est pas remboursable, vous ne devez rien indiquer dans la colonne Remboursement Exceptionnel (RE)")
                                         End If
                                     Case 3
-                                        ' Only a single space counts as empty here; an empty
-                                        ' string is not rejected.
-                                        If .wremboursementexceptionnelCCAM = " " Then
+                                        ' An empty string or spaces count as empty here and are
+                                        ' rejected.
+                                        If Trim(.wremboursementexceptionnelCCAM) = "" Then
                                             .tControles_Renamed(i).ok = False
                                             AjouterForcage("", wic, i, "L'acte CCAM " & .wacteCCAM & " est remboursable selon circonstances, indiquez O ou N dans la colonne Remboursement Exceptionnel (RE)")
                                         End If
@@ -600,7 +598,7 @@ saut13:
             End If
 
             'qualifdep
-            infocomp = Trim(facfse.wprest(1).wqualifdep)
+            infocomp = Trim(facfse.wprest(wic).wqualifdep)
             If infocomp <> "" And infocomp <> "D" And infocomp <> "G" And infocomp <> "F" And infocomp <> "E" And infocomp <> "N" And infocomp <> "A" And infocomp <> "B" And infocomp <> "M" And infocomp <> "C" And infocomp <> "L" Then
                 MsgBox("Qualificatif dépense invalide")
                 controle_detailCCAM = moins_1
@@ -609,7 +607,7 @@ saut13:
 
             'codjustif
             infocomp = Trim(facfse.wprest(wic).wcodjustif)
-            If infocomp <> "0" And infocomp <> "3" And infocomp <> "4" And infocomp <> "5" And infocomp <> "6" And infocomp <> "7" And infocomp <> "9" And infocomp <> 999 Then
+            If infocomp <> "0" And infocomp <> "3" And infocomp <> "4" And infocomp <> "5" And infocomp <> "6" And infocomp <> "7" And infocomp <> "9" And infocomp <> "999" Then
                 MsgBox("Code justificatif d'exonération invalide")
                 controle_detailCCAM = moins_1
                 Exit Function
@@ -674,9 +672,9 @@ saut13:
                 controle_detailCCAM = moins_1
                 Exit Function
             End If
-            For i = 1 To facfse.prest(wic).nbforcageacteNGAP
+            For i = 1 To facfse.prest(facfse.wprest(wic).wnoprestfac).nbforcageacteNGAP
                 ' With forcing code "5", the amount paid may not be below the AMO reimbursement.
-                If facfse.prest(wic).forcageacteNGAP(i) = "5" Then
+                If facfse.prest(facfse.wprest(wic).wnoprestfac).forcageacteNGAP(i) = "5" Then
                     If facfse.wprest(wic).wmontantpaye < facfse.prest(facfse.wprest(wic).wnoprestfac).rembamo Then
                         MsgBox("Montant forcé invalide")
                         controle_detailCCAM = moins_1
@@ -686,9 +684,10 @@ saut13:
             Next
             If facfse.wprest(wic).wmontantpaye - facfse.prest(facfse.wprest(wic).wnoprestfac).baseremb > wdepassement Then
                 qstepourfse = MsgBox("Attention montant en dépassement : " & VB6.Format(facfse.wprest(wic).wmontantpaye, "#########0.00"), MsgBoxStyle.OkCancel)
-                ' Cancel sets the result to moins_1 without leaving the loop.
+                ' Cancel sets the result to moins_1 and leaves the function.
                 If qstepourfse = vbCancel Then
                     controle_detailCCAM = moins_1
+                    Exit Function
                 End If
             End If
             ''EP
@@ -721,6 +720,7 @@ saut13:
                 If CC6(frmdetailCCAM.datprest(0), VB6.Format(situcps(situec).Fields(13), "00"), facfse.prest(facfse.wprest(wic).wnoprestfac).presta_Renamed) = False Then
                     MsgBox("Le code prestation '" & facfse.prest(facfse.wprest(wic).wnoprestfac).presta_Renamed & "' doit obligatoirement être codé en CCAM", MsgBoxStyle.Information)
                     controle_detailCCAM = moins_1
+                    Exit Function
                 End If
             End If
         Next wic
