@@ -334,13 +334,13 @@ Partial Module mControlesCCAM
 									CC1N3 = True
 							End Select
 							If (facfse.wprestCCAM(Val(resu(0))).wassociationCCAM <> "3") Then nbLigneNmodif = nbLigneNmodif + 1 'Ajout le 26/07/2021
-							If (facfse.wprestCCAM(Val(resu(0))).wassociationCCAM = " " And facfse.wprestCCAM(Val(resu(0))).wassociationCCAM <> "") Then
+							If (facfse.wprestCCAM(Val(resu(0))).wassociationCCAM = " " Or facfse.wprestCCAM(Val(resu(0))).wassociationCCAM = "") Then
 								AjouterForcage("", Val(resu(0)), 6, "Association non prévue : vous devez indiquer un code association pour la prestation " & facfse.wprestCCAM(resu(0)).wacteCCAM)
 								CC1 = False
 							End If
 							If (resu(1) <> "3") Then nbLigneNCoeff = nbLigneNCoeff + 1
 						Case "E"
-							If (facfse.wprestCCAM(Val(resu(0))).wassociationCCAM = " " And facfse.wprestCCAM(Val(resu(0))).wassociationCCAM <> "") Then
+							If (facfse.wprestCCAM(Val(resu(0))).wassociationCCAM = " " Or facfse.wprestCCAM(Val(resu(0))).wassociationCCAM = "") Then
 								AjouterForcage("", Val(resu(0)), 6, "Association non prévue de type dentaire : vous devez indiquer un code association pour la prestation " & facfse.wprestCCAM(resu(0)).wacteCCAM)
 								CC1 = False
 							End If
