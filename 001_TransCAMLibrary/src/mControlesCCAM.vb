@@ -295,6 +295,7 @@ Public Partial Module mControlesCCAM
                             gsvmotcle.AjouterChamp(facfse.prest(saisiefse(j_Renamed).prestfac(k)).activiteCCAM)
                             gsvmotcle.AjouterChamp(facfse.prest(saisiefse(j_Renamed).prestfac(k)).phasetraitementCCAM)
                             reponse = FISISV_SRT_CompleterZoneEntree(gsvmotcle.Buffer, gsvmotcle.Taillebuffer)
+                            TrapSSVError(reponse)
                             gsvmotcle.SupprimerChamps()
                             gsvmotcle.TypeDeGroupe = 3470
                             gsvmotcle.AjouterChamp(VB6.Format(saisiefse(j_Renamed).prestfac(k), "###0"))

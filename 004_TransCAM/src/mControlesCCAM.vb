@@ -263,6 +263,7 @@ Partial Module mControlesCCAM
                             gsvmotcle.AjouterChamp(facfse.prest(saisiefse(j).prestfac(i)).phasetraitementCCAM)
 
                             erreur = FISISV_SRT_CompleterZoneEntree(gsvmotcle.Buffer, gsvmotcle.Taillebuffer)
+                            TrapSSVError(erreur)
                             'insertion des forcages
                             For iforcage = 1 To facfse.prest(saisiefse(j).prestfac(i)).nbforcageCCAM
                                 gsvmotcle.SupprimerChamps()
