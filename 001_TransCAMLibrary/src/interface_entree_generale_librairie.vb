@@ -26,7 +26,7 @@ Public Module interface_entree_generale_librairie
         ShellExecute(frm.Handle.ToInt32(), "Open", siteinternet, vbNullString, vbNullString, SW_SHOWNORMAL)
     End Sub
     Public Sub Plangoogle(ByRef frm As System.Windows.Forms.Form, ByRef chaine As String)
-        ShellExecute(frm.Handle.ToInt32(), "Open", "http://maps.google.fr/maps?f=q&hl=fr&geocode=&q=" & chaine, vbNullString, vbNullString, SW_SHOWNORMAL)
+        ShellExecute(frm.Handle.ToInt32(), "Open", "http://maps.google.fr/maps?f=q&hl=fr&geocode=&q=" & Uri.EscapeDataString(chaine), vbNullString, vbNullString, SW_SHOWNORMAL)
     End Sub
     Public Structure infosLibrairie
         'pas de variables entièrement connues apres compilation

@@ -54,7 +54,7 @@ Public Module mOutils
         Dim retVal As Object
         Dim command As String
         command = "Open"
-        retVal = ShellExecute(frm.Handle.ToInt32, command, "http://maps.google.fr/maps?f=q&hl=fr&geocode=&q=" & chaine, vbNullString, vbNullString, 1)
+        retVal = ShellExecute(frm.Handle.ToInt32, command, "http://maps.google.fr/maps?f=q&hl=fr&geocode=&q=" & Uri.EscapeDataString(chaine), vbNullString, vbNullString, 1)
 
         Return
     End Sub
@@ -113,7 +113,7 @@ Public Module mOutils
             ' Option Compare Text makes this comparison case-insensitive.
             If (processTeleAssistance = "Teamviewer") And File.Exists(lanceurTeleassistance) Then
                 Try
-                    Dim process1 As New Process()
+                    Using process1 As New Process()
 
                     process1.StartInfo.FileName = lanceurTeleassistance
 
@@ -125,6 +125,7 @@ Public Module mOutils
                     If process1.Start AndAlso process1.WaitForExit(5000) Then
                         estLanceurExterne = True
                     End If
+                    End Using
                 Catch ex As Exception
 
                 End Try
@@ -147,12 +148,16 @@ Public Module mOutils
                     If DialogResult.OK = MessageBox.Show("D'autres instances de " + processTeleAssistance + " sont en cours d'execution, celles -ci vont être fermées?", "", MessageBoxButtons.OKCancel) Then
                         For pp As Integer = 0 To processAr.Count - 1
                             processAr(pp).Kill()
+                            processAr(pp).Dispose()
                         Next
                     Else
+                        For pp As Integer = 0 To processAr.Count - 1
+                            processAr(pp).Dispose()
+                        Next
                         Return
                     End If
                 End If
-                Dim process1 As New Process()
+                Using process1 As New Process()
                 If processTeleAssistance = "Teamviewer" Then
                     If nomApplication = "TELTAREX" Then
                         process1.StartInfo.FileName = Application.StartupPath & "/Tele_Assistance_Teltarex.exe"
@@ -176,6 +181,7 @@ Public Module mOutils
                         End If
                     End If
                 End If
+                End Using
 
             End If
         Catch ex As Exception

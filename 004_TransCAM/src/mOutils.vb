@@ -8,7 +8,7 @@ Module mOutils
     End Sub
 
     Public Sub Plangoogle(ByRef frm As Form, ByRef chaine As String)
-        Dim r As Integer = ShellExecute(CInt(frm.Handle.ToInt32()), "Open", "http://maps.google.fr/maps?f=q&hl=fr&geocode=&q=" & chaine, vbNullString, vbNullString, 1)
+        Dim r As Integer = ShellExecute(CInt(frm.Handle.ToInt32()), "Open", "http://maps.google.fr/maps?f=q&hl=fr&geocode=&q=" & Uri.EscapeDataString(chaine), vbNullString, vbNullString, 1)
 
     End Sub
 
@@ -24,13 +24,17 @@ Module mOutils
                 If DialogResult.OK = MessageBox.Show("D'autres instances de teamviewer sont en cours d'execution, celles -ci vont être fermées?", "", MessageBoxButtons.OKCancel) Then
                     For i = 0 To temp.Count - 1
                         temp(i).Kill()
+                        temp(i).Dispose()
                     Next
                 Else
+                    For i = 0 To temp.Count - 1
+                        temp(i).Dispose()
+                    Next
                     Exit Sub
                 End If
 
             End If
-            Dim instance As New Process
+            Using instance As New Process
             instance.StartInfo.FileName = Application.StartupPath & "/Tele_Assistance_Dalneria.exe"
             instance.StartInfo.Arguments = "" 'passer le nom si besoin
 
@@ -45,6 +49,7 @@ Module mOutils
                 End If
 
             End If
+            End Using
 
         Catch ex As Exception
             ' Any start failure gets the same offer to open the website.
