@@ -308,8 +308,8 @@ suivant2035:
                                     idNomDossier = Trim(params.reference) & " / " & params.nomCompletPatient
                                 End If
                             End If
-                            ' The currency of every payment line is taken from the first payment.
-                            Select Case ereglement.pai(1).monnaie
+                            ' The currency of each payment line is taken from its payment.
+                            Select Case ereglement.pai(ifrap).monnaie
                                 Case "E"
                                     idCodeMonnaie = "2"
                                 Case Else

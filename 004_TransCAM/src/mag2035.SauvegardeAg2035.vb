@@ -121,7 +121,7 @@ Partial Module mag2035
                     Dim response As Integer = MsgBox(n, style, chemins)
                     ' Answering No returns 0 and leaves the file untouched.
                     If response = MsgBoxResult.Yes Then   ' User chose Yes.
-                        Kill(Left(varag2035b, Len(varag2035b) - 10) + "ag2035.ag")
+                        Kill(varag2035c)
                     Else        ' User chose No.
                         savag2035 = 0
                         Exit Function
@@ -296,6 +296,8 @@ Partial Module mag2035
                                             Else
                                                 d = videsinull(rs.Fields("codeag")) + ag_prf2035
                                             End If
+                                            rs.Close()
+                                            rs = Nothing
                                         Else
                                             d = facfse.prest(saisiefse(e).prestfac(t)).presta_Renamed + ag_prf2035
                                         End If
@@ -370,7 +372,7 @@ Partial Module mag2035
                                 d3 = Trim(Formsoin.Text1.Text) & " / " & Formsoin.t(2).Text & " " & Trim(Formsoin.t(3).Text)
                             End If
                         End If
-                        Select Case mreglement.ereglement.pai(1).monnaie
+                        Select Case mreglement.ereglement.pai(i).monnaie
                             Case "E"
                                 d13 = "2" '2.00
                             Case Else
@@ -424,6 +426,8 @@ Partial Module mag2035
                             ' Patient payment: modereg 0 is cash ("0"), 3 is card ("7"), and any
                             ' other value is cheque ("6").
                             ra = ""
+                            observation = ""
+                            n13 = ""
                             If mreglement.ereglement.pai(i).modereg = 0 Then
                                 d6 = "0" 'espece
                             Else
@@ -754,6 +758,7 @@ iti:
 
 Blanc:
 
+        FileClose(1)
         savag2035 = 0
     End Function
 
