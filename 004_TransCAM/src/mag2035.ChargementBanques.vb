@@ -17,10 +17,27 @@ Partial Module mag2035
         Dim i As Short, l As Short, ch As String
         If txt = "" Then jusqua = ""
         ch = ""
-        For i = 1 To Len(Trim(txt))
+        For i = 1 To Len(txt)
             If Mid(txt, i, 1) <> lt Then ch = ch & Mid(txt, i, 1) Else Exit For
         Next
         jusqua = Trim(ch)
+    End Function
+    Private Sub fermerdao(ByRef db As DAO.Database)
+        On Error Resume Next
+        If db Is Nothing Then Exit Sub
+        If Not tb2035 Is Nothing Then tb2035.Close()
+        tb2035 = Nothing
+        db.Close()
+        db = Nothing
+    End Sub
+    Private Function contientfse(ByVal ligne As String, ByVal cle As String) As Boolean
+        Dim p As Integer
+        p = InStr(1, ligne, cle, CompareMethod.Text)
+        Do While p > 0
+            If Not Char.IsDigit(Mid(ligne & " ", p + Len(cle), 1), 0) Then Return True
+            p = InStr(p + 1, ligne, cle, CompareMethod.Text)
+        Loop
+        Return False
     End Function
     Sub loadbanqueag2035()
         Dim ch As String
@@ -54,6 +71,7 @@ Partial Module mag2035
             Else
                 On Error GoTo traiterr_
                 lch = 0
+                Formsoin.Combobanque.Items.Clear()
                 myrs2035.Open("select * from agfsys where cle = 'BQE' order by libelle", myconn2035)
                 Do Until myrs2035.EOF
                     If Not IsDBNull(myrs2035.Fields("libelle").Value) Then
@@ -113,6 +131,8 @@ Partial Module mag2035
         Exit Sub
 traiterr_:
         MsgBox(" Erreur n° " & Err.Number & ". Impossible de charger les banques depuis Ag2035!", MsgBoxStyle.Critical, "Attention")
+        If (myrs2035.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then myrs2035.Close()
+        If Not myconn2035 Is Nothing AndAlso (myconn2035.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then myconn2035.Close()
         Resume fin_
 traite_:
         ' Error 3051 is reported as an open AG2035 session.
@@ -122,6 +142,7 @@ traite_:
             Case Else
                 MsgBox(" Erreur n° " & Err.Number & ". Impossible de charger les banques depuis Ag2035.", MsgBoxStyle.Critical, "Attention")
         End Select
+        fermerdao(db)
         Resume fin_
 fin_:
     End Sub
@@ -177,6 +198,7 @@ traiterr_:
             Case Else
                 MsgBox(" Erreur n° " & Err.Number & ". impossible de charger les modes de règlement!", MsgBoxStyle.Critical, "Attention")
         End Select
+        fermerdao(db)
         Resume fin_
 fin_:
     End Sub
@@ -235,9 +257,9 @@ fin_:
                 ' Claim numbers above 100000 are looked for as "F" plus the number (123456 gives
                 ' "F123456"); smaller ones as "FSE" plus the number (42 gives "FSE42").
                 If fse > 100000 Then
-                    If InStr(1, nbli, "F" & Trim(Str(fse)), CompareMethod.Text) = 0 Then PrintLine(2, nbli)
+                    If Not contientfse(nbli, "F" & Trim(Str(fse))) Then PrintLine(2, nbli)
                 Else
-                    If InStr(1, nbli, "FSE" & Trim(Str(fse)), CompareMethod.Text) = 0 Then PrintLine(2, nbli)
+                    If Not contientfse(nbli, "FSE" & Trim(Str(fse))) Then PrintLine(2, nbli)
                 End If
                 nbli = ""
             Else
