@@ -362,10 +362,10 @@ Partial Module mag2035
 												montantverser = MONTANT
 												CODE_ACTL = CODE_ACTL & "+" & Trim(structSSV(i + index).Fields(3))
 											ElseIf structSSV(i + index).Type = 1620 Or structSSV(i + index).Type = 1630 Then
-												MONTANT = VB6.Format(Val(montantverser) + Val(structSSV(i + index).Fields(3)) / 100, "########0.00")
+												MONTANT = VB6.Format(Val(montantverser) + Val(structSSV(i + index).Fields(If(structSSV(i + index).Type = 1620, 3, 4))) / 100, "########0.00")
 												Mid(MONTANT, Len(MONTANT) - 2, 1) = "."
 												montantverser = MONTANT
-												COEF_ACT1 = VB6.Format(arrondi1(Val(structSSV(i + index).Fields(4))), "#####0.0")
+												COEF_ACT1 = VB6.Format(arrondi1(Val(structSSV(i + index).Fields(If(structSSV(i + index).Type = 1620, 4, 3)))), "#####0.0")
 												Mid(COEF_ACT1, Len(COEF_ACT1) - 1, 1) = "."
 												If COEF_ACT1 = "1.0" Then
 													CODE_ACTL = CODE_ACTL & "+" & Trim(structSSV(i + index).Fields(2))
@@ -385,10 +385,14 @@ Partial Module mag2035
 										End If
 									Next
 									' index reaches 13 only when all 12 blocks were absorbed
-									' without a closing block, so no line was written for that
-									' date.
+									' without a closing block, so the line for that date is
+									' written here.
 									If index = 13 Then
-										MsgBox("wl=13 dans enregistrement ag2035")
+										If Len(CODE_ACTL) > 8 Then
+											CODE_ACTL = Left(CODE_ACTL, 8)
+										End If
+										COEF_ACT1 = "1.0"
+										PrintLine(1, """" & Left(JOUR_APP, 8) & """,""" & Left(TIC_DEL, 2) & """,""" & Left(ModeRegt, 1) & """," & Left(montantverser, 10) & "," & Left(cout, 3) & ",""" & Left(timbreA, 36) & """,""" & Left(champ, 8) & """,""" & Left(sdumAMO, 1) & """,""" & Left(CODE_ACTL, 8) & """," & Left(BASE_ACT1, 10) & ",""" & Left(COD_AMO, 4) & """,""" & Left(Trim(TIC_RES), 8) & """," & Left(COEF_ACT1, 8) & ",""" & Left(legmo, 1) & """,""" & Left(SDESA, 8) & """,""" & Left(COD_An, 1) & """,""" & Left(TIC_LIEU, 1) & """,,""" & Left(tarif, 1) & """")
 									End If
 								End If
 							End If

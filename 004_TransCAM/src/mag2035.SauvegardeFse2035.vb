@@ -218,6 +218,10 @@ Partial Module mag2035
 
         ' Without a configured path, nothing is written and the function returns False.
         If varag2035b = "" Then
+            rs_has_stockage.Close()
+            rs_has_stockage = Nothing
+            rspaiements.Close()
+            rspaiements = Nothing
             Exit Function
         End If
         ' When no exchange file is set, the last 10 characters of varag2035b are replaced by
@@ -251,6 +255,10 @@ Partial Module mag2035
                         Kill(varag2035c)
                     Else
                         savfse2035 = False
+                        rs_has_stockage.Close()
+                        rs_has_stockage = Nothing
+                        rspaiements.Close()
+                        rspaiements = Nothing
                         Exit Function
                     End If
                 End If
@@ -385,10 +393,10 @@ Partial Module mag2035
                                                 codeacte = codeacte & "+" & Trim(typeblocs(jcp + wl).Fields(3))
                                             Else
                                                 If typeblocs(jcp + wl).Type = 1620 Or typeblocs(jcp + wl).Type = 1630 Then
-                                                    montant = VB6.Format(Val(montantacte) + Val(typeblocs(jcp + wl).Fields(3)) / 100, "########0.00")
+                                                    montant = VB6.Format(Val(montantacte) + Val(typeblocs(jcp + wl).Fields(If(typeblocs(jcp + wl).Type = 1620, 3, 4))) / 100, "########0.00")
                                                     Mid(montant, Len(montant) - 2, 1) = "."
                                                     montantacte = montant
-                                                    coef = VB6.Format(arrondi1(Val(typeblocs(jcp + wl).Fields(4))), "#####0.0")
+                                                    coef = VB6.Format(arrondi1(Val(typeblocs(jcp + wl).Fields(If(typeblocs(jcp + wl).Type = 1620, 4, 3)))), "#####0.0")
                                                     Mid(coef, Len(coef) - 1, 1) = "."
                                                     ' A coefficient other than 1.0 is placed in front of
                                                     ' the joined code.
@@ -417,9 +425,18 @@ Partial Module mag2035
                                         End If
                                     Next wl
                                     ' When all 12 following blocks matched, the For ends with wl
-                                    ' at 13 and no line has been written for this group.
+                                    ' at 13 and the line for this group is written here.
                                     If wl = 13 Then
-                                        MsgBox("wl=13 dans enregistrement ag2035")
+                                        If Len(codeacte) > 8 Then
+                                            codeacte = Left(codeacte, 8)
+                                        End If
+                                        coef = "1.0"
+                                        PrintLine(1, """" & Left(datesoin, 8) & """,""" & Left(journal, 2) & """,""" & Left(modereg, 1) & """," &
+                                            Left(montantacte, 10) & "," & Left(tauxag, 3) & ",""" & Left(libelle, 36) & """,""" &
+                                            Left(refnumfacture, 8) & """,""" & Left(typeligne, 1) & """,""" & Left(codeacte, 8) & """," &
+                                            Left(montantcompl, 10) & ",""" & Left(compte, 4) & """,""" & Left(Trim(tiers), 8) & """," &
+                                            Left(coef, 8) & ",""" & Left(zone1, 1) & """,""" & Left(zone2, 8) & """,""" &
+                                            Left(typeenreg, 1) & """,""" & Left(zone3, 1) & """,,""" & Left(devise, 1) & """")
                                     End If
                                 End If
                             End If
@@ -620,8 +637,8 @@ Partial Module mag2035
                     Left(coef, 8) & ",""" & Left(zone1, 1) & """,""" & Left(zone2, 8) & """,""" &
                     Left(typeenreg, 1) & """,""" & Left(zone3, 1) & """,,""" & Left(devise, 1) & """")
                 FileClose(1)
-                ' The complementary line sits inside the insurer block, so it is only written when
-                ' an insurer line was written too.
+            End If
+                ' The complementary line is written whether or not an insurer line was written.
                 If prisencharge > 0 And montantbaserem > 0 Then
                     montant = VB6.Format(montantbaserem, "######0.00")
                     Mid(montant, Len(montant) - 2, 1) = "."
@@ -630,7 +647,12 @@ Partial Module mag2035
                     codeacte = "REG"
                     modereg = "9"
                     journal = "90"
-                    ' The complementary line keeps the currency set for the insurer line.
+                    ' The complementary line uses the same currency rule as the insurer line.
+                    If devisetarif = 0 Then
+                        devise = "1"
+                    Else
+                        devise = "2"
+                    End If
                     compte = ag_mut2035
                     tauxag = "0"
                     zone2 = ""
@@ -650,7 +672,6 @@ Partial Module mag2035
                         Left(typeenreg, 1) & """,""" & Left(zone3, 1) & """,,""" & Left(devise, 1) & """")
                     FileClose(1)
                 End If
-            End If
         Else
             coef = "1.0"
             typeenreg = "F"
@@ -700,11 +721,11 @@ Partial Module mag2035
                         dat = CDate(Mid(typeblocs(jcp).Fields(1), 7, 2) & "/" & Mid(typeblocs(jcp).Fields(1), 5, 2) & "/" & Mid(typeblocs(jcp).Fields(1), 3, 2))
                         Select Case ag_optccam2035
                             Case 0
-                                codeacte = Trim(typeblocs(jcp).Fields(3))
+                                codeacte = Trim(typeblocs(jcp).Fields(2))
                             Case 1
-                                codeacte = Trim(typeblocs(jcp).Fields(3))
+                                codeacte = Trim(typeblocs(jcp).Fields(2))
                             Case 2
-                                codeacte = Trim(typeblocs(jcp).Fields(3))
+                                codeacte = Trim(typeblocs(jcp).Fields(2))
                         End Select
                         coef = VB6.Format(arrondi1(Val(typeblocs(jcp).Fields(4))), "#####0.0")
                         Mid(coef, Len(coef) - 1, 1) = "."
@@ -724,11 +745,11 @@ Partial Module mag2035
                         dat = CDate(Mid(typeblocs(jcp).Fields(1), 7, 2) & "/" & Mid(typeblocs(jcp).Fields(1), 5, 2) & "/" & Mid(typeblocs(jcp).Fields(1), 3, 2))
                         Select Case ag_optccam2035
                             Case 0
-                                codeacte = Trim(typeblocs(jcp).Fields(3))
+                                codeacte = Trim(typeblocs(jcp).Fields(2))
                             Case 1
-                                codeacte = Trim(typeblocs(jcp).Fields(3))
+                                codeacte = Trim(typeblocs(jcp).Fields(2))
                             Case 2
-                                codeacte = Trim(typeblocs(jcp).Fields(3))
+                                codeacte = Trim(typeblocs(jcp).Fields(2))
                         End Select
                         coef = VB6.Format(arrondi1(Val(typeblocs(jcp).Fields(3))), "#####0.0")
                         Mid(coef, Len(coef) - 1, 1) = "."
