@@ -39,7 +39,10 @@ Partial Module mag2035
            & " where identrsp=" & Trim(Str(norsp))
         Dim mhrs As DAO.Recordset = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
         ' No matching return: nothing is written and 0 is returned.
-        If mhrs.EOF And mhrs.BOF Then Exit Function
+        If mhrs.EOF And mhrs.BOF Then
+            mhrs.Close()
+            Exit Function
+        End If
         While Not mhrs.EOF
             ''INTEGRATION EXTERNE
             Dim codeIntegrationExterne_ = videsinull(mhrs.Fields("rec_nom_fichier"))
@@ -64,7 +67,7 @@ Partial Module mag2035
             ' Format uses the regional decimal separator, so the third character from the end is
             ' forced to a dot. With a comma locale, "-28,00" becomes "-28.00".
             Mid$(montant, Len(montant) - 2, 1) = "."
-            datetraitement = Format(videsinull(mhrs.Fields("Datedessoins")), "dd/mm/yyyy")
+            datetraitement = Format(videsinull(mhrs.Fields("Datedessoins")), "dd/MM/yyyy")
             damo = "90"
             codesortie = "9"
             zone2a = "9000"
@@ -95,9 +98,8 @@ Partial Module mag2035
                     Else
                         typenumero = "FSE" & Format(zerosinull(mhrs.Fields("fsecreation")), "####0")
                     End If
-                    ' A code longer than 34 characters makes the length negative, and Left then
-                    ' raises an error.
-                    birth = Left(videsinull(mhrs.Fields("nompatient")) & " " & videsinull(mhrs.Fields("prenompatient")), 34 - Len(codeIntegrationExterne_)) & " (" & codeIntegrationExterne_ & ")"
+                    ' A code longer than 34 characters leaves no room for the name.
+                    birth = Left(videsinull(mhrs.Fields("nompatient")) & " " & videsinull(mhrs.Fields("prenompatient")), Math.Max(0, 34 - Len(codeIntegrationExterne_))) & " (" & codeIntegrationExterne_ & ")"
                 Case 2
                     '' N FActure - nom patient
                     '' DAMO si prestation sortie et FSE
@@ -128,7 +130,7 @@ Partial Module mag2035
                         Else
                             typenumero = "F" & Right(Format(zerosinull(mhrs.Fields("fsecreation")), "########0"), 7)
                         End If
-                        birth = Left(videsinull(mhrs.Fields("nompatient")) & " " & videsinull(mhrs.Fields("prenompatient")), 34 - Len(codeIntegrationExterne_)) & " (" & codeIntegrationExterne_ & ")"
+                        birth = Left(videsinull(mhrs.Fields("nompatient")) & " " & videsinull(mhrs.Fields("prenompatient")), Math.Max(0, 34 - Len(codeIntegrationExterne_))) & " (" & codeIntegrationExterne_ & ")"
 
                     End If
             End Select
@@ -168,6 +170,7 @@ Partial Module mag2035
             End If
             mhrs.MoveNext()
         End While
+        mhrs.Close()
     End Function
 
     Public Function acteregroupementccam(ByRef entree As Object) As Boolean
@@ -231,6 +234,8 @@ Partial Module mag2035
         End If
 
 erreur:
+        If Not rs Is Nothing AndAlso rs.State <> 0 Then rs.Close()
+        If Not MaConnexionAg7 Is Nothing AndAlso MaConnexionAg7.State <> 0 Then MaConnexionAg7.Close()
     End Function
 
     '' Lecture du code Tpamo de l'organisme
