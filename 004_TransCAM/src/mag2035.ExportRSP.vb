@@ -72,7 +72,7 @@ Partial Module mag2035
             ' Commas become dots so the label cannot add fields to the comma-separated line.
             Rtemp8 = Replace(Trim(videsinull(rs1.Fields("libellevir1")) & " " & videsinull(rs1.Fields("libellevir2"))), ",", ".")
             ' The last row's accounting date is kept for the settlement line.
-            Rtemp12 = Format(CDate(videsinull(rs1.Fields("Datecomptable"))), "dd/MM/yyyy")
+            Rtemp12 = If(IsDate(videsinull(rs1.Fields("Datecomptable"))), Format(CDate(videsinull(rs1.Fields("Datecomptable"))), "dd/MM/yyyy"), "")
             If exporterdetail Then
                 ' Rows whose four amounts sum to zero write no line but still count in the total.
                 If CSng(zerorsinull(rs1.Fields("montantact")) + zerorsinull(rs1.Fields("montantsup")) + zerorsinull(rs1.Fields("mtalsace")) + zerorsinull(rs1.Fields("mtcomp"))) <> 0 Then
@@ -82,7 +82,7 @@ Partial Module mag2035
                     ' gives two decimals, e.g. "1234,50" becomes "1234.50".
                     Mid(Rtemp14, Len(Rtemp14) - 2, 1) = "."
                     If IsDate(videsinull(rs1.Fields("Datecomptable"))) Then
-                        If Format(CDate(videsinull(rs1.Fields("Datecomptable"))), "") = "01/01/0001" Then
+                        If CDate(videsinull(rs1.Fields("Datecomptable"))) <> Date.MinValue Then
                             Rtemp1 = Format(CDate(videsinull(rs1.Fields("Datecomptable"))), "dd/MM/yyyy")
                         Else
                             Rtemp1 = Format(CDate(videsinull(rs1.Fields("Datedessoins"))), "dd/MM/yyyy")
@@ -114,7 +114,7 @@ Partial Module mag2035
                     Rtemp18 = " "
                     Rtemp19 = ""
                     Rtemp20 = " "
-                    Rtemp21 = Format(CDate(videsinull(rs1.Fields("Datecomptable"))), "dd/MM/yyyy")
+                    Rtemp21 = Rtemp12
                     ' The field order is fixed, and each Mid cuts its field to the width allowed,
                     ' e.g. 36 for the name and 8 for the reference.
                     PrintLine(3, Rtemp1 & ",""" & Mid(Rtemp11, 1, 2) & """,""" & Mid(Rtemp9, 1, 1) & """," & Mid(Rtemp14, 1, 10) & "," & Mid(Rtemp10, 1, 3) & ",""" & Mid(Rtemp5, 1, 36) & """,""" & Mid(Rtemp3, 1, 8) & """,""" & Mid(Rtemp13, 1, 1) & """,""" & Mid(Rtemp17, 1, 8) & """," & Mid(Rtemp6, 1, 10) & ",""" & Mid(Rtemp7, 1, 4) & """,""" & Mid(Trim(Rtemp16), 1, 8) & """," & Mid(Rtemp4, 1, 8) & ",""" & Mid(Rtemp18, 1, 1) & """,""" & Mid(Rtemp22, 1, 8) & """,""" & Mid(Rtemp19, 1, 1) & """,""" & Mid(Rtemp20, 1, 1) & """,,""" & Mid(Rtemp15, 1, 1) & """," & Rtemp21 & ",""" & Rtemp2 & "|" & Rtemp8 & """")
@@ -122,7 +122,7 @@ Partial Module mag2035
                 End If
             End If
             ' Every row is added, including those skipped above or when detail is off.
-            tot_bordereau = tot_bordereau + rs1.Fields("montantact").Value + rs1.Fields("mtcomp").Value + rs1.Fields("mtalsace").Value + rs1.Fields("montantsup").Value
+            tot_bordereau = tot_bordereau + zerorsinull(rs1.Fields("montantact")) + zerorsinull(rs1.Fields("mtcomp")) + zerorsinull(rs1.Fields("mtalsace")) + zerorsinull(rs1.Fields("montantsup"))
             rs1.MoveNext()
         End While
         ' The settlement line is written only for a positive total. It uses the last row's date
