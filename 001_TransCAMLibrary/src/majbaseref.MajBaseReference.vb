@@ -29,6 +29,7 @@ Partial Public Module majbaseref
         ' Running row number for the renumbered price tables prixprest and prixprestE.
         Dim MaxId As Integer
 
+        Try
         bdempruntref = DAODBEngine_definst.OpenDatabase(baseref)
         bdencours = DAODBEngine_definst.OpenDatabase(baseencours)
 
@@ -145,6 +146,7 @@ Partial Public Module majbaseref
                                 recencours.Update(1, False)
                             End If
                         End If
+                        recencours.Close()
                         ' DoEvents on every row keeps the window responsive during the merge, at
                         ' the cost of speed on large tables.
                         System.Windows.Forms.Application.DoEvents()
@@ -465,6 +467,7 @@ Partial Public Module majbaseref
                         Else ' modif 040903
 
                         End If
+                        recencours.Close()
                         System.Windows.Forms.Application.DoEvents()
                         recref.MoveNext()
                     Loop
@@ -674,6 +677,7 @@ Partial Public Module majbaseref
                         Else ' modif 040903
 
                         End If
+                        recencours.Close()
                         System.Windows.Forms.Application.DoEvents()
                         recref.MoveNext()
                     Loop
@@ -954,6 +958,7 @@ Partial Public Module majbaseref
                                     recref.Update(1, False)
 
                                 End If
+                                recref.Close()
                             End If
                             recencours.MoveNext()
                         Loop
@@ -1099,6 +1104,7 @@ Partial Public Module majbaseref
                             recencours.Fields("libelle").Value = recref.Fields("libelle").Value
                             recencours.Update(1, False)
                         End If
+                        recencours.Close()
                         System.Windows.Forms.Application.DoEvents()
                         recref.MoveNext()
                     Loop
@@ -1143,6 +1149,7 @@ Partial Public Module majbaseref
                             recencours.Fields("libelleOS").Value = recref.Fields("libelleOS").Value
                             recencours.Update(1, False)
                         End If
+                        recencours.Close()
                         System.Windows.Forms.Application.DoEvents()
                         recref.MoveNext()
                     Loop ' le 030903
@@ -1584,6 +1591,15 @@ Partial Public Module majbaseref
                 ' declare32.vbnormal puts the normal cursor back; no other branch does.
                 System.Windows.Forms.Cursor.Current = declare32.vbnormal
         End Select
+
+        Finally
+            If bdencours IsNot Nothing Then
+                bdencours.Close()
+            End If
+            If bdempruntref IsNot Nothing Then
+                bdempruntref.Close()
+            End If
+        End Try
 
     End Sub
 
