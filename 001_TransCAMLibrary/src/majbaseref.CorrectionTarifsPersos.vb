@@ -97,8 +97,8 @@ Partial Module majbaseref
         Dim CleDevantEquiv As String = ""
         Dim MsgListeIntegrale As String
 
-        ' Any runtime error ends the sub silently, and statements already executed stay applied to
-        ' the database.
+        ' Any runtime error ends the sub with a message, and statements already executed stay
+        ' applied to the database.
         On Error GoTo L1
 
         If Microsoft.VisualBasic.Right(CheminApplication, 1) <> "\" Then
@@ -106,7 +106,8 @@ Partial Module majbaseref
         End If
 
         ' Row 0 holds a code that is no longer accepted and row 1 its replacement. An empty
-        ' replacement drops the code, and an acte left empty is deleted.
+        ' replacement drops the code, and an acte left empty is deleted. A longer code comes
+        ' before any shorter code that is its prefix.
         aCorrigerV2BIS(0, 0) = "MTO" : aCorrigerV2BIS(1, 0) = ""
         aCorrigerV2BIS(0, 1) = "MTN" : aCorrigerV2BIS(1, 1) = ""
         aCorrigerV2BIS(0, 2) = "MTD" : aCorrigerV2BIS(1, 2) = ""
@@ -115,10 +116,10 @@ Partial Module majbaseref
         aCorrigerV2BIS(0, 5) = "MTR" : aCorrigerV2BIS(1, 5) = ""
         aCorrigerV2BIS(0, 6) = "HCS" : aCorrigerV2BIS(1, 6) = ""
 
-        aCorrigerV2BIS(0, 7) = "LC" : aCorrigerV2BIS(1, 7) = "C"
+        aCorrigerV2BIS(0, 7) = "LCS" : aCorrigerV2BIS(1, 7) = "CS"
         aCorrigerV2BIS(0, 8) = "LCC" : aCorrigerV2BIS(1, 8) = "KCC"
         aCorrigerV2BIS(0, 9) = "LCM" : aCorrigerV2BIS(1, 9) = "SCM"
-        aCorrigerV2BIS(0, 10) = "LCS" : aCorrigerV2BIS(1, 10) = "CS"
+        aCorrigerV2BIS(0, 10) = "LC" : aCorrigerV2BIS(1, 10) = "C"
         aCorrigerV2BIS(0, 11) = "LDD" : aCorrigerV2BIS(1, 11) = "MDD"
         aCorrigerV2BIS(0, 12) = "LDE" : aCorrigerV2BIS(1, 12) = "MDE"
         aCorrigerV2BIS(0, 13) = "LDI" : aCorrigerV2BIS(1, 13) = "MDI"
@@ -130,15 +131,15 @@ Partial Module majbaseref
         aCorrigerV2BIS(0, 19) = "LFH" : aCorrigerV2BIS(1, 19) = "STH"
         aCorrigerV2BIS(0, 20) = "LHR" : aCorrigerV2BIS(1, 20) = "THR"
         aCorrigerV2BIS(0, 21) = "LID" : aCorrigerV2BIS(1, 21) = "ID"
-        aCorrigerV2BIS(0, 22) = "LK" : aCorrigerV2BIS(1, 22) = "K"
+        aCorrigerV2BIS(0, 22) = "LKC" : aCorrigerV2BIS(1, 22) = "KC"
         aCorrigerV2BIS(0, 23) = "LKE" : aCorrigerV2BIS(1, 23) = "KE"
-        aCorrigerV2BIS(0, 24) = "LKC" : aCorrigerV2BIS(1, 24) = "KC"
+        aCorrigerV2BIS(0, 24) = "LK" : aCorrigerV2BIS(1, 24) = "K"
         aCorrigerV2BIS(0, 25) = "LMD" : aCorrigerV2BIS(1, 25) = "MD"
         aCorrigerV2BIS(0, 26) = "LMN" : aCorrigerV2BIS(1, 26) = "MM"
         aCorrigerV2BIS(0, 27) = "LMO" : aCorrigerV2BIS(1, 27) = "KMO"
         aCorrigerV2BIS(0, 28) = "LNP" : aCorrigerV2BIS(1, 28) = "CNP"
-        aCorrigerV2BIS(0, 29) = "LP" : aCorrigerV2BIS(1, 29) = "P"
-        aCorrigerV2BIS(0, 30) = "LPC" : aCorrigerV2BIS(1, 30) = "MPC"
+        aCorrigerV2BIS(0, 29) = "LPC" : aCorrigerV2BIS(1, 29) = "MPC"
+        aCorrigerV2BIS(0, 30) = "LP" : aCorrigerV2BIS(1, 30) = "P"
         aCorrigerV2BIS(0, 31) = "LRA" : aCorrigerV2BIS(1, 31) = "PRA"
         aCorrigerV2BIS(0, 32) = "LRO" : aCorrigerV2BIS(1, 32) = "PRO"
         aCorrigerV2BIS(0, 33) = "LRT" : aCorrigerV2BIS(1, 33) = "ORT"
@@ -146,13 +147,13 @@ Partial Module majbaseref
         aCorrigerV2BIS(0, 35) = "LST" : aCorrigerV2BIS(1, 35) = "CST"
         aCorrigerV2BIS(0, 36) = "LTC" : aCorrigerV2BIS(1, 36) = "MTC"
         aCorrigerV2BIS(0, 37) = "LTH" : aCorrigerV2BIS(1, 37) = "KTH"
-        aCorrigerV2BIS(0, 38) = "LV" : aCorrigerV2BIS(1, 38) = "V"
+        aCorrigerV2BIS(0, 38) = "LVS" : aCorrigerV2BIS(1, 38) = "VS"
         aCorrigerV2BIS(0, 39) = "LVA" : aCorrigerV2BIS(1, 39) = "VA"
         aCorrigerV2BIS(0, 40) = "LVP" : aCorrigerV2BIS(1, 40) = "VNP"
-        aCorrigerV2BIS(0, 41) = "LVS" : aCorrigerV2BIS(1, 41) = "VS"
-        aCorrigerV2BIS(0, 42) = "LZ" : aCorrigerV2BIS(1, 42) = "Z"
+        aCorrigerV2BIS(0, 41) = "LV" : aCorrigerV2BIS(1, 41) = "V"
+        aCorrigerV2BIS(0, 42) = "LZN" : aCorrigerV2BIS(1, 42) = "ZN"
         aCorrigerV2BIS(0, 43) = "LZM" : aCorrigerV2BIS(1, 43) = "ZM"
-        aCorrigerV2BIS(0, 44) = "LZN" : aCorrigerV2BIS(1, 44) = "ZN"
+        aCorrigerV2BIS(0, 44) = "LZ" : aCorrigerV2BIS(1, 44) = "Z"
 
         ' Rows with COEF_AUTORISE true are read first.
         sqlActeX = "SELECT DISTINCT ACTE_SAISI, ACTE, ACTE_EQUIV, COEF_AUTORISE" & _
@@ -164,6 +165,7 @@ Partial Module majbaseref
                 MsgBox("Aucune correction n'est nécessaire dans" & vbCrLf & _
                               "vos tarifs personnels TransCAM.", MsgBoxStyle.Information)
             End If
+            RsActeX.Close()
             Exit Sub
         End If
 
@@ -242,7 +244,7 @@ Partial Module majbaseref
             MsgAvert &= "vous devrez effectuer manuellement l'ensemble" & vbCrLf
             MsgAvert &= "des modifications nécessaires." & vbCrLf & vbCrLf
 
-            If MsgBox(MsgAvert & MsgListeIntegrale, MsgBoxStyle.Question Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical) = MsgBoxResult.Yes Then
+            If MsgBox(MsgAvert & MsgListeIntegrale, MsgBoxStyle.Question Or MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
 
                 ' The list is rebuilt during the correction pass because VerifierActePersoV2BIS
                 ' appends again for every row it checks.
@@ -256,6 +258,19 @@ Partial Module majbaseref
 
                     RetourSaisie = VerifierActePersoV2BIS(UCase(videsinull(RsActeX("acte_saisi"))), UCase(videsinull(RsActeX("acte"))), RsActeX.Fields("coef_autorise").Value)
 
+                    ' An empty key must also match NULL, because a comparison with ''
+                    ' never matches a NULL column.
+                    If videsinull(RsActeX("acte")) = "" Then
+                        CleDevantActe = "(ACTE = '' or ACTE is NULL)"
+                    Else
+                        CleDevantActe = "ACTE = '" & RsActeX("acte").Value & "'"
+                    End If
+                    If videsinull(RsActeX("acte_equiv")) = "" Then
+                        CleDevantEquiv = "(ACTE_EQUIV = '' or ACTE_EQUIV is NULL)"
+                    Else
+                        CleDevantEquiv = "ACTE_EQUIV = '" & RsActeX("acte_equiv").Value & "'"
+                    End If
+
                     Select Case RetourSaisie
 
                         ' Il a fallu supprimer l'acte
@@ -264,9 +279,8 @@ Partial Module majbaseref
                             ' The delete is keyed on all four selected columns, so only rows
                             ' matching this distinct combination are removed.
                             sqlPourLaBD = "delete from saisie_actesE where ACTE_SAISI = '" & RsActeX("acte_saisi").Value & _
-                                                "' and ACTE = '" & RsActeX("acte").Value & _
-                                                "' and ACTE_EQUIV = '" & RsActeX("acte_equiv").Value & _
-                                                "' and COEF_AUTORISE = " & IIf(RsActeX.Fields("coef_autorise").Value, "True", "False")
+                                                "' and " & CleDevantActe & " and " & CleDevantEquiv & _
+                                                " and COEF_AUTORISE = " & IIf(RsActeX.Fields("coef_autorise").Value, "True", "False")
 
                             bd.Execute(sqlPourLaBD)
 
@@ -278,19 +292,6 @@ Partial Module majbaseref
                         Case ""
 
                         Case Else
-
-                            ' An empty key must also match NULL, because a comparison with ''
-                            ' never matches a NULL column.
-                            If videsinull(RsActeX("acte")) = "" Then
-                                CleDevantActe = "(ACTE = '' or ACTE is NULL)"
-                            Else
-                                CleDevantActe = "ACTE = '" & RsActeX("acte").Value & "'"
-                            End If
-                            If videsinull(RsActeX("acte_equiv")) = "" Then
-                                CleDevantEquiv = "(ACTE_EQUIV = '' or ACTE_EQUIV is NULL)"
-                            Else
-                                CleDevantEquiv = "ACTE_EQUIV = '" & RsActeX("acte_equiv").Value & "'"
-                            End If
 
                             ' ACTE and ACTE_EQUIV both receive the corrected code.
                             sqlPourLaBD = "update saisie_actesE set ACTE = '" & RetourSaisie & _
@@ -319,10 +320,16 @@ Partial Module majbaseref
                 MsgBox("Aucune correction n'est nécessaire dans" & vbCrLf & _
                           "les tarifs personnels TransCAM.", MsgBoxStyle.Information)
             End If
+            RsActeX.Close()
             Exit Sub
         End If
 
 L1:
+        If Err.Number <> 0 Then
+            MsgBox("La correction des tarifs personnels s'est interrompue :" & vbCrLf & _
+                      Err.Description, MsgBoxStyle.Critical)
+        End If
+        If RsActeX IsNot Nothing Then RsActeX.Close()
 
     End Sub
 
@@ -424,7 +431,7 @@ L0:
         Dim numpp As Integer
         If selectionZoneTarifaire Or selectionConvention Or dansIntervalleDate Then
             Dim qdf As DAO.QueryDef = bdd.CreateQueryDef("", "PARAMETERS pprest Text ( 255 ), pspecia Long, pzone Long, pconv Long, pdate DateTime; select * from prixprest" & posteuro & " where prestation=[pprest] and specia=[pspecia]" &
-                IIf(selectionZoneTarifaire, " and zonetarif=[pzone]", "") & IIf(selectionConvention, " and convention=[pconv]", "") & IIf(dansIntervalleDate, " and debutvalid<=[pdate] and finvalid>=[pdate]", ""))
+                IIf(selectionZoneTarifaire, " and zonetarif=[pzone]", "") & IIf(selectionConvention, " and convention=[pconv]", "") & IIf(dansIntervalleDate, " and debutvalid<=[pdate] and finvalid>=[pdate]", "") & " order by debutvalid desc")
             qdf.Parameters("pprest").Value = prestation
             qdf.Parameters("pspecia").Value = specia
             qdf.Parameters("pzone").Value = zonetarif
@@ -432,15 +439,19 @@ L0:
             qdf.Parameters("pdate").Value = debutvalid
             rs = qdf.OpenRecordset(DAO.RecordsetTypeEnum.dbOpenDynaset)
         Else
-            sqlstr = "select * from prixprest" & posteuro & " where prestation='" & Replace(prestation, "'", "''") & "' and specia=" & specia
+            sqlstr = "select * from prixprest" & posteuro & " where prestation='" & Replace(prestation, "'", "''") & "' and specia=" & specia & " order by debutvalid desc"
             rs = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
         End If
         sqlstr = "select max(numero) as maxnum from prixprest" & posteuro
         nums = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
         ' The new row number is the current maximum plus one, read before the insert.
-        numpp = nums.Fields("maxnum").Value
+        If IsDBNull(nums.Fields("maxnum").Value) Then
+            numpp = 0
+        Else
+            numpp = nums.Fields("maxnum").Value
+        End If
         If Not (rs.EOF And rs.BOF) Then
-            ' Only the first row the query returns is compared and, if needed, closed.
+            ' Only the first row, the period that starts last, is compared and, if needed, closed.
             If rs.Fields("debutvalid").Value = Format(debutvalid, "dd/MM/yyyy") Then
                 rs.Edit()
                 rs.Fields("prixconv").Value = prixconv

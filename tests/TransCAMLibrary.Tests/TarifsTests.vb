@@ -152,4 +152,20 @@ Public Class TarifsTests
             Assert.Equal(6.1, CDbl(remb))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A tariff update adds the first price of a prestation to an empty price table, and each
+    ''' new period closes the one that starts last, on the day before.
+    ''' </summary>
+    <Fact>
+    Public Sub NewPricePeriodClosesTheLatestOne()
+        Using base As New BaseDeTest()
+            declare32.posteuro = ""
+            For Each debut In {#1/1/2024#, #1/1/2025#, #1/1/2026#}
+                majbaseref.majbase_majprixprest("G", False, 1, 0, 25, 0, 1, 0, 0, debut, #12/31/3999#)
+            Next
+            Assert.Equal(#12/31/2024#, CDate(BaseDeTest.Lire("select finvalid from prixprest where debutvalid=#01/01/2024#")(0)))
+            Assert.Equal(#12/31/2025#, CDate(BaseDeTest.Lire("select finvalid from prixprest where debutvalid=#01/01/2025#")(0)))
+        End Using
+    End Sub
 End Class
