@@ -14,9 +14,9 @@ Partial Module majbaseref
     ''' </summary>
     Sub majbase_majsaisieactes(ByVal acte As String, ByVal sup As Boolean, ByVal acte_saisi As String, ByVal special As Integer, ByVal acte_equiv As String, ByVal prix_acte As Double, ByVal coef_autorise As Boolean, Optional ByVal debutvalid As Date = #12:00:00 AM#, Optional ByVal justePrix As Boolean = True, Optional ByVal utiliseOptionsAvancees As Boolean = False, Optional ByVal presenceListe As Boolean = False, Optional ByVal complementPrestation As String = "", Optional ByVal qualificatif_depense As String = "", Optional ByVal ancien_prix As String = "")
         Dim bddrefasp As DAO.Recordset
-        ' The existing row is looked up by matching the acte argument against the acte_saisi
+        ' The existing row is looked up by matching the acte_saisi argument against the acte_saisi
         ' column, within the given specialite. The table name carries the posteuro suffix.
-        sqlstr = "select * from saisie_actes" & posteuro & " where acte_saisi='" & Replace(acte, "'", "''") & "' and specialite='" & special & "'"
+        sqlstr = "select * from saisie_actes" & posteuro & " where acte_saisi='" & Replace(acte_saisi, "'", "''") & "' and specialite='" & special & "'"
         bddrefasp = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)
         If bddrefasp.EOF And bddrefasp.BOF Then
             bddrefasp.AddNew()
@@ -195,6 +195,8 @@ Partial Module majbaseref
             bddrefasp.Edit()
         Else
             ' Enregistrement manquant !
+            bddrefasp.Close()
+            bddrefasp = Nothing
             Exit Sub
         End If
 
@@ -275,11 +277,13 @@ Partial Module majbaseref
         Else
             'l'association n'existe pas dans la base
             'ajout de l'association
-            bddrefasp.AddNew()
-            bddrefasp.Fields("presta").Value = prestaSecondaire
-            bddrefasp.Fields("associe").Value = prestaSupport
-            bddrefasp.Fields("specia").Value = specia
-            bddrefasp.Update(1, False)
+            If Not sup Then
+                bddrefasp.AddNew()
+                bddrefasp.Fields("presta").Value = prestaSecondaire
+                bddrefasp.Fields("associe").Value = prestaSupport
+                bddrefasp.Fields("specia").Value = specia
+                bddrefasp.Update(1, False)
+            End If
         End If
         bddrefasp.Close()
         bddrefasp = Nothing
@@ -292,7 +296,7 @@ Partial Module majbaseref
         ' suffix.
         sqlstr = "select * from prixprest" & posteuro & " where prestation='" & Replace(presta, "'", "''") & "'"
         ensPrix = bdd.OpenRecordset(sqlstr)
-        If ensPrix.BOF And ensPrix.EOF Then Exit Sub
+        If ensPrix.BOF And ensPrix.EOF Then ensPrix.Close() : Exit Sub
         Do While Not ensPrix.EOF
             ' A period whose start falls after its end gets its start reset to a fixed date before
             ' the overlap check below.
@@ -312,6 +316,7 @@ Partial Module majbaseref
             End If
             ensPrix.MoveNext()
         Loop
+        ensPrix.Close()
 
     End Sub
 
@@ -320,13 +325,14 @@ Partial Module majbaseref
         ' Every row for this acte_saisi is removed, whatever its specialite.
         sqlstr = "select * from saisie_actes" & posteuro & " where acte_saisi='" & Replace(presta, "'", "''") & "'"
         sa = bdd.OpenRecordset(sqlstr)
-        If sa.BOF And sa.EOF Then Exit Sub
+        If sa.BOF And sa.EOF Then sa.Close() : Exit Sub
         Do While Not sa.EOF
             prix = sa.Fields("prix_acte").Value
             sa.Delete()
             ' After Delete there is no current record, so MoveNext is what advances the loop.
             sa.MoveNext()
         Loop
+        sa.Close()
     End Sub
 
 #End Region

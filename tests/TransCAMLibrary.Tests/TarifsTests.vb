@@ -168,4 +168,30 @@ Public Class TarifsTests
             Assert.Equal(#12/31/2025#, CDate(BaseDeTest.Lire("select finvalid from prixprest where debutvalid=#01/01/2025#")(0)))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A tariff update of an entry code whose act differs from it (G priced as C) changes the
+    ''' price of the row stored under that code, and adds no second row.
+    ''' </summary>
+    <Fact>
+    Public Sub EntryCodeUpdateChangesItsStoredPrice()
+        Using base As New BaseDeTest()
+            declare32.posteuro = ""
+            majbaseref.majbase_majsaisieactes("C", False, "G", 1, "C", 25, True)
+            majbaseref.majbase_majsaisieactes("C", False, "G", 1, "C", 30, True)
+            Dim r = BaseDeTest.Lire("select count(*), max(prix_acte) from saisie_actes")
+            Assert.Equal({1.0, 30.0}, {CDbl(r(0)), CDbl(r(1))})
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A tariff update that removes an association the base does not hold leaves it absent.
+    ''' </summary>
+    <Fact>
+    Public Sub RemovingAnAbsentAssociationAddsNone()
+        Using base As New BaseDeTest()
+            majbaseref.majbase_majprestaass("MCS", True, "G", 1)
+            Assert.Empty(BaseDeTest.Lire("select * from prestaass"))
+        End Using
+    End Sub
 End Class
