@@ -59,7 +59,7 @@ Public Module majcsv
             With dlgCommonDialog
                 .FileName = "c*.*"
                 .Filter = "Fichiers csv|*.csv|Fichiers InterAmc|*.*"
-                .ShowDialog()
+                If .ShowDialog() <> DialogResult.OK Then Return False
                 wfichier = .FileName
             End With
             If Err.Number = 32755 Then
@@ -118,10 +118,12 @@ Public Module majcsv
             n += 1
             If Len(L) > 0 Then
 
-                ' A line whose first character is a digit, or is not one of I, C, M or S, is taken
-                ' to lack the leading action columns. The user is asked once per import; the
-                ' answer in form is reused for every later such line.
-                If [IsNumeric](Left(L, 1)) Or (Left(L, 1) <> "I" And Left(L, 1) <> "C" And Left(L, 1) <> "M" And Left(L, 1) <> "S") Then
+                ' A data line whose first character, past an opening quote, is a digit, or is not
+                ' one of I, C, M or S, is taken to lack the leading action columns. The user is
+                ' asked once per import; the answer in form is reused for every later such line.
+                Dim c1 As String = Left(L, 1)
+                If c1 = Chr(34) Then c1 = Mid(L, 2, 1)
+                If Left(L, 4) <> Chr(34) & "cod" And ([IsNumeric](c1) Or (c1 <> "I" And c1 <> "C" And c1 <> "M" And c1 <> "S")) Then
                     If form = 0 Then
                         rep = MsgBox("La table des conventions semble une base d'agrément ... est-ce le cas ?", MsgBoxStyle.YesNo)
                         If rep = vbYes Then
@@ -603,7 +605,7 @@ Public Module majcsv
             With dlgCommonDialog
                 .FileName = "reg*.*"
                 .Filter = "Fichiers csv|*.csv|Fichiers InterAmc|*.*"
-                .ShowDialog()
+                If .ShowDialog() <> DialogResult.OK Then Return False
                 wfichier = .FileName
             End With
             If Err.Number = 32755 Then

@@ -110,7 +110,7 @@ Module majcsv
 			With dlgCommonDialog
 				.FileName = "conv*.*"
 				.Filter = "Fichiers csv|*.csv"
-				.ShowDialog()
+				If .ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 				If Err.Number = 32755 Then
 					Exit Sub
 				End If 
@@ -153,11 +153,14 @@ Module majcsv
 			temoinlu = True
 			wrec = LineInput(1)
 			If VB.Len(wrec) > 0 Then
-				' A line that starts with a digit or with anything other than I, C, M or S is
-				' taken as an agrément line, which lacks the five leading columns. The user is
+				' A data line whose first character, past an opening quote, is a digit or
+				' anything other than I, C, M or S is taken as an agrément line, which lacks
+				' the five leading columns. The user is
 				' asked once per file. Npass 1 adds the prefix to every such line, and Npass 2
 				' keeps them as they are and stops the question.
-				If VB.IsNumeric(VB.Left(wrec, 1)) Or (VB.Left(wrec, 1) <> "I" And VB.Left(wrec, 1) <> "C" And VB.Left(wrec, 1) <> "M" And VB.Left(wrec, 1) <> "S") Then
+				Dim wc1 As String = VB.Left(wrec, 1)
+				If wc1 = """" Then wc1 = VB.Mid(wrec, 2, 1)
+				If VB.Left(wrec, 4) <> """cod" And (VB.IsNumeric(wc1) Or (wc1 <> "I" And wc1 <> "C" And wc1 <> "M" And wc1 <> "S")) Then
 					If Npass = 0 Then
 						rep = MsgBox("La table des conventions semble une base d'agrément ... est-ce le cas ?", MsgBoxStyle.YesNo)
 						If rep = MsgBoxResult.Yes Then
@@ -660,6 +663,10 @@ Module majcsv
 				End If 'If rs.EOF And rs.BOF Then
 			End If '         If frmimptab.ListView1.Items(i - 1).Checked Then
 		Loop While i < frmimptab.ListView1.Items.Count
+		If Not (rs Is Nothing) Then
+			rs.Close()
+			rs = Nothing
+		End If
 	End Sub
 	
 	'=========================================================================================================================================================
@@ -700,7 +707,7 @@ Module majcsv
 			With dlgCommonDialog
 				.FileName = "reg*.*"
 				.Filter = "Fichiers csv|*.csv"
-				.ShowDialog()
+				If .ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 				If Err.Number = 32755 Then
 					Exit Sub
 				End If 
@@ -1102,10 +1109,15 @@ Module majcsv
 		Dim wok As Boolean
 		Dim sqls As String
 		
-		' The specialty is always taken from situcps(situec). Empty CSV values are left out of the
+		' The specialty is taken from situcps(situec) when a CPS is present, and must be null
+		' otherwise. Empty CSV values are left out of the
 		' filter, so they match any stored value. This is looser than the exact-match lookup used
 		' when updating.
-		sqls = "select * from mutuelles4 where specialite=" & situcps(situec).Fields(13) & " and identsignataire='" & sqltexte(wrecord(ligne).widentsignataire) & "'"
+		If cpspresente Then
+			sqls = "select * from mutuelles4 where specialite=" & situcps(situec).Fields(13) & " and identsignataire='" & sqltexte(wrecord(ligne).widentsignataire) & "'"
+		Else
+			sqls = "select * from mutuelles4 where specialite is null and identsignataire='" & sqltexte(wrecord(ligne).widentsignataire) & "'"
+		End If
 		If Not wrecord(ligne).wconventiongroupee = "" Then
 			sqls = sqls & " and conventiongroupee='" & sqltexte(wrecord(ligne).wconventiongroupee) & "'"
 		End If
