@@ -22,13 +22,14 @@ Module mbiolog
 
         sql = "select * from tnb order by code"
         Cursor.Current = Cursors.WaitCursor
-        base_tnbio = UpgradeSupport.DAODBEngine_definst.OpenDatabase(basetnb)
+        If base_tnbio Is Nothing Then base_tnbio = UpgradeSupport.DAODBEngine_definst.OpenDatabase(basetnb)
         resnab = base_tnbio.OpenRecordset(sql, DAO.RecordsetTypeEnum.dbOpenSnapshot)
 
         If resnab.EOF And resnab.BOF Then
             ' Restore the cursor before leaving, since the wait cursor is already set.
             Cursor.Current = Cursors.Default
             MsgBox("La table nationale de biologie est vide ... faire d'abord une mise à jour")
+            resnab.Close()
             Exit Sub
         End If
 
@@ -65,6 +66,7 @@ Module mbiolog
             rb.Close()
             resnab.MoveNext()
         Loop
+        resnab.Close()
         Cursor.Current = Cursors.Default
     End Sub
 End Module

@@ -20,8 +20,8 @@ Module mbiolog
             prixtb = tabl.Fields("prix_acte").Value
             tabch(0) = "select * from tnb order by code"
             Cursor.Current = Cursors.WaitCursor
-            ' Opened shared and not read-only.
-            base_tnbio = DAODBEngine_definst.OpenDatabase(basetnb, False, False)
+            ' Opened shared and not read-only, unless the program already holds it open.
+            If base_tnbio Is Nothing Then base_tnbio = DAODBEngine_definst.OpenDatabase(basetnb, False, False)
             tabl = base_tnbio.OpenRecordset(tabch(0), DAO.RecordsetTypeEnum.dbOpenSnapshot)
             If tabl.EOF And tabl.BOF Then
                 Cursor.Current = Cursors.Default
@@ -50,10 +50,12 @@ Module mbiolog
                             sql.Update()
                         End If
                     End If
+                    sql.Close()
                     tabl.MoveNext()
                 End While
                 Cursor.Current = Cursors.Default
             End If
+            tabl.Close()
         End If
     End Sub
 
