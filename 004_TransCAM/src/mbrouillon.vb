@@ -33,6 +33,7 @@ Module mbrouillon
             donnpatient.sqlstr = "select * from " & ractable & "_DES where SDES_code_praticien=" & Trim(identtableprat) & " and SDES_nopatient=" & Trim(dyna_patient.Fields("identifiant").Value) & ""
             rsbr = base_brouillon.OpenRecordset(donnpatient.sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset, )
             suppression_brouillon()
+            rsbr.Close()
         End If
 
         'creation stockage description
@@ -168,6 +169,7 @@ Module mbrouillon
             facfse.ident.idprescription = Trim(videsinull(rsloc.Fields("SDES_idprescription")))
             facfse.ident.nomprescrip = Trim(videsinull(rsloc.Fields("sdes_nom_prescript")))
         End If
+        rsloc.Close()
 
         i = 0
         j = -1
@@ -233,17 +235,18 @@ Module mbrouillon
             ' The code is read before Delete, since the deleted row can no longer be read.
             r = rsbr.Fields("sdes_code").Value
             rsbr.Delete()
-            ' After Delete DAO has no current record, so the loop goes back to the first remaining
+            ' After Delete DAO has no current record, so the loop moves on to the next remaining
             ' row.
-            rsbr.MoveFirst()
+            rsbr.MoveNext()
 
             'suppression des fse
             donnpatient.sqlstr = "select * from " & ractable & "_FSE where SFSE_CODE_STOCK=" & Trim(r) & ""
             rs2 = base_brouillon.OpenRecordset(donnpatient.sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset, )
             Do While (Not rs2.EOF)
                 rs2.Delete()
-                rs2.MoveFirst()
+                rs2.MoveNext()
             Loop
+            rs2.Close()
 
         Loop
     End Sub
