@@ -150,6 +150,7 @@ Module mdetailCCAM
         If RS.EOF And RS.BOF Then
             resul = False
         End If
+        RS.Close()
         Return resul
     End Function
 
@@ -192,6 +193,7 @@ Module mdetailCCAM
                     Next j
                 End If
             End If
+            RS.Close()
         Next i
         Return resultat
 
@@ -478,6 +480,7 @@ Module mdetailCCAM
             ' follow belong to it.
             If Mid(ligne, 1, 7) = "1010101" Then
                 nblignes = nblignes + 1
+                trouve = False
                 CCAMhorscab.Label1.Text = "Au code " & Mid(ligne, 8, 7) & " " & VB6.Format(nbactes, "#####0") & "/" & VB6.Format(nblignes, "#####0") & " lignes"
                 If Left(Mid(ligne, 8, 7), Len(codea)) = codea Then
                     If InStr(1, UCase(Mid(ligne, 21, 50)), libellea) <> 0 Then
