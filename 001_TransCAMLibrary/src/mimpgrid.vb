@@ -446,9 +446,8 @@ Public Module mimpgrid
                 If fgtitre Is Nothing Then
                     linesPerPage = lignesParPage
                 Else
-                    ' The title count is removed here, and imprimerunepageiris starts the page
-                    ' counter at UBound(fgtitre) again. With 60 lines and four title entries
-                    ' (UBound 3), linesPerPage is 57 and each page holds 54 data rows.
+                    ' The title count is removed here only. With 60 lines and four title entries
+                    ' (UBound 3), linesPerPage is 57 and each page holds 57 data rows.
                     linesPerPage = lignesParPage - UBound(fgtitre)
                 End If
             Else
@@ -458,9 +457,9 @@ Public Module mimpgrid
                     linesPerPage = lignesParPagepaysage - UBound(fgtitre)
                 End If
             End If
-            ' The page total is the integer part plus one. For example, 130 rows at 57 lines per
-            ' page gives 2 + 1 = 3. Pages cut short by a batch change are not counted.
-            totalpages = Fix(fgr.RowCount / linesPerPage) + 1
+            ' The page total is the quotient rounded up. For example, 130 rows at 57 lines per
+            ' page gives 3, 114 rows give 2. Pages cut short by a batch change are not counted.
+            totalpages = Math.Max(1, -Int(-fgr.RowCount / linesPerPage))
             ' Print raises PrintPage once per page until HasMorePages is False.
             PrintDocumentfisigrille.Print()
         End If
@@ -488,7 +487,7 @@ Public Module mimpgrid
         End If
 
         If fgr.ColumnHeadersVisible Then
-            deplagauche = e.MarginBounds.Left / 15
+            deplagauche = e.MarginBounds.Left
             Dim intColumn As Integer
             For intColumn = 0 To fgr.ColumnCount - 1
                 xpage = deplagauche
@@ -508,8 +507,8 @@ Public Module mimpgrid
         Dim wokalimp As Boolean
         Dim ancvallot As String = ""
         Dim libdest As String = ""
-        xpage = e.MarginBounds.Left / 15
-        ypage = e.MarginBounds.Top / 15
+        xpage = e.MarginBounds.Left
+        ypage = e.MarginBounds.Top
         numeropage = numeropage + 1
         ' gestion pour recuperer le titre du destinataire pour un changement de laboratoire
         If ligneencours < fgr.Rows.Count Then
@@ -524,11 +523,10 @@ Public Module mimpgrid
         ' impression du titre de la page 
         If fgtitre IsNot Nothing Then
             imprimerentete(e, fgtitre)
-            wligneencours = wligneencours + UBound(fgtitre)
 
         End If
 
-        deplagauche = e.MarginBounds.Left / 15
+        deplagauche = e.MarginBounds.Left
         Do While wligneencours < linesPerPage And ligneencours < fgr.Rows.Count
             wokalimp = True 'on considere que l'on imprime
             If fgselection = typeselectionexport.selectionsurtableau Then
@@ -597,7 +595,7 @@ Public Module mimpgrid
 
             End If
             ligneencours = ligneencours + 1
-            deplagauche = e.MarginBounds.Left / 15
+            deplagauche = e.MarginBounds.Left
             If wokalimp = True Then wligneencours = wligneencours + 1
         Loop
         ' The last batch's subtotal is printed only on the page that uses up the final row.
@@ -620,10 +618,10 @@ Public Module mimpgrid
         Dim cpt As Int16
         Dim largeur As Single
         For cpt = 1 To Len(texteentree)
-            ' A column's printable width is (page width - 2 × left margin / 15) × its percentage /
+            ' A column's printable width is (page width - 2 × left margin) × its percentage /
             ' 100. Once the text plus 10 reaches that width, ".." is appended and copying stops,
             ' so the result can still be slightly wider than the column.
-            If e.Graphics.MeasureString(tronquealalargeur, wfont).Width + 10 >= ((e.PageBounds.Width - 2 * e.MarginBounds.Left / 15) * tabcol(colonne) / 100) Then
+            If e.Graphics.MeasureString(tronquealalargeur, wfont).Width + 10 >= ((e.PageBounds.Width - 2 * e.MarginBounds.Left) * tabcol(colonne) / 100) Then
                 tronquealalargeur = tronquealalargeur & ".."
                 Exit For ' Don't add more text
             End If
@@ -642,7 +640,7 @@ Public Module mimpgrid
 
     End Function
     Private Function decalagecolonne(ByVal colonne As Short, ByRef e As System.Drawing.Printing.PrintPageEventArgs) As Integer
-        decalagecolonne = (e.PageBounds.Width - 2 * e.MarginBounds.Left / 15) * tabcol(colonne) / 100
+        decalagecolonne = (e.PageBounds.Width - 2 * e.MarginBounds.Left) * tabcol(colonne) / 100
 
     End Function
     Private Sub PrintDocumentfisigrille_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocumentfisigrille.PrintPage

@@ -71,6 +71,7 @@ Module mimpgrid
     Private tabcol() As Integer
 
     Private totalpages As Integer
+    Private mi_imprimante As New Printer
     Public fgtitre() As String : Private fgselection As typeselectionexport
 
     Public yfincadre As Integer
@@ -81,7 +82,7 @@ Module mimpgrid
         Dim notabulation As Integer
         Dim nocol As Short
         Dim ftabulation As Integer
-        Dim Printer As New Printer
+        Dim Printer As Printer = mi_imprimante
         Dim imp As String
 
         'contient une chaine permettant de modifier la largeur max d'une cellule
@@ -176,7 +177,7 @@ Module mimpgrid
     End Sub
     Public Sub eject()
         Dim no As Short
-        Dim imp As New Printer
+        Dim imp As Printer = mi_imprimante
 
         Select Case mi_optapercu
             Case 0 'on imprime
@@ -280,10 +281,10 @@ Module mimpgrid
         'entete : pourra etre remplace par un abjet exportable si necessaire
 
         Dim ivar As Short
-        Dim imp As New Printer
+        Dim imp As Printer = mi_imprimante
 
-        ' Any error jumps to erreurimp, which only restores the cursor. EndDoc, FileClose and
-        ' closing the preview are then skipped.
+        ' Any error jumps to erreurimp, which restores the cursor, closes the export file and
+        ' raises the error again. EndDoc and closing the preview are then skipped.
         On Error GoTo erreurimp
 
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
@@ -430,6 +431,13 @@ Module mimpgrid
         End Select
 erreurimp:
         System.Windows.Forms.Cursor.Current = vbnormal
+        If Err.Number <> 0 Then
+            Dim errnum As Integer = Err.Number
+            Dim errsrc As String = Err.Source
+            Dim errdesc As String = Err.Description
+            If mi_optapercu = 1 Then FileClose(1)
+            Err.Raise(errnum, errsrc, errdesc)
+        End If
 
     End Sub
     Public Sub impression_grille_selection(ByRef ngrille, ByRef entete As String, ByRef dateedition, ByRef fichierini, ByRef apercu, ByRef tableauselection)
@@ -437,7 +445,7 @@ erreurimp:
         'entete : pourra etre remplace par un abjet exportable si necessaire
 
         Dim ivar As Short
-        Dim imp As New Printer
+        Dim imp As Printer = mi_imprimante
 
 
         ngrille.Row = 0
@@ -503,10 +511,15 @@ erreurimp:
         End If
         For compteur = 1 To ngrille.Rows - 1
 
-            ' tableauselection is read by grid row number, from 1 to Rows - 1. This routine never
-            ' breaks pages.
+            ' tableauselection is read by grid row number, from 1 to Rows - 1. Printing and
+            ' preview break pages as in impression_grille_simple.
             If tableauselection(compteur) Then
                 Call impression_ligne_grille_variable(ngrille, compteur)
+                If mi_optapercu <> 1 And mi_nlpage > mi_maxlpage Then
+                    entetedatepage(entete, dateedition)
+                    Call impression_ligne_grille_variable(ngrille, 0)
+                    imprimeligne("")
+                End If
             End If
         Next
 
@@ -530,7 +543,7 @@ erreurimp:
         Dim ifintabulation As Integer
         Dim notabulation As Integer
         Dim ftabulation As Integer
-        Dim imp As New Printer
+        Dim imp As Printer = mi_imprimante
 
         ' Draws the left rule at the margin, then one at each visible column's right edge, each 20
         ' units to the right. The colour comes from couleurcadre, default 0.
@@ -555,7 +568,7 @@ erreurimp:
         Dim ifintabulation As Integer
         Dim notabulation As Integer
         Dim ftabulation As Integer
-        Dim imp As New Printer
+        Dim imp As Printer = mi_imprimante
 
         notabulation = mi_margegauche
         For ftabulation = 0 To grille.Cols - 1
@@ -579,7 +592,7 @@ erreurimp:
         Dim ifintabulation As Integer
         Dim notabulation As Integer
         Dim ftabulation As Integer
-        Dim imp As New Printer
+        Dim imp As Printer = mi_imprimante
 
         notabulation = mi_margegauche
         For ftabulation = 0 To grille.Cols - 1
@@ -597,7 +610,7 @@ erreurimp:
     Public Sub imprimeligne(ByRef Texte)
         Dim tamponchaine As VB6.FixedLengthString
         Dim ivar As Integer
-        Dim imp As New Printer
+        Dim imp As Printer = mi_imprimante
         tamponchaine = New VB6.FixedLengthString(1)
 
         Select Case mi_optapercu
@@ -793,9 +806,9 @@ erreurimp:
                     linesPerPage = lignesParPagepaysage - UBound(fgtitre)
                 End If
             End If
-            ' With 57 lines a page, 120 rows give Int(2.1) + 1 = 3, and 114 rows give 2 + 1 = 3 as
-            ' well. This value is only shown through %totalpages.
-            totalpages = Int(fgr.RowCount / linesPerPage) + 1
+            ' With 57 lines a page, 120 rows give 3 pages and 114 rows give 2. This value is only
+            ' shown through %totalpages.
+            totalpages = Math.Max(1, -Int(-fgr.RowCount / linesPerPage))
             pdo.Print()
 
         End If
@@ -824,7 +837,7 @@ erreurimp:
         If fgr.ColumnHeadersVisible() Then
             ' Header texts step by the same decalagecolonne offsets as the cells, so they line up
             ' with the columns below.
-            deplagauche = (((e.MarginBounds())).Left / 15)
+            deplagauche = (((e.MarginBounds())).Left)
 
 
             For i = 0 To fgr.ColumnCount - 1
@@ -843,8 +856,8 @@ erreurimp:
         Dim txt As String = ""
         Dim titre As String = ""
         Dim num_etabl As String = ""
-        xpage = ((e.MarginBounds.Left / 15))
-        ypage = ((e.MarginBounds.Top / 15))
+        xpage = ((e.MarginBounds.Left))
+        ypage = ((e.MarginBounds.Top))
         numeropage = numeropage + 1
         If ligneencours < fgr.Rows.Count Then
             num_etabl = CStr(fgr.Rows(ligneencours).Cells(10).Value)
@@ -858,11 +871,9 @@ erreurimp:
         End If
         If fgtitre IsNot Nothing Then
             imprimerentete(e, fgtitre)
-            ' UBound is the number of title lines minus one, the same amount taken off
-            ' linesPerPage when printing starts.
-            compteur = compteur + UBound(fgtitre)
+            ' The title lines are already taken off linesPerPage when printing starts.
         End If
-        deplagauche = ((e.MarginBounds.Left / 15))
+        deplagauche = ((e.MarginBounds.Left))
         ' Skipped rows still advance ligneencours and compteur, so a page with many unselected
         ' rows prints fewer than linesPerPage lines. Subtotal lines are not counted at all.
         While compteur < linesPerPage And ligneencours < fgr.Rows.Count
@@ -937,7 +948,7 @@ erreurimp:
             End If
 
             ligneencours += 1
-            deplagauche = ((e.MarginBounds.Left / 15))
+            deplagauche = ((e.MarginBounds.Left))
             compteur += 1
         End While
         ' Only the page that reaches the last row prints the final batch subtotal.
@@ -965,7 +976,7 @@ erreurimp:
             ' Stops before the next character once the text comes within 10 units of the column's
             ' share of the page width, and marks the cut with "..". It uses the same width formula
             ' as decalagecolonne, so truncated text stays inside its column.
-            If w + 10 >= ((e.PageBounds.Width() - (2 * e.MarginBounds.Left) / 15)) * tabcol(colonne) / 100 Then
+            If w + 10 >= ((e.PageBounds.Width() - (2 * e.MarginBounds.Left))) * tabcol(colonne) / 100 Then
                 str += ".."
                 Exit For
             End If
@@ -985,9 +996,9 @@ erreurimp:
         End If
     End Function
     Private Function decalagecolonne(ByVal colonne As Short, ByVal e As System.Drawing.Printing.PrintPageEventArgs) As Integer
-        ' Page width minus 2 × left margin / 15, times the column percent. Width 850, left margin
-        ' 150, share 25: (850 - 20) × 25 / 100 = 207.5, stored as 208.
-        decalagecolonne = (((e.PageBounds.Width() - (2 * e.MarginBounds.Left / 15)) * tabcol(colonne)) / 100)
+        ' Page width minus 2 × left margin, times the column percent. Width 850, left margin
+        ' 100, share 25: (850 - 200) × 25 / 100 = 162.5, stored as 162.
+        decalagecolonne = (((e.PageBounds.Width() - (2 * e.MarginBounds.Left)) * tabcol(colonne)) / 100)
     End Function
 
 #End Region
