@@ -77,7 +77,7 @@ Friend Class minical
         On Error GoTo L0
         If Len(D_Control.Text) > 0 Then
             If IsDate(D_Control.Text) Then
-                Monthview1.SelectionStart = Format(CDate(D_Control.Text), "dd/MM/yyyy")
+                Monthview1.SelectionStart = CDate(D_Control.Text).Date
             End If
         Else
             Monthview1.SelectionStart = Today
