@@ -56,15 +56,12 @@ Public Module modimp
     End Sub
 
     ''' <summary>
-    ''' Draws cross s&lt;num&gt; through a new Printer object instead of the page's Graphics, and
-    ''' only when apercu is not 1.
+    ''' Draws cross s&lt;num&gt; on the page like imprimer_croix, but only when apercu is not 1.
     ''' </summary>
-    Public Sub imprimer_croix_avecapercu(ByRef num As Short)
+    Public Sub imprimer_croix_avecapercu(ByRef num As Short, ByRef e As System.Drawing.Printing.PrintPageEventArgs)
         Dim Wcroix As String
-        Dim fareaimp As Printer
         Dim varint As Object
 
-        fareaimp = New Printer
         Wcroix = Space(254)
         varint = GetPrivateProfileString(wsrecto, "s" & num, "0,0 ", Wcroix, 250, fisisoinini)
         Wcroix = Trim(Wcroix)
@@ -72,9 +69,7 @@ Public Module modimp
         varint = InStr(Wcroix, ",")
         If Trim(Wcroix) <> "" Then
             If GetPrivateProfileint("impressions", "apercu", 0, tcecini) <> 1 Then
-                fareaimp.CurrentX = VB.Left(Wcroix, varint - 1) + vmargeg
-                fareaimp.CurrentY = VB.Right(Wcroix, Len(Wcroix) - varint) + vmargeh
-                fareaimp.Print("X")
+                e.Graphics.DrawString("X", wfont, wpen.Brush, (VB.Left(Wcroix, varint - 1) + vmargeg) / rapportimpression, (VB.Right(Wcroix, Len(Wcroix) - varint) + vmargeh) / rapportimpression)
             End If
         End If
     End Sub
@@ -113,9 +108,9 @@ Public Module modimp
         Wcroix = Trim(Wcroix)
         ' The file value is multiplied by 56.7: a margin of 10 gives 567, and 12.5 gives 708.75.
         vmargeh = Val(VB6.Format((VB.Left(Wcroix, Len(Wcroix) - 1)), "###0.00") * 56.7)
-        ' The same value also becomes the page's top margin, besides being added to each Y in
-        ' printer_Y.
-        pd.DefaultPageSettings.Margins.Top = vmargeh
+        ' The same value, in hundredths of an inch, also becomes the page's top margin, besides
+        ' being added to each Y in printer_Y.
+        pd.DefaultPageSettings.Margins.Top = CInt(vmargeh / 14.4)
         Wcroix = Space(254)
         wsection = wsverso
         wchamp = "margeg"
@@ -123,7 +118,7 @@ Public Module modimp
         hndpass = GetPrivateProfileString(wsection, wchamp, lpDefault, Wcroix, 250, fisisoinini)
         Wcroix = Trim(Wcroix)
         vmargeg = Val(VB6.Format((VB.Left(Wcroix, Len(Wcroix) - 1)), "###0.00") * 56.7)
-        pd.DefaultPageSettings.Margins.Left = vmargeg
+        pd.DefaultPageSettings.Margins.Left = CInt(vmargeg / 14.4)
 
         Wcroix = Space(254)
         wsection = wsverso
@@ -787,31 +782,31 @@ Public Module modimp
             End If
 
             If Strfse.facfse.ident.croix_a_imprimer(7) Then
-                Call imprimer_croix_avecapercu(7)
+                Call imprimer_croix_avecapercu(7, e)
             End If
             If Strfse.facfse.ident.croix_a_imprimer(8) Then
-                Call imprimer_croix_avecapercu(8)
+                Call imprimer_croix_avecapercu(8, e)
             End If
             If Strfse.facfse.ident.croix_a_imprimer(9) Then
-                Call imprimer_croix_avecapercu(9)
+                Call imprimer_croix_avecapercu(9, e)
             End If
             If Strfse.facfse.ident.croix_a_imprimer(10) Then
-                Call imprimer_croix_avecapercu(10)
+                Call imprimer_croix_avecapercu(10, e)
             End If
             If Strfse.facfse.ident.croix_a_imprimer(11) Then
-                Call imprimer_croix_avecapercu(11)
+                Call imprimer_croix_avecapercu(11, e)
             End If
             If Strfse.facfse.ident.croix_a_imprimer(12) Then
-                Call imprimer_croix_avecapercu(12)
+                Call imprimer_croix_avecapercu(12, e)
             End If
             If Strfse.facfse.ident.croix_a_imprimer(13) Then
-                Call imprimer_croix_avecapercu(13)
+                Call imprimer_croix_avecapercu(13, e)
             End If
             If Strfse.facfse.ident.croix_a_imprimer(14) Then
-                Call imprimer_croix_avecapercu(14)
+                Call imprimer_croix_avecapercu(14, e)
             End If
             If Strfse.facfse.ident.croix_a_imprimer(15) Then
-                Call imprimer_croix_avecapercu(15)
+                Call imprimer_croix_avecapercu(15, e)
             End If
 
             '****************debut impression ligne******************

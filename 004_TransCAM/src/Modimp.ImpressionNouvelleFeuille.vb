@@ -190,15 +190,15 @@ Partial Friend Module modimp
         impression_parcours_soins_new(facfse.ident.IPS, Formsoin.nomoriente.Text, Formsoin.prenomoriente.Text, e)
 
         ' Each checked S7 to S15 box prints the cross with the same number.
-        If Formsoin.S7.CheckState = CheckState.Checked Then imprimer_croix(7)
-        If Formsoin.S8.CheckState = CheckState.Checked Then imprimer_croix(8)
-        If Formsoin.S9.CheckState = CheckState.Checked Then imprimer_croix(9)
-        If Formsoin.S10.CheckState = CheckState.Checked Then imprimer_croix(10)
-        If Formsoin.S11.CheckState = CheckState.Checked Then imprimer_croix(11)
-        If Formsoin.S12.CheckState = CheckState.Checked Then imprimer_croix(12)
-        If Formsoin.S13.CheckState = CheckState.Checked Then imprimer_croix(13)
-        If Formsoin.S14.CheckState = CheckState.Checked Then imprimer_croix(14)
-        If Formsoin.S15.CheckState = CheckState.Checked Then imprimer_croix(15)
+        If Formsoin.S7.CheckState = CheckState.Checked Then imprimer_croix(7, e)
+        If Formsoin.S8.CheckState = CheckState.Checked Then imprimer_croix(8, e)
+        If Formsoin.S9.CheckState = CheckState.Checked Then imprimer_croix(9, e)
+        If Formsoin.S10.CheckState = CheckState.Checked Then imprimer_croix(10, e)
+        If Formsoin.S11.CheckState = CheckState.Checked Then imprimer_croix(11, e)
+        If Formsoin.S12.CheckState = CheckState.Checked Then imprimer_croix(12, e)
+        If Formsoin.S13.CheckState = CheckState.Checked Then imprimer_croix(13, e)
+        If Formsoin.S14.CheckState = CheckState.Checked Then imprimer_croix(14, e)
+        If Formsoin.S15.CheckState = CheckState.Checked Then imprimer_croix(15, e)
         'Debut recherche du nombre de prestations non vides
         numslot = 0
         Do While numslot < 201 And saisiefse(numslot).prestasaisie <> ""

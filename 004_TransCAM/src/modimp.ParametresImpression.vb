@@ -7,12 +7,11 @@ Imports Microsoft.VisualBasic.Compatibility
 
 Partial Module modimp
     ''' <summary>
-    ''' Prints an "X" at the position stored under key "s&lt;num&gt;" in the recto section, written
-    ''' as "x,y".
+    ''' Draws an "X" on the page at the position stored under key "s&lt;num&gt;" in the recto
+    ''' section, written as "x,y".
     ''' </summary>
-    Sub imprimer_croix_avecapercu(ByRef num As Short)
+    Sub imprimer_croix_avecapercu(ByRef num As Short, ByVal e As PrintPageEventArgs)
 
-        Dim imprimante As New Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6.Printer
         Dim vuni As String = Space(255), voclu As Object
         voclu = GetPrivateProfileString(wsrecto, "s" & CStr(num), "0,0 ", vuni, 250, fisisoinini)
 
@@ -29,10 +28,8 @@ Partial Module modimp
 
         ' Coordinates are split at the first comma and offset by the margins from
         ' rechparam_actes_fse, so that must run first. With "100,200" and margins of 567, the
-        ' cross lands at 667,767.
-        imprimante.CurrentX = Left(vuni, voclu - 1) + vmargeg
-        imprimante.CurrentY = Right(vuni, Len(vuni) - voclu) + vmargeh
-        imprimante.Print("X")
+        ' cross lands at 667,767, divided by rapportimpression like printer_X and printer_Y.
+        e.Graphics.DrawString("X", wfont, wpen.Brush, (Left(vuni, voclu - 1) + vmargeg) / rapportimpression, (Right(vuni, Len(vuni) - voclu) + vmargeh) / rapportimpression)
     End Sub
     Sub rechparam_actes_fse(ByVal pd As PrintDocument, ByRef wpen As Pen, ByRef wfont As Font)
         Dim vuni As String = Space(255), voclu As Object
@@ -54,13 +51,13 @@ Partial Module modimp
         vuni = Trim(vuni)
         ' The value is scaled by 56.7, so "10" becomes 567.
         vmargeh = Val(CStr(VB6.Format(Left(vuni, Len(vuni) - 1), "###0.00") * 56.7))
-        pd.DefaultPageSettings.Margins.Top = vmargeh
+        pd.DefaultPageSettings.Margins.Top = CInt(vmargeh / 14.4)
 
         vuni = Space(255)
         voclu = GetPrivateProfileString(wsverso, "margeg", "0 ", vuni, 250, fisisoinini)
         vuni = Trim(vuni)
         vmargeg = Val(CStr(VB6.Format(Left(vuni, Len(vuni) - 1), "###0.00") * 56.7))
-        pd.DefaultPageSettings.Margins.Left = vmargeg
+        pd.DefaultPageSettings.Margins.Left = CInt(vmargeg / 14.4)
 
         vuni = Space(255)
         voclu = GetPrivateProfileString(wsverso, "police", "Courier New ", vuni, 250, fisisoinini)
@@ -93,7 +90,7 @@ Partial Module modimp
         vuni = Space(255)
         voclu = GetPrivateProfileString(wsverso, "msgpage", "1 ", vuni, 250, fisisoinini)
         vuni = Trim(vuni)
-        If UCase(Right(vuni, 4)) = "1" Then
+        If UCase(Left(vuni, Len(vuni) - 1)) = "1" Then
             msg_page = -1
         Else
             msg_page = 0

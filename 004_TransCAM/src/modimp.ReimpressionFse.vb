@@ -320,15 +320,15 @@ Partial Module modimp
                 End If
 
                 'marquage des cases d'EXO = case coché actuellement à l'écran
-                If Formsoin.S7.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(7)
-                If Formsoin.S8.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(8)
-                If Formsoin.S9.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(9)
-                If Formsoin.S10.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(10)
-                If Formsoin.S11.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(11)
-                If Formsoin.S12.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(12)
-                If Formsoin.S13.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(13)
-                If Formsoin.S14.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(14)
-                If Formsoin.S15.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(15)
+                If Formsoin.S7.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(7, e)
+                If Formsoin.S8.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(8, e)
+                If Formsoin.S9.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(9, e)
+                If Formsoin.S10.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(10, e)
+                If Formsoin.S11.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(11, e)
+                If Formsoin.S12.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(12, e)
+                If Formsoin.S13.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(13, e)
+                If Formsoin.S14.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(14, e)
+                If Formsoin.S15.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(15, e)
 
                 indpresta = 0
                 ' This counts filled items, at most 201. Assigning the quotient to a Short rounds

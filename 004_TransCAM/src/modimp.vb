@@ -344,9 +344,8 @@ erreurx:
 
     End Sub
 
-    Public Sub imprimer_croix(ByRef num As Short)
+    Public Sub imprimer_croix(ByRef num As Short, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
 
-        Dim pPrinter As Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6.Printer = New Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6.Printer
         Dim wsoinordx, wsoinordy, longval, wdeb As Object
         Dim Wstr, wsoinord As String
 
@@ -359,11 +358,9 @@ erreurx:
         wsoinord = Left(wsoinord, Len(wsoinord) - 1)
         wdeb = InStr(wsoinord, ",")
         If Not (Trim(wsoinord) = "") Then
-            ' Value is "x,y" plus margins; for example "120,45" with vmargeg 10 gives CurrentX
-            ' 130.
-            pPrinter.CurrentX = CDbl(Left(wsoinord, wdeb - 1)) + vmargeg
-            pPrinter.CurrentY = CDbl(Right(wsoinord, Len(wsoinord) - wdeb)) + vmargeh
-            pPrinter.Print("X")
+            ' Value is "x,y" plus margins, drawn on the page; for example "120,45" with vmargeg
+            ' 10 gives x 130, divided by rapportimpression like printer_X.
+            e.Graphics.DrawString("X", wfont, wpen.Brush, (CDbl(Left(wsoinord, wdeb - 1)) + vmargeg) / rapportimpression, (CDbl(Right(wsoinord, Len(wsoinord) - wdeb)) + vmargeh) / rapportimpression)
         End If
 
     End Sub
