@@ -878,7 +878,7 @@ Public Module modimp
                             If GetPrivateProfileint("impressions", "apercu", 0, tcecini) <> 1 Then
                                 ' The stored number is zero-padded to nine digits: 42 becomes
                                 ' 000000042.
-                                e.Graphics.DrawString(varpath & VB6.Format(rsdes.Fields("sfse_code_stock").Value, "000000000"), wfont, wpen.Brush, CDbl(VB.Left(varpath3, varint - 1)), CDbl(VB.Right(varpath3, Len(varpath3) - varint)))
+                                e.Graphics.DrawString(varpath & VB6.Format(innumfse, "000000000"), wfont, wpen.Brush, CDbl(VB.Left(varpath3, varint - 1)), CDbl(VB.Right(varpath3, Len(varpath3) - varint)))
                             End If
                         End If
                     End If

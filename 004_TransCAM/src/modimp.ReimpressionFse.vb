@@ -52,6 +52,7 @@ Partial Module modimp
             oripr = "La feuille de soins N° " & recno & " n'a pas été stockée ou n'est pas signée."
             wrepmsg = MsgBox(oripr, rep, msg)
             donfds.reimpression_en_cours = False
+            rst.Close() : rss.Close()
             Exit Function
         End If
         impfds.nomimpfds = rst.Fields("sdes_nompatient").Value
@@ -331,11 +332,10 @@ Partial Module modimp
                 If Formsoin.S15.CheckState = CheckState.Checked Then imprimer_croix_avecapercu(15, e)
 
                 indpresta = 0
-                ' This counts filled items, at most 201. Assigning the quotient to a Short rounds
-                ' to the nearest even value rather than truncating: 5 items at 10 lines gives 1.5,
-                ' stored as 2, and 25 items gives 3.5, stored as 4.
+                ' This counts filled items, at most 201. Integer division gives the page count:
+                ' 5 items at 10 lines gives 1 page, 10 items gives 1, and 25 items gives 3.
                 While indpresta < 201 And saisiefse(indpresta).prestasaisie <> "" : indpresta = indpresta + 1 : End While
-                ipgfu = indpresta / nblignesfseimp + 1
+                ipgfu = (indpresta - 1) \ nblignesfseimp + 1
                 ' The loop resumes at the item reached by the previous page call. impnfimp_i must
                 ' be 0 for the first page.
                 indpresta = impnfimp_i
@@ -403,7 +403,7 @@ Partial Module modimp
                                 Else
                                     ' The stock code is padded to nine digits, so 42 prints as
                                     ' "000000042".
-                                    e.Graphics.DrawString(wrep & VB6.Format(rst.Fields("sfse_code_stock").Value, "000000000"), wfont, wpen.Brush, Left(wordtoprint, wres - 1), Right(wordtoprint, Len(wordtoprint) - wres))
+                                    e.Graphics.DrawString(wrep & VB6.Format(recno, "000000000"), wfont, wpen.Brush, Left(wordtoprint, wres - 1), Right(wordtoprint, Len(wordtoprint) - wres))
                                 End If
                             End If
                         End If
@@ -475,6 +475,7 @@ Partial Module modimp
         For qqq = 1 To 1000 : System.Windows.Forms.Application.DoEvents() : Next qqq
         oklirevitale = 0
         Cursor.Current = Cursors.Default
+        rst.Close() : rss.Close() : rsb.Close()
         reimpression_d_une_fse_new = False : donfds.reimpression_en_cours = False
     End Function
 

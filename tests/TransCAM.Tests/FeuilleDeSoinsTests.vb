@@ -18,8 +18,8 @@ Public Class FeuilleDeSoinsTests
 
     ' The library's host: the program's own (Interface_pour_library_transCAM_entree) for the check
     ' of the acts typed, the draft's lines and the payment that the sheet records when it is saved
-    ' (reglementPartielFsoin: the amount, mode and payer of the sheet's fields); the other calls,
-    ' which would draw on the window, are only noted.
+    ' (reglementPartielFsoin: the amount, mode and payer of the sheet's fields); the print dialog
+    ' answered OK (choix_imprimante); the other calls, which would draw on the window, are only noted.
     Private Class HoteDuProgramme
         Inherits HoteDeTest
         Private ReadOnly programme As New TransCAM.Interface_pour_library_transCAM_entree()
@@ -27,10 +27,12 @@ Public Class FeuilleDeSoinsTests
         Public Overrides Function Invoke(msg As IMessage) As IMessage
             Dim appel = CType(msg, IMethodCallMessage)
             Select Case appel.MethodName
-                Case "verifierSaisie", "mise_a_jour_ligne_prestation_charger_fse_brouillon", "reglementpartiel"
+                Case "verifierSaisie", "mise_a_jour_ligne_prestation_charger_fse_brouillon", "reglementpartiel", "recupereInfosPatientImpression"
                     Dim arguments = appel.Args
                     Dim retour = appel.MethodBase.Invoke(programme, arguments)
                     Return New ReturnMessage(retour, arguments, arguments.Length, appel.LogicalCallContext, appel)
+                Case "choix_imprimante"
+                    Return New ReturnMessage(CShort(-1), Nothing, 0, appel.LogicalCallContext, appel)
             End Select
             Return MyBase.Invoke(msg)
         End Function
@@ -325,6 +327,32 @@ Public Class FeuilleDeSoinsTests
         Dim lignes = page.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) Text.RegularExpressions.Regex.Replace(l.Trim(), " +", " ")).Where(Function(l) l <> "")
         Dim jour8 = jour.Replace("/", "")
         Assert.Equal({jour, "1850375123456 41 01 751 0001", "MARTIN CLAIRE", "MARTIN PAUL", jour8 & " C 26,50", jour8 & " V 25,00", "Total 51,50"}, lignes)
+    End Sub
+
+    ''' <summary>
+    ''' The copy of the stored sheet (imprimerFeuilleDeSoins, as the claims' management reprints it):
+    ''' the page printed shows the sheet's number after its label (transcam.ini's libellenofacture).
+    ''' </summary>
+    <Fact>
+    Public Sub TheCopyOfAStoredSheetShowsItsNumber()
+        ' The printed forms' sections and the patients' base (here the factu base), as the start sets them.
+        Interface_entree_librairie.initialisationParametresFeuilleDeSoins()
+        TransCAM_Library.patient_base.base_patient = TransCAM_Library.accesbd32.bdd
+        Dim avant = Travaux().DefaultIfEmpty(0).Max()
+        Dim numero As Integer
+        Using feuille = NouvelleFeuille()
+            Enregistrer(feuille, "Chèque")
+            numero = CInt(TransCAM_Library.accesbd32.bdd.OpenRecordset("stockage_DES").Fields("SDES_CODE").Value)
+            Call New TransCAM.Interface_pour_library_transCAM_entree().imprimerFeuilleDeSoins(numero)
+        End Using
+        TransCAM.My.MyProject.Forms.frmMain = Nothing
+        Dim page As String = Nothing
+        For essai = 1 To 120
+            page = Travaux().Where(Function(n) n > avant).Select(AddressOf TexteImprime).FirstOrDefault(Function(t) t.Contains("Facture"))
+            If page IsNot Nothing Then Exit For
+            Thread.Sleep(500)
+        Next
+        Assert.Matches("Facture n\S* " & numero.ToString("000000000"), page)
     End Sub
 
     ''' <summary>The jobs that CUPS has printed (lpstat lists them as PDF-n).</summary>
