@@ -167,7 +167,11 @@ Partial Module modimp
                     imprimeligne(retourges)
 
                     entetedatepage_ordonnances(entete, dateedition, param_en_cours)
-                    If mimpgrid.mi_abandon Then Exit Sub
+                    If mimpgrid.mi_abandon Then
+                        If mimpgrid.mi_optapercu = 0 Then letat.EndDoc()
+                        If mimpgrid.mi_optapercu = 1 Then FileClose(1)
+                        Exit Sub
+                    End If
 
                     ngrille.col = 10
                     w_regimeencours = libelledestinataire(Left(ngrille.Text, 2), Mid(ngrille.Text, 4, 3), Right(ngrille.Text, 3), False)
@@ -346,7 +350,7 @@ Partial Module modimp
 
 
                 lgret = GetPrivateProfileString("impressions", "entetel2", libelledest, dest, 250, mimpgrid.mi_fichierini)
-                imprimeligne(libelledest)
+                imprimeligne(Left(dest, lgret))
 
             End If
 
