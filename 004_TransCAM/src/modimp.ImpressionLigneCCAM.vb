@@ -132,6 +132,7 @@ Partial Module modimp
             fichierthe = videsinull(num.fields("identification"))
         End If
         radia_ion = radia_ion + fichierthe
+        num.Close()
 
         z = ""
         For j = 0 To 201
@@ -171,7 +172,7 @@ Partial Module modimp
                     totalik += facfse.prest(saisiefse(lignepresta).prestfac(j)).montantpaye
                     nbik += facfse.prest(saisiefse(lignepresta).prestfac(j)).quantite * arrondi1(facfse.prest(saisiefse(lignepresta).prestfac(j)).coefficient / facfse.prest(saisiefse(lignepresta).prestfac(j)).diviseur)
                 Case "ID", "IF", "IFA", "IFN", "IFO", "IFP", "IFR", "IFS"
-                    totaleuro = totalik + facfse.prest(saisiefse(lignepresta).prestfac(j)).montantpaye
+                    totaleuro += facfse.prest(saisiefse(lignepresta).prestfac(j)).montantpaye
                 Case Else
                     textotal += facfse.prest(saisiefse(lignepresta).prestfac(j)).montantpaye
                     If textimp <> "" Then textimp += "+"
