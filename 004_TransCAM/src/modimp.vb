@@ -24,6 +24,7 @@ Partial Module modimp
     Public biris_monttotrc As Double
     Public biris_nbfac As Short
     Public impnfimp_i As Short
+    Private impactefse_i As Short
 
 #End Region
 
@@ -116,8 +117,8 @@ Partial Module modimp
                 If Dir(mi_nomfichierexport) <> "" Then
                     Kill(mi_nomfichierexport)
                 End If
-                ' File number 1 stays open until the end and is closed only in the file branch
-                ' below.
+                ' File number 1 stays open until the end and is closed in the file branch below,
+                ' or when a row fails.
                 FileOpen(1, mi_nomfichierexport, OpenMode.Binary)
                 mi_deplafichier = 0
 
@@ -125,6 +126,7 @@ Partial Module modimp
 
         entetedatepage_iris(entete, dateedition)
 
+        Try
         For wligne = 1 To ngrille.Rows - 1
             If tableauselection(wligne) Then
                 ngrille.col = 1
@@ -185,6 +187,10 @@ Partial Module modimp
 
             End If
         Next wligne
+        Catch ex As Exception When mi_optapercu = 1
+            FileClose(1)
+            Throw
+        End Try
         ' The last batch's totals are printed after the loop; with no row selected this prints
         ' batch 0 with zero totals.
         ImprimeLigne("")
@@ -271,7 +277,7 @@ Partial Module modimp
                 Wstr = Space(255)
                 lgret = GetPrivateProfileString("impressions", "entetel2", libellepraticien, Wstr, 250, mi_fichierini)
 
-                wpresta = libellepraticien
+                wpresta = Left(Wstr, lgret)
                 ImprimeLigne(wpresta)
                 libellepraticien = wpresta
                 wpresta = "REGLEMENT : AU PRATICIEN"
@@ -315,14 +321,13 @@ erreurx:
         Dim ligne As String
 
 
-        i = 0
+        i = impactefse_i
         Do While i < 201 And Not (saisiefse(i).prestasaisie = "")
             If Not (i = 0) Then
                 ' When msg_page is nonzero, the user is asked to load each sheet after the first.
                 If Not (msg_page = 0) Then
                     MsgBox("Inserer la feuille de soins suivante.", MsgBoxStyle.OkOnly, "Impression FSE")
                 End If
-                ev.HasMorePages = True
             End If
             imprimer_entete_fse_new(ev)
             k = 0
@@ -334,10 +339,13 @@ erreurx:
                 i = i + 1
             Loop
             imprimer_radia_ion_new(radia_ion, ev)
+            ev.HasMorePages = i < 201 And Not (saisiefse(i).prestasaisie = "")
+            Exit Do
         Loop
-        ' HasMorePages is set once a second sheet starts, so totals are printed only when all acts
-        ' fit on one sheet.
+        impactefse_i = i
+        ' HasMorePages stays set while acts remain, so totals are printed only on the last sheet.
         If Not ev.HasMorePages Then
+            impactefse_i = 0
             imprimertotalfse_new(k, nblignesfseimp, ev)
             Windows.Forms.Cursor.Current = Cursors.Default
         End If
