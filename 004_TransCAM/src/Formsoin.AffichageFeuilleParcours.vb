@@ -768,8 +768,8 @@ Partial Friend Class Formsoin
         End If
 
 
-        ' An emergency choice without emergency conditions sets only topMT and IPS. The three
-        ' flags keep whatever the previous call left in them.
+        ' An emergency choice without emergency conditions sets topMT and IPS, and sets the three
+        ' flags as the emergency case does.
         If choixurgence() Then
             If Checkjemt.CheckState = 1 Then
                 facfse.ident.topMT = "O"
@@ -779,6 +779,9 @@ Partial Friend Class Formsoin
 
             End If
             facfse.ident.IPS = "U"
+            facfse.ident.majorationok = determinemajorationok()
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
             Exit Function
         End If
 

@@ -1038,8 +1038,8 @@ sortie:
         End If
 
 
-        ' An emergency choice without emergency conditions sets only topMT and IPS. The three
-        ' flags keep whatever the previous call left in them.
+        ' An emergency choice without emergency conditions sets topMT and IPS, and sets the three
+        ' flags as the emergency case does.
         If choixurgence() Then
             If Formsoin.Checkjemt.CheckState = 1 Then
                 facfse.ident.topMT = "O"
@@ -1049,6 +1049,9 @@ sortie:
 
             End If
             facfse.ident.IPS = "U"
+            facfse.ident.majorationok = determinemajorationok()
+            facfse.ident.depassementok = determinedepassementok()
+            facfse.ident.modulationtaux = False
             Exit Function
         End If
 
@@ -1281,7 +1284,7 @@ sortie:
         Dim sqlstr As String
         recemmentinstalle = False
 
-        sqlstr = "select * from t18 where contexte=1 and specialite=0 or specialite=" & Compatibility.VB6.Support.Format(situcps(situec).Fields(13), "00") & " order by specialite desc"
+        sqlstr = "select * from t18 where contexte=1 and (specialite=0 or specialite=" & Compatibility.VB6.Support.Format(situcps(situec).Fields(13), "00") & ") order by specialite desc"
         rs = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
 
         If rs.EOF And rs.BOF Then
@@ -1313,7 +1316,7 @@ sortie:
         sousmedicalisee = False
 
 
-        sqlstr = "select * from t18 where contexte=2 and specialite=0 or specialite=" & Compatibility.VB6.Support.Format(situcps(situec).Fields(13), "00") & " order by specialite desc"
+        sqlstr = "select * from t18 where contexte=2 and (specialite=0 or specialite=" & Compatibility.VB6.Support.Format(situcps(situec).Fields(13), "00") & ") order by specialite desc"
         rs = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenSnapshot)
 
         If rs.EOF And rs.BOF Then
@@ -1473,7 +1476,7 @@ sortie:
 
         choixparcoursfait = False
         indice = Formsoin.listmt.SelectedIndex
-        If Formsoin.Checkjemt.Checked Or Formsoin.listmt.SelectedIndex > 0 Then
+        If Formsoin.Checkjemt.Checked Or (indice > -1 AndAlso Compatibility.VB6.Support.GetItemString(Formsoin.listmt, indice) <> PCS_ACHOISIR AndAlso Compatibility.VB6.Support.GetItemString(Formsoin.listmt, indice) <> PCS_NON_CONCERNE) Then
             choixparcoursfait = True
         End If
 
@@ -1678,6 +1681,7 @@ sortie:
                 MsgBox("Erreur lors de la recherche en table T152 " & Str(i))
                 Log("Erreur lors de la recherche en table T152 " & Str(i))
                 patientconcerne = False
+                rs.Close()
                 rs = Nothing
                 Exit Function
             End Try
@@ -1685,7 +1689,7 @@ sortie:
             MsgBox("Erreur lors de la recherche en table T152 " & Str(i))
             Log("Erreur lors de la recherche en table T152 " & Str(i))
             patientconcerne = False
-            rs.Close()
+            If rs IsNot Nothing Then rs.Close()
             rs = Nothing
             Exit Function
         End Try
@@ -1843,6 +1847,8 @@ suite1:
                                 Else
                                     conditionurgence = True
                                 End If
+                                rs.Close()
+                                rs = Nothing
                             Next
 
                         Else
@@ -1858,6 +1864,8 @@ suite1:
                                 conditionurgence = True
 
                             End If
+                            rs.Close()
+                            rs = Nothing
                         End If
                     End If
                 Next

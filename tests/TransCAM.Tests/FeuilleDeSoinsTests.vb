@@ -355,6 +355,25 @@ Public Class FeuilleDeSoinsTests
         Assert.Matches("Facture n\S* " & numero.ToString("000000000"), page)
     End Sub
 
+    ''' <summary>
+    ''' Urgence chosen in the sheet's situation list after Hors parcours, with no emergency act: the
+    ''' reduced refund of the hors parcours choice no longer applies.
+    ''' </summary>
+    <Fact>
+    Public Sub UrgenceAfterHorsParcoursDropsTheReducedRefund()
+        Using feuille = NouvelleFeuille()
+            feuille.gereaffichageparcours(0)
+            feuille.listmt.SelectedItem = mparcoursdesoins.PCS_HORS_PARCOURS
+            feuille.geretopparcours()
+            Assert.True(sfse.facfse.ident.modulationtaux)
+            feuille.listmt.SelectedItem = mparcoursdesoins.PCS_URGENCE
+            feuille.geretopparcours()
+        End Using
+        TransCAM.My.MyProject.Forms.frmMain = Nothing
+        Assert.Equal("U", sfse.facfse.ident.IPS)
+        Assert.False(sfse.facfse.ident.modulationtaux)
+    End Sub
+
     ''' <summary>The jobs that CUPS has printed (lpstat lists them as PDF-n).</summary>
     Private Shared Function Travaux() As IEnumerable(Of Integer)
         Return Executer("lpstat", "-W all -o").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) CInt(l.Split(" "c)(0).Split("-"c).Last()))
