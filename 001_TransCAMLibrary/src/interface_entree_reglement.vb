@@ -94,10 +94,10 @@ Public Module interface_entree_reglement
 
         If ereglement.nbpai > 0 Then
             Dim ideb As Short = ereglement.nbpai
-            ' Slots 1 to nbpai are listed. typetp and modereg are indexes, and the line shows the
-            ' mapped identifiers, not labels.
+            ' Slots 1 to nbpai are listed. typetp is the payer's identifier and modereg an index,
+            ' and the line shows the identifiers, not labels.
             For i As Short = 1 To ideb
-                reglementDetails.Add(Trim(listeIdentifiantsTiersPayants.Item(ereglement.pai(i).typetp)) & "  " & listeIdentifiantsReglements.Item(ereglement.pai(i).modereg) & vbTab & "  " & VB6.Format(ereglement.pai(i).montantpaye, "#####0.00") & vbTab & vbTab & (ereglement.pai(i).codbanq))
+                reglementDetails.Add(Trim(ereglement.pai(i).typetp) & "  " & listeIdentifiantsReglements.Item(ereglement.pai(i).modereg) & vbTab & "  " & VB6.Format(ereglement.pai(i).montantpaye, "#####0.00") & vbTab & vbTab & (ereglement.pai(i).codbanq))
             Next
         End If
         Return reglementDetails

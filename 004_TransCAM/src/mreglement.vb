@@ -57,12 +57,19 @@ Module mreglement
 		
 		If ereglement.nbpai > 0 Then
 			For i = 1 To ereglement.nbpai
-				frmreg.List1.Items.Add(Trim(VB6.GetItemString(Formsoin.Combotiers, ereglement.pai(i).typetp)) & "  " & VB6.GetItemString(Formsoin.Comboreglement, ereglement.pai(i).modereg) & Chr(9) & "  " & VB6.Format(ereglement.pai(i).montantpaye, "#####0.00") & Chr(9) & Chr(9) & ereglement.pai(i).codbanq)
+				frmreg.List1.Items.Add(Trim(VB6.GetItemString(Formsoin.Combotiers, indextiers(ereglement.pai(i).typetp))) & "  " & VB6.GetItemString(Formsoin.Comboreglement, ereglement.pai(i).modereg) & Chr(9) & "  " & VB6.Format(ereglement.pai(i).montantpaye, "#####0.00") & Chr(9) & Chr(9) & ereglement.pai(i).codbanq)
 			Next 
 		Else
 			frmreg.List1.Items.Add("Aucun règlement enregistré")
 		End If
 	End Sub
+	Private Function indextiers(ByVal code As Integer) As Integer
+		Dim j As Integer
+		For j = 0 To Formsoin.Combotiers.Items.Count - 1
+			If VB6.GetItemData(Formsoin.Combotiers, j) = code Then Return j
+		Next
+		Return -1
+	End Function
 	''' <summary>
 	''' Adds the amount typed on the care form as a new partial payment. Returns -1 after showing a
 	''' message when the input is rejected, and 0 otherwise.
@@ -96,6 +103,7 @@ Module mreglement
 		' occupy slots 1 to 9.
 		ereglement.nbpai = ereglement.nbpai + 1
 		If ereglement.nbpai > 9 Then
+			ereglement.nbpai = ereglement.nbpai - 1
 			MsgBox("Plus de règlement partiel possible")
 			reglementpartiel = -1
 			Exit Function
@@ -120,7 +128,7 @@ Module mreglement
 			ereglement.pai(ereglement.nbpai).payeur = Formsoin.Text1.Text
 		End If
 		' typetp stores the combo's ItemData, while modereg stores the selected position. affregl
-		' reads both of them back as list positions.
+		' finds typetp's list position by its ItemData and reads modereg as a position.
 		ereglement.pai(ereglement.nbpai).typetp = VB6.GetItemData(Formsoin.Combotiers, Formsoin.Combotiers.SelectedIndex)
 		ereglement.pai(ereglement.nbpai).modereg = Formsoin.Comboreglement.SelectedIndex
 		If Formsoin.Combobanque.SelectedIndex > -1 Then

@@ -374,6 +374,29 @@ Public Class FeuilleDeSoinsTests
         Assert.False(sfse.facfse.ident.modulationtaux)
     End Sub
 
+    ''' <summary>
+    ''' A part paid by the next patient (the payers' last item, whose identifier is 99) recorded on the
+    ''' sheet: the payments' window (Règlements) lists it.
+    ''' </summary>
+    <Fact>
+    Public Sub ThePaymentsWindowListsAPartPaidByTheNextPatient()
+        Using feuille = NouvelleFeuille()
+            interface_entree_reglement.chargerDateListeTiersPayantsDefaut()
+            interface_entree_reglement.initialiserReglement()
+            feuille.chargementreglements()
+            feuille.Combotiers.SelectedIndex = 6
+            feuille.Comboreglement.SelectedIndex = feuille.Comboreglement.FindStringExact("Chèque")
+            feuille.Montantregle.Text = "10,00"
+            feuille.mtpaye.Text = "51,50"
+            Assert.Equal(0, feuille.reglementPartielFsoin())
+        End Using
+        TransCAM.My.MyProject.Forms.frmMain = Nothing
+        Using fenetre As New TransCAM.frmreg()
+            fenetre.Show()
+            Assert.StartsWith("99  ", CStr(fenetre.List1.Items(0)))
+        End Using
+    End Sub
+
     ''' <summary>The jobs that CUPS has printed (lpstat lists them as PDF-n).</summary>
     Private Shared Function Travaux() As IEnumerable(Of Integer)
         Return Executer("lpstat", "-W all -o").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) CInt(l.Split(" "c)(0).Split("-"c).Last()))
