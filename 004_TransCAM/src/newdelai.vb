@@ -41,8 +41,7 @@ Friend Class newdelai
         End If
 
 
-        ' The label must not contain ";": LireDelai splits at the first ";", so an extra one moves
-        ' part of the label into the count.
+        ' The label may contain ";": LireDelai takes the count and the code after the last two.
         chaine = libelle.Text & ";" & nbre.Text & ";"
 
         ' With no unit selected the value ends with an empty code, which LireDelai reads back as
@@ -87,7 +86,9 @@ Friend Class newdelai
         chaine = Strings.Left(chaine2, ret)
 
         If Len(chaine) > 0 Then
-            i = InStr(chaine, ";")
+            ' The label may contain ";": it ends at the last ";" but one.
+            i = InStrRev(chaine, ";")
+            If i > 1 Then i = InStrRev(chaine, ";", i - 1)
             If i > 0 Then
                 chaine2 = Strings.Left(chaine, i - 1)
                 chaine = Mid(chaine, i + 1)
