@@ -127,6 +127,7 @@ Friend Class paramListeActes
                                     liste.Items.Add(rs3.Fields("prestation").Value & "(" & prixConv & " €)")
                                 End If
                             End If
+                            rsTarifSecu.Close()
                         End If
                     End If
                     rs3.MoveNext()
@@ -169,6 +170,7 @@ Friend Class paramListeActes
                 & " and acte_saisi<>'FERIE' and acte_saisi<>'NUIT' and acte_saisi<>'FERIESFI' and acte_saisi<>'NUITSFI'" _
                 & " and pasliste = " & pasliste _
                 & " order by acte_saisi"
+            If Not rs Is Nothing Then rs.Close()
             rs = bdd.OpenRecordset(req, RecordsetTypeEnum.dbOpenDynaset, dbOptions)
             Do While Not rs.EOF
                 lg = videsinull(rs.Fields("acte_saisi")) & vbTab
@@ -231,13 +233,17 @@ Friend Class paramListeActes
         On Error Resume Next
         Dim i As Integer
         i = List2.SelectedIndex
-        rs2.MoveFirst()
-        ' With multiple selection, SelectedIndex is the first selected item, and only that row is
-        ' moved.
-        rs2.Move(i)
-        rs2.Edit()
-        rs2.Fields("pasliste").Value = True
-        rs2.Update(, False)
+        If GetPrivateProfileInt("general", "newTarifsPersos", 0, tcecini) = 1 Then
+            interface_entree_CCAM.supprimerSaisieCCAM(listeIdSaisie(i))
+        Else
+            rs2.MoveFirst()
+            ' With multiple selection, SelectedIndex is the first selected item, and only that row is
+            ' moved.
+            rs2.Move(i)
+            rs2.Edit()
+            rs2.Fields("pasliste").Value = True
+            rs2.Update(, False)
+        End If
         yadesmodifs = True
         ChargerListes()
     End Sub
