@@ -236,7 +236,7 @@ Public Module patient_base
             If IsDate(dyna_patient.Fields("dnaiss").Value) Then
                 Teleservices.structures_publiques_cartevitale.patient(
                     Teleservices.structures_publiques_cartevitale.indpat
-                    ).datenais = Format(dyna_patient.Fields("dnaiss").Value, "dd/mm/yyyy")
+                    ).datenais = Format(dyna_patient.Fields("dnaiss").Value, "dd/MM/yyyy")
             Else
             End If
         Else
@@ -255,7 +255,7 @@ Public Module patient_base
         Else
             Teleservices.structures_publiques_cartevitale.patient(
                 Teleservices.structures_publiques_cartevitale.indpat
-                ).datefincentpcent = Format(dyna_patient.Fields("datefincentpcent").Value, "dd/mm/yyyy")
+                ).datefincentpcent = Format(dyna_patient.Fields("datefincentpcent").Value, "dd/MM/yyyy")
         End If
         If IsDBNull(dyna_patient.Fields("datefindroits").Value) Then
             Teleservices.structures_publiques_cartevitale.patient(
@@ -474,7 +474,7 @@ Public Module patient_base
                     Dim rs As DAO.Recordset = base_patient.OpenRecordset(strSelect, DAO.RecordsetTypeEnum.dbOpenDynaset)
                     While Not rs.EOF
                         rs.Delete()
-                        rs.MoveFirst()
+                        rs.MoveNext()
                     End While
                     ' percc is 1-based. Fields 0 to 3 are start date, end date, ALD code and
                     ' situation code, and an empty date is stored as Null.
@@ -693,7 +693,7 @@ Public Module patient_base
             End If
         End If
         ' datemaj is stored as dd/mm/yyyy text.
-        dyna_patient.Fields("datemaj").Value = Format(Now, "dd/mm/yyyy")
+        dyna_patient.Fields("datemaj").Value = Format(Now, "dd/MM/yyyy")
         ' Qualité codes map to lienassu: "04" gives 2; "02", "03", "05" and "08" give 0; "00"
         ' gives empty; "09" gives 3. Any other code leaves lienassu unchanged.
         Select Case Teleservices.structures_publiques_cartevitale.patient(indpati).qualite
@@ -907,7 +907,7 @@ Public Module patient_base
                     np = "??/??/????"
                 End If
             Else
-                np = Format(dyna_patient.Fields("dnaiss").Value, "dd/mm/yyyy")
+                np = Format(dyna_patient.Fields("dnaiss").Value, "dd/MM/yyyy")
             End If
             ' Loading stops once 32761 lines are held. The check sits before both Add calls, so
             ' the two lists keep the same length.
@@ -977,11 +977,16 @@ Public Module patient_base
     Public Function getInfosOriente(indexListe As Integer) As infoOriente
         Dim modesql = "select * from confrere where identconfrere=" & Trim(Str(listeIdentifiantsOriente(indexListe)))
         Dim rs As DAO.Recordset = base_patient.OpenRecordset(modesql, DAO.RecordsetTypeEnum.dbOpenSnapshot)
-        If rs.EOF Then Return Nothing
-        Return New infoOriente() With {
+        If rs.EOF Then
+            rs.Close()
+            Return Nothing
+        End If
+        Dim info As New infoOriente() With {
             .nom = accesbd32.videsinull(rs.Fields("nom")),
             .prenom = accesbd32.videsinull(rs.Fields("prenom"))
         }
+        rs.Close()
+        Return info
     End Function
 
     ''' <summary>
@@ -1346,7 +1351,6 @@ Public Module patient_base
         rsAutreMt.Close()
         rsAutreMt = Nothing
 Fin27:
-        reponse = True
         Return reponse
     End Function
 
@@ -1369,16 +1373,21 @@ Fin27:
                 maxid = psmax.Fields("maxid").Value
             End If
         End If
+        psmax.Close()
         ' Opened shared and not read-only, since both flags are False.
         Dim bdd As DAO.Database = DAODBEngine_definst.OpenDatabase(cheminBase, False, False)
         Dim rsConfrere = bdd.OpenRecordset("select * from confrere order by nom", DAO.RecordsetTypeEnum.dbOpenSnapshot)
         ' An empty source returns 0 without touching the target.
-        If rsConfrere.EOF And rsConfrere.BOF Then Return 0
+        If rsConfrere.EOF And rsConfrere.BOF Then
+            rsConfrere.Close()
+            bdd.Close()
+            Return 0
+        End If
 
         While Not rsConfrere.EOF
             If accesbd32.videsinull(rsConfrere.Fields("nom")) <> "" And
                 accesbd32.videsinull(rsConfrere.Fields("prenom")) <> "" Then
-                modesql = "select * from confrere where nom='" & Replace(ucasejc(rsConfrere.Fields("nom")), "'", "''") & " ' and prenom='" &
+                modesql = "select * from confrere where nom='" & Replace(ucasejc(rsConfrere.Fields("nom")), "'", "''") & "' and prenom='" &
                     Replace(ucasejc(rsConfrere.Fields("prenom")), "'", "''") & "'"
                 Dim rsConfreresSer As DAO.Recordset = base_patient.OpenRecordset(modesql, DAO.RecordsetTypeEnum.dbOpenDynaset)
                 If rsConfreresSer.EOF And rsConfreresSer.BOF Then
@@ -1390,9 +1399,12 @@ Fin27:
                     rsConfreresSer.Update(1, False)
                     compteur += 1
                 End If
+                rsConfreresSer.Close()
             End If
             rsConfrere.MoveNext()
         End While
+        rsConfrere.Close()
+        bdd.Close()
         Return compteur
     End Function
 
@@ -1538,7 +1550,7 @@ Fin27:
         If Not (IsDate(patientnvxml.beneficiairedatenaissance)) Or (Len(patientnvxml.beneficiairedatenaissance) = 10) Then
             dyna_patient.Fields("datelunaire").Value = gmanuelle.mef_date_lunaire(patientnvxml.beneficiairedatenaissance)
         Else
-            dyna_patient.Fields("datelunaire").Value = gmanuelle.mef_date_lunaire(Format(CDate(patientnvxml.beneficiairedatenaissance), "dd/mm/yyyy"))
+            dyna_patient.Fields("datelunaire").Value = gmanuelle.mef_date_lunaire(Format(CDate(patientnvxml.beneficiairedatenaissance), "dd/MM/yyyy"))
         End If
         If IsDate(patientnvxml.beneficiairedatenaissance) Then dyna_patient.Fields("dnaiss").Value = CDate(patientnvxml.beneficiairedatenaissance)
         dyna_patient.Fields("nomassu").Value = patientnvxml.assurenom
@@ -1924,16 +1936,16 @@ fincrtxml:
         Dim modesql As String
         modesql = "select * from praticien where idps=" & Trim(CStr(cps.identtableprat))
         psprat = bdd.OpenRecordset(modesql, DAO.RecordsetTypeEnum.dbOpenSnapshot)
-        If psprat.EOF And psprat.BOF Then Exit Sub
+        If psprat.EOF And psprat.BOF Then psprat.Close() : Exit Sub
         psprat.MoveFirst()
-        If accesbd32.videsinull(psprat.Fields("chefini")) = "" Then Exit Sub
-        If Dir(accesbd32.videsinull(psprat.Fields("chefini"))) = "" Then Exit Sub
+        If accesbd32.videsinull(psprat.Fields("chefini")) = "" Then psprat.Close() : Exit Sub
+        If Dir(accesbd32.videsinull(psprat.Fields("chefini"))) = "" Then psprat.Close() : Exit Sub
         str = Space(255)
         ' GetPrivateProfileString returns the number of characters copied into the 255-space
         ' buffer; Left(str, lgrt) keeps just the path.
         lgrt = declare32.GetPrivateProfileString("path", "mdb", "", str, 255, accesbd32.videsinull(psprat.Fields("chefini")))
-        If Left(str, lgrt) = "" Then Exit Sub
-        If Dir(Left(str, lgrt)) = "" Then Exit Sub
+        If Left(str, lgrt) = "" Then psprat.Close() : Exit Sub
+        If Dir(Left(str, lgrt)) = "" Then psprat.Close() : Exit Sub
         dbprixfisi = DAODBEngine_definst.OpenDatabase(Left(str, lgrt), False, False)
         ' verif patient
         modesql = ""
@@ -2031,10 +2043,10 @@ fincrtxml:
         End If
         psprat.Close()
         psprat = Nothing
-        If identpati <= 0 Then Exit Sub
+        If identpati <= 0 Then dbprixfisi.Close() : Exit Sub
         ' on peut faire la mise à jour
         modesql = "select * from consultation where identifiant=" & Format(identpati, "#######0") &
-        " and cdate(date)=datevalue('" & Format(Now, "dd/mm/yyyy") & "')"
+        " and cdate(date)=datevalue('" & Format(Now, "dd/MM/yyyy") & "')"
         ' Only the first consultation of this patient dated today is updated. If there is none,
         ' nothing is written.
         psprixfisi = dbprixfisi.OpenRecordset(modesql, DAO.RecordsetTypeEnum.dbOpenDynaset)
@@ -2101,7 +2113,7 @@ suite2:
                         Teleservices.structures_publiques_cartevitale.VITALE.cbenef(index_beneficiaire).nbpermutuelle
                         ).Fields(
                     Teleservices.structures_publiques_cartevitale.VITALE_MUT_FINDROITS
-                ) = Format(date_de_reference_AMC, "yyyymmdd0000")
+                ) = Format(date_de_reference_AMC, "yyyyMMdd0000")
         Else
             ' The stored end date is replaced by the AMC reference date when it is not a date. It
             ' is also replaced when the contract has validity dates and the stored end falls
@@ -2120,7 +2132,7 @@ suite2:
                         ).perdmut(
                             Teleservices.structures_publiques_cartevitale.VITALE.cbenef(index_beneficiaire).nbpermutuelle).Fields(
                         Teleservices.structures_publiques_cartevitale.VITALE_MUT_FINDROITS
-                        ) = Format(dyna_patient.Fields("datefinmutuelle").Value, "yyyymmdd0000")
+                        ) = Format(dyna_patient.Fields("datefinmutuelle").Value, "yyyyMMdd0000")
             End If
         End If
         ' A contract without validity dates starts at the reference date. Otherwise the stored
