@@ -157,7 +157,7 @@ Module saisiePrestation
                     ElseIf Len(SP_Value) > 0 Then
                         'position curseur interne à la chaine
                         If Len(SP_Value) - SP_posCurseur = 0 Then
-                            SP_Value = ""
+                            SP_Value = VB.Left(SP_Value, SP_posCurseur - 1)
                         ElseIf Len(SP_Value) - SP_posCurseur > 0 Then
                             ' This removes the character before the cursor. With "ABCD" and the
                             ' cursor at 2, "A" & "CD" gives "ACD" and the cursor moves to 1.

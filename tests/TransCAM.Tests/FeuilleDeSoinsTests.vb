@@ -472,4 +472,23 @@ Public Class FeuilleDeSoinsTests
         Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset("select prenom, sEXE from patient")
         Assert.Equal({"Claire", ""}, {CStr(rs.Fields("prenom").Value), Teleservices.fonctionsCommunes.videsinull(rs.Fields("sEXE"))})
     End Sub
+
+    ''' <summary>
+    ''' On a line's act field, opened as the sheet opens it on focus ("C"), V typed then Backspace
+    ''' with the cursor at the end: only the V goes.
+    ''' </summary>
+    <Fact>
+    Public Sub BackspaceAtTheEndOfTheActsTypedErasesTheLastCharacter()
+        Using feuille = NouvelleFeuille()
+            ReDim feuille.tableaucp(0)
+            feuille.ajoutcp(0)
+            TransCAM.structures_variables_globales_interface.pfds.ligec = 0
+            TransCAM.saisiePrestation.SP_Gotfocus(feuille.tableaucp(0), sfse.saisiefse(0).prestasaisie, 0)
+            For Each touche In {"V"c, ChrW(8)}
+                feuille.cp_KeyPress(feuille.tableaucp(0), New KeyPressEventArgs(touche))
+            Next
+        End Using
+        TransCAM.My.MyProject.Forms.frmMain = Nothing
+        Assert.Equal("C", sfse.saisiefse(0).prestasaisie)
+    End Sub
 End Class
