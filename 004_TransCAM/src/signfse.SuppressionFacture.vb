@@ -98,6 +98,7 @@ Partial Friend Class SignFSE
                                 rstock.Fields("SDES_ANNULEE").Value = False
                                 rstock.Update()
                             End If
+                            rstock.Close()
                         ElseIf zerosinull(rsfse.Fields("SDES_NO_DRE_ASSOCIEE")) <> 0 Then
                             'la feuille associee (mêmeNumero)
                             rstock = base_envoi.OpenRecordset("select * from stockage_des where SDES_CODE = " & rsfse.Fields("SDES_NO_DRE_ASSOCIEE").Value, DAO.RecordsetTypeEnum.dbOpenDynaset)
@@ -106,6 +107,7 @@ Partial Friend Class SignFSE
                                 rstock.Fields("SDES_ANNULEE").Value = False
                                 rstock.Update()
                             End If
+                            rstock.Close()
                         End If
                         LoadFS()
                         ListeFS.ClearSelection()
@@ -184,6 +186,7 @@ Partial Friend Class SignFSE
                                 End If
                             End If
                         End If
+                        rstock.Close()
                     ElseIf zerosinull(rsfse.Fields("SDES_NO_DRE_ASSOCIEE")) <> 0 Then
                         'la feuille associee (mêmeNumero)
                         rstock = base_envoi.OpenRecordset("select * from stockage_des where SDES_CODE = " & rsfse.Fields("SDES_NO_DRE_ASSOCIEE").Value, DAO.RecordsetTypeEnum.dbOpenDynaset)
@@ -201,6 +204,7 @@ Partial Friend Class SignFSE
                                 End If
                             End If
                         End If
+                        rstock.Close()
                     End If
                     bSelectChange = 0
                     LoadFS()
@@ -275,6 +279,9 @@ bDelete_Click_Error:
         End If
         ' Sending requires a valid professional card.
         If Not CPSCS_EstOK() Then
+            Timer1.Enabled = True
+            bEnvoi.Enabled = True
+            System.Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
             Exit Sub
         End If
 
