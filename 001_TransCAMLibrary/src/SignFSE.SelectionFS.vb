@@ -119,9 +119,9 @@ Partial Public Class SignFSE
                                 'Cas du TLA
                                 ListeFS.Rows(rsfse.AbsolutePosition + 1).Cells(7).Value = S
                                 If ListeFS.Rows(rsfse.AbsolutePosition + 1).Cells(7).Value <> "Oui" Then
-                                    ListeFS.Rows(i).Cells(7).Style.BackColor = Color.LightGray
+                                    ListeFS.Rows(rsfse.AbsolutePosition + 1).Cells(7).Style.BackColor = Color.LightGray
                                 Else
-                                    ListeFS.Rows(i).Cells(7).Style.BackColor = Color.LightGreen
+                                    ListeFS.Rows(rsfse.AbsolutePosition + 1).Cells(7).Style.BackColor = Color.LightGreen
                                 End If
                             ElseIf rsfse.Fields("SDES_FSE_SIGNEE").Value <> 0 And Not rsfse.Fields("SDES_TRANSMISE").Value And Not rsfse.Fields("SDES_TRANS_DEMANDEE").Value And Not rsfse.Fields("SDES_ANNULEE").Value Then
                                 'Les autres cas
@@ -129,9 +129,9 @@ Partial Public Class SignFSE
                                     ListeFS.Rows(rsfse.AbsolutePosition).Cells(7).Value = S
 
                                     If ListeFS.Rows(rsfse.AbsolutePosition).Cells(7).Value <> "Oui" Then
-                                        ListeFS.Rows(i).Cells(7).Style.BackColor = Color.LightGray
+                                        ListeFS.Rows(rsfse.AbsolutePosition).Cells(7).Style.BackColor = Color.LightGray
                                     Else
-                                        ListeFS.Rows(i).Cells(7).Style.BackColor = Color.LightGreen
+                                        ListeFS.Rows(rsfse.AbsolutePosition).Cells(7).Style.BackColor = Color.LightGreen
                                     End If
                                 End If
                             End If

@@ -182,9 +182,9 @@ Partial Friend Class SignFSE
                             ' position plus one.
                             ListeFS.Rows(rsfse.AbsolutePosition + 1).Cells(7).Value = sType
                             If ListeFS.Rows(rsfse.AbsolutePosition + 1).Cells(7).Value <> "Oui" Then
-                                ListeFS.Rows(i).Cells(7).Style.BackColor = Color.LightGray
+                                ListeFS.Rows(rsfse.AbsolutePosition + 1).Cells(7).Style.BackColor = Color.LightGray
                             Else
-                                ListeFS.Rows(i).Cells(7).Style.BackColor = Color.LightGreen
+                                ListeFS.Rows(rsfse.AbsolutePosition + 1).Cells(7).Style.BackColor = Color.LightGreen
                             End If
                         Else
                             If rsfse.Fields("SDES_FSE_SIGNEE").Value <> 0 And Not rsfse.Fields("SDES_TRANSMISE").Value And Not rsfse.Fields("SDES_TRANS_DEMANDEE").Value And Not rsfse.Fields("SDES_ANNULEE").Value Then
@@ -197,9 +197,9 @@ Partial Friend Class SignFSE
                                         ' itself.
                                         ListeFS.Rows(rsfse.AbsolutePosition).Cells(7).Value = sType
                                         If ListeFS.Rows(rsfse.AbsolutePosition).Cells(7).Value <> "Oui" Then
-                                            ListeFS.Rows(i).Cells(7).Style.BackColor = Color.LightGray
+                                            ListeFS.Rows(rsfse.AbsolutePosition).Cells(7).Style.BackColor = Color.LightGray
                                         Else
-                                            ListeFS.Rows(i).Cells(7).Style.BackColor = Color.LightGreen
+                                            ListeFS.Rows(rsfse.AbsolutePosition).Cells(7).Style.BackColor = Color.LightGreen
                                         End If
                                     End If
                                 End If
