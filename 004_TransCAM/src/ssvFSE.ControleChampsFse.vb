@@ -185,6 +185,7 @@ Partial Module ssvfse
                             If Rep = MsgBoxResult.Yes Then
                                 ' Yes keeps third-party payment despite out-of-date rights and
                                 ' records the override with ajouteforcageAMO.
+                                debutcontrolechampfse = True
                                 questionTPAMOFINDROITS = 1
                                 'AjouteAMotifFse forcage tpamodroits FSE
                                 ajouteforcageAMO("Y")
