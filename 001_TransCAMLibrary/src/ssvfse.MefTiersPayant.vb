@@ -210,13 +210,18 @@ Partial Public Module ssvfse
 		Else
 			fsessv(indfsessv).Fields(1) = " "
 		End If
-		' Field 2 is set only when the version read returns 0; otherwise it keeps its ReDim
-		' default.
-		If FISISV_SRT_LireVersion = 0 Then
+		' Field 2 is the rules' version; when it cannot be read, the error is reported and -1
+		' returned.
+		Dim retour As Integer = FISISV_SRT_LireVersion
+		If retour = 0 Then
 			chaine = Space(32000)
 			Call FISISV_RecupStruct(0, chaine, Len(chaine))
 			GroupeSV_Renamed.Buffer = chaine
 			fsessv(indfsessv).Fields(2) = GroupeSV_Renamed.InfoBRM1
+		Else
+			TrapSSVError(retour, -1, "")
+			mef_1440 = -1
+			Exit Function
 		End If
 		mef_1440 = CShort(1)
 	End Function

@@ -53,7 +53,7 @@ Partial Module ssvfse
         Return 1S
     End Function
     ''' <summary>
-    ''' This drops "?" and Chr(0), so the result can be shorter than the input: "A?B" gives "AB".
+    ''' This blanks "?" and Chr(0), so the result keeps the input length: "A?B" gives "A B".
     ''' Empty input gives "".
     ''' </summary>
     Public Function rmppibybl(ByRef entree As Object) As String
@@ -61,7 +61,7 @@ Partial Module ssvfse
         rmppibybl = ""
         For c = 1 To Len(entree)
             If Mid(entree, c, 1) = "?" Or Mid(entree, c, 1) = Chr(0) Then
-                rmppibybl = rmppibybl & ""
+                rmppibybl = rmppibybl & " "
             Else
                 rmppibybl = rmppibybl & Mid(entree, c, 1)
             End If
@@ -244,8 +244,10 @@ Partial Module ssvfse
 
         Dim retSrt As Integer = FISISV_SRT_LireVersion()
 
-        ' If the version read fails, Fields(2) is never assigned.
+        ' If the version read fails, the error is reported and -1 returned.
         If retSrt <> 0 Then
+            Call TrapSSVError(retSrt, -1, "")
+            Return -1
 
         Else
             ' The buffer is pre-sized to 32000 spaces, the same length passed as the size
