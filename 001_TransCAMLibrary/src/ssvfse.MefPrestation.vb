@@ -24,7 +24,7 @@ Partial Public Module ssvfse
         'numero de prestation
         fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
         'date actes patient
-        fsessv(indfsessv).Fields(1) = VB6.Format(saisiefse(indfse1).datesaisie, "yyyymmddnnss")
+        fsessv(indfsessv).Fields(1) = VB6.Format(saisiefse(indfse1).datesaisie, "yyyymmddhhnn")
         'lieu d'execution
         fsessv(indfsessv).Fields(2) = saisiefse(indfse1).lieuexec
         'code prestation
@@ -183,7 +183,7 @@ Partial Public Module ssvfse
         'numero de prestation
         fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
         'date actes patient
-        fsessv(indfsessv).Fields(1) = VB6.Format(datesaisie, "yyyymmddnnss")
+        fsessv(indfsessv).Fields(1) = VB6.Format(datesaisie, "yyyymmddhhnn")
         'lieu d'execution
         fsessv(indfsessv).Fields(2) = lieuexec
         'code prestation

@@ -43,7 +43,7 @@ Partial Module ssvfse
 		' no Prestation
 		fsessv(indfsessv).Fields(0) = VB6.Format(noprest, "0000")
 		' date soins
-		fsessv(indfsessv).Fields(1) = VB6.Format(saisiefse(indfse1).datesaisie, "yyyymmddnnss") '  modif npl675 16/3/2016 heure Hhmmss pour NS 16/03/25
+		fsessv(indfsessv).Fields(1) = VB6.Format(saisiefse(indfse1).datesaisie, "yyyymmddhhnn") '  modif npl675 16/3/2016 heure Hhmmss pour NS 16/03/25
 		' lieu execution
 		fsessv(indfsessv).Fields(2) = CStr(saisiefse(indfse1).lieuexec)
 		fsessv(indfsessv).Fields(3) = Trim(facfse.prest(saisiefse(indfse1).prestfac(indfse2)).regroupementCCAM)
