@@ -63,7 +63,7 @@ Partial Module ssvfse
         strfse.fsessv(indfsessv).fieldscount = 12
         strfse.fsessv(indfsessv).type = 1630
         strfse.fsessv(indfsessv).fields(0) = VB6.Format(noprest, "0000")
-        strfse.fsessv(indfsessv).fields(1) = VB6.Format(strfse.saisiefse(indfse1).datesaisie, "yyyymmddnnss")
+        strfse.fsessv(indfsessv).fields(1) = VB6.Format(strfse.saisiefse(indfse1).datesaisie, "yyyymmddhhnn")
         strfse.fsessv(indfsessv).fields(2) = Trim(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed)
         strfse.fsessv(indfsessv).fields(3) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).quantite, "##0")
         strfse.fsessv(indfsessv).fields(4) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(deplafse2)).montantpaye * 100, "######0")
