@@ -158,6 +158,7 @@ Partial Public Module ssvfse
                     indfsessv = ajouteindfsessv(indfsessv)
                     fsessv(indfsessv) = facfse.prest(saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte
                     fsessv(indfsessv).Fields(0) = VB6.Format(fsessv(indfsessv).Fields(0), "0000")
+                    fsessv(indfsessv).Fields(1) = VB6.Format(fsessv(indfsessv).Fields(1), "000")
                 End If
             End If
         End If

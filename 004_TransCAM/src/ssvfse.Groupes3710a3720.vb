@@ -195,8 +195,9 @@ Partial Module ssvfse
                     indfsessv = ajouteindfsessv(indfsessv)
                     'UPGRADE_WARNING: Couldn't resolve default property of object Strfse.facfse.prest(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="2EED02CB-5C0E-4DC1-AE94-4FAA3A30F51A"'
                     Strfse.fsessv(indfsessv) = Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).FormuleSTSacte
-                    ' Only field 0 is re-padded here. Field 1 keeps the form stored on the act.
+                    ' Field 0 is re-padded to 4 digits and field 1 to 3 digits.
                     Strfse.fsessv(indfsessv).Fields(0) = VB6.Format(Strfse.fsessv(indfsessv).Fields(0), "0000")
+                    Strfse.fsessv(indfsessv).Fields(1) = VB6.Format(Strfse.fsessv(indfsessv).Fields(1), "000")
                 End If
             End If
         End If
