@@ -8,7 +8,7 @@ Partial Module ssvfse
         Dim guichetouvert As Boolean
         ' These hold the reference-date tariff result so it can be compared with the act-date one
         ' before either is kept.
-        Dim rembcompsitu, codjustifsitu, tauxrembsitu As Short
+        Dim rembcompsitu As Double, codjustifsitu, tauxrembsitu As Short
         Dim reponse As String
         Dim perior As Double
         Dim rr As Integer
