@@ -328,6 +328,8 @@ coeffaux:
             If Not vitale_presente Then
                 Cursor.Current = Cursors.Default
                 MsgBox("Problème de lecture de la carte VITALE. Relisez-la (Fonction F2) et confirmez l'enregistrement")
+                oldnum = "99999999"
+                oldnompre = ""
                 Return False
             End If
 

@@ -167,6 +167,8 @@ Partial Module ssvfse
                 Cursor.Current = System.Windows.Forms.Cursors.Default
                 MsgBox("Problème de lecture de la carte VITALE. Relisez-la (Fonction F2) et confirmez l'enregistrement")
                 meffsee = -1
+                oldnum = 99999999
+                oldnompre = ""
                 Exit Function
             End If
             If oldnum <> VITALE.assure.Fields(VITALE_NUMERO_IMMAT) Or oldnompre <> VITALE.benef(benec).Fields(VITALE_NOM_PATRO) & " " & VITALE.benef(benec).Fields(VITALE_PRENOM) Then
