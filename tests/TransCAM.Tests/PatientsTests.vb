@@ -6,20 +6,28 @@ Imports Xunit
 <Collection("bibliotheque")>
 Public Class PatientsTests
     ''' <summary>
-    ''' Fichier > Patients, as its callers open it (the default instance, which the module code reads):
-    ''' Enregistrer creates the new patient typed, Rechercher lists it, choosing it in the list fills
-    ''' the boxes, an address typed and Enregistrer saves it. The search is the program's (its e and c
-    ''' become Jet's character lists, [eéèêë]), whatever the case typed.
+    ''' Fichier > Patients on the test's base, as its callers open it (the default instance, which the
+    ''' module code reads).
+    ''' </summary>
+    Private Shared Function OuvrirLaFiche(base As BaseDeTest) As frmpatient
+        TransCAM_Library.patient_base.base_patient = TransCAM_Library.accesbd32.bdd
+        TransCAM_Library.structures_publiques_librairie.tcecini = Path.Combine(base.Dossier, "tcsoin.ini")
+        TransCAM_Library.structures_publiques_librairie.interface_librairie = New Interface_pour_library_transCAM_entree()
+        structures_publiques_cps.bloc1cps.Fields = Enumerable.Repeat("", 8).ToArray()
+        Dim fiche = TransCAM.My.MyProject.Forms.frmpatient
+        fiche.Show()
+        Return fiche
+    End Function
+
+    ''' <summary>
+    ''' Fichier > Patients: Enregistrer creates the new patient typed, Rechercher lists it, choosing it in
+    ''' the list fills the boxes, an address typed and Enregistrer saves it. The search is the program's
+    ''' (its e and c become Jet's character lists, [eéèêë]), whatever the case typed.
     ''' </summary>
     <Fact>
     Public Sub APatientIsCreatedSearchedAndEdited()
         Using base As New BaseDeTest()
-            TransCAM_Library.patient_base.base_patient = TransCAM_Library.accesbd32.bdd
-            TransCAM_Library.structures_publiques_librairie.tcecini = Path.Combine(base.Dossier, "tcsoin.ini")
-            TransCAM_Library.structures_publiques_librairie.interface_librairie = New Interface_pour_library_transCAM_entree()
-            structures_publiques_cps.bloc1cps.Fields = Enumerable.Repeat("", 8).ToArray()
-            Dim fiche = TransCAM.My.MyProject.Forms.frmpatient
-            fiche.Show()
+            Dim fiche = OuvrirLaFiche(base)
             ' A new patient, as Nouveau leaves the form (its dialog needs the care sheet): the boxes typed.
             TransCAM_Library.gmanuelle.modpatient = 0
             TransCAM_Library.gmanuelle.noupatient = -1
@@ -54,12 +62,7 @@ Public Class PatientsTests
     <Fact>
     Public Sub KeysTypedInThePatientsBoxesAreTakenOnce()
         Using base As New BaseDeTest()
-            TransCAM_Library.patient_base.base_patient = TransCAM_Library.accesbd32.bdd
-            TransCAM_Library.structures_publiques_librairie.tcecini = Path.Combine(base.Dossier, "tcsoin.ini")
-            TransCAM_Library.structures_publiques_librairie.interface_librairie = New Interface_pour_library_transCAM_entree()
-            structures_publiques_cps.bloc1cps.Fields = Enumerable.Repeat("", 8).ToArray()
-            Dim fiche = TransCAM.My.MyProject.Forms.frmpatient
-            fiche.Show()
+            Dim fiche = OuvrirLaFiche(base)
             ' The key as the box receives it.
             Dim taper = Function(boite As TextBox, touche As Char)
                             Dim e As New KeyPressEventArgs(touche)
@@ -81,15 +84,11 @@ Public Class PatientsTests
     <Fact>
     Public Sub ANewPatientKeepsNothingOfTheOneShown()
         Using base As New BaseDeTest(), fermer As New Timer With {.Interval = 200}
-            TransCAM_Library.patient_base.base_patient = TransCAM_Library.accesbd32.bdd
-            TransCAM_Library.structures_publiques_librairie.tcecini = Path.Combine(base.Dossier, "tcsoin.ini")
-            TransCAM_Library.structures_publiques_librairie.interface_librairie = New Interface_pour_library_transCAM_entree()
             ' The dialog takes its colour from the care sheet, which shows the main window: its Load
             ' (the library's start from the command line's ini) left out.
             Dim principal = TransCAM.My.MyProject.Forms.frmMain
             RemoveHandler principal.Load, CType([Delegate].CreateDelegate(GetType(EventHandler), principal, "frmMain_Load"), EventHandler)
-            Dim fiche = TransCAM.My.MyProject.Forms.frmpatient
-            fiche.Show()
+            Dim fiche = OuvrirLaFiche(base)
             fiche.Text_Renamed(25).Text = "ADH42"
             fiche.Text_Renamed(31).Text = "AMC42"
             AddHandler fermer.Tick, Sub() Application.OpenForms.OfType(Of FrmNouveauPatientAdr)().ToList().ForEach(Sub(f) f.Close())
