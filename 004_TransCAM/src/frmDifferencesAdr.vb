@@ -202,6 +202,15 @@ Public Class frmDifferencesAdr
     End Sub
 
     ''' <summary>
+    ''' Draws a category label's frame with a pen of that colour.
+    ''' </summary>
+    Private Sub EncadrerLabel(ByVal g As Graphics, ByVal lbl As Control, ByVal couleur As Color, ByVal borderWidth As Integer)
+        Using p As New Pen(couleur, borderWidth)
+            g.DrawRectangle(p, 0, 0, lbl.Width - 3, lbl.Height - 3)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The label colour follows its use* flag on each repaint, so Me.Refresh() is what shows a
     ''' change of selection.
     ''' </summary>
@@ -212,15 +221,11 @@ Public Class frmDifferencesAdr
             GeneralesLbl.BackColor = Color.Green
             ' The rectangle is 3 px smaller than the label, for example 125 x 39 for a 128 x 42
             ' label, so its right and bottom edges stay inside the label.
-            Using p As New Pen(Color.Green, borderWidth)
-                g.DrawRectangle(p, 0, 0, GeneralesLbl.Width - 3, GeneralesLbl.Height - 3)
-            End Using
+            EncadrerLabel(g, GeneralesLbl, Color.Green, borderWidth)
         Else
 
             GeneralesLbl.BackColor = Color.Silver
-            Using p As New Pen(Color.Black, borderWidth)
-                g.DrawRectangle(p, 0, 0, GeneralesLbl.Width - 3, GeneralesLbl.Height - 3)
-            End Using
+            EncadrerLabel(g, GeneralesLbl, Color.Black, borderWidth)
         End If
         g = Nothing
     End Sub
@@ -230,14 +235,10 @@ Public Class frmDifferencesAdr
         Dim g As Graphics = e.Graphics
         If (useDifferencesAt) Then
             ATLbl.BackColor = Color.Green
-            Using p As New Pen(Color.Green, borderWidth)
-                g.DrawRectangle(p, 0, 0, ATLbl.Width - 3, ATLbl.Height - 3)
-            End Using
+            EncadrerLabel(g, ATLbl, Color.Green, borderWidth)
         Else
             ATLbl.BackColor = Color.Silver
-            Using p As New Pen(Color.Black, borderWidth)
-                g.DrawRectangle(p, 0, 0, ATLbl.Width - 3, ATLbl.Height - 3)
-            End Using
+            EncadrerLabel(g, ATLbl, Color.Black, borderWidth)
         End If
         g = Nothing
     End Sub
@@ -247,14 +248,10 @@ Public Class frmDifferencesAdr
         Dim g As Graphics = e.Graphics
         If (useDifferencesAssuranceMaladie) Then
             AMLbl.BackColor = Color.Green
-            Using p As New Pen(Color.Green, borderWidth)
-                g.DrawRectangle(p, 0, 0, AMLbl.Width - 3, AMLbl.Height - 3)
-            End Using
+            EncadrerLabel(g, AMLbl, Color.Green, borderWidth)
         Else
             AMLbl.BackColor = Color.Silver
-            Using p As New Pen(Color.Black, borderWidth)
-                g.DrawRectangle(p, 0, 0, AMLbl.Width - 3, AMLbl.Height - 3)
-            End Using
+            EncadrerLabel(g, AMLbl, Color.Black, borderWidth)
         End If
         g = Nothing
     End Sub
@@ -264,14 +261,10 @@ Public Class frmDifferencesAdr
         Dim g As Graphics = e.Graphics
         If (useDifferencesCouverture) Then
             CouvertureLbl.BackColor = Color.Green
-            Using p As New Pen(Color.Green, borderWidth)
-                g.DrawRectangle(p, 0, 0, CouvertureLbl.Width - 3, CouvertureLbl.Height - 3)
-            End Using
+            EncadrerLabel(g, CouvertureLbl, Color.Green, borderWidth)
         Else
             CouvertureLbl.BackColor = Color.Silver
-            Using p As New Pen(Color.Black, borderWidth)
-                g.DrawRectangle(p, 0, 0, CouvertureLbl.Width - 3, CouvertureLbl.Height - 3)
-            End Using
+            EncadrerLabel(g, CouvertureLbl, Color.Black, borderWidth)
         End If
         g = Nothing
     End Sub
@@ -281,14 +274,10 @@ Public Class frmDifferencesAdr
         Dim g As Graphics = e.Graphics
         If (useDifferencesMutuelle) Then
             MutuelleLbl.BackColor = Color.Green
-            Using p As New Pen(Color.Green, borderWidth)
-                g.DrawRectangle(p, 0, 0, MutuelleLbl.Width - 3, MutuelleLbl.Height - 3)
-            End Using
+            EncadrerLabel(g, MutuelleLbl, Color.Green, borderWidth)
         Else
             MutuelleLbl.BackColor = Color.Silver
-            Using p As New Pen(Color.Black, borderWidth)
-                g.DrawRectangle(p, 0, 0, MutuelleLbl.Width - 3, MutuelleLbl.Height - 3)
-            End Using
+            EncadrerLabel(g, MutuelleLbl, Color.Black, borderWidth)
         End If
         g = Nothing
     End Sub
