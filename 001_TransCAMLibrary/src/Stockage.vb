@@ -436,12 +436,9 @@ errsecurfacstock:
                 rs = Nothing
                 Exit Function
             End If
-            rs.Close()
-            rs = Nothing
-        Else
-            rs.Close()
-            rs = Nothing
         End If
+        rs.Close()
+        rs = Nothing
         getActeAnonymise = acteOriginal
         Exit Function
     End Function
