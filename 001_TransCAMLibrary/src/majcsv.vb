@@ -420,14 +420,7 @@ Public Module majcsv
                 ' identsignataire, conventiongroupee, trimmed typeconvention, criteresecondaire,
                 ' typeaccord and numcontrat. Single quotes are doubled to stay inside the SQL
                 ' literals.
-                If cpspresente <> False Then
-                    sqlstr = "select * from mutuelles4 where " &
-                    "specialite=" & situcps(situec).Fields(13) &
-                    " and identsignataire='" & Replace(wrecord(c).widentsignataire, "'", "''") & "'"
-                Else
-                    sqlstr = "select * from mutuelles4 where " &
-                    "specialite is null and identsignataire='" & Replace(wrecord(c).widentsignataire, "'", "''") & "'"
-                End If
+                sqlstr = RequeteConventionsDuSignataire(c)
 
                 sqlstr = sqlstr & " and " &
                 "conventiongroupee='" & Replace(wrecord(c).wconventiongroupee, "'", "''") & "'"
@@ -947,6 +940,20 @@ Public Module majcsv
     End Sub
 
     ''' <summary>
+    ''' The start of a mutuelles4 lookup for a convention line: the card's specialty (field 13), or
+    ''' a null specialty when no card is present, and the line's signatory.
+    ''' </summary>
+    Private Function RequeteConventionsDuSignataire(ByVal ligne As Integer) As String
+        If cpspresente <> False Then
+            Return "select * from mutuelles4 where " &
+                "specialite=" & situcps(situec).Fields(13) &
+                " and identsignataire='" & Replace(wrecord(ligne).widentsignataire, "'", "''") & "'"
+        End If
+        Return "select * from mutuelles4 where " &
+            "specialite is null and identsignataire='" & Replace(wrecord(ligne).widentsignataire, "'", "''") & "'"
+    End Function
+
+    ''' <summary>
     ''' Tells whether mutuelles4 already holds a convention for this line. It filters on the card's
     ''' specialty, or on a null specialty when no card is present; every other criterion applies
     ''' only when its field is non-empty, so empty fields widen the match.
@@ -957,14 +964,7 @@ Public Module majcsv
 
         Dim sqlcumul As String
 
-        If cpspresente <> False Then
-            sqlcumul = "select * from mutuelles4 where " &
-                 "specialite=" & situcps(situec).Fields(13) &
-                 " and identsignataire='" & Replace(wrecord(ligne).widentsignataire, "'", "''") & "'"
-        Else
-            sqlcumul = "select * from mutuelles4 where " &
-                 "specialite is null and identsignataire='" & Replace(wrecord(ligne).widentsignataire, "'", "''") & "'"
-        End If
+        sqlcumul = RequeteConventionsDuSignataire(ligne)
 
         If wrecord(ligne).wconventiongroupee <> "" Then
             sqlcumul = sqlcumul & " and " &
