@@ -404,6 +404,21 @@ L0:
     End Function
 
     ''' <summary>
+    ''' Connects the socket to the server's end point. A refused connection is logged, the socket
+    ''' closed, and False returned.
+    ''' </summary>
+    Private Function Connecter(ByVal serveur As String) As Boolean
+        Try
+            ipsocket.Connect(ipEndPoint)
+        Catch ex As Exception
+            DiagLog(False, "ERREUR : Impossible de se connecter au serveur " & serveur & vbCrLf & ex.Message, True)
+            ipsocket.Close()
+            Return False
+        End Try
+        Return True
+    End Function
+
+    ''' <summary>
     ''' Reads the SMTP settings for one section, then walks a scripted dialog: greeting, optional
     ''' EHLO, optional AUTH LOGIN, MAIL FROM, RCPT TO, or HELO for the three listed hosts. Refusals
     ''' mostly set the result to False and carry on, so that every problem gets logged. Lost
@@ -503,14 +518,10 @@ L0:
         ' the socket.
         ipsocket.ReceiveTimeout = 10000
 
-        Try
-            ipsocket.Connect(ipEndPoint)
-        Catch ex As Exception
-            DiagLog(False, "ERREUR : Impossible de se connecter au serveur " & smtpserveur & vbCrLf & ex.Message, True)
-            ipsocket.Close()
+        If Not Connecter(smtpserveur) Then
             DiagSMTP = False
             Exit Function
-        End Try
+        End If
 
         System.Windows.Forms.Application.DoEvents()
 
@@ -873,14 +884,10 @@ L0:
 
         ipsocket.ReceiveTimeout = 10000
 
-        Try
-            ipsocket.Connect(ipEndPoint)
-        Catch ex As Exception
-            DiagLog(False, "ERREUR : Impossible de se connecter au serveur " & smtpserveur & vbCrLf & ex.Message, True)
-            ipsocket.Close()
+        If Not Connecter(smtpserveur) Then
             DiagPOP = False
             Exit Function
-        End Try
+        End If
 
         System.Windows.Forms.Application.DoEvents()
 
