@@ -6,6 +6,7 @@ Imports Xunit
 ' The program as the teleservices' host (Interface_pour_library_transCAM_entree): its patient file is the
 ' patients' base, and it sends a document to a patient's DMP (here the stand-in of stubs/ServeurDMP)
 ' through 003's services, signed in with the test CPS card (PIN 1234).
+<Collection("bibliotheque")>
 Public Class DmpHoteTests
     Private Const Ins As String = "185037512345641"
 

@@ -13,6 +13,7 @@ Imports sfse = TransCAM_Library.Strfse
 ' window and typed on two lines, priced. The sheet itself cannot be built here (it shows the main
 ' window, whose Load starts the library from the ini named on the process's command line): the test
 ' makes the start's steps and the hand-overs of the sheet, and calls what the sheet calls.
+<Collection("bibliotheque")>
 Public Class FeuilleDeSoinsTests
     Implements IDisposable
 
@@ -93,6 +94,8 @@ Public Class FeuilleDeSoinsTests
         For i = 0 To 19
             structures_publiques_cartevitale.patient(i) = New structures_publiques_cartevitale.donnpatass()
         Next
+        ' No patient of the base opened yet, as at the start (another test's may stand on its closed base).
+        Teleservices.Vitale_declaration.dyna_patient = Nothing
         TransCAM_Library.Mmain.G_resCPS = "CPS"
         TransCAM_Library.Mmain.G_resVitale = "Log_SV"
         TransCAM_Library.Declarat.codepin = "1234"

@@ -7,6 +7,7 @@ Imports cps = structures_publiques_cps
 
 ' Gestion's deposit at the bank, acts' statistics and third-party payments to come, chosen from the
 ' main window's menu on a fresh base where the current practitioner is number 1.
+<Collection("bibliotheque")>
 Public Class GestionTests
     Private Shared Sub Ajouter(table As String, ParamArray champs() As Object)
         Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset(table)

@@ -5,6 +5,7 @@ Imports Xunit
 
 ' Outils' forced processing of the returns and special tools, chosen from the main window's menu
 ' on a fresh base.
+<Collection("bibliotheque")>
 Public Class OutilsTests
     Private Shared Sub Ajouter(table As String, ParamArray champs() As Object)
         Dim rs = TransCAM_Library.accesbd32.bdd.OpenRecordset(table)

@@ -7,6 +7,7 @@ Imports Xunit
 
 ' Paramètres' conventions, personal tariffs, service centres and reference imports, chosen from the
 ' main window's menu on a fresh base.
+<Collection("bibliotheque")>
 Public Class ParametresTests
     ''' <summary>
     ''' The conventions' update creates the convention of the contract number typed in.

@@ -3,6 +3,7 @@ Imports System.Threading
 Imports Xunit
 Imports lib_ = TransCAM_Library.structures_publiques_librairie
 
+<Collection("bibliotheque")>
 Public Class VitaleTests
     ''' <summary>
     ''' The card the library reads is the card the program shows: the program's choice of beneficiary

@@ -3,6 +3,7 @@ Imports Xunit
 
 ' The complementary insurer's part of a care sheet: the STS routing code of its contract and the
 ' limit of its refund.
+<Collection("bibliotheque")>
 Public Class ComplementaireTests
     ''' <summary>
     ''' A paper attestation presented, with no card data and no convention: its routing code is

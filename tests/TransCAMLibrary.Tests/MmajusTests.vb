@@ -1,6 +1,7 @@
 Imports TransCAM_Library
 Imports Xunit
 
+<Collection("bibliotheque")>
 Public Class MmajusTests
     <Fact>
     Public Sub UpperCaseTableFoldsAccentsAndPunctuation()
