@@ -353,8 +353,7 @@ Partial Module mag2035
 										' Up to 12 following blocks are scanned. 1610, 1620 and
 										' 1630 acts on the same date add their amount and join
 										' their code with "+". Types 1810 to 3710 in the list are
-										' passed over. The first other block writes the combined
-										' line and leaves the loop.
+										' passed over. The first other block ends the scan.
 										If ((structSSV(i + index).Type = 1610 Or structSSV(i + index).Type = 1620 Or structSSV(i + index).Type = 1630) And JOUR_APP = Mid(structSSV(i + index).Fields(1), 7, 2) & "/" & Mid(structSSV(i + index).Fields(1), 5, 2) & "/" & Mid(structSSV(i + index).Fields(1), 3, 2)) Or (structSSV(i + index).Type = 1810 Or structSSV(i + index).Type = 1820 Or structSSV(i + index).Type = 2000 Or structSSV(i + index).Type = 2010 Or structSSV(i + index).Type = 2020 Or structSSV(i + index).Type = 2030 Or structSSV(i + index).Type = 3710) Then
 											If structSSV(i + index).Type = 1610 Then
 												MONTANT = VB6.Format(Val(montantverser) + Val(structSSV(i + index).Fields(5)) / 100, "########0.00")
@@ -374,26 +373,18 @@ Partial Module mag2035
 												End If
 											End If
 										Else
-											' Joined codes longer than 8 characters are cut here.
-											If Len(CODE_ACTL) > 8 Then
-												CODE_ACTL = Left(CODE_ACTL, 8)
-											End If
-											' A combined line always carries a coefficient of 1.0.
-											COEF_ACT1 = "1.0"
-											PrintLine(1, """" & Left(JOUR_APP, 8) & """,""" & Left(TIC_DEL, 2) & """,""" & Left(ModeRegt, 1) & """," & Left(montantverser, 10) & "," & Left(cout, 3) & ",""" & Left(timbreA, 36) & """,""" & Left(champ, 8) & """,""" & Left(sdumAMO, 1) & """,""" & Left(CODE_ACTL, 8) & """," & Left(BASE_ACT1, 10) & ",""" & Left(COD_AMO, 4) & """,""" & Left(Trim(TIC_RES), 8) & """," & Left(COEF_ACT1, 8) & ",""" & Left(legmo, 1) & """,""" & Left(SDESA, 8) & """,""" & Left(COD_An, 1) & """,""" & Left(TIC_LIEU, 1) & """,,""" & Left(tarif, 1) & """")
 											Exit For
 										End If
 									Next
-									' index reaches 13 only when all 12 blocks were absorbed
-									' without a closing block, so the line for that date is
-									' written here.
-									If index = 13 Then
-										If Len(CODE_ACTL) > 8 Then
-											CODE_ACTL = Left(CODE_ACTL, 8)
-										End If
-										COEF_ACT1 = "1.0"
-										PrintLine(1, """" & Left(JOUR_APP, 8) & """,""" & Left(TIC_DEL, 2) & """,""" & Left(ModeRegt, 1) & """," & Left(montantverser, 10) & "," & Left(cout, 3) & ",""" & Left(timbreA, 36) & """,""" & Left(champ, 8) & """,""" & Left(sdumAMO, 1) & """,""" & Left(CODE_ACTL, 8) & """," & Left(BASE_ACT1, 10) & ",""" & Left(COD_AMO, 4) & """,""" & Left(Trim(TIC_RES), 8) & """," & Left(COEF_ACT1, 8) & ",""" & Left(legmo, 1) & """,""" & Left(SDESA, 8) & """,""" & Left(COD_An, 1) & """,""" & Left(TIC_LIEU, 1) & """,,""" & Left(tarif, 1) & """")
+									' The combined line for that date, closed by the first other block
+									' or after all 12 blocks were absorbed. Joined codes longer than
+									' 8 characters are cut here.
+									If Len(CODE_ACTL) > 8 Then
+										CODE_ACTL = Left(CODE_ACTL, 8)
 									End If
+									' A combined line always carries a coefficient of 1.0.
+									COEF_ACT1 = "1.0"
+									PrintLine(1, """" & Left(JOUR_APP, 8) & """,""" & Left(TIC_DEL, 2) & """,""" & Left(ModeRegt, 1) & """," & Left(montantverser, 10) & "," & Left(cout, 3) & ",""" & Left(timbreA, 36) & """,""" & Left(champ, 8) & """,""" & Left(sdumAMO, 1) & """,""" & Left(CODE_ACTL, 8) & """," & Left(BASE_ACT1, 10) & ",""" & Left(COD_AMO, 4) & """,""" & Left(Trim(TIC_RES), 8) & """," & Left(COEF_ACT1, 8) & ",""" & Left(legmo, 1) & """,""" & Left(SDESA, 8) & """,""" & Left(COD_An, 1) & """,""" & Left(TIC_LIEU, 1) & """,,""" & Left(tarif, 1) & """")
 								End If
 							End If
 						End If
