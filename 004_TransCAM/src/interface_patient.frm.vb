@@ -480,17 +480,7 @@ EventExitSub:
                 Else
                     check = ""
                 End If
-                If Len(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("dnaiss"))) = 0 Or Not IsDate(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("dnaiss"))) Then
-                    ' An 8-character datelunaire is read as yyyymmdd and shown as dd/mm/yyyy, so
-                    ' "20010315" becomes "15/03/2001".
-                    If Len(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("datelunaire"))) = 8 Then
-                        dtns = Mid(Vitale_declaration.dyna_patient.Fields("datelunaire").Value, 7, 2) & "/" & Mid(Vitale_declaration.dyna_patient.Fields("datelunaire").Value, 5, 2) & "/" & Microsoft.VisualBasic.Left(Vitale_declaration.dyna_patient.Fields("datelunaire").Value, 4)
-                    Else
-                        dtns = "??/??/????"
-                    End If
-                Else
-                    dtns = VB6.Format(Vitale_declaration.dyna_patient.Fields("dnaiss").Value, "dd/mm/yyyy")
-                End If
+                dtns = DateDeNaissanceAffichee()
                 ' The check runs before the add, so the list stops at 32761 entries and the user
                 ' is told it is only partly loaded.
                 If Me.lispat.Items.Count > 32760 Then
@@ -517,7 +507,6 @@ EventExitSub:
                 Do While Not Vitale_declaration.dyna_patient.EOF
                     Dim lnom As Integer
                     Dim cnom As String
-                    Dim dtns As String
                     lnom = Len(Vitale_declaration.dyna_patient.Fields("nom").Value)
                     If lnom = 0 Then
                         cnom = Space(35)
@@ -528,16 +517,7 @@ EventExitSub:
                     Else
                         cnom = ""
                     End If
-                    If Len(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("dnaiss"))) = 0 Or Not IsDate(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("dnaiss"))) Then
-                        If Len(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("datelunaire"))) = 8 Then
-                            dtns = Mid(Vitale_declaration.dyna_patient.Fields("datelunaire").Value, 7, 2) & "/" & Mid(Vitale_declaration.dyna_patient.Fields("datelunaire").Value, 5, 2) & "/" & Microsoft.VisualBasic.Left(Vitale_declaration.dyna_patient.Fields("datelunaire").Value, 4)
-                        Else
-                            dtns = "??/??/????"
-                        End If
-                    Else
-                        dtns = VB6.Format(Vitale_declaration.dyna_patient.Fields("dnaiss").Value, "dd/mm/yyyy")
-                    End If
-                    Me.lispat.Items.Add(dtns & Space(4) & Vitale_declaration.dyna_patient.Fields("nom").Value & cnom & Chr(9) & Vitale_declaration.dyna_patient.Fields("prenom").Value)
+                    Me.lispat.Items.Add(DateDeNaissanceAffichee() & Space(4) & Vitale_declaration.dyna_patient.Fields("nom").Value & cnom & Chr(9) & Vitale_declaration.dyna_patient.Fields("prenom").Value)
                     VB6.SetItemData(Me.lispat, Me.lispat.Items.Count - 1, Str(Vitale_declaration.dyna_patient.Fields("identifiant").Value))
                     Vitale_declaration.dyna_patient.MoveNext()
                 Loop
@@ -547,6 +527,21 @@ EventExitSub:
             End If
         End If
     End Sub
+
+    ''' <summary>
+    ''' The birth date of the patient at dyna_patient's current record, as the list shows it. With no
+    ''' valid dnaiss, an 8-character datelunaire is read as yyyymmdd and shown as dd/mm/yyyy, so
+    ''' "20010315" becomes "15/03/2001"; else the date is "??/??/????".
+    ''' </summary>
+    Private Function DateDeNaissanceAffichee() As String
+        If Len(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("dnaiss"))) = 0 Or Not IsDate(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("dnaiss"))) Then
+            If Len(fonctionsCommunes.videsinull(Vitale_declaration.dyna_patient.Fields("datelunaire"))) = 8 Then
+                Return Mid(Vitale_declaration.dyna_patient.Fields("datelunaire").Value, 7, 2) & "/" & Mid(Vitale_declaration.dyna_patient.Fields("datelunaire").Value, 5, 2) & "/" & Microsoft.VisualBasic.Left(Vitale_declaration.dyna_patient.Fields("datelunaire").Value, 4)
+            End If
+            Return "??/??/????"
+        End If
+        Return VB6.Format(Vitale_declaration.dyna_patient.Fields("dnaiss").Value, "dd/mm/yyyy")
+    End Function
 
 	Public Function controle_patient() As Short
 		Dim cle As Short
