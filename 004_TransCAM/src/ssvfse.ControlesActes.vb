@@ -259,12 +259,15 @@ Partial Module ssvfse
                         End If
                         rec.MoveNext()
                     Loop
-                    ' Returns after the first non-HCS act that has rows in prestaass, so acts
-                    ' further down the list are not looked up.
-                    If absent = False Then controle_actes_obligatoirement_associes = -1
-                    rec.Close()
-                    rec = Nothing
-                    Exit Function
+                    ' Returns at the first non-HCS act whose rows in prestaass find no partner;
+                    ' otherwise the acts further down the list are looked up too.
+                    If absent = False Then
+                        controle_actes_obligatoirement_associes = -1
+                        rec.Close()
+                        rec = Nothing
+                        Exit Function
+                    End If
+                    absent = False
                 End If
                 rec.Close()
                 rec = Nothing
