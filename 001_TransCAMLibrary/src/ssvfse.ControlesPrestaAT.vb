@@ -277,6 +277,7 @@ Partial Public Module ssvfse
             Else
                 regimecouvertAT = 0
             End If
+            snapcont.Close()
         End If
 	End Function
     ''' <summary>
@@ -326,6 +327,7 @@ Partial Public Module ssvfse
                 snapcont.MoveNext()
 			Loop 
 		End If
+		snapcont.Close()
 		
 		
 	End Function
@@ -347,6 +349,7 @@ Partial Public Module ssvfse
                 snapcont.MoveNext()
             Loop
         End If
+        snapcont.Close()
 
 
     End Function
@@ -368,6 +371,7 @@ Partial Public Module ssvfse
                 snapcont.MoveNext()
             Loop
         End If
+        snapcont.Close()
 
 
     End Function
@@ -531,7 +535,7 @@ Partial Public Module ssvfse
                     nombrefse = nombrefse + 1
                     facfse.ident.couvfse(indicefse).ald = saisiefse(indfse1).couvertureligne.ald
                     facfse.ident.couvfse(indicefse).situation = saisiefse(indfse1).couvertureligne.situation
-                    facfse.ident.couvfse(indicefse).soumisparcours = facfse.prest(saisiefse(indfse1).prestfac(indfse2)).soumisparcours
+                    facfse.ident.couvfse(indicefse).soumisparcours = actepatientsoumisparcours(indfse1, indfse2)
                 End If
 
             Next indfse2

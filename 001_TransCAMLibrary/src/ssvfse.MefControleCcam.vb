@@ -99,7 +99,7 @@ Partial Public Module ssvfse
 
                                 ' A line belongs to this claim only when its ALD and situation
                                 ' match the claim's coverage.
-                                If (Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).soumisparcours = Strfse.facfse.ident.couvfse(indicefse).soumisparcours Or vrai = True) And Strfse.saisiefse(indfse1).couvertureligne.ald = Strfse.facfse.ident.couvfse(indicefse).ald And Strfse.saisiefse(indfse1).couvertureligne.situation = Strfse.facfse.ident.couvfse(indicefse).situation Then
+                                If (actepatientsoumisparcours(indfse1, indfse2) = Strfse.facfse.ident.couvfse(indicefse).soumisparcours Or vrai = True) And Strfse.saisiefse(indfse1).couvertureligne.ald = Strfse.facfse.ident.couvfse(indicefse).ald And Strfse.saisiefse(indfse1).couvertureligne.situation = Strfse.facfse.ident.couvfse(indicefse).situation Then
                                     If Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM Then
                                         montantf1910 = montantf1910 + arrondi1(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).montantpaye)
                                         montantr1910 = montantr1910 + arrondi1(Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).rembamo)

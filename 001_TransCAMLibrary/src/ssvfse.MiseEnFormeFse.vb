@@ -194,7 +194,7 @@ Partial Public Module ssvfse
 
 								End If
 								' Even a smge act must still match this sheet's ald and situation.
-								If (facfse.prest(saisiefse(indfse1).prestfac(indfse2)).soumisparcours = facfse.ident.couvfse(indicefse).soumisparcours Or smge) And saisiefse(indfse1).couvertureligne.ald = facfse.ident.couvfse(indicefse).ald And saisiefse(indfse1).couvertureligne.situation = facfse.ident.couvfse(indicefse).situation Then
+								If (actepatientsoumisparcours(indfse1, indfse2) = facfse.ident.couvfse(indicefse).soumisparcours Or smge) And saisiefse(indfse1).couvertureligne.ald = facfse.ident.couvfse(indicefse).ald And saisiefse(indfse1).couvertureligne.situation = facfse.ident.couvfse(indicefse).situation Then
 									'on verifie si l'on traite un acte CCAM
 									If facfse.prest(saisiefse(indfse1).prestfac(indfse2)).prestaCCAM Then
 										R = mise_en_forme_ligne_fse_CCAM(False)

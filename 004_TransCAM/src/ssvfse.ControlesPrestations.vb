@@ -35,7 +35,7 @@ Partial Module ssvfse
             If videsinull(snapcont.Fields("inddepl")) = "N" Then
                 ' When the act table forbids travel ("N"), travel is still allowed for code "C" in
                 ' specialty "21" with a coefficient of 0.9, 2 or 2.5.
-                If opresta = "C" And Specialite = "21" And (coef = 0.9 Or coef = 2 Or coef = 2.5) Then
+                If opresta = "C" And Specialite = "21" And (coef = CSng(0.9) Or coef = 2 Or coef = 2.5) Then
                     controleokdeplacement = (-1)
                 Else
                     controleokdeplacement = 0
@@ -123,6 +123,7 @@ Partial Module ssvfse
 			If Trim(facfse.prest(saisiefse(indice1).prestfac(indice2)).complementp) = "N" Then
 				If prescont.majnuit = False Then
 					controlecomplementprest = (-1)
+					Exit Function
 				End If
 			End If
 		End If
@@ -147,6 +148,7 @@ Partial Module ssvfse
         Else
             regimecouvertAT = 0
         End If
+        rAT.Close()
 
     End Function
 
@@ -188,8 +190,10 @@ Partial Module ssvfse
                 refusFSEAVP = rAT.Fields("refusFSEAVP").Value
                 rAT.MoveNext()
             Loop
+            rAT.Close()
         Else
             refusFSEAVP = 0
+            rAT.Close()
 
         End If
 
@@ -206,6 +210,7 @@ Partial Module ssvfse
         Else
             autoriseFSEATPSoins = 0
         End If
+        rAT.Close()
 
     End Function
 
@@ -221,6 +226,7 @@ Partial Module ssvfse
         Else
             autoriseFSEATregimeencarte = 0
         End If
+        rAT.Close()
 
 
     End Function
@@ -246,11 +252,13 @@ Partial Module ssvfse
 
         snapcont = bdd.OpenRecordset(req, DAO.RecordsetTypeEnum.dbOpenSnapshot)
         If snapcont.EOF And snapcont.BOF = True Then
+            snapcont.Close()
 
             Exit Function
         Else
 
             isferie = True
+            snapcont.Close()
 
         End If
 	End Function
@@ -307,6 +315,7 @@ Public Function actepatientsoumisparcours(ByRef wi As Object, ByRef wj As Object
 						' room to write into it.
 						cr_local = Fisisv32.FISISV_RecupStruct(indice_structure, retour_buffer, 30000)
 						If cr_local > 0 Then
+							lignegroupe = New GroupeSV
 							lignegroupe.Buffer = retour_buffer
 							If groupe_resultat1.TypeDeGroupe = 0 Then
 								' On s'intéresse au premier groupe de type Résultat
@@ -381,12 +390,12 @@ Public Function actepatientsoumisparcours(ByRef wi As Object, ByRef wj As Object
 				' Acts share a claim form only if their ald, situation and parcours flag are the
 				' same; when Macrolong is set, the parcours flag is ignored. nombrefse > 0 forces
 				' the first act to open slot 1, even though it would match the emptied slot.
-				If (facfse.prest(saisiefse(indfse1).prestfac(indfse2)).soumisparcours = facfse.ident.couvfse(indicefse).soumisparcours Or Macrolong) And saisiefse(indfse1).couvertureligne.ald = facfse.ident.couvfse(indicefse).ald And saisiefse(indfse1).couvertureligne.situation = facfse.ident.couvfse(indicefse).situation And nombrefse > 0 Then
+				If (actepatientsoumisparcours(indfse1, indfse2) = facfse.ident.couvfse(indicefse).soumisparcours Or Macrolong) And saisiefse(indfse1).couvertureligne.ald = facfse.ident.couvfse(indicefse).ald And saisiefse(indfse1).couvertureligne.situation = facfse.ident.couvfse(indicefse).situation And nombrefse > 0 Then
 				Else
 					nombrefse = nombrefse + 1
 					facfse.ident.couvfse(indicefse).ald = saisiefse(indfse1).couvertureligne.ald
 					facfse.ident.couvfse(indicefse).situation = saisiefse(indfse1).couvertureligne.situation
-					facfse.ident.couvfse(indicefse).soumisparcours = facfse.prest(saisiefse(indfse1).prestfac(indfse2)).soumisparcours
+					facfse.ident.couvfse(indicefse).soumisparcours = actepatientsoumisparcours(indfse1, indfse2)
 				End If
 				indfse2 = indfse2 + 1
 			Loop Until indfse2 > 201

@@ -171,7 +171,7 @@ Partial Module ssvfse
                                 ' Besides matching ALD and situation, the act's soumisparcours
                                 ' must match this form's coverage. An act flagged as
                                 ' prestataireModuleComplementaire skips the soumisparcours match.
-                                If (Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).soumisparcours = Strfse.facfse.ident.couvfse(indicefse).soumisparcours Or prestataireModuleComplementaire) And (Strfse.saisiefse(indfse1).couvertureligne.ald = Strfse.facfse.ident.couvfse(indicefse).ald) And (Strfse.saisiefse(indfse1).couvertureligne.situation = Strfse.facfse.ident.couvfse(indicefse).situation) Then
+                                If (actepatientsoumisparcours(indfse1, indfse2) = Strfse.facfse.ident.couvfse(indicefse).soumisparcours Or prestataireModuleComplementaire) And (Strfse.saisiefse(indfse1).couvertureligne.ald = Strfse.facfse.ident.couvfse(indicefse).ald) And (Strfse.saisiefse(indfse1).couvertureligne.situation = Strfse.facfse.ident.couvfse(indicefse).situation) Then
 
                                     If Strfse.facfse.prest(Strfse.saisiefse(indfse1).prestfac(indfse2)).prestaCCAM Then
 

@@ -26,4 +26,28 @@ Public Class GestionFseTests
             Assert.Equal({1, 3}, Interface_entree_transmission.filtreRechercheConvention2016(params))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Two acts of the care pathway typed for a patient whom the pathway does not concern (under
+    ''' AME), on one line of the same cover, make one FSE.
+    ''' </summary>
+    <Fact>
+    Public Sub ActsOfAPatientOutsideThePathwayMakeOneFse()
+        Strfse.facfse.Initialize()
+        Strfse.facfse.ident.en_AME = True
+        Array.Clear(Strfse.saisiefse, 0, Strfse.saisiefse.Length)
+        Strfse.saisiefse(0).Initialize()
+        Strfse.saisiefse(0).prestasaisie = "C+V"
+        Strfse.saisiefse(0).datesaisie = "15/12/2026"
+        Strfse.saisiefse(0).couvertureligne.ald = "0"
+        Strfse.saisiefse(0).couvertureligne.situation = "0100"
+        For i As Short = 1 To 2
+            Strfse.facfse.prest(i).presta_Renamed = {"C", "V"}(i - 1)
+            Strfse.facfse.prest(i).soumisparcours = True
+            Strfse.saisiefse(0).prestfac(i - 1) = i
+        Next
+        ssvfse.calcul_nombre_fse(False)
+        Strfse.facfse.ident.en_AME = False
+        Assert.Equal(1S, ssvfse.nombrefse)
+    End Sub
 End Class
