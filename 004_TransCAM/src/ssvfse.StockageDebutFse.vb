@@ -445,6 +445,9 @@ Partial Module ssvfse
             If facfse.prest(saisiefse(indfse1).prestfac(indfse2)).forcageCCAM(compteur) <> "" Then
 
                 tmp = mef_3530(compteur)
+                If tmp < 0 Then
+                    Return tmp
+                End If
             End If
 
         Next
