@@ -144,9 +144,8 @@ Partial Public Module ssvfse
             End If
 
             ' This runs only on the first line of a group (indfse2 = 0). CMU dental flat rates are
-            ' then added to the billed total once per group, not once per line. After this loop,
-            ' typeprestation holds the last code scanned, and the later tests on it see that
-            ' value.
+            ' then added to the billed total once per group, not once per line. typeprestation is
+            ' set back to this line's code after the loop, for the later tests on it.
             If soinsdentaires = True And indfse2 = 0 Then
                 For indicedent = indfse2 + 1 To 201
                     If facfse.prest(saisiefse(indfse1).prestfac(indicedent)).presta_Renamed = "" Then Exit For
@@ -155,6 +154,7 @@ Partial Public Module ssvfse
                         wforfaitdentaire = wforfaitdentaire + facfse.prest(saisiefse(indfse1).prestfac(indicedent)).montantpaye
                     End If
                 Next
+                typeprestation = facfse.prest(saisiefse(indfse1).prestfac(indfse2)).presta_Renamed
                 montantf1910 = montantf1910 + wforfaitdentaire
                 cumulforfaitdentaire = cumulforfaitdentaire + wforfaitdentaire
             End If
@@ -188,7 +188,7 @@ Partial Public Module ssvfse
                 If valRetour < 0 Then GoTo maj_table
             End If
 
-            If situcps(situec).Fields(13) = "19" Or situcps(situec).Fields(13) = "36" Or situcps(situec).Fields(13) = "45" Or situcps(situec).Fields(13) = "18" Or situcps(situec).Fields(13) = "01" And facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed = "SCM" Then
+            If situcps(situec).Fields(13) = "19" Or situcps(situec).Fields(13) = "36" Or situcps(situec).Fields(13) = "45" Or situcps(situec).Fields(13) = "18" Or situcps(situec).Fields(13) = "01" And facfse.prest(saisiefse(indfse1).prestfac(indfse2)).presta_Renamed = "SCM" Then
                 If Trim(facfse.prest(saisiefse(indfse1).prestfac(indfse2)).detaildent) <> "" Then
                     valRetour = mef_1860()
                     If valRetour < 0 Then GoTo maj_table

@@ -205,11 +205,12 @@ finfse_IDIK:
             If soinsdentaires And indfse2 = 0 Then
                 For w1 = indfse2 + 1 To 201
                     If facfse.prest(saisiefse(indfse1).prestfac(w1)).presta_Renamed = "" Then Exit For
-                    ' After this loop, motif holds the trimmed code of the last service scanned,
-                    ' and the FTR/FTN, Z/ZN and LPP tests below see that value.
+                    ' Inside this loop, motif holds the trimmed code of the service scanned. It is
+                    ' set back to the current service's code afterwards for the tests below.
                     motif = Trim(facfse.prest(saisiefse(indfse1).prestfac(w1)).presta_Renamed)
                     If estforfaitdentaireCMU(motif) Then wforfaitdentaire = wforfaitdentaire + facfse.prest(saisiefse(indfse1).prestfac(w1)).montantpaye
                 Next
+                motif = facfse.prest(saisiefse(indfse1).prestfac(indfse2)).presta_Renamed
                 montantf1910 = montantf1910 + wforfaitdentaire
                 cumulforfaitdentaire = cumulforfaitdentaire + wforfaitdentaire
             End If
@@ -238,7 +239,7 @@ finfse_IDIK:
                 wstat = mef_1850()
                 If wstat < 0 Then GoTo finfse_NGAP
             End If
-            If vbcartecps.situcps(situec).Fields(13).Value = "19" Or vbcartecps.situcps(situec).Fields(13).Value = "36" Or vbcartecps.situcps(situec).Fields(13).Value = "45" Or vbcartecps.situcps(situec).Fields(13).Value = "18" Or vbcartecps.situcps(situec).Fields(13).Value = "01" And facfse.prest(saisiefse(indfse1).prestfac(deplafse2)).presta_Renamed = "SCM" Then
+            If vbcartecps.situcps(situec).Fields(13).Value = "19" Or vbcartecps.situcps(situec).Fields(13).Value = "36" Or vbcartecps.situcps(situec).Fields(13).Value = "45" Or vbcartecps.situcps(situec).Fields(13).Value = "18" Or vbcartecps.situcps(situec).Fields(13).Value = "01" And facfse.prest(saisiefse(indfse1).prestfac(indfse2)).presta_Renamed = "SCM" Then
                 If Trim(facfse.prest(saisiefse(indfse1).prestfac(indfse2)).detaildent) <> "" Then wstat = mef_1860()
                 If wstat < 0 Then GoTo finfse_NGAP
             End If

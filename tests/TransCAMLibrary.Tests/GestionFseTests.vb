@@ -50,4 +50,42 @@ Public Class GestionFseTests
         Strfse.facfse.ident.en_AME = False
         Assert.Equal(1S, ssvfse.nombrefse)
     End Sub
+
+    ''' <summary>
+    ''' A general practitioner (situation 01) bills C then SCM with its tooth on one line: the
+    ''' FSE's line of the SCM carries its detail group (1860).
+    ''' </summary>
+    <Fact>
+    Public Sub TheToothOfAnScmGoesInTheFse()
+        Using base As New BaseDeTest()
+            structures_publiques_cps.situec = 1
+            structures_publiques_cps.situcps(1).Fields = Enumerable.Repeat("", 21).ToArray()
+            structures_publiques_cps.situcps(1).Fields(13) = "01"
+            vbcartecps.typps = ""
+            declare32.soinsdentaires = False
+            Strfse.facfse.Initialize()
+            Array.Clear(Strfse.saisiefse, 0, Strfse.saisiefse.Length)
+            Strfse.saisiefse(0).Initialize()
+            Strfse.saisiefse(0).prestasaisie = "C+SCM"
+            Strfse.saisiefse(0).datesaisie = "15/12/2026"
+            For i As Short = 1 To 2
+                Strfse.facfse.prest(i).Initialize()
+                Strfse.facfse.prest(i).presta_Renamed = {"C", "SCM"}(i - 1)
+                Strfse.facfse.prest(i).coefficient = 1
+                Strfse.facfse.prest(i).diviseur = 1
+                Strfse.facfse.prest(i).quantite = 1
+                Strfse.facfse.prest(i).montantpaye = 26.5
+                Strfse.saisiefse(0).prestfac(i - 1) = i
+            Next
+            Strfse.facfse.prest(2).detaildent = "36"
+            ssvfse.indfsessv = -1
+            ReDim Strfse.fsessv(0)
+            ssvfse.indfse1 = 0
+            For Each acte As Short In {0, 1}
+                ssvfse.indfse2 = acte
+                Assert.Equal(1S, ssvfse.mise_en_forme_ligne_fse_NGAP(False))
+            Next
+            Assert.Equal("36", Strfse.fsessv.Single(Function(b) b.Type = 1860).Fields(1))
+        End Using
+    End Sub
 End Class
