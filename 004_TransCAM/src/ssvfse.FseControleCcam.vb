@@ -18,6 +18,7 @@ Partial Module ssvfse
         Dim indicseriefse(201, 201) As Short, indtab As Integer
         Dim codransv, i, y As Short, y1, y2 As Short
         Dim x As Short
+        Dim controleEchec As Boolean
         Dim fsesdtbuff As New VB6.FixedLengthString(10000)
         calcul_nombre_fse(False)
         For indicefse = 1 To nombrefse      'nb fse créée
@@ -202,6 +203,9 @@ Partial Module ssvfse
 
 
                                                 codransv = mef_3530(y)
+                                                If codransv < 0 Then
+                                                    Return codransv
+                                                End If
 
                                             End If
                                         Next
@@ -354,9 +358,10 @@ Partial Module ssvfse
                                     tForcages_Renamed(nForcages).CC_Prestas(y) = Val(gsvmotcle(y + 4))
                                 Next
 
-                                ' This is only overwritten when the next sheet starts formatting.
-                                ' After the last sheet, the value reaches the final check below.
+                                ' This is overwritten when the next sheet starts formatting, so the
+                                ' flag keeps the result for the final check below.
                                 codransv = -1
+                                controleEchec = True
 
                             Case 3531
                                 MsgBox("Pb ICI")
@@ -399,11 +404,15 @@ Partial Module ssvfse
         If codransv < 0 Then
             Return codransv
         End If
+        If controleEchec Then
+            Return -1
+        End If
 
         Return 1
 
-' Any runtime error returns the last stored code, which may not be negative.
+' Any runtime error returns the last stored code when it is negative, and -1 otherwise.
 Err_Renamed:
+        If codransv >= 0 Then codransv = -1
         Return codransv
     End Function
 End Module
