@@ -247,12 +247,20 @@ Partial Public Module ssvfse
 
 					' The reimbursed SMG act is added before the non-reimbursed one.
 					R = mise_en_forme_ligne_fse_SMG(False, facfse.ident.SMGDATR, facfse.prestSMGR)
+					If R < 0 Then
+						mise_en_forme_fse = R
+						Exit Function
+					End If
 				End If
 
 
 				If facfse.ident.SMGSDNR And facfse.prestSMGNR.presta_Renamed <> "" Then
 
 					R = mise_en_forme_ligne_fse_SMG(False, facfse.ident.SMGDATNR, facfse.prestSMGNR)
+					If R < 0 Then
+						mise_en_forme_fse = R
+						Exit Function
+					End If
 				End If
 
 
@@ -265,6 +273,10 @@ Partial Public Module ssvfse
 				If facfse.ident.SMGSDR And facfse.prestSMGR.presta_Renamed <> "" Then
 
 					R = mise_en_forme_ligne_fse_SMG(False, facfse.ident.SMGDATR, facfse.prestSMGR)
+					If R < 0 Then
+						mise_en_forme_fse = R
+						Exit Function
+					End If
 				End If
 
 

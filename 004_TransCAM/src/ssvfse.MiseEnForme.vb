@@ -219,12 +219,14 @@ Partial Module ssvfse
                 If Strfse.facfse.ident.SMGSDR And Strfse.facfse.prestSMGR.presta_Renamed <> "" Then
 
                     ret = mise_en_forme_ligne_fse_SMG(False, Strfse.facfse.ident.SMGDATR, Strfse.facfse.prestSMGR)
+                    If ret < 0 Then mise_en_forme_fse = ret : Exit Function
 
                 End If
 
                 If Strfse.facfse.ident.SMGSDNR And Strfse.facfse.prestSMGNR.presta_Renamed <> "" Then
 
                     ret = mise_en_forme_ligne_fse_SMG(False, Strfse.facfse.ident.SMGDATNR, Strfse.facfse.prestSMGNR)
+                    If ret < 0 Then mise_en_forme_fse = ret : Exit Function
 
                 End If
 
@@ -322,6 +324,7 @@ Partial Module ssvfse
                 Log("Erreur stockage")
                 MsgBox("Erreur stockage")
                 ret = -1
+                mise_en_forme_fse = ret : Exit Function
             End If
 
         Next indicefse
