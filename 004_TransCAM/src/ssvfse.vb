@@ -246,7 +246,7 @@ Partial Module ssvfse
                 Exit Function
             ElseIf snapcont.Fields("coefficient").Value = -1 Then
                 controle_entente_prealable = -2
-                ReDim Preserve prestaentente(UBound(prestaentente) + 2)
+                ReDim Preserve prestaentente(UBound(prestaentente) + 1)
                 prestaentente(UBound(prestaentente)).acte = eppresta
                 prestaentente(UBound(prestaentente)).coefficient = epcoef
                 'UPGRADE_NOTE: Object snapcont may not be destroyed until it is garbage collected. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6E35BFF6-CD74-4B09-9689-3E1A43DF8969"'
