@@ -274,6 +274,10 @@ Module tmajtar
 
                         sqladd = "select * from prixDep" & posteuro & " where specia=" & Trim(VB6.GetItemData(majtar.List1, i)) & " and zonetarif=" & Mid(VB6.Format(VB6.GetItemData(majtar.List2, j), "000"), 2, 2) & " and convention=" & Mid(VB6.Format(VB6.GetItemData(majtar.List2, j), "000"), 1, 1) & " order by debutvalid desc"
 
+                        If Not (dynadep Is Nothing) Then
+                            dynadep.Close()
+                            dynadep = Nothing
+                        End If
                         dynadep = bdd.OpenRecordset(sqladd, DAO.RecordsetTypeEnum.dbOpenDynaset)
 
                         If Not (dynadep.EOF And dynadep.BOF) Then
@@ -506,6 +510,7 @@ Module tmajtar
                             End If
 
                         End If
+                        rst1.Close()
 
 
                     End If
@@ -1005,9 +1010,9 @@ Module tmajtar
                     If majtar.List2.GetSelected(j) Then
                         Application.DoEvents()
 
-                        ' There is no convention in this filter. Only the first matching row is
-                        ' deleted, whichever convention it has.
-                        sqlstr = "select * from prixprest" & posteuro & " where specia=" & VB6.GetItemData(majtar.List3, i) & " and prestation='" & Replace(Trim(majtar.Text1.Text), "'", "''") & "' and zonetarif=" & Mid(VB6.Format(VB6.GetItemData(majtar.List2, j), "000"), 2, 2) & ""
+                        ' The convention is part of this filter. Only the first matching row is
+                        ' deleted.
+                        sqlstr = "select * from prixprest" & posteuro & " where specia=" & VB6.GetItemData(majtar.List3, i) & " and prestation='" & Replace(Trim(majtar.Text1.Text), "'", "''") & "' and zonetarif=" & Mid(VB6.Format(VB6.GetItemData(majtar.List2, j), "000"), 2, 2) & " and convention=" & Mid(VB6.Format(VB6.GetItemData(majtar.List2, j), "000"), 1, 1) & ""
                         If Not (dynatar Is Nothing) Then
                             dynatar.Close()
                             dynatar = Nothing

@@ -68,6 +68,44 @@ Public Class ParametresTests
     End Sub
 
     ''' <summary>
+    ''' The act prices' update deletes the price of the act read for the zone chosen, of that zone's
+    ''' convention: the surgeons' zone 30 (CHL) leaves the price of the other convention's zone 30 (C).
+    ''' </summary>
+    <Fact>
+    Public Sub TheDeletedActPriceIsTheOneOfTheZonesConvention()
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Try
+            Using base As New BaseDeTest()
+                TransCAM_Library.declare32.posteuro = "e"
+                Dim bd = TransCAM_Library.accesbd32.bdd
+                bd.Execute("insert into specialites (code, libelle) values (1, 'Médecine générale')")
+                bd.Execute("insert into prixprestE (numero, specia, prestation, zonetarif, convention, prixconv, prixauto, majornuit, majordjf, debutvalid, finvalid) values (1, 1, 'C', '30', 1, 25, 25, 0, 0, #01/01/2020#, #12/31/2999#)")
+                bd.Execute("insert into prixprestE (numero, specia, prestation, zonetarif, convention, prixconv, prixauto, majornuit, majordjf, debutvalid, finvalid) values (2, 1, 'C', '30', 3, 30, 30, 0, 0, #01/01/2020#, #12/31/2999#)")
+                Choisir(Sub(f) f.majtarss.PerformClick(),
+                        Sub(f)
+                            Dim tarifs = DirectCast(f, majtar)
+                            tarifs.List1.SetSelected(0, True)
+                            tarifs.List2.SetSelected(tarifs.List2.FindStringExact("30 CHL Zone B sans ID"), True)
+                            tarifs.Text1.Text = "C"
+                            tarifs.Command3.PerformClick()
+                            tarifs.Command2.PerformClick()
+                        End Sub,
+                        Bouton("Yes"))
+                Dim rs = bd.OpenRecordset("select convention from prixprestE where prestation='C'")
+                Dim conventions As New List(Of Integer)
+                While Not rs.EOF
+                    conventions.Add(CInt(rs.Fields(0).Value))
+                    rs.MoveNext()
+                End While
+                Assert.Equal({1}, conventions)
+            End Using
+        Finally
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' The service centres: the GIE's file chosen fills their table (its titles' line passed over), which
     ''' their update then shows in the table editor, after its two warnings.
     ''' </summary>
