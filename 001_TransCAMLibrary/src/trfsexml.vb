@@ -142,7 +142,7 @@ Partial Module trfsexml
             Else
                 retour_charger_carte_vitale_xml.ok_lire_vitale_xml = False
             End If
-        ElseIf patientxml.rangsv <> 0 And indbvit >= patientxml.rangsv Then
+        ElseIf patientxml.rangsv <> 0 And indbvit > patientxml.rangsv Then
             If ok_lire_vitale_xml(patientxml.rangsv) = True Then
                 vitale_presente = True
                 benec = patientxml.rangsv

@@ -163,7 +163,7 @@ Partial Module trfsexml
         Else
             ' A nonzero rangsv within range picks that beneficiary directly. Otherwise every
             ' beneficiary read is tried in order and the first match is used.
-            If patientxml.rangsv <> 0 And indbvit >= patientxml.rangsv Then
+            If patientxml.rangsv <> 0 And indbvit > patientxml.rangsv Then
                 If ok_lire_vitale_xml(patientxml.rangsv) Then
                     vitpresente = True
                     benec = patientxml.rangsv

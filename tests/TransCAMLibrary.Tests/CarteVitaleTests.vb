@@ -137,4 +137,46 @@ Public Class CarteVitaleTests
             fermer.Dispose()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The XML import names the beneficiary's rank on the card: a rank past the card's beneficiaries
+    ''' (2 on a card of one) takes no beneficiary left from an earlier card; the card's own is sought.
+    ''' </summary>
+    <Fact>
+    Public Sub AnXmlRankPastTheCardsBeneficiariesTakesNoneOfAnEarlierCard()
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Using base As New BaseDeTest()
+            Dim hote As New HoteDeTest()
+            Dim second As SSVBloc = Nothing
+            Try
+                Assert.True(LireCarteVitale(base, hote))
+                second = cv.VITALE.benef(2)
+                ' The second beneficiary of an earlier card of two.
+                cv.VITALE.benef(2) = New SSVBloc With {.Type = 104, .Fields = CType(cv.VITALE.benef(1).Fields.Clone(), String()), .FieldsCount = cv.VITALE.benef(1).FieldsCount}
+                cv.VITALE.benef(2).Fields(cv.VITALE_NOM_PATRO) = "MARTIN"
+                ImporterXml(base.Dossier, "<TRFSE><Benef><RangSV>2</RangSV></Benef><IdFse><AccFse>N</AccFse></IdFse></TRFSE>")
+                trfsexml.charger_carte_vitale_xml(False, False)
+                Assert.Equal(1, CInt(cv.benec))
+            Finally
+                If cv.VITALE.benef IsNot Nothing Then cv.VITALE.benef(2) = second
+                Environment.SetEnvironmentVariable("TRANSCAM_CARTES", Nothing)
+                lib_.interface_librairie = Nothing
+                Thread.CurrentThread.CurrentCulture = culture
+            End Try
+        End Using
+    End Sub
+
+    ' The XML file of an import in the folder, read as the import's timer has it read (gficxml).
+    Private Shared Sub ImporterXml(dossier As String, xml As String)
+        File.WriteAllText(Path.Combine(dossier, "trfse.xml"), xml)
+        Dim courant = Environment.CurrentDirectory
+        Environment.CurrentDirectory = dossier
+        Try
+            trfsexml.fichierxmlg = "trfse.xml"
+            trfsexml.gficxml()
+        Finally
+            Environment.CurrentDirectory = courant
+        End Try
+    End Sub
 End Class
