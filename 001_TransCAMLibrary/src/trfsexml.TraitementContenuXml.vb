@@ -472,7 +472,7 @@ Partial Module trfsexml
                         Case "ACTESLIGNEACTELDETAILACTE", "ACTESLIGNEACTELDETAILACTES"
                             ' Before the new act is counted, each per-act array that lags behind
                             ' the act count gets one empty slot. This keeps slot k of prix,
-                            ' detail, qd, cp, qte, pu, just, ep, datep and formule aligned with
+                            ' detail, qd, cp, qte, pu, just, ep, datep, formule, tauxr and rmo aligned with
                             ' act k, even when the previous act omitted that field. Example: act 1
                             ' gave PRIX but no QD, so indactexml is 1, indprixxml is 1 and
                             ' indqdxml is 0. When act 2 starts, qd is padded to 1, the act count
@@ -525,6 +525,16 @@ Partial Module trfsexml
                             If indactexml(nblignesxml) > indformulexml(nblignesxml) Then
                                 indformulexml(nblignesxml) = indformulexml(nblignesxml) + 1
                                 ReDim Preserve saisiexml(nblignesxml).formule(indformulexml(nblignesxml))
+                            End If
+
+                            If indactexml(nblignesxml) > indtauxrxml(nblignesxml) Then
+                                indtauxrxml(nblignesxml) = indtauxrxml(nblignesxml) + 1
+                                ReDim Preserve saisiexml(nblignesxml).tauxr(indtauxrxml(nblignesxml))
+                            End If
+
+                            If indactexml(nblignesxml) > indrmoxml(nblignesxml) Then
+                                indrmoxml(nblignesxml) = indrmoxml(nblignesxml) + 1
+                                ReDim Preserve saisiexml(nblignesxml).rmo(indrmoxml(nblignesxml))
                             End If
 
                             ' The act count moves only here. Within an LDETAIL, the ACTE tag must
@@ -692,8 +702,9 @@ Partial Module trfsexml
                             End If
                             dansbalise = b
                         End If
-                    Else
-                        ' For an opening tag, the name is appended to the path.
+                    ElseIf Right(nombalise, 1) <> "/" Then
+                        ' For an opening tag, the name is appended to the path; a self-closing
+                        ' tag leaves it as is.
                         dansbalise = dansbalise & nombalise
                     End If
                     ' Cleared after each tag, so the characters that follow are read as element
@@ -703,9 +714,10 @@ Partial Module trfsexml
                     strxml = ""
                     '-------------------Fin de la lecture d'un tag----------------------------------------
                 Case "/"
-                    ' A slash counts as the closing mark only between "<" and ">". In element
-                    ' text, such as a dd/mm/yyyy date, it is kept in the value.
-                    If bec = True Then
+                    ' A slash counts as the closing mark only right after "<". In element text,
+                    ' such as a dd/mm/yyyy date, in an attribute value or at the end of a
+                    ' self-closing tag, it is kept.
+                    If bec = True And strxml = "" Then
                         balisefin = True
                     Else
                         strxml = strxml & carxml.Value

@@ -433,6 +433,14 @@ Partial Module trfsexml
                                 indformulexml(nblignesxml) = indformulexml(nblignesxml) + 1
                                 ReDim Preserve saisiexml(nblignesxml).formule(indformulexml(nblignesxml))
                             End If
+                            If indactexml(nblignesxml) > indtauxrxml(nblignesxml) Then
+                                indtauxrxml(nblignesxml) = indtauxrxml(nblignesxml) + 1
+                                ReDim Preserve saisiexml(nblignesxml).tauxr(indtauxrxml(nblignesxml))
+                            End If
+                            If indactexml(nblignesxml) > indrmoxml(nblignesxml) Then
+                                indrmoxml(nblignesxml) = indrmoxml(nblignesxml) + 1
+                                ReDim Preserve saisiexml(nblignesxml).rmo(indrmoxml(nblignesxml))
+                            End If
                             ' The act slot itself is created after the padding above, so the
                             ' padding compares against the number of acts already read.
                             indactexml(nblignesxml) = indactexml(nblignesxml) + 1
@@ -569,7 +577,7 @@ Partial Module trfsexml
                             End If
                             dansbalise = nomtable
                         End If
-                    Else
+                    ElseIf Right(nombalise, 1) <> "/" Then
                         dansbalise = dansbalise & nombalise
                     End If
                     bec = False
@@ -578,10 +586,10 @@ Partial Module trfsexml
                     ' tag, never a tag name.
                     strxml = ""
                 Case "/"
-                    ' bec is true only between "<" and ">". A slash inside a tag therefore marks
-                    ' it as closing, while a slash in element text, such as a date separator, is
-                    ' kept as data.
-                    If bec Then
+                    ' bec is true only between "<" and ">". A slash right after "<" therefore marks
+                    ' the tag as closing, while any other slash, such as a date separator, an
+                    ' attribute value or the end of a self-closing tag, is kept as data.
+                    If bec And strxml = "" Then
                         balisefin = True
                     Else
                         strxml = strxml & carxml.Value

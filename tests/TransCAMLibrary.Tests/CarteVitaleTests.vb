@@ -167,6 +167,23 @@ Public Class CarteVitaleTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' An element of the XML import written empty in its short form (&lt;Cp/&gt;) leaves the elements
+    ''' after it in their place: the insured's town that follows is read.
+    ''' </summary>
+    <Fact>
+    Public Sub AnEmptyXmlElementLeavesTheNextOnesInPlace()
+        Dim dossier = Path.Combine(Path.GetTempPath(), "transcam-xml-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dossier)
+        Try
+            lib_.tcecini = Path.Combine(dossier, "tcsoin.ini")
+            ImporterXml(dossier, "<TRFSE><Patient><Assure><Nom>DURAND</Nom><Cp/><Ville>MARSEILLE</Ville></Assure></Patient></TRFSE>")
+            Assert.Equal("MARSEILLE", trfsexml.patientnvxml.assureville)
+        Finally
+            Directory.Delete(dossier, True)
+        End Try
+    End Sub
+
     ' The XML file of an import in the folder, read as the import's timer has it read (gficxml).
     Private Shared Sub ImporterXml(dossier As String, xml As String)
         File.WriteAllText(Path.Combine(dossier, "trfse.xml"), xml)
