@@ -121,6 +121,7 @@ Partial Module trfsexml
                     ' null identpresc becomes zero, and the ID is padded to nine digits, so 12345
                     ' gives "000012345".
                     If mrs.Fields("nombre").Value > 1 Then MsgBox("Le nom du prescripteur est ambigu : plusieurs noms correspondent. Le premier est pris.")
+                    mrs.Close()
                     sqlcmd = "select * from prescripteur where nompresc like '" & Replace(normalizenomprenom(facxml.ident.nomprescrip), "'", "''") & "'"
                     mrs = bdd.OpenRecordset(sqlcmd, DAO.RecordsetTypeEnum.dbOpenSnapshot)
                     facxml.ident.idprescripteur = VB6.Format(zerosinull(mrs.Fields("identpresc")), "000000000")
