@@ -123,11 +123,12 @@ Partial Module trfsexml
                 End If
             End If
             ' This runs after the mapping above and overwrites indictrt, criteresecondaire and
-            ' typeconvention, including the "RO" default for a blank convention, so these three
-            ' lines hold the final values.
+            ' typeconvention, so these lines hold the final values; the "RO" default for a blank
+            ' convention is applied again.
             Strfse.facfse.ident.cc.indictrt = traiteindictrt(Strfse.facfse.ident.cc.modegestion, False, benec, True, True, facxml.ident.traitementcomp, rs.Fields("attestationpapier"), rs.Fields("typeaccord"))
             Strfse.facfse.ident.cc.criteresecondaire = videsinull(rs.Fields("criteresecondaire"))
             Strfse.facfse.ident.cc.typeconvention = videsinull(rs.Fields("typeconvention"))
+            If Strfse.facfse.ident.cc.typeconvention = "  " And Strfse.facfse.ident.cc.Routage = "RO" Then Strfse.facfse.ident.cc.typeconvention = "RO"
 
         End If
         If rs IsNot Nothing Then rs.Close()

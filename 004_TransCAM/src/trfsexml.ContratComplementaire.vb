@@ -286,6 +286,7 @@ Partial Module trfsexml
                 End If
                 ' The indicator is recomputed from the management mode, the XML indicator and the
                 ' raw database fields.
+                If Not (rstemutuelle.EOF And rstemutuelle.BOF) Then
                 Strfse.facfse.ident.cc.indictrt = traiteindictrt(Strfse.facfse.ident.cc.modegestion, _
                                                                False, _
                                                                benec, _
@@ -294,11 +295,14 @@ Partial Module trfsexml
                                                                rstemutuelle.Fields("attestationpapier"), _
                                                                rstemutuelle.Fields("typeaccord"))
                 Strfse.facfse.ident.cc.criteresecondaire = videsinull(rstemutuelle.Fields("criteresecondaire"))
-                ' The convention is read again from the database here, after the RO rule above.
+                ' The convention is read again from the database here, and the RO rule is applied again.
                 Strfse.facfse.ident.cc.typeconvention = videsinull(rstemutuelle.Fields("typeconvention"))
+                If Strfse.facfse.ident.cc.typeconvention = "  " And Strfse.facfse.ident.cc.Routage = "RO" Then Strfse.facfse.ident.cc.typeconvention = "RO"
+                End If
             End If
 
         End If
+        If rstemutuelle IsNot Nothing Then rstemutuelle.Close()
 
     End Sub
 
