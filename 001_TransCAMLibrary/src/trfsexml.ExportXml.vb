@@ -190,7 +190,7 @@ Partial Module trfsexml
 
                 ' With no executant identifier on the line, the identifier and key come from
                 ' fields 8 and 9 of the current CPS situation.
-                If Trim(Strfse.saisiefse(CInt(indc)).executantligne.numident) = "" Then
+                If Trim(Strfse.saisiefse(indice).executantligne.numident) = "" Then
                     gsvmotcle.AjouterChamp(situcps(CInt(situec)).Fields(8))
                     gsvmotcle.AjouterChamp(situcps(CInt(situec)).Fields(9))
                 Else

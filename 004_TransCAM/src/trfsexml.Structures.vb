@@ -275,7 +275,7 @@ Partial Module trfsexml
             mdetailCCAM.gsvmotcle.AjouterChamp(Trim(facfse.prest(b).remboursementexceptionnelCCAM))
             mdetailCCAM.gsvmotcle.AjouterChamp(Trim(facfse.prest(b).supplementchargeCCAM))
             '25/07/2018
-            If Trim(saisiefse(MDetail.indc).executantligne.numident) = "" Then
+            If Trim(saisiefse(indice).executantligne.numident) = "" Then
                 ' When the line has no identifier of its own, fields 8 and 9 of the current card
                 ' situation stand in for the identifier and its key.
                 mdetailCCAM.gsvmotcle.AjouterChamp(vbcartecps.situcps(vbcartecps.situec).fields(8))
@@ -289,6 +289,11 @@ Partial Module trfsexml
             t = mdetailCCAM.gsvmotcle.Buffer
             c = FISISV_SRT_CompleterZoneEntree(t, mdetailCCAM.gsvmotcle.Taillebuffer)
             mdetailCCAM.gsvmotcle.Buffer = t
+            ip = c
+            FISISV_STS_OUTPUT = 0
+            FISISV_MSG_OUTPUT = ""
+            Fisisv32.TrapSSVError(ip, FISISV_STS_OUTPUT, FISISV_MSG_OUTPUT)
+            If c <> 0 Then Exit Function
             'r‚initialisation du groupe principal
             mdetailCCAM.gsvmotcle.SupprimerChamps()
             ' The link group carries the line number and the unit price in cents. For example,
