@@ -36,6 +36,8 @@ Partial Module vbcartevitale
         For i As Integer = 1 To VITALE.cbenef(currentAdrBeneficiaire).nbpermutuelle
             Dim SSVmut As SSVBloc = VITALE.cbenef(currentAdrBeneficiaire).perdmut(i)
             Dim vmut As SSVBloc = VITALE.cbenef(currentAdrBeneficiaire).mutuelle(i)
+            debutDroits = "01/01/1800"
+            finDroits = "31/12/3999"
             If SSVmut.Fields(VITALE_MUT_DEBUTDROITS) IsNot Nothing Then
                 If SSVmut.Fields(VITALE_MUT_DEBUTDROITS).Length > 0 Then debutDroits = CDate(cvdatejjmmaaaa(SSVmut.Fields(VITALE_MUT_DEBUTDROITS))) Else debutDroits = "01/01/1800"
             End If
@@ -44,7 +46,7 @@ Partial Module vbcartevitale
             End If
             ' Periods are inclusive at both ends. The loop keeps the last period covering today,
             ' not the first. indexAMO stays -1 when no period covers today. A missing start or end
-            ' field keeps the value from the previous period.
+            ' field leaves the period open at that end.
             If Not (DateDiff(DateInterval.Day, maintenant, debutDroits) > 0 Or DateDiff(DateInterval.Day, maintenant, finDroits) < 0) Then
                 indexAMO = i
             End If

@@ -273,6 +273,8 @@ Partial Module vbcartevitale
             Dim mut As SSVBloc
             perdMutu = VITALE.cbenef(currentAdrBeneficiaire).perdmut(g)
             mut = VITALE.cbenef(currentAdrBeneficiaire).mutuelle(g)
+            debut = "01/01/1800"
+            fin = "31/12/3999"
             If Not perdMutu.Fields(VITALE_MUT_DEBUTDROITS) Is Nothing Then
                 If perdMutu.Fields(VITALE_MUT_DEBUTDROITS).Length > 0 Then
                     debut = cvdatejjmmaaaa(perdMutu.Fields(VITALE_MUT_DEBUTDROITS))
