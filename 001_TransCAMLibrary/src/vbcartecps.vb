@@ -192,7 +192,7 @@ Public Module vbcartecps
 
             Case 61474
                 Dim rep As Object = MsgBox("Sécurisation d'une série de lots en cours" & vbLf & vbCr & "Attendez la fin de cette action et recommencez la lecture", vbOKCancel)
-                controle_erreur_lecture_cps = 2
+                If rep = vbCancel Then controle_erreur_lecture_cps = 1 Else controle_erreur_lecture_cps = 2
 
             Case 61489
                 MsgBox("Délai de saisie du code porteur dépassé" & vbLf & vbCr & "Vous avez deux minutes pour saisir ce code.")
@@ -387,7 +387,7 @@ Public Module vbcartecps
         enleveCPS = False
 
         ' Situation blocks start at 1. A return of 2 is a situation block, and a negative return
-        ' ends the list. At most 14 situations are read.
+        ' ends the list. At most 10 situations are read, as many as situcps holds.
         structures_publiques_cps.indbcps = 1
         Do
             tb = New String(" "c, 64000)
@@ -404,7 +404,7 @@ Public Module vbcartecps
                 End If
             End If
             structures_publiques_cps.indbcps = structures_publiques_cps.indbcps + 1
-        Loop Until structures_publiques_cps.indbcps > 14
+        Loop Until structures_publiques_cps.indbcps > 10
 
         ' indbcps stops one past the last situation block read, so nbSituation is the number of
         ' situations plus one. One situation gives 2, and no situation gives 1.
@@ -512,7 +512,7 @@ Public Module vbcartecps
         ' position 6 and Sunday, turned from 0 into 7 above, is position 7. Only "O" allows the
         ' replacement on that day.
         If Mid(critremp, aujourdhui, 1) = "O" Then
-            If Now >= debutaut And Now <= finaut Then
+            If Now >= debutaut And Now.Date <= finaut Then
                 remplacementautoriseunjour = True
             End If
         End If
@@ -737,6 +737,7 @@ finanormale:
             psconcerneparcours = False
             libspe = ""
         End If
+        snapspe.Close()
     End Sub
     ''' <summary>
     ''' 50 gives H, 24-29 give A, 38-40 give B, and anything else gives R. Callers pass strings,
@@ -927,16 +928,22 @@ finanormale:
 
 
     ''' <summary>
-    ''' Reads a card through the second CPS resource. Unlike lire_carte_ps, the retry loop has no
-    ''' attempt limit. Result 2 retries at once and result 3 clears codepin2 before retrying.
+    ''' Reads a card through the second CPS resource. As in lire_carte_ps, the retry loop gives up
+    ''' after 10 attempts. Result 2 retries at once and result 3 clears codepin2 before retrying.
     ''' </summary>
     Public Sub lire_carte_ps2(ByRef contrtim As System.Windows.Forms.Timer, ByRef nouvelle_lecture As Boolean)
         Dim l As Integer
+        Dim numero_essais As Integer
         nomcps2 = "####"
         nouvelle_lecture = False
         If pasdelecteur Then Exit Sub
 
         Do
+            numero_essais = numero_essais + 1
+            If numero_essais > 10 Then
+                structures_publiques_cps.enlecturecps2 = 0
+                Exit Sub
+            End If
             structures_publiques_cps.moderemplacement = 0
             structures_publiques_cps.enlecturecps2 = -1
             tb = New String(" "c, 64000)

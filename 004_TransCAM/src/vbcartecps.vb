@@ -303,7 +303,11 @@ Module vbcartecps
             Case 61474 'Declarat.FISISV_SCR_9FFF
                 Dim reponse
                 reponse = MsgBox("Sécurisation d'une série de lots en cours" & vbLf & vbCr & "Attendez la fin de cette action et recommencez la lecture", vbOKCancel)
-                controle_erreur_lecture_cps = 2
+                If reponse = vbCancel Then
+                    controle_erreur_lecture_cps = 1
+                Else
+                    controle_erreur_lecture_cps = 2
+                End If
             Case 61489 'Declarat.FISISV_SCR_NO_PIN_ALLOWED
                 MsgBox("Délai de saisie du code porteur dépassé" & vbLf & vbCr & "Vous avez deux minutes pour saisir ce code.")
                 controle_erreur_lecture_cps = 3
@@ -491,7 +495,7 @@ Module vbcartecps
                 MsgBox("bloc 2 retour différent ??")
             End If
             indbcps = indbcps + 1
-        Loop Until indbcps > 9
+        Loop Until indbcps > 5
 fincoeur:
         ' With no situation, identtableprat is cleared and nothing else is loaded; cpspresente is
         ' left as it was.
@@ -636,16 +640,17 @@ fincoeur:
             rsdatehealth = Now
             Dim jour_courant As Integer
             jour_courant = rsdatehealth.DayOfWeek
+            If jour_courant = 0 Then jour_courant = 7
 
             ' DayOfWeek gives 1 for Monday through 6 for Saturday, and that value is used directly
-            ' as the position in the day flags.
+            ' as the position in the day flags; Sunday (0) takes position 7.
             If Mid(critremp, jour_courant, 1) <> "O" Then
                 Exit Function
             End If
             If Now < dateokdebut Then
                 Exit Function
             End If
-            If Now > dateokfin Then
+            If Now.Date > dateokfin Then
                 Exit Function
             End If
             remplacementautoriseunjour = True
@@ -741,6 +746,10 @@ fincoeur:
                 End If
             End If
         End If
+        If Not rs Is Nothing Then
+            rs.Close()
+            rs = Nothing
+        End If
     End Function
     ''' <summary>
     ''' Loads a health-centre situation from the praticien row matching billing ident, name and
@@ -771,27 +780,32 @@ fincoeur:
                 If rs.Fields("specialite").Value = 21 Or rs.Fields("specialite").Value = 24 Or rs.Fields("specialite").Value = 19 Then
                     If rs.Fields("zonetarifaire").Value <> 10 And rs.Fields("zonetarifaire").Value <> 20 Then
                         MsgBox("Zone tarifaire invalide pour cette spécialité")
+                        rs.Close()
                         Exit Function
                     End If
                 Else
                     If dettypps(rs.Fields("specialite").Value) = "A" Then
                         If rs.Fields("zonetarifaire").Value <> 10 And rs.Fields("zonetarifaire").Value <> 20 And rs.Fields("zonetarifaire").Value <> 30 Then
                             MsgBox("Zone tarifaire invalide pour cette spécialité")
+                            rs.Close()
                             Exit Function
                         End If
                     ElseIf dettypps(rs.Fields("specialite").Value) = "R" Then
                         If rs.Fields("zonetarifaire").Value <> 10 And rs.Fields("zonetarifaire").Value <> 11 And rs.Fields("zonetarifaire").Value <> 20 And rs.Fields("zonetarifaire").Value <> 22 Then
                             MsgBox("Zone tarifaire invalide pour cette spécialité")
+                            rs.Close()
                             Exit Function
                         End If
                     End If
                 End If
                 If rs.Fields("zoneik").Value <> 0 And rs.Fields("zoneik").Value <> 1 And rs.Fields("zoneik").Value <> 2 Then
                     MsgBox("Zone IK invalide")
+                    rs.Close()
                     Exit Function
                 End If
                 If Trim(rs.Fields("codconventionnel").Value) <> "1" Then
                     MsgBox("Le code conventionnel " & rs.Fields("codconventionnel").Value & " est invalide pour un Centre de Santé : seule la valeur 1 est acceptée")
+                    rs.Close()
                     Exit Function
                 End If
                 situcps(situation).Fields(CPS_ZONE_TARIFAIRE) = rs.Fields("zonetarifaire").Value
@@ -802,8 +816,8 @@ fincoeur:
                 modecentredesante = True
                 charge_cps_CS = 0
             End If
-            rs.Close()
         End If
+        rs.Close()
     End Function
     ''' <summary>
     ''' Normalises a situation read from the card. Names are upper-cased with ucasejc, zone
@@ -860,6 +874,7 @@ fincoeur:
             psconcerneparcours = False
             libspe = ""
         End If
+        snapspe.Close()
     End Sub
     ''' <summary>
     ''' 50 gives "H", 24 to 29 give "A", 38 to 40 give "B", and every other value gives "R".
@@ -1065,15 +1080,21 @@ fincoeur:
     Public Sub lire_carte_ps2(ByRef contrtim As Timer)
         Dim retour As Integer
         Dim Resultat
+        Dim essai As Integer
         If Declarat.pasdelecteur Then Exit Sub
 100:
+        essai = essai + 1
+        If essai > 10 Then
+            enlecturecps2 = 0
+            Exit Sub
+        End If
         moderemplacement = 0 'ne pas prendre en compte la curiosité ! (gestion des remplacements)
         enlecturecps2 = True
         tb = Space(64000)
         ' Redirection de la lecture vers la lecture carte depuis le SIS
         retour = Fisisv32.FISISV_LireCartePS(G_resCPS2, G_resVitale, CStr(Declarat.codepin2))
         If retour = 0 Then
-            lireCartePS(G_resCPS, G_resVitale, CStr(Declarat.codepin2))
+            lireCartePS(G_resCPS2, G_resVitale, CStr(Declarat.codepin2))
         End If
 
         Call TrapError(retour)
@@ -1177,6 +1198,7 @@ fincoeur2:
             End If
         End If
         CaisseExecutant = rs.Fields("caisseexecutant").Value
+        rs.Close()
     End Sub
     ''' <summary>
     ''' Accepts exactly three characters forming a non-zero number. The "e" test is needed because
@@ -1304,7 +1326,7 @@ fincoeur2:
         End If
         determineplafondmtm()
 erreur:
-
+        If Not rs Is Nothing Then rs.Close()
     End Sub
     ''' <summary>
     ''' When the specialty has no rows in mutuelles4, the standard rows (no specialty, no
@@ -1343,8 +1365,8 @@ erreur:
                 rsinsert.Close()
                 rsinsert = Nothing
             End If
-            rsch.Close()
-            rsch = Nothing
         End If
+        rsch.Close()
+        rsch = Nothing
     End Sub
 End Module

@@ -68,4 +68,48 @@ Public Class CarteCpsTests
             Assert.Equal("2", cps.situcps(1).Fields(18))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The second practitioner's card read with a PIN that the card refuses is read again with the
+    ''' PIN cleared, which the card refuses too: the read gives up after its attempts instead of
+    ''' holding the program.
+    ''' </summary>
+    <Fact>
+    Public Sub ASecondCardThatRefusesItsPinEndsItsRead()
+        Dim dossier = IO.Path.Combine(IO.Path.GetTempPath(), "transcam-cps2-" & Guid.NewGuid().ToString("N"))
+        Dim deverrouillee = Environment.GetEnvironmentVariable("TRANSCAM_CPS_DEVERROUILLEE")
+        IO.Directory.CreateDirectory(dossier)
+        IO.File.WriteAllLines(IO.Path.Combine(dossier, "cps.txt"), {"code=4321", "1|0|8|99900012345|6|22|DUPONT|JEANNE"})
+        Environment.SetEnvironmentVariable("TRANSCAM_CARTES", dossier)
+        Declarat.pasdelecteur = 0
+        Declarat.codepin2 = "1111"
+        Mmain.G_resCPS2 = "CPS2"
+        Mmain.G_resVitale = "Log_SV"
+        Try
+            Dim nouvelle As Boolean = True
+            Dim lecture = Threading.Tasks.Task.Run(Sub() Interface_entree_cps.lire_carte_ps2(Nothing, nouvelle))
+            Assert.True(lecture.Wait(20000))
+            Assert.False(nouvelle)
+            Assert.Equal(0, CInt(cps.enlecturecps2))
+        Finally
+            Environment.SetEnvironmentVariable("TRANSCAM_CARTES", Nothing)
+            Environment.SetEnvironmentVariable("TRANSCAM_CPS_DEVERROUILLEE", deverrouillee)
+            IO.Directory.Delete(dossier, True)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A locum's replacement allowed every day up to today's date (datesremplacement: the seven
+    ''' days, then its first and last day as yyyymmdd) is allowed all of today, not only at midnight.
+    ''' </summary>
+    <Fact>
+    Public Sub AReplacementIsAllowedAllOfItsLastDay()
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Try
+            Assert.True(vbcartecps.remplacementautoriseunjour("OOOOOOO" & Today.AddDays(-7).ToString("yyyyMMdd") & Today.ToString("yyyyMMdd")))
+        Finally
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
 End Class
