@@ -352,7 +352,7 @@ Partial Module vbcartevitale
     ''' beneficiary block.
     ''' </summary>
     Public Sub conversionmutuelle131140(ByRef indm As Short)
-        VITALE.cbenef(indm).nbmutuelle = VITALE.cbenef(indbvit).nbmutuelle + 1
+        VITALE.cbenef(indm).nbmutuelle = VITALE.cbenef(indm).nbmutuelle + 1
         ReDim Preserve VITALE.cbenef(indm).mutuelle(VITALE.cbenef(indm).nbmutuelle)
         ' Fields(5) gives indexes 0 to 5, matching FieldsCount = 6.
         ReDim Preserve VITALE.cbenef(indm).mutuelle(VITALE.cbenef(indm).nbmutuelle).Fields(5)
