@@ -267,6 +267,8 @@ Partial Module vbcartevitale
             Else
                 carte_en_opposition = True
             End If
+            rsop.Close()
+            qdop.Close()
         End If
     End Function
 
