@@ -417,10 +417,12 @@ Partial Module vbcartevitale
 				
 				Case 1
 					
-					' When rech_date_AMO returns 1, datefintemp keeps the default Date value, so
-					' only a non-1 result tests the periods against the current time.
+					' When rech_date_AMO returns 1, the periods are tested against the date it
+					' found; otherwise against the current time.
 					If Tauremb.rech_date_AMO(CStr(datedefin), Strfse.facfse.ident.datpres, CStr(Strfse.facfse.ident.datfse), vbcartecps.typps, situcps(situec).Fields(13), Not acteEnSerie, CStr(datedefin), datedefin, VITALE.assure.Fields(VITALE_CODE_REGIME)) <> 1 Then
 						datefintemp = Now
+					Else
+						datefintemp = datedefin
 					End If
 					
 					nbperiodesituactuelle = CShort(Val(VITALE.benef(benef).Fields(VITALE_NOMBRE_PERIODES_DROITS_AMO)))
@@ -438,8 +440,8 @@ Partial Module vbcartevitale
 					indiceperiodeld = indiceperiodeld + 1
 					For i = 0 To tempombdroits - 1
 						
-						' Each ALD period takes 4 fields: start, end, then two more. The flag is
-						' written at offset 3.
+						' Each ALD period takes 4 fields: start, end, ALD flag, situation. The flag
+						' is written at offset 2.
 						If VITALE.benef(benef).Fields(indiceperiodeld + 4 * i) = "" Then
 							
 							date_debut = CDate("01/01/1800")
@@ -466,7 +468,7 @@ Partial Module vbcartevitale
 						If date_debut <= datefintemp And date_fin >= datefintemp Then
 							
 							'Update de la situation
-							VITALE.benef(benef).Fields(indiceperiodeld + 4 * i + 2 + 1) = "1"
+							VITALE.benef(benef).Fields(indiceperiodeld + 4 * i + 2) = "1"
 							forceunald = True
 							
 						End If

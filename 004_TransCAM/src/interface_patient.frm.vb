@@ -914,18 +914,22 @@ EventExitSub:
         End Select
 
         ' effectuer la lecture des périodes de couverture à droits continus
-        VITALE.cbenef(Vitale_declaration.indbvit).nbpercc = 0
+        VITALE.cbenef(benec).nbpercc = 0
 
         ' Ordering by start date stores the periods chronologically. getIndexSituationActuelle
         ' returns the first period that matches, so this order decides which one wins.
         Vitale_declaration.sqlstr = "select * from periodecodecouv where idpatient=" & Trim(Str(Vitale_declaration.dyna_patient.Fields("identifiant").Value)) & " order by datedebut"
         periodes_tla = base_patient.OpenRecordset(Vitale_declaration.sqlstr)
 
-        If periodes_tla.EOF And periodes_tla.EOF Then Exit Sub
+        If periodes_tla.EOF And periodes_tla.EOF Then
+            periodes_tla.Close()
+            Exit Sub
+        End If
         While Not periodes_tla.EOF
             tla_ajout_per_cc(periodes_tla.Fields("datedebut"), periodes_tla.Fields("datefin"), periodes_tla.Fields("codeald"), periodes_tla.Fields("codesitu"))
             periodes_tla.MoveNext()
         End While
+        periodes_tla.Close()
 
     End Sub
 End Class

@@ -78,18 +78,22 @@ Partial Module vbcartevitale
         End Select
 
         ' effectuer la lecture des périodes de couverture à droits continus
-        VITALE.cbenef(indbvit).nbpercc = 0
+        VITALE.cbenef(benec).nbpercc = 0
 
         ' Ordering by start date stores the periods chronologically. getIndexSituationActuelle
         ' returns the first period that matches, so this order decides which one wins.
         sqlstr = "select * from periodecodecouv where idpatient=" & Trim(Str(dyna_patient.Fields("identifiant").Value)) & " order by datedebut"
         periodes_tla = base_patient.OpenRecordset(sqlstr)
 
-        If periodes_tla.EOF And periodes_tla.EOF Then Exit Sub
+        If periodes_tla.EOF And periodes_tla.EOF Then
+            periodes_tla.Close()
+            Exit Sub
+        End If
         While Not periodes_tla.EOF
             tla_ajout_per_cc(periodes_tla.Fields("datedebut"), periodes_tla.Fields("datefin"), periodes_tla.Fields("codeald"), periodes_tla.Fields("codesitu"))
             periodes_tla.MoveNext()
         End While
+        periodes_tla.Close()
 
     End Sub
 
@@ -300,7 +304,7 @@ Partial Module vbcartevitale
                     ' Gives 0 when no period covers the reference date.
                     situationALaDateDeReference = getIndexSituationActuelle(benec, ssvfse.date_de_reference_AMO)
 
-                    If VITALE.cbenef(benec).percc(situationALaDateDeReference).Fields(0) <> "" Then
+                    If situationALaDateDeReference > 0 AndAlso VITALE.cbenef(benec).percc(situationALaDateDeReference).Fields(0) <> "" Then
 
                         dateFinMaternite = VITALE.cbenef(benec).percc(situationALaDateDeReference).Fields(0)
                         dateFinMaternite = cvdatejjmmaaaa(dateFinMaternite)
@@ -463,7 +467,7 @@ Partial Module vbcartevitale
                 ' the new datedefin.
                 t = rech_date_AMO(datedefin, Strfse.facfse.ident.datpres, Strfse.facfse.ident.datfse, typps, situcps(situec).Fields(13), o, CStr(datedefin), dftest, VITALE.assure.Fields(VITALE_CODE_REGIME))
                 datedefin = dftest
-                If t <> 1 Then d2 = Now
+                If t <> 1 Then d2 = Now Else d2 = datedefin
                 ' The benef fields are a flat list. Each group is a count followed by its entries:
                 ' nbbk pairs, then nbs pairs, then maxperiode periods of four fields.
                 nbbk = CShort(Val(VITALE.benef(benef).Fields(VITALE_NOMBRE_PERIODES_DROITS_AMO)))
@@ -490,7 +494,7 @@ Partial Module vbcartevitale
                     ' Periods are tested against d2, not datedefin. Every matching period is
                     ' flagged, because the loop does not stop at the first one.
                     If dd <= d2 And df >= d2 Then
-                        VITALE.benef(benef).Fields(j + 4 * i + 2 + 1) = "1"
+                        VITALE.benef(benef).Fields(j + 4 * i + 2) = "1"
                         trouve = True
                     End If
 

@@ -196,4 +196,36 @@ Public Class CarteVitaleTests
             Environment.CurrentDirectory = courant
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Rights read in the SSV layout: forcing the ALD of a beneficiary whose ALD period holds the
+    ''' reference date flags that period's ALD field and leaves its situation code as it is.
+    ''' </summary>
+    <Fact>
+    Public Sub ForcingTheAldFlagsTheAldOfThePeriodThatHoldsTheDate()
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        If cv.VITALE.cbenef Is Nothing Then cv.VITALE.Initialize()
+        Dim typeLecture = cv.VITALE_TYPE_LECTURE, periodes = cv.VITALE_NOMBRE_PERIODES_DROITS_AMO, regime = cv.VITALE_CODE_REGIME
+        Dim beneficiaire = cv.VITALE.benef(1), assure = cv.VITALE.assure
+        Dim situec = structures_publiques_cps.situec, situation = structures_publiques_cps.situcps(1), typps = vbcartecps.typps
+        Try
+            cv.VITALE_TYPE_LECTURE = 1 : cv.VITALE_NOMBRE_PERIODES_DROITS_AMO = 9 : cv.VITALE_CODE_REGIME = 5
+            cv.VITALE.assure.Fields = {"", "", "", "", "", "01", "", "", ""}
+            structures_publiques_cps.situec = 1
+            structures_publiques_cps.situcps(1).Fields = Enumerable.Repeat("", 20).ToArray()
+            structures_publiques_cps.situcps(1).Fields(13) = "01"
+            vbcartecps.typps = "R"
+            ' One rights period, no searched period, one ALD period: start, end, ALD, situation.
+            cv.VITALE.benef(1).Fields = Enumerable.Repeat("", 9).Concat({"1", "202401010000", "202412310000", "0", "1", "202401010000", "202412310000", "0", "0100"}).ToArray()
+
+            Assert.True(vbcartevitale.forceunald(1, #6/15/2024#, False))
+            Assert.Equal({"1", "0100"}, cv.VITALE.benef(1).Fields.Skip(16).ToArray())
+        Finally
+            cv.VITALE_TYPE_LECTURE = typeLecture : cv.VITALE_NOMBRE_PERIODES_DROITS_AMO = periodes : cv.VITALE_CODE_REGIME = regime
+            cv.VITALE.benef(1) = beneficiaire : cv.VITALE.assure = assure
+            structures_publiques_cps.situec = situec : structures_publiques_cps.situcps(1) = situation : vbcartecps.typps = typps
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
 End Class
