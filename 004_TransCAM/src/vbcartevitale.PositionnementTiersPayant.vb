@@ -58,7 +58,6 @@ Partial Module vbcartevitale
     Public Sub razcontratcomp()
 
         facfse.ident.topcmu = False
-        majongpat()
         Mutuelles.enrmut.nocontrat = ""
         facfse.ident.cc.aiguillage = ""
         facfse.ident.cc.contrat = ""
@@ -85,6 +84,7 @@ Partial Module vbcartevitale
         facfse.ident.cc.nonaccordAMO = "" '#199
         facfse.ident.tpcoordonne = False '#199
         facfse.ident.cc.numeroAMC = "" '#273
+        majongpat()
 
     End Sub
 
@@ -195,7 +195,7 @@ Partial Module vbcartevitale
         Dim idpresta, ddvalid As String
         Dim rep As MsgBoxResult
 
-        If voirdroitscomp(benec, VITALE.benef(index_beneficiaire).Fields(VITALE_COMPL_OUVERTURE_DROITS), ssvfse.date_de_reference_AMC) = "O" And Formsoin.tpamo.CheckState = CheckState.Checked Then
+        If voirdroitscomp(index_beneficiaire, VITALE.benef(index_beneficiaire).Fields(VITALE_COMPL_OUVERTURE_DROITS), ssvfse.date_de_reference_AMC) = "O" And Formsoin.tpamo.CheckState = CheckState.Checked Then
             '#909006
             Formsoin.tpcomp.CheckState = CType(GetPrivateProfileint("options", "tpmut", 0, TCECINI), CheckState)   '#258
             voircompmutuelle140()
@@ -311,7 +311,7 @@ Partial Module vbcartevitale
                 End If
                 If facfse.ident.ACScontratTPI <> "" Then
                     If Not Formsoin._Check1_1.Checked Then Formsoin.tpamo.Checked = True
-                    If Not pas_de_tiers_payant_complementaire Then
+                    If pas_de_tiers_payant_complementaire Then
                         Formsoin.tpcomp.Checked = False
                     End If
                 End If
