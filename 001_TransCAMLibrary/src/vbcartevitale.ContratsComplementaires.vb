@@ -165,7 +165,7 @@ Partial Module vbcartevitale
                     If VITALE.cbenef(parametresComplementaire.index_beneficiaire).nbmutuelle > 0 Then
                         If parametresComplementaire.contrat = Trim(VITALE.cbenef(parametresComplementaire.index_beneficiaire).mutuelle(windcomp).Fields(VITALE_MUT_IDENT)) Then
                             ' C'est le bon contrat
-                            contrat_b2 = VITALE.cbenef(parametresComplementaire.index_beneficiaire).mutuelle(1).Fields(5)
+                            contrat_b2 = VITALE.cbenef(parametresComplementaire.index_beneficiaire).mutuelle(windcomp).Fields(5)
 
                             ' An empty contract value on the card is filled from the convention
                             ' row read above and written back into the card data, so the second
@@ -174,7 +174,7 @@ Partial Module vbcartevitale
                             If contrat_b2 = "" Then
                                 ' Récupération de purge ACS
                                 contrat_b2 = videsinull(wsnapmut.Fields("aiguillagests"))
-                                VITALE.cbenef(parametresComplementaire.index_beneficiaire).mutuelle(1).Fields(5) = contrat_b2
+                                VITALE.cbenef(parametresComplementaire.index_beneficiaire).mutuelle(windcomp).Fields(5) = contrat_b2
                             End If
 
                         End If

@@ -95,7 +95,7 @@ Partial Module vbcartevitale
             If windcomp > 0 Then
                 If cbenef(parametresComplementaire.index_beneficiaire).nbmutuelle > 0 Then
                     If parametresComplementaire.contrat = Trim(cbenef(parametresComplementaire.index_beneficiaire).mutuelle(windcomp).Fields(VITALE_MUT_IDENT)) Then
-                        cmuc = cbenef(parametresComplementaire.index_beneficiaire).mutuelle(1).Fields(5)
+                        cmuc = cbenef(parametresComplementaire.index_beneficiaire).mutuelle(windcomp).Fields(5)
                     End If
                 End If
                 If cbenef(parametresComplementaire.index_beneficiaire).nbdonneescomp > 0 Then
@@ -299,14 +299,14 @@ Partial Module vbcartevitale
                     Strfse.facfse.ident.cc.contrat = RTrim(parametresComplementaire.contrat)
                     ' Traitement de l'aiguillage STS
                     ' Dans le cadre RO, le module de remontera sa valeur propre
-                    vbcartecps.ret = traiteaiguillagests(3, Not cbvcontratmodifie, parametresComplementaire.attestationPresentee, Mutuelles.widentct, "", parametresComplementaire.codeSTS, videsinull(wsnapmut.Fields("aiguillageSTS")), zerosinull(wsnapmut.Fields("attestationpapier")), STSCodeSTS, wsnapmut)
+                    vbcartecps.ret = traiteaiguillagests(3, Not cbvcontratmodifie, parametresComplementaire.attestationPresentee, Mutuelles.widentct, "", parametresComplementaire.codeSTS, If(wsnapmut.EOF, "", videsinull(wsnapmut.Fields("aiguillageSTS"))), If(wsnapmut.EOF, 0, zerosinull(wsnapmut.Fields("attestationpapier"))), STSCodeSTS, wsnapmut)
                     parametresComplementaire.codeSTS = STSCodeSTS
                     Strfse.facfse.ident.cc.aiguillage = STSCodeSTS
                     ' STSidentModule keeps its earlier value when the computed code is blank.
                     If Trim(Strfse.facfse.ident.cc.aiguillage) <> "" Then Strfse.facfse.ident.STSidentModule = Strfse.facfse.ident.cc.aiguillage
                     Strfse.facfse.ident.cc.contratEDI = ""
-                    Strfse.facfse.ident.cc.domaine = traitedomaine(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, parametresComplementaire.attestationPresentee)
-                    Strfse.facfse.ident.cc.hote = traitehote(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, parametresComplementaire.attestationPresentee)
+                    Strfse.facfse.ident.cc.domaine = If(wsnapmut.EOF, parametresComplementaire.domaine, traitedomaine(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, parametresComplementaire.attestationPresentee))
+                    Strfse.facfse.ident.cc.hote = If(wsnapmut.EOF, parametresComplementaire.hote, traitehote(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, parametresComplementaire.attestationPresentee))
                     ' Dans le cadre PS, aucune modification de l'indicateur de traitement n'est possible
                     If cbvcontratmodifie Then
                         ' "01" is only a default, for a hand-changed RO contract given no
@@ -322,7 +322,7 @@ Partial Module vbcartevitale
                     End If
                     Strfse.facfse.ident.cc.noadherent = parametresComplementaire.noAdherent
                     ' Utilisation du routage dans le cas du module O2M
-                    Strfse.facfse.ident.cc.Routage = traiteroutage(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, parametresComplementaire.attestationPresentee)
+                    Strfse.facfse.ident.cc.Routage = If(wsnapmut.EOF, parametresComplementaire.routage, traiteroutage(wsnapmut, parametresComplementaire.routage, parametresComplementaire.hote, parametresComplementaire.domaine, parametresComplementaire.attestationPresentee))
                     Strfse.facfse.ident.cc.service = ""
                     Strfse.facfse.ident.cc.typeservice = ""
                     ' Dans le cadre PS, il faut relire les données complémentaires
