@@ -418,9 +418,9 @@ Partial Module vbcartevitale
 				Case 1
 					
 					' When rech_date_AMO returns 1, the periods are tested against the date it
-					' found; otherwise against the current time.
+					' found; otherwise against today's date.
 					If Tauremb.rech_date_AMO(CStr(datedefin), Strfse.facfse.ident.datpres, CStr(Strfse.facfse.ident.datfse), vbcartecps.typps, situcps(situec).Fields(13), Not acteEnSerie, CStr(datedefin), datedefin, VITALE.assure.Fields(VITALE_CODE_REGIME)) <> 1 Then
-						datefintemp = Now
+						datefintemp = Today
 					Else
 						datefintemp = datedefin
 					End If

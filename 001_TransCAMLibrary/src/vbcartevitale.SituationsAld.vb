@@ -367,11 +367,11 @@ Partial Module vbcartevitale
             End If
         End If
         Dim retour As Date
-        ' When no professional situation is loaded, the current moment becomes the reference.
+        ' When no professional situation is loaded, today's date becomes the reference.
         If situcps(situec).Fields Is Nothing Then
-            retour = Now
+            retour = Today
         Else
-            ' Only a return of 1 means retour was filled; anything else falls back to Now.
+            ' Only a return of 1 means retour was filled; anything else falls back to Today.
             If rech_date_AMO(
                               datexec,
                               facfse.ident.datpres,
@@ -383,7 +383,7 @@ Partial Module vbcartevitale
                               retour,
                               VITALE.assure.Fields(VITALE_CODE_REGIME)) = 1 Then
             Else
-                retour = Now
+                retour = Today
             End If
 
         End If

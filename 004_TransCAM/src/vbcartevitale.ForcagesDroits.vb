@@ -467,7 +467,7 @@ Partial Module vbcartevitale
                 ' the new datedefin.
                 t = rech_date_AMO(datedefin, Strfse.facfse.ident.datpres, Strfse.facfse.ident.datfse, typps, situcps(situec).Fields(13), o, CStr(datedefin), dftest, VITALE.assure.Fields(VITALE_CODE_REGIME))
                 datedefin = dftest
-                If t <> 1 Then d2 = Now Else d2 = datedefin
+                If t <> 1 Then d2 = Today Else d2 = datedefin
                 ' The benef fields are a flat list. Each group is a count followed by its entries:
                 ' nbbk pairs, then nbs pairs, then maxperiode periods of four fields.
                 nbbk = CShort(Val(VITALE.benef(benef).Fields(VITALE_NOMBRE_PERIODES_DROITS_AMO)))

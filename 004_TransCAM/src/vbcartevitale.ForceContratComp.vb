@@ -35,8 +35,8 @@ Partial Module vbcartevitale
 
         acte = Tauremb.rech_date_AMO(datexec, Strfse.facfse.ident.datpres, Strfse.facfse.ident.datfse, vbcartecps.typps, vbcartecps.situcps(vbcartecps.situec).Fields(13), gestionSiserie, dernieredate, dateservice, VITALE.assure.Fields(VITALE_CODE_REGIME))
 
-        ' When no AMO date is returned, the current date and time is used as the service date.
-        If acte <> 1 Then dateservice = Now()
+        ' When no AMO date is returned, the current date is used as the service date.
+        If acte <> 1 Then dateservice = Today
         nbpercc = VITALE.cbenef(indicebenef).nbpercc
 
         For i = 1 To nbpercc
@@ -241,12 +241,12 @@ Partial Module vbcartevitale
                     If DateDiff(DateInterval.Day, dateavoir, dateinitiale) <= 0 And DateDiff(DateInterval.Day, dateavoir, dateexpi) >= 0 Then
                         VITALE.cbenef(indicebenef).mutuelle(nbperdmut).Fields(VITALE_MUT_IDENT) = contrat
                         ' A numeric contract is padded to 8 digits, so 1234 becomes 00001234.
-                        VITALE.cbenef(indicebenef).mutuelle(VITALE.cbenef(indicebenef).nbmutuelle).Fields(VITALE_MUT_IDENT) = VB6.Format(UCase(RTrim(parametresComplementaire.contrat)), "00000000")
-                        VITALE.cbenef(indicebenef).mutuelle(VITALE.cbenef(indicebenef).nbmutuelle).Fields(VITALE_MUT_GARANTIES) = "OOOOOOOO"
-                        VITALE.cbenef(indicebenef).mutuelle(VITALE.cbenef(indicebenef).nbmutuelle).Fields(VITALE_MUT_INDICTRT) = VB6.Format(parametresComplementaire.indicateurDeTraitement, "00")
-                        VITALE.cbenef(indicebenef).mutuelle(VITALE.cbenef(indicebenef).nbmutuelle).Fields(VITALE_MUT_TYPSERVSTS) = ""
-                        VITALE.cbenef(indicebenef).mutuelle(VITALE.cbenef(indicebenef).nbmutuelle).Fields(VITALE_MUT_SERVICESSTS) = ""
-                        VITALE.cbenef(indicebenef).mutuelle(VITALE.cbenef(indicebenef).nbmutuelle).Fields(VITALE_MUT_AIGUILLAGESTS) = parametresComplementaire.codeSTS
+                        VITALE.cbenef(indicebenef).mutuelle(nbperdmut).Fields(VITALE_MUT_IDENT) = VB6.Format(UCase(RTrim(parametresComplementaire.contrat)), "00000000")
+                        VITALE.cbenef(indicebenef).mutuelle(nbperdmut).Fields(VITALE_MUT_GARANTIES) = "OOOOOOOO"
+                        VITALE.cbenef(indicebenef).mutuelle(nbperdmut).Fields(VITALE_MUT_INDICTRT) = VB6.Format(parametresComplementaire.indicateurDeTraitement, "00")
+                        VITALE.cbenef(indicebenef).mutuelle(nbperdmut).Fields(VITALE_MUT_TYPSERVSTS) = ""
+                        VITALE.cbenef(indicebenef).mutuelle(nbperdmut).Fields(VITALE_MUT_SERVICESSTS) = ""
+                        VITALE.cbenef(indicebenef).mutuelle(nbperdmut).Fields(VITALE_MUT_AIGUILLAGESTS) = parametresComplementaire.codeSTS
                         Exit Sub
                     End If
                 Next nbperdmut

@@ -228,4 +228,39 @@ Public Class CarteVitaleTests
             Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
+
+    ''' <summary>
+    ''' A serial act with no prescription date gives no AMO date, so the situation is taken at
+    ''' today's date: on the last day of a coverage period, that period's situation is the one read.
+    ''' </summary>
+    <Fact>
+    Public Sub TheSituationOfAPeriodEndingTodayIsReadWithoutAnAmoDate()
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        If cv.VITALE.cbenef Is Nothing Then cv.VITALE.Initialize()
+        Dim typeLecture = cv.VITALE_TYPE_LECTURE, regime = cv.VITALE_CODE_REGIME
+        Dim beneficiaire = cv.VITALE.cbenef(1), assure = cv.VITALE.assure
+        Dim situec = structures_publiques_cps.situec, situation = structures_publiques_cps.situcps(1), typps = vbcartecps.typps
+        Dim enSerie = Strfse.facfse.ident.actes_en_serie, datpres = Strfse.facfse.ident.datpres
+        Try
+            cv.VITALE_TYPE_LECTURE = 2 : cv.VITALE_CODE_REGIME = 5
+            cv.VITALE.assure.Fields = {"", "", "", "", "", "01", "", "", ""}
+            structures_publiques_cps.situec = 1
+            structures_publiques_cps.situcps(1).Fields = Enumerable.Repeat("", 20).ToArray()
+            structures_publiques_cps.situcps(1).Fields(13) = "01"
+            vbcartecps.typps = "R"
+            Strfse.facfse.ident.actes_en_serie = True
+            Strfse.facfse.ident.datpres = ""
+            cv.VITALE.cbenef(1).nbpercc = 1
+            cv.VITALE.cbenef(1).percc = {Nothing, New SSVBloc With {.Type = 106, .Fields = {"202401010000", Today.ToString("yyyyMMdd") & "0000", "0", "0103"}, .FieldsCount = 4}}
+
+            Assert.Equal("0103", vbcartevitale.voirsitu(1, "", Today, Today))
+        Finally
+            cv.VITALE_TYPE_LECTURE = typeLecture : cv.VITALE_CODE_REGIME = regime
+            cv.VITALE.cbenef(1) = beneficiaire : cv.VITALE.assure = assure
+            structures_publiques_cps.situec = situec : structures_publiques_cps.situcps(1) = situation : vbcartecps.typps = typps
+            Strfse.facfse.ident.actes_en_serie = enSerie : Strfse.facfse.ident.datpres = datpres
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
 End Class
