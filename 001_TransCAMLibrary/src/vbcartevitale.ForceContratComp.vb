@@ -171,7 +171,7 @@ Partial Module vbcartevitale
                 If Not IsDate(te) Then Exit Sub
                 d2 = CDate(te)
 
-                If DateDiff(DateInterval.Day, dateavoir, d1) <= 0 And DateDiff(DateInterval.Day, dateavoir, d2) >= 0 Then
+                If VITALE.cbenef(j).nbmutuelle >= t And DateDiff(DateInterval.Day, dateavoir, d1) <= 0 And DateDiff(DateInterval.Day, dateavoir, d2) >= 0 Then
                     ' The next line replaces this value with the padded contract.
                     VITALE.cbenef(j).mutuelle(t).Fields(VITALE_MUT_IDENT) = ident
                     'ajout d'une mutuelle complementaire si methode de l'organisme

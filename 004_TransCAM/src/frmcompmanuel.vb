@@ -142,7 +142,7 @@ Friend Class frmcompmanuel
                     ' Matches when dateavoir lies between the start and end dates, both ends
                     ' included.
                     If DateDiff(DateInterval.Day, dateavoir, datedeb) <= 0 And DateDiff(DateInterval.Day, dateavoir, datefin) >= 0 Then
-                        VITALE.cbenef(indicebenef).mutuelle(perdmutbis).Fields(VITALE_MUT_IDENT) = nocontrat
+                        If VITALE.cbenef(indicebenef).nbmutuelle >= perdmutbis Then VITALE.cbenef(indicebenef).mutuelle(perdmutbis).Fields(VITALE_MUT_IDENT) = nocontrat
                         ' The form values go into the last mutual block (index nbmutuelle),
                         ' whichever period matched. A numeric contract number is padded to eight
                         ' digits, so "1234" becomes "00001234".

@@ -238,7 +238,7 @@ Partial Module vbcartevitale
                     If Not IsDate(datesale) Then Exit Sub
                     dateexpi = datesale
 
-                    If DateDiff(DateInterval.Day, dateavoir, dateinitiale) <= 0 And DateDiff(DateInterval.Day, dateavoir, dateexpi) >= 0 Then
+                    If VITALE.cbenef(indicebenef).nbmutuelle >= nbperdmut And DateDiff(DateInterval.Day, dateavoir, dateinitiale) <= 0 And DateDiff(DateInterval.Day, dateavoir, dateexpi) >= 0 Then
                         VITALE.cbenef(indicebenef).mutuelle(nbperdmut).Fields(VITALE_MUT_IDENT) = contrat
                         ' A numeric contract is padded to 8 digits, so 1234 becomes 00001234.
                         VITALE.cbenef(indicebenef).mutuelle(nbperdmut).Fields(VITALE_MUT_IDENT) = VB6.Format(UCase(RTrim(parametresComplementaire.contrat)), "00000000")

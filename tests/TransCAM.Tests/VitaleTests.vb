@@ -2,6 +2,8 @@ Imports System.Globalization
 Imports System.Threading
 Imports Xunit
 Imports lib_ = TransCAM_Library.structures_publiques_librairie
+Imports cv = structures_publiques_cartevitale
+Imports sfse = TransCAM_Library.Strfse
 
 <Collection("bibliotheque")>
 Public Class VitaleTests
@@ -52,5 +54,44 @@ Public Class VitaleTests
                 lib_.interface_librairie = Nothing
             End Try
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' A complementary contract typed by hand (OK of the hand entry) for a beneficiary whose card
+    ''' holds two rights periods and one contract, the second period holding the sheet's date: the
+    ''' contract typed is recorded on the card data.
+    ''' </summary>
+    <Fact>
+    Public Sub AContractTypedByHandIsRecordedWhenTheCardHasMorePeriodsThanContracts()
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        If cv.VITALE.cbenef Is Nothing Then cv.VITALE.Initialize()
+        Dim beneficiaire = cv.VITALE.cbenef(1), benec = cv.benec, contrat = TransCAM_Library.structures_publiques_sts.wcontratcompm
+        Dim cc = sfse.facfse.ident.cc, datfse = sfse.facfse.ident.datfse
+        Try
+            TransCAM_Library.vbcartevitale.chargerconstcompunquarante()
+            sfse.facfse.ident.cc.modegestion = 1
+            sfse.facfse.ident.datfse = #6/15/2025#
+            cv.benec = 1
+            cv.VITALE.cbenef(1).nbdonneescomp = 0
+            cv.VITALE.cbenef(1).nbpermutuelle = 2
+            cv.VITALE.cbenef(1).perdmut = {Nothing, New SSVBloc With {.Type = 108, .Fields = {"202401010000", "202412310000"}, .FieldsCount = 2},
+                                           New SSVBloc With {.Type = 108, .Fields = {"202501010000", "202512310000"}, .FieldsCount = 2}}
+            cv.VITALE.cbenef(1).nbmutuelle = 1
+            cv.VITALE.cbenef(1).mutuelle = {Nothing, New SSVBloc With {.Type = 107, .Fields = {"11111111", "NNNNNNNN", "01", "", "", ""}, .FieldsCount = 6}}
+
+            Using saisie As New TransCAM.frmcompmanuel()
+                saisie.Show()
+                saisie.Text2.Text = "1234"
+                saisie.Text5.Text = "02"
+                saisie.cmdOK.PerformClick()
+            End Using
+
+            Assert.Equal({"00001234", "OOOOOOOO", "02"}, cv.VITALE.cbenef(1).mutuelle(1).Fields.Take(3).ToArray())
+        Finally
+            cv.VITALE.cbenef(1) = beneficiaire : cv.benec = benec : TransCAM_Library.structures_publiques_sts.wcontratcompm = contrat
+            sfse.facfse.ident.cc = cc : sfse.facfse.ident.datfse = datfse
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 End Class
