@@ -225,7 +225,7 @@ Partial Module vbcartevitale
             ''DETERMINE LES PERIODE DE DROITS
             'saux2 = PERIODE DE DROITS
             saux2 = VITALE_NOMBRE_PERIODES_DROITS_AMO + (2 * Val(VITALE.benef(indicebenef).Fields(VITALE_NOMBRE_PERIODES_DROITS_AMO))) + 1 + 1
-            For hk = saux2 To saux2 + (2 * saux)
+            For hk = saux2 To saux2 + (2 * saux) - 2 Step 2
 
                 idbenef = VITALE.benef(indicebenef).Fields(hk)
                 'si nous sommes concerné
