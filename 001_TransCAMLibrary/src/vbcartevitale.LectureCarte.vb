@@ -119,7 +119,7 @@ Partial Module vbcartevitale
             ' Select Case tests cases in order. 65313 and 99999 must stay above this catch-all, or
             ' they would be reported as SESAM-Vitale errors with a retry.
             Case Is > 65280
-                MsgBox("Erreur interne aux services SESAM-vitale", MsgBoxStyle.OkOnly) : resultat = 2
+                If MsgBox("Erreur interne aux services SESAM-vitale", MsgBoxStyle.OkCancel) <> MsgBoxResult.Cancel Then resultat = 2 Else resultat = 1
             Case Else 'autres erreurs
                 ' Str puts a leading space before a positive number.
                 If MsgBox("Erreur " & Str(code), MsgBoxStyle.OkCancel) <> MsgBoxResult.Cancel Then resultat = 2 Else resultat = 1

@@ -160,11 +160,19 @@ Partial Module vbcartevitale
                 MsgBox("Cette carte contient à la fois des périodes de droits mutuelle et des périodes de droits AMC : il est impossible de l'utiliser.", MsgBoxStyle.OkOnly)
                 iret = 1
             Case 61695
-                MsgBox("Message lecteur de cartes incohérent" & vbLf & vbCr & "Eteignez le lecteur puis mettez-le sous tension, et attendez le message ATTENTE ORDRE")
-                iret = 2
+                retabort = MsgBox("Message lecteur de cartes incohérent" & vbLf & vbCr & "Eteignez le lecteur puis mettez-le sous tension, et attendez le message ATTENTE ORDRE", vbOKCancel)
+                If retabort <> vbCancel Then
+                    iret = 2
+                Else
+                    iret = 1
+                End If
             Case 61697
-                MsgBox("Le lecteur n'est pas installé correctement")
-                iret = 2
+                retabort = MsgBox("Le lecteur n'est pas installé correctement", vbOKCancel)
+                If retabort <> vbCancel Then
+                    iret = 2
+                Else
+                    iret = 1
+                End If
             Case 63504
                 'B2
                 MsgBox("Bloc ne contenant aucun champ dans la zone de mémoire en entrée" & vbLf & vbCr)
@@ -186,8 +194,12 @@ Partial Module vbcartevitale
             ' Select Case takes the first matching branch, so this catch-all must stay after 65313
             ' and 99999, which are also above 65280; 65280 itself has its own branch above.
             Case Is > 65280
-                MsgBox("Erreur interne aux services SESAM-vitale")
-                iret = 2
+                retabort = MsgBox("Erreur interne aux services SESAM-vitale", vbOKCancel)
+                If retabort <> vbCancel Then
+                    iret = 2
+                Else
+                    iret = 1
+                End If
             Case Else
                 ' Str puts a leading space before a positive number.
                 retabort = MsgBox("Erreur " & Str(code), vbOKCancel)
@@ -228,7 +240,7 @@ Partial Module vbcartevitale
         enlecturevit = True
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-        If encoursagrement Then
+        If encoursagrement AndAlso IsDate(Formsoin.datefds.Text) Then
             datelec = CDate(Formsoin.datefds.Text)
         Else
             datelec = Now
