@@ -234,6 +234,7 @@ Public Module Wanadoo
 				UpgradeSupport.DAODBEngine_definst.CommitTrans()
 				' On ferme le RecordSet ; on a bien mis à jour tous les Messages et les Lots concernés par cet envoi
 				EnvLotMessageFSE.Close()
+				EnvLotMessageFSE = Nothing
 				' FIN DES ENREGISTREMENTS D'UN COUPLE BAL/FICHIER.
 			End If
 			EnvLot.MoveNext()
@@ -260,6 +261,7 @@ EnvoisErr:
 		' Only the pair in progress is undone. Pairs already committed in earlier iterations stay
 		' marked as sent.
 		UpgradeSupport.DAODBEngine_definst.Rollback()
+		If Not EnvLotMessageFSE Is Nothing Then EnvLotMessageFSE.Close()
 		EnvLot.Close()
 		
 		'DSA002
@@ -482,6 +484,7 @@ EnvoisErr:
 										MsgBox("Transmission annulée par l'utilisateur.", MsgBoxStyle.Exclamation, "TransCAM")
 									End If
 									ResultatTransec = "Transmission annulée par l'utilisateur."
+									RS.Close()
 									ResultatTransecInt = False
 									System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 									TransEcrireResultat()
@@ -492,6 +495,7 @@ EnvoisErr:
 									ResultatTransec = "Erreur rencontrée dans WANADOOinit : " & CStr(retour)
 									' LOG
 									Log("Erreur rencontrée dans WANADOOinit : " & CStr(retour))
+									RS.Close()
 									ResultatTransecInt = 0
 									System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
 									TransEcrireResultat()
@@ -513,6 +517,7 @@ EnvoisErr:
 						TransEcrireResultat()
 						' LOG
 						Log("Erreur de connexion, login=" & RecupRSSid(logincourant))
+						RS.Close()
 						WANADOOTransferts = 0
 						Exit Function
 					End If
@@ -542,6 +547,7 @@ EnvoisErr:
 							
 							' LOG
 							Log("Erreur d'envoi des fichiers : no de cps = " & logincourant)
+							RS.Close()
 							
 							'DSA002
 							WANADOOTransferts = 0
@@ -566,6 +572,7 @@ EnvoisErr:
 						
 						' LOG
 						Log("Erreur de réception des fichiers : no de cps = " & logincourant)
+						RS.Close()
 						
 						'DSA002
 						WANADOOTransferts = 0
@@ -597,6 +604,7 @@ EnvoisErr:
 			End If
 			RS.MoveNext()
 		Loop 
+		RS.Close()
 		
 		'DSA006
 		If erreur_connexionRSS Then

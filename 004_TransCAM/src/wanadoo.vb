@@ -188,6 +188,8 @@ Module Wanadoo
                     System.Windows.Forms.Cursor.Current = vbnormal
 
                     TransEcrireResultat()
+                    LOTFSE.Close()
+                    LOT.Close()
                     WANADOOEnvoyerFichiers = 0
                     Exit Function
                 End If
@@ -222,6 +224,7 @@ Module Wanadoo
 
                 DAODBEngine_definst.CommitTrans()
                 LOTFSE.Close()
+                LOTFSE = Nothing
             End If
             LOT.MoveNext()
 
@@ -234,6 +237,7 @@ Module Wanadoo
         ResultatTransecInt = vbTrue
         TransEcrireResultat()
 
+        LOT.Close()
         ' vbTrue is -1, the value the caller checks with CShort(True).
         WANADOOEnvoyerFichiers = vbTrue
         Exit Function
@@ -247,6 +251,8 @@ BASE__bugNumeroLot:
         Log(msg)
         System.Windows.Forms.Cursor.Current = vbnormal
         DAODBEngine_definst.Rollback()
+        If Not LOTFSE Is Nothing Then LOTFSE.Close()
+        LOT.Close()
         WANADOOEnvoyerFichiers = vbFalse
         Exit Function
     End Function
@@ -348,9 +354,9 @@ BASE__bugNumeroLot:
         ' A nonzero situationcourante (the default is 1) limits the run to the practitioner of the
         ' current card; 0 takes every practitioner.
         If (GetPrivateProfileint("ParamEnv", "situationcourante", 1, tcecini) <> 0) Then
-            royal_mydossier = bdd.OpenRecordset("select * from praticien where idps = " & vbcartecps.identtableprat & " and noidentfac <> null and cleidentfac <> null")
+            royal_mydossier = bdd.OpenRecordset("select * from praticien where idps = " & vbcartecps.identtableprat & " and noidentfac is not null and cleidentfac is not null")
         Else
-            royal_mydossier = bdd.OpenRecordset("select * from praticien where noidentfac <> null and cleidentfac <> null")
+            royal_mydossier = bdd.OpenRecordset("select * from praticien where noidentfac is not null and cleidentfac is not null")
         End If
 
         While Not royal_mydossier.EOF
@@ -363,6 +369,8 @@ BASE__bugNumeroLot:
             If IsDBNull(royal_mydossier.Fields("noidentnat").Value) Then
                 MsgBox("Enregistrement PRATICIEN non valide (Champ noidentnat invalide)" & Chr(13) & Chr(10) & "Télétransmission IMPOSSIBLE" & Chr(13) & Chr(10) & "Contactez le support technique TransCAM", MsgBoxStyle.Critical, "TransCAM")
                 ResultatTransec = "Enregistrement PRATICIEN non valide (Champ noidentnat invalide), télétransmission IMPOSSIBLE : contactez le support technique TransCAM"
+                If (connecte) Then passtossy = FISISV_WANADOOclose()
+                royal_mydossier.Close()
                 ResultatTransecInt = vbFalse
                 System.Windows.Forms.Cursor.Current = vbnormal
                 TransEcrireResultat()
@@ -399,6 +407,7 @@ BASE__bugNumeroLot:
                                         MsgBox("Transmission annulée par l'utilisateur.", MsgBoxStyle.Exclamation, "TransCAM")
                                     End If
                                     ResultatTransec = "Transmission annulée par l'utilisateur."
+                                    royal_mydossier.Close()
                                     ResultatTransecInt = vbFalse
                                     System.Windows.Forms.Cursor.Current = vbnormal
                                     TransEcrireResultat()
@@ -408,6 +417,7 @@ BASE__bugNumeroLot:
                                 Case Else
                                     ResultatTransec = "Erreur rencontrée dans WANADOOinit : " & passtossy
                                     Log("Erreur rencontrée dans WANADOOinit : " & passtossy)
+                                    royal_mydossier.Close()
                                     ResultatTransecInt = vbFalse
                                     System.Windows.Forms.Cursor.Current = vbnormal
                                     TransEcrireResultat()
@@ -423,6 +433,7 @@ BASE__bugNumeroLot:
                             System.Windows.Forms.Cursor.Current = vbnormal
                             TransEcrireResultat()
                             Log("Erreur de connexion, login=" & RecupRSSid(idfacreel))
+                            royal_mydossier.Close()
                             WANADOOTransferts = vbFalse
                             Exit Function
                         End If
@@ -443,6 +454,7 @@ BASE__bugNumeroLot:
                                 System.Windows.Forms.Cursor.Current = vbnormal
                                 TransEcrireResultat()
                                 Log("Erreur d'envoi des fichiers : no de cps = " & idfacreel)
+                                royal_mydossier.Close()
 
                                 WANADOOTransferts = vbFalse
                                 passtossy = FISISV_WANADOOlogout()
@@ -462,6 +474,7 @@ BASE__bugNumeroLot:
                             System.Windows.Forms.Cursor.Current = vbnormal
                             TransEcrireResultat()
                             Log("Erreur de réception des fichiers : no de cps = " & idfacreel)
+                            royal_mydossier.Close()
 
                             WANADOOTransferts = vbFalse
                             passtossy = FISISV_WANADOOlogout()
@@ -492,6 +505,7 @@ BASE__bugNumeroLot:
 
             royal_mydossier.MoveNext()
         End While
+        royal_mydossier.Close()
         If (connecte) Then
             passtossy = FISISV_WANADOOclose()
         End If
