@@ -465,13 +465,13 @@ Public Module Interface_entree_cps
         ' Telephone and mail are not in the database. They live in fisisv32.ini under a section
         ' made of "0", noIdentFact and cleIdentFact; for example "12345678" and "9" give section
         ' "0123456789".
-        Dim sss As String = "0" & infos.noIdentFact & infos.cleIdentFact
+        Dim sectionPraticien As String = "0" & infos.noIdentFact & infos.cleIdentFact
         ' GetPrivateProfileString returns the number of characters copied, so Left trims the
         ' 255-character buffer to the actual value. A missing key gives 0 and thus "".
-        v_lng = GetPrivateProfileString(sss, "telephone", "", tb.Value, 255, "fisisv32.ini")
+        v_lng = GetPrivateProfileString(sectionPraticien, "telephone", "", tb.Value, 255, "fisisv32.ini")
         infos.telephone = Left(tb.Value, v_lng)
 
-        v_lng = GetPrivateProfileString(sss, "mail", "", tb.Value, 255, "fisisv32.ini")
+        v_lng = GetPrivateProfileString(sectionPraticien, "mail", "", tb.Value, 255, "fisisv32.ini")
         infos.mail = Left(tb.Value, v_lng)
 
         rs.Close()
@@ -488,9 +488,9 @@ Public Module Interface_entree_cps
     ''' </summary>
     Public Sub maj_praticien_complete(indexPraticien As Integer, options As optionsPraticien)
 
-        Dim sss As String = "0" & options.noIdentFact & options.cleIdentFact
-        WritePrivateProfileString(sss, "telephone", options.telephone, "fisisv32.ini")
-        WritePrivateProfileString(sss, "mail", options.mail, "fisisv32.ini")
+        Dim sectionPraticien As String = "0" & options.noIdentFact & options.cleIdentFact
+        WritePrivateProfileString(sectionPraticien, "telephone", options.telephone, "fisisv32.ini")
+        WritePrivateProfileString(sectionPraticien, "mail", options.mail, "fisisv32.ini")
 
         Dim wdynapp As DAO.Recordset
         If pratinouveau Then
@@ -880,7 +880,7 @@ Public Module Interface_entree_cps
 
         Dim v_lng As Integer
         Dim d As New Microsoft.VisualBasic.Compatibility.VB6.FixedLengthString(255)
-        Dim sss As String = ""
+        Dim dateLecteur As String = ""
         If Trim(codePinEntree) = "" Then
             codepin = vbNullChar
         Else
@@ -921,13 +921,13 @@ Public Module Interface_entree_cps
                 enlecturecps = 0
                 If v_lng <> 0 Then
                     FISISV_LireDateLecteur(G_resVitale, d.Value, 255)
-                    sss = Trim(d.Value)
+                    dateLecteur = Trim(d.Value)
                     interface_entree_generale_librairie.Log("Erreur retournée par lire carte CPS 2e fois sur saisie code pin : " & Trim(Str(v_lng)))
-                    ' sss is laid out as year in characters 1-4, month in 5-6, day in 7-8, hours
+                    ' dateLecteur is laid out as year in characters 1-4, month in 5-6, day in 7-8, hours
                     ' in 9-10 and minutes in 11-12. It is rebuilt here as day/month/year
                     ' hours:minutes.
-                    interface_entree_generale_librairie.Log("Date et heure du lecteur : " & Mid(sss, 7, 2) & "/" & Mid(sss, 5, 2) & "/" & Mid(sss, 1, 4) & " " &
-                                Mid(sss, 9, 2) & ":" & Mid(sss, 11, 2))
+                    interface_entree_generale_librairie.Log("Date et heure du lecteur : " & Mid(dateLecteur, 7, 2) & "/" & Mid(dateLecteur, 5, 2) & "/" & Mid(dateLecteur, 1, 4) & " " &
+                                Mid(dateLecteur, 9, 2) & ":" & Mid(dateLecteur, 11, 2))
                 Else
                     accesAdr.lireCartePS(G_resCPS, G_resVitale, codepin)
                 End If
@@ -950,17 +950,17 @@ Public Module Interface_entree_cps
                 Return False
             Case &HF004 ' carte non lue
 
-                ' This case is reached only when the retry also returned &HF004, so sss holds the
+                ' This case is reached only when the retry also returned &HF004, so dateLecteur holds the
                 ' reader date read just above. The dates are shown only when the reader date
                 ' differs from the computer date.
-                If VB6.Format(Now, "dd/mm/yyyy") = Mid(sss, 7, 2) & "/" & Mid(sss, 5, 2) & "/" & Mid(sss, 1, 4) Then
+                If VB6.Format(Now, "dd/mm/yyyy") = Mid(dateLecteur, 7, 2) & "/" & Mid(dateLecteur, 5, 2) & "/" & Mid(dateLecteur, 1, 4) Then
                     MsgBox("Votre carte semble inutilisable." & vbLf & vbCr & "Vérifiez le sens de la carte ainsi que sa validité " &
                                     "avant de continuer." & vbCrLf &
                            "Vérifiez également la date de votre lecteur SESAM-Vitale.")
                 Else
                     MsgBox("Votre carte semble inutilisable." & vbLf & vbCr & "Vérifiez le sens de la carte ainsi que sa validité " &
                            "avant de continuer." & vbCrLf &
-                           "Vérifiez également la date de votre lecteur SESAM-Vitale : " & Mid(sss, 7, 2) & "/" & Mid(sss, 5, 2) & "/" & Mid(sss, 1, 4) & vbCrLf &
+                           "Vérifiez également la date de votre lecteur SESAM-Vitale : " & Mid(dateLecteur, 7, 2) & "/" & Mid(dateLecteur, 5, 2) & "/" & Mid(dateLecteur, 1, 4) & vbCrLf &
                            "Date du jour de l'ordinateur : " & VB6.Format(Now, "dd/mm/yyyy"))
                 End If
                 codepinOK = False
