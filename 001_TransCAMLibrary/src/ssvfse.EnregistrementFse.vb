@@ -23,7 +23,7 @@ Partial Public Module ssvfse
         Dim nofic As Integer
         Dim il As Object
         Dim dep, lon As Object
-        Dim pppp, ppp As String
+        Dim tamponmessage, dossierrecu As String
 
         If Strfse.facfse.ident.avecAdr Then
             ' An ADR query older than one day is no longer used: both ADR flags are dropped and
@@ -227,15 +227,15 @@ resesayeFSE:
                         dep = GetPrivateProfileString("options", "cheminsauvegarderecu", My.Application.Info.DirectoryPath & "\factures\", nomrecu, 250, tcecini)
                         ' dep is the length actually read, at most 250 into a 255-character
                         ' buffer. A trailing backslash is added so the file name can be appended.
-                        ppp = VB.Left(nomrecu, dep)
-                        If VB.Right(ppp, 1) <> "\" Then
-                            ppp = ppp & "\"
+                        dossierrecu = VB.Left(nomrecu, dep)
+                        If VB.Right(dossierrecu, 1) <> "\" Then
+                            dossierrecu = dossierrecu & "\"
                         End If
-                        If (Dir(My.Application.Info.DirectoryPath & "\recu.rtf") <> "") And (Dir(ppp, FileAttribute.Directory) <> "") Then
+                        If (Dir(My.Application.Info.DirectoryPath & "\recu.rtf") <> "") And (Dir(dossierrecu, FileAttribute.Directory) <> "") Then
                             ' The sheet number is padded to six digits, so sheet 42 becomes
                             ' fse000042.rtf. The copy is skipped if recu.rtf or the target folder
                             ' is missing.
-                            FileCopy(My.Application.Info.DirectoryPath & "\recu.rtf", ppp & "fse" & VB6.Format(Strfse.facfse.ident.nofse(indicefse), "000000") & ".rtf")
+                            FileCopy(My.Application.Info.DirectoryPath & "\recu.rtf", dossierrecu & "fse" & VB6.Format(Strfse.facfse.ident.nofse(indicefse), "000000") & ".rtf")
                         End If
                     End If
                 End If
@@ -260,16 +260,16 @@ resesayeFSE:
         pMontantEnregistreCB = montantPaye ' doit etre renseigne seulement au moment du passage du RC
 
         If GetPrivateProfileint("options", "opapfse", 0, tcecini) Then
-            pppp = Space(255)
+            tamponmessage = Space(255)
             ' The default reminder to return the VITALE card is used only when a reader is present
             ' and the sheet is valid.
             If Not pasdelecteur And Strfse.facfse.ident.fsevalid = "O" Then
-                dep = GetPrivateProfileString("general", "messagefin", "Vous pouvez rendre la carte VITALE à votre patient.", pppp, 250, tcecini)
+                dep = GetPrivateProfileString("general", "messagefin", "Vous pouvez rendre la carte VITALE à votre patient.", tamponmessage, 250, tcecini)
             Else
-                dep = GetPrivateProfileString("general", "messagefin", "", pppp, 250, tcecini)
+                dep = GetPrivateProfileString("general", "messagefin", "", tamponmessage, 250, tcecini)
             End If
             If dep > 0 Then
-                lon = Left(pppp, dep)
+                lon = Left(tamponmessage, dep)
             Else
                 lon = ""
             End If
