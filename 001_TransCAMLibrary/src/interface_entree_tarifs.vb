@@ -604,19 +604,19 @@ Public Module interface_entree_tarifs
         Dim s As Integer
         ' At most 254 characters fit in the read buffer, so a longer stored list is cut before the
         ' new act is appended, and the shortened list is written back.
-        Dim sostr As String = Space(255)
-        Dim mlstr As String
-        Dim vlstr As String = "general"
-        Dim zlstr As String = "actesNGAPModifies"
-        Dim xlstr As String = ""
-        s = GetPrivateProfileString(vlstr, zlstr, xlstr, sostr, 255, tcecini)
-        mlstr = Trim(Left(sostr, s))
+        Dim tampon As String = Space(255)
+        Dim listeActes As String
+        Dim sectionIni As String = "general"
+        Dim cleIni As String = "actesNGAPModifies"
+        Dim valeurDefaut As String = ""
+        s = GetPrivateProfileString(sectionIni, cleIni, valeurDefaut, tampon, 255, tcecini)
+        listeActes = Trim(Left(tampon, s))
         ' No leading comma is added when the list is empty or the key is missing.
-        If mlstr.Length > 0 Then
-            mlstr += ","
+        If listeActes.Length > 0 Then
+            listeActes += ","
         End If
-        mlstr = mlstr & acte
-        s = WritePrivateProfileString(vlstr, zlstr, mlstr, tcecini)
+        listeActes = listeActes & acte
+        s = WritePrivateProfileString(sectionIni, cleIni, listeActes, tcecini)
 
     End Sub
 
