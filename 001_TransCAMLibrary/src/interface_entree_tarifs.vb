@@ -608,8 +608,7 @@ Public Module interface_entree_tarifs
         Dim listeActes As String
         Dim sectionIni As String = "general"
         Dim cleIni As String = "actesNGAPModifies"
-        Dim valeurDefaut As String = ""
-        s = GetPrivateProfileString(sectionIni, cleIni, valeurDefaut, tampon, 255, tcecini)
+        s = GetPrivateProfileString(sectionIni, cleIni, "", tampon, 255, tcecini)
         listeActes = Trim(Left(tampon, s))
         ' No leading comma is added when the list is empty or the key is missing.
         If listeActes.Length > 0 Then
