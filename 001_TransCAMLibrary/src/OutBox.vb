@@ -902,8 +902,7 @@ err_ppositionbouton:
             rsListeLot.FindFirst("env_code = " + Format(Val(Listelot.Rows(e.RowIndex).Cells(0).Value), "0"))
             signfse = New SignFSE
             ' The fields are set before ShowDialog loads the form; its Load ticks Ckfs1 in this
-            ' mode. (Showing it first and hiding it again left it disabled by its own ShowDialog
-            ' under Mono.)
+            ' mode.
             signfse.ModeRechercheLot = 1
             signfse.cNoLot.Text = rsListeLot.Fields("ENV_CODE").Value
             signfse.cDateFSE.Text = ""
