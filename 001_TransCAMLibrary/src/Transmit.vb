@@ -168,7 +168,6 @@ erreur_dir:
         Dim user As String
         Dim pwd As String
         Dim passif As Short
-        Dim nomiqamsg As String
 
         section = "ParamEnv"
         seq = "premierlancement140"
