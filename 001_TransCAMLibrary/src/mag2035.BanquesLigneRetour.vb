@@ -259,9 +259,9 @@ Partial Module mag2035
             End Select
 
             If ligne.type = "E" Then
-                typmnt = CInt(2)
+                typmnt = 2
             Else
-                typmnt = CInt(1)
+                typmnt = 1
             End If
 
             doss2 = ligne.patient & " " & ligne.prenom
