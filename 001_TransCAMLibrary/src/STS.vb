@@ -45,9 +45,9 @@ Public Module STS
 
     Public Function STS_Tarification(ByRef AssistanceUniquement As Boolean, ByRef MotifAppel As String,
                                      ByRef nopresta As Integer, ByRef AvecEcranAssistance As Boolean) As Short
-        Dim indice As Integer, warningmcu As String
+        Dim indice As Integer, tarif_standard As String
         Dim bloc As String
-        Dim var3 As Integer, taux_da As String, taux_dm As String
+        Dim codeRetour As Integer, taux_da As String, taux_dm As String
         Dim p As New GroupeSV
         Dim temp As Boolean
         Dim Param1 As Boolean
@@ -119,13 +119,13 @@ Public Module STS
             indfsessv = -1
             ReDim fsessv(0)
 
-            var3 = FISISV_STS_CommencerZoneEntree()
+            codeRetour = FISISV_STS_CommencerZoneEntree()
 
             ' Bloc 10 : identification CPS
             If bloc1cps.FieldsCount > 0 Then
                 p.SupprimerChamps()
                 p.Buffer = SSVBloc2Buffer(bloc1cps)
-                var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+                codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
                 STS_ConserverEntree(p)
 
             End If
@@ -134,7 +134,7 @@ Public Module STS
             If situcps(situec).FieldsCount > 0 Then
                 p.SupprimerChamps()
                 p.Buffer = SSVBloc2Buffer(situcps(situec))
-                var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+                codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
                 STS_ConserverEntree(p)
             End If
 
@@ -144,7 +144,7 @@ Public Module STS
                 p.Buffer = SSVBloc2Buffer(VITALE.assure)
                 p(3) = Trim(p(3))
 
-                var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+                codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
                 STS_ConserverEntree(p)
             End If
 
@@ -153,28 +153,28 @@ Public Module STS
             If (VITALE.assure.FieldsCount > 0) And ((VITALE_NO_BLOC_ASSURE = 40 And Not lecteurunquarante) Or (VITALE_NO_BLOC_ASSURE = 4)) Then
                 p.SupprimerChamps()
                 p.Buffer = SSVBloc2Buffer(assurecomp131)
-                var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+                codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
                 STS_ConserverEntree(p)
             End If
 
             If VITALE.amofamille.FieldsCount > 0 Then
                 p.SupprimerChamps()
                 p.Buffer = SSVBloc2Buffer(VITALE.amofamille)
-                var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+                codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
                 STS_ConserverEntree(p)
             End If
 
             If VITALE.accidenttravail.FieldsCount > 0 Then
                 p.SupprimerChamps()
                 p.Buffer = SSVBloc2Buffer(VITALE.accidenttravail)
-                var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+                codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
                 STS_ConserverEntree(p)
             End If
             ' Bloc 40 : second beneficiaire
             If VITALE.benef(benec).FieldsCount > 0 Then
                 p.SupprimerChamps()
                 p.Buffer = SSVBloc2Buffer(VITALE.benef(benec))
-                var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+                codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
                 STS_ConserverEntree(p)
             End If
 
@@ -184,7 +184,7 @@ Public Module STS
                 If VITALE.cbenef(benec).perdamo(indice).FieldsCount > 0 Then
                     p.SupprimerChamps()
                     p.Buffer = SSVBloc2Buffer(VITALE.cbenef(benec).perdamo(indice))
-                    var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+                    codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
                     STS_ConserverEntree(p)
                 End If
             Next
@@ -194,7 +194,7 @@ Public Module STS
                 If VITALE.cbenef(benec).percc(indice).FieldsCount > 0 Then
                     p.SupprimerChamps()
                     p.Buffer = SSVBloc2Buffer(VITALE.cbenef(benec).percc(indice))
-                    var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+                    codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
                     STS_ConserverEntree(p)
                 End If
             Next
@@ -204,7 +204,7 @@ Public Module STS
                 If VITALE.cbenef(benec).mutuelle(indice).FieldsCount > 0 Then
                     p.SupprimerChamps()
                     p.Buffer = SSVBloc2Buffer(VITALE.cbenef(benec).mutuelle(indice))
-                    var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+                    codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
                     STS_ConserverEntree(p)
                 End If
             Next
@@ -214,7 +214,7 @@ Public Module STS
                 If VITALE.cbenef(benec).donneescomp(indice).FieldsCount > 0 Then
                     p.SupprimerChamps()
                     p.Buffer = SSVBloc2Buffer(VITALE.cbenef(benec).donneescomp(indice))
-                    var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+                    codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
                     STS_ConserverEntree(p)
                 End If
             Next
@@ -223,7 +223,7 @@ Public Module STS
                 If VITALE.cbenef(benec).perdmut(indice).FieldsCount > 0 Then
                     p.SupprimerChamps()
                     p.Buffer = SSVBloc2Buffer(VITALE.cbenef(benec).perdmut(indice))
-                    var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+                    codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
                     STS_ConserverEntree(p)
                 End If
             Next
@@ -231,7 +231,7 @@ Public Module STS
             If VITALE.cbenef(benec).rufcomp.FieldsCount > 0 Then
                 p.SupprimerChamps()
                 p.Buffer = SSVBloc2Buffer(VITALE.cbenef(benec).rufcomp)
-                var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+                codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
                 STS_ConserverEntree(p)
             End If
 
@@ -321,7 +321,7 @@ Public Module STS
             For indice = 0 To indfsessv
 
                 p.Buffer = SSVBloc2Buffer(fsessv(indice))
-                var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+                codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
                 STS_ConserverEntree(p)
             Next
 
@@ -330,7 +330,7 @@ Public Module STS
 
                 p.SupprimerChamps()
                 p.Buffer = SSVBloc2Buffer(Configuration1)
-                var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+                codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
                 STS_ConserverEntree(p)
             End If
 
@@ -340,7 +340,7 @@ Public Module STS
             ' Formatted to at least three digits, so 7 goes out as "007". VB6.Format pads but
             ' never truncates longer values.
             p.AjouterChamp(VB6.Format(CaisseExecutant, "000"))
-            var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+            codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
             STS_ConserverEntree(p)
 
             ' Bloc 3700 : Options de Tiers Payant
@@ -362,7 +362,7 @@ Public Module STS
             Else
                 p.AjouterChamp("N")
             End If
-            var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+            codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
             STS_ConserverEntree(p)
 
             ' Bloc 3730 : PMSS
@@ -372,7 +372,7 @@ Public Module STS
             bloc = LireParametre(bdd, "PMSS", "")
             If Len(bloc) = 0 Then bloc = DEFAUT_PMSS
             p.AjouterChamp(bloc)
-            var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+            codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
             STS_ConserverEntree(p)
 
             ' Bloc 3740 : Taux DA, DM, CS, MPC, MCS, MCC
@@ -390,28 +390,28 @@ Public Module STS
             p.AjouterChamp(taux_dm)
 
             ' Tarifs standard
-            warningmcu = LireParametre(bdd, "VAL_CS", LireTarifStandard("CS", DEFAUT_CS))
-            If warningmcu <> "" Then warningmcu = VB6.Format(warningmcu, "0000000")
-            p.AjouterChamp(warningmcu)
-            warningmcu = LireParametre(bdd, "VAL_MPC", LireTarifStandard("MPC", DEFAUT_MPC))
-            If warningmcu <> "" Then warningmcu = VB6.Format(warningmcu, "0000000")
-            p.AjouterChamp(warningmcu)
-            warningmcu = LireParametre(bdd, "VAL_MCS", LireTarifStandard("MCS", DEFAUT_MCS))
-            If warningmcu <> "" Then warningmcu = VB6.Format(warningmcu, "0000000")
-            p.AjouterChamp(warningmcu)
-            warningmcu = LireParametre(bdd, "VAL_MCC", DEFAUT_MCC)
-            If warningmcu <> "" Then warningmcu = VB6.Format(warningmcu, "0000000")
-            p.AjouterChamp(warningmcu)
-            warningmcu = LireParametre(bdd, "VAL_MPC_HM", DEFAUT_MPC_HM)
-            If warningmcu <> "" Then warningmcu = VB6.Format(warningmcu, "0000000")
-            p.AjouterChamp(warningmcu)
-            warningmcu = LireParametre(bdd, "VAL_MCS_HM", DEFAUT_MCS_HM)
-            If warningmcu <> "" Then warningmcu = VB6.Format(warningmcu, "0000000")
-            p.AjouterChamp(warningmcu)
-            warningmcu = LireParametre(bdd, "VAL_MCC_HM", DEFAUT_MCC_HM)
-            If warningmcu <> "" Then warningmcu = VB6.Format(warningmcu, "0000000")
-            p.AjouterChamp(warningmcu)
-            var3 = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
+            tarif_standard = LireParametre(bdd, "VAL_CS", LireTarifStandard("CS", DEFAUT_CS))
+            If tarif_standard <> "" Then tarif_standard = VB6.Format(tarif_standard, "0000000")
+            p.AjouterChamp(tarif_standard)
+            tarif_standard = LireParametre(bdd, "VAL_MPC", LireTarifStandard("MPC", DEFAUT_MPC))
+            If tarif_standard <> "" Then tarif_standard = VB6.Format(tarif_standard, "0000000")
+            p.AjouterChamp(tarif_standard)
+            tarif_standard = LireParametre(bdd, "VAL_MCS", LireTarifStandard("MCS", DEFAUT_MCS))
+            If tarif_standard <> "" Then tarif_standard = VB6.Format(tarif_standard, "0000000")
+            p.AjouterChamp(tarif_standard)
+            tarif_standard = LireParametre(bdd, "VAL_MCC", DEFAUT_MCC)
+            If tarif_standard <> "" Then tarif_standard = VB6.Format(tarif_standard, "0000000")
+            p.AjouterChamp(tarif_standard)
+            tarif_standard = LireParametre(bdd, "VAL_MPC_HM", DEFAUT_MPC_HM)
+            If tarif_standard <> "" Then tarif_standard = VB6.Format(tarif_standard, "0000000")
+            p.AjouterChamp(tarif_standard)
+            tarif_standard = LireParametre(bdd, "VAL_MCS_HM", DEFAUT_MCS_HM)
+            If tarif_standard <> "" Then tarif_standard = VB6.Format(tarif_standard, "0000000")
+            p.AjouterChamp(tarif_standard)
+            tarif_standard = LireParametre(bdd, "VAL_MCC_HM", DEFAUT_MCC_HM)
+            If tarif_standard <> "" Then tarif_standard = VB6.Format(tarif_standard, "0000000")
+            p.AjouterChamp(tarif_standard)
+            codeRetour = FISISV_STS_CompleterZoneEntree(p.Buffer, p.Taillebuffer)
             STS_ConserverEntree(p)
 
             ' With the FORCAGE_DEBUG switch set in the ini file, the motif can be changed by
@@ -434,23 +434,23 @@ Public Module STS
             End If
 
             If AssistanceUniquement Then
-                var3 = FISISV_STS_Assistance(MotifAppel, nopresta)
-                Call TrapSSVError(var3, 0, "STS_Assistance")
+                codeRetour = FISISV_STS_Assistance(MotifAppel, nopresta)
+                Call TrapSSVError(codeRetour, 0, "STS_Assistance")
             Else
-                var3 = FISISV_STS_Tarification(MotifAppel)
-                Call TrapSSVError(var3, 0, "STS_Tarification")
+                codeRetour = FISISV_STS_Tarification(MotifAppel)
+                Call TrapSSVError(codeRetour, 0, "STS_Tarification")
             End If
 
 
             ' 0 means the call succeeded. Results are read by increasing index until -4, which
             ' marks the end and is not stored. Each read gets a fresh 10000-character buffer.
-            If var3 = 0 Then
+            If codeRetour = 0 Then
                 indice = 0
                 Do
                     bloc = New String(" "c, 10000)
-                    var3 = FISISV_RecupStruct(indice, bloc, 10000)
+                    codeRetour = FISISV_RecupStruct(indice, bloc, 10000)
                     indice = indice + 1
-                    If (var3 <> -4) Then
+                    If (codeRetour <> -4) Then
                         STS_NbResultats = STS_NbResultats + 1
                         ReDim Preserve STS_Resultats(STS_NbResultats)
                         STS_Resultats(STS_NbResultats) = SSVBuffer2Bloc(bloc)
@@ -478,7 +478,7 @@ Public Module STS
                             End If
                         End If
                     End If
-                Loop Until var3 = -4
+                Loop Until codeRetour = -4
 
             Else
                 STS_AjouterDiagnostic("9TC3", Fisisv32.SSV_LibelleDerniereErreur, "")
