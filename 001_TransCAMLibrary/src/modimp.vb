@@ -492,8 +492,7 @@ Public Module modimp
         ' If either query is empty (no header, or no FSE row with SFSE_SIGNEE false), it stops
         ' here before anything is printed.
         If rsdes.EOF Or rsfse.EOF Then
-            Dim msgboffibench0 As MsgBoxResult
-            msgboffibench0 = MsgBox("La feuille de soins N° " & innumfse & " n'a pas été stockée ou n'est pas signée.", MsgBoxStyle.Exclamation, "Copie d'une feuille de soins")
+            MsgBox("La feuille de soins N° " & innumfse & " n'a pas été stockée ou n'est pas signée.", MsgBoxStyle.Exclamation, "Copie d'une feuille de soins")
             rsdes.Close()
             rsfse.Close()
             reimpression_en_cours = False
