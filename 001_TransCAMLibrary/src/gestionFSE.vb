@@ -490,24 +490,24 @@ Public Class gestionFSE
 	End Sub
 
 	Private Sub gestionFSE_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
-		Dim tt As String
+		Dim valeurini As String
 		Dim i As Integer
 		' Bounds are saved only in the normal state, so minimised or maximised sizes are not
 		' stored.
 		If Me.WindowState = FormWindowState.Normal Then
-			tt = Trim(Str(Me.Width))
-			WritePrivateProfileString("gestionfse", "widthn", tt, tcecini)
-			tt = Trim(Str(Me.Height))
-			WritePrivateProfileString("gestionfse", "heightn", tt, tcecini)
-			tt = Trim(Str(Me.Top))
-			WritePrivateProfileString("gestionfse", "topn", tt, tcecini)
-			tt = Trim(Str(Me.Left))
-			WritePrivateProfileString("gestionfse", "leftn", tt, tcecini)
+			valeurini = Trim(Str(Me.Width))
+			WritePrivateProfileString("gestionfse", "widthn", valeurini, tcecini)
+			valeurini = Trim(Str(Me.Height))
+			WritePrivateProfileString("gestionfse", "heightn", valeurini, tcecini)
+			valeurini = Trim(Str(Me.Top))
+			WritePrivateProfileString("gestionfse", "topn", valeurini, tcecini)
+			valeurini = Trim(Str(Me.Left))
+			WritePrivateProfileString("gestionfse", "leftn", valeurini, tcecini)
 		End If
 		' Saves the widths of columns 0 to 11, so the grid must have at least 12 columns.
 		For i = 0 To 11
-			tt = Trim(Str(Listefs.Columns(i).Width))
-			WritePrivateProfileString("gestionfse", "col" & Trim(Str(i)) & "widthn", tt, tcecini)
+			valeurini = Trim(Str(Listefs.Columns(i).Width))
+			WritePrivateProfileString("gestionfse", "col" & Trim(Str(i)) & "widthn", valeurini, tcecini)
 		Next i
 		' Closes the extended search window, which is kept alive between loads.
 		If Not instanceGestionFSE_Etendu Is Nothing Then

@@ -300,7 +300,7 @@ err_edit_rtf:
         Dim nopc As String
         Dim filelast As String
         Dim i As Integer
-        Dim bb As String
+        Dim imprimante As String
 
         Dim idn As New FixedLengthString(30000)
 
@@ -363,8 +363,8 @@ err_edit_rtf:
         ' The printer named under printerrecu is passed only when it exactly matches an installed
         ' printer; otherwise Arguments stays empty.
         For i = 0 To Drawing.Printing.PrinterSettings.InstalledPrinters.Count - 1
-            bb = Drawing.Printing.PrinterSettings.InstalledPrinters.Item(i)
-            If filelast = bb Then
+            imprimante = Drawing.Printing.PrinterSettings.InstalledPrinters.Item(i)
+            If filelast = imprimante Then
                 pinfo.Arguments = """" & filelast & """"
                 Exit For
             End If
