@@ -57,7 +57,6 @@ Partial Public Module Transmit
     End Function
 
     Function TransCreeBAL(ByVal bal As String)
-        Dim aa As String
         On Error GoTo erreur_dir
 
         ' Si le chemin fourni par TransGetBALPath contient un dernier "\" (ce qui est souvent le cas)
