@@ -263,7 +263,7 @@ Public Class TLB_IxraNix
         ' value, so a NULL column never replaces it.
         datecourante = DateZeroSiNull(rh.Fields("datecre"))
         If datecourante > DernièreModificationDossier Then
-            DernièreModificationDossier = CDate(datecourante)
+            DernièreModificationDossier = datecourante
         End If
         datecourante = DateZeroSiNull(rh.Fields("datemaj"))
         If datecourante > DernièreModificationDossier Then
