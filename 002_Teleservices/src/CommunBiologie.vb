@@ -260,8 +260,8 @@ Module CommunBiologie
                 If position3 < position2 Then
                     ' Keeps the text before "[" when the "[...]" part contains no "/" after the
                     ' "[" or has one inside the brackets. Left takes position characters,
-                    ' everything before "[". Example: "Glucose
-                    ' [Masse/Volume]" has "[" at 8, so Left(..., 8) trimmed gives "Glucose".
+                    ' everything before "[". Example: "Glucose [Masse/Volume]" has "[" at 8,
+                    ' so Left(..., 8) trimmed gives "Glucose".
                     retour = Trim(Left(libelleOrigine, position))
                 Else
                     ' A "/" found only after "]" gives an empty label.

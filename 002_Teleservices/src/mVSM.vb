@@ -1523,8 +1523,7 @@ Public Module mVSM
     ''' <summary>
     ''' These two counters persist across pages. positionVSM is the index of the next section to
     ''' print, from 0 to 9, or -1 while the ongoing pathologies are resumed. positionVSMInterne
-    ''' counts the items of the current section already
-    ''' passed.
+    ''' counts the items of the current section already passed.
     ''' </summary>
     Private positionVSM As Integer = 0
     Private positionVSMInterne = 0
