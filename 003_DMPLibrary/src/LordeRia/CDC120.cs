@@ -622,7 +622,7 @@ namespace LordeRia
                     //on alloue un buffer d'entree
                     pData_FluxIn[0] = Marshal.AllocHGlobal(tempdataIn.Length);//on alloue
                     Marshal.Copy(tempdataIn, 0, pData_FluxIn[0], tempdataIn.Length);//Copie des donnees
-                    if (Convert.ToInt32(DeclareCS32.GetPrivateProfileInt("Options", "AffichageBlocsLot", 0, structures_publiques_generales.fisisv32ini)) != 0)
+                    if (DeclareCS32.GetPrivateProfileInt("Options", "AffichageBlocsLot", 0, structures_publiques_generales.fisisv32ini) != 0)
                     {
                         for (uint j = 0; j < tailleFlux[0];)
                         {
@@ -1507,7 +1507,7 @@ namespace LordeRia
             Databloc block;
             int ret;
             uint i = 0;
-            ret = Convert.ToInt32(DeclareCS32.GetPrivateProfileInt("Options", "AffichageBlocsFSE", 0, structures_publiques_generales.fisisv32ini));
+            ret = DeclareCS32.GetPrivateProfileInt("Options", "AffichageBlocsFSE", 0, structures_publiques_generales.fisisv32ini);
             while (i < tailleDataIn)
             {
                 block = new Databloc(pZDataIn, (int)i);

@@ -135,15 +135,15 @@ namespace LordeRia
             ftmp_DefZip = new FileStream(OutFile, FileMode.Create, FileAccess.Write);
             //on alloue un buffer de 5M
             Length = 5242880 * Marshal.SizeOf(typeof(byte));
-            Out = Marshal.AllocHGlobal(Convert.ToInt32(Length));
+            Out = Marshal.AllocHGlobal(Length);
             int BufLen = Length;
-            Length = Convert.ToInt32(gzread(_ptrfic, Out, BufLen));
+            Length = gzread(_ptrfic, Out, BufLen);
             while (Length != 0)
             {
                 byte[] outByteArray = new byte[Length - 1 + 1];
-                Marshal.Copy(Out, outByteArray, 0, Convert.ToInt32(Length));
-                ftmp_DefZip.Write(outByteArray, 0, Convert.ToInt32(Length));
-                Length = Convert.ToInt32(gzread(_ptrfic, Out, BufLen));
+                Marshal.Copy(Out, outByteArray, 0, Length);
+                ftmp_DefZip.Write(outByteArray, 0, Length);
+                Length = gzread(_ptrfic, Out, BufLen);
             }
             ftmp_DefZip.Close();
             gzclose(_ptrfic);
