@@ -596,8 +596,7 @@ namespace DMPLibrary.Tools
                 if (dateTest > DateTime.Now)
                 {
                     // conversion date de naissance cassée
-                    DateTime dateNaissConv = dateTest.AddYears(-100);
-                    return dateNaissConv;
+                    return dateTest.AddYears(-100);
                 }
                 else
                     return dateTest;
