@@ -2042,10 +2042,10 @@ namespace DMPLibrary.Tools
             string retour = "";
             foreach (XmlNode textOrOrgNode in organizerNode.ChildNodes)
             {
-                string tst = chargeTexteAvecReference(textOrOrgNode);
-                if (tst.Length > 0)
+                string texte = chargeTexteAvecReference(textOrOrgNode);
+                if (texte.Length > 0)
                 {
-                    retour = tst;
+                    retour = texte;
                 }
             }
             return retour;
@@ -2066,10 +2066,10 @@ namespace DMPLibrary.Tools
                 }
                 else if (actionSubNode.LocalName == "text" || actionSubNode.LocalName == "originalText")
                 {
-                    string tst = chargeTexteAvecReference(actionSubNode);
-                    if (tst.Length > 0)
+                    string texte = chargeTexteAvecReference(actionSubNode);
+                    if (texte.Length > 0)
                     {
-                        commentaires = tst;
+                        commentaires = texte;
                     }
                 }
 
