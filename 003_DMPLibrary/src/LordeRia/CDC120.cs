@@ -261,8 +261,7 @@ namespace LordeRia
         /// </summary>
         public static byte[] getBytesFromString(string pBuffer)
         {
-            byte[] pBufferBy = pBuffer.ToCharArray().Select(b => (byte)b).ToArray();
-            return pBufferBy;
+            return pBuffer.ToCharArray().Select(b => (byte)b).ToArray();
         }
 
         //{------------------------------------------------------------------------------}

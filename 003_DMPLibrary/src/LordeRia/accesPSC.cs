@@ -270,8 +270,7 @@ namespace LordeRia
             request.Content = new StringContent(jsonData, Encoding.UTF8, "application/json");
             // Uses the shared client. This throws if no sign-in or logout has created it.
             var response = await client.SendAsync(request);
-            string ret = await response.Content.ReadAsStringAsync();
-            return ret;
+            return await response.Content.ReadAsStringAsync();
         }
 
        public static string getClientId(string nationalId, string test="")
