@@ -187,11 +187,11 @@ namespace LordeRia
             string strtemp = "";
 
             if (lBuf <= 0)
-                return (Tools.TrapFISISVError(-1));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.INVALID_BUFFER_SIZE));
 
             // -4 is passed to TrapFISISVError when no block exists at lIndex. Otherwise the
             // block's type number is returned.
-            long typenum = -4;
+            long typenum = (int)Fisisv.RET.INVALIDSTRUCTINDEX;
             string pBuf2;
             int j;
             block = Fisisv.GetStruct((int)lIndex);
@@ -205,7 +205,7 @@ namespace LordeRia
                 // "000005<#F>AB<#F>C<#F>", which is 6+4+2+4+1+4 = 21 characters, so lBuf must be
                 // at least 21.
                 if (lBuf < 6)
-                    return (Tools.TrapFISISVError(-2));
+                    return (Tools.TrapFISISVError((int)Fisisv.RET.BUFFER_TOO_SMALL));
                 pBuf = "";
                 pBuf = string.Format("{0:000000}", block.GetNumType());
                 pBuf2 = pBuf;
@@ -218,7 +218,7 @@ namespace LordeRia
                     // is never returned as success.
                     charcount2 = charcount + strtemp.Length + ("<#F>").Length;
                     if (charcount2 > lBuf)
-                        return (Tools.TrapFISISVError(-2));
+                        return (Tools.TrapFISISVError((int)Fisisv.RET.BUFFER_TOO_SMALL));
                     pBuf = pBuf + "<#F>";
                     pBuf = pBuf + strtemp;
                     pBuf2 = pBuf2 + "<#F>";
@@ -229,7 +229,7 @@ namespace LordeRia
                 // 6+4 = 10 characters.
                 charcount2 = charcount + ("<#F>").Length;
                 if (charcount2 > lBuf)
-                    return (Tools.TrapFISISVError(-2));
+                    return (Tools.TrapFISISVError((int)Fisisv.RET.BUFFER_TOO_SMALL));
                 pBuf = pBuf + "<#F>";
                 pBuf2 = pBuf2 + "<#F>";
                 charcount = charcount2;
@@ -381,14 +381,14 @@ namespace LordeRia
 
             fse = Fisisv.GetFse();
             if (fse == null)
-                return (Tools.TrapFISISVError(-5));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BADSEQUENCE));
 
             if (string.IsNullOrEmpty(pGroupeFSE))
-                return (Tools.TrapFISISVError(-7));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCT));
             // Anything shorter than the six-digit type plus one "<#F>" separator cannot hold a
             // block, so it is refused with -7.
             if (pGroupeFSE.Length < (6 + "<#F>".Length))
-                return (Tools.TrapFISISVError(-7));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCT));
             // The string is turned into ANSI bytes and widened back to one char per byte, so the
             // block parser sees byte values.
             block = Tools.PRIVE_SSVBuffer2Databloc(new string(Encoding.Default.GetBytes(pGroupeFSE).Select(b => (char)b).ToArray()), lBufLen);
@@ -396,7 +396,7 @@ namespace LordeRia
             if (block == null)
             {
                 block = null;
-                return (Tools.TrapFISISVError(-6));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCTTYPE));
             }
             block.DebugDisplay("Bloc ajouté à la FSE", false);
             fse.AddGroup(block);
@@ -418,19 +418,19 @@ namespace LordeRia
 
             fse = Fisisv.GetFse();
             if (fse == null)
-                return (Tools.TrapFISISVError(-5));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BADSEQUENCE));
 
             if (pGroupeFSE == null)
-                return (Tools.TrapFISISVError(-7));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCT));
             if (pGroupeFSE.Length < (6 + "<#F>".Length))
-                return (Tools.TrapFISISVError(-7));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCT));
             block = Tools.PRIVE_SSVBuffer2Databloc(new string(pGroupeFSE.Select(b => (char)b).ToArray()), lBufLen);
 
             // A block that cannot be parsed, or whose type parses as 0, is refused with -6.
             if (block == null || block.GetNumType() == 0)
             {
                 block = null;
-                return (Tools.TrapFISISVError(-6));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCTTYPE));
             }
             block.DebugDisplay("Bloc ajouté à la FSE", false);
             fse.AddGroup(block);
@@ -452,12 +452,12 @@ namespace LordeRia
 
             lot = Fisisv.GetLot();
             if (lot == null)
-                return (Tools.TrapFISISVError(-5));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BADSEQUENCE));
 
             if (pStructLot == null)
-                return (Tools.TrapFISISVError(-7));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCT));
             if (pStructLot.Length < (6 + "<#F>".Length))
-                return (Tools.TrapFISISVError(-7));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCT));
             // The byte overload of PRIVE_SSVBuffer2Databloc is used, so no code-page conversion
             // happens here.
             block = Tools.PRIVE_SSVBuffer2Databloc(pStructLot, lBufLen);
@@ -479,7 +479,7 @@ namespace LordeRia
                 (typestruct != 86) &&
                 (typestruct != 160))
             {
-                return (Tools.TrapFISISVError(-6));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCTTYPE));
             }
             block.DebugDisplay("Bloc ajouté au lot", false);
 
@@ -495,12 +495,12 @@ namespace LordeRia
 
             lot = Fisisv.GetLot();
             if (lot == null)
-                return (Tools.TrapFISISVError(-5));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BADSEQUENCE));
 
             if (string.IsNullOrEmpty(pStructLot))
-                return (Tools.TrapFISISVError(-7));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCT));
             if (pStructLot.Length < (6 + "<#F>".Length))
-                return (Tools.TrapFISISVError(-7));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCT));
             block = Tools.PRIVE_SSVBuffer2Databloc(new string(Encoding.Default.GetBytes(pStructLot).Select(b => (char)b).ToArray()), lBufLen);
             long typestruct;
             if (block == null) { typestruct = 0; } else { typestruct = block.GetNumType(); }
@@ -519,7 +519,7 @@ namespace LordeRia
                 (typestruct != 86) &&
                 (typestruct != 160))
             {
-                return (Tools.TrapFISISVError(-6));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCTTYPE));
             }
             block.DebugDisplay("Bloc ajouté au lot", false);
 
@@ -568,7 +568,7 @@ namespace LordeRia
             string AssuAmoDataIn = "";
             lot = Fisisv.GetLot();
             if (lot == null)
-                return (Tools.TrapFISISVError(-5));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BADSEQUENCE));
             nbblocs = lot.GetStructsCount();
             for (i = 0; i < nbblocs; i++)
             {
@@ -1178,7 +1178,7 @@ namespace LordeRia
             string pDataIn = "";
             lot = Fisisv.GetLot();
             if (lot == null)
-                return (Tools.TrapFISISVError(-5));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BADSEQUENCE));
             nbblocs = lot.GetStructsCount();
             for (i = 0; i < nbblocs; i++)
             {
@@ -1286,16 +1286,16 @@ namespace LordeRia
 
             // Null, empty or too-short input is refused with -7, before any block is parsed.
             if (string.IsNullOrEmpty(pBuffer30))
-                return (Tools.TrapFISISVError(-7));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCT));
             if (pBuffer30.Length < (6 + "<#F>".Length))
-                return (Tools.TrapFISISVError(-7));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCT));
 
             Databloc block;
             string tmpStr = "";
             tailleFlux[0] = 0;
             block = Tools.PRIVE_SSVBuffer2Databloc(pBuffer30, lBuf30Len);
             if (block == null)
-                return (Tools.TrapFISISVError(-6));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCTTYPE));
             tailleFlux[0] += block.GetBlocLen();
             tmpStr += block.GetCalculatedBloc();
 
@@ -1404,9 +1404,9 @@ namespace LordeRia
             // All three blocks are required. Any missing or short one gives -7 before the library
             // is called.
             if (string.IsNullOrEmpty(pBuffer10) || string.IsNullOrEmpty(pBuffer12) || string.IsNullOrEmpty(pBuffer14))
-                return (Tools.TrapFISISVError(-7));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCT));
             if ((pBuffer10.Length < (6 + "<#F>".Length)) || (pBuffer12.Length < (6 + "<#F>".Length)) || (pBuffer14.Length < (6 + "<#F>".Length)))
-                return (Tools.TrapFISISVError(-7));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCT));
 
             string pDataIn = "";
             tailleDataIn = 0;
@@ -1414,17 +1414,17 @@ namespace LordeRia
             // tailleDataIn.
             block = Tools.PRIVE_SSVBuffer2Databloc(pBuffer10, lBuf10Len);
             if (block == null)
-                return (Tools.TrapFISISVError(-6));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCTTYPE));
             tailleDataIn += block.GetBlocLen();
             pDataIn += block.GetCalculatedBloc();
             block = Tools.PRIVE_SSVBuffer2Databloc(pBuffer12, lBuf12Len);
             if (block == null)
-                return (Tools.TrapFISISVError(-6));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCTTYPE));
             tailleDataIn += block.GetBlocLen();
             pDataIn += block.GetCalculatedBloc();
             block = Tools.PRIVE_SSVBuffer2Databloc(pBuffer14, lBuf14Len);
             if (block == null)
-                return (Tools.TrapFISISVError(-6));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCTTYPE));
             tailleDataIn += block.GetBlocLen();
             pDataIn += block.GetCalculatedBloc();
             if (FISISV_SSV.TrapSSVError(0) == 0)
@@ -1485,7 +1485,7 @@ namespace LordeRia
             tailleDataIn = 0;
             fse = Fisisv.GetFse();
             if (fse == null)
-                return (Tools.TrapFISISVError(-5));
+                return (Tools.TrapFISISVError((int)Fisisv.RET.BADSEQUENCE));
             int i;
             Databloc block;
             int nombloc = fse.GetGroupsCount();

@@ -144,7 +144,7 @@ namespace LordeRia
             DatablocArray blocs = Fisisv.GetEntreeTLA();
             if (blocs == null)
             {
-                return Tools.TrapFISISVError(-5);
+                return Tools.TrapFISISVError((int)Fisisv.RET.BADSEQUENCE);
             }
 
             string entreeTLA = blocs.GetBloc();
@@ -216,7 +216,7 @@ namespace LordeRia
             DatablocArray blocs = Fisisv.GetEntreeTLA();
             if (blocs == null)
             {
-                return Tools.TrapFISISVError(-5);
+                return Tools.TrapFISISVError((int)Fisisv.RET.BADSEQUENCE);
             }
             string entreeTLA = blocs.GetBloc();
 
@@ -309,7 +309,7 @@ namespace LordeRia
             DatablocArray blocs = Fisisv.GetEntreeTLA();
             if (blocs == null)
             {
-                return Tools.TrapFISISVError(-5);
+                return Tools.TrapFISISVError((int)Fisisv.RET.BADSEQUENCE);
             }
 
             byte[] entreeTLA = blocs.GetBloc().ToCharArray().Select(b => (byte)b).ToArray();
@@ -354,18 +354,18 @@ namespace LordeRia
             blocArray = Fisisv.GetEntreeTLA();
             if (blocArray == null)
             {
-                return Tools.TrapFISISVError(-5);
+                return Tools.TrapFISISVError((int)Fisisv.RET.BADSEQUENCE);
             }
 
             // contrôle des paramètres d'entrée
             if (string.IsNullOrEmpty(pGroupe))
             {
-                return Tools.TrapFISISVError(-7);
+                return Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCT);
             }
 
             if (pGroupe.Length < 6 + "<#F>".Length)
             {
-                return Tools.TrapFISISVError(-7);
+                return Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCT);
             }
 
             Databloc aBloc;
@@ -376,7 +376,7 @@ namespace LordeRia
             if (aBloc == null || aBloc.GetNumType() == 0)
             {
                 aBloc = null;
-                return Tools.TrapFISISVError(-6);
+                return Tools.TrapFISISVError((int)Fisisv.RET.BAD_STRUCTTYPE);
             }
 
             aBloc.DebugDisplay("Bloc ajouté à la zone d'entrée TLA", false);
