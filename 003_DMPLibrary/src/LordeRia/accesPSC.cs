@@ -403,9 +403,7 @@ namespace LordeRia
             string jsonData = JsonSerializer.Serialize(data);
             request.Content = new StringContent(jsonData, Encoding.UTF8, "application/json");
             var response = await client.SendAsync(request);
-            string ret = await response.Content.ReadAsStringAsync();
-
-            return ret;
+            return await response.Content.ReadAsStringAsync();
         }
 
         public static async Task RunAt(DateTime targetTime, Action action)
@@ -542,9 +540,7 @@ namespace LordeRia
             string jsonData = JsonSerializer.Serialize(data);
             request.Content = new StringContent(jsonData, Encoding.UTF8, "application/json");
             var response = await client.SendAsync(request);
-            string ret = await response.Content.ReadAsStringAsync();
-
-            return ret;
+            return await response.Content.ReadAsStringAsync();
         }
 
 
@@ -583,9 +579,7 @@ namespace LordeRia
             string jsonData = JsonSerializer.Serialize(data);
             request.Content = new StringContent(jsonData, Encoding.UTF8, "application/json");
             var response = await client.SendAsync(request);
-            string ret = await response.Content.ReadAsStringAsync();
-
-            return ret;
+            return await response.Content.ReadAsStringAsync();
         }
 
         public static bool AppelServeurPSC(string cheminServeur, string test = "")

@@ -43,9 +43,7 @@ namespace DMPLibrary.SoapService
 
             // Only the client's own credentials are used for this call, because the inspector
             // above is never added to the endpoint behaviors.
-            PatientCertificationResponse reponse = service.IdentityCertification(patientNirOD, dateNaiss, rangNaiss, patientNirIndividu);
-
-            return reponse;
+            return service.IdentityCertification(patientNirOD, dateNaiss, rangNaiss, patientNirIndividu);
         }
 
     }
