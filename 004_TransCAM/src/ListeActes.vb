@@ -108,11 +108,11 @@ Friend Class ListeActes
         ' A scrollable recordset is needed because the second pass rewinds it with MoveFirst.
         snapLignes = CCAM_db.OpenRecordset(requete, DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
 
-        Dim idXX As Integer
+        Dim indexLignePAV As Integer
 
-        Dim nxx As Integer
-        idXX = -1
-        nxx = 0
+        Dim indexLigne As Integer
+        indexLignePAV = -1
+        indexLigne = 0
 
         If snapLignes.EOF Then
             CommonServices.Log("Pas de CCAM_Saisieligne idSaisie = " & idSaisie)
@@ -120,13 +120,13 @@ Friend Class ListeActes
         Do While Not snapLignes.EOF
             Dim acteCCAM As String = CType(snapLignes.Fields("acte").Value, String)
             If acteCCAM = "PAV" Then
-                idXX = nxx
+                indexLignePAV = indexLigne
             End If
-            nxx = nxx + 1
+            indexLigne = indexLigne + 1
             snapLignes.MoveNext()
         Loop
 
-        nxx = 0
+        indexLigne = 0
         montRemb = 0.0
 
         'Récupération depuis la base[CCAM_Saisie]
@@ -229,7 +229,7 @@ Friend Class ListeActes
                         End If
                         montRemb = montRemb + (prixApresModificateurs * coef)
 
-                        nxx = nxx + 1
+                        indexLigne = indexLigne + 1
 
                         snapLignes.MoveNext()
                     Loop
