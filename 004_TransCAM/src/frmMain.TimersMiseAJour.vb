@@ -519,9 +519,7 @@ erreur:
                 If CDate(maCorrespondance.finPeriode) < Date.Now Then
                     mnuAssistance.Image = My.Resources.assistancePetitRouge
                 Else
-                    Dim toto As TimeSpan
-                    toto = CDate(maCorrespondance.finPeriode).Subtract(Date.Now)
-                    If toto.TotalDays <= 30 Then
+                    If CDate(maCorrespondance.finPeriode).Subtract(Date.Now).TotalDays <= 30 Then
                         mnuAssistance.Image = My.Resources.assistancePetitOrange
                     Else
                         mnuAssistance.Image = My.Resources.assistancePetitVert
