@@ -97,7 +97,7 @@ Friend Class frmimptab
 	End Sub
 	
 	Private Sub frmimptab_FormClosed(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-		Dim truc As Integer
+		Dim retour As Integer
 		Dim chaine As String
 		' Bounds are saved only in the normal state, so a maximized or minimized size never
 		' overwrites the last normal one.
@@ -105,28 +105,28 @@ Friend Class frmimptab
 			' Str puts a leading space before positive numbers. Trim removes it before the value
 			' is written to the file.
 			chaine = Trim(Str(VB6.PixelsToTwipsX(Me.Width)))
-			truc = WritePrivateProfileString("imptab", "width", chaine, tcecini)
+			retour = WritePrivateProfileString("imptab", "width", chaine, tcecini)
 			chaine = Trim(Str(VB6.PixelsToTwipsY(Me.Height)))
-			truc = WritePrivateProfileString("imptab", "height", chaine, tcecini)
+			retour = WritePrivateProfileString("imptab", "height", chaine, tcecini)
 			chaine = Trim(Str(VB6.PixelsToTwipsY(Me.Top)))
-			truc = WritePrivateProfileString("imptab", "top", chaine, tcecini)
+			retour = WritePrivateProfileString("imptab", "top", chaine, tcecini)
 			chaine = Trim(Str(VB6.PixelsToTwipsX(Me.Left)))
-			truc = WritePrivateProfileString("imptab", "left", chaine, tcecini)
+			retour = WritePrivateProfileString("imptab", "left", chaine, tcecini)
 			chaine = Trim(Str(VB6.PixelsToTwipsX(ListView1.Columns.Item(0).Width)))
 			' The keys end with Me.Tag, so each mode keeps its own column widths.
-			truc = WritePrivateProfileString("imptab", "col1width" & Me.Tag, chaine, tcecini)
+			retour = WritePrivateProfileString("imptab", "col1width" & Me.Tag, chaine, tcecini)
 			chaine = Trim(Str(VB6.PixelsToTwipsX(ListView1.Columns.Item(1).Width)))
-			truc = WritePrivateProfileString("imptab", "col2width" & Me.Tag, chaine, tcecini)
+			retour = WritePrivateProfileString("imptab", "col2width" & Me.Tag, chaine, tcecini)
 			chaine = Trim(Str(VB6.PixelsToTwipsX(ListView1.Columns.Item(2).Width)))
-			truc = WritePrivateProfileString("imptab", "col3width" & Me.Tag, chaine, tcecini)
+			retour = WritePrivateProfileString("imptab", "col3width" & Me.Tag, chaine, tcecini)
 			chaine = Trim(Str(VB6.PixelsToTwipsX(ListView1.Columns.Item(3).Width)))
-			truc = WritePrivateProfileString("imptab", "col4width" & Me.Tag, chaine, tcecini)
+			retour = WritePrivateProfileString("imptab", "col4width" & Me.Tag, chaine, tcecini)
 			chaine = Trim(Str(VB6.PixelsToTwipsX(ListView1.Columns.Item(4).Width)))
-			truc = WritePrivateProfileString("imptab", "col5width" & Me.Tag, chaine, tcecini)
+			retour = WritePrivateProfileString("imptab", "col5width" & Me.Tag, chaine, tcecini)
 			chaine = Trim(Str(VB6.PixelsToTwipsX(ListView1.Columns.Item(5).Width)))
-			truc = WritePrivateProfileString("imptab", "col6width" & Me.Tag, chaine, tcecini)
+			retour = WritePrivateProfileString("imptab", "col6width" & Me.Tag, chaine, tcecini)
 			chaine = Trim(Str(VB6.PixelsToTwipsX(ListView1.Columns.Item(6).Width)))
-			truc = WritePrivateProfileString("imptab", "col7width" & Me.Tag, chaine, tcecini)
+			retour = WritePrivateProfileString("imptab", "col7width" & Me.Tag, chaine, tcecini)
 		End If
 	End Sub
 	
