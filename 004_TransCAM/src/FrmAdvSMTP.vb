@@ -39,21 +39,21 @@ Friend Class FrmAdvSMTP
 	''' is missing; ENVID and NOTIFY start unchecked.
 	''' </summary>
 	Private Sub FrmAdvSMTP_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-		Dim bidon As Integer
-		bidon = GetPrivateProfileInt("Internet", "ENVID", 0, fisisv32ini)
-		If bidon = 0 Then
+		Dim valeur As Integer
+		valeur = GetPrivateProfileInt("Internet", "ENVID", 0, fisisv32ini)
+		If valeur = 0 Then
 			CheckENVID.CheckState = System.Windows.Forms.CheckState.Unchecked
 		Else
 			CheckENVID.CheckState = System.Windows.Forms.CheckState.Checked
 		End If
-		bidon = GetPrivateProfileInt("Internet", "NOTIFY", 0, fisisv32ini)
-		If bidon = 0 Then
+		valeur = GetPrivateProfileInt("Internet", "NOTIFY", 0, fisisv32ini)
+		If valeur = 0 Then
 			CheckNOTIFY.CheckState = System.Windows.Forms.CheckState.Unchecked
 		Else
 			CheckNOTIFY.CheckState = System.Windows.Forms.CheckState.Checked
 		End If
-		bidon = GetPrivateProfileInt("Internet", "EHLO", 1, fisisv32ini)
-		If bidon = 0 Then
+		valeur = GetPrivateProfileInt("Internet", "EHLO", 1, fisisv32ini)
+		If valeur = 0 Then
 			CheckEHLO.CheckState = System.Windows.Forms.CheckState.Unchecked
 		Else
 			CheckEHLO.CheckState = System.Windows.Forms.CheckState.Checked
