@@ -180,26 +180,26 @@ Partial Class frmOptions
     ''' </summary>
     Public Function RecupNbLignesSaisie(ByVal specia As String) As Short
         Dim secteur As String
-        Dim sect1, Sss As String, Rc, I As Integer
+        Dim sect1, tampon As String, Rc, I As Integer
 
-        Sss = New String(" ", 255)
+        tampon = New String(" ", 255)
         ' The [general] section of tcecini names a second INI file, "transcam.ini" by default. The
         ' specialty settings live in that second file.
-        Rc = GetPrivateProfileString("general", "transcamini", "transcam.ini", Sss, 255, tcecini)
+        Rc = GetPrivateProfileString("general", "transcamini", "transcam.ini", tampon, 255, tcecini)
         ' Rc is the number of characters copied, so Left strips the space padding of the buffer.
-        secteur = VB.Left(Sss, Rc)
+        secteur = VB.Left(tampon, Rc)
 
         ' Normalises the specialty to two digits, so " 5" becomes "05". A non-numeric specialty
         ' throws here.
         specia = CInt(Trim(specia)).ToString("00")            'ajout du 22/02/05
-        Sss = New String(" ", 255)
-        Rc = GetPrivateProfileString("specia" & specia, "specia", "", Sss, 255, secteur)
+        tampon = New String(" ", 255)
+        Rc = GetPrivateProfileString("specia" & specia, "specia", "", tampon, 255, secteur)
         ' A section "speciaNN" can redirect to another section through its "specia" key. If that
         ' key is absent, the section itself is used.
         If Rc = 0 Then
             sect1 = "specia" & specia
         Else
-            sect1 = VB.Left(Sss, Rc)
+            sect1 = VB.Left(tampon, Rc)
         End If
         I = GetPrivateProfileInt(sect1, "nbligs1", 2, secteur)
 
@@ -208,19 +208,19 @@ Partial Class frmOptions
 
     Public Sub SauveNbLignesSaisie(ByVal specia As String, ByRef nb As Short)
         Dim secteur As String
-        Dim sect1, Sss As String, Rc As Integer
+        Dim sect1, tampon As String, Rc As Integer
 
-        Sss = New String(" ", 255)
-        Rc = GetPrivateProfileString("general", "transcamini", "transcam.ini", Sss, 255, tcecini)
-        secteur = VB.Left(Sss, Rc)
+        tampon = New String(" ", 255)
+        Rc = GetPrivateProfileString("general", "transcamini", "transcam.ini", tampon, 255, tcecini)
+        secteur = VB.Left(tampon, Rc)
 
         specia = CInt(Trim(specia)).ToString("00")
-        Sss = New String(" ", 255)
-        Rc = GetPrivateProfileString("specia" & specia, "specia", "", Sss, 255, secteur)
+        tampon = New String(" ", 255)
+        Rc = GetPrivateProfileString("specia" & specia, "specia", "", tampon, 255, secteur)
         If Rc = 0 Then
             sect1 = "specia" & specia
         Else
-            sect1 = VB.Left(Sss, Rc)
+            sect1 = VB.Left(tampon, Rc)
         End If
 
         ' Clamps the count to 1..20. Because nb is ByRef, the caller also gets the clamped value.
