@@ -79,7 +79,7 @@ Friend Class FETATRECETTES
         Dim Index As Short = Command1.GetIndex(eventSender)
 
         If IsDate(Text1.text) Then
-            ' Reloading only happens in Text1_TextChanged, which needs a year from 1996 up to the
+            ' Text1_TextChanged reloads only for a year from 1996 up to the
             ' current year. For example, ">" on 31/12 of this year writes 01/01 of next year, so
             ' such a day is loaded here after the text is written.
             If Year(CDate(Text1.text)) > 1990 Then
