@@ -120,7 +120,7 @@ Partial Friend Class Formsoin
 			' Line indices run from 0 to 200, so 201 lines in all. Example: premlig = 195 and I =
 			' 5 give 201 > 200, so the move down is refused.
 			If pfds.premlig + I + 1 > 200 Then
-				MsgBox("Vous êtes sur la " & Str(CShort(201)) & " ème et dernière ligne")
+				MsgBox("Vous êtes sur la " & Str(201) & " ème et dernière ligne")
 				Exit Sub
 			End If
 			' Below the last visible row, the window scrolls by one line instead of moving focus.

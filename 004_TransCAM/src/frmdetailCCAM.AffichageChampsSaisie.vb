@@ -394,9 +394,9 @@ Partial Friend Class frmdetailCCAM
         List2.Items.Clear()
         ' After this point List2 holds only the three fixed surcharge entries, each with item data
         ' 0.
-        List2.Items.Add(New Compatibility.VB6.ListBoxItem("N - nuit", CInt("0")))
-        List2.Items.Add(New Compatibility.VB6.ListBoxItem("F - Dimanche Jour férié", CInt("0")))
-        List2.Items.Add(New Compatibility.VB6.ListBoxItem("U - Urgence", CInt("0")))
+        List2.Items.Add(New Compatibility.VB6.ListBoxItem("N - nuit", 0))
+        List2.Items.Add(New Compatibility.VB6.ListBoxItem("F - Dimanche Jour férié", 0))
+        List2.Items.Add(New Compatibility.VB6.ListBoxItem("U - Urgence", 0))
 
         ' The search lists are initialised only when the CCAM part is active.
         If bCCAM Then

@@ -56,7 +56,7 @@ Partial Friend Class frmdetailCCAM
                     ' The letter R is stored as the code 999.
                     facfse.wprest(detpremlig + Index + 1).wcodjustif = 999
                 Else
-                    facfse.wprest(detpremlig + Index + 1).wcodjustif = CShort("0")
+                    facfse.wprest(detpremlig + Index + 1).wcodjustif = 0
                     ' Any other text is stored as 0. Writing "0" back raises TextChanged again, so
                     ' the numeric branch and the recalculation run once inside this call before it
                     ' continues.
