@@ -25,7 +25,6 @@ Partial Friend Class frmOptions
         Dim res As MsgBoxResult
         Dim fichier As String
         Dim chemin As String
-        Dim ss As Boolean
 
         If Not IsNumeric(depass.Text) Then
             res = MsgBox("Entrez un montant numerique pour le dépassement", MsgBoxStyle.OkCancel)
@@ -70,8 +69,7 @@ Partial Friend Class frmOptions
 
 
         '----------Controle le numéro de la caisse-----------------------------------
-        ss = ControleCaissePraticien(nocaiss.Text)
-        If Not ss Then
+        If Not ControleCaissePraticien(nocaiss.Text) Then
             res = MsgBox("Le numéro de caisse est invalide", MsgBoxStyle.Exclamation, "TransCAM")
             Return False
         End If
