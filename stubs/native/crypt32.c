@@ -1,4 +1,4 @@
-/* Stand-in de Crypt32.dll pour TransCAM sous Mono : les deux fonctions par lesquelles 001
+/* Stand-in de Crypt32.dll pour TransCAM sous Mono : les deux fonctions par lesquelles 002
  * (CertificateUtil.IsCertificateInCrl) cherche le certificat de chiffrement de l'assureur dans la
  * liste de révocation (CRL, DER) : CryptQueryObject lit la CRL avec OpenSSL et rend un CRL_CONTEXT
  * dont le CRL_INFO liste les numéros de série révoqués (octets de poids faible en tête, comme

@@ -6,7 +6,7 @@
 #include <stdio.h>
 #include <sys/stat.h>
 
-/* La ressource du lecteur est passée ByVal dans 001, ByRef dans 004 : elle ne sert pas ici. */
+/* La ressource du lecteur, que 001 passe ByVal, ne sert pas ici. */
 int LireCompteurCarte(void *ressource_lecteur, short coupleur, int *compteur, int *presence,
                       int *tension)
 {
