@@ -14,8 +14,6 @@ Module mlogfenetre
     Public Sub logfenetre(ByRef captionfenetre As String, ByRef message As String, ByRef appliappelante As String, ByRef affichage As Boolean, ByRef validation As Boolean, ByRef inifile As String)
         Dim Retour As Integer
         Dim positiontexte As String
-        Dim ZeTaille As Rectangle
-        Dim ZeChaine As String
         If affichage Then
             ' Size and position are read from the INI file only when the window opens, not on
             ' every message.
