@@ -37,6 +37,10 @@ Friend Module MenuDeTest
                      End Sub
         surveiller()
         Using fenetre As New frmMain()
+            ' The file dialogs open in the test's folder, not in the one where the user's last dialog
+            ' was left (Mono keeps it, and a virtual folder such as Desktop:// takes no path typed in).
+            fenetre.dlgCommonDialogOpen.InitialDirectory = IO.Path.GetDirectoryName(TransCAM_Library.accesbd32.basefactu)
+            fenetre.dlgCommonDialogSave.InitialDirectory = fenetre.dlgCommonDialogOpen.InitialDirectory
             choix(fenetre)
         End Using
         fini = True
