@@ -8,7 +8,8 @@ Imports TransCAM
 Friend Module MenuDeTest
     Public Sub Choisir(choix As Action(Of frmMain), ParamArray reponses() As Action(Of Form))
         TransCAM_Library.accesbd32.base_envoi = TransCAM_Library.accesbd32.bdd
-        TransCAM_Library.structures_publiques_librairie.tcecini = IO.Path.Combine(IO.Path.GetDirectoryName(TransCAM_Library.accesbd32.basefactu), "tcsoin.ini")
+        Dim dossier = IO.Path.GetDirectoryName(TransCAM_Library.accesbd32.basefactu)
+        TransCAM_Library.structures_publiques_librairie.tcecini = IO.Path.Combine(dossier, "tcsoin.ini")
         structures_publiques_generales.tcecini = TransCAM_Library.structures_publiques_librairie.tcecini
         ' A window closed before this one may have left its last messages.
         Application.DoEvents()
@@ -39,8 +40,8 @@ Friend Module MenuDeTest
         Using fenetre As New frmMain()
             ' The file dialogs open in the test's folder, not in the one where the user's last dialog
             ' was left (Mono keeps it, and a virtual folder such as Desktop:// takes no path typed in).
-            fenetre.dlgCommonDialogOpen.InitialDirectory = IO.Path.GetDirectoryName(TransCAM_Library.accesbd32.basefactu)
-            fenetre.dlgCommonDialogSave.InitialDirectory = fenetre.dlgCommonDialogOpen.InitialDirectory
+            fenetre.dlgCommonDialogOpen.InitialDirectory = dossier
+            fenetre.dlgCommonDialogSave.InitialDirectory = dossier
             choix(fenetre)
         End Using
         fini = True
