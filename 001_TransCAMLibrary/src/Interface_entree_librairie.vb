@@ -1039,13 +1039,14 @@ fin_activerlogiciel:
 
                 Dim poursuit As Boolean = True
 
-                ' Unaccepted forcings open the choice dialog once. If they are still not
-                ' accepted, the values below are not copied into the line.
+                ' Unaccepted forcings open the choice dialog once. If they are still not accepted,
+                ' the values below are not copied into the line and the detail is refused.
                 If nForcages > 0 Then
                     If Not forcageOK() Then
                         interface_librairie.afficheChoixForcage()
                         If Not forcageOK() Then
                             poursuit = False
+                            res = 0
                         End If
                     End If
                 End If

@@ -70,6 +70,33 @@ Public Class ReferentielCcamTests
     End Sub
 
     ''' <summary>
+    ''' The detail of a line whose CCAM act the referential lacks, its forcing left unaccepted in the
+    ''' choice shown: the detail is refused, so its window stays open.
+    ''' </summary>
+    <Fact>
+    Public Sub AnUnacceptedForcingRefusesTheDetail()
+        Praticien()
+        ReDim Strfse.facfse.wprestCCAM(1)
+        LigneCCAM(1, "ABCD123")
+        Strfse.facfse.wprestCCAM(1).wmodCCAM.modAMO = {"", "", "", "", ""}
+        mControlesCCAM.InitTableauControlesDansWork(1, False)
+        structures_publiques_librairie.wmaxLignCCAM = 1
+        structures_publiques_librairie.wmaxlign = 0
+        Strfse.saisiefse(structures_publiques_librairie.indc).Initialize()
+        Dim hote As New HoteDeTest()
+        Using base As New BaseDeTest()
+            structures_publiques_librairie.tcecini = IO.Path.Combine(base.Dossier, "tcsoin.ini")
+            structures_publiques_librairie.interface_librairie = CType(hote.GetTransparentProxy(), Formsoin_interface)
+            Try
+                Assert.False(Interface_entree_librairie.validerDetail(Jour, True, "", "", New Strfse.executant, -1))
+                Assert.Contains("afficheChoixForcage", hote.Appels)
+            Finally
+                structures_publiques_librairie.interface_librairie = Nothing
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The off-practice CCAM entry's scan of a CCAM file: an act that the referential lacks, whose
     ''' price line comes with no grouping line dated before today, is listed with its label and price.
     ''' </summary>
