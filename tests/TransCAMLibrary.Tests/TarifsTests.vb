@@ -106,6 +106,20 @@ Public Class TarifsTests
     End Sub
 
     ''' <summary>
+    ''' An auxiliary's care under regime 9, at a centre of suffix 0900, for a service that table 8
+    ''' lists is refunded in full: the rate is set (status 1), with no reason and no complementary share.
+    ''' </summary>
+    <Fact>
+    Public Sub CentreSuffix0900ServiceOfTable8IsRefundedInFull()
+        Using base As New BaseDeTest()
+            accesbd32.bdd.Execute("INSERT INTO T21X (notable, presta) VALUES (8, 'AMI')")
+            Dim taux As Object = 0, tauxcom As Object = 0, just As Object = 9
+            Assert.Equal(1S, Tauremb.traitt92bis(9, "A", "00900", "", "N", #12/21/2024#, "AMI", 24, taux, tauxcom, just))
+            Assert.Equal({100, 0, 0}, {CInt(taux), CInt(tauxcom), CInt(just)})
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The surcharge of a care outside the coordinated pathway (MTM hors parcours) is, for a care
     ''' date after January 2009, 20 % of the refund base when that is below 5 euros: a base of 23
     ''' gives 4,60.
