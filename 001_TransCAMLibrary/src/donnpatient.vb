@@ -202,8 +202,8 @@ Public Module donnpatient
         ' All keys go to the temporary file, which is only moved into the target folder by the
         ' rename at the end.
         exportdonneeini(sectionini, "c_lu", VB6.Format(ind_lu, "0"), dossiertemp & fichier)
-        exportdonneeini(sectionini, "c_id_nompatronymique", tohexasigems(VITALE.benef(beneficiaire).Fields(VITALE_NOM_USUEL)), dossiertemp & fichier)
-        exportdonneeini(sectionini, "c_id_nomusuel", tohexasigems(VITALE.benef(beneficiaire).Fields(VITALE_NOM_PATRO)), dossiertemp & fichier)
+        exportdonneeini(sectionini, "c_id_nompatronymique", tohexasigems(VITALE.benef(beneficiaire).Fields(VITALE_NOM_PATRO)), dossiertemp & fichier)
+        exportdonneeini(sectionini, "c_id_nomusuel", tohexasigems(VITALE.benef(beneficiaire).Fields(VITALE_NOM_USUEL)), dossiertemp & fichier)
         exportdonneeini(sectionini, "c_id_prenomusuel", tohexasigems(VITALE.benef(beneficiaire).Fields(VITALE_PRENOM)), dossiertemp & fichier)
         exportdonneeini(sectionini, "c_id_datenaissance", cvdateaaaammjjtiret(VITALE.benef(beneficiaire).Fields(VITALE_DATE_NAISSANCE)), dossiertemp & fichier)
         exportdonneeini(sectionini, "c_id_ranggemellaire", tohexasigems(VITALE.benef(beneficiaire).Fields(VITALE_RANG_GEMELLAIRE)), dossiertemp & fichier)

@@ -263,4 +263,32 @@ Public Class CarteVitaleTests
             Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The chosen beneficiary's file for the patient-file program (exportdossiervitale): a card whose
+    ''' birth name and usual name differ writes the birth name under its key and the usual name under its own.
+    ''' </summary>
+    <Fact>
+    Public Sub TheExportedBeneficiaryFileGivesEachNameItsOwnKey()
+        Dim culture = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("fr-FR")
+        Using base As New BaseDeTest()
+            Dim hote As New HoteDeTest()
+            Try
+                Assert.True(LireCarteVitale(base, hote))
+                cv.VITALE.benef(1).Fields(cv.VITALE_NOM_USUEL) = "MARTIN"
+                Dim dossier = Path.Combine(base.Dossier, "export")
+                Directory.CreateDirectory(dossier)
+
+                donnpatient.exportdossiervitale(base.Dossier & "/", dossier & "/", "vitale.ini", 1)
+                Dim lignes = File.ReadAllLines(Directory.GetFiles(dossier).Single())
+                Assert.Contains("c_id_nompatronymique=" & donnpatient.tohexasigems("DURAND"), lignes)
+                Assert.Contains("c_id_nomusuel=" & donnpatient.tohexasigems("MARTIN"), lignes)
+            Finally
+                Environment.SetEnvironmentVariable("TRANSCAM_CARTES", Nothing)
+                lib_.interface_librairie = Nothing
+                Thread.CurrentThread.CurrentCulture = culture
+            End Try
+        End Using
+    End Sub
 End Class
