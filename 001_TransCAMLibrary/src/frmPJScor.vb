@@ -128,9 +128,10 @@ Public Class frmPJScor
 
         ListView1.Items.Add(New ListViewItem(Path.GetFileName(nomFichierComplet)))
         Dim scorPapier As Boolean = False
-        ' File names follow TYPE_timestamp.pdf or PAPIER_TYPE_timestamp.pdf. "ORDN_x.pdf" splits
-        ' into 2 parts and takes the icon from part 0. "PAPIER_ORDN_x.pdf" splits into 3 parts:
-        ' part 0 marks it as paper and part 1 gives the icon.
+        ' File names follow TYPE_timestamp.pdf or PAPIER_TYPE_timestamp.pdf, a dropped file's with
+        ' its rank after the timestamp. "ORDN_x.pdf" splits into 2 parts and takes the icon from
+        ' part 0. "PAPIER_ORDN_x.pdf" splits into 3 parts: part 0 marks it as paper and part 1
+        ' gives the icon.
         Dim typeFic As String() = Path.GetFileName(nomFichierComplet).Split("_"c)
         If typeFic.Length > 1 Then
             Dim imageIndex As Integer = getImageIndex(typeFic(0))
@@ -521,14 +522,16 @@ Public Class frmPJScor
     Public Sub AjouteFichierScorDeType(ByVal typeFic As String)
         Dim dirSCOR As String = getBalScor(_numFse, True)
         Dim dcr As Date = DateTime.Now
-        ' The name comes from the type code and a timestamp to the second. When that name already
-        ' exists, nothing is written.
+        ' The name comes from the type code and a timestamp to the second, followed for a dropped
+        ' file by its rank in the drop. When that name already exists, nothing is written.
         Dim fic1 As String = typeFic & "_" & dcr.ToString("yyyyMMddHHmmss") & ".pdf"
         Dim nomFicMoselle As String = dirSCOR & "/" & fic1
         ' Nothing means the call follows a drop, since DragDrop clears images. A list means it
         ' follows a scan, since btScanner_Click creates it.
         If images Is Nothing Then
             For Each stf As String In strFiles
+                fic1 = typeFic & "_" & dcr.ToString("yyyyMMddHHmmss") & "_" & Array.IndexOf(strFiles, stf) & ".pdf"
+                nomFicMoselle = dirSCOR & "/" & fic1
 
                 If dirSCOR.Length = 0 Then
                     Continue For

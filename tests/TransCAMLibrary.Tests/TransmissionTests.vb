@@ -82,6 +82,38 @@ Public Class TransmissionTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Two images dropped together on an invoice's attachments (frmPJScor) and given one type are
+    ''' each converted, under a name of its own, in the invoice's SCOR folder.
+    ''' </summary>
+    <Fact>
+    Public Sub FilesDroppedTogetherAreEachAttached()
+        Using base As New BaseDeTest()
+            lib_.tcecini = Path.Combine(base.Dossier, "tcsoin.ini")
+            File.WriteAllText(lib_.tcecini, "[general]" & vbCrLf & "balpath=" & Path.Combine(base.Dossier, "bal") & vbCrLf)
+            BaseDeTest.AjouterPraticien(accesbd32.bdd)
+            Dim hoteTeleservices = Teleservices.structures_publiques_generalesVB.teleservices_librairie
+            Teleservices.structures_publiques_generalesVB.teleservices_librairie = New Interface_teleservices_entree()
+            Try
+                accesbd32.bdd.Execute("INSERT INTO stockage_DES (SDES_CODE, SDES_NO_EMETTEUR, SDES_CODE_PRATICIEN, SDES_TYPE_FSE) VALUES (42, '991234567', 1, 'E')")
+                Dim images = {Path.Combine(base.Dossier, "page1.png"), Path.Combine(base.Dossier, "page2.png")}
+                For Each image In images
+                    Using bitmap As New Drawing.Bitmap(20, 20)
+                        bitmap.Save(image, Drawing.Imaging.ImageFormat.Png)
+                    End Using
+                Next
+                Using pj As New frmPJScor(42)
+                    GetType(Windows.Forms.Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pj.ListView1,
+                        {New Windows.Forms.DragEventArgs(New Windows.Forms.DataObject(Windows.Forms.DataFormats.FileDrop, images), 0, 0, 0, Windows.Forms.DragDropEffects.Copy, Windows.Forms.DragDropEffects.Copy)})
+                    pj.AjouteFichierScorDeType("ORDN")
+                End Using
+                Assert.Equal(2, Directory.GetFiles(mSCOR.getBalScor(42)).Length)
+            Finally
+                Teleservices.structures_publiques_generalesVB.teleservices_librairie = hoteTeleservices
+            End Try
+        End Using
+    End Sub
+
     ''' <summary>The report's screen on the invoice's AMO part, its object typed, sent.</summary>
     Private Shared Sub Reclamer(objet As String)
         Dim rapport As New RapportDeReclamation With {.noFse = NoFse, .partAmo = True}
