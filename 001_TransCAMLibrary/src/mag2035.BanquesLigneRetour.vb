@@ -264,7 +264,8 @@ Partial Module mag2035
                 typmnt = 1
             End If
 
-            doss2 = ligne.patient & " " & ligne.prenom
+            ' Options 1 and 3 keep the description that their case built.
+            If optionRspAg2035 <> 1 And optionRspAg2035 <> 3 Then doss2 = ligne.patient & " " & ligne.prenom
 
             comp = "0"
             modreg = "A"
