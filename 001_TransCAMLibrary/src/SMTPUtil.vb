@@ -117,7 +117,8 @@ Module SMTPUtil
     ' parametrer SMTP client
     Sub initialiserClientSMTP(smtpServeur As String, smtpPort As Integer, adrExpediteur As String, identificationSMTP As NetworkCredential, enableSSL As Boolean)
         If enableSSL = True Then
-            System.Net.ServicePointManager.ServerCertificateValidationCallback = AddressOf ValidateServerCertificate
+            ' the mail client's connections only; the others keep the default check
+            System.Net.ServicePointManager.ServerCertificateValidationCallback = Function(s, c, ch, e) If(s Is client, ValidateServerCertificate(s, c, ch, e), e = SslPolicyErrors.None)
         End If
 
         client = New System.Net.Mail.SmtpClient(smtpServeur, smtpPort)

@@ -174,9 +174,9 @@ Public Module SMTPUtil
     Public Sub initialiserClientSMTP(smtpServeur As String, smtpPort As Integer, adrExpediteur As String,
                                      identificationSMTP As System.Net.NetworkCredential,
                                      enableSSL As Boolean)
-        'Add the BypassCallback for SSL
+        'Add the BypassCallback for SSL: the mail client's connections only, the others keep the default check
         If enableSSL Then
-            ServicePointManager.ServerCertificateValidationCallback = AddressOf ValidateServerCertificate
+            ServicePointManager.ServerCertificateValidationCallback = Function(s, c, ch, e) If(s Is client, ValidateServerCertificate(s, c, ch, e), e = SslPolicyErrors.None)
         End If
 
         client = New System.Net.Mail.SmtpClient(smtpServeur, smtpPort)

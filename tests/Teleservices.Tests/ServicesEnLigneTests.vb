@@ -139,4 +139,19 @@ Public Class ServicesEnLigneTests
         Assert.StartsWith(Date.Today.ToString("yyyyMMdd"), CStr(declaration.Fields("NumDeclaration").Value))
 
     End Sub
+
+    ' The mail set up with SSL (SMTPUtil.initialiserClientSMTP) keeps its certificate check to its own
+    ' connections: an HTTPS request of the process to an MSSanté server whose certificate chain fails
+    ' keeps the default check, which refuses it.
+    <Fact>
+    Public Sub TheMailsSslCheckLeavesOtherHttpsRequestsTheDefaultCheck()
+        SMTPUtil.initialiserClientSMTP("127.0.0.1", 2525, "cabinet@exemple.fr", Nothing, True)
+        Try
+            Dim requete = Net.WebRequest.Create("https://medecin.mssante.fr/")
+            Dim certificat As New Security.Cryptography.X509Certificates.X509Certificate2(IO.Path.Combine(services.Racine, "stubs/Assureur/amo_pj.vn.cer"))
+            Assert.False(Net.ServicePointManager.ServerCertificateValidationCallback(requete, certificat, New Security.Cryptography.X509Certificates.X509Chain(), Net.Security.SslPolicyErrors.RemoteCertificateChainErrors))
+        Finally
+            Net.ServicePointManager.ServerCertificateValidationCallback = Nothing
+        End Try
+    End Sub
 End Class
