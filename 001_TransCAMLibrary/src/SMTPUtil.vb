@@ -143,13 +143,20 @@ Module SMTPUtil
             Finally
                 fs.Close()
             End Try
-        Else
+        End If
+        ' la liste locale sert jusqu'à la prochaine mise à jour qu'elle annonce ; ensuite elle est redemandée
+        ' à l'annuaire, et reste la seule si l'annuaire ne la donne pas
+        If data Is Nothing OrElse New Org.BouncyCastle.X509.X509CrlParser().ReadCrl(data).NextUpdate < Date.UtcNow Then
+            Dim dataAnnuaire As Byte()
             If structures_publiques_librairie.encoursagrement = 1 Or structures_publiques_cps.carte_de_test Then
-                data = CertificateUtil.getDataLDAP("cn=AC-FACTURATION-TEST,ou=AC-FACTURATION-TEST,ou=AC-SESAM-VITALE-TEST-2034,o=sesam-vitale,c=fr", "certificateRevocationList", "annuaire.sesam-vitale.fr")
+                dataAnnuaire = CertificateUtil.getDataLDAP("cn=AC-FACTURATION-TEST,ou=AC-FACTURATION-TEST,ou=AC-SESAM-VITALE-TEST-2034,o=sesam-vitale,c=fr", "certificateRevocationList", "annuaire.sesam-vitale.fr")
             Else
-                data = CertificateUtil.getDataLDAP("cn=AC-FACTURATION,ou=AC-FACTURATION,ou=AC-SESAM-VITALE-2034,o=sesam-vitale,c=fr", "certificateRevocationList", "annuaire.sesam-vitale.fr")
+                dataAnnuaire = CertificateUtil.getDataLDAP("cn=AC-FACTURATION,ou=AC-FACTURATION,ou=AC-SESAM-VITALE-2034,o=sesam-vitale,c=fr", "certificateRevocationList", "annuaire.sesam-vitale.fr")
             End If
-            If Not data Is Nothing Then StreamUtil.exporterDataDansFichier(data, My.Application.Info.DirectoryPath & "\crl_facturation.crl")
+            If Not dataAnnuaire Is Nothing Then
+                data = dataAnnuaire
+                StreamUtil.exporterDataDansFichier(data, My.Application.Info.DirectoryPath & "\crl_facturation.crl")
+            End If
         End If
 
         Dim ret As Boolean = CertificateUtil.IsCertificateInCrl(cert, data)

@@ -202,13 +202,18 @@ Public Module SMTPUtil
             Finally
                 f.Close()
             End Try
-        Else
+        End If
+        ' la liste locale sert jusqu'à la prochaine mise à jour qu'elle annonce ; ensuite elle est redemandée
+        ' à l'annuaire, et reste la seule si l'annuaire ne la donne pas
+        If certificateList Is Nothing OrElse New Org.BouncyCastle.X509.X509CrlParser().ReadCrl(certificateList).NextUpdate < Date.UtcNow Then
+            Dim listeAnnuaire As Byte()
             If encoursagrement = 1 Or carte_de_test Then
-                certificateList = CertificateUtil.getDataLDAP("cn=AC-FACTURATION-TEST,ou=AC-FACTURATION-TEST,ou=AC-SESAM-VITALE-TEST-2034,o=sesam-vitale,c=fr", "certificateRevocationList", "annuaire.sesam-vitale.fr")
+                listeAnnuaire = CertificateUtil.getDataLDAP("cn=AC-FACTURATION-TEST,ou=AC-FACTURATION-TEST,ou=AC-SESAM-VITALE-TEST-2034,o=sesam-vitale,c=fr", "certificateRevocationList", "annuaire.sesam-vitale.fr")
             Else
-                certificateList = CertificateUtil.getDataLDAP("cn=AC-FACTURATION,ou=AC-FACTURATION,ou=AC-SESAM-VITALE-2034,o=sesam-vitale,c=fr", "certificateRevocationList", "annuaire.sesam-vitale.fr")
+                listeAnnuaire = CertificateUtil.getDataLDAP("cn=AC-FACTURATION,ou=AC-FACTURATION,ou=AC-SESAM-VITALE-2034,o=sesam-vitale,c=fr", "certificateRevocationList", "annuaire.sesam-vitale.fr")
             End If
-            If certificateList IsNot Nothing Then
+            If listeAnnuaire IsNot Nothing Then
+                certificateList = listeAnnuaire
                 StreamUtil.ExporterDataDansFichier(certificateList, My.Application.Info.DirectoryPath & "\crl_facturation.crl")
             End If
         End If
