@@ -106,21 +106,22 @@ Friend Module CryptoUtil
         'Create AES algo
         Dim aesAlg As AesManaged = createAlgorithmAES_2()
 
-        Dim key As Byte() 'AES Key
+        Dim key As Byte() 'AES Key encrypted with the certificate public key
         Dim iv As Byte()  'AES IV
-        'Derive key and IV from certificate public key
+        'Encrypt the AES key with the certificate public key, and get the IV
         CreateKeyAndIV_From_PublicKey(aesAlg, publicKey, key, iv)
 
         'Create encryptor
-        Dim encryptor As ICryptoTransform = aesAlg.CreateEncryptor(key, iv)
+        Dim encryptor As ICryptoTransform = aesAlg.CreateEncryptor(aesAlg.Key, iv)
 
         'encrypt bytes
         Dim encryptedBytes As Byte() = EncryptBytes(data, encryptor)
 
         'cretae output
-        Dim concatenatedBytes As Byte() = New Byte(iv.Length + encryptedBytes.Length - 1) {}
-        System.Buffer.BlockCopy(iv, 0, concatenatedBytes, 0, iv.Length)
-        System.Buffer.BlockCopy(encryptedBytes, 0, concatenatedBytes, iv.Length, encryptedBytes.Length)
+        Dim concatenatedBytes As Byte() = New Byte(key.Length + iv.Length + encryptedBytes.Length - 1) {}
+        System.Buffer.BlockCopy(key, 0, concatenatedBytes, 0, key.Length)
+        System.Buffer.BlockCopy(iv, 0, concatenatedBytes, key.Length, iv.Length)
+        System.Buffer.BlockCopy(encryptedBytes, 0, concatenatedBytes, key.Length + iv.Length, encryptedBytes.Length)
 
         Return concatenatedBytes
 
