@@ -74,6 +74,26 @@ public class DmpServeurTests {
             .Where(d => d.oid == envoi.documentCDA_OID).ToList();
     }
 
+    // Without the CPS card, the workstation's software certificates open with its own password, its ini's.
+    [Fact]
+    public void TheSoftwareCertificatesOpenWithTheWorkstationsPassword() {
+        string dossier = Path.Combine(Path.GetTempPath(), "dmp-" + Guid.NewGuid().ToString("N"));
+        Directory.CreateDirectory(Path.Combine(dossier, "C:/certificats"));
+        Directory.SetCurrentDirectory(dossier);
+        CommonServices.cheminInstanceApplication = dossier;
+        byte[] p12 = new X509Certificate2(Path.Combine(sortie, "serveur.pfx"), "serveurdmp", X509KeyStorageFlags.Exportable).Export(X509ContentType.Pkcs12, "motdepasseduposte");
+        File.WriteAllBytes("C:/certificats/authentification.p12", p12);
+        File.WriteAllBytes("C:/certificats/signature.p12", p12);
+        File.WriteAllText("tcsoin.ini", "[DMP]\nmotdepassecertificats=motdepasseduposte\n");
+        string ini = structures_publiques_generales.tcecini;
+        structures_publiques_generales.tcecini = Path.Combine(dossier, "tcsoin.ini");
+        try {
+            Assert.True(new AuthentificationUtil().loadCertificates(false, true));
+        } finally {
+            structures_publiques_generales.tcecini = ini;
+        }
+    }
+
     [Fact]
     public void TheAuthorisationMakesThePractitionerTheTreatingDoctor() {
         ServeurDMP.Serveur serveur = Demarrer();

@@ -68,8 +68,10 @@ namespace DMPLibrary
                 }
                 else
                 {
-                    authCertificate = new System.Security.Cryptography.X509Certificates.X509Certificate2(@"C:/certificats/authentification.p12", "1234");
-                    signatureCertificate = new System.Security.Cryptography.X509Certificates.X509Certificate2(@"C:/certificats/signature.p12", "1234");
+                    // The software certificates' password is the workstation's own, [DMP] motdepassecertificats of the program's ini.
+                    string motDePasse = structures_publiques_generales.parametre("DMP", "motdepassecertificats", "");
+                    authCertificate = new System.Security.Cryptography.X509Certificates.X509Certificate2(@"C:/certificats/authentification.p12", motDePasse);
+                    signatureCertificate = new System.Security.Cryptography.X509Certificates.X509Certificate2(@"C:/certificats/signature.p12", motDePasse);
                 }
                 chargerInformationsMedecinDeCertificat(signatureCertificate, privilegierCPS);
             }
