@@ -147,6 +147,22 @@ public class DmpServeurTests {
         serveur.Arreter();
     }
 
+    // The document sent and read back leaves no copy in the working folder's request and reply files.
+    [Fact]
+    public void ADocumentSentAndReadBackLeavesNoCopyInTheWorkingFolder() {
+        ServeurDMP.Serveur serveur = Demarrer();
+        Assert.True(new SetAuthorization { patientIns = Ins }.launchExample(true, actionType.AJOUT, false, false));
+        Alimentation envoi = Envoi("45");
+        Assert.Equal("DMPOk", Envoyer(envoi).CodeErreur);
+        tErreursDMP err;
+        tDocumentInfos trouve = Documents(envoi, "urn:oasis:names:tc:ebxml-regrep:StatusType:Approved", out err).Single();
+        Assert.NotNull(envoi.getDocumentDMPById(trouve.oid, trouve.repositoryId));
+
+        foreach (string fichier in new[] { "requestAlimentation.xml", "requestAlimentationTotal.xml", "requestRetrieveDocumentSet.xml", "requestRetrieveDocumentSetTotal.xml", "responseRetrieveDocumentSet.xml" })
+            Assert.False(File.Exists(fichier), fichier);
+        serveur.Arreter();
+    }
+
     // The metadata update: an archived document leaves the approved ones, once only.
     [Fact]
     public void AnArchivedDocumentIsFoundAmongTheArchivedOnes() {

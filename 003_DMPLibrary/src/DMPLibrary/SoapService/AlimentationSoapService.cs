@@ -19,6 +19,11 @@ namespace DMPLibrary.SoapService
         /// assign them before calling it.
         /// </summary>
         public VihfSoapHeader[] headerNew;
+        /// <summary>
+        /// The requests and replies, whole documents of the patient, are written to the working
+        /// folder only when [DMP] tracexmlrq=1 of the program's ini asks for these traces.
+        /// </summary>
+        private static bool traces { get { return structures_publiques_generales.parametre("DMP", "tracexmlrq", "0") == "1"; } }
 
         /// <summary>
         /// Constructeur de la classe de service 
@@ -51,8 +56,8 @@ namespace DMPLibrary.SoapService
         }
 
         /// <summary>
-        /// This method builds no headers of its own. It depends on headerNew and on the static
-        /// soapHeader that exporterVersLog reads, so both must be set first.
+        /// This method builds no headers of its own. It depends on headerNew and, when traced, on
+        /// the static soapHeader that exporterVersLog reads, so both must be set first.
         /// </summary>
         public RegistryResponseType ProvideAndRegisterDocumentSetb(ProvideAndRegisterDocumentSetRequestType request)
         {
@@ -60,13 +65,16 @@ namespace DMPLibrary.SoapService
             forgeHeader._headers = headerNew;
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
 
-            var mySerializer = new XmlSerializer(typeof(ProvideAndRegisterDocumentSetRequestType));
-            using (var writer = new StreamWriter("requestAlimentation.xml"))
+            if (traces)
             {
-                mySerializer.Serialize(writer, request);
-            }
+                var mySerializer = new XmlSerializer(typeof(ProvideAndRegisterDocumentSetRequestType));
+                using (var writer = new StreamWriter("requestAlimentation.xml"))
+                {
+                    mySerializer.Serialize(writer, request);
+                }
 
-            exporterVersLog("requestAlimentationTotal.xml", request, typeof(ProvideAndRegisterDocumentSetRequestType));
+                exporterVersLog("requestAlimentationTotal.xml", request, typeof(ProvideAndRegisterDocumentSetRequestType));
+            }
 
             // Unlike the registry calls, this call does not catch exceptions, so service faults
             // reach the caller.
@@ -86,22 +94,28 @@ namespace DMPLibrary.SoapService
             forgeHeader._headers = createNewArrayHeader("urn:ihe:iti:2007:RetrieveDocumentSet", DMPLibrary.ServicesDMP.BaseService.vihfElement);
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
 
-            var mySerializer = new XmlSerializer(typeof(DocumentRequest));
-            using (var writer = new StreamWriter("requestRetrieveDocumentSet.xml"))
+            if (traces)
             {
-                // Only the first request is logged. An empty array throws an
-                // IndexOutOfRangeException here, before anything is sent.
-                mySerializer.Serialize(writer, request[0]);
+                var mySerializer = new XmlSerializer(typeof(DocumentRequest));
+                using (var writer = new StreamWriter("requestRetrieveDocumentSet.xml"))
+                {
+                    // Only the first request is logged. An empty array throws an
+                    // IndexOutOfRangeException here, before anything is sent.
+                    mySerializer.Serialize(writer, request[0]);
+                }
+                exporterVersLog("requestRetrieveDocumentSetTotal.xml", request[0], typeof(DocumentRequest));
             }
-            exporterVersLog("requestRetrieveDocumentSetTotal.xml", request[0], typeof(DocumentRequest));
            
             // The whole array is sent, even though only its first element was logged.
             var result =  service.RetrieveDocumentSet(request);
 
-            var mySerializer2 = new XmlSerializer(typeof(RetrieveDocumentSetResponseType));
-            using (var writer = new StreamWriter("responseRetrieveDocumentSet.xml"))
+            if (traces)
             {
-                mySerializer2.Serialize(writer, result);
+                var mySerializer2 = new XmlSerializer(typeof(RetrieveDocumentSetResponseType));
+                using (var writer = new StreamWriter("responseRetrieveDocumentSet.xml"))
+                {
+                    mySerializer2.Serialize(writer, result);
+                }
             }
             return result;
         }
