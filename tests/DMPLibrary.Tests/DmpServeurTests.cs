@@ -188,4 +188,13 @@ public class DmpServeurTests {
         Assert.False(new VerifierPatient { nom_Usuel = "DURAND", prenom_Beneficiaire = "MARIE" }.rechercherPatient(true));
         serveur.Arreter();
     }
+
+    // The patient's name searched for is not left in the working folder.
+    [Fact]
+    public void ThePatientSearchLeavesNoRequestInTheWorkingFolder() {
+        ServeurDMP.Serveur serveur = Demarrer();
+        Assert.True(new VerifierPatient { nom_Usuel = "MARTIN", prenom_Beneficiaire = "PAUL" }.rechercherPatient(true));
+        Assert.False(File.Exists("requestRecherchePatient.xml"));
+        serveur.Arreter();
+    }
 }

@@ -24,15 +24,19 @@ namespace DMPLibrary.SoapService
 
         public PRPA_IN201306UV02 recherchePatient(PRPA_IN201305UV02 hl7rechercheMessage, System.Xml.XmlElement vihfElt )
         {
-            // The VIHF assertion goes in the headers, as for the other patient services. Only the
-            // request is written to disk; the reply is not logged.
+            // The VIHF assertion goes in the headers, as for the other patient services. The
+            // request, the patient's identity, is written to disk only when [DMP] tracexmlrq=1 of
+            // the program's ini asks for the traces; the reply is not logged.
             ContextMessageInspector forgeHeader = inspecteurEntetes(service.Endpoint);
             forgeHeader._headers = createNewArrayHeader("urn:hl7-org:v3:PRPA_IN201305UV02", vihfElt);
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
-            var mySerializer2 = new XmlSerializer(typeof(PRPA_IN201305UV02));
-            using (var writer = new StreamWriter("requestRecherchePatient.xml"))
+            if (structures_publiques_generales.parametre("DMP", "tracexmlrq", "0") == "1")
             {
-                mySerializer2.Serialize(writer, hl7rechercheMessage);
+                var mySerializer2 = new XmlSerializer(typeof(PRPA_IN201305UV02));
+                using (var writer = new StreamWriter("requestRecherchePatient.xml"))
+                {
+                    mySerializer2.Serialize(writer, hl7rechercheMessage);
+                }
             }
 
             return service.FindCandidatesQuery(hl7rechercheMessage);
