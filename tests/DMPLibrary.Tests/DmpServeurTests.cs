@@ -108,6 +108,7 @@ public class DmpServeurTests {
         Assert.True(infos.autorisationMedecinTraitant);
         // A patient the DMP does not have.
         Assert.Equal(tStatutDMP.NON_EXISTE, new CreationPatient { patientIns = "299999999999999" }.getInfosPatient(BaseService.vihfElement).statutDMP);
+        Assert.Empty(Directory.GetFiles(".", "*.xml"));
         serveur.Arreter();
     }
 
@@ -147,7 +148,7 @@ public class DmpServeurTests {
         serveur.Arreter();
     }
 
-    // The document sent and read back leaves no copy in the working folder's request and reply files.
+    // The document sent and read back leaves none of the patient's data in the working folder's files.
     [Fact]
     public void ADocumentSentAndReadBackLeavesNoCopyInTheWorkingFolder() {
         ServeurDMP.Serveur serveur = Demarrer();
@@ -158,8 +159,7 @@ public class DmpServeurTests {
         tDocumentInfos trouve = Documents(envoi, "urn:oasis:names:tc:ebxml-regrep:StatusType:Approved", out err).Single();
         Assert.NotNull(envoi.getDocumentDMPById(trouve.oid, trouve.repositoryId));
 
-        foreach (string fichier in new[] { "requestAlimentation.xml", "requestAlimentationTotal.xml", "requestRetrieveDocumentSet.xml", "requestRetrieveDocumentSetTotal.xml", "responseRetrieveDocumentSet.xml" })
-            Assert.False(File.Exists(fichier), fichier);
+        Assert.Empty(Directory.GetFiles(".", "*.xml"));
         serveur.Arreter();
     }
 
@@ -178,6 +178,7 @@ public class DmpServeurTests {
         Assert.Single(Documents(envoi, "urn:asip:ci-sis:2010:StatusType:Archived", out err));
         // It is no longer approved: archiving it again is refused.
         Assert.Equal("XDSMetadataUpdateError", envoi.lancerUpdateMetadonneesService(XDSDocumentBaseService.eChangeAttribut.Change_Archiver, document).CodeErreur);
+        Assert.Empty(Directory.GetFiles(".", "*.xml"));
         serveur.Arreter();
     }
 
@@ -194,7 +195,7 @@ public class DmpServeurTests {
     public void ThePatientSearchLeavesNoRequestInTheWorkingFolder() {
         ServeurDMP.Serveur serveur = Demarrer();
         Assert.True(new VerifierPatient { nom_Usuel = "MARTIN", prenom_Beneficiaire = "PAUL" }.rechercherPatient(true));
-        Assert.False(File.Exists("requestRecherchePatient.xml"));
+        Assert.Empty(Directory.GetFiles(".", "*.xml"));
         serveur.Arreter();
     }
 }

@@ -50,16 +50,20 @@ namespace DMPLibrary
                  httpRequestMessage.Headers["Authorization"] = oAuthHeader;
              }
 
-            System.Xml.Linq.XDocument.Parse( request.ToString()).Save(CommonServices.cheminInstanceApplication + "/MessageSOAPEnvoye.xml");
+            if (SoapService.SoapServiceBase.traces)
+                System.Xml.Linq.XDocument.Parse( request.ToString()).Save(CommonServices.cheminInstanceApplication + "/MessageSOAPEnvoye.xml");
          return null;
         }
 
         public void AfterReceiveReply(ref Message reply, object correlationState)
         {
-            var sw = new System.IO.StreamWriter(CommonServices.cheminInstanceApplication + "/MessageSOAPRecu.xml");
-            sw.Write(reply.ToString());
-            sw.Flush();
-            sw.Close();
+            if (SoapService.SoapServiceBase.traces)
+            {
+                var sw = new System.IO.StreamWriter(CommonServices.cheminInstanceApplication + "/MessageSOAPRecu.xml");
+                sw.Write(reply.ToString());
+                sw.Flush();
+                sw.Close();
+            }
         }
 
         #endregion

@@ -789,20 +789,23 @@ namespace DMPLibrary.ServicesDMP
                 alimentationSoapService.headerNew = alimentationSoapService.createNewArrayHeader("urn:ihe:iti:2007:ProvideAndRegisterDocumentSet-b", vihfElt);
                 RegistryResponseType responseRegistery = alimentationSoapService.ProvideAndRegisterDocumentSetb(document);
                 System.Xml.Serialization.XmlSerializer writerResp = new System.Xml.Serialization.XmlSerializer(typeof(RegistryResponseType));
-                // The raw response is written to the working directory before errors are read,
-                // overwriting the file on every send. A failure writing it is only logged, since
-                // the submission was already sent.
+                // When traced, the raw response is written to the working directory before errors
+                // are read, overwriting the file on every send. A failure writing it is only
+                // logged, since the submission was already sent.
                 const string fileName = "responseAlimentation.xml";
-                try
+                if (SoapServiceBase.traces)
                 {
-                    using (System.IO.StreamWriter fileResp = new System.IO.StreamWriter(fileName))
+                    try
                     {
-                        writerResp.Serialize(fileResp, responseRegistery);
+                        using (System.IO.StreamWriter fileResp = new System.IO.StreamWriter(fileName))
+                        {
+                            writerResp.Serialize(fileResp, responseRegistery);
+                        }
                     }
-                }
-                catch (Exception exFichier)
-                {
-                    Console.WriteLine("Ecriture de " + fileName + " impossible : " + exFichier.Message);
+                    catch (Exception exFichier)
+                    {
+                        Console.WriteLine("Ecriture de " + fileName + " impossible : " + exFichier.Message);
+                    }
                 }
                 return traiterErreurs(responseRegistery);
             }

@@ -72,11 +72,14 @@ namespace DMPLibrary.ServicesDMP
 
                 //Serialisation pour logger la reponse
                 System.Xml.Serialization.XmlSerializer x = new System.Xml.Serialization.XmlSerializer(typeof(DMPLibrary.PatientsSpecificService.PatientAccessResponse));
-                // The response is written as a relative file in the current directory and
-                // overwritten on every call, so only the last reply is kept.
-                using (System.IO.StreamWriter writer = new System.IO.StreamWriter("reponseCreatePatientAccess.xml"))
+                // When traced, the response is written as a relative file in the current directory
+                // and overwritten on every call, so only the last reply is kept.
+                if (DMPLibrary.SoapService.SoapServiceBase.traces)
                 {
-                    x.Serialize(writer, resPatientAccess);
+                    using (System.IO.StreamWriter writer = new System.IO.StreamWriter("reponseCreatePatientAccess.xml"))
+                    {
+                        x.Serialize(writer, resPatientAccess);
+                    }
                 }
 
                 // A created or existing access counts as success. DMPPatientNotFound and any other
@@ -124,11 +127,14 @@ namespace DMPLibrary.ServicesDMP
 
                 //Serialisation pour logger la reponse
                 System.Xml.Serialization.XmlSerializer x = new System.Xml.Serialization.XmlSerializer(typeof(DMPLibrary.PatientsSpecificService.PatientListDataResponse));
-                // This method writes to the same file name as creerAccesPatient, so each of the
-                // two calls overwrites the other's log.
-                using (System.IO.StreamWriter writer = new System.IO.StreamWriter("reponseCreatePatientAccess.xml"))
+                // When traced, this method writes to the same file name as creerAccesPatient, so
+                // each of the two calls overwrites the other's log.
+                if (DMPLibrary.SoapService.SoapServiceBase.traces)
                 {
-                    x.Serialize(writer, resPatientAccess);
+                    using (System.IO.StreamWriter writer = new System.IO.StreamWriter("reponseCreatePatientAccess.xml"))
+                    {
+                        x.Serialize(writer, resPatientAccess);
+                    }
                 }
 
                 // The list is handed back before the status is checked, so the caller receives it
@@ -179,9 +185,12 @@ namespace DMPLibrary.ServicesDMP
 
                 //Serialisation pour logger la reponse
                 System.Xml.Serialization.XmlSerializer x = new System.Xml.Serialization.XmlSerializer(typeof(DMPLibrary.SoapService.PRPA_IN201308UV02));
-                using (System.IO.StreamWriter writer = new System.IO.StreamWriter("reponseGetInfos.xml"))
+                if (DMPLibrary.SoapService.SoapServiceBase.traces)
                 {
-                    x.Serialize(writer, resInfos);
+                    using (System.IO.StreamWriter writer = new System.IO.StreamWriter("reponseGetInfos.xml"))
+                    {
+                        x.Serialize(writer, resInfos);
+                    }
                 }
 
                 // This is preset to success so that a reply with only AA acknowledgements, or none

@@ -38,11 +38,15 @@ namespace DMPLibrary.ServicesDMP
 
                 // Serialisation du message XML
                 XmlSerializer serializer_RP = new XmlSerializer(typeof(PRPA_IN201306UV02));
-                // The file is overwritten on each call, in the current working directory, and is
-                // written before the response is checked, so error replies are kept too.
-                using (var writer = new StreamWriter("reponseRechercherPatient.xml"))
+                // When traced, the file is overwritten on each call, in the current working
+                // directory, and is written before the response is checked, so error replies are
+                // kept too.
+                if (SoapServiceBase.traces)
                 {
-                    serializer_RP.Serialize(writer, response);
+                    using (var writer = new StreamWriter("reponseRechercherPatient.xml"))
+                    {
+                        serializer_RP.Serialize(writer, response);
+                    }
                 }
 
                 // Interrogation retourne une erreur
@@ -268,11 +272,14 @@ namespace DMPLibrary.ServicesDMP
                 // Serialisation dans un fichier XML de la response
                 
                 XmlSerializer serializer_dmpbServices = new XmlSerializer(typeof(PatientCertifService.PatientCertificationResponse));
-                // Overwritten on each call and written before the status check, so failed replies
-                // are kept as well.
-                using (var writer = new StreamWriter("reponseVerifierPatient.xml"))
+                // When traced, overwritten on each call and written before the status check, so
+                // failed replies are kept as well.
+                if (SoapServiceBase.traces)
                 {
-                    serializer_dmpbServices.Serialize(writer, rep);
+                    using (var writer = new StreamWriter("reponseVerifierPatient.xml"))
+                    {
+                        serializer_dmpbServices.Serialize(writer, rep);
+                    }
                 }
 
                 if (rep.status == "DMPOk")

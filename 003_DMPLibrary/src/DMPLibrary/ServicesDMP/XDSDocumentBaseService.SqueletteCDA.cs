@@ -399,10 +399,11 @@ namespace DMPLibrary.ServicesDMP
             creerComponentOf(doc, eltDoc);
             ajoutDocumentNonStructure(doc, eltDoc, path);
             doc.AppendChild(eltDoc);
-            // Each call writes the built document to "testDoc.xml" in the current working
-            // directory, overwriting the previous file; a failure to write throws before the
-            // document is returned.
-            doc.Save("testDoc.xml");
+            // When traced, each call writes the built document to "testDoc.xml" in the current
+            // working directory, overwriting the previous file; a failure to write throws before
+            // the document is returned.
+            if (DMPLibrary.SoapService.SoapServiceBase.traces)
+                doc.Save("testDoc.xml");
             return doc;
         }
 

@@ -19,11 +19,6 @@ namespace DMPLibrary.SoapService
         /// assign them before calling it.
         /// </summary>
         public VihfSoapHeader[] headerNew;
-        /// <summary>
-        /// The requests and replies, whole documents of the patient, are written to the working
-        /// folder only when [DMP] tracexmlrq=1 of the program's ini asks for these traces.
-        /// </summary>
-        private static bool traces { get { return structures_publiques_generales.parametre("DMP", "tracexmlrq", "0") == "1"; } }
 
         /// <summary>
         /// Constructeur de la classe de service 

@@ -58,9 +58,12 @@ namespace DMPLibrary.SoapService
             forgeHeader._headers = headerNew;
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
             var mySerializer = new System.Xml.Serialization.XmlSerializer(typeof(PRPA_IN201307UV02));
-            using (var writer = new System.IO.StreamWriter("requestGetInfos.xml"))
+            if (traces)
             {
-                mySerializer.Serialize(writer, hl7creationMessage);
+                using (var writer = new System.IO.StreamWriter("requestGetInfos.xml"))
+                {
+                    mySerializer.Serialize(writer, hl7creationMessage);
+                }
             }
             exporterVersLog("requestGetInfosTotal.xml", hl7creationMessage, typeof(PRPA_IN201307UV02));
             // The reply type is PRPA_IN201308UV02, the demographics response to the 201307 query.

@@ -34,6 +34,12 @@ namespace DMPLibrary.SoapService
         /// mutable static, changing it affects only services constructed afterwards.
         /// </summary>
         public static string DMP_Domain = structures_publiques_generales.parametre("DMP", "adresse", DMP_Domain_Release);
+        /// <summary>
+        /// The requests, replies, headers and documents of the DMP's services, the patient's data,
+        /// are written to the working folder only when [DMP] tracexmlrq=1 of the program's ini asks
+        /// for these traces.
+        /// </summary>
+        public static bool traces { get { return structures_publiques_generales.parametre("DMP", "tracexmlrq", "0") == "1"; } }
 
 
         public static string DMP_Domain_Test_PartageEntreEditeurs = "https://dev1.lps2.dmp.gouv.fr/si-dmp-server/v2/services";
@@ -253,8 +259,9 @@ namespace DMPLibrary.SoapService
             {
             }
             soapHeader.FirstChild.AppendChild(vihfNode);
-            // This file is overwritten by every header build, in the current directory.
-            soapHeader.Save("header.xml");
+            // When traced, this file is overwritten by every header build, in the current directory.
+            if (traces)
+                soapHeader.Save("header.xml");
 
             return soapHeader;
         }
@@ -304,7 +311,8 @@ namespace DMPLibrary.SoapService
 
             }
             soapHeader.FirstChild.AppendChild(vihfNode);
-            soapHeader.Save("header.xml");
+            if (traces)
+                soapHeader.Save("header.xml");
 
             return soapHeader;
         }
@@ -327,6 +335,8 @@ namespace DMPLibrary.SoapService
         /// <param name="request">Request</param>
         /// <param name="typeRequest">TypeRequest</param>
         public void exporterVersLog(String nomLog, Object request, Type typeRequest) {
+            if (!traces)
+                return;
             XmlWriterSettings writerSettings = new XmlWriterSettings();
             // No indentation and no XML declaration, so the body can be pasted inside the Envelope
             // written below.

@@ -65,11 +65,14 @@ namespace DMPLibrary.DocumentRegistry_Service2.DMPLibrary.SoapService
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
 
             var mySerializer = new XmlSerializer(typeof(SubmitObjectsRequest));
-            // The relative path resolves against the current working directory, and each call
-            // overwrites the previous file.
-            using (var writer = new StreamWriter("requestUpdate.xml"))
+            // When traced, the relative path resolves against the current working directory, and
+            // each call overwrites the previous file.
+            if (traces)
             {
-                mySerializer.Serialize(writer, request);
+                using (var writer = new StreamWriter("requestUpdate.xml"))
+                {
+                    mySerializer.Serialize(writer, request);
+                }
             }
 
             // This must follow createNewArrayHeader, because the exported envelope combines the
@@ -85,9 +88,12 @@ namespace DMPLibrary.DocumentRegistry_Service2.DMPLibrary.SoapService
                 reponse = service.DocumentRegistry_UpdateDocumentSet(request);
 
                 var mySerializer2 = new XmlSerializer(typeof(RegistryResponseType));
-                using (var writer = new StreamWriter("responseUpdate.xml"))
+                if (traces)
                 {
-                    mySerializer2.Serialize(writer, reponse);
+                    using (var writer = new StreamWriter("responseUpdate.xml"))
+                    {
+                        mySerializer2.Serialize(writer, reponse);
+                    }
                 }
             }
             catch (Exception ex)
@@ -126,9 +132,12 @@ namespace DMPLibrary.DocumentRegistry_Service2.DMPLibrary.SoapService
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
 
             var mySerializer = new XmlSerializer(typeof(AdhocQueryRequest));
-            using (var writer = new StreamWriter("requestGetDocuments.xml"))
+            if (traces)
             {
-                mySerializer.Serialize(writer, request);
+                using (var writer = new StreamWriter("requestGetDocuments.xml"))
+                {
+                    mySerializer.Serialize(writer, request);
+                }
             }
 
             exporterVersLog("requestGetDocumentsTotal.xml", request, typeof(AdhocQueryRequest));
@@ -141,9 +150,12 @@ namespace DMPLibrary.DocumentRegistry_Service2.DMPLibrary.SoapService
                 reponse = service.DocumentRegistry_RegistryStoredQuery(request);
 
                 var mySerializer2 = new XmlSerializer(typeof(AdhocQueryResponse));
-                using (var writer = new StreamWriter("responseGetDocuments.xml"))
+                if (traces)
                 {
-                    mySerializer2.Serialize(writer, reponse);
+                    using (var writer = new StreamWriter("responseGetDocuments.xml"))
+                    {
+                        mySerializer2.Serialize(writer, reponse);
+                    }
                 }
 
             }
