@@ -141,8 +141,14 @@ public class DmpServeurTests {
         Assert.True(new SetAuthorization { patientIns = Ins }.launchExample(true, actionType.AJOUT, false, false));
         Alimentation envoi = Envoi("44");
         Directory.CreateDirectory(Path.Combine(CommonServices.cheminInstanceApplication, "responseAlimentation.xml"));
-
-        Assert.Equal("DMPOk", Envoyer(envoi).CodeErreur);
+        File.WriteAllText("tcsoin.ini", "[DMP]\ntracexmlrq=1\n");
+        string ini = structures_publiques_generales.tcecini;
+        structures_publiques_generales.tcecini = Path.Combine(CommonServices.cheminInstanceApplication, "tcsoin.ini");
+        try {
+            Assert.Equal("DMPOk", Envoyer(envoi).CodeErreur);
+        } finally {
+            structures_publiques_generales.tcecini = ini;
+        }
         tErreursDMP err;
         Assert.Single(Documents(envoi, "urn:oasis:names:tc:ebxml-regrep:StatusType:Approved", out err));
         serveur.Arreter();
