@@ -383,7 +383,7 @@ Friend Class frmps
             End If
         End If
         If Me.Checkdesactive.CheckState = CheckState.Checked Then
-            If VB6.GetItemData(Me.List1, Me.List1.SelectedIndex) = identtableprat Then
+            If Me.List1.SelectedIndex > -1 AndAlso VB6.GetItemData(Me.List1, Me.List1.SelectedIndex) = identtableprat Then
                 MsgBox("Vous ne pouvez pas vous désactiver vous-même" & vbCrLf & "Utilisez éventuellement une autre situation d'exercice")
                 controleprati = False
                 Exit Function

@@ -344,7 +344,7 @@ Partial Module gmanuelle
             End If
         End If
         If frmps.Checkdesactive.CheckState = CheckState.Checked Then
-            If VB6.GetItemData(frmps.List1, frmps.List1.SelectedIndex) = identtableprat Then
+            If frmps.List1.SelectedIndex > -1 AndAlso VB6.GetItemData(frmps.List1, frmps.List1.SelectedIndex) = identtableprat Then
                 MsgBox("Vous ne pouvez pas vous désactiver vous-même" & vbCrLf & "Utilisez éventuellement une autre situation d'exercice")
                 controleprati = False
                 Exit Function
