@@ -177,6 +177,8 @@ Friend Class frmps
         End If
 
         recpr.Update()
+        ' Update leaves current the row that was current before AddNew; the new row is the dynaset's last.
+        If pratinouveau Then recpr.MoveLast()
 
         If videsinull(recpr.Fields("noidentnat")) = "" Then
             recpr.Edit()

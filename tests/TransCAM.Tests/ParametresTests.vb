@@ -260,4 +260,36 @@ Public Class ParametresTests
         End Using
         TransCAM.My.MyProject.Forms.frmMain = Nothing
     End Sub
+
+    ''' <summary>
+    ''' Fichier > Praticiens: a new practitioner typed in (Nouveau) and ticked as deactivated on this
+    ''' workstation is saved, and the deactivation written in the ini is his, not the card's practitioner's.
+    ''' </summary>
+    <Fact>
+    Public Sub ANewPractitionerDeactivatedOnThisWorkstationIsSaved()
+        ' The care sheet, whose pathway the save clears, in the main window, whose Load the test stands for.
+        Dim principal = TransCAM.My.MyProject.Forms.frmMain
+        RemoveHandler principal.Load, CType([Delegate].CreateDelegate(GetType(EventHandler), principal, "frmMain_Load"), EventHandler)
+        Using base As New BaseDeTest(), feuille As New Formsoin()
+            Formsoin.FormSoin_Instance = feuille
+            BaseDeTest.AjouterPraticien(TransCAM_Library.accesbd32.bdd)
+            structures_publiques_cps.bloc1cps.Fields = "0|8|99900012345|6|22|DUPONT|JEANNE".Split("|"c)
+            Choisir(Sub(f) f.gprati.PerformClick(),
+                    Sub(f)
+                        Dim ecran = DirectCast(f, frmps)
+                        ecran.cmdNouveau.PerformClick()
+                        For Each saisie In {(ecran.nomps, "MARTIN"), (ecran.prenomps, "PAUL"), (ecran.codecivilite, "21"), (ecran.noidentfac, "12345678"),
+                                            (ecran.cleidentfac, "2"), (ecran.codconvention, "1"), (ecran.specialite, "01"), (ecran.zonetarifaire, "24"),
+                                            (ecran.zoneik, "00"), (ecran.agrement1, "0")}
+                            saisie.Item1.Text = saisie.Item2
+                        Next
+                        ecran.Checkdesactive.Checked = True
+                        ecran.cmdOK.PerformClick()
+                    End Sub)
+            Assert.Equal({"MARTIN", "PAUL"}, BaseDeTest.Lire("select nomps, prenomps from praticien where noidentfac='12345678'"))
+            Assert.Equal({"12345678desactivee=1"}, File.ReadAllLines(Path.Combine(base.Dossier, "tcsoin.ini")).Where(Function(l) l.Contains("desactivee=")))
+        End Using
+        TransCAM.My.MyProject.Forms.frmps = Nothing
+        TransCAM.My.MyProject.Forms.frmMain = Nothing
+    End Sub
 End Class
