@@ -67,9 +67,9 @@ namespace DMPLibrary.SoapService
                 {
                     mySerializer.Serialize(writer, request);
                 }
-
-                exporterVersLog("requestAlimentationTotal.xml", request, typeof(ProvideAndRegisterDocumentSetRequestType));
             }
+
+            exporterVersLog("requestAlimentationTotal.xml", request, typeof(ProvideAndRegisterDocumentSetRequestType));
 
             // Unlike the registry calls, this call does not catch exceptions, so service faults
             // reach the caller.
@@ -98,8 +98,8 @@ namespace DMPLibrary.SoapService
                     // IndexOutOfRangeException here, before anything is sent.
                     mySerializer.Serialize(writer, request[0]);
                 }
-                exporterVersLog("requestRetrieveDocumentSetTotal.xml", request[0], typeof(DocumentRequest));
             }
+            exporterVersLog("requestRetrieveDocumentSetTotal.xml", request[0], typeof(DocumentRequest));
            
             // The whole array is sent, even though only its first element was logged.
             var result =  service.RetrieveDocumentSet(request);

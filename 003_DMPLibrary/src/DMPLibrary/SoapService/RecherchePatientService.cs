@@ -30,7 +30,7 @@ namespace DMPLibrary.SoapService
             ContextMessageInspector forgeHeader = inspecteurEntetes(service.Endpoint);
             forgeHeader._headers = createNewArrayHeader("urn:hl7-org:v3:PRPA_IN201305UV02", vihfElt);
             forgeHeader.oAuthHeader = this.service.oAuthHeader;
-            if (structures_publiques_generales.parametre("DMP", "tracexmlrq", "0") == "1")
+            if (traces)
             {
                 var mySerializer2 = new XmlSerializer(typeof(PRPA_IN201305UV02));
                 using (var writer = new StreamWriter("requestRecherchePatient.xml"))
