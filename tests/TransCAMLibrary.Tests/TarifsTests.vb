@@ -3,6 +3,7 @@ Imports System.Threading
 Imports TransCAM_Library
 Imports Xunit
 Imports cps = structures_publiques_cps
+Imports cv = structures_publiques_cartevitale
 
 <Collection("bibliotheque")>
 Public Class TarifsTests
@@ -195,6 +196,37 @@ Public Class TarifsTests
             majbaseref.majbase_majsaisieactes("C", False, "G", 1, "C", 30, True)
             Dim r = BaseDeTest.Lire("select count(*), max(prix_acte) from saisie_actes")
             Assert.Equal({1.0, 30.0}, {CDbl(r(0)), CDbl(r(1))})
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A line whose coverage is the same on the reference and entry dates takes the rate lookup's
+    ''' justification code (0 for an act the base does not know), and keeps its typed code 3.
+    ''' </summary>
+    <Fact>
+    Public Sub SameCoverageLineTakesTheLookupsJustification()
+        Using base As New BaseDeTest()
+            structures_publiques_librairie.tcecini = IO.Path.Combine(base.Dossier, "tcsoin.ini")
+            If cv.VITALE.cbenef Is Nothing Then cv.VITALE.Initialize()
+            cv.benec = 1
+            cv.VITALE.assure.Fields = Enumerable.Repeat("01", 40).ToArray()
+            cv.VITALE.benef(1).Fields = Enumerable.Repeat("01", 40).ToArray()
+            cps.situec = 1
+            cps.situcps(1).Fields = Enumerable.Repeat("01", 21).ToArray()
+            vbcartecps.typps = "R"
+            Strfse.facfse.Initialize()
+            ReDim Strfse.facfse.wprest(1)
+            Strfse.facfse.wprest(1).wnoprestfac = 1
+            Strfse.facfse.wprest(1).wcodjustif = 3
+            Strfse.facfse.prest(1).presta_Renamed = "C"
+            Strfse.facfse.prest(1).coefficient = 1
+            Strfse.facfse.prest(1).diviseur = 1
+            Strfse.facfse.prest(1).codjustif = 5
+            Strfse.saisiefse(0).Initialize()
+            Strfse.saisiefse(0).datesaisie = "15/12/2026"
+            Strfse.saisiefse(0).prestfac(0) = 1
+            ssvfse.CalculBaseTauxRembW_140_NGAP(1, 0, 0)
+            Assert.Equal({0S, 3S}, {Strfse.facfse.prest(1).codjustif, Strfse.facfse.wprest(1).wcodjustif})
         End Using
     End Sub
 
