@@ -226,15 +226,14 @@ Partial Public Module ssvfse
                 End If
             Else
                 ' Every convention other than 0 or 1 lands here: contract 1 gives OPTAM. Otherwise
-                ' beneficiary type 0 gives the "Autres" value, the reverse of the convention 0
-                ' mapping.
+                ' beneficiary type 0 gives the CMU/ACS value, as for convention 0.
                 If contratTarifaire = 1 Then
                     val1 = prescont.T2Bis_S2_Contrat_Optam
                 Else
                     If typeBeneficiaireDeSoins = 0 Then
-                        val1 = prescont.T2Bis_S2_Contrat_Aucun_BS_Autres
-                    Else
                         val1 = prescont.T2Bis_S2_Contrat_Aucun_BS_CMU_ACS
+                    Else
+                        val1 = prescont.T2Bis_S2_Contrat_Aucun_BS_Autres
                     End If
                 End If
             End If

@@ -231,6 +231,17 @@ Public Class TarifsTests
     End Sub
 
     ''' <summary>
+    ''' Under a convention other than 0 and 1, with no tariff contract, a CMU/ACS beneficiary
+    ''' (type 0) takes the CMU/ACS value of the T2 bis rule, and another beneficiary the other one.
+    ''' </summary>
+    <Fact>
+    Public Sub T2BisRuleOfSector2WithoutContractFollowsTheBeneficiary()
+        Declarat.prescont.T2Bis_S2_Contrat_Aucun_BS_CMU_ACS = 1
+        Declarat.prescont.T2Bis_S2_Contrat_Aucun_BS_Autres = 2
+        Assert.Equal({1, 2}, {ssvfse.VerifierRegleT2Bis(2, 0, 0), ssvfse.VerifierRegleT2Bis(2, 0, 1)})
+    End Sub
+
+    ''' <summary>
     ''' A tariff update that removes an association the base does not hold leaves it absent.
     ''' </summary>
     <Fact>
