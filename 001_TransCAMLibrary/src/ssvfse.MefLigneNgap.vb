@@ -229,6 +229,7 @@ Partial Public Module ssvfse
             If typps = "R" Then
                 If (typeprestation = "Z" Or typeprestation = "ZN") Then
                     If saisiefse(indfse1).appasaisi Then
+                        valRetour = mef_1830()
                         If valRetour < 0 Then GoTo maj_table
                     End If
                 End If

@@ -272,6 +272,7 @@ finfse_IDIK:
             If vbcartecps.typps = "R" Then
                 If (motif = "Z" Or motif = "ZN") Then
                     If Not saisiefse(indfse1).appasaisi = 0 Then
+                        wstat = mef_1830()
                         If wstat < 0 Then GoTo finfse_NGAP
                     End If
                 End If

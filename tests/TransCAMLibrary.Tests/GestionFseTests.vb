@@ -88,4 +88,37 @@ Public Class GestionFseTests
             Assert.Equal("36", Strfse.fsessv.Single(Function(b) b.Type = 1860).Fields(1))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A practitioner of type R bills a Z line with its appliance chosen: the FSE's line carries
+    ''' the appliance's group (1830).
+    ''' </summary>
+    <Fact>
+    Public Sub TheApplianceOfAZLineGoesInTheFse()
+        Using base As New BaseDeTest()
+            accesbd32.bdd.Execute("INSERT INTO appareils (discipline, modetraitement, identification, Dateinstallation) VALUES ('1', '2', 123, #01/01/2020#)")
+            structures_publiques_cps.situec = 1
+            structures_publiques_cps.situcps(1).Fields = Enumerable.Repeat("", 21).ToArray()
+            structures_publiques_cps.situcps(1).Fields(13) = "01"
+            vbcartecps.typps = "R"
+            Strfse.facfse.Initialize()
+            Array.Clear(Strfse.saisiefse, 0, Strfse.saisiefse.Length)
+            Strfse.saisiefse(0).Initialize()
+            Strfse.saisiefse(0).prestasaisie = "Z5"
+            Strfse.saisiefse(0).datesaisie = "15/12/2026"
+            Strfse.saisiefse(0).appasaisi = 1
+            Strfse.saisiefse(0).prestfac(0) = 1
+            Strfse.facfse.prest(1).Initialize()
+            Strfse.facfse.prest(1).presta_Renamed = "Z"
+            Strfse.facfse.prest(1).coefficient = 5
+            Strfse.facfse.prest(1).diviseur = 1
+            Strfse.facfse.prest(1).quantite = 1
+            ssvfse.indfsessv = -1
+            ReDim Strfse.fsessv(0)
+            ssvfse.indfse1 = 0
+            ssvfse.indfse2 = 0
+            Assert.Equal(1S, ssvfse.mise_en_forme_ligne_fse_NGAP(False))
+            Assert.Equal("123", Strfse.fsessv.Single(Function(b) b.Type = 1830).Fields(3))
+        End Using
+    End Sub
 End Class
