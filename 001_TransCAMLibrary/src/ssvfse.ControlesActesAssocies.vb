@@ -247,7 +247,7 @@ Partial Public Module ssvfse
             Exit Function
         End If
 
-        ' forcageFACAMO is read from index 1, so entry 0 is never used. "W" sets no flag.
+        ' forcageFACAMO is read from index 1, so entry 0 is never used. "W" is the OPTAM flag.
         For i As Short = 1 To facfse.ident.nbforcageFACAMO
 
             Select Case facfse.ident.forcageFACAMO(i)
@@ -265,6 +265,7 @@ Partial Public Module ssvfse
                 Case "T"
                     FLAG_MONTANT_A_DEDUIRE_ACOMPTE = True
                 Case "W"
+                    FLAG_OPTAM_OU_OPTAM_AMC = True
 
                 Case "Y"
                     FLAG_MONTANT_A_DANS_LE_DOSSIER = True

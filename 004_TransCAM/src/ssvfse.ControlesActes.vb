@@ -161,7 +161,7 @@ Partial Module ssvfse
         ElseIf bMed_Prime Then
             determineindicateur14401 = "D"
         ElseIf bSSR Then
-            If bForceSSR Then
+            If bDialyse Then
                 determineindicateur14401 = "T"
             Else
                 determineindicateur14401 = "N"

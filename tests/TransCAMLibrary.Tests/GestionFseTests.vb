@@ -90,6 +90,17 @@ Public Class GestionFseTests
     End Sub
 
     ''' <summary>
+    ''' A deposit-deduction forcing (T) with the OPTAM forcing (W) gives the sheet's indicator T.
+    ''' </summary>
+    <Fact>
+    Public Sub DepositDeductionWithOptamGivesIndicatorT()
+        Strfse.facfse.Initialize()
+        Strfse.facfse.ident.nbforcageFACAMO = 2
+        Strfse.facfse.ident.forcageFACAMO = {"", "T", "W"}
+        Assert.Equal("T", ssvfse.determineindicateur14401())
+    End Sub
+
+    ''' <summary>
     ''' A practitioner of type R bills a Z line with its appliance chosen: the FSE's line carries
     ''' the appliance's group (1830).
     ''' </summary>
