@@ -194,10 +194,10 @@ coeffaux:
                             'Si presta et code presta sont déjà contenus dans un bloc existant (non encore facturé) -> message
                             Dim j As Integer
                             For j = 0 To libActs.Count - 1
-                                ' The act date is formatted as year, month, day, then "nn"
-                                ' (minutes) and "ss" (seconds), with no hour. It has to equal
-                                ' block field 1 character for character.
-                                If prescoderech = libActs(j).codePresta And datederech = VB6.Format(libActs(j).dateActe, "yyyymmddnnss") Then
+                                ' The act date is formatted as the block writes it, year, month,
+                                ' day, hour and minute. It has to equal block field 1 character
+                                ' for character.
+                                If prescoderech = libActs(j).codePresta And datederech = VB6.Format(libActs(j).dateActe, "yyyymmddhhnn") Then
                                     silodejafacture = True
                                     ' This leaves only the inner loop over STOCKAGE_FSE. The outer
                                     ' loop keeps reading rows, and the flag stays True.

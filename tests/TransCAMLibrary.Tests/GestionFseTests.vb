@@ -1,3 +1,4 @@
+Imports System.Windows.Forms
 Imports TransCAM_Library
 Imports Xunit
 
@@ -86,6 +87,38 @@ Public Class GestionFseTests
                 Assert.Equal(1S, ssvfse.mise_en_forme_ligne_fse_NGAP(False))
             Next
             Assert.Equal("36", Strfse.fsessv.Single(Function(b) b.Type = 1860).Fields(1))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' An act typed with its hour (C on 15/12/2026 10:30) and stored the same way in an unsigned
+    ''' FSE of the patient is seen as billed already: the user is asked, and answering no stops
+    ''' the sheet before its checks.
+    ''' </summary>
+    <Fact>
+    Public Sub AnActStoredWithItsHourIsSeenAsBilledAlready()
+        Using base As New BaseDeTest()
+            accesbd32.bdd.Execute("INSERT INTO stockage_DES (SDES_NOSECU, SDES_PRENOMPATIENT, SDES_ACTES_FACTURE) VALUES ('01', '01', 'C')")
+            accesbd32.bdd.Execute("INSERT INTO stockage_FSE (SFSE_CODE_STOCK, SFSE_SIGNEE, SFSE_SSVBLOC) VALUES (1, False, '" &
+                                  String.Join(FISISV_SEPAR, {"001610", "0001", "202612151030", "", "C", ""}) & "')")
+            If structures_publiques_cartevitale.VITALE.cbenef Is Nothing Then structures_publiques_cartevitale.VITALE.Initialize()
+            structures_publiques_librairie.tcecini = IO.Path.Combine(base.Dossier, "tcsoin.ini")
+            structures_publiques_cartevitale.benec = 1
+            structures_publiques_cartevitale.VITALE.assure.Fields = Enumerable.Repeat("01", 40).ToArray()
+            structures_publiques_cartevitale.VITALE.benef(1).Fields = Enumerable.Repeat("01", 40).ToArray()
+            Strfse.facfse.Initialize()
+            Array.Clear(Strfse.saisiefse, 0, Strfse.saisiefse.Length)
+            Strfse.saisiefse(0).Initialize()
+            Strfse.saisiefse(0).prestasaisie = "C"
+            Strfse.saisiefse(0).datesaisie = "15/12/2026 10:30"
+            Strfse.saisiefse(0).prestfac(0) = 1
+            Strfse.facfse.prest(1).presta_Renamed = "C"
+            ssvfse.controleprov = False
+            Dim reponse As New Timer With {.Interval = 300, .Enabled = True}
+            AddHandler reponse.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.DialogResult = DialogResult.No)
+            Assert.False(ssvfse.verifier_fse_avant_mise_en_forme(Nothing, ""))
+            reponse.Dispose()
+            Assert.False(ssvfse.controleprov)
         End Using
     End Sub
 
