@@ -170,7 +170,7 @@ Partial Module vbcartevitale
         Next i
 
         currentAdrBeneficiaire = 0
-        If indbvit = 0 Then
+        If indbvit = 2 Then
             vitale_presente = True
             benec = 1
             charger_donnees_vitale(benec)

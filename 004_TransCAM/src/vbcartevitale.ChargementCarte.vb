@@ -181,7 +181,7 @@ Partial Module vbcartevitale
         ' The beneficiary address index restarts for each card load.
         currentAdrBeneficiaire = 0
 
-        If indbvit = 0 Then
+        If indbvit = 2 Then
             vitpresente = True
             benec = 1
             charger_donnees_vitale(benec)

@@ -10,8 +10,8 @@ Imports lib_ = TransCAM_Library.structures_publiques_librairie
 Public Class CarteVitaleTests
     ''' <summary>
     ''' The card in the reader (the stand-in's data file) is read as the care sheet asks for it:
-    ''' rights read with the practitioner's card and PIN, blocks loaded, beneficiaries listed for
-    ''' the host to choose from.
+    ''' rights read with the practitioner's card and PIN, blocks loaded, beneficiaries listed; the
+    ''' card's only beneficiary goes on the sheet without the host's choice.
     ''' </summary>
     <Fact>
     Public Sub VitaleCardIsReadWithItsBeneficiaries()
@@ -24,7 +24,8 @@ Public Class CarteVitaleTests
                 Assert.Equal("2900613055012", cv.VITALE.assure.Fields(cv.VITALE_NUMERO_IMMAT))
                 Dim beneficiaires = interface_entree_vitale.getListBeneficiairesVitale()
                 Assert.Equal({"DURAND", "LÉA", "15/06/1990"}, {beneficiaires.Single().nom, beneficiaires.Single().prenom, beneficiaires.Single().dateNaissance})
-                Assert.Contains("afficheRelectureVitale", hote.Appels)
+                Assert.Equal(1, CInt(cv.benec))
+                Assert.DoesNotContain("afficheRelectureVitale", hote.Appels)
             Finally
                 Environment.SetEnvironmentVariable("TRANSCAM_CARTES", Nothing)
                 lib_.interface_librairie = Nothing
