@@ -405,6 +405,8 @@ enle:
             enleve_vitale()
             contrtim.Interval = timercourtvit
             oklirevitale = -1
+            datelecturesiperime1 = Date.FromOADate(0)
+            datelecturesiperime2 = Date.FromOADate(0)
         End If
 
         Cursor.Current = Cursors.Default
