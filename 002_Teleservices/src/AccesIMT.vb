@@ -56,7 +56,6 @@ Public Module accesIMT
         Else
             medecinIMT.nirBeneficiaire = parametresIMT.nir_beneficiaire
         End If
-        parametresIMT.synchrone = False
 
         methode = parametresIMT.callbackSpecifique
         ' Any lookup still tracked is stopped before a new one starts.

@@ -114,6 +114,19 @@ Public Class ServicesEnLigneTests
         Assert.Equal("10001234567", IMTservice.medecinIMT.idRPPS)
     End Sub
 
+    ' The same lookup asked synchronously (synchrone, as appel_imt asks it for FISIWEB): the call
+    ' waits for the answer, and the caller's callback has run when it returns.
+    <Fact>
+    Public Sub TheSynchronousLookupAnswersBeforeItReturns()
+        Dim rappels = 0
+        Dim appel = ServiceCommon.InitialiserStructureTeleservice(1, True)
+        appel.synchrone = True
+        appel.callbackSpecifique = Sub() rappels += 1
+        Assert.True(AccesIMT.AppelerIMT(appel))
+        Assert.True(rappels = 1, String.Join(vbLf, services.Hote.Appels))
+        Assert.Equal("BERNARD", IMTservice.medecinIMT.Nom)
+    End Sub
+
     ' Gestion > Déclaration médecin traitant, behind its licence check (DMTiService.AppelerDMT): the
     ' card's practitioner, confirmed in the dialog, is declared; the declaration is kept in the base,
     ' under the number the service gave it.
