@@ -420,7 +420,7 @@ Partial Public Class HRForm
                                         DateDebut.Value = donnees_Histo_Response.CURMED.Completude(0).Debut
                                     End If
 
-                                    If donnees_Histo_Response.CURMED.Completude(0).DebutSpecified Then
+                                    If donnees_Histo_Response.CURMED.Completude(0).FinSpecified Then
                                         DateFin.Value = donnees_Histo_Response.CURMED.Completude(0).Fin
                                     End If
 

@@ -149,6 +149,10 @@ namespace ServicesAssurance
                 });
             }
             var curmed = new CURMED { Date = DateTime.Today, Fonction = demande.RequetePersonne.Fonction, ContexteMA = contextesMA.Count == 0 ? null : contextesMA.ToArray() };
+            // a history held only in part: from a start date on, with no end, and the reason (Q)
+            XElement completude = beneficiaire.Element("completude");
+            if (completude != null)
+                curmed.Completude = new[] { new CURMEDCompletude { Debut = DateTime.Today.AddDays(-(int)completude.Attribute("avant")), DebutSpecified = true, Q = Attribut(completude, "q") } };
             return new ConsulterHistoriqueResponse { ConsulterHistoriqueResponse1 = new type_consulterHRResponse { CURMED = curmed } };
         }
 

@@ -26,6 +26,23 @@ Public Class ServicesEnLigneTests
         End Using
     End Sub
 
+    ' The same for the card's daughter, whose history the service holds only in part, from a start date
+    ' on (its completeness has a start and no end): the care comes back and is listed.
+    <Fact>
+    Public Sub AHistoryHeldFromADateOnIsListed()
+        Dim enfant = structures_publiques_cartevitale.VITALE.benef(1).Fields.Clone()
+        enfant(structures_publiques_cartevitale.VITALE_PRENOM) = "CLAIRE"
+        enfant(structures_publiques_cartevitale.VITALE_DATE_NAISSANCE) = "201209040000"
+        enfant(structures_publiques_cartevitale.VITALE_NIR_CERTIFIE) = ""
+        structures_publiques_cartevitale.VITALE.benef(2).Fields = enfant
+        structures_publiques_cartevitale.benec = 2
+        Using historique As New HRForm
+            historique.Show()
+            Assert.True(historique.List_Histo.Items.Count = 1, String.Join(vbLf, services.Hote.Appels))
+            Assert.Equal(Date.Today, historique.DateFin.Value.Date)
+        End Using
+    End Sub
+
     ' Fonction > Lire QR Vitale: the QR code of the beneficiary's Vitale card application opens a
     ' context whose profile stands as the card read; Récupérer Contexte APCV gives that context back,
     ' and the care sheet's invoice is signed in it.
