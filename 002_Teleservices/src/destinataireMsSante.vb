@@ -13,7 +13,7 @@ Public Class destinataireMsSante
         ' modal dialog open so the user can pick another recipient.
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Dim infos = teleservices_librairie.getInfosPatientCourant()
-        Dim ident_pat = infos.identPatient
+        Dim ident_pat = If(infos Is Nothing, 0, infos.identPatient)
         Dim pat_ins = teleservices_lib_dmp.getIndividusINS(ident_pat)
         ' Consent checks run only when a current patient exists (identPatient > 0). With no
         ' patient, any typed address is accepted.
@@ -194,7 +194,7 @@ Public Class destinataireMsSante
 
         ' Without a patient record, only the professional button stays usable. Otherwise each
         ' button follows the patient's consent flag.
-        If IsDBNull(pt) Or pt.EOF Then
+        If pt Is Nothing OrElse pt.EOF Then
             Button3.Enabled = False
             Button4.Enabled = True
         Else

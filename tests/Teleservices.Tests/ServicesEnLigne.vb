@@ -88,12 +88,15 @@ Public Class ServicesEnLigne
 End Class
 
 ' The program's side of the teleservices (Teleservices_interface): each call is noted with its
-' arguments, and answers its type's default (the program's base for getSesam32).
+' arguments, and answers its type's default (the program's base for getSesam32, the test's patient for
+' getInfosPatientCourant).
 Public Class HoteTeleservices
     Inherits RealProxy
 
     Public ReadOnly Appels As New List(Of String)
     Public Base As DAO.Database
+    ' The current patient (getInfosPatientCourant): none unless a test gives one.
+    Public Patient As structures_publiques_cartevitale.donnpatass
 
     Public Sub New()
         MyBase.New(GetType(Teleservices_interface))
@@ -104,6 +107,7 @@ Public Class HoteTeleservices
         Appels.Add(appel.MethodName & " " & String.Join(" | ", appel.Args.Select(Function(a) Convert.ToString(a))))
         Dim retour = CType(appel.MethodBase, Reflection.MethodInfo).ReturnType
         If appel.MethodName = "getSesam32" Then Return New ReturnMessage(Base, Nothing, 0, appel.LogicalCallContext, appel)
+        If appel.MethodName = "getInfosPatientCourant" Then Return New ReturnMessage(Patient, Nothing, 0, appel.LogicalCallContext, appel)
         Return New ReturnMessage(If(retour.IsValueType AndAlso retour IsNot GetType(Void), Activator.CreateInstance(retour), Nothing),
                                  Nothing, 0, appel.LogicalCallContext, appel)
     End Function

@@ -184,4 +184,31 @@ Public Class ServicesEnLigneTests
             Net.ServicePointManager.ServerCertificateValidationCallback = Nothing
         End Try
     End Sub
+
+    ' The MSSanté recipient (destinataireMsSante) with no current patient: the practitioner's
+    ' address typed is taken.
+    <Fact>
+    Public Sub WithoutAPatientTheTypedAddressIsTaken()
+        Using dialogue = destinataireOuvert()
+            dialogue.tbDestinataire.Text = "anne.bernard@medecin.mssante.fr"
+            dialogue.btOK.PerformClick()
+            Assert.Equal("anne.bernard@medecin.mssante.fr", dialogue.destinataire)
+        End Using
+    End Sub
+
+    ' The dialog opened with the value sets the program ships, its host of the DMP and INS accesses
+    ' knowing no INS for any patient (getIndividusINS and the other members give their type's default).
+    Private Function destinataireOuvert() As destinataireMsSante
+        Dim hote = Reflection.Emit.AssemblyBuilder.DefineDynamicAssembly(New Reflection.AssemblyName("HoteDmp"), Reflection.Emit.AssemblyBuilderAccess.Run).DefineDynamicModule("HoteDmp").DefineType("HoteDmp", Reflection.TypeAttributes.Public, GetType(Teleservice_interface_acces_dmp))
+        For Each membre In GetType(Teleservice_interface_acces_dmp).GetMethods().Where(Function(m) m.IsAbstract OrElse m.Name = "getIndividusINS")
+            Dim corps = hote.DefineMethod(membre.Name, Reflection.MethodAttributes.Public Or Reflection.MethodAttributes.Virtual, membre.ReturnType, membre.GetParameters().Select(Function(p) p.ParameterType).ToArray()).GetILGenerator()
+            If membre.ReturnType IsNot GetType(Void) Then corps.Emit(Reflection.Emit.OpCodes.Ldloc, corps.DeclareLocal(membre.ReturnType))
+            corps.Emit(Reflection.Emit.OpCodes.Ret)
+        Next
+        structures_publiques_generalesVB.teleservices_lib_dmp = CType(Activator.CreateInstance(hote.CreateType()), Teleservice_interface_acces_dmp)
+        CommonServices.cheminInstanceApplication = IO.Path.Combine(services.Racine, "004_TransCAM/src/setup")
+        Dim dialogue As New destinataireMsSante()
+        dialogue.Show()
+        Return dialogue
+    End Function
 End Class
