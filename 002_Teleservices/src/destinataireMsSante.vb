@@ -18,11 +18,11 @@ Public Class destinataireMsSante
         ' Consent checks run only when a current patient exists (identPatient > 0). With no
         ' patient, any typed address is accepted.
         If ident_pat > 0 Then
-            If pat_ins Is Nothing Then
+            If pat_ins Is Nothing And Not forceSansIns Then
                 teleservices_librairie.afficherPopUp("Pas d'INS Qualifié pour ce patient, veuillez lancer la vérification de l'INS auparavant", PopupErreurType.Warning, "")
-                Me.Close()
+                Me.DialogResult = Windows.Forms.DialogResult.None
                 Exit Sub
-            Else
+            ElseIf pat_ins IsNot Nothing Then
                 If pat_ins.ins_histo.Count > 0 Then
 
                     ' Under Option Compare Text this "=" ignores case. The patient address is

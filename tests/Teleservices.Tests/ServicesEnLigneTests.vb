@@ -196,6 +196,23 @@ Public Class ServicesEnLigneTests
         End Using
     End Sub
 
+    ' The same for a patient whom the host knows no INS for: a practitioner's address is refused and
+    ' the dialog stays open; the address of his social security number, once the user chose that
+    ' fallback (forceSansIns), is taken.
+    <Fact>
+    Public Sub WithoutInsTheFallbackAddressIsTaken()
+        services.Hote.Patient = New structures_publiques_cartevitale.donnpatass With {.identPatient = 7, .auto_trans_MSS_pat = True, .auto_trans_MSS_med = True}
+        Using dialogue = destinataireOuvert()
+            dialogue.tbDestinataire.Text = "anne.bernard@medecin.mssante.fr"
+            dialogue.btOK.PerformClick()
+            Assert.True(dialogue.Visible AndAlso dialogue.destinataire = "", String.Join(vbLf, services.Hote.Appels))
+            dialogue.forceSansIns = True
+            dialogue.tbDestinataire.Text = "185037512345641@patient.mssante.fr"
+            dialogue.btOK.PerformClick()
+            Assert.Equal("185037512345641@patient.mssante.fr", dialogue.destinataire)
+        End Using
+    End Sub
+
     ' The dialog opened with the value sets the program ships, its host of the DMP and INS accesses
     ' knowing no INS for any patient (getIndividusINS and the other members give their type's default).
     Private Function destinataireOuvert() As destinataireMsSante
