@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Xml.Linq;
@@ -6,9 +7,10 @@ using System.Xml.Serialization;
 using DMPLibrary;
 using DMPLibrary.DocumentRegistry_Service2;
 using DMPLibrary.ServicesDMP;
+using DMPLibrary.Tools;
 using Xunit;
 
-// The XDS metadata (ebRIM) that goes with a document sent to the DMP.
+// The documents sent to the DMP (CDA) and their XDS metadata (ebRIM).
 [Collection("Dossier de l'application")]
 public class XdsMetadataTests {
     const string FormatCode = "urn:uuid:a09d5840-386c-46f2-b5ad-9c3699a4309d";
@@ -84,4 +86,37 @@ public class XdsMetadataTests {
         Assert.Equal(2, xml.Descendants(rim + "ExtrinsicObject").Count());
         Assert.Equal(3, xml.Descendants(rim + "Association").Count());
     }
+
+    static readonly XNamespace Hl7 = "urn:hl7-org:v3";
+
+    static CDAReader.clPathologies Synthese(params CDAReader.clUneAllergie[] allergies) => new CDAReader.clPathologies {
+        pathologies = new List<CDAReader.clUnePathologie>(), antecedantsMedicaux = new List<CDAReader.clUnePathologie>(),
+        antecedantsChirurgicaux = new List<CDAReader.clUnePathologie>(), allergies = allergies.ToList(),
+        facteursDeRisqueModeDeVie = new List<string>(), facteursDeRisqueProfessionnels = new List<string>(),
+        antecedantsFamiliaux = new List<CDAReader.clUnePathologie>(), pointsDeVigilance = new List<string>(),
+        traitementAuLongCours = new List<CDAReader.clTraitementAuLongCours>(), dispositifsMedicaux = new List<CDAReader.clUnePathologie>(),
+    };
+
+    // Each allergy's coded entry points to its own agent in the section's table.
+    [Fact]
+    public void EachAllergyOfASummaryPointsToItsOwnRowOfTheTable() {
+        XElement cda = XElement.Parse(Service().creerDocumentSynthese(Synthese(
+            new CDAReader.clUneAllergie { agent = "Amoxicilline", codeCis = "60234100" },
+            new CDAReader.clUneAllergie { agent = "Aspirine", codeCis = "61123456" }), new DateTime(2024, 3, 15)).OuterXml);
+
+        var ids = cda.Descendants().Where(e => ((string)e.Attribute("ID") ?? "").StartsWith("allergie")).Select(e => "#" + (string)e.Attribute("ID"));
+        var refs = cda.Descendants(Hl7 + "reference").Select(e => (string)e.Attribute("value")).Where(v => v.StartsWith("#allergie"));
+        Assert.Equal(new[] { "#allergie0000", "#allergie0001" }, ids);
+        Assert.Equal(ids, refs.Distinct());
+    }
+
+    // A patient summary without allergies: its default entry points to the row saying so.
+    [Fact]
+    public void ThePatientSummarysNoKnownAllergyEntryPointsToItsRow() {
+        XElement cda = XElement.Parse(Service().creerDocumentIPS(Synthese(), new DateTime(2024, 3, 15)).OuterXml);
+
+        string reference = cda.Descendants(Hl7 + "reference").Select(e => (string)e.Attribute("value")).Where(v => v.StartsWith("#allergie")).Distinct().Single();
+        Assert.Equal("aucune Allergie Connue", cda.Descendants().Single(e => "#" + (string)e.Attribute("ID") == reference).Value);
+    }
+
 }

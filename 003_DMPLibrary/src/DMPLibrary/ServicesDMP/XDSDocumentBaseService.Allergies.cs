@@ -16,8 +16,8 @@ namespace DMPLibrary.ServicesDMP
 
         /// <summary>
         /// Appends one entry to sectionElt: an act wrapping an observation for the allergy all.
-        /// Every reference it builds uses indexReferenceText and advances it, so calls must be made
-        /// in the same order as the table rows. Every string field of all that is tested with
+        /// Every reference it builds uses indexReferenceText, which it advances once, so calls must be
+        /// made in the same order as the table rows. Every string field of all that is tested with
         /// .Length must be non-null.
         /// </summary>
         private void ajouterAllergieCodifie(XmlDocument document, XmlElement sectionElt, clUneAllergie all)
@@ -87,6 +87,7 @@ namespace DMPLibrary.ServicesDMP
             attribute = document.CreateAttribute("inversionInd");
             attribute.Value = "false";
             entryRelationshipElt.Attributes.Append(attribute);
+            XmlElement relationObservationElt = entryRelationshipElt;
             #endregion
 
             #region l'observation
@@ -292,10 +293,9 @@ namespace DMPLibrary.ServicesDMP
                 textElt = document.CreateElement("originalText", hl7Uri);
                 referenceElt = document.CreateElement("reference", hl7Uri);
                 attr = document.CreateAttribute("value");
-                // This reference uses the "#vsm" prefix and advances the shared counter again, so
-                // each non-CSE allergy consumes more than one index per call.
+                // This reference uses the "#vsm" prefix and leaves the shared counter, which numbers
+                // the allergies as the table does.
                 attr.Value = "#vsm" + indexReferenceText.ToString().PadLeft(4, '0');
-                indexReferenceText++;
                 referenceElt.Attributes.Append(attr);
                 textElt.AppendChild(referenceElt);
                 // The originalText is attached to the last child of playingEntity, which after the
@@ -469,9 +469,8 @@ namespace DMPLibrary.ServicesDMP
                 textElt = document.CreateElement("text", hl7Uri);
                 referenceElt = document.CreateElement("reference", hl7Uri);
                 attr = document.CreateAttribute("value");
-                // Another "#vsm" reference that advances the shared counter.
+                // Another "#vsm" reference, which leaves the shared counter as it is.
                 attr.Value = "#vsm" + indexReferenceText.ToString().PadLeft(4, '0');
-                indexReferenceText++;
                 referenceElt.Attributes.Append(attr);
                 textElt.AppendChild(referenceElt);
                 statusElt.AppendChild(textElt);
@@ -648,8 +647,8 @@ namespace DMPLibrary.ServicesDMP
             #endregion
             // The observation is attached last, after all of its children have been built, and the
             // act is then wrapped in the entry.
-            entryRelationshipElt.AppendChild(observationElt);
-            actElt.AppendChild(entryRelationshipElt);
+            relationObservationElt.AppendChild(observationElt);
+            actElt.AppendChild(relationObservationElt);
             entryElt.AppendChild(actElt);
             sectionElt.AppendChild(entryElt);
         }//ajouter allergie
@@ -774,7 +773,7 @@ namespace DMPLibrary.ServicesDMP
                 {
                     XmlElement tdtrTbl = document.CreateElement("tr", hl7Uri);
 
-                    createBasicSubElement(document, tdtrTbl, "td", "aucune Allergie Connue", "");
+                    creerContentIdTd(document, tdtrTbl, "allergie" + indexReferenceText.ToString().PadLeft(4, '0'), "aucune Allergie Connue");
 
                     tbody.AppendChild(tdtrTbl);
                 }
