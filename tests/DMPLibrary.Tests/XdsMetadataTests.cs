@@ -119,4 +119,15 @@ public class XdsMetadataTests {
         Assert.Equal("aucune Allergie Connue", cda.Descendants().Single(e => "#" + (string)e.Attribute("ID") == reference).Value);
     }
 
+    // A vaccination note that replaces an earlier one, whose instance id the service keeps as it is.
+    [Fact]
+    public void AVaccinationNoteReplacingAnEarlierOneIsBuilt() {
+        XDSDocumentBaseService service = Service();
+        service.ancienneInstanceDocumentId = service.instanceDocumentId;
+        XElement cda = XElement.Parse(service.creerDocumentNoteDeVaccination(new CDAReader.clTraitementAuLongCours {
+            medicament = "PRIORIX", code = "60234100", dateDebut = "20240315" }, new DateTime(2024, 3, 15)).OuterXml);
+
+        Assert.Equal(XDSDocumentBaseService.GuidFromString(BaseService.lps_oid + service.instanceDocumentId).ToString().ToUpper(),
+            (string)cda.Descendants(Hl7 + "substanceAdministration").Single().Element(Hl7 + "id").Attribute("root"));
+    }
 }

@@ -310,7 +310,7 @@ namespace DMPLibrary.ServicesDMP
                     string docid = ancienneInstanceDocumentId;
 
                     // L'id est un oid du lps
-                    if (ancienneInstanceDocumentId.Substring(0, lps_oid.Length) == lps_oid)
+                    if (ancienneInstanceDocumentId.Length > lps_oid.Length && ancienneInstanceDocumentId.Substring(0, lps_oid.Length) == lps_oid)
                     {
                         string[] toks = ancienneInstanceDocumentId.Split('.');
                         // For an id built on lps_oid, the next-to-last dot-separated token is
