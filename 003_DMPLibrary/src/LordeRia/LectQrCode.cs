@@ -1504,7 +1504,7 @@ namespace LordeRia
                 {
                     try
                     {
-                        info.Value.signalPipe.Set();
+                        info.Value.signalPipe?.Set();
                     }
                     catch
                     {
