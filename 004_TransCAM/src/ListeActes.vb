@@ -145,8 +145,9 @@ Friend Class ListeActes
                 'Accéder aux données infos praticien spécifique à la saisie
                 requete = "select * from praticien where idps=" & valIdps
                 ' This replaces the global current practitioner situation (situcps, situec) with
-                ' the one that owns the saved entry. Each call, including one per row in
-                ' ChargerSaisiesEnregistrees, leaves that state behind.
+                ' the one that owns the saved entry, for its prices; the current practitioner's is
+                ' put back once the entry is priced.
+                Dim situationCourante = situcps(1), porteurCourant = bloc1cps, situecCourant = situec
                 accesbd32.snappass = bdd.OpenRecordset(requete, DAO.RecordsetTypeEnum.dbOpenDynaset, dbOptions)
                 If Not accesbd32.snappass.EOF And Not accesbd32.snappass.BOF Then
                     situ = 1
@@ -237,6 +238,9 @@ Friend Class ListeActes
                 Catch ex As Exception
                     CommonServices.Log("Erreur pbl sur CCAM_Saisieligne avec idsaisie=" & idSaisie & vbCrLf & ex.Message & vbCrLf & ex.StackTrace)
                 End Try
+                situcps(1) = situationCourante
+                bloc1cps = porteurCourant
+                situec = situecCourant
             Else
                 CommonServices.Log("Pas de CCAM_InfosPraticien : " & valIdps)
             End If
@@ -635,10 +639,10 @@ L0:
         FGsaisies.Left = FGPerso.Left
 
 
-        ' Column 0 holds the hidden id. Zero width keeps it available to the code without showing
-        ' it.
-        FGccam.Columns(0).Width = 0
-        FGsaisies.Columns(0).Width = 0
+        ' Column 0 holds the hidden id. Its narrowest width (a grid's column takes none below its
+        ' MinimumWidth) keeps it available to the code without showing it.
+        FGccam.Columns(0).Width = FGccam.Columns(0).MinimumWidth
+        FGsaisies.Columns(0).Width = FGsaisies.Columns(0).MinimumWidth
 
         FGsaisies.Columns(1).Width = FGsaisies.Width - 2
 

@@ -464,6 +464,31 @@ Public Class FeuilleDeSoinsTests
     End Sub
 
     ''' <summary>
+    ''' A saved entry of the card's practitioner (a C, on a list of his), the card's second situation
+    ''' chosen: the act list, opened on that list's tab (a right click on an act opens it), shows the
+    ''' entry, priced for its practitioner, and the situation chosen stays the current one.
+    ''' </summary>
+    <Fact>
+    Public Sub TheActListShowsTheSavedEntriesAndKeepsTheSituationChosen()
+        Dim idps = structures_publiques_cps.identtableprat
+        For Each requete In {"insert into CCAM_InfosPraticien(idps, nomprenom) values(" & idps & ", 'DUPONT JEANNE')",
+                             "insert into CCAM_Liste(libelle) values('Mes saisies')",
+                             "insert into CCAM_Saisie(codeacte, idliste, idps, libelle) values('C', 1, " & idps & ", 'Consultation')",
+                             "insert into CCAM_SaisieLigne(acte, idligne, idsaisie, montantpaye) values('C', 1, 1, 26.5)"}
+            CCAMmod.CCAM_db.Execute(requete)
+        Next
+        File.AppendAllLines(lib_.tcecini, {"[ListeActes]", "tabstrip=2"})
+        structures_publiques_cps.situcps(2) = structures_publiques_cps.situcps(1)
+        structures_publiques_cps.situec = 2
+        TransCAM.structures_variables_globales_interface.pfds.ligec = 0
+        Using liste As New TransCAM.ListeActes()
+            liste.Show()
+            Assert.Equal("Consultation", liste.FGsaisies.Rows(0).Cells(1).Value)
+        End Using
+        Assert.Equal(2, structures_publiques_cps.situec)
+    End Sub
+
+    ''' <summary>
     ''' The beneficiary chosen (the insured's daughter) made a patient of the base, as the program does
     ''' it for the library: she is not given the sex of the insured's number.
     ''' </summary>
