@@ -264,10 +264,9 @@ Partial Friend Class frmMain
 	
 	Public Sub mnuccamreindex_Click(ByVal eventSender As Object, ByVal eventArgs As EventArgs) Handles mnuccamreindex.Click
 		Cursor.Current = Cursors.WaitCursor
-		' Indexing runs in both branches. A failed initialisation only adds the error message.
+		' Indexing runs only on a base that opened; a failed initialisation gives the error message.
 		' Reindexing passes True as the second argument, while the CCAM lookup passes False.
 		If Not interface_entree_CCAM.initialiserCCAM() Then
-			indexerCCAM(True, True)
 			MsgBox("Erreur d'ouverture de la base CCAM.", MsgBoxStyle.Critical, "TransCAM")
 		Else
 			indexerCCAM(True, True)

@@ -186,6 +186,27 @@ Public Class OutilsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Outils > Spécial > Réindexation du référentiel CCAM, the CCAM base missing: its error and the
+    ''' menu's are told, and no indexing is tried on the base that did not open.
+    ''' </summary>
+    <Fact>
+    Public Sub TheReindexationWithTheCcamBaseMissingIndexesNothing()
+        Using base As New BaseDeTest()
+            File.WriteAllLines(Path.Combine(base.Dossier, "tcsoin.ini"), {"[general]", "baseccam=" & Path.Combine(base.Dossier, "absente.mdb")})
+            Environment.SetEnvironmentVariable("TRANSCAM_WINDOWS", base.Dossier)
+            TransCAM_Library.CCAMmod.CCAM_db = Nothing
+            Dim titres As New List(Of String)
+            Dim noter As Action(Of Windows.Forms.Form) = Sub(f) titres.Add(f.Text)
+            Try
+                Choisir(Sub(f) f.mnuccamreindex.PerformClick(), noter, noter, noter, noter)
+            Finally
+                Environment.SetEnvironmentVariable("TRANSCAM_WINDOWS", Nothing)
+            End Try
+            Assert.Equal({"Gestion de la CCAM", "TransCAM"}, titres)
+        End Using
+    End Sub
+
     ''' <summary>The process whose command line fits, once it has started (Nothing after 5 s).</summary>
     Friend Shared Function Attendre(convient As Func(Of String, Boolean)) As Process
         Dim trouve As Process = Nothing
