@@ -1103,6 +1103,8 @@ fin_activerlogiciel:
             first = False
         End If
 
+        ' With neither criterion, every correspondent is listed.
+        If first Then sqlstr = "Select * from annuaireCSV"
         sqlstr = sqlstr + " order by [code postal], nom, prenom"
 
         Dim rs As DAO.Recordset = bdd.OpenRecordset(sqlstr, DAO.RecordsetTypeEnum.dbOpenDynaset)

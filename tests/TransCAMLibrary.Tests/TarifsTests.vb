@@ -251,4 +251,18 @@ Public Class TarifsTests
             Assert.Empty(BaseDeTest.Lire("select * from prestaass"))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The correspondents' list asked with neither a name nor a postal code lists every
+    ''' correspondent of the base, by postal code.
+    ''' </summary>
+    <Fact>
+    Public Sub CorrespondentsAskedWithoutCriteriaAreAllListed()
+        Using base As New BaseDeTest()
+            accesbd32.bdd.Execute("INSERT INTO annuaireCSV (nom, [code postal]) VALUES ('MARTIN', '75011')")
+            accesbd32.bdd.Execute("INSERT INTO annuaireCSV (nom, [code postal]) VALUES ('BERNARD', '13001')")
+            Dim liste = Interface_entree_librairie.getListeCorrespondants("", "")
+            Assert.Equal({"BERNARD", "MARTIN"}, liste.Select(Function(c) c.nom))
+        End Using
+    End Sub
 End Class

@@ -47,13 +47,12 @@ CREATE TABLE agfsys (
 CREATE TABLE annuaireCSV (
   caisse TEXT,
   civilite TEXT,
-  code TEXT,
+  "code postal" TEXT,
   commune TEXT,
   email TEXT,
   fax TEXT,
   fonction TEXT,
   nom TEXT,
-  postal TEXT,
   prenom TEXT,
   service TEXT,
   telephone TEXT
