@@ -231,6 +231,58 @@ Public Class TarifsTests
     End Sub
 
     ''' <summary>
+    ''' A line whose coverage changes between the reference date (prescription of 15/03/2026, centre
+    ''' 0900: 75 % and a complementary share of 25) and the entry date (15/12/2026, centre 0901: 100 %
+    ''' and no complementary share) takes the entry date's rate and its complementary share too,
+    ''' not the share of 40 that the line held before.
+    ''' </summary>
+    <Fact>
+    Public Sub CoverageChangedOnTheEntryDateGivesItsComplementaryShare()
+        Dim lecture = cv.VITALE_TYPE_LECTURE
+        Using base As New BaseDeTest()
+            Try
+                accesbd32.bdd.Execute("INSERT INTO prestations (code, libelle) VALUES ('C', 'Consultation')")
+                accesbd32.bdd.Execute("INSERT INTO prestadiv (codeprestation, trtheorRGA) VALUES ('C', 70)")
+                structures_publiques_librairie.tcecini = IO.Path.Combine(base.Dossier, "tcsoin.ini")
+                If cv.VITALE.cbenef Is Nothing Then cv.VITALE.Initialize()
+                cv.VITALE_TYPE_LECTURE = 2
+                cv.benec = 1
+                cv.VITALE.assure.Fields = Enumerable.Repeat("01", 40).ToArray()
+                cv.VITALE.assure.Fields(cv.VITALE_CODE_REGIME) = "09"
+                cv.VITALE.benef(1).Fields = Enumerable.Repeat("01", 40).ToArray()
+                cv.VITALE.cbenef(1).nbpercc = 2
+                cv.VITALE.cbenef(1).percc = {Nothing,
+                    New SSVBloc With {.Type = 106, .Fields = {"202601010000", "202606300000", "0", "0900"}, .FieldsCount = 4},
+                    New SSVBloc With {.Type = 106, .Fields = {"202607010000", "", "0", "0901"}, .FieldsCount = 4}}
+                cps.situec = 1
+                cps.situcps(1).Fields = Enumerable.Repeat("01", 21).ToArray()
+                vbcartecps.typps = "R"
+                structures_publiques_sts.utilisationSTS = True
+                Strfse.facfse.Initialize()
+                Strfse.facfse.ident.datpres = "15/03/2026"
+                Strfse.facfse.ident.datfse = "15/12/2026"
+                Strfse.facfse.ident.actes_en_serie = True
+                Strfse.facfse.ident.fsevalid = "O"
+                ReDim Strfse.facfse.wprest(1)
+                Strfse.facfse.wprest(1).wnoprestfac = 1
+                Strfse.facfse.prest(1).presta_Renamed = "C"
+                Strfse.facfse.prest(1).coefficient = 1
+                Strfse.facfse.prest(1).diviseur = 1
+                Strfse.facfse.prest(1).rembcomp = 40
+                Strfse.saisiefse(0).Initialize()
+                Strfse.saisiefse(0).datesaisie = "15/12/2026"
+                Strfse.saisiefse(0).prestfac(0) = 1
+                ssvfse.CalculBaseTauxRembW_140_NGAP(1, 0, 0)
+                Assert.Equal("0901", Strfse.saisiefse(0).couvertureligne.situation)
+                Assert.Equal({100.0, 0.0}, {CDbl(Strfse.facfse.prest(1).tauxremb), Strfse.facfse.prest(1).rembcomp})
+            Finally
+                cv.VITALE_TYPE_LECTURE = lecture
+                structures_publiques_sts.utilisationSTS = False
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Under a convention other than 0 and 1, with no tariff contract, a CMU/ACS beneficiary
     ''' (type 0) takes the CMU/ACS value of the T2 bis rule, and another beneficiary the other one.
     ''' </summary>
