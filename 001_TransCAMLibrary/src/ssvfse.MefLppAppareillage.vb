@@ -55,7 +55,7 @@ Partial Public Module ssvfse
         fsessv(indfsessv).Fields(3) = ""
 
         'date de la saisie
-        fsessv(indfsessv).Fields(4) = VB6.Format(saisiefse(indfse1).datesaisie, "yyyymmddnnss")
+        fsessv(indfsessv).Fields(4) = VB6.Format(saisiefse(indfse1).datesaisie, "yyyymmddhhnn")
 
 
         'code action de sante

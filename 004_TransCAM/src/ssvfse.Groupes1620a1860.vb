@@ -122,7 +122,7 @@ Partial Module ssvfse
         strfse.fsessv(indfsessv).fields(1) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).detaildent, "0000000")
         strfse.fsessv(indfsessv).fields(2) = "A"
         strfse.fsessv(indfsessv).fields(3) = ""
-        strfse.fsessv(indfsessv).fields(4) = VB6.Format(strfse.saisiefse(indfse1).datesaisie, "yyyymmddnnss")
+        strfse.fsessv(indfsessv).fields(4) = VB6.Format(strfse.saisiefse(indfse1).datesaisie, "yyyymmddhhnn")
         strfse.fsessv(indfsessv).fields(5) = ""
         strfse.fsessv(indfsessv).fields(6) = VB6.Format(strfse.facfse.prest(strfse.saisiefse(indfse1).prestfac(indfse2)).prixunitaire * 100, "######0")
         ' The quantity is fixed at 1, so fields 9 and 10 repeat the unit price and the paid amount

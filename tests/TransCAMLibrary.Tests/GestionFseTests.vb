@@ -165,4 +165,41 @@ Public Class GestionFseTests
             Assert.Equal("123", Strfse.fsessv.Single(Function(b) b.Type = 1830).Fields(3))
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A practitioner of specialty 27 bills an LPP line typed with its hour (15/12/2026 10:30): the
+    ''' line's LPP group (1730) carries the date and hour of the act, as its act group (1610) does.
+    ''' </summary>
+    <Fact>
+    Public Sub TheLppGroupCarriesTheHourOfTheAct()
+        Using base As New BaseDeTest()
+            accesbd32.bdd.Execute("INSERT INTO prestations (code, typenomenclature) VALUES ('PAI', 'LPP')")
+            structures_publiques_cps.situec = 1
+            structures_publiques_cps.situcps(1).Fields = Enumerable.Repeat("", 21).ToArray()
+            structures_publiques_cps.situcps(1).Fields(13) = "27"
+            vbcartecps.typps = ""
+            declare32.soinsdentaires = False
+            Strfse.facfse.Initialize()
+            Array.Clear(Strfse.saisiefse, 0, Strfse.saisiefse.Length)
+            Strfse.saisiefse(0).Initialize()
+            Strfse.saisiefse(0).prestasaisie = "PAI"
+            Strfse.saisiefse(0).datesaisie = "15/12/2026 10:30"
+            Strfse.saisiefse(0).prestfac(0) = 1
+            Strfse.facfse.prest(1).Initialize()
+            Strfse.facfse.prest(1).presta_Renamed = "PAI"
+            Strfse.facfse.prest(1).detaildent = "1234567"
+            Strfse.facfse.prest(1).coefficient = 1
+            Strfse.facfse.prest(1).diviseur = 1
+            Strfse.facfse.prest(1).quantite = 1
+            Strfse.facfse.prest(1).prixunitaire = 12.5
+            Strfse.facfse.prest(1).montantpaye = 12.5
+            ssvfse.indfsessv = -1
+            ReDim Strfse.fsessv(0)
+            ssvfse.indfse1 = 0
+            ssvfse.indfse2 = 0
+            Assert.Equal(1S, ssvfse.mise_en_forme_ligne_fse_NGAP(False))
+            Assert.Equal({"202612151030", "202612151030"},
+                         {Strfse.fsessv.Single(Function(b) b.Type = 1610).Fields(1), Strfse.fsessv.Single(Function(b) b.Type = 1730).Fields(4)})
+        End Using
+    End Sub
 End Class
