@@ -221,7 +221,7 @@ Partial Friend Class frmdetailCCAM
                                     ' The new amount is stored, but the row built below still uses
                                     ' the amount already read into Liste_actesCCAM.
                                     Dim m As Decimal = interface_entree_CCAM.CCAM_RecupMontant(Liste_actesCCAM(index).code, Defaut_Activite, Defaut_Phase, datprest(0).Text, rayeactespe)
-                                    interface_entree_CCAM.miseAJourMontantActe(CInt(Liste_actesCCAM(index).code), m)
+                                    interface_entree_CCAM.miseAJourMontantActe(Liste_actesCCAM(index).id, m)
                                 End If
                             End If
                         End If

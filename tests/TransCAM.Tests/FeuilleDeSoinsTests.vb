@@ -306,6 +306,34 @@ Public Class FeuilleDeSoinsTests
     End Sub
 
     ''' <summary>
+    ''' Saisie détaillée with the CCAM tariffs compared (the practitioner's TARIFSSECU parameter): the
+    ''' frequent acts (Fréq) list a suture stored at 30,00, whose referential tariff is 41,00; Yes to
+    ''' the change asked stores the new tariff for that act.
+    ''' </summary>
+    <Fact>
+    Public Sub AFrequentActsNewTariffAcceptedIsStored()
+        ' Choisir answers the windows, which the messages' timer would close.
+        minuterie.Stop()
+        interface_entree_generale_librairie.EcrireParametre(TransCAM_Library.accesbd32.bdd, structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(8) & "TARIFSSECU", "1")
+        CCAMmod.CCAM_db.Execute("insert into CCAM_Praticien(acteperso, activite, code_acte, frequence, idps, libelle, montant, phase) values(0, '1', 'QZJA001', 3, " & structures_publiques_cps.identtableprat & ", 'SUTURE', 30, '0')")
+        Using feuille = NouvelleFeuille()
+            Choisir(Sub(f) TransCAM.My.MyProject.Forms.frmdetailCCAM.ShowDialog(),
+                    Sub(f)
+                        Dim detail = DirectCast(f, TransCAM.frmdetailCCAM)
+                        f.Size = New Drawing.Size(1000, 900)
+                        ' Fréq chosen: its search runs on the search timer's tick.
+                        detail.Optionrccam(4).Checked = True
+                        Do While detail.TimerRechCCAM.Enabled
+                            Application.DoEvents()
+                        Loop
+                    End Sub,
+                    Bouton("Yes"))
+        End Using
+        TransCAM.My.MyProject.Forms.frmMain = Nothing
+        Assert.Equal(41.0, CDbl(CCAMmod.CCAM_db.OpenRecordset("select montant from CCAM_Praticien where code_acte = 'QZJA001'").Fields("montant").Value))
+    End Sub
+
+    ''' <summary>
     ''' Imprimer feuille, with the automatic print option (no dialog): the sheet goes to this machine's
     ''' default printer (CUPS's PDF queue), and the page printed, read back from its PDF, shows the
     ''' sheet's date, the insured's number and regime, the patient, the insured, each act with its
