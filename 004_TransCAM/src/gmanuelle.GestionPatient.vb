@@ -205,13 +205,13 @@ Partial Module gmanuelle
     Sub sup_patient()
         Dim rep As Object
         If frmpatient.lispat.SelectedIndex > -1 Then
-            modpatient = 0
-            suppatient = -1
-            noupatient = 0
-            ' The flags above are set before the prompt, so they remain set even when the user
-            ' cancels.
             rep = MsgBox("Voulez-vous vraiment supprimer ce patient ?", MsgBoxStyle.OKCancel, "Suppression patient")
             If rep = MsgBoxResult.Ok Then
+                ' The flags are set only once the deletion is confirmed, so a cancel keeps the
+                ' patient's edit mode.
+                modpatient = 0
+                suppatient = -1
+                noupatient = 0
                 donnpatient.sqlstr = "select * from patient where identifiant=" & vb6.GetItemData(frmpatient.lispat, frmpatient.lispat.SelectedIndex) & ""
                 accesbd32.db_dyna_patient(donnpatient.sqlstr)
                 If Not (accesbd32.dyna_patient.EOF And accesbd32.dyna_patient.BOF) Then
@@ -247,8 +247,7 @@ Partial Module gmanuelle
                 End If
             End If
         End If
-        ' After sup_patient, even one cancelled at the prompt, suppatient is -1 and nothing is
-        ' saved here.
+        ' After a confirmed sup_patient, suppatient is -1 and nothing is saved here.
         If suppatient <> 0 Then
             Exit Sub
         End If
