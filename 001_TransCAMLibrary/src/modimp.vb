@@ -1577,8 +1577,8 @@ Public Module modimp
                     varpkg = varpkg & facfse.prest(saisiefse(lignepresta).prestfac(i)).detaildent
                 End If
 
-                ' varpkg1 starts with five spaces, so it never matches the IK or ID/IF codes.
-                ' Every act here is summed in somme_autres, and totq_tmp stays 0.
+                ' varpkg1, the designation: five spaces, the four AMO modifiers, the association
+                ' code and the exceptional-refund code. The act's code picks its column below.
                 varpkg1 = "     "
                 varpkg1 = varpkg1 & facfse.prest(saisiefse(lignepresta).prestfac(i)).modCCAM.modAMO(1)
                 varpkg1 = varpkg1 & facfse.prest(saisiefse(lignepresta).prestfac(i)).modCCAM.modAMO(2)
@@ -1592,7 +1592,7 @@ Public Module modimp
                 montant_total = montant_total + facfse.prest(saisiefse(lignepresta).prestfac(i)).montantpaye
 
 
-                Select Case varpkg1
+                Select Case facfse.prest(saisiefse(lignepresta).prestfac(i)).presta_Renamed
                     Case "IK", "IKM", "IKS"
                         somme_ik = somme_ik + facfse.prest(saisiefse(lignepresta).prestfac(i)).montantpaye
 

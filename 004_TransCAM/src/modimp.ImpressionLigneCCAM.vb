@@ -167,7 +167,7 @@ Partial Module modimp
             [mod] &= facfse.prest(saisiefse(lignepresta).prestfac(j)).remboursementexceptionnelCCAM()
 
             totalpaye += facfse.prest(saisiefse(lignepresta).prestfac(j)).montantpaye
-            Select Case [mod]
+            Select Case facfse.prest(saisiefse(lignepresta).prestfac(j)).presta_Renamed
                 Case "IK", "IKM", "IKS"
                     totalik += facfse.prest(saisiefse(lignepresta).prestfac(j)).montantpaye
                     nbik += facfse.prest(saisiefse(lignepresta).prestfac(j)).quantite * arrondi1(facfse.prest(saisiefse(lignepresta).prestfac(j)).coefficient / facfse.prest(saisiefse(lignepresta).prestfac(j)).diviseur)

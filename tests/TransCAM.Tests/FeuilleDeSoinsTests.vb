@@ -387,6 +387,41 @@ Public Class FeuilleDeSoinsTests
     End Sub
 
     ''' <summary>
+    ''' The copy of a stored sheet whose line is a CCAM act (ADC, its detail QZJA001, 41,00) and a
+    ''' travel allowance (IK, 10 km, 6,10): the allowance's kilometres and amount are printed in
+    ''' their columns, and the amount received is the act's alone.
+    ''' </summary>
+    <Fact>
+    Public Sub TheCopyPrintsTheTravelAllowanceOfACcamLineInItsColumns()
+        Interface_entree_librairie.initialisationParametresFeuilleDeSoins()
+        TransCAM_Library.patient_base.base_patient = TransCAM_Library.accesbd32.bdd
+        ' The sheet as stored: its header, the insured's group, each act's group (1610) and the CCAM
+        ' act's detail (2100).
+        TransCAM_Library.accesbd32.bdd.Execute("INSERT INTO stockage_DES (SDES_NOSECU, SDES_NOMPATIENT, SDES_PRENOMPATIENT, SDES_NOPATIENT, SDES_TYPE_FACTURE) VALUES ('1850375123456', 'MARTIN', 'PAUL', 1, 1)")
+        Dim numero = CInt(TransCAM_Library.accesbd32.bdd.OpenRecordset("select max(SDES_CODE) as n from stockage_DES").Fields("n").Value)
+        For Each bloc In {({"001110", "99123456", "8", "20261215"}),
+                          ({"001610", "0001", "20261215", "", "ADC", "", "4100", "", "100", "1", "", "4100"}),
+                          ({"002100", "0001", "QZJA001", "1", "0", "", "", "", "", "", "", ""}),
+                          ({"001610", "0001", "20261215", "", "IK", "", "610", "", "100", "10", "", "61"})}
+            TransCAM_Library.accesbd32.bdd.Execute("INSERT INTO stockage_FSE (SFSE_CODE_STOCK, SFSE_SIGNEE, SFSE_SSVBLOC) VALUES (" & numero & ", False, '" & String.Join(InterfaceSSV.FISISV_SEPAR, bloc) & InterfaceSSV.FISISV_SEPAR & "')")
+        Next
+        Dim avant = Travaux().DefaultIfEmpty(0).Max()
+        Using feuille = NouvelleFeuille()
+            Call New TransCAM.Interface_pour_library_transCAM_entree().imprimerFeuilleDeSoins(numero)
+        End Using
+        TransCAM.My.MyProject.Forms.frmMain = Nothing
+        Dim page As String = Nothing
+        For essai = 1 To 120
+            page = Travaux().Where(Function(n) n > avant).Select(AddressOf TexteImprime).FirstOrDefault(Function(t) t.Contains("QZJA001"))
+            If page IsNot Nothing Then Exit For
+            Thread.Sleep(500)
+        Next
+        Assert.NotNull(page)
+        Dim ligne = page.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) Text.RegularExpressions.Regex.Replace(l.Trim(), " +", " ")).Single(Function(l) l.Contains("QZJA001"))
+        Assert.Equal("15122026 QZJA001 10 6,10 41,00", ligne)
+    End Sub
+
+    ''' <summary>
     ''' Urgence chosen in the sheet's situation list after Hors parcours, with no emergency act: the
     ''' reduced refund of the hors parcours choice no longer applies.
     ''' </summary>
