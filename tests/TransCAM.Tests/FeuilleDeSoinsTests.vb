@@ -316,6 +316,8 @@ Public Class FeuilleDeSoinsTests
         minuterie.Stop()
         interface_entree_generale_librairie.EcrireParametre(TransCAM_Library.accesbd32.bdd, structures_publiques_cps.situcps(structures_publiques_cps.situec).Fields(8) & "TARIFSSECU", "1")
         CCAMmod.CCAM_db.Execute("insert into CCAM_Praticien(acteperso, activite, code_acte, frequence, idps, libelle, montant, phase) values(0, '1', 'QZJA001', 3, " & structures_publiques_cps.identtableprat & ", 'SUTURE', 30, '0')")
+        ' A new detail window, as the menu makes one each time and drops it once closed.
+        TransCAM.My.MyProject.Forms.frmdetailCCAM = Nothing
         Using feuille = NouvelleFeuille()
             Choisir(Sub(f) TransCAM.My.MyProject.Forms.frmdetailCCAM.ShowDialog(),
                     Sub(f)
@@ -329,6 +331,7 @@ Public Class FeuilleDeSoinsTests
                     End Sub,
                     Bouton("Yes"))
         End Using
+        TransCAM.My.MyProject.Forms.frmdetailCCAM = Nothing
         TransCAM.My.MyProject.Forms.frmMain = Nothing
         Assert.Equal(41.0, CDbl(CCAMmod.CCAM_db.OpenRecordset("select montant from CCAM_Praticien where code_acte = 'QZJA001'").Fields("montant").Value))
     End Sub
