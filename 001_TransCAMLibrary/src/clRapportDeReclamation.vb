@@ -1186,6 +1186,8 @@ Public Class clRapportDeReclamation
 
         mFse.lireFacture(rs)
 
+        gestion_unique = estGestionUnique(noFse)
+
         ' This flag must be set before any element is built, because most create functions read it
         ' to drop AMC data. It is reset at the start of each call so a previous report cannot
         ' leave it set.

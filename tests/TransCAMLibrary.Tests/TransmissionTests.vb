@@ -50,6 +50,16 @@ Public Class TransmissionTests
             Transmit.Transmission(0)
             Reclamer("Part AMO contestée")
             Assert.Equal(2, CInt(BaseDeTest.Lire("select count(*) from ENVOI_RR")(0)))
+            ' An invoice under single management (group 1410's management type 4), its complementary part returned
+            ' on a return of its own: its report concerns the GU part, with that return's amount.
+            Stockage.Stocker(accesbd32.bdd, "stockage", NoFse, {New SSVBloc With {.Type = 1410, .Fields = {"4"}, .FieldsCount = 1}})
+            accesbd32.bdd.Execute("INSERT INTO retourpaiements (fsecreation, typefacturePS, montantact, mtcomp, retourtraite) VALUES (" & NoFse & ", 'D', 0, 7.5, 'P')")
+            Dim rapport As New clRapportDeReclamation With {.noFse = NoFse, .partAmo = True, .reclamationTxt = "Part GU non reçue"}
+            Assert.Equal("", rapport.genererRapportDeReclamation())
+            Dim xml As New Xml.XmlDocument()
+            xml.Load(Path.Combine(My.Application.Info.DirectoryPath, "rapportDeReclamation.xml"))
+            Assert.Equal("GU", xml.GetElementsByTagName("PartConcernee")(0).InnerText)
+            Assert.Equal("00000750P", xml.GetElementsByTagName("MontantRC")(0).InnerText)
         End Using
     End Sub
 
