@@ -59,29 +59,10 @@ Public Class GestionFseTests
     <Fact>
     Public Sub TheToothOfAnScmGoesInTheFse()
         Using base As New BaseDeTest()
-            structures_publiques_cps.situec = 1
-            structures_publiques_cps.situcps(1).Fields = Enumerable.Repeat("", 21).ToArray()
-            structures_publiques_cps.situcps(1).Fields(13) = "01"
-            vbcartecps.typps = ""
-            declare32.soinsdentaires = False
-            Strfse.facfse.Initialize()
-            Array.Clear(Strfse.saisiefse, 0, Strfse.saisiefse.Length)
-            Strfse.saisiefse(0).Initialize()
-            Strfse.saisiefse(0).prestasaisie = "C+SCM"
-            Strfse.saisiefse(0).datesaisie = "15/12/2026"
-            For i As Short = 1 To 2
-                Strfse.facfse.prest(i).Initialize()
-                Strfse.facfse.prest(i).presta_Renamed = {"C", "SCM"}(i - 1)
-                Strfse.facfse.prest(i).coefficient = 1
-                Strfse.facfse.prest(i).diviseur = 1
-                Strfse.facfse.prest(i).quantite = 1
-                Strfse.facfse.prest(i).montantpaye = 26.5
-                Strfse.saisiefse(0).prestfac(i - 1) = i
-            Next
+            TaperUneLigne("01", "", "C+SCM", "15/12/2026", "C", "SCM")
+            Strfse.facfse.prest(1).montantpaye = 26.5
+            Strfse.facfse.prest(2).montantpaye = 26.5
             Strfse.facfse.prest(2).detaildent = "36"
-            ssvfse.indfsessv = -1
-            ReDim Strfse.fsessv(0)
-            ssvfse.indfse1 = 0
             For Each acte As Short In {0, 1}
                 ssvfse.indfse2 = acte
                 Assert.Equal(1S, ssvfse.mise_en_forme_ligne_fse_NGAP(False))
@@ -141,26 +122,9 @@ Public Class GestionFseTests
     Public Sub TheApplianceOfAZLineGoesInTheFse()
         Using base As New BaseDeTest()
             accesbd32.bdd.Execute("INSERT INTO appareils (discipline, modetraitement, identification, Dateinstallation) VALUES ('1', '2', 123, #01/01/2020#)")
-            structures_publiques_cps.situec = 1
-            structures_publiques_cps.situcps(1).Fields = Enumerable.Repeat("", 21).ToArray()
-            structures_publiques_cps.situcps(1).Fields(13) = "01"
-            vbcartecps.typps = "R"
-            Strfse.facfse.Initialize()
-            Array.Clear(Strfse.saisiefse, 0, Strfse.saisiefse.Length)
-            Strfse.saisiefse(0).Initialize()
-            Strfse.saisiefse(0).prestasaisie = "Z5"
-            Strfse.saisiefse(0).datesaisie = "15/12/2026"
+            TaperUneLigne("01", "R", "Z5", "15/12/2026", "Z")
             Strfse.saisiefse(0).appasaisi = 1
-            Strfse.saisiefse(0).prestfac(0) = 1
-            Strfse.facfse.prest(1).Initialize()
-            Strfse.facfse.prest(1).presta_Renamed = "Z"
             Strfse.facfse.prest(1).coefficient = 5
-            Strfse.facfse.prest(1).diviseur = 1
-            Strfse.facfse.prest(1).quantite = 1
-            ssvfse.indfsessv = -1
-            ReDim Strfse.fsessv(0)
-            ssvfse.indfse1 = 0
-            ssvfse.indfse2 = 0
             Assert.Equal(1S, ssvfse.mise_en_forme_ligne_fse_NGAP(False))
             Assert.Equal("123", Strfse.fsessv.Single(Function(b) b.Type = 1830).Fields(3))
         End Using
@@ -174,32 +138,43 @@ Public Class GestionFseTests
     Public Sub TheLppGroupCarriesTheHourOfTheAct()
         Using base As New BaseDeTest()
             accesbd32.bdd.Execute("INSERT INTO prestations (code, typenomenclature) VALUES ('PAI', 'LPP')")
-            structures_publiques_cps.situec = 1
-            structures_publiques_cps.situcps(1).Fields = Enumerable.Repeat("", 21).ToArray()
-            structures_publiques_cps.situcps(1).Fields(13) = "27"
-            vbcartecps.typps = ""
-            declare32.soinsdentaires = False
-            Strfse.facfse.Initialize()
-            Array.Clear(Strfse.saisiefse, 0, Strfse.saisiefse.Length)
-            Strfse.saisiefse(0).Initialize()
-            Strfse.saisiefse(0).prestasaisie = "PAI"
-            Strfse.saisiefse(0).datesaisie = "15/12/2026 10:30"
-            Strfse.saisiefse(0).prestfac(0) = 1
-            Strfse.facfse.prest(1).Initialize()
-            Strfse.facfse.prest(1).presta_Renamed = "PAI"
+            TaperUneLigne("27", "", "PAI", "15/12/2026 10:30", "PAI")
             Strfse.facfse.prest(1).detaildent = "1234567"
-            Strfse.facfse.prest(1).coefficient = 1
-            Strfse.facfse.prest(1).diviseur = 1
-            Strfse.facfse.prest(1).quantite = 1
             Strfse.facfse.prest(1).prixunitaire = 12.5
             Strfse.facfse.prest(1).montantpaye = 12.5
-            ssvfse.indfsessv = -1
-            ReDim Strfse.fsessv(0)
-            ssvfse.indfse1 = 0
-            ssvfse.indfse2 = 0
             Assert.Equal(1S, ssvfse.mise_en_forme_ligne_fse_NGAP(False))
             Assert.Equal({"202612151030", "202612151030"},
                          {Strfse.fsessv.Single(Function(b) b.Type = 1610).Fields(1), Strfse.fsessv.Single(Function(b) b.Type = 1730).Fields(4)})
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' The care sheet's line 0 (saisie, typed on datesaisie) by a practitioner of that specialty
+    ''' and type, its acts the prestations 1, 2… (each of coefficient 1, quantity 1): the line ready
+    ''' for its FSE's groups (mise_en_forme_ligne_fse_NGAP), from its first act.
+    ''' </summary>
+    Private Shared Sub TaperUneLigne(specialite As String, typePs As String, saisie As String, datesaisie As String, ParamArray actes() As String)
+        structures_publiques_cps.situec = 1
+        structures_publiques_cps.situcps(1).Fields = Enumerable.Repeat("", 21).ToArray()
+        structures_publiques_cps.situcps(1).Fields(13) = specialite
+        vbcartecps.typps = typePs
+        declare32.soinsdentaires = False
+        Strfse.facfse.Initialize()
+        Array.Clear(Strfse.saisiefse, 0, Strfse.saisiefse.Length)
+        Strfse.saisiefse(0).Initialize()
+        Strfse.saisiefse(0).prestasaisie = saisie
+        Strfse.saisiefse(0).datesaisie = datesaisie
+        For i As Short = 1 To CShort(actes.Length)
+            Strfse.facfse.prest(i).Initialize()
+            Strfse.facfse.prest(i).presta_Renamed = actes(i - 1)
+            Strfse.facfse.prest(i).coefficient = 1
+            Strfse.facfse.prest(i).diviseur = 1
+            Strfse.facfse.prest(i).quantite = 1
+            Strfse.saisiefse(0).prestfac(i - 1) = i
+        Next
+        ssvfse.indfsessv = -1
+        ReDim Strfse.fsessv(0)
+        ssvfse.indfse1 = 0
+        ssvfse.indfse2 = 0
     End Sub
 End Class

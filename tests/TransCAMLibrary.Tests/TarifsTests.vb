@@ -206,25 +206,9 @@ Public Class TarifsTests
     <Fact>
     Public Sub SameCoverageLineTakesTheLookupsJustification()
         Using base As New BaseDeTest()
-            structures_publiques_librairie.tcecini = IO.Path.Combine(base.Dossier, "tcsoin.ini")
-            If cv.VITALE.cbenef Is Nothing Then cv.VITALE.Initialize()
-            cv.benec = 1
-            cv.VITALE.assure.Fields = Enumerable.Repeat("01", 40).ToArray()
-            cv.VITALE.benef(1).Fields = Enumerable.Repeat("01", 40).ToArray()
-            cps.situec = 1
-            cps.situcps(1).Fields = Enumerable.Repeat("01", 21).ToArray()
-            vbcartecps.typps = "R"
-            Strfse.facfse.Initialize()
-            ReDim Strfse.facfse.wprest(1)
-            Strfse.facfse.wprest(1).wnoprestfac = 1
+            PreparerUneLigneC(base)
             Strfse.facfse.wprest(1).wcodjustif = 3
-            Strfse.facfse.prest(1).presta_Renamed = "C"
-            Strfse.facfse.prest(1).coefficient = 1
-            Strfse.facfse.prest(1).diviseur = 1
             Strfse.facfse.prest(1).codjustif = 5
-            Strfse.saisiefse(0).Initialize()
-            Strfse.saisiefse(0).datesaisie = "15/12/2026"
-            Strfse.saisiefse(0).prestfac(0) = 1
             ssvfse.CalculBaseTauxRembW_140_NGAP(1, 0, 0)
             Assert.Equal({0S, 3S}, {Strfse.facfse.prest(1).codjustif, Strfse.facfse.wprest(1).wcodjustif})
         End Using
@@ -243,35 +227,19 @@ Public Class TarifsTests
             Try
                 accesbd32.bdd.Execute("INSERT INTO prestations (code, libelle) VALUES ('C', 'Consultation')")
                 accesbd32.bdd.Execute("INSERT INTO prestadiv (codeprestation, trtheorRGA) VALUES ('C', 70)")
-                structures_publiques_librairie.tcecini = IO.Path.Combine(base.Dossier, "tcsoin.ini")
-                If cv.VITALE.cbenef Is Nothing Then cv.VITALE.Initialize()
+                PreparerUneLigneC(base)
                 cv.VITALE_TYPE_LECTURE = 2
-                cv.benec = 1
-                cv.VITALE.assure.Fields = Enumerable.Repeat("01", 40).ToArray()
                 cv.VITALE.assure.Fields(cv.VITALE_CODE_REGIME) = "09"
-                cv.VITALE.benef(1).Fields = Enumerable.Repeat("01", 40).ToArray()
                 cv.VITALE.cbenef(1).nbpercc = 2
                 cv.VITALE.cbenef(1).percc = {Nothing,
                     New SSVBloc With {.Type = 106, .Fields = {"202601010000", "202606300000", "0", "0900"}, .FieldsCount = 4},
                     New SSVBloc With {.Type = 106, .Fields = {"202607010000", "", "0", "0901"}, .FieldsCount = 4}}
-                cps.situec = 1
-                cps.situcps(1).Fields = Enumerable.Repeat("01", 21).ToArray()
-                vbcartecps.typps = "R"
                 structures_publiques_sts.utilisationSTS = True
-                Strfse.facfse.Initialize()
                 Strfse.facfse.ident.datpres = "15/03/2026"
                 Strfse.facfse.ident.datfse = "15/12/2026"
                 Strfse.facfse.ident.actes_en_serie = True
                 Strfse.facfse.ident.fsevalid = "O"
-                ReDim Strfse.facfse.wprest(1)
-                Strfse.facfse.wprest(1).wnoprestfac = 1
-                Strfse.facfse.prest(1).presta_Renamed = "C"
-                Strfse.facfse.prest(1).coefficient = 1
-                Strfse.facfse.prest(1).diviseur = 1
                 Strfse.facfse.prest(1).rembcomp = 40
-                Strfse.saisiefse(0).Initialize()
-                Strfse.saisiefse(0).datesaisie = "15/12/2026"
-                Strfse.saisiefse(0).prestfac(0) = 1
                 ssvfse.CalculBaseTauxRembW_140_NGAP(1, 0, 0)
                 Assert.Equal("0901", Strfse.saisiefse(0).couvertureligne.situation)
                 Assert.Equal({100.0, 0.0}, {CDbl(Strfse.facfse.prest(1).tauxremb), Strfse.facfse.prest(1).rembcomp})
@@ -316,5 +284,30 @@ Public Class TarifsTests
             Dim liste = Interface_entree_librairie.getListeCorrespondants("", "")
             Assert.Equal({"BERNARD", "MARTIN"}, liste.Select(Function(c) c.nom))
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' The card's insured and beneficiary (every field 01), a practitioner of type R, and the care
+    ''' sheet's line 0, a C typed on 15/12/2026 (work line 1): a line ready to be rated
+    ''' (CalculBaseTauxRembW_140_NGAP).
+    ''' </summary>
+    Private Shared Sub PreparerUneLigneC(base As BaseDeTest)
+        structures_publiques_librairie.tcecini = IO.Path.Combine(base.Dossier, "tcsoin.ini")
+        If cv.VITALE.cbenef Is Nothing Then cv.VITALE.Initialize()
+        cv.benec = 1
+        cv.VITALE.assure.Fields = Enumerable.Repeat("01", 40).ToArray()
+        cv.VITALE.benef(1).Fields = Enumerable.Repeat("01", 40).ToArray()
+        cps.situec = 1
+        cps.situcps(1).Fields = Enumerable.Repeat("01", 21).ToArray()
+        vbcartecps.typps = "R"
+        Strfse.facfse.Initialize()
+        ReDim Strfse.facfse.wprest(1)
+        Strfse.facfse.wprest(1).wnoprestfac = 1
+        Strfse.facfse.prest(1).presta_Renamed = "C"
+        Strfse.facfse.prest(1).coefficient = 1
+        Strfse.facfse.prest(1).diviseur = 1
+        Strfse.saisiefse(0).Initialize()
+        Strfse.saisiefse(0).datesaisie = "15/12/2026"
+        Strfse.saisiefse(0).prestfac(0) = 1
     End Sub
 End Class
